@@ -1,0 +1,726 @@
+using System;
+using System.Linq;
+using Microsoft.VisualBasic;
+using Microsoft.VisualBasic.CompilerServices;
+using System.Diagnostics;
+using System.Drawing;
+using System.Windows.Forms;
+using System.Data;
+using System.Drawing.Text;
+using TorneRel.Libraries.StockGridView;
+using TorneRel.Libraries.BroadcastMsg;
+
+namespace prjPortfolioSet
+{
+	public partial class wcPortfolioSet : System.Windows.Forms.UserControl
+	{
+
+		public void DataIn(string Text)
+		{
+			try {
+				// Messages are dropped while FlagGetWs is false. SetNewFormat clears it during a
+				// rebuild and sets it again in its finally, and RunSymbolList clears it after
+				// loading holdings.
+				if (Operators.CompareString(Text, "", false) == 0 | !this.FlagGetWs) {
+					return;
+				}
+
+				// DataInMsg must parse the text before MsgType or GetValue is read below.
+				this.oMsg.DataInMsg(Text);
+
+				// Start Process 
+				// SymbolSecNum::
+				// SS|0|SETCode|1|Symbol|2|SecNum|3|InstrumentDescription|4|OAAccountNumber|5|SortCode|
+				// 6|TopBidPrice|7|TopBidQuantity|8|TopOfferPrice|9|TopOfferQuantity|
+				// 10|CeilingPrice|11|FloorPrice|12|Vat|13|NominalValue|14|NormalMarketSize|
+				// <<CheckSum>>
+
+				// LastPrice::
+				// LE|0|SecNum|
+				// 1|LastPrice|2|BidPrice1|3|BidSize1|4|BidNo1|5|OfferPrice1|6|OfferSize1|7|OfferNo1|
+				// 8|Volume|9|YesterdayClsPrice|10|Change|11|OpenPrice|12|HighPrice|13|LowPrice|
+				// 14|VWAP|15|NVDRBuyVolume|16|NVDRSellVolume|17|NVDRBuyNo|18|NVDRSellNo|19|NVDRSettlementDate|
+				// 20|NVDRNetVol|21|NVDRPrice|22|NVDRChg|23|NVDRBuySellSign|24|Trend|25|ForeignBuyVolume|
+				// 26|ForeignSellValue|27|LTT|28|FS|<<CheckSum>>
+				// End Process
+
+				if (Operators.CompareString(this.oMsg.MsgType, "SS", false) == 0)
+				{
+					string secNum = "";
+					string[] splitedData = null;
+
+					string strAlertSymbol = "";
+					string strData = Text;
+					byte Row = 0;
+					Color textColor = default(Color);
+					int nRow = 0;
+
+					strAlertSymbol = this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_SS.Symbol);
+					secNum = "";
+					if (this.dictSymbolSecnum.ContainsKey(strAlertSymbol)) {
+						secNum = this.dictSymbolSecnum[strAlertSymbol];
+					}
+
+					if (Operators.CompareString(secNum, "", false) == 0)
+						return;
+					// Only securities in arrListOfSymbolDRx take limit updates from SS messages;
+					// other holdings are ignored.
+					if (!this.arrListOfSymbolDRx.Contains(secNum))
+						return;
+
+					// Holdings are matched on the security number, not on the symbol from the
+					// message. Several rows can hold the same security, and each one is updated.
+					var valueSymbols = this.oListOfSymbols.Symbols.Where(s => s.Symbol == secNum)
+														   .ToList();
+					if (valueSymbols == null || valueSymbols.Count <= 0)
+						return;
+
+					foreach (var valSymbol in valueSymbols)
+					{
+						// Here nRow is the grid row stored on the holding, not its list position.
+						// Conversions.ToByte throws for rows above 255, which ends the message in
+						// the catch.
+						nRow = valSymbol.Row;  // First Row
+
+						if (Operators.CompareString(valSymbol.Symbol, secNum, false) == 0)
+						{
+							// Prev is set to Last here, so in the colour test below the Prev and
+							// IPO clause can only hold when Last is already 0. Chg is zeroed, so
+							// unless Last sits on a limit the colour comes from GetCompareColor(0,
+							// 0).
+							valSymbol.Prev = valSymbol.Last;
+							valSymbol.Chg = 0;
+							//Ceiling Price :Item 10
+							valSymbol.Ceiling = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_SS.CeilingPrice)));
+							//Floor Price :Item 11
+							valSymbol.Floor = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_SS.FloorPrice)));
+
+							if (valSymbol.Last == 0 || (valSymbol.Prev == 0 && valSymbol.IPO == 0))
+							{
+								textColor = oNoChgColor;
+							}
+							else if (valSymbol.Last == valSymbol.Ceiling)
+							{
+								textColor = oCeilingColor;
+							}
+							else if (valSymbol.Last == valSymbol.Floor)
+							{
+								textColor = oFloorColor;
+							}
+							else {
+								textColor = GetCompareColor(0, valSymbol.Chg);
+							}
+							switch (this.eColumnType) {
+								case ColType.Last:
+									// Symbol
+									RefreshFontColor(Conversions.ToByte(nRow), 1, textColor);
+									// Prce
+									RefreshFontColor(Conversions.ToByte(nRow), 5, textColor);
+									textColor = GetCompareColor(0, valSymbol.PortChg);
+									//Chg
+									RefreshFontColor(Conversions.ToByte(nRow), 7, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), 5, Conversions.ToString(valSymbol.Last));
+									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.PortChg));
+									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PL));
+									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.PL));
+
+									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PerPL));
+									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(Convert.ToDouble(valSymbol.PerPL), "#,##0.00"));
+
+									break;
+
+								case ColType.Sell:
+									// Symbol
+									RefreshFontColor(Conversions.ToByte(nRow), 1, textColor);
+									// Prce
+									RefreshFontColor(Conversions.ToByte(nRow), 6, oNormalColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), 6, Conversions.ToString(valSymbol.SellPrice));
+									// Chg
+									RefreshFontColor(Conversions.ToByte(nRow), 7, GetCompareColor(0, valSymbol.SellChg));
+									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.SellChg));
+									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPL));
+									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.SellPL));
+
+									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPerPL));
+									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(Convert.ToDouble(valSymbol.SellPerPL), "#,##0.00"));
+
+									break;
+							}
+						}
+					}
+				}
+				else if (Operators.CompareString(this.oMsg.MsgType, "LE", false) == 0)
+				{
+					double LastPrice = 0;
+					short nRow = -1;
+					Color oPriceColor = default(Color);
+
+					string LeSecnum = "";
+
+					LeSecnum = "";
+					LeSecnum = this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.SecNum);
+					if (!this.oListOfSymbols.CheckSymbolInList(LeSecnum))
+						return;
+					// 036924;E;T1|1|3840.00|100|2|3850.00|200|3|39250|0|3|200
+					// LE|0|SecNum|1|LastPrice|2|BidPrice1|3|BidSize1|4|BidNo1|
+					// 5|OfferPrice1|6|OfferSize1|7|OfferNo1|8|Volume|
+
+					// 9|YesterdayClsPrice|10|Change|11|OpenPrice|12|HighPrice|
+					// 13|LowPrice|14|VWAP|15|NVDRBuyVolume|
+					// 16|NVDRSellVolume|17|NVDRBuyNo|18|NVDRSellNo|19|NVDRSettlementDate|
+					// 20|NVDRNetVol|21|NVDRPrice|22|NVDRChg|
+
+					// 23|NVDRBuySellSign|24|Trend|25|ForeignBuyVolume|
+					// 26|ForeignSellValue|27|LTT|28|FS|
+					// <<CheckSum>>
+					LastPrice = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.LastPrice)));
+					nRow = -1;
+					var valueSymbols = this.oListOfSymbols.Symbols.Where(s => s.Symbol == LeSecnum)
+														   .ToList();
+					if (valueSymbols == null || valueSymbols.Count <= 0)
+						return;
+
+					foreach (var valSymbol in valueSymbols)
+					{
+						// Here nRow is the position in the list and is used only for indexing.
+						// dRow below is the grid row that all drawing uses.
+						nRow = (short)Convert.ToInt32(this.oListOfSymbols.Symbols.IndexOf(valSymbol));
+						if (Operators.CompareString(valSymbol.Symbol, LeSecnum, false) == 0)
+						{
+							// we have found a match!
+							var currLast = valSymbol.Last;
+							// Last
+							valSymbol.Last = LastPrice;
+							//Chg
+							valSymbol.Chg = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Change)));
+							//Ceiling Price
+							valSymbol.Ceiling = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(this.oMsg.GetFieldCount() - 3)));
+
+							valSymbol.IPO = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(this.oMsg.GetFieldCount() - 7)));
+							//Floor Price
+							valSymbol.Floor = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(this.oMsg.GetFieldCount() - 2)));
+							//Prev
+							valSymbol.Prev = Conversions.ToDouble(this.mdlFunctions.ChkVal(this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.YesterdayClsPrice)));
+
+							double dRow = valSymbol.Row;
+							// With no yesterday close, change is measured from the IPO price. For
+							// example, Last 12.50 and IPO 10.00 give Chg 2.50.
+							if (valSymbol.Prev == 0 && valSymbol.IPO != 0)
+							{
+								valSymbol.Chg = valSymbol.Last - valSymbol.IPO;
+							}
+							// clsSymbol is modified through foreach variables, so it is a
+							// reference type. The element at nRow is valSymbol itself, and the
+							// calculations below update the same object whose PL, SellPL and
+							// PortChg are drawn afterwards.
+							this.oListOfSymbols.Symbols[(int)nRow] = valSymbol;
+							// Calculate last
+							this.oListOfSymbols.Symbols[(int)nRow].CalCulateLast(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[(int)nRow].CalCulateSell(this.dblCM, this.dblVat);
+							//Calculate New Price
+							this.oListOfSymbols.Symbols[(int)nRow].CalCulateNewPrice(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[(int)nRow] = valSymbol;
+
+							// currLast was taken before Last was overwritten. A flash only happens
+							// when the price actually moved, flashing is on and the Last view is
+							// shown.
+							if (currLast != valSymbol.Last && this.bFlash == true && this.eColumnType == ColType.Last)
+							{
+								this.oGridlist.FlashActive(Convert.ToInt32(Math.Round(dRow)), 5);
+							}
+							// Cost is refreshed in both views, outside the column-type switch.
+							RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 4, this.oValueColor);
+							RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 4, Conversions.ToString(valSymbol.Cost));
+
+							// No price, or no reference price (neither yesterday close nor IPO),
+							// gives the no-change colour. A price exactly equal to the ceiling or
+							// floor takes precedence over the sign of the change.
+							if (valSymbol.Last == 0 || (valSymbol.Prev == 0 && valSymbol.IPO == 0))
+							{
+								oPriceColor = this.oNoChgColor;
+							}
+							else if (valSymbol.Last == valSymbol.Ceiling)
+							{
+								oPriceColor = this.oCeilingColor;
+							}
+							else if (valSymbol.Last == valSymbol.Floor)
+							{
+								oPriceColor = this.oFloorColor;
+							}
+							else {
+								oPriceColor = GetCompareColor(0, valSymbol.Chg);
+							}
+							switch (this.eColumnType)
+							{
+								case ColType.Last:
+									// Symbol
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 1, oPriceColor);
+
+									// Prce
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 5, oPriceColor);
+									// Symbol and Price take the price colour first. oPriceColor is
+									// then reused for Chg, PL and PerPL, so this order must stay.
+									oPriceColor = GetCompareColor(0, valSymbol.PortChg);
+									//Chg
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 5, Conversions.ToString(valSymbol.Last));
+									//portchg
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.PortChg));
+									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PL));
+									//PL
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.PL));
+									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PerPL));
+									//PerPL
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(Convert.ToDouble(valSymbol.PerPL), "#,##0.00"));
+									break;
+
+								case ColType.Sell:
+									// Symbol
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 1, oPriceColor);
+
+									// Prce
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 6, this.oNormalColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 6, Conversions.ToString(valSymbol.SellPrice));
+									// Chg
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, GetCompareColor(0, valSymbol.SellChg));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.SellChg));
+									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPL));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.SellPL));
+
+									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPerPL));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(Convert.ToDouble(valSymbol.SellPerPL), "#,##0.00"));
+									break;
+							}
+						}
+					}
+
+					// Calculate Total
+					// Compute TotalPL
+					switch (eColumnType)
+					{
+						// Totals are recomputed only on LE messages, never on SS, and only for the
+						// view currently shown.
+						case ColType.Last:
+							this.oListOfSymbols.CalToTalPLLast();
+							double pldouble = Convert.ToDouble(this.oListOfSymbols.TotalPLLast);
+							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
+
+							// Compute TotalPerPL
+							this.oListOfSymbols.CalToTalperPLLast();
+
+							// This holds the total percentage P/L shown in tstxtTotalPPL;
+							// pertotalplLast below holds the total cost.
+							double totalcost = Convert.ToDouble(this.oListOfSymbols.TotaPerPLLast);
+
+							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
+							// Compute Total Cost
+							this.oListOfSymbols.CalTotalCost();
+							double pertotalplLast = Convert.ToDouble(this.oListOfSymbols.TotalCost);
+							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
+							break;
+						case ColType.Sell:
+							this.oListOfSymbols.CalToTalPLSell();
+							pldouble = Convert.ToDouble(this.oListOfSymbols.TotalPLSell);
+							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
+							// Compute TotalPerPL
+							this.oListOfSymbols.CalToTalperPLSell();
+
+							totalcost = Convert.ToDouble(this.oListOfSymbols.TotalPerPLSell);
+							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
+							// Compute Total Cost
+							this.oListOfSymbols.CalTotalCost();
+							pertotalplLast = Convert.ToDouble(this.oListOfSymbols.TotalCost);
+							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
+							break;
+					}
+				}
+			}
+			catch (Exception ex) {
+				// Any failure abandons the rest of the message, which can leave a row partly
+				// redrawn; the error is only logged.
+				ProjectData.SetProjectError(ex);
+				Exception __unusedException1__ = ex;
+				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				ProjectData.ClearProjectError();
+			}
+		}
+
+		private void RunSymbolList(string txt)
+				{
+            try {
+                if (this.FlagGetWs) {
+					//035915|Y,OSSP1;1;0;2;2;N;N;0;0;|Y,OSSP|N,CSL|Y,CSLS|N,FW|N,RCL|Y,BLA|N,CENTEL|N,STEC-WA|Y,SCC|
+					string[] a = Strings.Split(txt, "#", -1, CompareMethod.Binary);
+					string s1 = a[0];
+					string[] b = Strings.Split(a[1], "|", -1, CompareMethod.Binary);
+					clsSymbol tmp = default(clsSymbol);
+					string[] c;
+					byte i = default(byte);
+					var loopTo = (byte)(this.oListOfSymbols.Symbols.Count - 1);
+					for (i = 0; i <= loopTo; i++) {
+						tmp = this.oListOfSymbols.Symbols[i];
+						// b needs at least one record per holding in the list. A short list
+						// throws, and the catch then skips the web service call and leaves
+						// FlagGetWs set.
+						c = Strings.Split(b[i], ";", -1, CompareMethod.Binary);
+						tmp.Row = Conversions.ToInteger(c[0]);
+						tmp.Symbol = c[1];
+						tmp.Price = Conversions.ToDouble(this.mdlFunctions.ChkVal(c[2]));
+						tmp.Qty = Conversions.ToInteger(this.mdlFunctions.ChkVal(c[3]));
+						tmp.SellPrice = Conversions.ToDouble(this.mdlFunctions.ChkVal(c[4]));
+						tmp.SellQty = Conversions.ToInteger(this.mdlFunctions.ChkVal(c[5]));
+						tmp.Lower = c[6];
+						// An empty Lower or Upper is still stored but raises no alert.
+						if (Operators.CompareString(c[6], "", false) != 0) {
+							// The first argument is the zero-based holding index. Data rows start
+							// at grid row 2, so Row 5 gives 3, and a Row below 2 makes ToByte
+							// throw.
+							if (this.AlertSettingEvent != null)
+								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), "<=", tmp.Lower, "Port: ");
+						}
+
+						tmp.Upper = c[7];
+						if (Operators.CompareString(c[7], "", false) != 0) {
+							if (this.AlertSettingEvent != null)
+								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), ">=", tmp.Upper, "Port: ");
+
+						}
+						this.oListOfSymbols.Symbols[(int)i] = tmp;
+					}
+
+					this.load_ws.ReturnValueAsync(this.m_KeyAuth, "034", s1);
+
+					// Clearing FlagGetWs stops both this method and DataIn until SetNewFormat runs
+					// again.
+					this.FlagGetWs = false;
+					if (this.StartGetWsEvent != null)
+						this.StartGetWsEvent("", "SET");
+				}
+			}
+			catch (Exception ex) {
+				ProjectData.SetProjectError(ex);
+				Exception __unusedException1__ = ex;
+				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				ProjectData.ClearProjectError();
+			}
+		}
+
+		private void VisibleControl()
+		{
+			try {
+				this.ComboBox_AutoComplete.Visible = false;
+				this.tbLower.Visible = false;
+				this.tbUpper.Visible = false;
+				this.tbPrice.Visible = false;
+				this.tbSellPrice.Visible = false;
+				this.tbQty.Visible = false;
+				this.tbSellQty.Visible = false;
+				this.tbPerPL.Visible = false;
+			}
+			catch (Exception ex) {
+				ProjectData.SetProjectError(ex);
+				Exception __unusedException1__ = ex;
+				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				ProjectData.ClearProjectError();
+			}
+		}
+		private bool IsDragSymbol()
+		{
+			// InStr is 1-based and returns 0 when the text is not found. The result is true when
+			// the list lacks either "#" or "|", an empty list included.
+			if (Strings.InStr(this.strSymbolList, "#", CompareMethod.Binary) < 1 || Strings.InStr(this.strSymbolList, "|", CompareMethod.Binary) < 1)
+				return true;
+			else
+				return false;
+		}
+
+		private void SetNewFormat()
+		{
+			try {
+				try {
+					// Live messages are ignored while the grid and list are rebuilt. The finally
+					// restores the flag even if the rebuild fails.
+					this.FlagGetWs = false;
+					if (Operators.CompareString(this.strSymbolList, "", false) != 0) {
+						// clear selected row before set new
+						// clear text before set new format
+						try {
+							this.oGridlist.SetDefaultScrollBar();
+							this.oGridlist.CurrentColumnSort = null;
+							this.intCurRow = this.oGridlist.Rows;
+						}
+						catch (Exception ex) {
+							ProjectData.SetProjectError(ex);
+							Exception __unusedException1__ = ex;
+							ProjectData.ClearProjectError();
+						}
+
+						string[] a = null;
+						string[] b = null;
+						a = Strings.Split(this.strSymbolList, "#", -1, CompareMethod.Binary);
+						string s = a[0];
+						b = Strings.Split(s, ";", -1, CompareMethod.Binary);
+						// The row count is the number of ";" fields in the first "#" part, empty
+						// ones included: "A;B;" gives 3 rows.
+						double n = b.Length;
+						this.oListOfSymbols.Symbols = null;
+						// The previous holdings are discarded and the grid rows are recreated
+						// empty.
+						this.oListOfSymbols = new clsListOfSymbols();
+						this.Rows = n;
+
+						this.oGridlist.RemoveAllItem();
+						this.SetFormatHeadTable();
+						byte i = default(byte);
+						// The bound is a byte, so at most 255 rows are added.
+						var loopTo = (byte)Math.Round(n);
+						for (i = 1; i <= loopTo; i++)
+							this.oGridlist.AddItem("");
+
+						// The third "#" part gives VAT, then commission, separated by ";".
+						string[] c2 = Strings.Split(a[2], ";", -1, CompareMethod.Binary);
+						this.Vat = Conversions.ToDouble(c2[0]);
+						this.CM = Conversions.ToDouble(c2[1]);
+					}
+
+					int j = default(int);
+					var loopTo1 = this.oGridlist.Rows;
+					// Row 1 is the header; data rows start at 2.
+					for (j = 2; j <= loopTo1; j++) {
+						//Symbol
+						this.oGridlist.set_TextAlignMatrix(j, 1, StockGridList.TextAlign.TEXTLEFT);
+						//Last
+						this.oGridlist.set_TextAlignMatrix(j, 2, StockGridList.TextAlign.TEXTCENTER);
+						//Qty
+						this.oGridlist.set_TextAlignMatrix(j, 3, StockGridList.TextAlign.TEXTCENTER);
+						//Cost
+						this.oGridlist.set_TextAlignMatrix(j, 4, StockGridList.TextAlign.TEXTCENTER);
+						//PRICE
+						this.oGridlist.set_TextAlignMatrix(j, 5, StockGridList.TextAlign.TEXTCENTER);
+						//SellPRICE
+
+						this.oGridlist.set_TextAlignMatrix(j, 6, StockGridList.TextAlign.TEXTCENTER);
+						//Chg
+						this.oGridlist.set_TextAlignMatrix(j, 7, StockGridList.TextAlign.TEXTCENTER);
+						//PL
+						this.oGridlist.set_TextAlignMatrix(j, 8, StockGridList.TextAlign.TEXTCENTER);
+						//PerPL
+						this.oGridlist.set_TextAlignMatrix(j, 9, StockGridList.TextAlign.TEXTCENTER);
+						//Last
+						this.oGridlist.set_TextAlignMatrix(j, 10, StockGridList.TextAlign.TEXTCENTER);
+						//PerChg
+						this.oGridlist.set_TextAlignMatrix(j, 11, StockGridList.TextAlign.TEXTCENTER);
+
+						this.oGridlist.set_FormatStringMatrix(j, 1, "");
+						//Last
+						this.oGridlist.set_FormatStringMatrix(j, 2, "#,##0.00");
+						//Qty
+						this.oGridlist.set_FormatStringMatrix(j, 3, "#,##0");
+						//Cost
+						this.oGridlist.set_FormatStringMatrix(j, 4, "#,##0.00");
+						//MarketPrice
+						this.oGridlist.set_FormatStringMatrix(j, 5, "#,##0.00");
+						//MarketChg
+						this.oGridlist.set_FormatStringMatrix(j, 7, "#,##0.00");
+						//SellPRICE
+
+						this.oGridlist.set_FormatStringMatrix(j, 6, "#,##0.00");
+						//PL
+						this.oGridlist.set_FormatStringMatrix(j, 8, "#,##0.00");
+
+						this.oGridlist.set_FormatStringMatrix(j, 9, "#,##0.00");
+						//Last
+						this.oGridlist.set_FormatStringMatrix(j, 10, "#,##0.00");
+						//PerChg
+						this.oGridlist.set_FormatStringMatrix(j, 11, "#,##0.00");
+
+					}
+
+					// Totals show 0.00 until the next LE message recomputes them.
+					tstxtVat.Text = Strings.Format(this.dblVat, "#,##0.00"); this.tstxtCM.Text = Strings.Format(this.dblCM, "#,##0.0000"); this.tstxtTotalCost.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00");
+
+
+				}
+				catch (Exception ex) {
+					ProjectData.SetProjectError(ex);
+					Exception __unusedException1__ = ex;
+
+					this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+					ProjectData.ClearProjectError();
+				}
+			}
+			finally {
+				this.FlagGetWs = true;
+				PictureBox1.Refresh();
+			}
+		}
+
+		private void SetHeaderBgColor()
+		{
+			int j = default(int);
+			var loopTo = this.oGridlist.Cols;
+			for (j = 1; j <= loopTo; j++)
+				this.RefreshBgColor(1d, j, this.oHeaderBgColor);
+		}
+
+		private void SetFontHeaderColor()
+		{
+			int j = default(int);
+			var loopTo = this.oGridlist.Cols;
+			for (j = 1; j <= loopTo; j++)
+				this.RefreshFontColor(1, Conversions.ToByte(j), this.oFontHeaderColor);
+		}
+
+		private void SetSubHeaderBgColor()
+		{
+		}
+
+		public void ClearGridList()
+		{
+			try {
+				// Does nothing before LoadControl has run.
+				if (this.bLoaded == false)
+					return;
+				double j = default(double);
+				foreach (clsSymbol oTmpSymbol in this.oListOfSymbols.Symbols)
+				{
+					if (Operators.CompareString(oTmpSymbol.Symbol, "", false) != 0) {
+						// Clear Symbol
+						oTmpSymbol.Symbol = "";
+						var loopTo = (double)this.oGridlist.Cols;
+						for (j = 1d; j <= loopTo; j += 1d)
+							this.oGridlist.set_TextMatrix(oTmpSymbol.Row, Conversions.ToInteger(Math.Round(j)), "");
+					}
+				}
+
+				try {
+					// Hide autocomplete
+					this.ComboBox_AutoComplete.Visible = false;
+					oGridlist.SetDefaultScrollBar();
+					oGridlist.CurrentColumnSort = null;
+					intCurRow = this.oGridlist.Rows;
+				}
+				catch (Exception ex) {
+					ProjectData.SetProjectError(ex);
+					Exception __unusedException2__ = ex;
+					ProjectData.ClearProjectError();
+				}
+				this.tstxtVat.Text = Strings.Format(this.dblVat, "#,##0.00"); this.tstxtCM.Text = Strings.Format(this.dblCM, "#,##0.0000"); this.tstxtTotalCost.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00");
+
+
+			PictureBox1.Refresh();
+
+			this.Rows = (double)this.m_Rows;
+
+				int i, j2 = default(int);
+				clsSymbol newSymbol = default(clsSymbol);
+				 j2 = this.oListOfSymbols.Symbols.Count - 1;
+				 i = 2;
+				 var loopTo2 = j2;
+				 // Every entry is replaced by a blank holding whose grid row is its index plus 2,
+				 // so index 0 maps to row 2. ItemChangeEvent is raised for each one so listeners
+				 // receive the empty values.
+				 for (j2 = 0; j2 <= loopTo2; j2++) {
+					 newSymbol = new clsSymbol();
+					 newSymbol.Row = i;
+					 this.oListOfSymbols.Symbols[j2] = newSymbol;
+					 i = i + 1;
+					 if (this.ItemChangeEvent != null)
+						 this.ItemChangeEvent(0, Conversions.ToString(j2), newSymbol.Symbol, Conversions.ToString(newSymbol.Price), Conversions.ToString(newSymbol.Qty), Conversions.ToString(newSymbol.SellPrice), Conversions.ToString(newSymbol.SellQty), newSymbol.Lower, newSymbol.Upper, Conversions.ToString(this.dblVat), Conversions.ToString(this.dblCM));
+
+				 }
+
+				 if (this.bLoaded == true)
+					 PictureBox1.Refresh();
+
+			}
+			catch (Exception ex) {
+				ProjectData.SetProjectError(ex);
+				Exception __unusedException1__ = ex;
+
+				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				ProjectData.ClearProjectError();
+			}
+		}
+		private void RefreshFontColor(byte Row, byte Col, Color Color)
+		{
+			// A cell is redrawn only when its colour changes, so repeated ticks with the same
+			// colour do no drawing. GetDC must run first to supply gDC for DrawCell.
+			if (this.oGridlist.get_ForeColorMatrix(Row, Col) != Color) {
+				GetDC();
+				this.oGridlist.set_ForeColorMatrix(Row, Col, Color);
+				this.oGridlist.DrawCell(Row, Col, this.gDC);
+			}
+		}
+
+		public void RefreshBgtColor(byte Row, byte Col, Color Color)
+		{
+			if (this.oGridlist.get_ForeColorMatrix(Row, Col) != Color) {
+				GetDC();
+				this.oGridlist.set_BackColorMatrix(Row, Col, Color);
+				this.oGridlist.DrawCell(Row, Col, this.gDC);
+			}
+		}
+
+		public void LoadControl()
+		{
+			try {
+				// Setup runs once. RunSymbolList comes last so the grid and list exist before
+				// holdings are loaded into them.
+				if (this.bLoaded == false) {
+					GetDC();
+					DrawHeadTable();
+					AddRows();
+					SetColumnType();
+					SetFontName();
+					SetFontSize();
+					SetBgColor();
+					SetGridColor();
+					SetSubHeaderBgColor();
+					SetArrText();
+					SetMinColumnWidth();
+					ResizePictureBox();
+					initialAutoComplete();
+					InitialHtmlBody();
+
+					if (Operators.CompareString(this.strSymbolList, "", false) != 0)
+						RunSymbolList(this.strSymbolList);
+				}
+			}
+			catch (Exception ex) {
+				ProjectData.SetProjectError(ex);
+				Exception __unusedException1__ = ex;
+
+				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				ProjectData.ClearProjectError();
+			}
+			finally {
+				// bLoaded is set even when setup failed, so later calls never retry it.
+				this.bLoaded = true;
+				VisibleControl();
+				PictureBox1.Refresh();
+			}
+		}
+
+		private void wcPortfolioSet_Load(object sender, EventArgs e)
+		{
+		}
+
+		private System.ComponentModel.BackgroundWorker bgInitialHtmlBody
+		{
+			get { return _bgInitialHtmlBody; }
+			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
+			set {
+				this._bgInitialHtmlBody = value;
+			}
+		}
+	}
+}

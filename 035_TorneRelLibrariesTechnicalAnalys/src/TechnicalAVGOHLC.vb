@@ -1,0 +1,101 @@
+Imports System.Drawing
+
+''' <summary>
+''' Mean of each bar's Open, High, Low and Close.
+''' </summary>
+Public Class TechnicalAVGOHLC
+    Inherits Technical
+
+#Region " Constructor "
+    Public Sub New()
+        Me.Name = "Average Price"
+        Me.Symbol = AVG_STRING
+        Me.Group = Technical.GroupTypes.General
+        Dim linserie As LineSerie = New LineSerie(AVG_STRING, Color.BurlyWood)
+        MyBase.LineSeries.Add(linserie)
+        MyBase.LineSize = LineSizes.Thin 'Thickness of the line
+        ' The output is in price units, so it is created on the default panel, unlike the breadth
+        ' indicators.
+        MyBase.CreateOnDefaultPanel = True
+        Me.Description = "The Average OHLC Price is the average of the open + high + low + close of a bar. It can be used to smooth an indicator that normally takes just the closing price as input."
+        MyBase.UsingPRSTFEX = True
+    End Sub
+#End Region
+
+#Region " Calculate "
+    Public Const AVG_STRING As String = "AVGOHLC"
+    Public Overrides Sub Calculate()
+        Const FUNCTION_STRING As String = AVG_STRING
+
+        On Error GoTo ErrorHandler
+        Dim db As Database = MyBase.Db
+        Dim rs As Recordset = MyBase.Rs
+
+        'SET OPTIONAL STRING:
+
+        Me.LineSeries(0).DisplayName = $".{AVG_STRING} {getOptionalString()}"
+
+        Dim rowCount As Integer = db.GetRecordCount
+
+        Dim startIndex As Integer = 0
+        Dim calculateField As Field = Nothing
+        'IF PARTIAL RECORD THEN DETERMINE WHERE TO START
+        If MyBase.CalculateMode = CalculationModes.PartialRecords Then
+            If MyBase.CalculateFields.ContainsKey(FUNCTION_STRING) Then
+                If MyBase.CalculateFields(FUNCTION_STRING) IsNot Nothing Then
+                    calculateField = MyBase.CalculateFields(FUNCTION_STRING)
+                    ' A new bar gets a placeholder so index rowCount - 1 exists before only that
+                    ' bar is recomputed.
+                    If rowCount <> calculateField.Items.Count Then
+                        calculateField.Items.Add(MyBase.NULL_VALUE)
+                    End If
+                    startIndex = rowCount - 1
+                End If
+            End If
+        End If
+
+        If calculateField Is Nothing Then calculateField = New Field(FUNCTION_STRING, rowCount)
+
+        Dim op As Double
+        Dim cl As Double
+        Dim hi As Double
+        Dim lo As Double
+        Dim i As Integer
+        Dim value As Double
+        For i = startIndex To rowCount - 1
+
+            hi = rs.GetField("High").GetValue(i)
+            lo = rs.GetField("Low").GetValue(i)
+            cl = rs.GetField("Close").GetValue(i)
+            op = rs.GetField("Open").GetValue(i)
+            ' Inputs are not checked for NULL_VALUE. Example: High 12, Low 9, Close 11 and Open 10
+            ' give 42 / 4 = 10.5.
+            value = (hi + lo + cl + op) / 4
+
+            If MyBase.IsNotNullResult = False AndAlso value <> NULL_VALUE Then
+                MyBase.IsNotNullResult = True
+            End If
+            calculateField.SetValue(i, value)
+        Next i
+        If Me.Result IsNot Nothing Then Me.Result.Dispose()
+        Dim rs2 As New Recordset
+        rs2.AddField(calculateField) 'Adds the calculation to field
+
+        'ADD TO CalculateFields
+        If MyBase.CalculateFields.ContainsKey(calculateField.Fieldname) Then
+            MyBase.CalculateFields(calculateField.Fieldname) = calculateField
+        Else
+            MyBase.CalculateFields.Add(calculateField.Fieldname, calculateField)
+        End If
+
+        'END OF CALCULTION ROUTINE
+        Me.Result = rs2
+
+        Exit Sub
+ErrorHandler:
+        ' Any runtime error is replaced by error 1105 with a generic message.
+        Err.Raise(1105, "General.AvgOHLCPrice.UnexpectedError", "An unexpected error has occured")
+    End Sub
+#End Region
+
+End Class

@@ -1,0 +1,114 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmInput
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.lblDescription = New System.Windows.Forms.Label()
+        Me.txtInput = New System.Windows.Forms.TextBox()
+        Me.btnCancel = New System.Windows.Forms.Button()
+        Me.btnOK = New System.Windows.Forms.Button()
+        Me.ToolTipHelp = New System.Windows.Forms.ToolTip(Me.components)
+        Me.pbHelpOnline = New System.Windows.Forms.PictureBox()
+        CType(Me.pbHelpOnline, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'lblDescription
+        '
+        Me.lblDescription.AutoSize = True
+        Me.lblDescription.Location = New System.Drawing.Point(6, 10)
+        Me.lblDescription.Name = "lblDescription"
+        Me.lblDescription.Size = New System.Drawing.Size(118, 13)
+        Me.lblDescription.TabIndex = 3
+        Me.lblDescription.Text = "Enter your criteria name"
+        '
+        'txtInput
+        '
+        Me.txtInput.Location = New System.Drawing.Point(5, 87)
+        Me.txtInput.Name = "txtInput"
+        Me.txtInput.Size = New System.Drawing.Size(313, 20)
+        Me.txtInput.TabIndex = 2
+        '
+        'btnCancel
+        '
+        Me.btnCancel.Location = New System.Drawing.Point(276, 42)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(62, 25)
+        Me.btnCancel.TabIndex = 1
+        Me.btnCancel.Text = "Cancel"
+        Me.btnCancel.UseVisualStyleBackColor = True
+        '
+        'btnOK
+        '
+        Me.btnOK.Location = New System.Drawing.Point(276, 10)
+        Me.btnOK.Name = "btnOK"
+        Me.btnOK.Size = New System.Drawing.Size(62, 25)
+        Me.btnOK.TabIndex = 0
+        Me.btnOK.Text = "OK"
+        Me.btnOK.UseVisualStyleBackColor = True
+        '
+        'ToolTipHelp
+        '
+        Me.ToolTipHelp.IsBalloon = True
+        Me.ToolTipHelp.ToolTipIcon = System.Windows.Forms.ToolTipIcon.Info
+        Me.ToolTipHelp.ToolTipTitle = "Information"
+        '
+        'pbHelpOnline
+        '
+        Me.pbHelpOnline.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.pbHelpOnline.BackgroundImage = My.Resources.Resources.help_circle_blue19x19
+        Me.pbHelpOnline.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
+        Me.pbHelpOnline.Cursor = System.Windows.Forms.Cursors.Hand
+        Me.pbHelpOnline.Location = New System.Drawing.Point(322, 87)
+        Me.pbHelpOnline.Name = "pbHelpOnline"
+        Me.pbHelpOnline.Size = New System.Drawing.Size(20, 20)
+        Me.pbHelpOnline.TabIndex = 35
+        Me.pbHelpOnline.TabStop = False
+        '
+        'frmInput
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(346, 116)
+        Me.Controls.Add(Me.pbHelpOnline)
+        Me.Controls.Add(Me.lblDescription)
+        Me.Controls.Add(Me.txtInput)
+        Me.Controls.Add(Me.btnCancel)
+        Me.Controls.Add(Me.btnOK)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frmInput"
+        Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Input Box"
+        CType(Me.pbHelpOnline, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents lblDescription As System.Windows.Forms.Label
+    Friend WithEvents txtInput As System.Windows.Forms.TextBox
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents ToolTipHelp As System.Windows.Forms.ToolTip
+    Friend WithEvents pbHelpOnline As System.Windows.Forms.PictureBox
+
+End Class

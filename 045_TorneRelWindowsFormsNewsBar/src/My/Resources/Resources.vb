@@ -1,0 +1,4 @@
+Imports System.Runtime.CompilerServices
+
+Namespace My.Resources
+End Namespace

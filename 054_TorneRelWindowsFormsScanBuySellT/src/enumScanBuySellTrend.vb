@@ -1,0 +1,53 @@
+Public Enum enumSortType
+    PercentBuy = 0
+    PercentSell = 1
+End Enum
+
+''' <summary>
+''' Values are explicit and skip numbers such as 9 and 11 to 15, so the member count and highest
+''' value differ; keep each number unchanged.
+''' </summary>
+Public Enum enumSymbolType
+    TypeAll = 0
+    TypeSet = 1
+    TypeSet50 = 2
+    TypeSet100 = 3
+    TypeSector = 4
+    TypeIndustry = 5
+    TypeMai = 6
+    TypeWarrant = 7
+    TypeForeign = 8
+    TypeSetHD = 10
+    TypesSET = 16
+    TypeSETCLMV = 17
+    TypeSETTHSI = 18
+    TypeSETWB = 19
+    TypeSET50FF = 20
+    TypeSET100FF = 21
+    TypeDR = 22
+    TypeDRx = 23
+    TypeETF = 27
+    Type_L_I_ETF = 28
+End Enum
+
+''' <summary>
+''' Grid column positions; Blank takes column 0, so Symbol sits in column 1.
+''' </summary>
+Public Enum idx
+    Blank = 0
+    Symbol = 1
+    Last = 2
+    Chg = 3
+    PerChg = 4
+    PerBuy = 5
+    PerSell = 6
+    AccVol = 7
+    AccVal = 8
+End Enum
+
+
+Public Enum enumPermission
+    Unseen = 0
+    Useable = 1
+    Disable = 2
+End Enum

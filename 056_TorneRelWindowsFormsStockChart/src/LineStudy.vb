@@ -1,0 +1,34 @@
+''' <summary>
+''' Values are explicit and out of order. A new tool needs an unused number, because Visual
+''' Basic accepts duplicate enum values without error.
+''' </summary>
+Public Enum LineStudy
+    PointLine = 99
+    TrendLine = 2
+    Parellel = 98
+    Horizontal = 97
+    Remove = 96
+    Ellipse = 0
+    Rectangle = 1
+    SpeedLine = 3
+    FiboArc = 5
+    FiboRet = 7
+    FiboFan = 6
+    FiboTime = 8
+    Quadrant = 10
+    GannFan = 4
+    TironLevels = 9
+    RaffRegress = 11
+    ErrorChannel = 12
+    BuyLine = 22
+    SellLine = 23
+    Text = 95
+    FiboPro = 14
+    FiboTimePro = 20
+    FiboTimeRet = 21
+    AndrewPitchFork = 15
+    WaveNumber = 16
+    WaveAB = 17
+    Vertical = 18
+    AnnoTationText = 19
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' Layout and fixed-dialog settings come from the designer partial.
+''' </summary>
+Public Class frmTradeLineOrderF
+
+End Class

@@ -1,0 +1,56 @@
+Partial Class frmDialogSetting
+    Inherits SmartPortal.MasterForm
+
+    Friend WithEvents TreeView1 As TreeView
+    Friend WithEvents Button1 As Button
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Button3 As Button
+    Friend WithEvents GroupBoxGeneral As GroupBox
+    Friend WithEvents GroupBoxColors As GroupBox
+    Friend WithEvents CheckBox_AutoComplete As CheckBox
+    Friend WithEvents CheckBox_Flash As CheckBox
+    Friend WithEvents PropertyGridColor As PropertyGrid
+    Friend WithEvents GroupBoxConnection As GroupBox
+    Friend WithEvents GroupBox_Proxy As GroupBox
+    Friend WithEvents TextBox_ProxyPassword As TextBox
+    Friend WithEvents TextBox_ProxyUsername As TextBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents CheckBox_Authentication As CheckBox
+    Friend WithEvents TextBox_ProxyPort As TextBox
+    Friend WithEvents TextBox_ProxyAddress As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents ComboBox_ProxyType As ComboBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents RadioButton_UsingFirewall As RadioButton
+    Friend WithEvents RadioButton_NotUsingFirewall As RadioButton
+    Friend WithEvents GroupBoxFont As GroupBox
+    Friend WithEvents PropertyGridFont As PropertyGrid
+    Friend WithEvents GroupBoxDefault As GroupBox
+    Friend WithEvents ButtonRestoreGeneral As Button
+    Friend WithEvents ButtonRestoreFont As Button
+    Friend WithEvents ButtonRestoreColor As Button
+    Friend WithEvents CheckBox_All_NewsBar As CheckBox
+    Friend WithEvents CheckBox_DisplayVolume As CheckBox
+    Friend WithEvents CheckBox_BannerBar As CheckBox
+    Friend WithEvents CheckBox_QuickBar As CheckBox
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents GroupBox2 As GroupBox
+    Friend WithEvents CheckBox_StatusBar As CheckBox
+    Friend WithEvents CheckBox_Tooltip As CheckBox
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents cbHotkey As CheckBox
+    Friend WithEvents Panel1 As Panel
+    Friend WithEvents CheckBox_BCS_NewsBar As CheckBox
+    Friend WithEvents GroupBox4 As GroupBox
+    Friend WithEvents Panel_Color As Panel
+    Friend WithEvents rb_color_Current As RadioButton
+    Friend WithEvents rb_color_all As RadioButton
+    Friend WithEvents Panel_font As Panel
+    Friend WithEvents rb_font_current As RadioButton
+    Friend WithEvents rb_font_all As RadioButton
+    Friend WithEvents Panel_restore As Panel
+    Friend WithEvents rb_restore_current As RadioButton
+    Friend WithEvents rb_restore_all As RadioButton
+End Class

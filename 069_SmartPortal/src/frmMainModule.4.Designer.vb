@@ -1,0 +1,4 @@
+Partial Class frmMainModule
+    Inherits MasterForm
+
+End Class

@@ -1,0 +1,54 @@
+Partial Class mdiPortal
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btGo As System.Windows.Forms.Button
+    Friend WithEvents dtEndDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtStartDate As System.Windows.Forms.DateTimePicker
+    Friend WithEvents ToolStripSeparator31 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripDropDownButton2 As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents RemoveToolSelectedToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RemoveToolAllToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator37 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents GannFanButton As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator49 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AndrewPitchForg As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator32 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator51 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents MagentBT As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator23 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripDropDownButton1 As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents ToolStripSeparator46 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripRefresh As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator54 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripButton3 As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator50 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents defaultView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator52 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents Splitter1 As System.Windows.Forms.Splitter
+    Friend WithEvents VeticalBT As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Paneli2TradeWindow As System.Windows.Forms.Panel
+    Friend WithEvents BreakStrongTrendToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ContextMenuMdl As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents ToolStripGroupTool1 As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents ErrorChannelButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents QuadrantButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TironLevelsButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RaffRegressButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SpeedLineButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripGroupTool2 As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents toolWave15 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents toolWaveAB As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripDrawMode As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btFolderTemplateGraph As System.Windows.Forms.Button
+    Friend WithEvents btAnnoText As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator55 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSplitButton1 As System.Windows.Forms.ToolStripSplitButton
+    Friend WithEvents FiboRetButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FiboProButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FiboArcButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FiboFanButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FiboTimeButton As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator56 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ExpandChart As System.Windows.Forms.ToolStripButton
+    Friend WithEvents CompressChart As System.Windows.Forms.ToolStripButton
+End Class
