@@ -1401,7 +1401,7 @@ Partial Public Class StockGridList
         If Not CurrentColumnSort Is Nothing Then
 
             If bgSortCurrentColumn Is Nothing Then
-                bgSortCurrentColumn = New ComponentModel.BackgroundWorker
+                bgSortCurrentColumn = New System.ComponentModel.BackgroundWorker
                 AddHandler bgSortCurrentColumn.DoWork, AddressOf bgSortCurrentColumn_DoWork
             End If
 

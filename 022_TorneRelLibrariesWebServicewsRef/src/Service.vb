@@ -264,9 +264,18 @@ Public Class Service
 
     Dim strSecurityProtocol As String = ""
     Dim bIsTestSecurityProtocol As Boolean = False
+    Dim _set_userAgent As String
+    Shared _SecurityProtocol As String = ""
 
     Public MyHttpVersion As Version
     Public MyKeepAlive As Boolean
+
+    Protected Overrides Function GetWebRequest(ByVal uri As Uri) As System.Net.WebRequest
+        Dim oRequest As System.Net.HttpWebRequest = CType(MyBase.GetWebRequest(uri), System.Net.HttpWebRequest)
+        If MyHttpVersion IsNot Nothing Then oRequest.ProtocolVersion = MyHttpVersion
+        oRequest.KeepAlive = MyKeepAlive
+        Return oRequest
+    End Function
     Public strSecurityProtocalDescription As String = ""
 
     '*** สำหรับการกำหนด parameter ค่า สำหรับ Connect web service
