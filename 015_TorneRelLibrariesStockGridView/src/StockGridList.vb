@@ -1503,6 +1503,8 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names used by 001 AccumulateNvdrRanking
+        TYPE_SORT_NORMAL = IsString
     End Enum
 
     ''' <summary>
@@ -2190,10 +2192,17 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Names used by 001 AccumulateNvdrRanking
+        TEXT_ALIGN_LEFT = Left
+        TEXT_ALIGN_CENTER = Center
+        TEXT_ALIGN_RIGHT = Right
     End Enum
     Public Enum TypeSort
         ASC
         DESC
+        ' Names used by 001 AccumulateNvdrRanking
+        SORT_INCREASING = ASC
+        SORT_DECREASING = DESC
     End Enum
 
 

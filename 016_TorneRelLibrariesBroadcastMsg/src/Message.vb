@@ -725,6 +725,10 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Names used by 001 AccumulateNvdrRanking
+        SYMBOL = Share
+        LAST = ExcPrice
+        LASTQTY = ExcVolume
     End Enum
 
     ''' <summary>
