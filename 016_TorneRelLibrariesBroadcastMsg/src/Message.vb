@@ -519,6 +519,15 @@ Public Class Message
         [IDX_G6]
         [IDX_G7]
         [IDX_G8]
+        ' Names used by 002 ComparativeRelativeStrength
+        NICB = IDX_G1
+        PETRO = IDX_G2
+        CEMENT = IDX_G3
+        PROPCON = IDX_G4
+        PAPRINT = IDX_G5
+        AGRO = IDX_G6
+        FOOD = IDX_G7
+        TEXTILE = IDX_G8
     End Enum
 
     ''' <summary>
@@ -645,6 +654,10 @@ Public Class Message
         [High]
         [Low]
 
+        ' Names used by 002 ComparativeRelativeStrength
+        ALTSRC = MarketID
+        SECID = SectorNo
+        LSTIDXVAL = Index
     End Enum
 
     ''' <summary>
@@ -729,6 +742,8 @@ Public Class Message
         SYMBOL = Share
         LAST = ExcPrice
         LASTQTY = ExcVolume
+        ' Name used by 002 ComparativeRelativeStrength
+        BBYPRC = ExcPrice
     End Enum
 
     ''' <summary>
