@@ -2196,6 +2196,10 @@ Partial Public Class StockGridList
         TEXT_ALIGN_LEFT = Left
         TEXT_ALIGN_CENTER = Center
         TEXT_ALIGN_RIGHT = Right
+        ' Names used by 025 FundamantalRanking
+        AlignLeft = Left
+        AlignCenter = Center
+        AlignRight = Right
     End Enum
     Public Enum TypeSort
         ASC
