@@ -1,0 +1,74 @@
+Imports System.Net
+Imports System.Threading
+
+' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
+' the SOAP service (/SmartWS/Service.asmx) and the REST fund API (/FundAPI/<route>); a
+' RealtimeFeed serves the broadcast port.
+Public Class SmartServer
+
+    Public Const ServicePath As String = "/SmartWS/Service.asmx"
+    Public Const FundApiPath As String = "/FundAPI/"
+
+    Private ReadOnly oListener As New HttpListener()
+    Private ReadOnly oFeed As RealtimeFeed
+
+    Public Sub New(ByVal intPort As Integer, ByVal intRealtimePort As Integer)
+        oListener.Prefixes.Add("http://127.0.0.1:" & intPort & "/")
+        oListener.Prefixes.Add("http://localhost:" & intPort & "/")
+        oFeed = New RealtimeFeed(intRealtimePort)
+    End Sub
+
+    Public Sub Start()
+        oListener.Start()
+        oFeed.Start()
+        Dim oThread As New Thread(AddressOf AcceptLoop) With {.IsBackground = True}
+        oThread.Start()
+    End Sub
+
+    Public Sub [Stop]()
+        oFeed.Stop()
+        oListener.Close()
+    End Sub
+
+    Private Sub AcceptLoop()
+        While oListener.IsListening
+            Try
+                Dim oContext As HttpListenerContext = oListener.GetContext()
+                ThreadPool.QueueUserWorkItem(Sub() Answer(oContext))
+            Catch ex As Exception
+                If Not oListener.IsListening Then Exit While
+            End Try
+        End While
+    End Sub
+
+    Private Sub Answer(ByVal oContext As HttpListenerContext)
+        Try
+            Dim strPath As String = oContext.Request.Url.AbsolutePath
+            If String.Equals(strPath, ServicePath, StringComparison.OrdinalIgnoreCase) AndAlso oContext.Request.HttpMethod = "POST" Then
+                SoapService.Answer(oContext)
+            ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
+                RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
+            Else
+                Reply(oContext, 404, "text/plain", "WS_ERROR: no page " & strPath)
+            End If
+        Catch ex As Exception
+            Try
+                Reply(oContext, 500, "text/plain", "WS_ERROR: " & ex.Message)
+            Catch
+            End Try
+        End Try
+    End Sub
+
+    Public Shared Sub Reply(ByVal oContext As HttpListenerContext, ByVal intStatus As Integer, ByVal strContentType As String, ByVal strBody As String)
+        Reply(oContext, intStatus, strContentType, New Text.UTF8Encoding(False).GetBytes(strBody))
+    End Sub
+
+    Public Shared Sub Reply(ByVal oContext As HttpListenerContext, ByVal intStatus As Integer, ByVal strContentType As String, ByVal bytBody As Byte())
+        oContext.Response.StatusCode = intStatus
+        oContext.Response.ContentType = strContentType
+        oContext.Response.ContentLength64 = bytBody.Length
+        oContext.Response.OutputStream.Write(bytBody, 0, bytBody.Length)
+        oContext.Response.Close()
+    End Sub
+
+End Class
