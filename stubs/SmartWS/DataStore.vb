@@ -6,7 +6,7 @@ Public Module DataStore
 
     Public ReadOnly Property Folder As String
         Get
-            Return Path.Combine(Path.GetDirectoryName(GetType(DataStore).Assembly.Location), "data")
+            Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
         End Get
     End Property
 
