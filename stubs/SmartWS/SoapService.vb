@@ -38,20 +38,22 @@ Public Module SoapService
                     Throw New InvalidOperationException("no operation " & strOp)
             End Select
         Catch ex As Exception
-            SmartServer.Reply(oContext, 500, strContentType, Envelope(strEnvelopeNs, Sub(w)
-                                                                                  w.WriteStartElement("Fault", strEnvelopeNs)
-                                                                                  w.WriteElementString("faultcode", "", "soap:Server")
-                                                                                  w.WriteElementString("faultstring", "", ex.Message)
-                                                                                  w.WriteEndElement()
-                                                                              End Sub))
+            SmartServer.Reply(oContext, 500, strContentType, Envelope(strEnvelopeNs,
+                Sub(w)
+                    w.WriteStartElement("Fault", strEnvelopeNs)
+                    w.WriteElementString("faultcode", "", "soap:Server")
+                    w.WriteElementString("faultstring", "", ex.Message)
+                    w.WriteEndElement()
+                End Sub))
             Return
         End Try
 
-        SmartServer.Reply(oContext, 200, strContentType, Envelope(strEnvelopeNs, Sub(w)
-                                                                             w.WriteStartElement(strOp & "Response", ServiceNamespace)
-                                                                             w.WriteElementString(strOp & "Result", ServiceNamespace, strResult)
-                                                                             w.WriteEndElement()
-                                                                         End Sub))
+        SmartServer.Reply(oContext, 200, strContentType, Envelope(strEnvelopeNs,
+            Sub(w)
+                w.WriteStartElement(strOp & "Response", ServiceNamespace)
+                w.WriteElementString(strOp & "Result", ServiceNamespace, strResult)
+                w.WriteEndElement()
+            End Sub))
     End Sub
 
     ''' <summary>A file under data/&lt;folder&gt; as base64Binary; a missing file answers as a SOAP fault.</summary>
