@@ -258,3 +258,12 @@ Public Class Grid
         GridSetTextColor(X - 1, Y - 1, clr)
     End Sub
 End Class
+
+Partial Class Grid
+    ''' <summary>
+    ''' Sets the text colour of one cell of GridMatrix; the grid repaints it.
+    ''' </summary>
+    Public Sub GridSetTextColor(ByVal RowIndex As Integer, ByVal ColumnIndex As Integer, ByVal TextColor As Color)
+        GridMatrix.Item(RowIndex, ColumnIndex) = TextColor
+    End Sub
+End Class
