@@ -19,7 +19,7 @@ Public Class GlobalTechnical
     ''' <summary>
     ''' Initialize appends and never clears. The constructor already calls it, so a second call
     ''' adds another copy of every group. Those copies get IDs continuing from the current
-    ''' count, for example 20 onward after 19 groups.
+    ''' count, for example 21 onward after 20 groups.
     ''' </summary>
     Public Sub Initialize()
         ' One variable is reused for every group. Each block assigns a New instance before its
@@ -435,6 +435,7 @@ Public Class GlobalTechnical
                 .AddIndicator("Hammer", "HAMMER", False)
                 .AddIndicator("Hanging Man", "HANGING", False)
             End With
+            .Add(groupProp)
 
             groupProp = New IndicatorGroupProperty()
             With groupProp
@@ -459,8 +460,7 @@ Public Class GlobalTechnical
 
     ''' <summary>
     ''' A shared method that builds a new calculator on each call. It does not depend on
-    ''' TechnicalGroups, so it works without any GlobalTechnical instance. Select Case takes the
-    ''' first label that matches, and later labels with the same text are never reached.
+    ''' TechnicalGroups, so it works without any GlobalTechnical instance.
     ''' </summary>
     Public Shared Function GetTechnical(ByVal Symbol As String) As Technical
         ' Stays Nothing when no Case matches the code, including an empty code. Callers must
@@ -886,8 +886,16 @@ Public Class GlobalTechnical
                 retVal = New TechnicalMAVO()
             Case "D_MACD"
                 retVal = New TechnicalDMACD()
-            Case "BBW"
-                retVal = New TechnicalBBW()
+            Case "BEAR_ENGULF"
+                retVal = New TechnicalBearishEngulfing()
+            Case "BULL_ENGULF"
+                retVal = New TechnicalBullishEngulfing()
+            Case "DARK_CLOUD"
+                retVal = New TechnicalDarkCloud()
+            Case "HAMMER"
+                retVal = New TechnicalHammer()
+            Case "HANGING"
+                retVal = New TechnicalHanging()
             Case "IC"
                 retVal = New TechnicalIC()
             ' The code "IEC" builds TechnicalEC.

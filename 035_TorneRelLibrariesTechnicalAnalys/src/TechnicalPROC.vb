@@ -5,7 +5,7 @@
 Public Class TechnicalPROC
     Inherits Technical
 
-    Private Const PROC_STRING As String = "PROC"
+    Public Const PROC_STRING As String = "PROC"
     Public Sub New()
         MyBase.New()
         MyBase.Name = "Price Rate Of Change"

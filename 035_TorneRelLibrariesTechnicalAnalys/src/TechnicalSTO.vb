@@ -160,7 +160,7 @@ Public Class TechnicalSTO
                 kPercentTemp = kPercentField.GetValue(stoStart - 1)
                 ' First %D pass: a moving average of the raw %K over the %D period, of the
                 ' type in MAType, which the constructor sets to Simple.
-                smaRs = GetMovingTechnical(CType(Me.MAType, Technical.MovingAverageType), Me.Db, kPercentField, parmLenD, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0).Result
+                smaRs = GetMovingTechnical(CType(Me.MAType, MovingAverageType), Me.Db, kPercentField, parmLenD, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0).Result
                 smaDField = smaRs.GetField(STO_D_STRING)
 
                 ' Here the slowing value only decides whether a second pass runs; both passes
@@ -171,7 +171,7 @@ Public Class TechnicalSTO
                         maKField.SetValue(p, smaDField.GetValue(p))
                     Next
 
-                    maRs = GetMovingTechnical(CType(Me.MAType, Technical.MovingAverageType), Me.Db, maKField, parmLenD, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0).Result
+                    maRs = GetMovingTechnical(CType(Me.MAType, MovingAverageType), Me.Db, maKField, parmLenD, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0).Result
                     maKField2 = maRs.GetField(STO_D_STRING)
 
                     ' Unless isSTO is set, the first few %D values are replaced with a plain
@@ -334,7 +334,7 @@ Public Class TechnicalSTO
 
                     ' The output field is named %D, and that name is what the loop below reads
                     ' back.
-                    maKFieldTechnical = GetMovingTechnical(Technical.MovingAverageType.Simple, Me.Db, hhField, parmLenK, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
+                    maKFieldTechnical = GetMovingTechnical(MovingAverageType.Simple, Me.Db, hhField, parmLenK, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
 
                     If Me.CalculateTechnicals.ContainsKey("MovingHH") Then
                         Me.CalculateTechnicals("MovingHH") = maKFieldTechnical
@@ -355,7 +355,7 @@ Public Class TechnicalSTO
                     slowMaTechnical.CustomFieldSource = llField
                     slowMaTechnical.Calculate()
                 Else
-                    slowMaTechnical = GetMovingTechnical(Technical.MovingAverageType.Simple, Me.Db, llField, parmLenK, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
+                    slowMaTechnical = GetMovingTechnical(MovingAverageType.Simple, Me.Db, llField, parmLenK, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
 
                     If Me.CalculateTechnicals.ContainsKey("MovingLL") Then
                         Me.CalculateTechnicals("MovingLL") = slowMaTechnical
@@ -375,7 +375,7 @@ Public Class TechnicalSTO
                     maDTechnical.CustomFieldSource = maKFieldIndex
                     maDTechnical.Calculate()
                 Else
-                    maDTechnical = GetMovingTechnical(Technical.MovingAverageType.Simple, Me.Db, maKFieldIndex, parmLenK, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
+                    maDTechnical = GetMovingTechnical(MovingAverageType.Simple, Me.Db, maKFieldIndex, parmLenK, 0, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
 
                     If Me.CalculateTechnicals.ContainsKey("MovingC") Then
                         Me.CalculateTechnicals("MovingC") = maDTechnical
@@ -431,7 +431,7 @@ Public Class TechnicalSTO
                 Else
                     ' %D is the MAType average of %K over the %D period, stored under
                     ' "MovingPK" so partial runs can extend it.
-                    smaKTechnical = GetMovingTechnical(CType(Me.MAType, Technical.MovingAverageType), Me.Db, kPercent, parmLenD, 0.65, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
+                    smaKTechnical = GetMovingTechnical(CType(Me.MAType, MovingAverageType), Me.Db, kPercent, parmLenD, 0.65, New Field(stringSum, recordCount), 0, Technical.CalculationModes.AllRecords, False, False, 0)
 
                     If Me.CalculateTechnicals.ContainsKey("MovingPK") Then
                         Me.CalculateTechnicals("MovingPK") = smaKTechnical

@@ -140,4 +140,6 @@ Public Enum MovingAverageType
     Weighted
     VIDYA
     Modified
+    SimpleSmooth
+    Smooth
 End Enum
