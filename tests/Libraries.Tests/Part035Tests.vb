@@ -1,0 +1,95 @@
+Imports TorneRel.Libraries.TechnicalAnalysis
+Imports Xunit
+
+Public Class Part035Tests
+
+    ' Daily bars "open;high;low;close" from 2024-01-01, volume 0.
+    Private Shared Function Prices(ParamArray bars() As String) As Database
+        Dim lines As New List(Of String)
+        For i As Integer = 0 To bars.Length - 1
+            lines.Add(New Date(2024, 1, 1).AddDays(i).ToString("yyyy-MM-dd") & ";" & bars(i) & ";0;0")
+        Next
+        Dim db As New Database
+        db.OpenDatabase(String.Join("|", lines), ";")
+        Return db
+    End Function
+
+    ' Closes only: open = high = low = close.
+    Private Shared Function Closes(ParamArray values() As Double) As Database
+        Return Prices(values.Select(Function(v) String.Join(";", v, v, v, v)).ToArray())
+    End Function
+
+    Private Shared Function Run(code As String, db As Database, ParamArray parameterValues() As Single) As Recordset
+        Dim technical As Technical = GlobalTechnical.GetTechnical(code)
+        technical.Db = db
+        For i As Integer = 0 To parameterValues.Length - 1
+            technical.Parameters(i).Value = parameterValues(i)
+        Next
+        technical.Calculate()
+        Return technical.Result
+    End Function
+
+    <Fact>
+    Public Sub SimpleMovingAverageIsTheMeanOfTheLastPeriods()
+        Dim field As Field = Run("SMAV", Closes(10, 12, 14, 16), 3, 0).Fields(0)
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(1))
+        Assert.Equal((10 + 12 + 14) / 3.0, field.GetValue(2), 6)
+        Assert.Equal((12 + 14 + 16) / 3.0, field.GetValue(3), 6)
+    End Sub
+
+    <Fact>
+    Public Sub RsiSmoothsGainsAndLossesTheWilderWay()
+        ' Changes +2, -1 seed the averages: up 1, down 0.5, RSI = 100 - 100 / (1 + 2).
+        ' Then +3: up (1 * 2 + 3) / 3, down (0.5 * 2 + 0) / 3, RS 5.
+        Dim field As Field = Run("RSI", Closes(10, 12, 11, 14), 3).GetField("RSI")
+        Assert.Equal(100 - 100 / 3.0, field.GetValue(2), 3)
+        Assert.Equal(100 - 100 / 6.0, field.GetValue(3), 3)
+    End Sub
+
+    <Fact>
+    Public Sub MacdIsShortEmaLessLongEmaWithAnEmaSignal()
+        ' EMA seeded with the mean of its first period, then v * 2/(n+1) + previous * (1 - 2/(n+1)).
+        Dim values() As Double = {10, 11, 13, 12, 15}
+        Dim fast(4), slow(4) As Double
+        fast(1) = (10 + 11) / 2
+        slow(2) = (10 + 11 + 13) / 3
+        For i As Integer = 2 To 4 : fast(i) = values(i) * 2 / 3 + fast(i - 1) / 3 : Next
+        For i As Integer = 3 To 4 : slow(i) = values(i) / 2 + slow(i - 1) / 2 : Next
+        Dim macd = {fast(2) - slow(2), fast(3) - slow(3), fast(4) - slow(4)}
+        Dim signal = (macd(0) + macd(1)) / 2
+        Dim result As Recordset = Run("MACD", Closes(values), 3, 2, 2)
+        For i As Integer = 0 To 2
+            Assert.Equal(macd(i), result.GetField("MACD").GetValue(i + 2), 6)
+        Next
+        Assert.Equal(signal, result.GetField("Signal").GetValue(3), 6)
+        Assert.Equal(macd(2) * 2 / 3 + signal / 3, result.GetField("Signal").GetValue(4), 6)
+    End Sub
+
+    <Fact>
+    Public Sub BollingerBandsLieTwoPopulationDeviationsAroundTheMean()
+        ' Window 10, 12, 14: mean 12, deviation sqrt(8 / 3).
+        Dim result As Recordset = Run("BB", Closes(10, 12, 14), 3, 2)
+        Dim deviation = Math.Sqrt(8 / 3.0)
+        Assert.Equal(12 + 2 * deviation, result.GetField("BB.Top").GetValue(2), 4)
+        Assert.Equal(12.0, result.GetField("BB.Avg").GetValue(2), 4)
+        Assert.Equal(12 - 2 * deviation, result.GetField("BB.Btm").GetValue(2), 4)
+    End Sub
+
+    <Fact>
+    Public Sub CandlePatternFromTheCatalogMarksTheEngulfingBar()
+        Dim catalog As New GlobalTechnical
+        Dim group = catalog.TechnicalGroups.Single(Function(g) g.IndicatorGroupName = "Candle Patterns")
+        Dim code As String = group.Indicators.Single(Function(p) p.IndicatorName = "Bullish Engulfing").IndicatorSymbol
+        ' A down bar 12 -> 10, then a bar that opens below 10 and closes above 12, then a plain up bar.
+        Dim field As Field = Run(code, Prices("12;12;10;10", "9.5;12.5;9.5;12.5", "12.5;13;12.5;13")).Fields(0)
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(0))
+        Assert.Equal(12.5, field.GetValue(1))
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(2))
+    End Sub
+
+    <Fact>
+    Public Sub UnknownCodeBuildsNothing()
+        Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
+    End Sub
+
+End Class
