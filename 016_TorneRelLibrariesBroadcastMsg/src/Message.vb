@@ -744,6 +744,12 @@ Public Class Message
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
         BBYPRC = ExcPrice
+        ' Names used by 020 prjMostActiveByPeriod
+        LE_SYMBOL = Share
+        LE_LAST = ExcPrice
+        LE_PREVIOUS_CLOSE = Prev
+        LE_CHANGE = Change
+        LE_VOLUME = ExcVolume
     End Enum
 
     ''' <summary>
