@@ -45,7 +45,8 @@ Public Class SerializeProvider
             VL_data = CompressData(VL_data)
             My.Computer.FileSystem.WriteAllText(filename & "_EFIN", VL_data, False)
             ' Only the compressed copy stays on disk after a successful save.
-            My.Computer.FileSystem.DeleteFile(filename, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            ' The UIOption overload fails under Mono (it deletes as a directory); this one also deletes permanently.
+            My.Computer.FileSystem.DeleteFile(filename)
 
         Catch ex As Exception
             ' Every failure reaches callers as an ArgumentException carrying only the original
