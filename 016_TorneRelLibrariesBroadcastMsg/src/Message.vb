@@ -750,6 +750,25 @@ Public Class Message
         LE_PREVIOUS_CLOSE = Prev
         LE_CHANGE = Change
         LE_VOLUME = ExcVolume
+        ' Names used by 019 prjRanking
+        CHG = Change
+        PCHG = PChange
+        VOL = AccVolume
+        VAL = AccValue
+        VOLUME = AccVolume
+        VALUE = AccValue
+        PERCENT_MKT = PMkt
+        EOD = PMkt
+        HIGH = Highest
+        LOW = Lowest
+        HIGH_PRICE = Highest
+        LOW_PRICE = Lowest
+        OPEN_PRICE = Open
+        PREV_CLOSE = Prev
+        AvgValue5 = AvgVal5
+        AVERAGE_VAL_5 = AvgVal5
+        IMPACT = PointChgSET
+        SET_LE = ExcPrice
     End Enum
 
     ''' <summary>
@@ -982,6 +1001,14 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 019 prjRanking
+        FIELD0 = Secnum
+        PoPrice = Price
+        Time = LastUpdated
+        FIELD4 = Prev
+        HIGH = HighPO
+        LOW = LowPO
+        Density = PChg
     End Enum
 
 
@@ -1397,6 +1424,14 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Names used by 019 prjRanking
+        PrevSellPrice = PriorSettle
+        PriceChg = Settle
+        DayVolume = TotalVolume
+        OpenInterestVol = OpenInterest
+        TradingSign = SettlePriceType
+        CeilingPrice = Ceiling
+        FloorPrice = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1446,6 +1481,13 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Names used by 019 prjRanking
+        LastTradePrice = Last
+        PriceChg = Change
+        HighPrice = High
+        LowPrice = Low
+        OpenIntVol = AccumVolume
+        TradingValue = AccumValue
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1474,6 +1516,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 019 prjRanking
+        CeilingPrice = UpperpriceLimit
+        FloorPrice = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

@@ -435,7 +435,7 @@ Partial Public Class wcRanking
                         ' derivative warrant and MAI. Each is gated by its FlagStart flag and its
                         ' own bIsGetWs flag on oList, and each has its own Try, so a failure in
                         ' one is reported and the next still runs.
-                        If Me.RankingGroup = enum_RankingGroup.MAIN_BOARD_TFEX Then ' MainBoard and TFEX
+                        If Me.RankingGroup = enumRankingGroup.MAIN_BOARD_TFEX Then ' MainBoard and TFEX
 
                             Dim arr() As String
                             arr = Split(data, ",")
@@ -1865,7 +1865,7 @@ Partial Public Class wcRanking
                                 RaiseEvent SendErrorMsg("DataIn Gainer/Loser/Value/Volume : ", ex.Message & " ## " & data)
                             End Try
 
-                        ElseIf Me.RankingGroup = enum_RankingGroup.TFEX Then
+                        ElseIf Me.RankingGroup = enumRankingGroup.TFEX Then
 
                             ' TFEX uses three message types. 3S carries the trade snapshot that
                             ' creates and updates entries. 3N updates the previous price, change
@@ -2560,7 +2560,7 @@ Partial Public Class wcRanking
                                 Exit Sub
                             End If
 
-                        ElseIf Me.RankingGroup = enum_RankingGroup.MOST_SWING Then
+                        ElseIf Me.RankingGroup = enumRankingGroup.MOST_SWING Then
                             ' MOST_SWING is handled entirely by DataIn_MostSwing once FlagGetWS is
                             ' set; the redraw below still runs afterwards.
                             If FlagGetWS = True AndAlso FlagSorting = True Then

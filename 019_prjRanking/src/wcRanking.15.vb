@@ -41,6 +41,18 @@ Partial Public Class wcRanking
         GroupTfex = 2
         GroupPO = 3
         GroupSwing = 4
+        ' Names of the groups in UpdateGrid (enumGroup), UpdateGlobalValue (eRankingGroup) and
+        ' DataIn (enum_RankingGroup)
+        Equity = GroupMainboard
+        Stock = GroupMainboard
+        MAIN_BOARD_TFEX = GroupMainboard
+        Impact = GroupImpact
+        TFEX = GroupTfex
+        Portfolio = GroupPO
+        ActivePO = GroupPO
+        Project = GroupSwing
+        NVDR = GroupSwing
+        MOST_SWING = GroupSwing
     End Enum
 
     Public Enum enumRankingType As Integer
@@ -92,8 +104,6 @@ Partial Public Class wcRanking
         ETFLoser = 45
     End Enum
 
-    Public Property ChgPChgImpactStyle As enumChgPChgStyle
-    Public Property HeaderBgColor As Color
 
     ''' <summary>
     ''' Builds a number format from the decimals in strLast. More than two decimals keeps every

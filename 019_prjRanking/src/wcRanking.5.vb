@@ -212,20 +212,20 @@ Partial Public Class wcRanking
                 .Border = True
                 .BorderColor = m_GridColor
                 For c = 1 To 11
-                    .set_BackColorMatrix(1, c, m_HeaderBgColor)
-                    .set_ForeColorMatrix(1, c, m_FontHeaderColor)
+                    .BackColorMatrix(1, c) = m_HeaderBgColor
+                    .ForeColorMatrix(1, c) = m_FontHeaderColor
                 Next c
-                .set_TextMatrix(1, 1, "Symbol")
-                .set_TextMatrix(1, 2, "Impact")
-                .set_TextMatrix(1, 3, "Last")
-                .set_TextMatrix(1, 4, "Chg")
-                .set_TextMatrix(1, 5, "Prev")
-                .set_TextMatrix(1, 6, "Open")
-                .set_TextMatrix(1, 7, "High")
-                .set_TextMatrix(1, 8, "Low")
-                .set_TextMatrix(1, 9, "%Mkt")
-                .set_TextMatrix(1, 10, "AccVol")
-                .set_TextMatrix(1, 11, "AccVal(K฿)")
+                .TextMatrix(1, 1) = "Symbol"
+                .TextMatrix(1, 2) = "Impact"
+                .TextMatrix(1, 3) = "Last"
+                .TextMatrix(1, 4) = "Chg"
+                .TextMatrix(1, 5) = "Prev"
+                .TextMatrix(1, 6) = "Open"
+                .TextMatrix(1, 7) = "High"
+                .TextMatrix(1, 8) = "Low"
+                .TextMatrix(1, 9) = "%Mkt"
+                .TextMatrix(1, 10) = "AccVol"
+                .TextMatrix(1, 11) = "AccVal(K฿)"
 
                 ' arrTextColumn(i) holds the sample text for column i + 1, so the array needs at
                 ' least 11 elements.
@@ -242,21 +242,21 @@ Partial Public Class wcRanking
                 arrTextColumn(10) = "-AccValue(K฿)-"
 
                 If RankingGroup = 1 Then
-                    oGridList.set_TextUnderlineMatrix(1, 4, True)
+                    oGridList.TextUnderlineMatrix(1, 4) = True
                 End If
                 ' The Impact column is always marked as the sort column in this layout.
-                .set_BackColorMatrix(1, 2, m_SortColumnColor)
-                .set_FontBoldMatrix(1, 1, True)
+                .BackColorMatrix(1, 2) = m_SortColumnColor
+                .FontBoldMatrix(1, 1) = True
                 ' The same counter r also serves as a column index here, bolding header cells 2 to
                 ' 11. Rows 2 to 11 give ten data rows.
                 For r = 2 To 11
-                    .set_FontBoldMatrix(1, r, True)
+                    .FontBoldMatrix(1, r) = True
                     .AddItem("")
-                    .set_TextAlignMatrix(r, 1, 0)
-                    .set_TextUnderlineMatrix(r, 3, True)
-                    .set_TextUnderlineMatrix(r, 4, True)
+                    .TextAlignMatrix(r, 1) = 0
+                    .TextUnderlineMatrix(r, 3) = True
+                    .TextUnderlineMatrix(r, 4) = True
                     For c = 2 To 11
-                        .set_TextAlignMatrix(r, c, 2)
+                        .TextAlignMatrix(r, c) = 2
                     Next c
                 Next r
             End With
@@ -289,25 +289,25 @@ Partial Public Class wcRanking
                 .Border = True
                 .BorderColor = m_GridColor
                 For c = 1 To 11
-                    .set_BackColorMatrix(1, c, m_HeaderBgColor)
-                    .set_ForeColorMatrix(1, c, m_FontHeaderColor)
+                    .BackColorMatrix(1, c) = m_HeaderBgColor
+                    .ForeColorMatrix(1, c) = m_FontHeaderColor
                 Next c
-                .set_TextMatrix(1, 1, "Symbol")
-                .set_TextMatrix(1, 2, "Last")
+                .TextMatrix(1, 1) = "Symbol"
+                .TextMatrix(1, 2) = "Last"
                 If Type = 1 Then
-                    .set_TextMatrix(1, 3, "Swing")
-                    .set_TextMatrix(1, 4, "%Swing")
+                    .TextMatrix(1, 3) = "Swing"
+                    .TextMatrix(1, 4) = "%Swing"
                 Else
-                    .set_TextMatrix(1, 3, "Chg")
-                    .set_TextMatrix(1, 4, "%Chg")
+                    .TextMatrix(1, 3) = "Chg"
+                    .TextMatrix(1, 4) = "%Chg"
                 End If
-                .set_TextMatrix(1, 5, "%Mkt")
-                .set_TextMatrix(1, 6, "Open")
-                .set_TextMatrix(1, 7, "High")
-                .set_TextMatrix(1, 8, "Low")
-                .set_TextMatrix(1, 9, "Prev")
-                .set_TextMatrix(1, 10, "AccVol")
-                .set_TextMatrix(1, 11, "AccVal(K฿)")
+                .TextMatrix(1, 5) = "%Mkt"
+                .TextMatrix(1, 6) = "Open"
+                .TextMatrix(1, 7) = "High"
+                .TextMatrix(1, 8) = "Low"
+                .TextMatrix(1, 9) = "Prev"
+                .TextMatrix(1, 10) = "AccVol"
+                .TextMatrix(1, 11) = "AccVal(K฿)"
 
                 arrTextColumn(0) = "CHARAN-F"
                 arrTextColumn(1) = "000.00"
@@ -325,22 +325,22 @@ Partial Public Class wcRanking
                 ' volume rankings column 10. Any other type gets no marked column.
                 Select Case m_RankingType
                     Case enumRankingType.MainboardGainer, enumRankingType.MainboardLoser, enumRankingType.ForeignGainer, enumRankingType.ForeignLoser, enumRankingType.MAIGainer, enumRankingType.MAILoser, enumRankingType.SwingMainboard, enumRankingType.SwingForeign, enumRankingType.SwingMAI, enumRankingType.DerivativeGainer, enumRankingType.DerivativeLoser, enumRankingType.DRGainer, enumRankingType.DRLoser, enumRankingType.ETFGainer, enumRankingType.ETFLoser
-                        .set_BackColorMatrix(1, 4, m_SortColumnColor)
+                        .BackColorMatrix(1, 4) = m_SortColumnColor
                     Case enumRankingType.MainboardValue, enumRankingType.ForeignValue, enumRankingType.MAIValue, enumRankingType.DerivativeValue, enumRankingType.DRValue, enumRankingType.ETFValue
-                        .set_BackColorMatrix(1, 11, m_SortColumnColor)
+                        .BackColorMatrix(1, 11) = m_SortColumnColor
                     Case enumRankingType.MainboardVolume, enumRankingType.ForeignVolume, enumRankingType.MAIVolume, enumRankingType.DerivativeVolume, enumRankingType.DRVolume, enumRankingType.ETFVolume
-                        .set_BackColorMatrix(1, 10, m_SortColumnColor)
+                        .BackColorMatrix(1, 10) = m_SortColumnColor
 
                 End Select
-                .set_FontBoldMatrix(1, 1, True)
+                .FontBoldMatrix(1, 1) = True
                 For r = 2 To 11
-                    .set_FontBoldMatrix(1, r, True)
+                    .FontBoldMatrix(1, r) = True
                     .AddItem("")
-                    .set_TextAlignMatrix(r, 1, 0)
-                    .set_TextUnderlineMatrix(r, 2, True)
-                    .set_TextUnderlineMatrix(r, 3, True)
+                    .TextAlignMatrix(r, 1) = 0
+                    .TextUnderlineMatrix(r, 2) = True
+                    .TextUnderlineMatrix(r, 3) = True
                     For c = 2 To 11
-                        .set_TextAlignMatrix(r, c, 2)
+                        .TextAlignMatrix(r, c) = 2
                     Next c
                 Next r
             End With
@@ -370,20 +370,20 @@ Partial Public Class wcRanking
                 .Border = True
                 .BorderColor = m_GridColor
                 For c = 1 To 11
-                    .set_BackColorMatrix(1, c, m_HeaderBgColor)
-                    .set_ForeColorMatrix(1, c, m_FontHeaderColor)
+                    .BackColorMatrix(1, c) = m_HeaderBgColor
+                    .ForeColorMatrix(1, c) = m_FontHeaderColor
                 Next c
-                .set_TextMatrix(1, 1, "Symbol")
-                .set_TextMatrix(1, 2, "Last")
-                .set_TextMatrix(1, 3, "Chg")
-                .set_TextMatrix(1, 4, "%Chg")
-                .set_TextMatrix(1, 5, "Open")
-                .set_TextMatrix(1, 6, "High")
-                .set_TextMatrix(1, 7, "Low")
-                .set_TextMatrix(1, 8, "PriorSettle")
-                .set_TextMatrix(1, 9, "AccVol")
-                .set_TextMatrix(1, 10, "AccVal(K฿)")
-                .set_TextMatrix(1, 11, "OpenInt")
+                .TextMatrix(1, 1) = "Symbol"
+                .TextMatrix(1, 2) = "Last"
+                .TextMatrix(1, 3) = "Chg"
+                .TextMatrix(1, 4) = "%Chg"
+                .TextMatrix(1, 5) = "Open"
+                .TextMatrix(1, 6) = "High"
+                .TextMatrix(1, 7) = "Low"
+                .TextMatrix(1, 8) = "PriorSettle"
+                .TextMatrix(1, 9) = "AccVol"
+                .TextMatrix(1, 10) = "AccVal(K฿)"
+                .TextMatrix(1, 11) = "OpenInt"
 
                 arrTextColumn(0) = "S50U09C450-"
                 arrTextColumn(1) = "00,000.00"
@@ -401,23 +401,23 @@ Partial Public Class wcRanking
                 ' for value and 11 for open interest.
                 Select Case m_RankingType
                     Case enumRankingType.TfexGainer, enumRankingType.TfexLoser, enumRankingType.TfexGainer_Option, enumRankingType.TfexLoser_Option, enumRankingType.TfexGainer_SingleStk, enumRankingType.TfexLoser_SingleStk
-                        .set_BackColorMatrix(1, 4, m_SortColumnColor)
+                        .BackColorMatrix(1, 4) = m_SortColumnColor
                     Case enumRankingType.TfexVolume, enumRankingType.TfexVolume_Option, enumRankingType.TfexVolume_SingleStk
-                        .set_BackColorMatrix(1, 9, m_SortColumnColor)
+                        .BackColorMatrix(1, 9) = m_SortColumnColor
                     Case enumRankingType.TfexValue, enumRankingType.TfexValue_Option, enumRankingType.TfexValue_SingleStk
-                        .set_BackColorMatrix(1, 10, m_SortColumnColor)
+                        .BackColorMatrix(1, 10) = m_SortColumnColor
                     Case enumRankingType.TfexOpenInt, enumRankingType.TfexOpenInt_Option, enumRankingType.TfexOpenInt_SingleStk
-                        .set_BackColorMatrix(1, 11, m_SortColumnColor)
+                        .BackColorMatrix(1, 11) = m_SortColumnColor
                 End Select
-                .set_FontBoldMatrix(1, 1, True)
+                .FontBoldMatrix(1, 1) = True
                 For r = 2 To 11
-                    .set_FontBoldMatrix(1, r, True)
+                    .FontBoldMatrix(1, r) = True
                     .AddItem("")
-                    .set_TextAlignMatrix(r, 1, 0)
-                    .set_TextUnderlineMatrix(r, 2, True)
-                    .set_TextUnderlineMatrix(r, 3, True)
+                    .TextAlignMatrix(r, 1) = 0
+                    .TextUnderlineMatrix(r, 2) = True
+                    .TextUnderlineMatrix(r, 3) = True
                     For c = 2 To 11
-                        .set_TextAlignMatrix(r, c, 2)
+                        .TextAlignMatrix(r, c) = 2
                     Next c
                 Next r
 
@@ -454,18 +454,18 @@ Partial Public Class wcRanking
                 .BorderColor = m_GridColor
                 Dim t1 As Integer
                 For t1 = 1 To bytColPO
-                    .set_BackColorMatrix(1, t1, m_HeaderBgColor)
-                    .set_ForeColorMatrix(1, t1, m_FontHeaderColor)
+                    .BackColorMatrix(1, t1) = m_HeaderBgColor
+                    .ForeColorMatrix(1, t1) = m_FontHeaderColor
                 Next
                 ' Header texts go up to column 8, so bytColPO must be at least 8.
-                .set_TextMatrix(1, 1, "Symbol")
-                .set_TextMatrix(1, 2, "PO")
-                .set_TextMatrix(1, 3, "Chg")
-                .set_TextMatrix(1, 4, "%Chg")
-                .set_TextMatrix(1, 5, "High")
-                .set_TextMatrix(1, 6, "Low")
-                .set_TextMatrix(1, 7, "POVol")
-                .set_TextMatrix(1, 8, "Time")
+                .TextMatrix(1, 1) = "Symbol"
+                .TextMatrix(1, 2) = "PO"
+                .TextMatrix(1, 3) = "Chg"
+                .TextMatrix(1, 4) = "%Chg"
+                .TextMatrix(1, 5) = "High"
+                .TextMatrix(1, 6) = "Low"
+                .TextMatrix(1, 7) = "POVol"
+                .TextMatrix(1, 8) = "Time"
 
                 arrTextColumn(0) = "ROJANA-W1"
                 arrTextColumn(1) = "0,000.00"
@@ -477,23 +477,23 @@ Partial Public Class wcRanking
                 arrTextColumn(7) = "00:00:00"
 
                 ' PO rankings always mark %Chg as the sort column.
-                .set_BackColorMatrix(1, 4, m_SortColumnColor)
+                .BackColorMatrix(1, 4) = m_SortColumnColor
                 For t = 1 To bytColPO
-                    .set_FontBoldMatrix(1, t, True)
+                    .FontBoldMatrix(1, t) = True
                 Next
                 ' The PO layout has twenty data rows, rows 2 to 21.
                 For r = 2 To 21
                     .AddItem("")
-                    .set_TextAlignMatrix(r, 1, 0)
-                    .set_TextUnderlineMatrix(r, 3, True)
+                    .TextAlignMatrix(r, 1) = 0
+                    .TextUnderlineMatrix(r, 3) = True
                     For t1 = 2 To bytColPO
-                        .set_TextAlignMatrix(r, t1, 2)
+                        .TextAlignMatrix(r, t1) = 2
                     Next
                 Next
                 SetDateTimeColor()
                 ' Column 7 (POVol) is hidden after it has been sized, so its width must be the one
                 ' left out of the 100/7 split above.
-                .set_ColumnVisible(7, DisplayPOVol)
+                .ColumnVisible(7) = DisplayPOVol
             End With
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
@@ -510,7 +510,7 @@ Partial Public Class wcRanking
             ' than 255 rows or columns raises an overflow, which the catch logs.
             For r = 2 To oGridList.Rows
                 For c = 1 To oGridList.Cols
-                    oGridList.set_TextMatrix(r, c, "")
+                    oGridList.TextMatrix(r, c) = ""
                 Next c
             Next r
         Catch ex As Exception

@@ -35,7 +35,7 @@ Partial Public Class wcRanking
             ' Equity and Project share the same per-type branches. They differ only in the
             ' decimals of percent change on the main board.
             Select Case RankingGroup
-                Case enumGroup.Equity, enumGroup.Project
+                Case enumRankingGroup.Equity, enumRankingGroup.Project
                     Select Case m_RankingType
                         Case enumRankingType.ForeignVolume, enumRankingType.ForeignValue, enumRankingType.ForeignGainer, enumRankingType.ForeignLoser
                             ' An empty list writes nothing and leaves the grid as it was. The jump
@@ -258,7 +258,7 @@ Partial Public Class wcRanking
                                         ' Only the Project group shows percent change with three
                                         ' decimals here. For example, 1.2346 shows as "1.235",
                                         ' against "1.23" for Equity.
-                                        If RankingGroup = enumGroup.Project Then
+                                        If RankingGroup = enumRankingGroup.Project Then
                                             RefreshTextMatrix(intRow, 4, CDbl(.PercentChg).ToString("#,##0.000"))
                                         Else
                                             RefreshTextMatrix(intRow, 4, CDbl(.PercentChg).ToString("#,##0.00"))
@@ -287,7 +287,7 @@ NitNoy:
 
                 ' Impact has its own column layout: impact in column 2, last in 3, change or
                 ' percent change in 4, previous close in 5 and market share in 9.
-                Case enumGroup.Impact
+                Case enumRankingGroup.Impact
                     If oList.ListImpact.Count <= 0 Then GoTo NitNoy
                     For intIndex = 0 To oList.ListImpact.Count - 1
                         oImpact = oList.ListImpact.Item(intIndex)
@@ -335,7 +335,7 @@ NitNoy:
                 ' Futures, options and single-stock futures share the TFEX layout: open, high, low
                 ' and previous close in columns 5 to 8, volume in 9, value in 10 and open interest
                 ' in 11. A ranking type outside the three lists writes nothing.
-                Case enumGroup.TFEX
+                Case enumRankingGroup.TFEX
                     Select Case m_RankingType
                         Case enumRankingType.TfexGainer, enumRankingType.TfexLoser, enumRankingType.TfexVolume, enumRankingType.TfexValue, enumRankingType.TfexOpenInt
                             If oList.ListTfex.Count <= 0 Then GoTo NitNoy
@@ -476,7 +476,7 @@ NitNoy:
                     End Select
                 ' Portfolio layout: PoPrice in column 2, high and low in 5 and 6, POVol in 7 and
                 ' Time in 8. There is no Prev guard here.
-                Case enumGroup.Portfolio
+                Case enumRankingGroup.Portfolio
                     If oList.ListPO.Count <= 0 Then GoTo NitNoy
                     For intIndex = 0 To oList.ListPO.Count - 1
                         oPO = oList.ListPO.Item(intIndex)

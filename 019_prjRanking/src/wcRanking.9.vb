@@ -12,7 +12,7 @@ Partial Public Class wcRanking
         Try
             Select Case RankingGroup
                 ' Stock and NVDR read the same lists, so both groups keep the same set of values.
-                Case eRankingGroup.Stock, eRankingGroup.NVDR
+                Case enumRankingGroup.Stock, enumRankingGroup.NVDR
                     If oList.ListDerivative.Count > 0 Then
                         oDerivative = oList.ListDerivative(oList.ListDerivative.Count - 1)
                         gLastValue_Derivative = oDerivative.PercentChg
@@ -40,13 +40,13 @@ Partial Public Class wcRanking
                         gLastValue_MAI = oMAI.PercentChg
                     End If
 
-                Case eRankingGroup.Impact
+                Case enumRankingGroup.Impact
                     If oList.ListImpact.Count > 0 Then
                         oImpact = oList.ListImpact(oList.ListImpact.Count - 1)
                         ' Impact stores the impact figure as text, not a percentage change.
                         gLastValue = CStr(oImpact.Impact)
                     End If
-                Case eRankingGroup.Tfex
+                Case enumRankingGroup.Tfex
                     If oList.ListTfex.Count > 0 Then
                         Dim oTfex As clsTfex = oList.ListTfex(oList.ListTfex.Count - 1)
                         gLastValue = oTfex.PercentChg
@@ -60,7 +60,7 @@ Partial Public Class wcRanking
                         gLastValue_SingleStk = oTfex.PercentChg
                     End If
 
-                Case eRankingGroup.ActivePO
+                Case enumRankingGroup.ActivePO
                     If oList.ListPO.Count > 0 Then
                         oPO = oList.ListPO(oList.ListPO.Count - 1)
                         gLastValue = oPO.PercentChg
@@ -79,7 +79,7 @@ Partial Public Class wcRanking
     ''' </summary>
     Private Sub SetDisplayPOPC()
         Try
-            If RankingGroup = eRankingGroup.ActivePO AndAlso (Not oListATOATC Is Nothing) AndAlso oListATOATC.ListATOATC.Count > 0 Then
+            If RankingGroup = enumRankingGroup.ActivePO AndAlso (Not oListATOATC Is Nothing) AndAlso oListATOATC.ListATOATC.Count > 0 Then
                 For Each o As clsATOATC In oListATOATC.ListATOATC
                     If o.POPC <> "" Then
                         ' Only the time of day is compared. Both sides are zero-padded 24-hour
