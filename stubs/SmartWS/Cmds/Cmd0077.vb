@@ -1,0 +1,19 @@
+' Stands in for: the server's Cmd 0077, the past trading days that 019 wcRanking steps through
+' (GetPrevProcess/GetNextProcess). Reply: the days of data/daily.txt that follow another trading
+' day (at most four calendar days before; the sparse month-ends are left out), latest first, as
+' yyyy-MM-dd separated by ";".
+<Cmd("0077")>
+Public Class Cmd0077
+    Implements ICmd
+
+    Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
+        Dim lstDays As List(Of Date) = TradingDays()
+        Dim lstPast As New List(Of String)
+        For i As Integer = 0 To lstDays.Count - 2
+            If (lstDays(i) - lstDays(i + 1)).TotalDays > 4 Then Exit For
+            lstPast.Add(DayText(lstDays(i)))
+        Next
+        Return String.Join(";", lstPast)
+    End Function
+
+End Class
