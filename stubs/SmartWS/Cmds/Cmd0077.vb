@@ -1,9 +1,10 @@
 ' Stands in for: the server's Cmd 0077, the past trading days that 019 wcRanking steps through
-' (GetPrevProcess/GetNextProcess). Reply: the days of data/daily.txt that follow another trading
+' (GetPrevProcess/GetNextProcess). Reply: the days of data/history.txt that follow another trading
 ' day (at most four calendar days before; the sparse month-ends are left out), latest first, as
 ' yyyy-MM-dd separated by ";".
 <Cmd("0077")>
 Public Class Cmd0077
+    Inherits HistoryCmd
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply

@@ -7,6 +7,7 @@
 ' Net Buy lists the positive net values, largest first; Net Sell the negative ones, lowest first.
 <Cmd("0109")>
 Public Class Cmd0109
+    Inherits HistoryCmd
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
@@ -33,9 +34,9 @@ Public Class Cmd0109
             dictNet(arr(1))(1) += Num(arr(3)) - Num(arr(5))
         Next
 
-        Dim dictDaily As Dictionary(Of String, List(Of String())) = MarketHistory.Daily()
+        Dim dictDaily As Dictionary(Of String, List(Of String())) = Daily()
         Dim dtFirst As Date = lstWindow.First(), dtLast As Date = lstWindow.Last()
-        Dim dtToday As Date = MarketHistory.TradingDays().First()
+        Dim dtToday As Date = TradingDays().First()
         Dim lstRows As New List(Of KeyValuePair(Of Double, String))
         For Each kv As KeyValuePair(Of String, Double()) In dictNet
             Dim dblValue As Double = kv.Value(1)

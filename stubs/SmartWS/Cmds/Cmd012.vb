@@ -1,7 +1,7 @@
 Imports TorneRel.Libraries.EncryptCharacter
 
 ' Stands in for: the server's top-ranking Cmds that 019 wcRanking reads, computed from the day's
-' row of data/daily.txt and the day before:
+' row of data/history.txt and the day before:
 '   012  "board|code|0|day|ExcludeDW[|True|ExcludeW]": board M = SET (instrument type A), S = mai
 '        (S), F = the foreign board; code 1/2 gainers, 3/4 losers, 5/6 volume, 7/8 value (the even
 '        codes for F), 9/10 gainers/losers with a 5-day average value of at least 10 million baht,
@@ -16,6 +16,7 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' 015 row: Symbol;Impact;Last;Chg;Prev;Open;High;Low;%Mkt;Volume;Value;Ceiling;Floor;BoardLot.
 <Cmd("012"), Cmd("0111"), Cmd("0154"), Cmd("0155"), Cmd("015")>
 Public Class Cmd012
+    Inherits HistoryCmd
     Implements ICmd
 
     Private Class Quote

@@ -1,12 +1,13 @@
 ' Stands in for: the server's Cmd 0124, the stocks of a group ranked by the growth of a quarterly
 ' figure, which 025 ucFundamantalRanking shows.
-' Request: "rankingValue|period|group": ranking 1 = net profit, 2 = revenue (data/financials.txt);
+' Request: "rankingValue|period|group": ranking 1 = net profit, 2 = revenue (data/quarters.txt);
 ' period "3M", "6M", "9M" or "12M" sums the latest 1 to 4 quarters ("Last") and the same quarters
 ' a year before ("Prev"); group as in Cmd 0125.
 ' Reply: "|"-separated rows, highest growth first: symbol;prev;last;change;% change;as-of date of
 ' the latest quarter (dd/MM/yyyy).
 <Cmd("0124")>
 Public Class Cmd0124
+    Inherits HistoryCmd
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply

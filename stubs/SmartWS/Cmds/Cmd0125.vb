@@ -1,13 +1,14 @@
 ' Stands in for: the server's Cmd 0125, the stocks of an index, market, sector or industry with
 ' their price change over a period and their latest quarterly net profit, which 002
 ' ucComparativeRelativeStrength ranks against the group.
-' Request: "group|periodDays". Prices are the last close (data/daily.txt) and the close periodDays
+' Request: "group|periodDays". Prices are the last close (data/history.txt) and the close periodDays
 ' calendar days before it. The group's own value is the sum of its members' closes.
 ' Reply: "|"-separated records; the first is the group: name;last;prev;SecID (0: no real-time
 ' field); then one per member: symbol;name;last;prev;net profit of the latest quarter a year
 ' before;net profit of the latest quarter;quarter;year;as-of date (dd/MM/yyyy).
 <Cmd("0125")>
 Public Class Cmd0125
+    Inherits HistoryCmd
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply

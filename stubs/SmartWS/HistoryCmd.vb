@@ -1,28 +1,29 @@
 Imports System.Globalization
 
-' Stands in for: the vendor's end-of-day database, read from data/daily.txt (prices),
-' data/nvdr.txt (NVDR trading), data/financials.txt (quarterly results), data/names.txt and
-' data/index_members.txt, for the ranking Cmds. "Today" is the last day of daily.txt.
-Public Module MarketHistory
+' Stands in for: the vendor's end-of-day database, read from data/history.txt (prices),
+' data/nvdr.txt (NVDR trading), data/quarters.txt (quarterly results), data/names.txt and
+' data/index_members.txt. The ranking Cmds inherit these helpers; "today" is the last day of
+' history.txt.
+Public MustInherit Class HistoryCmd
 
-    Public Function Num(ByVal str As String) As Double
+    Protected Shared Function Num(ByVal str As String) As Double
         Return Double.Parse(str, CultureInfo.InvariantCulture)
     End Function
 
-    Public Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
+    Protected Shared Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
         Return dbl.ToString(strFormat, CultureInfo.InvariantCulture)
     End Function
 
-    Public Function ParseDate(ByVal str As String) As Date
+    Protected Shared Function ParseDate(ByVal str As String) As Date
         Return Date.ParseExact(str.Trim(), "yyyy-MM-dd", CultureInfo.InvariantCulture)
     End Function
 
-    Public Function DayText(ByVal dt As Date) As String
+    Protected Shared Function DayText(ByVal dt As Date) As String
         Return dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>The symbols.txt row of each symbol.</summary>
-    Public Function Symbols() As Dictionary(Of String, String())
+    Protected Shared Function Symbols() As Dictionary(Of String, String())
         Dim dict As New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)
         For Each arr As String() In DataStore.Rows("symbols.txt")
             dict(arr(0)) = arr
@@ -30,23 +31,23 @@ Public Module MarketHistory
         Return dict
     End Function
 
-    ''' <summary>daily.txt rows by symbol, in date order.</summary>
-    Public Function Daily() As Dictionary(Of String, List(Of String()))
+    ''' <summary>history.txt rows by symbol, in date order.</summary>
+    Protected Shared Function Daily() As Dictionary(Of String, List(Of String()))
         Dim dict As New Dictionary(Of String, List(Of String()))(StringComparer.OrdinalIgnoreCase)
-        For Each arr As String() In DataStore.Rows("daily.txt").OrderBy(Function(r) r(0))
+        For Each arr As String() In DataStore.Rows("history.txt").OrderBy(Function(r) r(0))
             If Not dict.ContainsKey(arr(1)) Then dict(arr(1)) = New List(Of String())
             dict(arr(1)).Add(arr)
         Next
         Return dict
     End Function
 
-    ''' <summary>The trading days of daily.txt, latest first.</summary>
-    Public Function TradingDays() As List(Of Date)
-        Return DataStore.Rows("daily.txt").Select(Function(r) ParseDate(r(0))).Distinct().OrderByDescending(Function(d) d).ToList()
+    ''' <summary>The trading days of history.txt, latest first.</summary>
+    Protected Shared Function TradingDays() As List(Of Date)
+        Return DataStore.Rows("history.txt").Select(Function(r) ParseDate(r(0))).Distinct().OrderByDescending(Function(d) d).ToList()
     End Function
 
-    ''' <summary>The daily.txt row of the symbol on the last day on or before dtDay, or Nothing.</summary>
-    Public Function DayRow(ByVal lstRows As List(Of String()), ByVal dtDay As Date) As String()
+    ''' <summary>The history.txt row of the symbol on the last day on or before dtDay, or Nothing.</summary>
+    Protected Shared Function DayRow(ByVal lstRows As List(Of String()), ByVal dtDay As Date) As String()
         Dim arrFound As String() = Nothing
         For Each arr As String() In lstRows
             If ParseDate(arr(0)) <= dtDay Then arrFound = arr
@@ -55,7 +56,7 @@ Public Module MarketHistory
     End Function
 
     ''' <summary>Close of the symbol on the last day on or before dtDay (0 when none).</summary>
-    Public Function CloseOn(ByVal lstRows As List(Of String()), ByVal dtDay As Date) As Double
+    Protected Shared Function CloseOn(ByVal lstRows As List(Of String()), ByVal dtDay As Date) As Double
         Dim arr As String() = DayRow(lstRows, dtDay)
         Return If(arr Is Nothing, 0, Num(arr(5)))
     End Function
@@ -64,7 +65,7 @@ Public Module MarketHistory
     ''' The symbols of a group: an index of index_members.txt, a market (SET, mai), or a sector or
     ''' industry of symbols.txt. Empty for an unknown group.
     ''' </summary>
-    Public Function Members(ByVal strGroup As String) As List(Of String)
+    Protected Shared Function Members(ByVal strGroup As String) As List(Of String)
         strGroup = strGroup.Trim()
         For Each arr As String() In DataStore.Rows("index_members.txt")
             If String.Equals(arr(0), strGroup, StringComparison.OrdinalIgnoreCase) Then Return arr(1).Split(","c).ToList()
@@ -74,16 +75,16 @@ Public Module MarketHistory
                                                                String.Equals(r(8), strGroup, StringComparison.OrdinalIgnoreCase)).Select(Function(r) r(0)).ToList()
     End Function
 
-    ''' <summary>The symbol's quarters of financials.txt, oldest first.</summary>
-    Public Function Quarters(ByVal strSymbol As String) As List(Of String())
-        Return DataStore.Rows("financials.txt").Where(Function(r) r(0) = strSymbol).OrderBy(Function(r) CInt(r(1)) * 10 + CInt(r(2))).ToList()
+    ''' <summary>The symbol's quarters of quarters.txt, oldest first.</summary>
+    Protected Shared Function Quarters(ByVal strSymbol As String) As List(Of String())
+        Return DataStore.Rows("quarters.txt").Where(Function(r) r(0) = strSymbol).OrderBy(Function(r) CInt(r(1)) * 10 + CInt(r(2))).ToList()
     End Function
 
-    Public Function CompanyName(ByVal strSymbol As String) As String
+    Protected Shared Function CompanyName(ByVal strSymbol As String) As String
         For Each arr As String() In DataStore.Rows("names.txt")
             If arr(0) = strSymbol Then Return arr(1)
         Next
         Return strSymbol
     End Function
 
-End Module
+End Class
