@@ -1,6 +1,9 @@
 Imports prjMostActiveByPeriod
 Imports Xunit
 
+' No server is needed; the collection keeps these tests from running beside the other window tests,
+' since two threads must not drive WinForms at once.
+<Collection("SmartWS")>
 Public Class Part020Tests
 
     ''' <summary>
