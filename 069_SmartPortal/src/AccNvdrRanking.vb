@@ -2,6 +2,12 @@ Public Class AccNvdrRanking
     Public Enum ParameterString
         TEXT_PERIODS
     End Enum
+    ''' <summary>
+    ''' Interval (ms) of the queue that hands real-time lines to the control, as UseQueue takes it.
+    ''' </summary>
+    Public Enum AssetQueue
+        Queue_A = 1
+    End Enum
     Friend WithEvents wcAccumulateNvdrRanking1 As AccumulateNvdrRanking.ucAccumulateNvdrRanking
     Private btnDescription As ButtonItem = Nothing
 

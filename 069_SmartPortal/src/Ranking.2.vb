@@ -90,11 +90,11 @@ Partial Public Class Ranking
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Private Sub NewControlRanking(ByVal RankingType As SmartPortal.prjRanking.wcRanking.enumRankingType, RankingFeatureType As FeatureType)
+    Private Sub NewControlRanking(ByVal RankingType As prjRanking.wcRanking.enumRankingType, RankingFeatureType As FeatureType)
         Try
             With Me
 
-                Me.wcRanking1 = New SmartPortal.prjRanking.wcRanking
+                Me.wcRanking1 = New prjRanking.wcRanking
                 Me.wcRanking1.Type = RankingType
                 Me.wcRanking1.Name = "wcRanking"
                 Me.wcRanking1.KeyAuth = MainConfig.UserID
@@ -272,7 +272,7 @@ Partial Public Class Ranking
                     ' The mode is reset to None first, so a missing permission entry, a missing
                     ' FILTER_AVGVAL5_MODE parameter or a failed conversion all leave the default.
                     ' Feature types outside this list keep whatever mode they already had.
-                    Me.wcRanking1.PermisionMode = SmartPortal.prjRanking.wcRanking.enumPermissionMode.None
+                    Me.wcRanking1.PermisionMode = prjRanking.wcRanking.enumPermissionMode.None
                     If dictPermission.ContainsKey(Controller.FeatureTypeId) Then
                         objPer = dictPermission(Controller.FeatureTypeId)
 
@@ -296,7 +296,7 @@ Partial Public Class Ranking
                             End If
                         Else
                             'set default mode
-                            Me.wcRanking1.PermisionMode = SmartPortal.prjRanking.wcRanking.enumPermissionMode.None
+                            Me.wcRanking1.PermisionMode = prjRanking.wcRanking.enumPermissionMode.None
                         End If
                     End If
                 End If
