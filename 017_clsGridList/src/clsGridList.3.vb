@@ -79,7 +79,8 @@ Partial Public Class clsGridList
                 Next
             End If
             Dim Height As Single = RowHeight
-            If Cells(vCell).MergeBottom Then Height = RowHeight * (Cells(vCell).RowMergeDistance + 1)
+            ' As in UpdateHeight, a row merge stops at the last row.
+            If Cells(vCell).MergeBottom Then Height = RowHeight * (Math.Min(Cells(vCell).RowMergeDistance, m_Rows - Row) + 1)
 
             Dim Rect As New Rectangle(CInt(X), CInt(Y), CInt(Width), CInt(Height))
             Cells(vCell).left = Rect.Left
