@@ -111,7 +111,7 @@ Public Class Ipdaemons
                 reader.IsBackground = True
                 reader.Start()
             Loop
-        Catch ex As Exception When TypeOf ex Is SocketException OrElse TypeOf ex Is ObjectDisposedException
+        Catch ex As Exception When TypeOf ex Is SocketException OrElse TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException
         End Try
     End Sub
 

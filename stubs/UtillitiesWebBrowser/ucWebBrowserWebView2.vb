@@ -101,7 +101,7 @@ Namespace tordanoTools.Utillities.WebBrowser
                         content = reader.ReadToEnd()
                     End Using
                 End Using
-            Catch ex As Exception When TypeOf ex Is WebException OrElse TypeOf ex Is NotSupportedException OrElse TypeOf ex Is UriFormatException
+            Catch ex As Exception
                 failure = ex.Message
             End Try
             Dim complete As Action = Sub()
@@ -112,7 +112,15 @@ Namespace tordanoTools.Utillities.WebBrowser
                                              ShowDocument(content)
                                          End If
                                      End Sub
-            If IsHandleCreated Then BeginInvoke(complete) Else complete()
+            If Not IsHandleCreated Then
+                complete()
+            Else
+                Try
+                    BeginInvoke(complete)
+                Catch ex As InvalidOperationException
+                    ' The control was closed before the page came.
+                End Try
+            End If
         End Sub
 
         ''' <summary>Shows the given HTML as the page, as after a navigation.</summary>
