@@ -355,7 +355,7 @@ Public Class wcWebBrowserExtended
         e.Handled = True
     End Sub
 
-    Private Sub webBrowser1_NavigatingExtended(ByVal sender As System.Object, ByVal e As clsWebBrowserNavigator)
+    Private Sub webBrowser1_NavigatingExtended(ByVal sender As System.Object, ByVal e As clsWebBrowserNavigator) Handles WebBrowser1.NavigatingExtended
         If Not sender Is Nothing Then
             If Not CType(sender, WebBrowser).Document Is Nothing Then
                 If Not CType(sender, WebBrowser).Document.Window Is Nothing Then

@@ -157,3 +157,18 @@ Public Class clsWebBrowserNewWindow
   End Sub
 
 End Class
+
+''' <summary>
+''' Each member is a separate bit, so several can be combined with Or and tested with And. There
+''' is no Flags attribute, so ToString on a combination such as &amp;H3 returns "3" rather than
+''' the names.
+''' </summary>
+Public Enum NWMF
+    NWMF_UNLOADING = &H1 ' Application is unloading.
+    NWMF_USERINITED = &H2 ' User user has performed an initiated action.
+    NWMF_FIRST_USERINITED = &H4 ' User user has performed the first initiated action.
+    NWMF_OVERRIDEKEY = &H8 ' The user is pressing the Ctrl or Alt key which is overriding the window-management to cause a drag, drop or sizing action.
+    NWMF_SHOWHELP = &H10 ' The window has shown a help window.
+    NWMF_HTMLDIALOG = &H20 ' The window is showing an HTML dialog.
+    NWMF_FROMPROXY = &H40
+End Enum
