@@ -30,7 +30,7 @@ Partial Class frmAcceptTradeLineOrderTermsAndConditionsF
         Me.Panel2 = New System.Windows.Forms.Panel()
         Me.Panel3 = New System.Windows.Forms.Panel()
         Me.Panel4 = New System.Windows.Forms.Panel()
-        Me.oWebBrowser = New SmartPortal.clsExtendedWebBrowser()
+        Me.oWebBrowser = New TorneRel.Windows.Forms.WebBrowserExtend.clsExtendedWebBrowser()
         Me.Panel1.SuspendLayout()
         Me.pnlButtons.SuspendLayout()
         Me.SuspendLayout()
