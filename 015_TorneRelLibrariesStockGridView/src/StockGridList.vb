@@ -1503,6 +1503,9 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' 055 ScanTopFundamental
+        Normal = IsString
+        NumberColumn = IsNumber
     End Enum
 
     ''' <summary>
@@ -2190,10 +2193,17 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' 055 ScanTopFundamental
+        taLeft = Left
+        taCenterBottom = Center
+        taRightBottom = Right
     End Enum
     Public Enum TypeSort
         ASC
         DESC
+        ' 055 ScanTopFundamental
+        Increase = ASC
+        Decrease = DESC
     End Enum
 
 

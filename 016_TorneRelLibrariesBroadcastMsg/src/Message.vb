@@ -725,6 +725,11 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' 055 ScanTopFundamental
+        Symbol = Share
+        Last = ExcPrice
+        Chge = Change
+        Previous = Prev
     End Enum
 
     ''' <summary>

@@ -2,7 +2,7 @@ Imports TorneRel.Libraries.StockGridView
 
 Module mdlFunctions
     ''' <summary>
-    ''' Turns an enuSymboType value into its market group name. Text matching no case keeps the
+    ''' Turns an enumSymbolType value into its market group name. Text matching no case keeps the
     ''' "ALL" default. GetSymbolType reverses this mapping, so keep both lists in step.
     ''' </summary>
     Function GetSymbolTypeIndex(ByVal strSymbolType As String) As String
@@ -12,39 +12,39 @@ Module mdlFunctions
 
             Select Case strSymbolType
 
-                Case enuSymboType.TypeAll
+                Case enumSymbolType.TypeAll
                     strRet = "ALL"
-                Case enuSymboType.TypeIndustry
+                Case enumSymbolType.TypeIndustry
                     strRet = "INDUSTRY"
-                Case enuSymboType.TypeMai
+                Case enumSymbolType.TypeMai
                     strRet = "MAI"
-                Case enuSymboType.TypeSector
+                Case enumSymbolType.TypeSector
                     strRet = "SECTOR"
-                Case enuSymboType.TypeSet
+                Case enumSymbolType.TypeSet
                     strRet = "SET"
-                Case enuSymboType.TypeSet100
+                Case enumSymbolType.TypeSet100
                     strRet = "SET100"
-                Case enuSymboType.TypeSet50
+                Case enumSymbolType.TypeSet50
                     strRet = "SET50"
-                Case enuSymboType.TypeSETHD
+                Case enumSymbolType.TypeSETHD
                     strRet = "SETHD"
-                Case enuSymboType.TypeDR
+                Case enumSymbolType.TypeDR
                     strRet = "DR"
-                Case enuSymboType.TypeDRx
+                Case enumSymbolType.TypeDRx
                     strRet = "DRx"
-                Case enuSymboType.TypeETF
+                Case enumSymbolType.TypeETF
                     strRet = "ETF"
-                Case enuSymboType.Type_L_I_ETF
+                Case enumSymbolType.Type_L_I_ETF
                     strRet = "L&I ETF"
-                Case enuSymboType.TypesSET
+                Case enumSymbolType.TypesSET
                     strRet = "sSET"
-                Case enuSymboType.TypeSetExcludeDW
+                Case enumSymbolType.TypeSetExcludeDW
                     strRet = strSETExcludeDW
-                Case enuSymboType.TypeDerivativeWarrant
+                Case enumSymbolType.TypeDerivativeWarrant
                     strRet = strDW
-                Case enuSymboType.TypeSETCLMV
+                Case enumSymbolType.TypeSETCLMV
                     strRet = "SETCLMV"
-                Case enuSymboType.TypeSETTHSI
+                Case enumSymbolType.TypeSETTHSI
                     ' The name returned depends on the flag. GetSymbolType accepts both "SETTHSI"
                     ' and strSETTHSIUseName, so either form reads back.
                     If Not bIsSupportSETTHSIChangeName Then
@@ -52,13 +52,13 @@ Module mdlFunctions
                     Else
                         strRet = strSETTHSIUseName
                     End If
-                Case enuSymboType.TypeSETWB
+                Case enumSymbolType.TypeSETWB
                     strRet = "SETWB"
 
-                Case enuSymboType.TypeSET50FF
+                Case enumSymbolType.TypeSET50FF
                     strRet = strSET50FFUseName
 
-                Case enuSymboType.TypeSET100FF
+                Case enumSymbolType.TypeSET100FF
                     strRet = strSET100FFUseName
             End Select
         Catch ex As Exception
