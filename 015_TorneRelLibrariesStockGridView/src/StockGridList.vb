@@ -1505,6 +1505,9 @@ Partial Public Class StockGridList
         IsDate
         ' Names used by 001 AccumulateNvdrRanking
         TYPE_SORT_NORMAL = IsString
+        ' 055 ScanTopFundamental
+        Normal = IsString
+        NumberColumn = IsNumber
     End Enum
 
     ''' <summary>
@@ -2200,6 +2203,10 @@ Partial Public Class StockGridList
         AlignLeft = Left
         AlignCenter = Center
         AlignRight = Right
+        ' 055 ScanTopFundamental
+        taLeft = Left
+        taCenterBottom = Center
+        taRightBottom = Right
     End Enum
     Public Enum TypeSort
         ASC
@@ -2207,6 +2214,9 @@ Partial Public Class StockGridList
         ' Names used by 001 AccumulateNvdrRanking
         SORT_INCREASING = ASC
         SORT_DECREASING = DESC
+        ' 055 ScanTopFundamental
+        Increase = ASC
+        Decrease = DESC
     End Enum
 
 

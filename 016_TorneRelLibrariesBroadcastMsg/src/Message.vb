@@ -769,6 +769,11 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
+        ' 055 ScanTopFundamental
+        Symbol = Share
+        Last = ExcPrice
+        Chge = Change
+        Previous = Prev
     End Enum
 
     ''' <summary>
