@@ -738,9 +738,7 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
-        ' Names used by 001 AccumulateNvdrRanking
-        SYMBOL = Share
-        LAST = ExcPrice
+        ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
         BBYPRC = ExcPrice
