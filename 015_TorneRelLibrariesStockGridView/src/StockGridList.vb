@@ -1503,6 +1503,14 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Other names used by 028, 030, 032
+        [Char] = IsString
+        [Text] = IsString
+        TxtSort = IsString
+        Number = IsNumber
+        Numeric = IsNumber
+        NumberSort = IsNumber
+        [DateTime] = IsDate
     End Enum
 
     ''' <summary>
@@ -2190,10 +2198,22 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Other names used by 028, 032, 062
+        CENTER_LEFT = Left
+        TextLeft = Left
+        flexAlignLeftCenter = Left
+        TextCenter = Center
+        CenterJustify = Center
+        Right_CENTER = Right
+        TextRight = Right
+        flexAlignRightCenter = Right
     End Enum
     Public Enum TypeSort
         ASC
         DESC
+        ' Other names used by 028, 030, 032
+        Ascending = ASC
+        Descending = DESC
     End Enum
 
 
