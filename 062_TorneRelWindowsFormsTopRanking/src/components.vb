@@ -21,6 +21,10 @@ Public Enum enumRankingType As Integer
     ''' P/E
     ''' </summary>
     PE = 3
+
+    ' Other names used by 069 TopRanking
+    Dividend = DividendYield
+    EPS = EarningPerShare
 End Enum
 
 ''' <summary>

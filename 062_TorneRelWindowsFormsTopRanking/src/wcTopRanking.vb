@@ -981,7 +981,7 @@ Partial Public Class wcTopRanking
             arr1 = Nothing
             arr2 = Nothing
 
-            If strDataValue <> "" OrElse InStr(strDataValue, "error") <= 0 OrElse InStr(strDataValue, "exception") <= 0 Then
+            If strDataValue <> "" AndAlso InStr(strDataValue, "error") <= 0 AndAlso InStr(strDataValue, "exception") <= 0 Then
 
                 Dim strDate As String = ""
                 Dim oItems As clsItem = Nothing
