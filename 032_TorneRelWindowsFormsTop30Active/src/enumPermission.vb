@@ -5,4 +5,7 @@ Public Enum enumPermission
     Unseen = 0
     Useable = 1
     Disable = 2
+    ' Other names used by 069 TopActive
+    Enable = Useable
+    DisplayButNotAllowChange = Disable
 End Enum
