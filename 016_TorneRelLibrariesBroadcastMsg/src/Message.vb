@@ -725,6 +725,19 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Other names used by 054, 061, 066
+        Symbol = Share
+        Last = ExcPrice
+        AccVol = AccVolume
+        TradeVol = AccVolume
+        Chg = Change
+        PChg = PChange
+        Prior = Prev
+        AccVal = AccValue
+        TVOLMA1M = AvgVal5
+        BuyVol = AccBuyVol
+        SellVol = AccSellVol
+        PCMPR = CompVol
     End Enum
 
     ''' <summary>

@@ -5,4 +5,8 @@ Public Enum enumPermission
     Visible
     Usable
     Disable
+    ' Other names used by 069 Top30PE
+    UntouchMode = Visible
+    AdvancerMode = Usable
+    BasicMode = Disable
 End Enum

@@ -1457,12 +1457,12 @@ Public Class wcTop30PE
                         ' The previous Last is kept before it is overwritten, so the flash below
                         ' fires only when the last price really moved, not on every message.
                         dblLast = .Last
-                        .Last = oMsg.GetValue(Message.SET_LE.BestAsk)
+                        .Last = oMsg.GetValue(Message.SET_LE.ExcPrice)
                         .Chg = oMsg.GetValue(Message.SET_LE.Change)
-                        .Prev = oMsg.GetValue(Message.SET_LE.BestBid)
-                        .AccVol = oMsg.GetValue(Message.SET_LE.Volume)
+                        .Prev = oMsg.GetValue(Message.SET_LE.Prev)
+                        .AccVol = oMsg.GetValue(Message.SET_LE.AccVolume)
 
-                        .AvgVal5 = oMsg.GetValue(Message.SET_LE.boardlot)
+                        .AvgVal5 = oMsg.GetValue(Message.SET_LE.AvgVal5)
                         ' Ceiling and floor are read by position counted back from the end of the
                         ' message, so they depend on the field count of each message, not on a
                         ' fixed field index.
