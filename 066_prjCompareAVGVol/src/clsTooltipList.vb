@@ -2,6 +2,8 @@ Public Enum enumPermission
     Visable = 0
     Useable = 1
     Disable = 2
+    ' Other name used by 069 CompareAvgVol
+    NOT_ALLOW = Visable
 End Enum
 
 Public Enum enumChgPChgStyle

@@ -77,7 +77,7 @@ Partial Public Class wcCompareAVGVol
                         ' The built-in header is hidden and row 1 is filled as the header instead,
                         ' so data rows start at 2.
                         ogrd.ColumnHeaderVisible = False
-                        ogrd.AddItem()
+                        ogrd.AddItem("")
 
                         ogrd.TextMatrix(1, 1) = arrTextCol(1)
                         ogrd.TextMatrix(1, 2) = arrTextCol(2)
@@ -104,7 +104,7 @@ Partial Public Class wcCompareAVGVol
                         ogrd.ColumnVisible(8) = False
                         ' Rows 2 to 16 give each half 15 data rows under the header row.
                         For I = 2 To 16
-                            ogrd.AddItem()
+                            ogrd.AddItem("")
                             ogrd.ForeColorMatrix(I, 1) = m_NoChgColor
                             ' X is not reset between the two grids, so the left grid numbers its
                             ' rows 1 to 15 and the right grid carries on with 16 to 30.
@@ -119,7 +119,7 @@ Partial Public Class wcCompareAVGVol
                         oGridVertical.AddColumn("Col : " & J, ColWidth(J) * PictureBox1.Width / 100)
                     Next J
                     oGridVertical.ColumnHeaderVisible = False
-                    oGridVertical.AddItem()
+                    oGridVertical.AddItem("")
 
                     oGridVertical.TextMatrix(1, 1) = arrTextCol(1)
                     oGridVertical.TextMatrix(1, 2) = arrTextCol(2)
@@ -143,7 +143,7 @@ Partial Public Class wcCompareAVGVol
 
                     ' Rows 2 to 31 hold 30 ranks, numbered I - 1, so row 2 shows "1.".
                     For I = 2 To 31
-                        oGridVertical.AddItem()
+                        oGridVertical.AddItem("")
                         oGridVertical.ForeColorMatrix(I, 1) = m_NoChgColor
                         oGridVertical.TextMatrix(I, 1) = I - 1 & "."
                         X = X + 1

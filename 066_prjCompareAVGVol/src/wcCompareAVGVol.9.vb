@@ -137,6 +137,7 @@ Partial Public Class wcCompareAVGVol
             ' event or web call is made.
             If bLoaded = True Then
                 RaiseEvent Activated()
+                RaiseEvent ExcludeFilter(ExcludeDW, ExcludeDR, ExcludeW, ExcludeETF)
 
                 GetWebService()
             End If
