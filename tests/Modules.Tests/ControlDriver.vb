@@ -7,6 +7,15 @@ Imports System.Threading
 ''' </summary>
 Public Module ControlDriver
 
+    ''' <summary>
+    ''' The control at the size of a module window, with its handle, as the host's AddControl
+    ''' leaves it before the window is shown.
+    ''' </summary>
+    Public Sub Host(ByVal oControl As Control)
+        oControl.Size = New Size(900, 600)
+        oControl.CreateControl()
+    End Sub
+
     ''' <summary>Pumps events until the condition holds; False after the timeout.</summary>
     Public Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
         Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
@@ -25,15 +34,6 @@ Public Module ControlDriver
         Dim oField As FieldInfo = obj.GetType().GetField(strName, Flags)
         If oField Is Nothing Then oField = obj.GetType().GetField("_" & strName, Flags)
         Return oField.GetValue(obj)
-    End Function
-
-    ''' <summary>A host form of the size the MDI child gives it, holding the control docked.</summary>
-    Public Function Host(ByVal oControl As Control) As Form
-        Dim oForm As New Form With {.Width = 900, .Height = 600, .ShowInTaskbar = False}
-        oControl.Dock = DockStyle.Fill
-        oForm.Controls.Add(oControl)
-        oForm.Show()
-        Return oForm
     End Function
 
 End Module
