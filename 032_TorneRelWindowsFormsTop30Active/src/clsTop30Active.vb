@@ -1,12 +1,22 @@
 ''' <summary>
-''' One row of the most-active reply (Cmd 0013). Chg and PChg keep the reply's text, which may be
-''' other than a number; the control shows "N/A" for those.
+''' One row of the most-active reply (Cmd 0013). PChg holds the reply's number, or its text when
+''' that is no number; the control shows "N/A" for such text.
 ''' </summary>
 Public Class clsTop30Active
     Public Property Symbol As String
     Public Property Last As Double
-    Public Property Chg As String
-    Public Property PChg As String
+    Public Property Chg As Double
+    Private m_PChg As Object
+
+    Public Property PChg As Object
+        Get
+            Return m_PChg
+        End Get
+        Set(ByVal value As Object)
+            m_PChg = If(IsNumeric(value), CDbl(value), value)
+        End Set
+    End Property
+
     Public Property PMkt As Double
     Public Property Open As Double
     Public Property High As Double
