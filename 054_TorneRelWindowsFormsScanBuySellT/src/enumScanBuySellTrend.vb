@@ -50,4 +50,8 @@ Public Enum enumPermission
     Unseen = 0
     Useable = 1
     Disable = 2
+    ' Other names used by 069 ScanBuySellTrend (parameter values 0, 1, 2)
+    Unverify = Unseen
+    Verify = Useable
+    Adavnce = Disable
 End Enum
