@@ -67,6 +67,7 @@ Public Module Market
         Next
         For Each arr As String() In DataStore.Rows("daily.txt")
             ' DaysBack;Symbol;Close;Volume;Value
+            If CInt(arr(0)) > 5 Then Continue For
             dict(arr(1)).AvgVol5 += Num(arr(3)) / 5
             dict(arr(1)).AvgVal5 += Num(arr(4)) / 5
         Next

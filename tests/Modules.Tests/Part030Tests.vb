@@ -26,14 +26,14 @@ Public Class Part030Tests
     <Fact>
     Public Sub ListsComingXDStocksAboveTheAvgVal5ByDividendYield()
         ' financials.txt: PTT 2.00, KBANK 6.50, CPALL 1.10 a share with XD dates ahead and
-        ' AvgVal5 of 9.77, 2.30 and 2.88 M฿ (daily.txt); ADVANC, SCC and TNP fall below 2 M฿.
-        Dim oGrid As StockGridList = LoadXDRanking("2")
+        ' AvgVal5 of 97.75, 23.78 and 25.67 M฿ (daily.txt); ADVANC, SCC and TNP fall below 20 M฿.
+        Dim oGrid As StockGridList = LoadXDRanking("20")
         Assert.Equal({"PTT", "KBANK", "CPALL"}, {oGrid.TextMatrix(2, 1), oGrid.TextMatrix(3, 1), oGrid.TextMatrix(4, 1)})
         Assert.Equal("34.25", oGrid.TextMatrix(2, 2))
         Assert.Equal("2.00", oGrid.TextMatrix(2, 3))
         Assert.Equal("5.84", oGrid.TextMatrix(2, 4))
         Assert.Equal(Date.Today.AddDays(12), CDate(oGrid.TextMatrix(2, 5)))
-        Assert.Equal("9.77", oGrid.TextMatrix(2, 6))
+        Assert.Equal("97.75", oGrid.TextMatrix(2, 6))
     End Sub
 
     <Fact>

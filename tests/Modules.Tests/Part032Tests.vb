@@ -38,8 +38,8 @@ Public Class Part032Tests
 
     <Fact>
     Public Sub TheAvgVal5FilterKeepsOnlyStocksAboveIt()
-        ' daily.txt: only PTT (9,770 K฿) and AOT (5,660 K฿) average above 5,000 K฿.
-        Dim oGrid As StockGridList = LoadTopActive(enumMostActiveType.MostActiveMainboardGainer, "5000")
+        ' daily.txt: only PTT (97,750 K฿) and AOT (62,600 K฿) average above 50,000 K฿.
+        Dim oGrid As StockGridList = LoadTopActive(enumMostActiveType.MostActiveMainboardGainer, "50000")
         Assert.Equal({"PTT", "AOT", ""}, {1, 2, 3}.Select(Function(r) oGrid.TextMatrix(r, QuoteField.Symbol)).ToArray())
         Assert.Equal("1.46", oGrid.TextMatrix(1, QuoteField.PChg))
     End Sub

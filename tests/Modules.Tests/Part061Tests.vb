@@ -14,7 +14,7 @@ Public Class Part061Tests
     ''' <summary>Created and loaded as 069 Top30PE does: all stocks, lowest P/E first.</summary>
     Private Function LoadTop30PE() As wcTop30PE
         Dim oControl As New wcTop30PE With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl, .DisplayAdvanceMode = enumPermission.AdvancerMode,
-                                            .MaxAvgVal5 = 1000, .DefaultAvgVal5 = 2, .SymbolType = enumSymbolType.TypeAll, .SortType = enumSortType.Ascending, .DisplayVolume = False}
+                                            .MaxAvgVal5 = 1000, .DefaultAvgVal5 = 20, .SymbolType = enumSymbolType.TypeAll, .SortType = enumSortType.Ascending, .DisplayVolume = False}
         Dim bDone As Boolean
         AddHandler oControl.LoadComplete, Sub(s, t) bDone = True
         Host(oControl)
@@ -25,7 +25,7 @@ Public Class Part061Tests
 
     <Fact>
     Public Sub RanksProfitableStocksAboveTheAvgVal5ByPE()
-        ' Price / EPS (trades.txt, financials.txt) of the stocks averaging 2 M฿ or more (daily.txt);
+        ' Price / EPS (trades.txt, financials.txt) of the stocks averaging 20 M฿ or more (daily.txt);
         ' SCC has a loss and ADVANC, BE8 and TNP average less.
         Dim oGrid As StockGridList = LoadTop30PE().oGridList
         Assert.Equal({"1. KBANK", "2. PTT", "3. CPALL", "4. DELTA", "5. AOT", ""}, {2, 3, 4, 5, 6, 7}.Select(Function(r) oGrid.TextMatrix(r, 1)).ToArray())
