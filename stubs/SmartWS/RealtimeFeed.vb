@@ -85,14 +85,17 @@ Public Class RealtimeFeed
         End While
     End Sub
 
+    Private Shared ReadOnly dictAverages As Dictionary(Of String, Market.Quote) = Market.Quotes().ToDictionary(Function(q) q.Symbol)
+
     Private Class SymbolDay
         Public Open, High, Low, Volume, Value, BuyVolume, SellVolume, BuyValue, SellValue As Double
     End Class
 
     ''' <summary>
-    ''' The 38 fields of 016 SET_LE, then the fields that the clients count back from the end: IPO
-    ''' price (count-7), industry (-6), board lot (-5), instrument type A/S (-4), ceiling (-3),
-    ''' floor (-2), sector (-1). Volumes are in board lots, as Message.GetValue scales them.
+    ''' The 38 fields of 016 SET_LE (CompVol, AvgVol5 and AvgVal5 from the five-day averages), then
+    ''' the fields that the clients count back from the end: IPO price (count-7), industry (-6),
+    ''' board lot (-5), instrument type A/S (-4), ceiling (-3), floor (-2), sector (-1). Volumes are
+    ''' in board lots, as Message.GetValue scales them.
     ''' </summary>
     Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As SymbolDay, ByVal arrTrade As String()) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
@@ -125,6 +128,12 @@ Public Class RealtimeFeed
         f(10) = Fmt(dblPrice - dblPrev)
         f(11) = Fmt((dblPrice - dblPrev) * 100 / dblPrev)
         f(13) = arrSymbol(1)
+        ' The day's volume against the five-day average (%), that average in board lots, and the
+        ' five-day average value in K฿ (Market, daily.txt).
+        Dim oAverages As Market.Quote = dictAverages(arrSymbol(0))
+        f(14) = Fmt(d.Volume * 100 / oAverages.AvgVol5)
+        f(15) = Fmt(oAverages.AvgVol5 / dblLot, "0")
+        f(17) = Fmt(oAverages.AvgVal5 / 1000)
         f(18) = arrTrade(4)
         f(19) = Fmt(d.BuyVolume / dblLot, "0")
         f(20) = Fmt(d.SellVolume / dblLot, "0")

@@ -50,6 +50,22 @@ Public Class Part066Tests
     End Sub
 
     <Fact>
+    Public Sub LiveVolumeReranksTodaysPage()
+        Dim intRequests As Integer
+        Dim oControl As wcCompareAVGVol = LoadCompareAvgVol(intRequests)
+        ' An LE line for AOT as the real-time port sends it: 2,100 lots traded, 20.54 % of its
+        ' 10,224 lots five-day average, AvgVal5 62,600 K฿.
+        Dim f(44) As String
+        For i As Integer = 0 To 44 : f(i) = "" : Next
+        f(0) = "AOT" : f(1) = "61.75" : f(2) = "2100" : f(9) = "61.50" : f(10) = "0.25" : f(11) = "0.41" : f(14) = "20.54" : f(15) = "10224"
+        f(17) = "62600" : f(19) = "1200" : f(20) = "900" : f(38) = "42.00" : f(40) = "100" : f(41) = "A" : f(42) = "79.75" : f(43) = "43.25"
+        oControl.DataIn("LE," & String.Join(";", f))
+        oControl.DataIn("LE," & String.Join(";", f))
+        Assert.Equal({"AOT", "PTT", "DELTA", "CPALL", "KBANK"}, Column(oControl, idx.Symbol))
+        Assert.Equal("20.54", Column(oControl, idx.PCMPR)(0))
+    End Sub
+
+    <Fact>
     Public Sub NextOnTodaysPageAsksForNothing()
         Dim intRequests As Integer
         Dim oControl As wcCompareAVGVol = LoadCompareAvgVol(intRequests)
