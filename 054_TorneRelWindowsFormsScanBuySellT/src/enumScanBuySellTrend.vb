@@ -1,6 +1,8 @@
 Public Enum enumSortType
     PercentBuy = 0
     PercentSell = 1
+    ' Other name used by 069 ScanBuySellTrend for the first sort (the default)
+    Symbol = PercentBuy
 End Enum
 
 ''' <summary>
@@ -28,6 +30,25 @@ Public Enum enumSymbolType
     TypeDRx = 23
     TypeETF = 27
     Type_L_I_ETF = 28
+    ' Other names used by 069 ScanBuySellTrend
+    ALL = TypeAll
+    [SET] = TypeSet
+    Set50 = TypeSet50
+    Set100 = TypeSet100
+    Sector = TypeSector
+    Industry = TypeIndustry
+    MAI = TypeMai
+    ST = TypeSetHD
+    sSET = TypesSET
+    SETCLMV = TypeSETCLMV
+    SETTHSI = TypeSETTHSI
+    SETWB = TypeSETWB
+    Set50FF = TypeSET50FF
+    Set100FF = TypeSET100FF
+    DR = TypeDR
+    DRx = TypeDRx
+    ETF = TypeETF
+    LIETF = Type_L_I_ETF
 End Enum
 
 ''' <summary>
