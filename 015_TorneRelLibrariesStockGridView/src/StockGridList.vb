@@ -1511,6 +1511,9 @@ Partial Public Class StockGridList
         Numeric = IsNumber
         NumberSort = IsNumber
         [DateTime] = IsDate
+        ' 055 ScanTopFundamental
+        Normal = IsString
+        NumberColumn = IsNumber
     End Enum
 
     ''' <summary>
@@ -2207,6 +2210,10 @@ Partial Public Class StockGridList
         Right_CENTER = Right
         TextRight = Right
         flexAlignRightCenter = Right
+        ' 055 ScanTopFundamental
+        taLeft = Left
+        taCenterBottom = Center
+        taRightBottom = Right
     End Enum
     Public Enum TypeSort
         ASC
@@ -2214,6 +2221,9 @@ Partial Public Class StockGridList
         ' Other names used by 028, 030, 032
         Ascending = ASC
         Descending = DESC
+        ' 055 ScanTopFundamental
+        Increase = ASC
+        Decrease = DESC
     End Enum
 
 

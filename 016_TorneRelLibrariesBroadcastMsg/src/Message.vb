@@ -738,6 +738,11 @@ Public Class Message
         BuyVol = AccBuyVol
         SellVol = AccSellVol
         PCMPR = CompVol
+        ' 055 ScanTopFundamental
+        Symbol = Share
+        Last = ExcPrice
+        Chge = Change
+        Previous = Prev
     End Enum
 
     ''' <summary>
