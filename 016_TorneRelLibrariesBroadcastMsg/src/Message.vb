@@ -725,9 +725,7 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
-        ' Other names used by 054, 061, 066
-        Symbol = Share
-        Last = ExcPrice
+        ' Other names used by 054, 061, 066 (with Symbol and Last below)
         AccVol = AccVolume
         TradeVol = AccVolume
         Chg = Change

@@ -1,6 +1,9 @@
 Imports System.Reflection
 Imports System.Threading
 
+' Windows Forms under Mono serves one test thread at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs a hosted control the way its 069 window does on the test thread: the control gets a
 ''' handle, and Windows Forms events are pumped while its web-service reply is awaited.
@@ -12,6 +15,8 @@ Public Module ControlDriver
     ''' leaves it before the window is shown.
     ''' </summary>
     Public Sub Host(ByVal oControl As Control)
+        ' The web-service replies come back on this thread's message loop, as on the program's.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         oControl.Size = New Size(900, 600)
         oControl.CreateControl()
     End Sub
