@@ -767,6 +767,17 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
+        ' Other names used by 054, 061, 066 (with Symbol and Last below)
+        AccVol = AccVolume
+        TradeVol = AccVolume
+        Chg = Change
+        PChg = PChange
+        Prior = Prev
+        AccVal = AccValue
+        TVOLMA1M = AvgVal5
+        BuyVol = AccBuyVol
+        SellVol = AccSellVol
+        PCMPR = CompVol
         ' 055 ScanTopFundamental
         Symbol = Share
         Last = ExcPrice
