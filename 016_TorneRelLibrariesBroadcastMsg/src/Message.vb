@@ -767,11 +767,9 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with Symbol and Last below)
+        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         AccVol = AccVolume
         TradeVol = AccVolume
-        Chg = Change
-        PChg = PChange
         Prior = Prev
         AccVal = AccValue
         TVOLMA1M = AvgVal5

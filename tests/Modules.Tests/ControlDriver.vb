@@ -30,15 +30,15 @@ Public Module ControlDriver
         Return oField.GetValue(obj)
     End Function
 
-    ''' <summary>A host form of the size the MDI child gives it, holding the control docked.</summary>
-    Public Function Host(ByVal oControl As Control) As Form
+    ''' <summary>
+    ''' The control at the size of a module window, with its handle, as the host's AddControl
+    ''' leaves it before the window is shown.
+    ''' </summary>
+    Public Sub Host(ByVal oControl As Control)
         ' The web-service replies come back on this thread's message loop, as on the program's.
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
-        Dim oForm As New Form With {.Width = 900, .Height = 600, .ShowInTaskbar = False}
-        oControl.Dock = DockStyle.Fill
-        oForm.Controls.Add(oControl)
-        oForm.Show()
-        Return oForm
-    End Function
+        oControl.Size = New Size(900, 600)
+        oControl.CreateControl()
+    End Sub
 
 End Module
