@@ -545,6 +545,13 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -570,6 +577,13 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -644,6 +658,15 @@ Public Class Message
         [NoChg]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        TYPE = Filler
+        LAST = Index
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = idxTime
 
     End Enum
 
@@ -725,6 +748,33 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL
+        Symbol_0 = Share
+        Sym = Share
+        SYMBOL = Share
+        Last_1 = ExcPrice
+        Last = ExcPrice
+        Volume_2 = AccVolume
+        AccVol = AccVolume
+        Acc_Vol = AccVolume
+        High_3 = Highest
+        HIGH = Highest
+        Low_4 = Lowest
+        LOW = Lowest
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Value_7 = AccValue
+        AccVal = AccValue
+        Open_8 = Open
+        Prev_9 = Prev
+        PrevCp = Prev
+        Closed_Price = Prev
+        Chg_10 = Change
+        Chg = Change
+        PChg = PChange
+        Percent_12 = PMkt
+        Impact_16 = PointChgSET
+        Buy_Sell = Side
     End Enum
 
     ''' <summary>
@@ -758,6 +808,13 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
+        QU_0 = Secnum
+        SYM = Secnum
+        Ceil_10 = Ceiling
+        Ceil = Ceiling
+        Floor_11 = Floor
+        OrderBookStateCode = OrderBookState
     End Enum
 
     ''' <summary>
@@ -841,6 +898,8 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Name used by 049 PriceSetMultiPage
+        SC = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -889,6 +948,9 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 049 PriceSetMultiPage
+        Vol = LotVol1
+        Time = Timestamp
     End Enum
 
     ''' <summary>
@@ -922,6 +984,12 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 049 PriceSetMultiPage
+        Sym = Share
+        Vol = LotVol1
+        NBPrice = Price1
+        OFPrice = Price1
+        Time = Timestamp
     End Enum
 
     Enum SET_PD
@@ -957,6 +1025,10 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 049 PriceSetMultiPage
+        Time = LastUpdated
+        PO = Price
+        PRIOR = Prev
     End Enum
 
 
@@ -1325,6 +1397,9 @@ Public Class Message
         [Symbol]
         [Price]
         [Timestamp]
+        ' Names used by 050 PriceTfexMultiPages
+        MaxPOTime = Timestamp
+        Po = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1372,6 +1447,9 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Names used by 050 PriceTfexMultiPages
+        OInt = OpenInterest
+        SymbolStatus = Status3N
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1387,6 +1465,11 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Names used by 050 PriceTfexMultiPages
+        BidOff = Side
+        Time = Timestamp
+        BidOffVol = Volume1
+        BestBidOffer = Price1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1421,6 +1504,16 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Names used by 050 PriceTfexMultiPages and 060 Tickers
+        Chg = Change
+        AccVol = AccumVolume
+        AccVal = AccumValue
+        Accu_Value = AccumValue
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Buy_Sell = Side
+        Trade_Vol = LastVolume
+        Last_Price = Last
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1449,6 +1542,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 050 PriceTfexMultiPages
+        Ceiling = UpperpriceLimit
+        Floor = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P
@@ -1495,6 +1591,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1507,6 +1607,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1519,6 +1623,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
 
     ''' <summary>
