@@ -2,6 +2,12 @@ public Enum TickerStyle
 
 	Ticker
 	TickerExpand
+	' Names used by the host (069 Ticker.vb, frmTickerProperties): one column or expanded for
+	' TickerType; Waterfall (rows shift down) or Replace (the cursor moves on) for ModeDisplay
+	[Single] = Ticker
+	Expand = TickerExpand
+	Waterfall = Ticker
+	Replace = TickerExpand
 
 End Enum
 
@@ -46,6 +52,11 @@ Public Enum BSStyle
 
 	Symbol
 	Character
+	' Names used by the host (069 Ticker.vb, frmTickerProperties): "+/-" or "B/S"
+	Number = Symbol
+	Side_Minus_Plus = Symbol
+	Text = Character
+	Sell_Buy = Character
 
 End Enum
 

@@ -51,6 +51,8 @@ Public Class clsTickers
     Public oListSET100FF As List(Of String) = Nothing
     Public oListDR As List(Of String) = Nothing
     Public oListDRx As List(Of String) = Nothing
+    Public oListETF As List(Of String) = Nothing
+    Public oListLIETF As List(Of String) = Nothing
     Public oListTfexFutureSymbol As List(Of String) = Nothing
     Public oListTfexOptionSymbol As List(Of String) = Nothing
 
@@ -691,6 +693,10 @@ Skip3:
             ElseIf (oProperty.FilterSET50FF = YesNo.Yes) AndAlso (oListSET50FF IsNot Nothing) AndAlso (oListSET50FF.Contains(Symbol)) Then
                 Return True
             ElseIf (oProperty.FilterSET100FF = YesNo.Yes) AndAlso (oListSET100FF IsNot Nothing) AndAlso (oListSET100FF.Contains(Symbol)) Then
+                Return True
+            ElseIf (oProperty.FilterETF = YesNo.Yes) AndAlso (oListETF IsNot Nothing) AndAlso (oListETF.Contains(Symbol)) Then
+                Return True
+            ElseIf (oProperty.FilterLIETF = YesNo.Yes) AndAlso (oListLIETF IsNot Nothing) AndAlso (oListLIETF.Contains(Symbol)) Then
                 Return True
             Else
                 ' If no enabled group matches, or an exception is logged, the result is False.

@@ -831,6 +831,26 @@ Public Class wcTickers
         End Set
     End Property
 
+    Private m_FilterETF As YesNo
+    Public Property FilterETF() As YesNo
+        Get
+            Return m_FilterETF
+        End Get
+        Set(ByVal value As YesNo)
+            m_FilterETF = value
+        End Set
+    End Property
+
+    Private m_FilterLIETF As YesNo
+    Public Property FilterLIETF() As YesNo
+        Get
+            Return m_FilterLIETF
+        End Get
+        Set(ByVal value As YesNo)
+            m_FilterLIETF = value
+        End Set
+    End Property
+
     Public m_FilterSET50FF As YesNo = YesNo.No
     Public Property FilterSET50FF() As YesNo
         Get
