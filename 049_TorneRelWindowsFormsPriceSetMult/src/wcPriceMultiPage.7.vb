@@ -516,7 +516,7 @@ Partial Public Class wcPriceMultiPage
 
 #End Region
 
-    Friend WithEvents oGridList As New clsGridList.clsGridList
+    Public WithEvents oGridList As New clsGridList.clsGridList
     ''' <summary>
     ''' The array index is the grid column number: 4 is PO and 9 is AccVol, which the POVol style
     ''' reuses. arrColWidth and the two 11-bound arrays each hold 12 entries, one per column.
@@ -525,15 +525,14 @@ Partial Public Class wcPriceMultiPage
     Private arrColWidth() As Double = {0, 12, 7, 7, 8, 10, 8, 8, 10, 10, 10, 9.6}
     Private arrMinWidthColumn(11) As Double
     Private arrTextColumn(11) As String
-    Private oPages As New clsPagesCollection
-    Private FlagGetWs As Boolean = True
+    Public oPages As New clsPagesCollection
+    Public FlagGetWs As Boolean = True
     Private oListsATOATC As New clsATOATC
-    Private dictIPO As New Dictionary(Of String, Single)
+    Public dictIPO As New Dictionary(Of String, Single)
     Private dictDisplayATOATC As New Dictionary(Of String, clsTimeItem)
     Private dictDisplayPOPC As New Dictionary(Of String, String)
     Private oTimesDisplayPOBg As New List(Of clsTimeItem)
     Private timeFlashActice As Integer = 500
-    Private ws As New TorneRel.Libraries.WebService.wsRef.Service
     Friend WithEvents load_ws As New TorneRel.Libraries.WebService.wsRef.Service
     Private ePoAvgStyle As enumPoAvg = enumPoAvg.PO
     Private ePoVolAccVolStyle As enumAccVolPoVol = enumAccVolPoVol.AccVol

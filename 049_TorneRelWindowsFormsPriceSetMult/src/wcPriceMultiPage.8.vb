@@ -14,6 +14,17 @@ Partial Public Class wcPriceMultiPage
     Public Delegate Sub GetDateTimeServerEventHandler()
     Public Delegate Sub SendErrorMsgEventHandler(ByVal SubName As String, ByVal ErrorMsg As String)
     Public Delegate Sub MouseOverColumnEventHandler(ByVal strColumn As String)
+    Public Delegate Sub ActivatedEventHandler()
+    Public Delegate Sub DragEventHandler(ByVal Symbol As String, ByVal Color As Color)
+    Public Delegate Sub StartGetWsEventHandler(ByVal Symbol As String, ByVal TypeSymbol As String)
+    Public Delegate Sub SendAlertMsgEventHandler(ByVal AlertMsg As String)
+    Public Delegate Sub ItemChangeEventHandler(ByVal Page As Single, ByVal Symbol As String, ByVal Row As Byte)
+    Public Delegate Sub DoubleClickColumnEventHandler(ByVal Symbol As String, ByVal Row As Integer, ByVal Col As Integer)
+    Public Delegate Sub LoadCompleteEventHandler(ByVal Symbol As String, ByVal TypeSymbol As String)
+    Public Delegate Sub OpenWithEventHandler(ByVal Symbol As String)
+    Public Delegate Sub MouseLeaveColumnEventHandler(ByVal bTooltimActive As Boolean)
+    Public Delegate Sub OpenBidOffPVolEventHandler(ByVal Symbol As String)
+    Public Delegate Sub SendBidOffEventHandler(ByVal Symbol As String, ByVal Value As String, ByVal Type As String)
 
 #Region " Access Control "
     ''' <summary>

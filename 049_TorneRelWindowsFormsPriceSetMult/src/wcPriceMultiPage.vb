@@ -129,7 +129,7 @@ Partial Public Class wcPriceMultiPage
     Private _checkDisplayFlag As Object
     Private oBBO As Object
 
-    Private WithEvents ws As TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents ws As New TorneRel.Libraries.WebService.wsRef.Service
 
     Private strDragSymbol As String
     Private strSymbolList As String
