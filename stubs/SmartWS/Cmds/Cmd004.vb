@@ -1,0 +1,38 @@
+Imports TorneRel.Libraries.EncryptCharacter
+
+' Stands in for: the server's Cmd 004, the price-board rows of SET and mai symbols that 049
+' wcPriceMultiPage reads (a page: Param "A;B;C", rows in that order; one row: Param "A").
+' Reply: "|"-separated rows of ";" fields: encoded symbol; prev; last; chg; %chg; PO; avg; bid
+' volume; bid; offer; offer volume; volume; value; time; ceiling; floor; secnum; board lot;
+' MaxPOTime; POTime; PO volume; base price. Volumes are in board lots, as in the LE lines. A blank
+' or unknown symbol gets an empty row (one alone, an empty reply), which the board leaves blank.
+<Cmd("004")>
+Public Class Cmd004
+    Implements ICmd
+
+    Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
+        Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.SetDay()
+        Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("set_book.txt")
+        Dim oEncrypt As New EncryptCharacter
+        Dim lstRows As New List(Of String)
+        For Each strSymbol As String In Split(oRequest.Param, ";")
+            Dim q As DayQuote = Nothing
+            If Not dictDay.TryGetValue(Quotes.Key(strSymbol), q) Then
+                lstRows.Add("")
+                Continue For
+            End If
+            ' Symbol;Secnum;Market;InstrumentType;BoardLot;...  and  Symbol;Listed;BidVol;Bid;Offer;OfferVol
+            Dim dblLot As Double = Quotes.Num(q.Fields(4))
+            Dim arrBook As String() = dictBook(q.Symbol)
+            lstRows.Add(String.Join(";", {
+                oEncrypt.Encode(q.Symbol), Fmt(q.Prev), Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg),
+                "0", Fmt(If(q.Volume = 0, 0, q.Value / q.Volume)),
+                Fmt(Quotes.Num(arrBook(2)) / dblLot, "0"), arrBook(3), arrBook(4), Fmt(Quotes.Num(arrBook(5)) / dblLot, "0"),
+                Fmt(q.Volume / dblLot, "0"), Fmt(q.Value, "0"), If(q.Time = "", "00:00:00", q.Time),
+                Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False)), Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True)),
+                q.Fields(1), q.Fields(4), "", "", "0", Fmt(q.Prev)}))
+        Next
+        Return String.Join("|", lstRows)
+    End Function
+
+End Class
