@@ -1,0 +1,57 @@
+Imports prjPriceHL
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part067Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>Created and loaded as 069 PriceHighLow does: one page holding the symbol list.</summary>
+    Private Function LoadPriceHL(ByVal strSymbolList As String) As wcPriceHL
+        Dim oControl As New wcPriceHL With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl}
+        Dim bDone As Boolean
+        AddHandler oControl.LoadComplete, Sub(s, t) bDone = True
+        Host(oControl)
+        ' RefreshProperties: the module's font (mdlMain's TAHOMA 8) and colours
+        oControl.FontName = "TAHOMA"
+        oControl.FontSize = 8
+        oControl.BgColor = Color.Black
+        oControl.GridColor = Color.DimGray
+        oControl.FlashColor = Color.Yellow
+        oControl.InnitialPages(1, 5)
+        oControl.nPageIndex = 0
+        oControl.SymbolList = strSymbolList
+        oControl.LoadControl()
+        Assert.True(PumpUntil(Function() bDone))
+        Return oControl
+    End Function
+
+    <Fact>
+    Public Sub ShowsTheDaysRangeOfStocksAndIndicesAndFollowsTrades()
+        ' AOT traded 61.75 then 61.50 on a prev of 61.50 (trades.txt); SET from indices.txt.
+        Dim oControl As wcPriceHL = LoadPriceHL("AOT;SET")
+        Dim oGrid As clsGridList.clsGridList = oControl.oGridList
+        Assert.Equal({"AOT", "61.50", "61.75", "61.75", "61.50", "61.50"},
+                     {oGrid.TextMatrix(2, 1), oGrid.TextMatrix(2, 2), oGrid.TextMatrix(2, 3), oGrid.TextMatrix(2, 4), oGrid.TextMatrix(2, 5), oGrid.TextMatrix(2, 6)})
+        Assert.Equal("SET", oGrid.TextMatrix(3, 1))
+        Assert.Equal(1391.75, CDbl(oGrid.TextMatrix(3, 4)))
+        Assert.Equal(1389.27, CDbl(oGrid.TextMatrix(3, 6)))
+
+        ' A trade at 62.00 on the feed raises high and last.
+        oControl.DataIn(Part012Tests.LeLine("AOT", "62.00", "0.50", "61.50", "0"))
+        Assert.Equal(62.0, CDbl(oGrid.TextMatrix(2, 4)))
+        Assert.Equal(62.0, CDbl(oGrid.TextMatrix(2, 6)))
+    End Sub
+
+    <Fact>
+    Public Sub LeavesTheRowOfAnUnknownSymbolBlank()
+        Dim oGrid As clsGridList.clsGridList = LoadPriceHL("NOSUCH;AOT").oGridList
+        Assert.Equal("", oGrid.TextMatrix(2, 1))
+        Assert.Equal("AOT", oGrid.TextMatrix(3, 1))
+    End Sub
+
+End Class
