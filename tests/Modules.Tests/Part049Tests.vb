@@ -1,0 +1,58 @@
+Imports TorneRel.Windows.Forms.PriceSetMultiPage
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part049Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>Created and loaded as 069 PriceSET does: one page holding the symbol list.</summary>
+    Private Function LoadPriceSet(ByVal strSymbolList As String) As wcPriceMultiPage
+        Dim oControl As New wcPriceMultiPage With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
+        Dim bDone As Boolean
+        AddHandler oControl.LoadComplete, Sub(s, t) bDone = True
+        Host(oControl)
+        ' RefreshProperties: the module's font (mdlMain's TAHOMA 8) and colours
+        oControl.FontName = "TAHOMA"
+        oControl.FontSize = 8
+        oControl.BgColor = Color.Black
+        oControl.GridColor = Color.DimGray
+        oControl.FlashColor = Color.Yellow
+        oControl.InnitialPages(1, 5)
+        oControl.nPageIndex = 0
+        oControl.SymbolList = strSymbolList
+        oControl.LoadControl()
+        Assert.True(PumpUntil(Function() bDone))
+        Return oControl
+    End Function
+
+    <Fact>
+    Public Sub ShowsLastChangeBookAndValueAndFollowsTheBook()
+        ' KBANK: last 149.00 on a prev of 148.00, 1,933,000 baht traded (trades.txt); best bid
+        ' 96,000 shares at 148.50, offer 120,500 at 149.00 (set_book.txt), in board lots of 100.
+        Dim oControl As wcPriceMultiPage = LoadPriceSet("KBANK;TNP")
+        Dim oGrid As clsGridList.clsGridList = oControl.oGridList
+        Assert.Equal("KBANK", oGrid.TextMatrix(2, 1))
+        Assert.Equal({149.0, 1.0, 960, 148.5, 149.0, 1205, 1933000},
+                     {2, 3, 5, 6, 7, 8, 10}.Select(Function(c) CDbl(oGrid.TextMatrix(2, c))).ToArray())
+        Assert.Equal("10:06:05", oGrid.TextMatrix(2, 11))
+        Assert.Equal("TNP", oGrid.TextMatrix(3, 1))
+
+        ' A new best bid on the feed: 1,500 lots at 149.00.
+        oControl.DataIn("TPB,KBANK;149.00;1500;148.50;900;148.00;700;1103;10:40:00")
+        Assert.Equal(149.0, CDbl(oGrid.TextMatrix(2, 6)))
+        Assert.Equal(1500, CDbl(oGrid.TextMatrix(2, 5)))
+    End Sub
+
+    <Fact>
+    Public Sub LeavesTheRowOfAnUnknownSymbolBlank()
+        Dim oGrid As clsGridList.clsGridList = LoadPriceSet("NOSUCH;KBANK").oGridList
+        Assert.Equal("", oGrid.TextMatrix(2, 1))
+        Assert.Equal("KBANK", oGrid.TextMatrix(3, 1))
+    End Sub
+
+End Class
