@@ -48,6 +48,22 @@ Public Class Part067Tests
     End Sub
 
     <Fact>
+    Public Sub ASymbolTypedIntoARowIsLoadedThere()
+        ' As 069 PriceHighLow fills the editor's list (BackGroundProcess), then space (the row after AOT), "cpall", Enter.
+        Dim oControl As wcPriceHL = LoadPriceHL("AOT")
+        Dim oChanged As String = Nothing
+        AddHandler oControl.ItemChange, Sub(p, s, r) oChanged = s
+        oControl.ComBoBox.AutoCompleteCustomSource = New AutoCompleteStringCollection From {"AOT", "CPALL"}
+        oControl.OnSpacebar()
+        oControl.ComBoBox.Text = "cpall"
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl.ComBoBox, {New KeyEventArgs(Keys.Enter)})
+        Assert.True(PumpUntil(Function() oChanged IsNot Nothing))
+        Assert.Equal("CPALL", oChanged)
+        Assert.Equal("CPALL", oControl.oGridList.TextMatrix(3, 1))
+        Assert.Equal(58.75, CDbl(oControl.oGridList.TextMatrix(3, 6)))
+    End Sub
+
+    <Fact>
     Public Sub LeavesTheRowOfAnUnknownSymbolBlank()
         Dim oGrid As clsGridList.clsGridList = LoadPriceHL("NOSUCH;AOT").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))
