@@ -51,6 +51,20 @@ Public Class Part012Tests
     End Sub
 
     <Fact>
+    Public Sub ASymbolTypedIntoARowIsLoadedThere()
+        ' As 069 ImpactStock fills the editor's list, then space (the row after PTT), "kbank", Enter.
+        Dim oControl As wcImpactStock = LoadImpactStock("PTT")
+        Dim oChanged As String = Nothing
+        AddHandler oControl.ItemChange, Sub(p, s, r) oChanged = s
+        oControl.ComboBox.AutoCompleteCustomSource = New AutoCompleteStringCollection From {"PTT", "KBANK"}
+        oControl.OnSpacebar()
+        Part067Tests.TypeAndEnter(oControl.ComboBox, "kbank")
+        Assert.True(PumpUntil(Function() oChanged IsNot Nothing))
+        Assert.Equal("KBANK", oControl.oGridList.TextMatrix(3, 1))
+        Assert.Equal(149.0, CDbl(oControl.oGridList.TextMatrix(3, 3)))
+    End Sub
+
+    <Fact>
     Public Sub LeavesTheRowOfAnUnknownSymbolBlank()
         Dim oGrid As clsGridList.clsGridList = LoadImpactStock("NOSUCH;PTT").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))

@@ -49,6 +49,20 @@ Public Class Part049Tests
     End Sub
 
     <Fact>
+    Public Sub ASymbolTypedIntoARowIsLoadedThere()
+        ' As 069 PriceSET fills the editor's list, then space (the row after KBANK), "delta", Enter.
+        Dim oControl As wcPriceMultiPage = LoadPriceSet("KBANK")
+        Dim oChanged As String = Nothing
+        AddHandler oControl.ItemChange, Sub(p, s, r) oChanged = s
+        oControl.ComboBox.AutoCompleteCustomSource = New AutoCompleteStringCollection From {"KBANK", "DELTA"}
+        oControl.OnSpacebar()
+        Part067Tests.TypeAndEnter(oControl.ComboBox, "delta")
+        Assert.True(PumpUntil(Function() oChanged IsNot Nothing))
+        Assert.Equal("DELTA", oControl.oGridList.TextMatrix(3, 1))
+        Assert.Equal(96.75, CDbl(oControl.oGridList.TextMatrix(3, 2)))
+    End Sub
+
+    <Fact>
     Public Sub LeavesTheRowOfAnUnknownSymbolBlank()
         Dim oGrid As clsGridList.clsGridList = LoadPriceSet("NOSUCH;KBANK").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))

@@ -52,6 +52,20 @@ Public Class Part050Tests
     End Sub
 
     <Fact>
+    Public Sub ASeriesTypedIntoARowIsLoadedThere()
+        ' As 069 PriceTFEX fills the editor's list, then space (the row after S50Z26), "goz26", Enter.
+        Dim oControl As wcPriceTfexMultiPages = LoadPriceTfex("S50Z26")
+        Dim oChanged As String = Nothing
+        AddHandler oControl.ItemChange, Sub(p, s, r) oChanged = s
+        oControl.ComboBox.AutoCompleteCustomSource = New AutoCompleteStringCollection From {"S50Z26", "GOZ26"}
+        oControl.OnSpacebar()
+        Part067Tests.TypeAndEnter(oControl.ComboBox, "goz26")
+        Assert.True(PumpUntil(Function() oChanged IsNot Nothing))
+        Assert.Equal("GOZ26", oControl.oGridList.TextMatrix(3, 1))
+        Assert.Equal(2662.9, CDbl(oControl.oGridList.TextMatrix(3, 2)))
+    End Sub
+
+    <Fact>
     Public Sub LeavesTheRowOfAnUnknownSeriesBlank()
         Dim oGrid As clsGridList.clsGridList = LoadPriceTfex("NOSUCH;S50Z26").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))

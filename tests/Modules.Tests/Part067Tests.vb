@@ -55,8 +55,7 @@ Public Class Part067Tests
         AddHandler oControl.ItemChange, Sub(p, s, r) oChanged = s
         oControl.ComBoBox.AutoCompleteCustomSource = New AutoCompleteStringCollection From {"AOT", "CPALL"}
         oControl.OnSpacebar()
-        oControl.ComBoBox.Text = "cpall"
-        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl.ComBoBox, {New KeyEventArgs(Keys.Enter)})
+        TypeAndEnter(oControl.ComBoBox, "cpall")
         Assert.True(PumpUntil(Function() oChanged IsNot Nothing))
         Assert.Equal("CPALL", oChanged)
         Assert.Equal("CPALL", oControl.oGridList.TextMatrix(3, 1))
@@ -68,6 +67,12 @@ Public Class Part067Tests
         Dim oGrid As clsGridList.clsGridList = LoadPriceHL("NOSUCH;AOT").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))
         Assert.Equal("AOT", oGrid.TextMatrix(3, 1))
+    End Sub
+
+    ''' <summary>Text typed into a board's row editor, then Enter.</summary>
+    Friend Shared Sub TypeAndEnter(ByVal oCombo As ComboBox, ByVal strText As String)
+        oCombo.Text = strText
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyEventArgs(Keys.Enter)})
     End Sub
 
 End Class
