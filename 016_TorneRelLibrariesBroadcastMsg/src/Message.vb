@@ -775,6 +775,11 @@ Public Class Message
         Percent_12 = PMkt
         Impact_16 = PointChgSET
         Buy_Sell = Side
+        ' 055 ScanTopFundamental
+        Symbol = Share
+        Last = ExcPrice
+        Chge = Change
+        Previous = Prev
     End Enum
 
     ''' <summary>
