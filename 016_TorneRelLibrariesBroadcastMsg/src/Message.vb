@@ -751,9 +751,7 @@ Public Class Message
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL
         Symbol_0 = Share
         Sym = Share
-        SYMBOL = Share
         Last_1 = ExcPrice
-        Last = ExcPrice
         Volume_2 = AccVolume
         AccVol = AccVolume
         Acc_Vol = AccVolume

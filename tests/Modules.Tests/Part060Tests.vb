@@ -37,6 +37,8 @@ Public Class Part060Tests
             .FilterUp = YesNo.Yes
             .FilterNoChg = YesNo.Yes
             .FilterDown = YesNo.Yes
+            ' BackGroundProcess: the mai list (symbols.txt)
+            .oClsTicker.oListMaiSymbol = New List(Of String) From {"BE8", "TNP"}
             .LoadControl()
         End With
         Return oControl
