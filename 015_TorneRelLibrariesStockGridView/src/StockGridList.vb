@@ -1503,6 +1503,8 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names used by 001 AccumulateNvdrRanking
+        TYPE_SORT_NORMAL = IsString
         ' 055 ScanTopFundamental
         Normal = IsString
         NumberColumn = IsNumber
@@ -2193,6 +2195,14 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Names used by 001 AccumulateNvdrRanking
+        TEXT_ALIGN_LEFT = Left
+        TEXT_ALIGN_CENTER = Center
+        TEXT_ALIGN_RIGHT = Right
+        ' Names used by 025 FundamantalRanking
+        AlignLeft = Left
+        AlignCenter = Center
+        AlignRight = Right
         ' 055 ScanTopFundamental
         taLeft = Left
         taCenterBottom = Center
@@ -2201,6 +2211,9 @@ Partial Public Class StockGridList
     Public Enum TypeSort
         ASC
         DESC
+        ' Names used by 001 AccumulateNvdrRanking
+        SORT_INCREASING = ASC
+        SORT_DECREASING = DESC
         ' 055 ScanTopFundamental
         Increase = ASC
         Decrease = DESC

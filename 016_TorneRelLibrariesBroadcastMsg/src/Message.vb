@@ -519,6 +519,15 @@ Public Class Message
         [IDX_G6]
         [IDX_G7]
         [IDX_G8]
+        ' Names used by 002 ComparativeRelativeStrength
+        NICB = IDX_G1
+        PETRO = IDX_G2
+        CEMENT = IDX_G3
+        PROPCON = IDX_G4
+        PAPRINT = IDX_G5
+        AGRO = IDX_G6
+        FOOD = IDX_G7
+        TEXTILE = IDX_G8
     End Enum
 
     ''' <summary>
@@ -668,6 +677,10 @@ Public Class Message
         PERCENT_CHG = PercentChange
         MARKET_TIME = idxTime
 
+        ' Names used by 002 ComparativeRelativeStrength
+        ALTSRC = MarketID
+        SECID = SectorNo
+        LSTIDXVAL = Index
     End Enum
 
     ''' <summary>
@@ -773,6 +786,35 @@ Public Class Message
         Percent_12 = PMkt
         Impact_16 = PointChgSET
         Buy_Sell = Side
+        ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
+        LASTQTY = ExcVolume
+        ' Name used by 002 ComparativeRelativeStrength
+        BBYPRC = ExcPrice
+        ' Names used by 020 prjMostActiveByPeriod
+        LE_SYMBOL = Share
+        LE_LAST = ExcPrice
+        LE_PREVIOUS_CLOSE = Prev
+        LE_CHANGE = Change
+        LE_VOLUME = ExcVolume
+        ' Names used by 019 prjRanking
+        CHG = Change
+        PCHG = PChange
+        VOL = AccVolume
+        VAL = AccValue
+        VOLUME = AccVolume
+        VALUE = AccValue
+        PERCENT_MKT = PMkt
+        EOD = PMkt
+        HIGH = Highest
+        LOW = Lowest
+        HIGH_PRICE = Highest
+        LOW_PRICE = Lowest
+        OPEN_PRICE = Open
+        PREV_CLOSE = Prev
+        AvgValue5 = AvgVal5
+        AVERAGE_VAL_5 = AvgVal5
+        IMPACT = PointChgSET
+        SET_LE = ExcPrice
         ' 055 ScanTopFundamental
         Symbol = Share
         Last = ExcPrice
@@ -1032,6 +1074,14 @@ Public Class Message
         Time = LastUpdated
         PO = Price
         PRIOR = Prev
+        ' Names used by 019 prjRanking
+        FIELD0 = Secnum
+        PoPrice = Price
+        Time = LastUpdated
+        FIELD4 = Prev
+        HIGH = HighPO
+        LOW = LowPO
+        Density = PChg
     End Enum
 
 
@@ -1453,6 +1503,14 @@ Public Class Message
         ' Names used by 050 PriceTfexMultiPages
         OInt = OpenInterest
         SymbolStatus = Status3N
+        ' Names used by 019 prjRanking
+        PrevSellPrice = PriorSettle
+        PriceChg = Settle
+        DayVolume = TotalVolume
+        OpenInterestVol = OpenInterest
+        TradingSign = SettlePriceType
+        CeilingPrice = Ceiling
+        FloorPrice = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1517,6 +1575,13 @@ Public Class Message
         Buy_Sell = Side
         Trade_Vol = LastVolume
         Last_Price = Last
+        ' Names used by 019 prjRanking
+        LastTradePrice = Last
+        PriceChg = Change
+        HighPrice = High
+        LowPrice = Low
+        OpenIntVol = AccumVolume
+        TradingValue = AccumValue
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1548,6 +1613,9 @@ Public Class Message
         ' Names used by 050 PriceTfexMultiPages
         Ceiling = UpperpriceLimit
         Floor = LowerpriceLimit
+        ' Names used by 019 prjRanking
+        CeilingPrice = UpperpriceLimit
+        FloorPrice = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P
