@@ -761,7 +761,8 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
-        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
+        ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
         Symbol_0 = Share
         Sym = Share
         Last_1 = ExcPrice
@@ -769,9 +770,7 @@ Public Class Message
         AccVol = AccVolume
         Acc_Vol = AccVolume
         High_3 = Highest
-        HIGH = Highest
         Low_4 = Lowest
-        LOW = Lowest
         Time = Timestamp
         Trade_Time = Timestamp
         Value_7 = AccValue
@@ -781,8 +780,6 @@ Public Class Message
         PrevCp = Prev
         Closed_Price = Prev
         Chg_10 = Change
-        Chg = Change
-        PChg = PChange
         Percent_12 = PMkt
         Impact_16 = PointChgSET
         Buy_Sell = Side
@@ -1070,8 +1067,7 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
-        ' Names used by 049 PriceSetMultiPage
-        Time = LastUpdated
+        ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
         PO = Price
         PRIOR = Prev
         ' Names used by 019 prjRanking
