@@ -554,6 +554,13 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -579,6 +586,13 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -653,6 +667,15 @@ Public Class Message
         [NoChg]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        TYPE = Filler
+        LAST = Index
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = idxTime
 
         ' Names used by 002 ComparativeRelativeStrength
         ALTSRC = MarketID
@@ -738,6 +761,28 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
+        ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
+        Symbol_0 = Share
+        Sym = Share
+        Last_1 = ExcPrice
+        Volume_2 = AccVolume
+        AccVol = AccVolume
+        Acc_Vol = AccVolume
+        High_3 = Highest
+        Low_4 = Lowest
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Value_7 = AccValue
+        AccVal = AccValue
+        Open_8 = Open
+        Prev_9 = Prev
+        PrevCp = Prev
+        Closed_Price = Prev
+        Chg_10 = Change
+        Percent_12 = PMkt
+        Impact_16 = PointChgSET
+        Buy_Sell = Side
         ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
@@ -814,6 +859,13 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
+        QU_0 = Secnum
+        SYM = Secnum
+        Ceil_10 = Ceiling
+        Ceil = Ceiling
+        Floor_11 = Floor
+        OrderBookStateCode = OrderBookState
     End Enum
 
     ''' <summary>
@@ -897,6 +949,8 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Name used by 049 PriceSetMultiPage
+        SC = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -945,6 +999,9 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 049 PriceSetMultiPage
+        Vol = LotVol1
+        Time = Timestamp
     End Enum
 
     ''' <summary>
@@ -978,6 +1035,12 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 049 PriceSetMultiPage
+        Sym = Share
+        Vol = LotVol1
+        NBPrice = Price1
+        OFPrice = Price1
+        Time = Timestamp
     End Enum
 
     Enum SET_PD
@@ -1013,6 +1076,9 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
+        PO = Price
+        PRIOR = Prev
         ' Names used by 019 prjRanking
         FIELD0 = Secnum
         PoPrice = Price
@@ -1389,6 +1455,9 @@ Public Class Message
         [Symbol]
         [Price]
         [Timestamp]
+        ' Names used by 050 PriceTfexMultiPages
+        MaxPOTime = Timestamp
+        Po = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1436,6 +1505,9 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Names used by 050 PriceTfexMultiPages
+        OInt = OpenInterest
+        SymbolStatus = Status3N
         ' Names used by 019 prjRanking
         PrevSellPrice = PriorSettle
         PriceChg = Settle
@@ -1459,6 +1531,11 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Names used by 050 PriceTfexMultiPages
+        BidOff = Side
+        Time = Timestamp
+        BidOffVol = Volume1
+        BestBidOffer = Price1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1493,6 +1570,16 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Names used by 050 PriceTfexMultiPages and 060 Tickers
+        Chg = Change
+        AccVol = AccumVolume
+        AccVal = AccumValue
+        Accu_Value = AccumValue
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Buy_Sell = Side
+        Trade_Vol = LastVolume
+        Last_Price = Last
         ' Names used by 019 prjRanking
         LastTradePrice = Last
         PriceChg = Change
@@ -1528,6 +1615,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 050 PriceTfexMultiPages
+        Ceiling = UpperpriceLimit
+        Floor = LowerpriceLimit
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
@@ -1577,6 +1667,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1589,6 +1683,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1601,6 +1699,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
 
     ''' <summary>
