@@ -813,10 +813,8 @@ Public Class Message
         IMPACT = PointChgSET
         SET_LE = ExcPrice
         ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
-        AccVol = AccVolume
         TradeVol = AccVolume
         Prior = Prev
-        AccVal = AccValue
         TVOLMA1M = AvgVal5
         BuyVol = AccBuyVol
         SellVol = AccSellVol

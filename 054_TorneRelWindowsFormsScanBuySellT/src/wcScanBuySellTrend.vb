@@ -158,7 +158,7 @@ Public Class wcScanBuySellTrend
                             Else
                                 oGridList.TextMatrix(1, byteCol) = arrColName(byteCol)
                             End If
-                            oGridList.TextAlignMatrix(1, byteCol) = clsGridList.clsGridList.TextAlign.taMiddleCenter
+                            oGridList.TextAlignMatrix(1, byteCol) = clsGridList.TextAlign.taMiddleCenter
                             oGridList.ForeColorMatrix(1, byteCol) = m_FontHeaderColor
 
                             ' The column that matches the current sort gets the sort header
@@ -180,14 +180,14 @@ Public Class wcScanBuySellTrend
                             ' cursor over these same two columns.
                             oGridList.TextUnderlineMatrix(intRow, 2) = True
                             oGridList.TextUnderlineMatrix(intRow, 3) = True
-                            oGridList.TextAlignMatrix(intRow, 1) = clsGridList.clsGridList.TextAlign.taMiddleLeft
-                            oGridList.TextAlignMatrix(intRow, 2) = clsGridList.clsGridList.TextAlign.taMiddleRight
-                            oGridList.TextAlignMatrix(intRow, 3) = clsGridList.clsGridList.TextAlign.taMiddleRight
-                            oGridList.TextAlignMatrix(intRow, 4) = clsGridList.clsGridList.TextAlign.taMiddleRight
-                            oGridList.TextAlignMatrix(intRow, 5) = clsGridList.clsGridList.TextAlign.taMiddleRight
-                            oGridList.TextAlignMatrix(intRow, 6) = clsGridList.clsGridList.TextAlign.taMiddleRight
-                            oGridList.TextAlignMatrix(intRow, 8) = clsGridList.clsGridList.TextAlign.taMiddleRight
-                            oGridList.TextAlignMatrix(intRow, 7) = clsGridList.clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 1) = clsGridList.TextAlign.taMiddleLeft
+                            oGridList.TextAlignMatrix(intRow, 2) = clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 3) = clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 4) = clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 5) = clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 6) = clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 8) = clsGridList.TextAlign.taMiddleRight
+                            oGridList.TextAlignMatrix(intRow, 7) = clsGridList.TextAlign.taMiddleRight
                             oGridList.FormatStringMatrix(intRow, 1) = "Symbol"
                             oGridList.FormatStringMatrix(intRow, 2) = "#,##0.00"
                             oGridList.FormatStringMatrix(intRow, 3) = "#,##0.00"

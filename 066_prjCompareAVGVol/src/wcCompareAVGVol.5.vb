@@ -109,15 +109,15 @@ Partial Public Class wcCompareAVGVol
                ' Alignment and format are set per cell, so this must run again whenever rows are
                ' added.
                For intRow As Byte = 2 To oGridVertical.Rows
-                  oGridVertical.TextAlignMatrix(intRow, 1) = clsGridList.clsGridList.TextAlign.AlignLeft
-                  oGridVertical.TextAlignMatrix(intRow, 2) = clsGridList.clsGridList.TextAlign.AlignCenter
-                  oGridVertical.TextAlignMatrix(intRow, 3) = clsGridList.clsGridList.TextAlign.AlignRight
-                  oGridVertical.TextAlignMatrix(intRow, 4) = clsGridList.clsGridList.TextAlign.AlignRight
-                  oGridVertical.TextAlignMatrix(intRow, 5) = clsGridList.clsGridList.TextAlign.AlignRight
-                  oGridVertical.TextAlignMatrix(intRow, 6) = clsGridList.clsGridList.TextAlign.AlignRight
-                  oGridVertical.TextAlignMatrix(intRow, 7) = clsGridList.clsGridList.TextAlign.AlignRight
+                  oGridVertical.TextAlignMatrix(intRow, 1) = clsGridList.TextAlign.AlignLeft
+                  oGridVertical.TextAlignMatrix(intRow, 2) = clsGridList.TextAlign.AlignCenter
+                  oGridVertical.TextAlignMatrix(intRow, 3) = clsGridList.TextAlign.AlignRight
+                  oGridVertical.TextAlignMatrix(intRow, 4) = clsGridList.TextAlign.AlignRight
+                  oGridVertical.TextAlignMatrix(intRow, 5) = clsGridList.TextAlign.AlignRight
+                  oGridVertical.TextAlignMatrix(intRow, 6) = clsGridList.TextAlign.AlignRight
+                  oGridVertical.TextAlignMatrix(intRow, 7) = clsGridList.TextAlign.AlignRight
                   '=====> 20110525 - Modified
-                  oGridVertical.TextAlignMatrix(intRow, 8) = clsGridList.clsGridList.TextAlign.AlignRight
+                  oGridVertical.TextAlignMatrix(intRow, 8) = clsGridList.TextAlign.AlignRight
 
                   oGridVertical.FormatStringMatrix(intRow, 1) = ""
                   oGridVertical.FormatStringMatrix(intRow, 2) = ""
@@ -141,15 +141,15 @@ Partial Public Class wcCompareAVGVol
                      oGrid = oGridHorizonRight
                   End If
                   For intRow As Byte = 2 To oGrid.Rows
-                     oGrid.TextAlignMatrix(intRow, 1) = clsGridList.clsGridList.TextAlign.AlignLeft
-                     oGrid.TextAlignMatrix(intRow, 2) = clsGridList.clsGridList.TextAlign.AlignCenter
-                     oGrid.TextAlignMatrix(intRow, 3) = clsGridList.clsGridList.TextAlign.AlignRight
-                     oGrid.TextAlignMatrix(intRow, 4) = clsGridList.clsGridList.TextAlign.AlignRight
-                     oGrid.TextAlignMatrix(intRow, 5) = clsGridList.clsGridList.TextAlign.AlignRight
-                     oGrid.TextAlignMatrix(intRow, 6) = clsGridList.clsGridList.TextAlign.AlignRight
-                     oGrid.TextAlignMatrix(intRow, 7) = clsGridList.clsGridList.TextAlign.AlignRight
+                     oGrid.TextAlignMatrix(intRow, 1) = clsGridList.TextAlign.AlignLeft
+                     oGrid.TextAlignMatrix(intRow, 2) = clsGridList.TextAlign.AlignCenter
+                     oGrid.TextAlignMatrix(intRow, 3) = clsGridList.TextAlign.AlignRight
+                     oGrid.TextAlignMatrix(intRow, 4) = clsGridList.TextAlign.AlignRight
+                     oGrid.TextAlignMatrix(intRow, 5) = clsGridList.TextAlign.AlignRight
+                     oGrid.TextAlignMatrix(intRow, 6) = clsGridList.TextAlign.AlignRight
+                     oGrid.TextAlignMatrix(intRow, 7) = clsGridList.TextAlign.AlignRight
                      '=====> 20110525 - Modified
-                     oGrid.TextAlignMatrix(intRow, 8) = clsGridList.clsGridList.TextAlign.AlignRight
+                     oGrid.TextAlignMatrix(intRow, 8) = clsGridList.TextAlign.AlignRight
 
                      oGrid.FormatStringMatrix(intRow, 1) = ""
                      oGrid.FormatStringMatrix(intRow, 2) = ""

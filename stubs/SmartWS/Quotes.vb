@@ -45,14 +45,6 @@ Public Module Quotes
         Return strSymbol.Trim().ToUpperInvariant()
     End Function
 
-    Public Function Num(ByVal str As String) As Double
-        Return Double.Parse(str, CultureInfo.InvariantCulture)
-    End Function
-
-    Public Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
-        Return dbl.ToString(strFormat, CultureInfo.InvariantCulture)
-    End Function
-
     Private Function Summed(ByVal strListFile As String, ByVal intPrevField As Integer, ByVal strTradesFile As String) As Dictionary(Of String, DayQuote)
         Dim dict As New Dictionary(Of String, DayQuote)
         For Each arr As String() In DataStore.Rows(strListFile)

@@ -22,12 +22,12 @@ Public Class Cmd004
                 Continue For
             End If
             ' Symbol;Secnum;Market;InstrumentType;BoardLot;...  and  Symbol;Listed;BidVol;Bid;Offer;OfferVol
-            Dim dblLot As Double = Quotes.Num(q.Fields(4))
+            Dim dblLot As Double = Market.Num(q.Fields(4))
             Dim arrBook As String() = dictBook(q.Symbol)
             lstRows.Add(String.Join(";", {
                 oEncrypt.Encode(q.Symbol), Fmt(q.Prev), Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg),
                 "0", Fmt(If(q.Volume = 0, 0, q.Value / q.Volume)),
-                Fmt(Quotes.Num(arrBook(2)) / dblLot, "0"), arrBook(3), arrBook(4), Fmt(Quotes.Num(arrBook(5)) / dblLot, "0"),
+                Fmt(Market.Num(arrBook(2)) / dblLot, "0"), arrBook(3), arrBook(4), Fmt(Market.Num(arrBook(5)) / dblLot, "0"),
                 Fmt(q.Volume / dblLot, "0"), Fmt(q.Value, "0"), If(q.Time = "", "00:00:00", q.Time),
                 Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False)), Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True)),
                 q.Fields(1), q.Fields(4), "", "", "0", Fmt(q.Prev)}))

@@ -27,14 +27,14 @@ Public Class Cmd014
             ' InstrumentType (field 3): A = SET, S = mai
             Dim strType As String = q.Fields(3)
             Dim lstMarket As List(Of DayQuote) = dictDay.Values.Where(Function(d) d.Fields(3) = strType).ToList()
-            Dim dblMarketCap As Double = lstMarket.Sum(Function(d) d.Prev * Quotes.Num(dictBook(d.Symbol)(1)))
-            Dim dblIndexPrev As Double = Quotes.Num(dictIndices(If(strType = "A", "SET", "MAI"))(1))
-            Dim dblImpact As Double = q.Chg * Quotes.Num(dictBook(q.Symbol)(1)) * dblIndexPrev / dblMarketCap
+            Dim dblMarketCap As Double = lstMarket.Sum(Function(d) d.Prev * Market.Num(dictBook(d.Symbol)(1)))
+            Dim dblIndexPrev As Double = Market.Num(dictIndices(If(strType = "A", "SET", "MAI"))(1))
+            Dim dblImpact As Double = q.Chg * Market.Num(dictBook(q.Symbol)(1)) * dblIndexPrev / dblMarketCap
             Dim dblMarketValue As Double = lstMarket.Sum(Function(d) d.Value)
             lstRows.Add(String.Join(";", {
                 oEncrypt.Encode(q.Symbol), Fmt(dblImpact, "0.0000"), Fmt(q.Last), Fmt(q.Chg), Fmt(q.Prev),
                 Fmt(q.Open), Fmt(q.High), Fmt(q.Low), Fmt(If(dblMarketValue = 0, 0, q.Value * 100 / dblMarketValue)),
-                Fmt(q.Volume / Quotes.Num(q.Fields(4)), "0"), Fmt(q.Value, "0"),
+                Fmt(q.Volume / Market.Num(q.Fields(4)), "0"), Fmt(q.Value, "0"),
                 Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False)), Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True)), q.Fields(4)}))
         Next
         Return String.Join("|", lstRows)

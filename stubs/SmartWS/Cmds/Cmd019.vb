@@ -24,8 +24,8 @@ Public Class Cmd019
                 strFloor = Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True))
             ElseIf dictIndices.TryGetValue(Quotes.Key(strSymbol), arrIndex) Then
                 ' Symbol;Prev;Open;High;Low;Last;Time
-                q = New DayQuote With {.Symbol = arrIndex(0), .Prev = Quotes.Num(arrIndex(1)), .Open = Quotes.Num(arrIndex(2)),
-                    .High = Quotes.Num(arrIndex(3)), .Low = Quotes.Num(arrIndex(4)), .Last = Quotes.Num(arrIndex(5)), .Time = arrIndex(6)}
+                q = New DayQuote With {.Symbol = arrIndex(0), .Prev = Market.Num(arrIndex(1)), .Open = Market.Num(arrIndex(2)),
+                    .High = Market.Num(arrIndex(3)), .Low = Market.Num(arrIndex(4)), .Last = Market.Num(arrIndex(5)), .Time = arrIndex(6)}
             Else
                 lstRows.Add("")
                 Continue For

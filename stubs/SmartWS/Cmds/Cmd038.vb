@@ -29,7 +29,7 @@ Public Class Cmd038
             Dim arrBook As String() = dictBook(q.Symbol)
             lstRows.Add(String.Join(";", {
                 q.Symbol, Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), arrBook(1), arrBook(2), arrBook(3), arrBook(4),
-                Fmt(q.Volume, "0"), Fmt(q.Value * Quotes.Num(q.Fields(4)), "0"), arrBook(5), q.Fields(5), "0",
+                Fmt(q.Volume, "0"), Fmt(q.Value * Market.Num(q.Fields(4)), "0"), arrBook(5), q.Fields(5), "0",
                 If(q.Time = "", "00:00:00", q.Time), Fmt(Math.Round(q.Prev * 1.3, 2)), Fmt(Math.Round(q.Prev * 0.7, 2)),
                 "0", "", "", q.Fields(2), q.Fields(1)}))
         Next
