@@ -1503,6 +1503,13 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis and 051 ProbabilityAnalysis
+        [String] = IsString
+        DOUBLE2 = IsNumber
+        None = IsString
+        Number = IsNumber
+        TCSNoCase = IsString
+        TCSNone = IsString
     End Enum
 
     ''' <summary>
@@ -2190,10 +2197,22 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis, 051 ProbabilityAnalysis and 053 RevenueAnalysis
+        Middle = Center
+        AlignLeft = Left
+        AlignCenter = Center
+        AlignRight = Right
+        alLeft = Left
+        alCenter = Center
+        alRight = Right
+        TextAlignCenter = Center
+        TextAlignRight = Right
     End Enum
     Public Enum TypeSort
         ASC
         DESC
+        ' Name used by 037 BetaViewBySector
+        Descending = DESC
     End Enum
 
 

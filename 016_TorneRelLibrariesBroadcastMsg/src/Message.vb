@@ -545,6 +545,9 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names used by 037 BetaViewBySector
+        [Symbol] = MarketID
+        [LastPrice] = Index
     End Enum
 
     ''' <summary>
@@ -645,6 +648,12 @@ Public Class Message
         [High]
         [Low]
 
+        ' Names used by 009 BetaView and 041 FuturesAnalysis
+        [Market] = MarketID
+        [IndexCode] = SectorNo
+        [MarketDomain] = MarketID
+        [MarketRefCd] = SectorNo
+        [IndexValue] = Index
     End Enum
 
     ''' <summary>
@@ -725,6 +734,11 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Names used by 009 BetaView, 037 BetaViewBySector and 041 FuturesAnalysis
+        [Symbol] = Share
+        [Last] = ExcPrice
+        [LastPrice] = ExcPrice
+        [IndexValue] = ExcPrice
     End Enum
 
     ''' <summary>
@@ -1372,6 +1386,9 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Names used by 041 FuturesAnalysis
+        [MaxLimit] = Ceiling
+        [MinLimit] = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1421,6 +1438,10 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
+        [LastPrice] = Last
+        [AccSameMonVol] = AccumVolume
+        [Chg] = Change
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1449,6 +1470,11 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
+        [percentCeiling] = UpperpriceLimit
+        [percentFloor] = LowerpriceLimit
+        [Ceiling] = UpperpriceLimit
+        [Floor] = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

@@ -14,4 +14,7 @@ Public Enum idx
     FundRate
     DividendYield
     DaysDelivery
+    ' Names used by wcFuturesAnalysis for the same columns
+    Time = DaysDelivery
+    VolumeSame = VolChg
 End Enum

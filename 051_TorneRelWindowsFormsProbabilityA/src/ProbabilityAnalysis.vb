@@ -76,6 +76,14 @@ Public Class ProbabilityAnalysis
     Private oCols As List(Of clsCol)
 
     ''' <summary>
+    ''' Header text of each of the 13 grid columns (index 1 to 13), measured by SetMinColumnWidth
+    ''' into arrMinColWidth; index 0 is sized from the filter label in DrawSpecialHeadTable.
+    ''' </summary>
+    Private arrTextColWidth() As String = {"", "Market / Industry", "*PE", "*P/BV", "Advance", "NoChg", "Decline", "Chg+", "Chg-", "ROP", "AvgVal5(M฿)", "AVG Vol", "Trade Vol", "%CMPR"}
+    Private arrMinColWidth(13) As Double
+    Private frmOptions As frmOptionSetting
+
+    ''' <summary>
     ''' Thirteen "column;visible" entries in column order. Column 10 starts hidden.
     ''' </summary>
     Private strSaveColumn As String = "1;True|2;True|3;True|4;True|5;True|6;True|7;True|8;True|9;True|10;False|11;True|12;True|13;True"
