@@ -4,6 +4,8 @@
 Public Enum CompareBy
     Quarter
     Year
+    ' Name used by clsAxis
+    Quadrant = Quarter
 End Enum
 
 ''' <summary>

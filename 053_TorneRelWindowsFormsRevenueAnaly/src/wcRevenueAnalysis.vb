@@ -1250,7 +1250,7 @@ Public Class wcRevenueAnalysis
                 'Khai bao them 1 dong
                 .AddItem("")
                 'Noi cot
-                .set_MergeColumnMatrix(2, 1, 5)
+                .MergeColumnMatrix(2, 1) = 5
                 'Gan gia tri "No Data" vao o vua noi cot
                 .TextMatrix(2, 1) = "No Data"
             End With
