@@ -1823,15 +1823,15 @@ Public Class wcBetaView
     Private Sub SetTextAlight()
         Try
             With oGridlist
-                .TextAlignMatrix(2, 1) = Global.clsGridList.clsGridList.TextAlign.Left
-                .TextAlignMatrix(2, 7) = Global.clsGridList.clsGridList.TextAlign.Left
-                .TextAlignMatrix(2, 12) = Global.clsGridList.clsGridList.TextAlign.Left
+                .TextAlignMatrix(2, 1) = Global.clsGridList.TextAlign.Left
+                .TextAlignMatrix(2, 7) = Global.clsGridList.TextAlign.Left
+                .TextAlignMatrix(2, 12) = Global.clsGridList.TextAlign.Left
 
                 For i As Integer = 3 To 16
 
                     For j As Integer = 2 To 5
                         If i = 3 OrElse i = 4 OrElse i = 5 OrElse i = 6 OrElse i = 8 OrElse i = 9 OrElse i = 10 OrElse i = 11 OrElse i = 13 OrElse i = 14 OrElse i = 15 OrElse i = 16 Then
-                            .TextAlignMatrix(i, j) = Global.clsGridList.clsGridList.TextAlign.Right
+                            .TextAlignMatrix(i, j) = Global.clsGridList.TextAlign.Right
                         End If
 
 
@@ -2065,11 +2065,11 @@ Public Class wcBetaView
                 Label1.ForeColor = Color.Black
 
                 With oGridlist
-                    .AddColumn("Trading days", System.Math.Round(((SizeCol1 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.clsGridList.TextAlign.Left)
-                    .AddColumn("Beta", System.Math.Round(((SizeCol2 * PictureBox1.Width) / 100)), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.clsGridList.TextAlign.Left)
-                    .AddColumn("Alpha", System.Math.Round(((SizeCol2 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.clsGridList.TextAlign.Left)
-                    .AddColumn("Corr Coeff", System.Math.Round(((SizeCol2 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.clsGridList.TextAlign.Left)
-                    .AddColumn("Coeff Deter", System.Math.Round(((SizeCol2 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.clsGridList.TextAlign.Left)
+                    .AddColumn("Trading days", System.Math.Round(((SizeCol1 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.TextAlign.Left)
+                    .AddColumn("Beta", System.Math.Round(((SizeCol2 * PictureBox1.Width) / 100)), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.TextAlign.Left)
+                    .AddColumn("Alpha", System.Math.Round(((SizeCol2 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.TextAlign.Left)
+                    .AddColumn("Corr Coeff", System.Math.Round(((SizeCol2 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.TextAlign.Left)
+                    .AddColumn("Coeff Deter", System.Math.Round(((SizeCol2 * PictureBox1.Width)) / 100), System.Drawing.Color.Black, System.Drawing.ColorTranslator.FromHtml("#ECE9D8"), Global.clsGridList.TextAlign.Left)
 
                     .ColumnHeaderVisible = False
                     .TopPos = 0
@@ -2082,7 +2082,7 @@ Public Class wcBetaView
                             .TextMatrix(i, 4) = "Corr Coeff"
                             .TextMatrix(i, 5) = "Coeff Deter"
                             For j As Integer = 1 To 5
-                                .TextAlignMatrix(i, j) = Global.clsGridList.clsGridList.TextAlign.Center
+                                .TextAlignMatrix(i, j) = Global.clsGridList.TextAlign.Center
                                 .BackColorMatrix(i, j) = m_HeaderBgColor
                                 .ForeColorMatrix(i, j) = m_FontHeaderColor
                                 .FontBoldMatrix(i, j) = True
@@ -2093,10 +2093,10 @@ Public Class wcBetaView
                             For j As Integer = 1 To 5
                                 .BackColorMatrix(i, j) = m_TitleBgColor
                             Next
-                            .TextAlignMatrix(i, 1) = Global.clsGridList.clsGridList.TextAlign.Left
+                            .TextAlignMatrix(i, 1) = Global.clsGridList.TextAlign.Left
                             .ForeColorMatrix(i, 1) = m_FontHeaderColor
                         ElseIf i = 3 Or i = 8 Or i = 13 Then
-                            .TextAlignMatrix(i, 1) = Global.clsGridList.clsGridList.TextAlign.Center
+                            .TextAlignMatrix(i, 1) = Global.clsGridList.TextAlign.Center
                             .BackColorMatrix(i, 1) = m_SubHeaderBgColor
                             ' Rows 3, 8 and 13 hold the whole-range figures, labelled by where the
                             ' range came from.
@@ -2107,22 +2107,22 @@ Public Class wcBetaView
                             End If
                             .ForeColorMatrix(i, 1) = m_FontHeaderColor
                         ElseIf i = 4 Or i = 9 Or i = 14 Then
-                            .TextAlignMatrix(i, 1) = Global.clsGridList.clsGridList.TextAlign.Center
+                            .TextAlignMatrix(i, 1) = Global.clsGridList.TextAlign.Center
                             .BackColorMatrix(i, 1) = m_SubHeaderBgColor
                             .TextMatrix(i, 1) = "6"
                             .ForeColorMatrix(i, 1) = m_FontHeaderColor
                         ElseIf i = 5 Or i = 10 Or i = 15 Then
-                            .TextAlignMatrix(i, 1) = Global.clsGridList.clsGridList.TextAlign.Center
+                            .TextAlignMatrix(i, 1) = Global.clsGridList.TextAlign.Center
                             .BackColorMatrix(i, 1) = m_SubHeaderBgColor
                             .TextMatrix(i, 1) = "30"
                             .ForeColorMatrix(i, 1) = m_FontHeaderColor
                         ElseIf i = 6 Or i = 11 Or i = 16 Then
-                            .TextAlignMatrix(i, 1) = Global.clsGridList.clsGridList.TextAlign.Center
+                            .TextAlignMatrix(i, 1) = Global.clsGridList.TextAlign.Center
                             .BackColorMatrix(i, 1) = m_SubHeaderBgColor
                             .TextMatrix(i, 1) = "90"
                             .ForeColorMatrix(i, 1) = m_FontHeaderColor
                         Else
-                            .TextAlignMatrix(i, 1) = Global.clsGridList.clsGridList.TextAlign.Right
+                            .TextAlignMatrix(i, 1) = Global.clsGridList.TextAlign.Right
                             .ForeColorMatrix(i, 1) = m_FontHeaderColor
 
                         End If

@@ -1,38 +1,36 @@
-Partial Public Class clsGridList
-
-    ''' <summary>
-    ''' Horizontal placement of a cell's or a header's text. The drawing code knows Left, Center and
-    ''' Right; the other names are the ones the hosting controls use for the same three places.
-    ''' </summary>
-    Public Enum TextAlign
-        Left = 0
-        Center = 1
-        Right = 2
-        ' Other names used by the hosting controls
-        AlignLeft = Left
-        Align_Middle_Left = Left
-        flexAlignLeftCenter = Left
-        taMiddleLeft = Left
-        taLeftTop = Left
-        LeftTop = Left
-        LeftBottom = Left
-        AlignCenter = Center
-        Align_Middle_Center = Center
-        flexAlignCenterCenter = Center
-        taMiddleCenter = Center
-        MiddleCenter = Center
-        CenterMiddle = Center
-        TextAlignCenter = Center
-        AlignRight = Right
-        Align_Middle_Right = Right
-        flexAlignRightCenter = Right
-        taMiddleRight = Right
-        RightCenter = Right
-        RightMiddle = Right
-        TextAlignRight = Right
-    End Enum
-
-End Class
+''' <summary>
+''' Horizontal placement of a cell's or a header's text. The drawing code knows Left, Center and
+''' Right; the other names are the ones the hosting controls use for the same three places.
+''' It stands at namespace level, since the hosts name it clsGridList.TextAlign with clsGridList
+''' the root namespace.
+''' </summary>
+Public Enum TextAlign
+    Left = 0
+    Center = 1
+    Right = 2
+    ' Other names used by the hosting controls
+    AlignLeft = Left
+    Align_Middle_Left = Left
+    flexAlignLeftCenter = Left
+    taMiddleLeft = Left
+    taLeftTop = Left
+    LeftTop = Left
+    LeftBottom = Left
+    AlignCenter = Center
+    Align_Middle_Center = Center
+    flexAlignCenterCenter = Center
+    taMiddleCenter = Center
+    MiddleCenter = Center
+    CenterMiddle = Center
+    TextAlignCenter = Center
+    AlignRight = Right
+    Align_Middle_Right = Right
+    flexAlignRightCenter = Right
+    taMiddleRight = Right
+    RightCenter = Right
+    RightMiddle = Right
+    TextAlignRight = Right
+End Enum
 
 Partial Public Class clsGridList
 
@@ -79,8 +77,7 @@ Partial Public Class clsGridList
                 Next
             End If
             Dim Height As Single = RowHeight
-            ' As in UpdateHeight, a row merge stops at the last row.
-            If Cells(vCell).MergeBottom Then Height = RowHeight * (Math.Min(Cells(vCell).RowMergeDistance, m_Rows - Row) + 1)
+            If Cells(vCell).MergeBottom Then Height = RowHeight * (Cells(vCell).RowMergeDistance + 1)
 
             Dim Rect As New Rectangle(CInt(X), CInt(Y), CInt(Width), CInt(Height))
             Cells(vCell).left = Rect.Left
