@@ -117,11 +117,11 @@ Partial Public Class wcPortfolioTFEX
                                     ' an unchanged tick still stores the new Ceiling and Floor and
                                     ' sets bUpdateDataIn, so the portfolio is recalculated anyway.
                                     If ((CDbl(strPreviousPrice) = CDbl(oMain1.Last)) = False) Then
-                                        oGridMain.set_ForeColorMatrix(oMain1.Row, 1, GetCompareColor(0, CDbl(oMain1.Chg)))
-                                        oGridMain.set_ForeColorMatrix(oMain1.Row, 6, GetCompareColor(0, CDbl(oMain1.Chg)))
-                                        If Not oGridMain.get_TextMatrix(oMain1.Row, 1) = "" Then ' ****** ADD for check Symbol == "" ? not assing color
+                                        oGridMain.ForeColorMatrix(oMain1.Row, 1) = GetCompareColor(0, CDbl(oMain1.Chg))
+                                        oGridMain.ForeColorMatrix(oMain1.Row, 6) = GetCompareColor(0, CDbl(oMain1.Chg))
+                                        If Not oGridMain.TextMatrix(oMain1.Row, 1) = "" Then ' ****** ADD for check Symbol == "" ? not assing color
                                             ' Update Last price on sub page
-                                            oGridMain.set_TextMatrix(oMain1.Row, 6, (CDbl(oMain1.Last)).ToString(oMain1.FormatStringLast))
+                                            oGridMain.TextMatrix(oMain1.Row, 6) = (CDbl(oMain1.Last)).ToString(oMain1.FormatStringLast)
                                             ' Only rows on the active page are queued for
                                             ' flashing. A matching row on another page just gets
                                             ' its last-price background reset to m_BgColor.
@@ -137,7 +137,7 @@ Partial Public Class wcPortfolioTFEX
                                                     arr2.Add((oMain1.Row))
                                                 End If
                                             Else
-                                                oGridMain.set_BackColorMatrix(oMain1.Row, 6, m_BgColor)
+                                                oGridMain.BackColorMatrix(oMain1.Row, 6) = m_BgColor
                                             End If
                                         End If
                                     End If
@@ -148,15 +148,15 @@ Partial Public Class wcPortfolioTFEX
                                         bUpdateDataIn = True
                                         oMain1.Ceiling = (CDbl(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3N.Ceiling))).ToString(oMain1.FormatStringLast)
                                         oMain1.Floor = (CDbl(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3N.Floor))).ToString(oMain1.FormatStringLast)
-                                        oGridMain.set_ForeColorMatrix(oMain1.Row, 1, GetCompareColor(0, CDbl(oMain1.Chg)))
-                                        oGridMain.set_ForeColorMatrix(oMain1.Row, 6, GetCompareColor(0, CDbl(oMain1.Chg)))
+                                        oGridMain.ForeColorMatrix(oMain1.Row, 1) = GetCompareColor(0, CDbl(oMain1.Chg))
+                                        oGridMain.ForeColorMatrix(oMain1.Row, 6) = GetCompareColor(0, CDbl(oMain1.Chg))
                                     End If
                                 ElseIf oMsg.MsgType = "3X" Then
                                     bUpdateDataIn = True
                                     oMain1.Ceiling = (CDbl(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3X.Ceiling))).ToString(oMain1.FormatStringLast)
                                     oMain1.Floor = (CDbl(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3X.Floor))).ToString(oMain1.FormatStringLast)
-                                    oGridMain.set_ForeColorMatrix(oMain1.Row, 1, GetCompareColor(0, CDbl(oMain1.Chg)))
-                                    oGridMain.set_ForeColorMatrix(oMain1.Row, 6, GetCompareColor(0, CDbl(oMain1.Chg)))
+                                    oGridMain.ForeColorMatrix(oMain1.Row, 1) = GetCompareColor(0, CDbl(oMain1.Chg))
+                                    oGridMain.ForeColorMatrix(oMain1.Row, 6) = GetCompareColor(0, CDbl(oMain1.Chg))
                                 End If
                             End If
                         End If
@@ -206,12 +206,12 @@ Partial Public Class wcPortfolioTFEX
             For Each oMain As clsMain In oPages.ActivePage.ListOfMains.Mains
                 If oMain.Symbol = "" = False Then
                     If oMain.StatusOffSet = False Then
-                        oGridMain.set_BackColorMatrix(oMain.Row, 6, m_BgColor)
+                        oGridMain.BackColorMatrix(oMain.Row, 6) = m_BgColor
                     Else
-                        oGridMain.set_BackColorMatrix(oMain.Row, 6, m_HighLightColor)
+                        oGridMain.BackColorMatrix(oMain.Row, 6) = m_HighLightColor
                     End If
                 Else
-                    oGridMain.set_BackColorMatrix(oMain.Row, 6, m_BgColor)
+                    oGridMain.BackColorMatrix(oMain.Row, 6) = m_BgColor
                 End If
             Next
         Catch ex As Exception
@@ -225,7 +225,7 @@ Partial Public Class wcPortfolioTFEX
             ' Leaving an empty symbol row with Esc steps the selection back to the previous main
             ' before the editors are hidden.
             If rrow_ <> 0 Then
-                If oGridMain.get_TextMatrix(rrow_, 1) = "" Then
+                If oGridMain.TextMatrix(rrow_, 1) = "" Then
                     CheckStepAgian()
                 End If
             End If
@@ -280,10 +280,10 @@ Partial Public Class wcPortfolioTFEX
                 Dim fFont As Font = New Font(m_FontName, m_FontSize)
 
                 ComboBox_AutoComplete.Font = fFont
-                ComboBox_AutoComplete.Text = (oGridMain.get_TextMatrix(rrow_, 1))
+                ComboBox_AutoComplete.Text = (oGridMain.TextMatrix(rrow_, 1))
                 ComboBox_AutoComplete.Left = oGridMain.GetCellLeft(rrow_, 1)
                 ComboBox_AutoComplete.Top = oGridMain.GetCellTop(rrow_, 1)
-                ComboBox_AutoComplete.Width = oGridMain.get_ColumnWidth(1)
+                ComboBox_AutoComplete.Width = oGridMain.ColumnWidth(1)
                 ComboBox_AutoComplete.Visible = True
                 ComboBox_AutoComplete.Focus()
             End If
@@ -331,22 +331,22 @@ Partial Public Class wcPortfolioTFEX
             'clear grid support symbol main
             '************
             For r = 2 To oPages.ActivePage.ListOfMains.Mains.Count + 1
-                If (oGridMain.get_TextMatrix(r, 1) = "") = False Then
+                If (oGridMain.TextMatrix(r, 1) = "") = False Then
                     For c = 1 To 8
-                        oGridMain.set_TextMatrix(r, c, "")
-                        If oGridMain.get_BackColorMatrix(r, c) = m_HighLightColor Then
-                            oGridMain.set_BackColorMatrix(r, c, m_BgColor)
+                        oGridMain.TextMatrix(r, c) = ""
+                        If oGridMain.BackColorMatrix(r, c) = m_HighLightColor Then
+                            oGridMain.BackColorMatrix(r, c) = m_BgColor
                         End If
                     Next
                     bIsMouseWheel = False
                 Else
                     For c = 1 To 8
-                        oGridMain.set_TextMatrix(r, c, "")
-                        strText = oGridMain.get_TextMatrix(r, c)
+                        oGridMain.TextMatrix(r, c) = ""
+                        strText = oGridMain.TextMatrix(r, c)
                         ' On rows without a symbol, highlight and flash backgrounds are also
                         ' returned to m_BgColor.
-                        If strText = "" OrElse oGridMain.get_BackColorMatrix(r, c) = m_HighLightColor OrElse oGridMain.get_BackColorMatrix(r, c) = m_FlashColor Then
-                            oGridMain.set_BackColorMatrix(r, c, m_BgColor)
+                        If strText = "" OrElse oGridMain.BackColorMatrix(r, c) = m_HighLightColor OrElse oGridMain.BackColorMatrix(r, c) = m_FlashColor Then
+                            oGridMain.BackColorMatrix(r, c) = m_BgColor
                         End If
                     Next
                 End If
@@ -354,9 +354,9 @@ Partial Public Class wcPortfolioTFEX
             '************
             'clear grid offset symbol
             For r = 2 To oPages.ActivePage.ListOfOffSets.OffSet.Count + 1
-                If (oGridOffSet.get_TextMatrix(r, 1) = "") = False Then
+                If (oGridOffSet.TextMatrix(r, 1) = "") = False Then
                     For c = 1 To 8
-                        oGridOffSet.set_TextMatrix(r, c, "")
+                        oGridOffSet.TextMatrix(r, c) = ""
                     Next
                     bIsMouseWheel = False
                 End If
@@ -364,15 +364,15 @@ Partial Public Class wcPortfolioTFEX
             'clear avg
             '************
             For r = 3 To oGridAvgCost.Rows - 1
-                If (oGridAvgCost.get_TextMatrix(r, 1) = "") = False Then
+                If (oGridAvgCost.TextMatrix(r, 1) = "") = False Then
                     For c = 1 To 8
-                        oGridAvgCost.set_TextMatrix(r, c, "")
+                        oGridAvgCost.TextMatrix(r, c) = ""
                     Next
                     bIsMouseWheel = False
                 End If
             Next
-            oGridAvgCost.set_TextMatrix(oGridAvgCost.Rows, 6, "")
-            oGridAvgCost.set_TextMatrix(oGridAvgCost.Rows, 7, "")
+            oGridAvgCost.TextMatrix(oGridAvgCost.Rows, 6) = ""
+            oGridAvgCost.TextMatrix(oGridAvgCost.Rows, 7) = ""
             '****************
             ' Add new version 3 (12 apr 2011 )
             oPages.ActivePage.CashBalance = m_CashBalance
@@ -409,7 +409,7 @@ Partial Public Class wcPortfolioTFEX
             m_NETCash = oPages.ActivePage.NETCash
             '**************
             If m_CashBalance <> 0 Then
-                oGridHead.set_TextMatrix(2, 1, CDbl(oPages.ActivePage.CashBalance).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 1) = CDbl(oPages.ActivePage.CashBalance).ToString("#,##0.00")
                 RaiseEvent UpdateCashBalance(CDbl(oPages.ActivePage.CashBalance).ToString("#,##0.00"))
             End If
             ' The derived totals are recomputed only after the sums above are zeroed, so they
@@ -419,67 +419,67 @@ Partial Public Class wcPortfolioTFEX
             oPages.ActivePage.CalSumNetCM()
             'reset grid contract main
             If oPages.ActivePage.SumContractMain = 0 = True Then
-                oGridMain.set_TextMatrix(m_Row + 2, 5, "")
+                oGridMain.TextMatrix(m_Row + 2, 5) = ""
             Else
-                oGridMain.set_TextMatrix(m_Row + 2, 5, CDbl(oPages.ActivePage.SumContractMain).ToString("#,##0"))
+                oGridMain.TextMatrix(m_Row + 2, 5) = CDbl(oPages.ActivePage.SumContractMain).ToString("#,##0")
             End If
             'reset grid Net Main
             If oPages.ActivePage.SumNetMain = 0 Then
-                oGridMain.set_TextMatrix(m_Row + 2, 7, "")
+                oGridMain.TextMatrix(m_Row + 2, 7) = ""
             Else
-                oGridMain.set_TextMatrix(m_Row + 2, 7, CDbl(oPages.ActivePage.SumNetMain).ToString("#,##0.00"))
+                oGridMain.TextMatrix(m_Row + 2, 7) = CDbl(oPages.ActivePage.SumNetMain).ToString("#,##0.00")
             End If
             ''reset grid PL main
             If oPages.ActivePage.SumPLMain = 0 Then
-                oGridMain.set_TextMatrix(m_Row + 2, 8, "")
+                oGridMain.TextMatrix(m_Row + 2, 8) = ""
             Else
-                oGridMain.set_TextMatrix(m_Row + 2, 8, CDbl(oPages.ActivePage.SumPLMain).ToString("#,##0.00"))
+                oGridMain.TextMatrix(m_Row + 2, 8) = CDbl(oPages.ActivePage.SumPLMain).ToString("#,##0.00")
             End If
             ''reset NETCost
             If oPages.ActivePage.NETCost = 0 Then
-                oGridHead.set_TextMatrix(2, 2, "-")
+                oGridHead.TextMatrix(2, 2) = "-"
 
             Else
-                oGridHead.set_TextMatrix(2, 2, CDbl(oPages.ActivePage.NETCost).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 2) = CDbl(oPages.ActivePage.NETCost).ToString("#,##0.00")
             End If
             If oPages.ActivePage.NETPL = 0 Then
-                oGridHead.set_TextMatrix(2, 3, "-")
+                oGridHead.TextMatrix(2, 3) = "-"
             Else
-                oGridHead.set_TextMatrix(2, 3, CDbl(oPages.ActivePage.NETPL).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 3) = CDbl(oPages.ActivePage.NETPL).ToString("#,##0.00")
             End If
             If oPages.ActivePage.NETCash = 0 Then
-                oGridHead.set_TextMatrix(2, 4, "-")
+                oGridHead.TextMatrix(2, 4) = "-"
             Else
-                oGridHead.set_TextMatrix(2, 4, CDbl(oPages.ActivePage.NETCash).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 4) = CDbl(oPages.ActivePage.NETCash).ToString("#,##0.00")
             End If
             If oPages.ActivePage.NETIM = 0 Then
-                oGridHead.set_TextMatrix(2, 6, "-")
+                oGridHead.TextMatrix(2, 6) = "-"
             Else
-                oGridHead.set_TextMatrix(2, 6, CDbl(oPages.ActivePage.NETIM).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 6) = CDbl(oPages.ActivePage.NETIM).ToString("#,##0.00")
             End If
 
             If oPages.ActivePage.NETMM = 0 Then
-                oGridHead.set_TextMatrix(2, 7, "-")
+                oGridHead.TextMatrix(2, 7) = "-"
             Else
-                oGridHead.set_TextMatrix(2, 7, CDbl(oPages.ActivePage.NETMM).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 7) = CDbl(oPages.ActivePage.NETMM).ToString("#,##0.00")
             End If
 
             If oPages.ActivePage.NETCM = 0 Then
-                oGridHead.set_TextMatrix(2, 8, "-")
+                oGridHead.TextMatrix(2, 8) = "-"
             Else
-                oGridHead.set_TextMatrix(2, 8, CDbl(oPages.ActivePage.NETCM).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 8) = CDbl(oPages.ActivePage.NETCM).ToString("#,##0.00")
             End If
             'reset grid Net offset
             If oPages.ActivePage.SumNetOffSet = 0 Then
-                oGridOffSet.set_TextMatrix(m_Row + 2, 7, "")
+                oGridOffSet.TextMatrix(m_Row + 2, 7) = ""
             Else
-                oGridOffSet.set_TextMatrix(m_Row + 2, 7, CDbl(oPages.ActivePage.SumNetOffSet).ToString("#,##0.00"))
+                oGridOffSet.TextMatrix(m_Row + 2, 7) = CDbl(oPages.ActivePage.SumNetOffSet).ToString("#,##0.00")
             End If
             ''reset grid PL offset
             If oPages.ActivePage.SumPLOffSet = 0 Then
-                oGridOffSet.set_TextMatrix(m_Row + 2, 8, "")
+                oGridOffSet.TextMatrix(m_Row + 2, 8) = ""
             Else
-                oGridOffSet.set_TextMatrix(m_Row + 2, 8, CDbl(oPages.ActivePage.SumPLOffSet).ToString("#,##0.00"))
+                oGridOffSet.TextMatrix(m_Row + 2, 8) = CDbl(oPages.ActivePage.SumPLOffSet).ToString("#,##0.00")
             End If
             SetFormatString()
             PictureBox1.Refresh()
@@ -556,8 +556,8 @@ Partial Public Class wcPortfolioTFEX
                 rrow1 = 0
 
                 '**************** Show Buy Sell Order Form ****************
-                If oGridMain IsNot Nothing AndAlso oGridMain.get_TextMatrix(rrow1, 1) = "Enter" = False Then
-                    RaiseEvent OpenWith(oGridMain.get_TextMatrix(rrow1, 1))
+                If oGridMain IsNot Nothing AndAlso oGridMain.TextMatrix(rrow1, 1) = "Enter" = False Then
+                    RaiseEvent OpenWith(oGridMain.TextMatrix(rrow1, 1))
                 End If
 
                 ccol1 = CLng(oGridMain.ColSel)
@@ -565,7 +565,7 @@ Partial Public Class wcPortfolioTFEX
 
                 '******************** Add Symbol to Sub Page when Double Click **************
                 If rrow1 > 1 AndAlso rrow1 < oGridMain.Rows AndAlso FlagGetWs = True Then
-                    symbol1 = oGridMain.get_TextMatrix(rrow1, 1)
+                    symbol1 = oGridMain.TextMatrix(rrow1, 1)
                     If symbol1 <> "" Then
                         RaiseEvent DoubleClickColumn(symbol1, CStr(rrow1), CStr(ccol1))
                     End If

@@ -22,7 +22,7 @@ Partial Public Class wcPortfolioTFEX
     Public Delegate Sub UpdateVateEventHandler(ByVal ValueVate As String)
 #End Region
 
-    Private Sub ofrmSetting_SentCommission(ByVal newsetting As Libraries.Serialization.clsCommissionCollection, ByVal init As Double, ByVal mar As Double, ByVal cash As Double, ByVal vat As Double) Handles ofrmSetting.SentCommission
+    Private Sub ofrmSetting_SentCommission(ByVal newsetting As clsCommissionCollection, ByVal init As Double, ByVal mar As Double, ByVal cash As Double, ByVal vat As Double) Handles ofrmSetting.SentCommission
         Try
             oSetting = newsetting
             m_NETIM = init
