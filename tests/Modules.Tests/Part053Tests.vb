@@ -1,0 +1,64 @@
+Imports System.Globalization
+Imports TorneRel.Windows.Forms.RevenueAnalysis
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part053Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>The control set up as 069 RevenueAnalysis does: quarters, consolidated, AD years.</summary>
+    Private Function NewControl() As wcRevenueAnalysis
+        Dim oControl As New wcRevenueAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .bIsBuddhistDate = False, .MaxDataYear = 5}
+        oControl.oListOfSymbolSetMai.AddRange({"PTT", "KBANK"})
+        Host(oControl)
+        Return oControl
+    End Function
+
+    <Fact>
+    Public Sub ASymbolShowsItsRevenueByQuarterForEachYear()
+        Dim oControl As wcRevenueAnalysis = NewControl()
+        oControl.SymbolList = "PTT"
+        oControl.FromYear = CStr(Date.Today.Year - 2)
+        oControl.ToYear = CStr(Date.Today.Year)
+        oControl.TypeValue = DisplayValue.Cons
+        oControl.TypeCompare = CompareBy.Quarter
+        oControl.LoadControl()
+        Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(FieldOf(oControl, "oGridList"), TorneRel.Libraries.StockGridView.StockGridList)
+        Assert.True(PumpUntil(Function() oGrid.Rows >= 2 AndAlso oGrid.TextMatrix(2, 1) <> "" AndAlso oGrid.TextMatrix(2, 1) <> "No Data"))
+
+        ' The newest year comes first; each quarter is the data's revenue (million baht) in thousands.
+        Dim dictRevenue As New Dictionary(Of String, Double)
+        For Each arr As String() In SmartWS.DataStore.Rows("quarters.txt")
+            If arr(0) = "PTT" Then dictRevenue(arr(1) & "Q" & arr(2)) = Double.Parse(arr(5), CultureInfo.InvariantCulture) * 1000
+        Next
+        Dim strYear As String = oGrid.TextMatrix(2, 1)
+        For intQuarter As Integer = 1 To 4
+            Dim strKey As String = strYear & "Q" & intQuarter
+            Assert.Equal(If(dictRevenue.ContainsKey(strKey), CStr(dictRevenue(strKey)), "N/A"), oGrid.TextMatrix(2, intQuarter + 1))
+        Next
+        ' The chart holds the four quarters, one bar per year.
+        Dim oAxis As clsAxis = CType(FieldOf(oControl, "oAxis"), clsAxis)
+        Assert.Equal({"Q1", "Q2", "Q3", "Q4"}, oAxis.ListGroup.Select(Function(o) o.Name).ToArray())
+        Assert.Equal(oGrid.Rows - 1, oAxis.ListGroup(0).ListSeries.Count)
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub ASymbolOutsideTheListIsIgnored()
+        Dim oControl As wcRevenueAnalysis = NewControl()
+        oControl.LoadControl()
+        Dim bAsked As Boolean = False
+        AddHandler oControl.StartGetWs, Sub(s, t) bAsked = True
+        oControl.SymbolList = "NOSUCH"
+        PumpUntil(Function() False, 500)
+        Assert.False(bAsked)
+        Assert.Equal("", oControl.SymbolList)
+        oControl.FindForm().Close()
+    End Sub
+
+End Class
