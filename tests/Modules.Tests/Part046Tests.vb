@@ -1,0 +1,58 @@
+Imports TorneRel.Windows.Forms.PortfolioTFEX
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part046Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>The control set up as 069 PortfolioTFEX does: one page of five rows, positions loaded, then LoadControl.</summary>
+    Private Function NewControl(ByVal strSymbols As String, ByVal strLs As String, ByVal strPrices As String, ByVal strContracts As String) As wcPortfolioTFEX
+        Dim oControl As New wcPortfolioTFEX With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .User = "USER",
+            .strConfigPath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName}
+        Host(oControl)
+        oControl.InnitialPages(1, 5)
+        oControl.LoadPortTFEX(strSymbols, strLs, "2026-12-01;2026-12-01", strPrices, strContracts, ";", ";", 0)
+        oControl.LoadControl()
+        Return oControl
+    End Function
+
+    <Fact>
+    Public Sub PositionsAreValuedAtTheServersPricesWithTheDefaultMargins()
+        Dim oControl As wcPortfolioTFEX = NewControl("S50Z26;PTTZ26", "L;S", "850;35", "2;5")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> "" AndAlso oGrid.TextMatrix(3, 6) <> ""))
+
+        ' Each row: the last price is the series' settlement in the data; P/L is the move times
+        ' contracts and multiplier, less commission of the 1-10 tier with VAT.
+        Dim arrVat As String() = SmartWS.DataStore.Rows("tfex_commission.txt").Find(Function(a) a(0) = "V")
+        Dim dblCommission As Double = CDbl(SmartWS.DataStore.Rows("tfex_commission.txt").Find(Function(a) a(0) = "T" AndAlso a(1) = "1")(3)) * (1 + CDbl(arrVat(1)) / 100)
+        For Each arrCase As Object() In {New Object() {2, "S50Z26", 1, 850.0, 2}, New Object() {3, "PTTZ26", -1, 35.0, 5}}
+            Dim arrSeries As String() = SmartWS.DataStore.Rows("tfex_series.txt").Find(Function(a) a(0) = CStr(arrCase(1)))
+            Dim dblLast As Double = Double.Parse(arrSeries(5), Globalization.CultureInfo.InvariantCulture)
+            Dim dblPL As Double = (dblLast - CDbl(arrCase(3))) * CInt(arrCase(2)) * CInt(arrCase(4)) * CDbl(arrSeries(4)) - CInt(arrCase(4)) * dblCommission
+            Assert.Equal(dblLast, CDbl(oGrid.TextMatrix(CInt(arrCase(0)), 6)))
+            Assert.Equal(Math.Round(dblPL, 2), CDbl(oGrid.TextMatrix(CInt(arrCase(0)), 8)))
+        Next
+        ' The initial margin of the defaults, for all seven contracts.
+        Assert.Equal(CDbl(arrVat(2)) * 7, CDbl(CType(FieldOf(oControl, "oGridHead"), clsGridList.clsGridList).TextMatrix(2, 6)))
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnUnknownSeriesIsLeftUnpricedAndTheOthersArePriced()
+        Dim oControl As wcPortfolioTFEX = NewControl("NOSUCH;S50Z26", "L;L", "850;850", "1;1")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(3, 6) <> ""))
+        Assert.Equal("NOSUCH", oGrid.TextMatrix(2, 1))
+        ' The unknown row keeps no price; the row after it is still priced.
+        Assert.Equal("0.00", oGrid.TextMatrix(2, 6))
+        Assert.Equal(862.3, CDbl(oGrid.TextMatrix(3, 6)))
+        oControl.FindForm().Close()
+    End Sub
+
+End Class
