@@ -1078,11 +1078,12 @@ NoMatchValue:
 
     ''' <summary>
     ''' Both values are rounded to two decimals before comparing, so differences under half a
-    ''' hundredth show as no change. For example, 950.004 and 950.001 both become 950.00.
+    ''' hundredth show as no change. For example, 950.004 and 950.001 both become 950.00. They are
+    ''' formatted as numbers: Mono's Format returns the style itself for a String.
     ''' </summary>
     Public Function GetCompareColor(ByVal CompareValue As String, ByVal InputValue As String) As Drawing.Color
-        CompareValue = Format(ChkVal(CompareValue), "#,##0.00")
-        InputValue = Format(ChkVal(InputValue), "#,##0.00")
+        CompareValue = Format(CDbl(ChkVal(CompareValue)), "#,##0.00")
+        InputValue = Format(CDbl(ChkVal(InputValue)), "#,##0.00")
         If CDbl(InputValue) > CDbl(CompareValue) Then
             Return m_UpColor
         ElseIf CDbl(InputValue) < CDbl(CompareValue) Then
