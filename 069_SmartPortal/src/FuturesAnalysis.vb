@@ -1111,3 +1111,11 @@ Public Class FuturesAnalysis
 #End Region
 
 End Class
+
+''' <summary>
+''' Queue interval (milliseconds) of this window's broadcast data, the 1 that most windows pass
+''' to UseQueue.
+''' </summary>
+Public Enum DataQueue
+    eDataQueue = 1
+End Enum

@@ -485,6 +485,8 @@ Public Enum FeatureType
     ''' after the 1000 range.
     ''' </summary>
     FundWsToken = 10002
+    ' Name used by BetaViewBySector for the chart window it opens
+    TEXT_SINGLE_CHART_LIST = Graph
 End Enum
 
 ''' <summary>
