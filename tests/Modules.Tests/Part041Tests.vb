@@ -53,6 +53,22 @@ Public Class Part041Tests
     End Sub
 
     <Fact>
+    Public Sub ATradeTickUpdatesLastBasisAndVolumeChange()
+        Dim oControl As wcFuturesAnalysis = NewControl("S50Z26")
+        Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = oControl.oGridlist
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(1, idx.DaysDelivery) <> ""))
+        Dim arrSet50 As Double() = SmartWS.DailyHistory.IndexValues(SmartWS.DailyHistory.IndexRow("X", "SET", "SET50"))
+        Dim arrTerms As String() = SmartWS.DataStore.Rows("futures.txt").Find(Function(a) a(0) = "S50Z26")
+
+        ' A 3S line as the real-time port sends it: last 870.0, 18600 contracts today, then ceiling and floor.
+        oControl.DataIn("3S,S50Z26;10:15:00;862.0;871.0;861.5;870.0;10;1740000;18600;3236400000;7.7;B;9800;8800;0;0;866.2;1120.99;603.61")
+        Assert.Equal(870.0, CDbl(oGrid.TextMatrix(1, idx.Last)))
+        Assert.InRange(CDbl(oGrid.TextMatrix(1, idx.Basis)) - (870.0 - arrSet50(arrSet50.Length - 1)), -0.05, 0.05)
+        Assert.Equal(18600 - CDbl(arrTerms(5)), CDbl(oGrid.TextMatrix(1, idx.VolChg)))
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownSeriesInTheListLeavesItsRowEmpty()
         Dim oControl As wcFuturesAnalysis = NewControl("NOSUCH;S50Z26")
         Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = oControl.oGridlist
