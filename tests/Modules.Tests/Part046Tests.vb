@@ -48,12 +48,12 @@ Public Class Part046Tests
         Dim oControl As wcPortfolioTFEX = NewControl("S50Z26", "L", "850", "2")
         Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
         Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> ""))
-        Dim dblCommission As Double = 2 * 450 * 1.07
+        Dim dblCommission As Double = 2 * CDbl(SmartWS.DataStore.Rows("tfex_commission.txt").Find(Function(a) a(0) = "T" AndAlso a(1) = "1")(3)) * (1 + CDbl(SmartWS.DataStore.Rows("tfex_commission.txt").Find(Function(a) a(0) = "V")(1)) / 100)
 
         ' A 3S line as the real-time port sends it: last 870.0, change 7.7, then ceiling and floor.
         oControl.DataIn("3S,S50Z26;10:15:00;862.0;871.0;861.5;870.0;10;1740000;18600;3236400000;7.7;B;9800;8800;0;0;866.2;1120.99;603.61")
         Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) = "870.0"))
-        Assert.Equal(Math.Round((870.0 - 850) * 2 * 200 - dblCommission, 2), CDbl(oGrid.TextMatrix(2, 8)))
+        Assert.Equal(Math.Round((870.0 - 850) * 2 * CDbl(SmartWS.DataStore.Rows("tfex_series.txt").Find(Function(a) a(0) = "S50Z26")(4)) - dblCommission, 2), CDbl(oGrid.TextMatrix(2, 8)))
         oControl.FindForm().Close()
     End Sub
 
