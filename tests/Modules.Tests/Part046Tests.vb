@@ -58,6 +58,25 @@ Public Class Part046Tests
     End Sub
 
     <Fact>
+    Public Sub TheSettingsFormSendsANewCashBalanceBackToThePortfolio()
+        Dim oControl As wcPortfolioTFEX = NewControl("S50Z26", "L", "850", "2")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> ""))
+        Dim strCash As String = Nothing
+        AddHandler oControl.UpdateCashBalance, Sub(v) strCash = v
+
+        oControl.ShowFormSetting()
+        Dim oForm As frmSetting = CType(FieldOf(oControl, "ofrmSetting"), frmSetting)
+        Assert.True(PumpUntil(Function() oForm.Visible))
+        CType(FieldOf(oForm, "txtCashBalance"), TextBox).Text = "750000"
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(FieldOf(oForm, "btnOk"), {EventArgs.Empty})
+        Assert.True(PumpUntil(Function() strCash IsNot Nothing))
+        Assert.Equal(750000.0, CDbl(strCash))
+        Assert.Equal(750000.0, CDbl(CType(FieldOf(oControl, "oGridHead"), clsGridList.clsGridList).TextMatrix(2, 1)))
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownSeriesIsLeftUnpricedAndTheOthersArePriced()
         Dim oControl As wcPortfolioTFEX = NewControl("NOSUCH;S50Z26", "L;L", "850;850", "1;1")
         Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
