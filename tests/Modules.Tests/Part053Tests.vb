@@ -49,6 +49,29 @@ Public Class Part053Tests
     End Sub
 
     <Fact>
+    Public Sub ByYearEachYearIsOneBarOfItsQuartersSum()
+        Dim oControl As wcRevenueAnalysis = NewControl()
+        oControl.SymbolList = "PTT"
+        oControl.FromYear = CStr(Date.Today.Year - 2)
+        oControl.ToYear = CStr(Date.Today.Year)
+        oControl.TypeCompare = CompareBy.Year
+        oControl.LoadControl()
+        Dim oAxis As clsAxis = CType(FieldOf(oControl, "oAxis"), clsAxis)
+        Assert.True(PumpUntil(Function() oAxis.ListGroup.Count > 0))
+
+        ' One group a year of the data in the range, oldest first, worth the year's revenue in thousands.
+        Dim dictYears As New SortedDictionary(Of String, Double)
+        For Each arr As String() In SmartWS.DataStore.Rows("quarters.txt")
+            If arr(0) = "PTT" AndAlso CInt(arr(1)) >= Date.Today.Year - 2 Then
+                dictYears(arr(1)) = If(dictYears.ContainsKey(arr(1)), dictYears(arr(1)), 0) + Double.Parse(arr(5), CultureInfo.InvariantCulture) * 1000
+            End If
+        Next
+        Assert.Equal(dictYears.Keys.ToArray(), oAxis.ListGroup.Select(Function(o) o.Name).ToArray())
+        Assert.Equal(dictYears.Values.Select(Function(d) CSng(d)).ToArray(), oAxis.ListGroup.Select(Function(o) o(DisplayValue.Cons)).ToArray())
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub ASymbolOutsideTheListIsIgnored()
         Dim oControl As wcRevenueAnalysis = NewControl()
         oControl.LoadControl()
