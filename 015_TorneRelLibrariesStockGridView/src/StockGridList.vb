@@ -1504,12 +1504,13 @@ Partial Public Class StockGridList
         IsNumber
         IsDate
         ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis and 051 ProbabilityAnalysis
+        ' (None and TCSNone give no type: InitialEditColumn keeps the column's own)
         [String] = IsString
         DOUBLE2 = IsNumber
-        None = IsString
+        None = -1
         Number = IsNumber
         TCSNoCase = IsString
-        TCSNone = IsString
+        TCSNone = -1
     End Enum
 
     ''' <summary>
