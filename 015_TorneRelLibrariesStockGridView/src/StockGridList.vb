@@ -1516,6 +1516,13 @@ Partial Public Class StockGridList
         ' 055 ScanTopFundamental
         Normal = IsString
         NumberColumn = IsNumber
+        ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis and 051 ProbabilityAnalysis
+        ' (None and TCSNone give no type: InitialEditColumn keeps the column's own)
+        [String] = IsString
+        DOUBLE2 = IsNumber
+        None = -1
+        TCSNoCase = IsString
+        TCSNone = -1
     End Enum
 
     ''' <summary>
@@ -2224,6 +2231,13 @@ Partial Public Class StockGridList
         taLeft = Left
         taCenterBottom = Center
         taRightBottom = Right
+        ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis, 051 ProbabilityAnalysis and 053 RevenueAnalysis
+        Middle = Center
+        alLeft = Left
+        alCenter = Center
+        alRight = Right
+        TextAlignCenter = Center
+        TextAlignRight = Right
     End Enum
     Public Enum TypeSort
         ASC
@@ -2237,6 +2251,7 @@ Partial Public Class StockGridList
         ' 055 ScanTopFundamental
         Increase = ASC
         Decrease = DESC
+        ' Name used by 037 BetaViewBySector
     End Enum
 
 

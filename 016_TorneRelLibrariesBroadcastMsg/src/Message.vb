@@ -561,6 +561,9 @@ Public Class Message
         CHG = Change
         PERCENT_CHG = PercentChange
         MARKET_TIME = IdxTime
+        ' Names used by 037 BetaViewBySector
+        [Symbol] = MarketID
+        [LastPrice] = Index
     End Enum
 
     ''' <summary>
@@ -681,6 +684,12 @@ Public Class Message
         ALTSRC = MarketID
         SECID = SectorNo
         LSTIDXVAL = Index
+        ' Names used by 009 BetaView and 041 FuturesAnalysis
+        [Market] = MarketID
+        [IndexCode] = SectorNo
+        [MarketDomain] = MarketID
+        [MarketRefCd] = SectorNo
+        [IndexValue] = Index
     End Enum
 
     ''' <summary>
@@ -824,6 +833,9 @@ Public Class Message
         Last = ExcPrice
         Chge = Change
         Previous = Prev
+        ' Names used by 009 BetaView, 037 BetaViewBySector and 041 FuturesAnalysis
+        [LastPrice] = ExcPrice
+        [IndexValue] = ExcPrice
     End Enum
 
     ''' <summary>
@@ -1514,6 +1526,9 @@ Public Class Message
         TradingSign = SettlePriceType
         CeilingPrice = Ceiling
         FloorPrice = Floor
+        ' Names used by 041 FuturesAnalysis
+        [MaxLimit] = Ceiling
+        [MinLimit] = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1585,6 +1600,9 @@ Public Class Message
         LowPrice = Low
         OpenIntVol = AccumVolume
         TradingValue = AccumValue
+        ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
+        [LastPrice] = Last
+        [AccSameMonVol] = AccumVolume
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1619,6 +1637,9 @@ Public Class Message
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
+        ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
+        [percentCeiling] = UpperpriceLimit
+        [percentFloor] = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

@@ -77,8 +77,7 @@ Partial Public Class clsGridList
                 Next
             End If
             Dim Height As Single = RowHeight
-            ' As in UpdateHeight, a row merge stops at the last row.
-            If Cells(vCell).MergeBottom Then Height = RowHeight * (Math.Min(Cells(vCell).RowMergeDistance, m_Rows - Row) + 1)
+            If Cells(vCell).MergeBottom Then Height = RowHeight * (Cells(vCell).RowMergeDistance + 1)
 
             Dim Rect As New Rectangle(CInt(X), CInt(Y), CInt(Width), CInt(Height))
             Cells(vCell).left = Rect.Left

@@ -16,7 +16,7 @@ Public Class Part062Tests
         Dim oControl As New wcTopRanking With {.URL = oFixture.ServiceUrl, .KeyAuth = "USER"}
         Dim bDone As Boolean
         AddHandler oControl.LoadComplete, Sub(s, t) bDone = True
-        Host(oControl)
+        HostUnshown(oControl)
         oControl.RankingType = eRanking
         oControl.SortType = eSort
         oControl.LoadControl()
