@@ -1,10 +1,10 @@
 Imports prjMostActiveByPeriod
 Imports Xunit
 
-' No server is needed; the collection keeps these tests from running beside the other window tests,
-' since two threads must not drive WinForms at once.
-<Collection("SmartWS")>
 Public Class Part020Tests
+    Implements IDisposable
+
+    Private oForm As Form
 
     ''' <summary>
     ''' An LE line as the real-time port sends it: the 38 SET_LE fields (price at 1, volume in board
@@ -22,10 +22,14 @@ Public Class Part020Tests
         Return "LE," & String.Join(";", f)
     End Function
 
-    ''' <summary>Created and loaded as 069 MostActiveByPeriod does for the value ranking.</summary>
-    Private Shared Function LoadMostActive() As wcMostActiveByPeriod
+    ''' <summary>
+    ''' Created and loaded as 069 MostActiveByPeriod does for the value ranking. The host form is
+    ''' closed after the test: the countdown timer Invokes on the control every second, which
+    ''' would block once no thread pumps its messages.
+    ''' </summary>
+    Private Function LoadMostActive() As wcMostActiveByPeriod
         Dim oControl As New wcMostActiveByPeriod With {.MostActiveType = MostActType.Value, .Rows = 5}
-        Host(oControl)
+        oForm = Host(oControl)
         oControl.PeriodValue1 = 1 : oControl.PeriodValue2 = 2 : oControl.PeriodValue3 = 3 : oControl.PeriodValue4 = 4
         oControl.LoadControl()
         Return oControl
@@ -56,6 +60,10 @@ Public Class Part020Tests
         Assert.Equal(1.0, oControl.PeriodValue1)
         Assert.Equal("1", tbSetTime1.Text)
         Assert.Equal("AOT", oControl.oListsOfGridList.oGrids(0).TextMatrix(2, 1))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oForm.Dispose()
     End Sub
 
 End Class
