@@ -14,7 +14,7 @@ Public Class Part001Tests
     ''' <summary>Created and loaded as 069 AccNvdrRanking does, with its default period list and
     ''' the font RefreshProperties gives it.</summary>
     Private Function LoadRanking(ByVal strMode As String, ByVal strModeType As String, ByVal strStart As String, ByVal strEnd As String,
-                                 ByRef strDescription As String) As StockGridList
+                                 ByRef strDescription As String) As ucAccumulateNvdrRanking
         Dim oControl As New ucAccumulateNvdrRanking With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl, .FontName = "Tahoma", .FontSize = 9}
         Dim bDone As Boolean, strRemark As String = Nothing
         AddHandler oControl.LoadComplete, Sub(s, t) bDone = True
@@ -29,14 +29,14 @@ Public Class Part001Tests
         oControl.LoadControl()
         Assert.True(PumpUntil(Function() bDone AndAlso strRemark IsNot Nothing))
         strDescription = strRemark
-        Return oControl.oGridlist
+        Return oControl
     End Function
 
     <Fact>
     Public Sub RanksTheNetBuyingOfTheLastFiveDays()
         ' nvdr.txt, 2026-12-07 to 12-11: CPALL, PTT, SCC and DELTA were bought on balance.
         Dim strRemark As String = Nothing
-        Dim oGrid As StockGridList = LoadRanking("1", "1", "", "", strRemark)
+        Dim oGrid As StockGridList = LoadRanking("1", "1", "", "", strRemark).oGridlist
         Assert.Equal(5, oGrid.Rows)
         Assert.Equal({"CPALL", "PTT", "SCC", "DELTA"}, {oGrid.TextMatrix(2, 2), oGrid.TextMatrix(3, 2), oGrid.TextMatrix(4, 2), oGrid.TextMatrix(5, 2)})
         Assert.Equal("1", oGrid.TextMatrix(2, 1))
@@ -48,9 +48,20 @@ Public Class Part001Tests
     End Sub
 
     <Fact>
+    Public Sub ALiveTradeUpdatesTheLastPriceOfARankedStock()
+        Dim strRemark As String = Nothing
+        Dim oControl As ucAccumulateNvdrRanking = LoadRanking("1", "1", "", "", strRemark)
+        Dim oGrid As StockGridList = oControl.oGridlist
+        oControl.DataIn(LeLine("PTT", 34.75, 500, 34.25))
+        oControl.DataIn(LeLine("BE8", 12.5, 100, 12.3))
+        Assert.Equal(34.75, CDbl(oGrid.TextMatrix(3, 3)))
+        Assert.Equal(5, oGrid.Rows)
+    End Sub
+
+    <Fact>
     Public Sub AStartDateAfterTheEndDateListsNothing()
         Dim strRemark As String = Nothing
-        Dim oGrid As StockGridList = LoadRanking("2", "2", "2026-12-09", "2026-12-01", strRemark)
+        Dim oGrid As StockGridList = LoadRanking("2", "2", "2026-12-09", "2026-12-01", strRemark).oGridlist
         Assert.Equal(1, oGrid.Rows)
         Assert.Equal("", strRemark)
     End Sub
