@@ -12,7 +12,8 @@ Public Class Part002Tests
     End Sub
 
     ''' <summary>Created and loaded as 069 frmComparativeRelativeStrength does.</summary>
-    Private Function LoadRanking(ByVal strMarkets As String, ByVal intSort As Integer, ByRef oControl As ucComparativeRelativeStrength) As StockGridList
+    Private Function LoadRanking(ByVal strMarkets As String, ByVal intSort As Integer, ByRef oControl As ucComparativeRelativeStrength,
+                                 Optional ByVal bRealtime As Boolean = False) As StockGridList
         oControl = New ucComparativeRelativeStrength With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .RowRanking = 5}
         Dim bDone As Boolean
         AddHandler oControl.Disableloading, Sub() bDone = True
@@ -20,6 +21,7 @@ Public Class Part002Tests
         oControl.PeriodTime = "30;90"
         oControl.MarketType = strMarkets
         oControl.comboBoxSortReturn.SelectedIndex = intSort
+        oControl.PermissionRealtime = bRealtime
         oControl.LoadControl()
         Assert.True(PumpUntil(Function() bDone))
         Return oControl.oGridList
@@ -36,6 +38,17 @@ Public Class Part002Tests
         Assert.Equal("19,779.40", oGrid.TextMatrix(3, 6))
         Assert.Equal("14/11/2026", oGrid.TextMatrix(3, 7))
         Assert.Equal("-11.93(-2.19%)", CType(FieldOf(oControl, "Value"), Label).Text)
+    End Sub
+
+    <Fact>
+    Public Sub ALiveTradeMovesAStockAboveTheIndex()
+        ' CPALL at 62.00 against 60.10 thirty days ago is +3.16%, now above the index's -2.19%.
+        Dim oControl As ucComparativeRelativeStrength = Nothing
+        Dim oGrid As StockGridList = LoadRanking("SET50", 0, oControl, True)
+        oControl.DataIn(LeLine("CPALL", 62, 10, 58.75))
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(5, 2) = "CPALL", 5000))
+        Assert.Equal({"PTT", "AOT", "CPALL", "KBANK"}, {oGrid.TextMatrix(3, 2), oGrid.TextMatrix(4, 2), oGrid.TextMatrix(5, 2), oGrid.TextMatrix(6, 2)})
+        Assert.Equal("3.16", oGrid.TextMatrix(5, 3))
     End Sub
 
     <Fact>
