@@ -45,6 +45,15 @@ Public Class Part019Tests
     End Sub
 
     <Fact>
+    Public Sub ALiveTradeBringsANewGainerToTheTop()
+        ' CPALL at 60.00 against 58.75 is +2.13%, ahead of SCC's +1.01%.
+        Dim oControl As wcRanking = LoadGainers()
+        oControl.DataIn(LeLine("CPALL", 60, 10, 58.75))
+        Assert.True(PumpUntil(Function() oControl.oGridList.TextMatrix(2, 1) = "CPALL", 5000))
+        Assert.Equal({"CPALL", "SCC", "DELTA", "ADVANC"}, Symbols(oControl, 4))
+    End Sub
+
+    <Fact>
     Public Sub NextOnTheLatestDayAsksForNothing()
         Dim oControl As wcRanking = LoadGainers()
         Dim iCount As Integer
