@@ -15,11 +15,12 @@ Public Class Part019Tests
     End Function
 
     ''' <summary>
-    ''' Created as 069 Ranking does for the SET gainers, with historical days allowed, and loaded
+    ''' Created as 069 Ranking does for a ranking (the SET gainers by default), with historical days
+    ''' allowed, and loaded
     ''' until the first ranking and the list of past days have come.
     ''' </summary>
-    Private Function LoadGainers() As wcRanking
-        Dim oControl As New wcRanking With {.Type = wcRanking.enumRankingType.MainboardGainer, .KeyAuth = "USER", .URL = oFixture.ServiceUrl, .AllowGetHistorical = True}
+    Private Function LoadGainers(Optional ByVal eType As wcRanking.enumRankingType = wcRanking.enumRankingType.MainboardGainer) As wcRanking
+        Dim oControl As New wcRanking With {.Type = eType, .KeyAuth = "USER", .URL = oFixture.ServiceUrl, .AllowGetHistorical = True}
         Dim iCount As Integer
         AddHandler oControl.LoadComplete, Sub(s, t) iCount += 1
         Host(oControl)
@@ -51,6 +52,15 @@ Public Class Part019Tests
         oControl.DataIn(LeLine("CPALL", 60, 10, 58.75))
         Assert.True(PumpUntil(Function() oControl.oGridList.TextMatrix(2, 1) = "CPALL", 5000))
         Assert.Equal({"CPALL", "SCC", "DELTA", "ADVANC"}, Symbols(oControl, 4))
+    End Sub
+
+    <Fact>
+    Public Sub ListsTheProjectedOpenGainers()
+        ' The first trades of trades.txt against the Prev closes of symbols.txt: DELTA +0.78%,
+        ' PTT +0.73%, ADVANC +0.43%, AOT +0.41%, KBANK +0.34%; CPALL and SCC open lower.
+        Dim oControl As wcRanking = LoadGainers(wcRanking.enumRankingType.ProjectOpenGainer)
+        Assert.Equal({"DELTA", "PTT", "ADVANC", "AOT", "KBANK", ""}, Symbols(oControl, 6))
+        Assert.Equal("97.00", oControl.oGridList.TextMatrix(2, 2))
     End Sub
 
     <Fact>
