@@ -16,8 +16,7 @@ Public Class Part019Tests
 
     ''' <summary>
     ''' Created as 069 Ranking does for a ranking (the SET gainers by default), with historical days
-    ''' allowed, and loaded
-    ''' until the first ranking and the list of past days have come.
+    ''' allowed, and loaded until the first ranking and the list of past days have come.
     ''' </summary>
     Private Function LoadGainers(Optional ByVal eType As wcRanking.enumRankingType = wcRanking.enumRankingType.MainboardGainer) As wcRanking
         Dim oControl As New wcRanking With {.Type = eType, .KeyAuth = "USER", .URL = oFixture.ServiceUrl, .AllowGetHistorical = True}
