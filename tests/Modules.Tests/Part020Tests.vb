@@ -4,16 +4,16 @@ Imports Xunit
 Public Class Part020Tests
     Implements IDisposable
 
-    Private oForm As Form
+    Private oControl As wcMostActiveByPeriod
 
     ''' <summary>
-    ''' Created and loaded as 069 MostActiveByPeriod does for the value ranking. The host form is
-    ''' closed after the test: the countdown timer Invokes on the control every second, which
-    ''' would block once no thread pumps its messages.
+    ''' Created and loaded as 069 MostActiveByPeriod does for the value ranking. The control is
+    ''' disposed after the test: its countdown timer Invokes on it every second, which would block
+    ''' once no thread pumps its messages.
     ''' </summary>
     Private Function LoadMostActive() As wcMostActiveByPeriod
-        Dim oControl As New wcMostActiveByPeriod With {.MostActiveType = MostActType.Value, .Rows = 5}
-        oForm = Host(oControl)
+        oControl = New wcMostActiveByPeriod With {.MostActiveType = MostActType.Value, .Rows = 5}
+        Host(oControl)
         oControl.PeriodValue1 = 1 : oControl.PeriodValue2 = 2 : oControl.PeriodValue3 = 3 : oControl.PeriodValue4 = 4
         oControl.LoadControl()
         Return oControl
@@ -47,7 +47,7 @@ Public Class Part020Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        oForm.Dispose()
+        oControl.Dispose()
     End Sub
 
 End Class
