@@ -1,30 +1,18 @@
 Imports prjMostActiveByPeriod
 Imports Xunit
 
-' No server is needed; the collection keeps these tests from running beside the other window tests,
-' since two threads must not drive WinForms at once.
-<Collection("SmartWS")>
 Public Class Part020Tests
+    Implements IDisposable
+
+    Private oControl As wcMostActiveByPeriod
 
     ''' <summary>
-    ''' An LE line as the real-time port sends it: the 38 SET_LE fields (price at 1, volume in board
-    ''' lots at 5, previous close at 9, change at 10), then IPO, industry, board lot, instrument
-    ''' type, ceiling, floor and sector.
+    ''' Created and loaded as 069 MostActiveByPeriod does for the value ranking. The control is
+    ''' disposed after the test: its countdown timer Invokes on it every second, which would block
+    ''' once no thread pumps its messages.
     ''' </summary>
-    Private Shared Function LeLine(ByVal strSymbol As String, ByVal dblPrice As Double, ByVal intLots As Integer, ByVal dblPrev As Double) As String
-        Dim f(44) As String
-        For i As Integer = 0 To 44
-            f(i) = ""
-        Next
-        f(0) = strSymbol : f(1) = dblPrice.ToString("0.00") : f(5) = intLots.ToString()
-        f(9) = dblPrev.ToString("0.00") : f(10) = (dblPrice - dblPrev).ToString("0.00")
-        f(38) = "0" : f(40) = "100" : f(41) = "A" : f(42) = (dblPrev * 1.3).ToString("0.00") : f(43) = (dblPrev * 0.7).ToString("0.00")
-        Return "LE," & String.Join(";", f)
-    End Function
-
-    ''' <summary>Created and loaded as 069 MostActiveByPeriod does for the value ranking.</summary>
-    Private Shared Function LoadMostActive() As wcMostActiveByPeriod
-        Dim oControl As New wcMostActiveByPeriod With {.MostActiveType = MostActType.Value, .Rows = 5}
+    Private Function LoadMostActive() As wcMostActiveByPeriod
+        oControl = New wcMostActiveByPeriod With {.MostActiveType = MostActType.Value, .Rows = 5}
         Host(oControl)
         oControl.PeriodValue1 = 1 : oControl.PeriodValue2 = 2 : oControl.PeriodValue3 = 3 : oControl.PeriodValue4 = 4
         oControl.LoadControl()
@@ -56,6 +44,10 @@ Public Class Part020Tests
         Assert.Equal(1.0, oControl.PeriodValue1)
         Assert.Equal("1", tbSetTime1.Text)
         Assert.Equal("AOT", oControl.oListsOfGridList.oGrids(0).TextMatrix(2, 1))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        oControl.Dispose()
     End Sub
 
 End Class
