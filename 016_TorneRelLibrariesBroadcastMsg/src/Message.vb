@@ -1402,6 +1402,19 @@ Public Class Message
         [Price5]
         [Volume5]
         [TimeStamp]
+        ' Other names used by 023
+        [Offer_Bid_Side] = Side
+        [Time] = TimeStamp
+        [Bid_Volume1] = Volume1
+        [Bid_Volume2] = Volume2
+        [Bid_Volume3] = Volume3
+        [Bid_Volume4] = Volume4
+        [Bid_Volume5] = Volume5
+        [Bid_Price1] = Price1
+        [Bid_Price2] = Price2
+        [Bid_Price3] = Price3
+        [Bid_Price4] = Price4
+        [Bid_Price5] = Price5
     End Enum
     Enum TFEX_3S
         [Symbol]
@@ -1449,6 +1462,8 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Other names used by 023
+        [Series1_Status] = Status
     End Enum
 
     Enum TFEX_5P

@@ -535,7 +535,7 @@ Public Class wcCombinationSeries
             oGridList.BackColorMatrix(1, 1) = oHeaderBgColor
             oGridList.ForeColorMatrix(1, 1) = oFontHeaderColor
             oGridList.TextMatrix(1, 2) = "Enter"
-            oGridList.TextAlignMatrix(1, 2) = clsGridList.TextAlign.taLeftTop
+            oGridList.TextAlignMatrix(1, 2) = clsGridList.clsGridList.TextAlign.taLeftTop
             oGridList.ForeColorMatrix(1, 2) = oNoChgColor
 
             oGridList.TextMatrix(2, 1) = "Series1"
