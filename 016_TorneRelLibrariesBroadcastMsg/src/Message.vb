@@ -1372,6 +1372,12 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [UnderlyingSettlementPrice] = Settle
+        [UnderlyingSessionId] = SettlePriceType
+        [UnderlyingNearTermStrikePrice] = Ceiling
+        [UnderlyingNearTermStrikePrice1] = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1387,6 +1393,11 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [Price] = Price1
+        [Quantity] = Volume1
+        [Time] = Timestamp
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1434,6 +1445,11 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [LastPrice] = Last
+        [NetChange] = Change
+        [AccVolume] = AccumVolume
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1464,6 +1480,10 @@ Public Class Message
         [SendDate]
         ' Other names used by 023
         [Series1_Status] = Status
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [NearTermStrikePrice] = UpperpriceLimit
+        [NearTermStrikePrice1] = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

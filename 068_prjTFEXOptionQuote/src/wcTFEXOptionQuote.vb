@@ -2112,14 +2112,14 @@ Public Class wcTFEXOptionQuote
                     GridName.BackColorMatrix(RowId, i + 1) = m_StrickPriceBgColor
                     GridName.ForeColorMatrix(RowId, i + 1) = m_StrickPriceFontColor
                     GridName.FontBoldMatrix(RowId, i + 1) = True
-                    GridName.TextAlignMatrix(RowId, i + 1) = clsGridList.TextAlign.TextAlignCenter
+                    GridName.TextAlignMatrix(RowId, i + 1) = clsGridList.clsGridList.TextAlign.TextAlignCenter
                 Else
                     Select Case i
                         ' Indexes 0, 3, 6, 8, 11 and 14 are the volume columns 1, 4, 7, 9, 12 and
                         ' 15.
                         Case 0, 3, 6, 8, 11, 14
                             GridName.ForeColorMatrix(RowId, i + 1) = m_VolumnColor
-                            GridName.TextAlignMatrix(RowId, i + 1) = clsGridList.TextAlign.TextAlignRight
+                            GridName.TextAlignMatrix(RowId, i + 1) = clsGridList.clsGridList.TextAlign.TextAlignRight
 
                         Case Else
 
@@ -2164,7 +2164,7 @@ Public Class wcTFEXOptionQuote
 
                                 End If
                             End If
-                            GridName.TextAlignMatrix(RowId, i + 1) = clsGridList.TextAlign.TextAlignRight
+                            GridName.TextAlignMatrix(RowId, i + 1) = clsGridList.clsGridList.TextAlign.TextAlignRight
                     End Select
                 End If
 
