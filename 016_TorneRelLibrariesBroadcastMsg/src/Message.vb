@@ -725,6 +725,10 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Other names used by 024
+        [Symbol] = Share
+        [LastDealPrice] = ExcPrice
+        [PrevPrice] = Prev
     End Enum
 
     ''' <summary>
@@ -758,6 +762,9 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Other names used by 024
+        [Symbol] = Secnum
+        [StateCode] = OrderBookState
     End Enum
 
     ''' <summary>
@@ -841,6 +848,9 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Other names used by 024
+        [SC] = SystemControlCode
+        [mktstatus] = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -889,6 +899,29 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Other names used by 024
+        [Symbol] = Share
+        [TimeOfServer] = Timestamp
+        [Off1] = Price1
+        [OffVol1] = LotVol1
+        [Off2] = Price2
+        [OffVol2] = LotVol2
+        [Off3] = Price3
+        [OffVol3] = LotVol3
+        [Off4] = Price4
+        [OffVol4] = LotVol4
+        [Off5] = Price5
+        [OffVol5] = LotVol5
+        [Off6] = Price6
+        [OffVol6] = LotVol6
+        [Off7] = Price7
+        [OffVol7] = LotVol7
+        [Off8] = Price8
+        [OffVol8] = LotVol8
+        [Off9] = Price9
+        [OffVol9] = LotVol9
+        [Off10] = Price10
+        [OffVol10] = LotVol10
     End Enum
 
     ''' <summary>
@@ -922,6 +955,29 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Other names used by 024
+        [Symbol] = Share
+        [TimeOfServer] = Timestamp
+        [Bid1] = Price1
+        [BidVol1] = LotVol1
+        [Bid2] = Price2
+        [BidVol2] = LotVol2
+        [Bid3] = Price3
+        [BidVol3] = LotVol3
+        [Bid4] = Price4
+        [BidVol4] = LotVol4
+        [Bid5] = Price5
+        [BidVol5] = LotVol5
+        [Bid6] = Price6
+        [BidVol6] = LotVol6
+        [Bid7] = Price7
+        [BidVol7] = LotVol7
+        [Bid8] = Price8
+        [BidVol8] = LotVol8
+        [Bid9] = Price9
+        [BidVol9] = LotVol9
+        [Bid10] = Price10
+        [BidVol10] = LotVol10
     End Enum
 
     Enum SET_PD
@@ -1378,6 +1434,8 @@ Public Class Message
         [UnderlyingSessionId] = SettlePriceType
         [UnderlyingNearTermStrikePrice] = Ceiling
         [UnderlyingNearTermStrikePrice1] = Floor
+        ' Other names used by 024
+        [Reference] = PriorSettle
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1398,6 +1456,29 @@ Public Class Message
         [Price] = Price1
         [Quantity] = Volume1
         [Time] = Timestamp
+        ' Other names used by 024
+        [BidOff] = Side
+        [TimeOfServer] = Timestamp
+        [BidPri1] = Price1
+        [BidVol1] = Volume1
+        [OffPri1] = Price1
+        [OffVol1] = Volume1
+        [BidPri2] = Price2
+        [BidVol2] = Volume2
+        [OffPri2] = Price2
+        [OffVol2] = Volume2
+        [BidPri3] = Price3
+        [BidVol3] = Volume3
+        [OffPri3] = Price3
+        [OffVol3] = Volume3
+        [BidPri4] = Price4
+        [BidVol4] = Volume4
+        [OffPri4] = Price4
+        [OffVol4] = Volume4
+        [BidPri5] = Price5
+        [BidVol5] = Volume5
+        [OffPri5] = Price5
+        [OffVol5] = Volume5
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1484,6 +1565,9 @@ Public Class Message
         [UnderlyingSymbolSeries] = Symbol
         [NearTermStrikePrice] = UpperpriceLimit
         [NearTermStrikePrice1] = LowerpriceLimit
+        ' Other names used by 024
+        [Ceiling] = UpperpriceLimit
+        [Floor] = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

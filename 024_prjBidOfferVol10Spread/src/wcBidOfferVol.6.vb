@@ -1,7 +1,6 @@
 Imports System.Drawing
 Imports System.Threading
-Imports System.Windows.Forms
-Imports clsGridList
+Imports clsGridList.clsGridList
 Imports TorneRel.Libraries.BroadcastMsg
 Imports System.Timers
 

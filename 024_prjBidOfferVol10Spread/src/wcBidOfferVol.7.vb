@@ -258,7 +258,7 @@ Partial Public Class wcBidOfferVol
                     ' Row 7 is level 1, so this keeps levels up to Parameter. For example,
                     ' Parameter = 5 zero-fills rows 7 to 11 and blanks rows 12 onward.
                     If Parameter >= oRow - 6 Then
-                        oGridList.TextAlignMatrix(oRow, oCol) = clsGridList.TextAlign.Right
+                        oGridList.TextAlignMatrix(oRow, oCol) = clsGridList.clsGridList.TextAlign.Right
                         If oCol = 2 OrElse oCol = 3 Then
                             RefreshFontColor(oRow, oCol, m_NoChgColor)
                             RefreshTextMatrix(oRow, oCol, Format(0, strDecimal))
@@ -309,7 +309,7 @@ Partial Public Class wcBidOfferVol
             For oRow = 7 To oGridList.Rows
                 For oCol = 1 To 4
                     If Parameter >= oRow - 6 Then
-                        oGridList.TextAlignMatrix(oRow, oCol) = clsGridList.TextAlign.Right
+                        oGridList.TextAlignMatrix(oRow, oCol) = clsGridList.clsGridList.TextAlign.Right
                         If oCol = 2 OrElse oCol = 3 Then
                             RefreshFontColor(oRow, oCol, m_NoChgColor)
                             RefreshTextMatrix(oRow, oCol, Format(0, strDecimal))
