@@ -2190,6 +2190,8 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Other names used by 058
+        [MiddleLeft] = Left
     End Enum
     Public Enum TypeSort
         ASC

@@ -645,6 +645,14 @@ Public Class Message
         [High]
         [Low]
 
+        ' Other names used by 058
+        [IndexCode] = SectorNo
+        [IndexValue] = Index
+        [LastPrice] = Index
+        [PriceChg] = PercentChange
+        [SecType] = MarketID
+        [Status] = MarketID
+        [Symbol] = SectorNo
     End Enum
 
     ''' <summary>
@@ -729,6 +737,28 @@ Public Class Message
         [Symbol] = Share
         [LastDealPrice] = ExcPrice
         [PrevPrice] = Prev
+        ' Other names used by 058
+        [SymbolID] = Share
+        [last] = ExcPrice
+        [pricechange] = PChange
+        [Previous] = Prev
+        [Shortname] = Share
+        [LastPrice] = ExcPrice
+        [PercentChg] = PChange
+        [Time] = Timestamp
+        [PreviousClose] = Prev
+        [High] = Highest
+        [Low] = Lowest
+        [Volume] = AccVolume
+        [Value] = AccValue
+        [BuyVol] = AccBuyVol
+        [SellVol] = AccSellVol
+        [Open0] = OpenPrice0
+        [Open1] = OpenPrice1
+        [Open2] = OpenPrice2
+        [OpenVol0] = OpenVolume0
+        [OpenVol1] = OpenVolume1
+        [OpenVol2] = OpenVolume2
     End Enum
 
     ''' <summary>
@@ -765,6 +795,19 @@ Public Class Message
         ' Other names used by 024
         [Symbol] = Secnum
         [StateCode] = OrderBookState
+        ' Other names used by 058
+        [IpoFlag] = IPOPrice
+        [C_IE_Flag] = Suspension
+        [Caf_Cash_flag] = Notice
+        [Market] = Meeting
+        [OptionFlag] = Benefit
+        [C_Delta_Flag] = Split
+        [AltFlag] = HaltFlag
+        [FutureFlag] = Delist
+        [TradingPhase] = SysCtrlCode
+        [Match_Status] = OrderBookState
+        [C_Reset_line] = Ceiling
+        [F_Reset_Line] = Floor
     End Enum
 
     ''' <summary>
@@ -825,6 +868,8 @@ Public Class Message
         [Secnum]
         [AVGPrice]
         [Timestamp]
+        ' Other names used by 058
+        [Average] = AVGPrice
     End Enum
 
     ''' <summary>
@@ -838,6 +883,8 @@ Public Class Message
         [Price]
         [Board]
         [Timestamp]
+        ' Other names used by 058
+        [Side] = Board
     End Enum
 
     ''' <summary>
@@ -851,6 +898,8 @@ Public Class Message
         ' Other names used by 024
         [SC] = SystemControlCode
         [mktstatus] = SystemControlCode
+        ' Other names used by 058
+        [State] = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -922,6 +971,14 @@ Public Class Message
         [OffVol9] = LotVol9
         [Off10] = Price10
         [OffVol10] = LotVol10
+        ' Other names used by 058
+        [Shortname] = Share
+        [Time] = Timestamp
+        [Off_VOL1] = LotVol1
+        [Off_VOL2] = LotVol2
+        [Off_VOL3] = LotVol3
+        [Off_VOL4] = LotVol4
+        [Off_VOL5] = LotVol5
     End Enum
 
     ''' <summary>
@@ -978,6 +1035,14 @@ Public Class Message
         [BidVol9] = LotVol9
         [Bid10] = Price10
         [BidVol10] = LotVol10
+        ' Other names used by 058
+        [Shortname] = Share
+        [Time] = Timestamp
+        [Bid_VOL1] = LotVol1
+        [Bid_VOL2] = LotVol2
+        [Bid_VOL3] = LotVol3
+        [Bid_VOL4] = LotVol4
+        [Bid_VOL5] = LotVol5
     End Enum
 
     Enum SET_PD
@@ -987,6 +1052,9 @@ Public Class Message
         [Price]
         [Board]
         [LastUpdated]
+        ' Other names used by 058
+        [Side] = Board
+        [Volume] = Vol
     End Enum
 
     Enum SET_LO
@@ -1013,6 +1081,10 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Other names used by 058
+        [BasePrice] = Prev
+        [Time] = LastUpdated
+        [Vol] = POVol
     End Enum
 
 
@@ -1345,6 +1417,8 @@ Public Class Message
         [Price]
         [Volume]
         [Type]
+        ' Other names used by 058
+        [vol] = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1376,11 +1450,16 @@ Public Class Message
         [Timestamp]
         [Price]
         [Volume]
+        ' Other names used by 058
+        [vol] = Volume
     End Enum
     Enum TFEX_3H
         [Symbol]
         [Price]
         [Timestamp]
+        ' Other names used by 058
+        [PO] = Price
+        [Time] = Timestamp
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1436,6 +1515,10 @@ Public Class Message
         [UnderlyingNearTermStrikePrice1] = Floor
         ' Other names used by 024
         [Reference] = PriorSettle
+        ' Other names used by 058
+        [ChangeType] = SettlePriceType
+        [Last] = Settle
+        [OpenInt] = OpenInterest
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1479,6 +1562,13 @@ Public Class Message
         [BidVol5] = Volume5
         [OffPri5] = Price5
         [OffVol5] = Volume5
+        ' Other names used by 058
+        [OfferBid] = Side
+        [Vol1] = Volume1
+        [Vol2] = Volume2
+        [Vol3] = Volume3
+        [Vol4] = Volume4
+        [Vol5] = Volume5
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1531,6 +1621,12 @@ Public Class Message
         [LastPrice] = Last
         [NetChange] = Change
         [AccVolume] = AccumVolume
+        ' Other names used by 058
+        [AccVal] = AccumValue
+        [AccVol] = AccumVolume
+        [Chg] = Change
+        [Open] = OpenPrice
+        [Time] = Timestamp
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1638,6 +1734,11 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Other names used by 058
+        [Commodity] = Symbol
+        [LastPrice] = Trade
+        [PreviousClose] = Prev
+        [PriceChg] = PChg
     End Enum
 
     ''' <summary>

@@ -143,7 +143,6 @@ Partial Public Class wcThreeBBO
 
 #Region "Method Set Premium Status"
 
-    Private Delegate Sub SetPremiumOrderBookStateStyleHandler()
     Private Sub SetPremiumOrderBookStateStyle()
         Try
 
