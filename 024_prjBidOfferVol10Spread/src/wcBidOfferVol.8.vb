@@ -119,4 +119,6 @@ End Enum
 Public Enum enumBidOfferVolType
     BOVolSET = 0
     BOVolTFEX = 1
+    ' Other names used by 069 frmBidOfferVol10.vb
+    [enumSET] = BOVolSET
 End Enum

@@ -12,6 +12,9 @@ End Enum
 Public Enum enumBidOfferType
     BBOSet = 0
     BBOTfex = 1
+    ' Other names used by 069 BidOfferSET.vb, BidOfferTFEX.vb
+    [SET] = BBOSet
+    [TFEX] = BBOTfex
 End Enum
 Public Enum enumPOVolAccVol
     AccVol = 0

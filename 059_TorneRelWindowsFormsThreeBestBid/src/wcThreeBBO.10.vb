@@ -65,6 +65,9 @@ End Enum
 Public Enum enumBidOfferType As Integer
     BBOSet = 0
     BBOTfex = 1
+    ' Other names used by 069 frmBidOfferSet10.vb
+    [SET] = BBOSet
+    [FUT] = BBOTfex
 End Enum
 
 Public Enum enumPOVolAccVol As Integer

@@ -691,7 +691,7 @@ Public Class frmBidOfferSet10
         End If
     End Sub
 
-    Private Sub wcBidOfferSET10_ItemChange(ByVal Symbol As String, ByVal BidOfferType As TorneRel.Windows.Forms.ThreeBestBidOffer.enumBidOfferType) Handles wcBidOfferSET10.ItemChange
+    Private Sub wcBidOfferSET10_ItemChange(ByVal Symbol As String, ByVal BidOfferType As TorneRel.Windows.Forms.ThreeBestBidOffer10.enumBidOfferType) Handles wcBidOfferSET10.ItemChange
         ' The control's own BidOfferType is stored, not the argument, so LoadTemplate restores the
         ' type the control holds.
         Controller.SetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, Symbol)

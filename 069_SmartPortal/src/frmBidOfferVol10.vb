@@ -336,7 +336,7 @@ Public Class frmBidOfferVol10
         AssignParameter(Symbol)
     End Sub
 
-    Private Sub wcBidOfferVol10_ItemChange(ByVal Symbol As String, ByVal BidOfferVolType As prjBidOfferVol.enumBidOfferVolType) Handles wcBidOfferVol10.ItemChange
+    Private Sub wcBidOfferVol10_ItemChange(ByVal Symbol As String, ByVal BidOfferVolType As prjBidOfferVol10Spread.enumBidOfferVolType) Handles wcBidOfferVol10.ItemChange
         ' The type is read from the control itself, not from the event argument.
         Controller.SetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, Symbol)
         Controller.SetParameter(My.Resources.resModuleProperty.TEXT_BIDOFFERVOL_TYPE, wcBidOfferVol10.BidOfferVolType)
