@@ -143,7 +143,7 @@ Public Class RealtimeFeed
     End Function
 
     ''' <summary>A price moved onto the SET tick size of its band, down or up.</summary>
-    Private Shared Function ToTick(ByVal dblPrice As Double, ByVal bUp As Boolean) As Double
+    Friend Shared Function ToTick(ByVal dblPrice As Double, ByVal bUp As Boolean) As Double
         Dim dblTick As Double
         Select Case dblPrice
             Case Is < 2 : dblTick = 0.01
@@ -159,11 +159,11 @@ Public Class RealtimeFeed
         Return If(bUp, Math.Ceiling(dblSteps), Math.Floor(dblSteps)) * dblTick
     End Function
 
-    Private Shared Function Num(ByVal str As String) As Double
+    Friend Shared Function Num(ByVal str As String) As Double
         Return Double.Parse(str, CultureInfo.InvariantCulture)
     End Function
 
-    Private Shared Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
+    Friend Shared Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
         Return dbl.ToString(strFormat, CultureInfo.InvariantCulture)
     End Function
 

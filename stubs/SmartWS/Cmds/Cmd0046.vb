@@ -19,7 +19,7 @@ Public Class Cmd0046
         Return String.Join("|", lstRows)
     End Function
 
-    Private Function SessionStatus(ByVal strSchedule As String, ByVal dblMinutes As Double) As String
+    Public Shared Function SessionStatus(ByVal strSchedule As String, ByVal dblMinutes As Double) As String
         For Each arrSession As String() In DataStore.Rows("tfex_sessions.txt")
             ' schedule;from;to;status (from inclusive, to exclusive)
             If arrSession(0) = strSchedule AndAlso DataStore.Minutes(arrSession(1)) <= dblMinutes AndAlso dblMinutes < DataStore.Minutes(arrSession(2)) Then Return arrSession(3)

@@ -1,0 +1,66 @@
+' Stands in for: the vendor's order books and day statistics. The levels of a symbol's book are
+' worked out from its resting orders in data/orderbook.txt; the day's open, high, low, last and
+' volumes from its trades (data/trades.txt for SET, data/tfex_trades.txt for TFEX).
+Public Module OrderBook
+
+    Public Class Level
+        Public Price As Double
+        Public Volume As Double
+    End Class
+
+    Public Class DayStats
+        Public Open, High, Low, Last, Volume, Value, BuyVolume, SellVolume As Double
+        Public Deals As Integer
+        Public Time As String = ""
+    End Class
+
+    ''' <summary>
+    ''' The price levels of one side ("B" bids, "S" offers), orders at one price added up, best
+    ''' first; always intCount levels, the missing ones at price and volume 0.
+    ''' </summary>
+    Public Function Levels(ByVal strSymbol As String, ByVal strSide As String, ByVal intCount As Integer) As List(Of Level)
+        Dim lst As List(Of Level) = DataStore.Rows("orderbook.txt").
+            Where(Function(r) r(0) = strSymbol AndAlso r(1) = strSide).
+            GroupBy(Function(r) RealtimeFeed.Num(r(2))).
+            Select(Function(g) New Level With {.Price = g.Key, .Volume = g.Sum(Function(r) RealtimeFeed.Num(r(3)))}).ToList()
+        lst = If(strSide = "B", lst.OrderByDescending(Function(l) l.Price), lst.OrderBy(Function(l) l.Price)).Take(intCount).ToList()
+        While lst.Count < intCount
+            lst.Add(New Level())
+        End While
+        Return lst
+    End Function
+
+    ''' <summary>The day of a symbol from the trades file (trades.txt or tfex_trades.txt).</summary>
+    Public Function Day(ByVal strTradesFile As String, ByVal strSymbol As String) As DayStats
+        Dim d As New DayStats
+        For Each t As String() In DataStore.Rows(strTradesFile).Where(Function(r) r(1) = strSymbol).OrderBy(Function(r) DataStore.Minutes(r(0)))
+            Dim dblPrice As Double = RealtimeFeed.Num(t(2)), dblVolume As Double = RealtimeFeed.Num(t(3))
+            If d.Deals = 0 Then d.Open = dblPrice : d.High = dblPrice : d.Low = dblPrice
+            d.High = Math.Max(d.High, dblPrice)
+            d.Low = Math.Min(d.Low, dblPrice)
+            d.Last = dblPrice
+            d.Volume += dblVolume
+            d.Value += dblPrice * dblVolume
+            If t(4) = "B" Then d.BuyVolume += dblVolume Else d.SellVolume += dblVolume
+            d.Deals += 1
+            d.Time = t(0)
+        Next
+        Return d
+    End Function
+
+    ''' <summary>The row of a data file whose first field is strKey; Nothing when there is none.</summary>
+    Public Function Row(ByVal strFileName As String, ByVal strKey As String) As String()
+        Return DataStore.Rows(strFileName).FirstOrDefault(Function(r) r(0) = strKey)
+    End Function
+
+    ''' <summary>The session status of a TFEX class (tfex_classes.txt) at the server's time of day.</summary>
+    Public Function ClassStatus(ByVal strClassId As String) As String
+        Dim arrClass As String() = DataStore.Rows("tfex_classes.txt").First(Function(r) r(0) = "C" AndAlso r(1) = strClassId)
+        Return Cmd0046.SessionStatus(arrClass(2), Date.Now.TimeOfDay.TotalMinutes)
+    End Function
+
+    Public Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
+        Return RealtimeFeed.Fmt(dbl, strFormat)
+    End Function
+
+End Module
