@@ -6,7 +6,8 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' levels 1-3; [7]-[12] Off, OffVol of levels 1-3; [13] blank; [14] prev close; [15] ceiling;
 ' [16] floor; [17] company name (data/names.txt); [18] board lot; [19] last; [20]-[47] levels 4-10
 ' as Bid, BidVol, Off, OffVol; [48] order-book state (blank: none received); [49] False (the state
-' does not follow SC). Levels from data/orderbook.txt (shares), last from data/trades.txt.
+' does not follow SC). Levels from data/orderbook.txt, volumes in board lots (the control multiplies
+' them back), last from data/trades.txt.
 <Cmd("030")>
 Public Class Cmd030
     Implements ICmd
@@ -18,12 +19,13 @@ Public Class Cmd030
         Dim lstOffers As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "S", 10)
         Dim dblPrev As Double = RealtimeFeed.Num(arrSymbol(5))
         Dim arrName As String() = OrderBook.Row("names.txt", arrSymbol(0))
+        Dim dblLot As Double = RealtimeFeed.Num(arrSymbol(4))
 
         Dim lstFields As New List(Of String) From {New EncryptCharacter().Encode(arrSymbol(0))}
         For Each lst As List(Of OrderBook.Level) In {lstBids, lstOffers}
             For i As Integer = 0 To 2
                 lstFields.Add(OrderBook.Fmt(lst(i).Price))
-                lstFields.Add(OrderBook.Fmt(lst(i).Volume, "0"))
+                lstFields.Add(OrderBook.Fmt(lst(i).Volume / dblLot, "0"))
             Next
         Next
         lstFields.Add("")
@@ -34,7 +36,7 @@ Public Class Cmd030
         lstFields.Add(arrSymbol(4))
         lstFields.Add(OrderBook.Fmt(OrderBook.Day("trades.txt", arrSymbol(0)).Last))
         For i As Integer = 3 To 9
-            lstFields.AddRange({OrderBook.Fmt(lstBids(i).Price), OrderBook.Fmt(lstBids(i).Volume, "0"), OrderBook.Fmt(lstOffers(i).Price), OrderBook.Fmt(lstOffers(i).Volume, "0")})
+            lstFields.AddRange({OrderBook.Fmt(lstBids(i).Price), OrderBook.Fmt(lstBids(i).Volume / dblLot, "0"), OrderBook.Fmt(lstOffers(i).Price), OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")})
         Next
         lstFields.Add("")
         lstFields.Add("False")
