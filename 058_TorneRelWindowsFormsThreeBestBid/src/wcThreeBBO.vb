@@ -173,8 +173,8 @@ Partial Public Class wcThreeBBO
     ''' With WithEvents, assigning a new instance moves the Handles bindings from the old object to
     ''' the new one.
     ''' </summary>
-    Private WithEvents ws As wsRef.Service
-    Private WithEvents wsDesc As wsRef.Service
+    Private WithEvents ws As New wsRef.Service
+    Private WithEvents wsDesc As New wsRef.Service
     Public bLoaded As Boolean
 
     Private arrTextColumn() As String
@@ -185,20 +185,20 @@ Partial Public Class wcThreeBBO
     Public o3BBO As cls3BBO
     Private dblColWidth As Double
     Public dictIPO As Dictionary(Of String, Single)
-    Public dictETFFunds As Dictionary(Of String, String)
+    Public dictETFFunds As New Dictionary(Of String, String)
     ''' <summary>
     ''' At class level, Dim declares a Private field.
     ''' </summary>
-    Dim oEncryptDecrypt As EncryptCharacter
+    Dim oEncryptDecrypt As New EncryptCharacter
 
 #Region "Variable for 3BBO AutoAdjustColumn AutoComplete"
-    Dim dictDisplayPOPC As Dictionary(Of String, String)
-    Dim dictDisplayATOATC As Dictionary(Of String, clsItemATOATCMP)
-    Dim dictDisplayMP As Dictionary(Of String, clsItemATOATCMP)
+    Dim dictDisplayPOPC As New Dictionary(Of String, String)
+    Dim dictDisplayATOATC As New Dictionary(Of String, clsItemATOATCMP)
+    Dim dictDisplayMP As New Dictionary(Of String, clsItemATOATCMP)
     Dim dictClassId As Dictionary(Of String, String)
     Dim dictMarketId As Dictionary(Of String, String)
     Dim strCurMarketStatus As String
-    Dim dictDisplayPOPCTfex As Dictionary(Of String, String)
+    Dim dictDisplayPOPCTfex As New Dictionary(Of String, String)
 
 #End Region
 
@@ -249,7 +249,7 @@ Partial Public Class wcThreeBBO
     Private bDisplayPoTime As Boolean
     Private ePOVolAccVolStyle As enumPOVolAccVol
     Private oPremiumOrderBookState As enumPremiumOrderBookState
-    Public dictCheckIsOpenStatus As Dictionary(Of String, String)
+    Public dictCheckIsOpenStatus As New Dictionary(Of String, String)
 
     Private oTimeDisplayHilightPOSET As List(Of clsItemATOATCMP)
 
@@ -268,7 +268,7 @@ Partial Public Class wcThreeBBO
     Private brFontHeadColor As SolidBrush
     Private brDownColor As SolidBrush
     Private brUpColor As SolidBrush
-    Private oMsg As TorneRel.Libraries.BroadcastMsg.Message
+    Private oMsg As New TorneRel.Libraries.BroadcastMsg.Message
     Public oListOfSymbolDR As List(Of String)
     Public oListOfSymbolDRx As List(Of String)
 #End Region

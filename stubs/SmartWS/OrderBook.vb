@@ -59,6 +59,19 @@ Public Module OrderBook
         Return Cmd0046.SessionStatus(arrClass(2), Date.Now.TimeOfDay.TotalMinutes)
     End Function
 
+    ''' <summary>
+    ''' The last trading day of a TFEX futures series named underlying, month code, two-digit year
+    ''' ("S50Z26"): the last weekday of the contract month.
+    ''' </summary>
+    Public Function Expiry(ByVal strSeries As String) As Date
+        Dim strMonthYear As String = strSeries.Substring(strSeries.Length - 3)
+        Dim dtm As Date = New Date(2000 + CInt(strMonthYear.Substring(1)), "FGHJKMNQUVXZ".IndexOf(strMonthYear(0)) + 1, 1).AddMonths(1).AddDays(-1)
+        While dtm.DayOfWeek = DayOfWeek.Saturday OrElse dtm.DayOfWeek = DayOfWeek.Sunday
+            dtm = dtm.AddDays(-1)
+        End While
+        Return dtm
+    End Function
+
     Public Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
         Return RealtimeFeed.Fmt(dbl, strFormat)
     End Function

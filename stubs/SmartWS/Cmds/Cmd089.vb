@@ -13,8 +13,6 @@ Imports System.Text.RegularExpressions
 Public Class Cmd089
     Implements ICmd
 
-    Private Const MonthCodes As String = "FGHJKMNQUVXZ"
-
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim strSeries As String = oRequest.Param.Trim().ToUpper()
         Dim oPattern As New Regex("^" & Regex.Escape(strSeries) & "([CP])(\d+(\.\d+)?)$")
@@ -34,11 +32,7 @@ Public Class Cmd089
         If dblUnderlying = 0 AndAlso arrFuture IsNot Nothing Then dblUnderlying = RealtimeFeed.Num(arrFuture(5))
         Dim dblATM As Double = lstStrikes.OrderBy(Function(x) Math.Abs(x - dblUnderlying)).First()
 
-        Dim dtmExpiry As New Date(2000 + CInt(strSeries.Substring(4, 2)), MonthCodes.IndexOf(strSeries(3)) + 1, 1)
-        dtmExpiry = dtmExpiry.AddMonths(1).AddDays(-1)
-        While dtmExpiry.DayOfWeek = DayOfWeek.Saturday OrElse dtmExpiry.DayOfWeek = DayOfWeek.Sunday
-            dtmExpiry = dtmExpiry.AddDays(-1)
-        End While
+        Dim dtmExpiry As Date = OrderBook.Expiry(strSeries)
 
         Return String.Join("#", lstRows) & "|" & dtmExpiry.ToString("yyyy-MM-dd") & "|" & OrderBook.Fmt(dblATM, "0.##") & "|" &
             (dtmExpiry - Date.Today).Days & "|" & lstOptions(0)(2) & "|" & lstOptions(0)(1)

@@ -1,0 +1,58 @@
+Imports TorneRel.Libraries.EncryptCharacter
+
+' Stands in for: the server's Cmd 005, the quote of a SET symbol that 058 wcThreeBBO shows.
+' Param: the symbol (data/symbols.txt). Reply: one ";" record of 94 fields, as 058 reads them:
+' [0] symbol encoded with 071 EncryptCharacter; [1] last; [2] volume; [3] high; [4] low; [5] time
+' of the last trade; [6] value; [7] open; [8] prev close; [9] change; [10] % change; [13]/[14] buy
+' and sell volume; [15] average price; [16]-[27] price and volume of bid 1-3, then offer 1-3;
+' [29] ceiling; [30] floor; [33] secnum; [34] board lot; [35] projected open (0: none);
+' [40]-[47] bid 4, offer 4, bid 5, offer 5; [59] 1 (a share); the rest blank. Volumes in board
+' lots; book from data/orderbook.txt, day from data/trades.txt.
+<Cmd("005")>
+Public Class Cmd005
+    Implements ICmd
+
+    Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
+        Dim arrSymbol As String() = OrderBook.Row("symbols.txt", oRequest.Param.Trim().ToUpper())
+        If arrSymbol Is Nothing Then Throw New ArgumentException("no symbol " & oRequest.Param)
+        Dim dblLot As Double = RealtimeFeed.Num(arrSymbol(4)), dblPrev As Double = RealtimeFeed.Num(arrSymbol(5))
+        Dim d As OrderBook.DayStats = OrderBook.Day("trades.txt", arrSymbol(0))
+        Dim lstBids As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "B", 5)
+        Dim lstOffers As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "S", 5)
+        Dim f(93) As String
+        For i As Integer = 0 To 93
+            f(i) = ""
+        Next
+        f(0) = New EncryptCharacter().Encode(arrSymbol(0))
+        f(1) = OrderBook.Fmt(d.Last)
+        f(2) = OrderBook.Fmt(d.Volume / dblLot, "0")
+        f(3) = OrderBook.Fmt(d.High)
+        f(4) = OrderBook.Fmt(d.Low)
+        f(5) = If(d.Time = "", "00:00:00", d.Time)
+        f(6) = OrderBook.Fmt(d.Value)
+        f(7) = OrderBook.Fmt(d.Open)
+        f(8) = OrderBook.Fmt(dblPrev)
+        f(9) = OrderBook.Fmt(If(d.Last = 0, 0, d.Last - dblPrev))
+        f(10) = OrderBook.Fmt(If(d.Last = 0, 0, (d.Last - dblPrev) * 100 / dblPrev))
+        f(13) = OrderBook.Fmt(d.BuyVolume / dblLot, "0")
+        f(14) = OrderBook.Fmt(d.SellVolume / dblLot, "0")
+        f(15) = OrderBook.Fmt(If(d.Volume = 0, 0, d.Value / d.Volume))
+        For i As Integer = 0 To 2
+            f(16 + 2 * i) = OrderBook.Fmt(lstBids(i).Price) : f(17 + 2 * i) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
+            f(22 + 2 * i) = OrderBook.Fmt(lstOffers(i).Price) : f(23 + 2 * i) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
+        Next
+        f(28) = "0"
+        f(29) = OrderBook.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False))
+        f(30) = OrderBook.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True))
+        f(33) = arrSymbol(1)
+        f(34) = arrSymbol(4)
+        f(35) = "0"
+        For i As Integer = 3 To 4
+            f(40 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
+            f(42 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
+        Next
+        f(59) = "1"
+        Return String.Join(";", f)
+    End Function
+
+End Class
