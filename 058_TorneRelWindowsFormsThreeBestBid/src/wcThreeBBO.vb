@@ -177,9 +177,9 @@ Partial Public Class wcThreeBBO
     Private WithEvents wsDesc As New wsRef.Service
     Public bLoaded As Boolean
 
-    Private arrTextColumn() As String
-    Private arrMinWidthColumn() As Double
-    Private arrColTName() As String
+    Private arrTextColumn(8) As String
+    Private arrMinWidthColumn(8) As Double
+    Private arrColTName() As String = {"", "Symbol", "Last", "Chg", "%Chg", "BidVol", "Bid", "Off", "OffVol"}
 
     Private gDC As Graphics
     Public o3BBO As cls3BBO

@@ -6,7 +6,8 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' of the last trade; [6] value; [7] open; [8] prev close; [9] change; [10] % change; [13]/[14] buy
 ' and sell volume; [15] average price; [16]-[27] price and volume of bid 1-3, then offer 1-3;
 ' [29] ceiling; [30] floor; [33] secnum; [34] board lot; [35] projected open (0: none);
-' [40]-[47] bid 4, offer 4, bid 5, offer 5; [59] 1 (a share); the rest blank. Volumes in board
+' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
+' [82]/[83] False (no order-book state from SC, no opening prices); the rest blank. Volumes in board
 ' lots; book from data/orderbook.txt, day from data/trades.txt.
 <Cmd("005")>
 Public Class Cmd005
@@ -51,7 +52,10 @@ Public Class Cmd005
             f(40 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
             f(42 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
         Next
-        f(59) = "1"
+        f(58) = "False"
+        f(59) = "True"
+        f(82) = "False"
+        f(83) = "False"
         Return String.Join(";", f)
     End Function
 
