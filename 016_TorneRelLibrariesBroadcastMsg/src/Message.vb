@@ -759,6 +759,11 @@ Public Class Message
         [OpenVol0] = OpenVolume0
         [OpenVol1] = OpenVolume1
         [OpenVol2] = OpenVolume2
+        ' 055 ScanTopFundamental
+        Symbol = Share
+        Last = ExcPrice
+        Chge = Change
+        Previous = Prev
     End Enum
 
     ''' <summary>
