@@ -734,14 +734,11 @@ Public Class Message
         [OpenPrice0]
         [OpenVolume0]
         ' Other names used by 024
-        [Symbol] = Share
         [LastDealPrice] = ExcPrice
         [PrevPrice] = Prev
         ' Other names used by 058
         [SymbolID] = Share
-        [last] = ExcPrice
         [pricechange] = PChange
-        [Previous] = Prev
         [Shortname] = Share
         [LastPrice] = ExcPrice
         [PercentChg] = PChange

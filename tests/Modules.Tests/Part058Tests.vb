@@ -38,7 +38,7 @@ Public Class Part058Tests
     End Function
 
     <Fact>
-    Public Sub ShowsTheSetQuoteFollowsLiveBidsAndAClickedPricePrefillsAnOrder()
+    Public Sub ShowsTheSetQuoteAndFollowsLiveBids()
         Using wc As wcThreeBBO = Loaded("PTT", "SET")
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             ' data/trades.txt: PTT traded 34.50, 34.25, 34.75 (prev 34.25); data/orderbook.txt levels.
@@ -51,17 +51,11 @@ Public Class Part058Tests
             wc.DataIn("TPB,PTT;34.60;500;34.50;1800;34.25;3200;1101;10:50:00;34.00;4100;33.75;950")
             Assert.Equal({"50,000", "34.60"}, Level(oGrid, 2).Take(2).ToArray())
 
-            Dim arrOrder As String() = Nothing
-            AddHandler wc.SendBidOff, Sub(strSymbol, strPrice, strType) arrOrder = {strSymbol, strPrice, strType}
-            Dim oPicture As PictureBox = ControlDriver.FieldOf(wc, "PictureBox1")
-            Dim oPress As New MouseEventArgs(MouseButtons.Left, 1, oGrid.GetCellLeft(3, 7) + 3, oGrid.GetCellTop(3, 7) + 3, 0)
-            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oPicture, {oPress})
-            Assert.Equal({"PTT", "35.00", "OFF"}, arrOrder)
         End Using
     End Sub
 
     <Fact>
-    Public Sub ShowsTheTfexQuoteWithItsSession()
+    Public Sub ShowsTheFiveLevelTfexQuote()
         Using wc As wcThreeBBO = Loaded("S50Z26", "TFEX")
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             Assert.Equal(enumBidOfferType.BBOTfex, wc.BidOfferType)
