@@ -1506,6 +1506,8 @@ Partial Public Class StockGridList
         ' 055 ScanTopFundamental
         Normal = IsString
         NumberColumn = IsNumber
+        ' Other names used by 059 (no sort type: 058 passes -1 in the same call)
+        [None] = -1
     End Enum
 
     ''' <summary>

@@ -653,6 +653,15 @@ Public Class Message
         [SecType] = MarketID
         [Status] = MarketID
         [Symbol] = SectorNo
+        ' Other names used by 059
+        [INSTRUMENT] = MarketID
+        [INDICES_CODE] = SectorNo
+        [LAST] = Index
+        [PCHG] = PercentChange
+        [CHG] = Change
+        [StatusCodeIS] = MarketID
+        [Maturity] = SectorNo
+        [LastStockPrice] = Index
     End Enum
 
     ''' <summary>
@@ -761,6 +770,12 @@ Public Class Message
         Last = ExcPrice
         Chge = Change
         Previous = Prev
+        ' Other names used by 059
+        [AccVal] = AccValue
+        [AccVol] = AccVolume
+        [Chg] = Change
+        [PCHG] = PChange
+        [PRIOR] = Prev
     End Enum
 
     ''' <summary>
@@ -810,6 +825,17 @@ Public Class Message
         [Match_Status] = OrderBookState
         [C_Reset_line] = Ceiling
         [F_Reset_Line] = Floor
+        ' Other names used by 059
+        [IPO] = IPOPrice
+        [SpecialStatus] = Suspension
+        [Other] = Notice
+        [OrderBookType] = Meeting
+        [Precaution] = Benefit
+        [ETFName] = Split
+        [Halt] = HaltFlag
+        [NVDR] = Delist
+        [STWarning] = SysCtrlCode
+        [OrderBookStateCode] = OrderBookState
     End Enum
 
     ''' <summary>
@@ -887,6 +913,8 @@ Public Class Message
         [Timestamp]
         ' Other names used by 058
         [Side] = Board
+        ' Other names used by 059
+        [Vol] = Volume
     End Enum
 
     ''' <summary>
@@ -902,6 +930,8 @@ Public Class Message
         [mktstatus] = SystemControlCode
         ' Other names used by 058
         [State] = SystemControlCode
+        ' Other names used by 059
+        [StockMarketStatus] = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -981,6 +1011,17 @@ Public Class Message
         [Off_VOL3] = LotVol3
         [Off_VOL4] = LotVol4
         [Off_VOL5] = LotVol5
+        ' Other names used by 059
+        [Off1Vol] = LotVol1
+        [Off2Vol] = LotVol2
+        [Off3Vol] = LotVol3
+        [Off4Vol] = LotVol4
+        [Off5Vol] = LotVol5
+        [Off6Vol] = LotVol6
+        [Off7Vol] = LotVol7
+        [Off8Vol] = LotVol8
+        [Off9Vol] = LotVol9
+        [Off10Vol] = LotVol10
     End Enum
 
     ''' <summary>
@@ -1045,6 +1086,17 @@ Public Class Message
         [Bid_VOL3] = LotVol3
         [Bid_VOL4] = LotVol4
         [Bid_VOL5] = LotVol5
+        ' Other names used by 059
+        [Bid1Vol] = LotVol1
+        [Bid2Vol] = LotVol2
+        [Bid3Vol] = LotVol3
+        [Bid4Vol] = LotVol4
+        [Bid5Vol] = LotVol5
+        [Bid6Vol] = LotVol6
+        [Bid7Vol] = LotVol7
+        [Bid8Vol] = LotVol8
+        [Bid9Vol] = LotVol9
+        [Bid10Vol] = LotVol10
     End Enum
 
     Enum SET_PD
@@ -1087,6 +1139,9 @@ Public Class Message
         [BasePrice] = Prev
         [Time] = LastUpdated
         [Vol] = POVol
+        ' Other names used by 059
+        [PO] = Price
+        [RcvTime] = LastUpdated
     End Enum
 
 
@@ -1421,6 +1476,8 @@ Public Class Message
         [Type]
         ' Other names used by 058
         [vol] = Volume
+        ' Other names used by 059
+        [QUANTITY] = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1454,6 +1511,8 @@ Public Class Message
         [Volume]
         ' Other names used by 058
         [vol] = Volume
+        ' Other names used by 059
+        [QUANTITY] = Volume
     End Enum
     Enum TFEX_3H
         [Symbol]
@@ -1462,6 +1521,8 @@ Public Class Message
         ' Other names used by 058
         [PO] = Price
         [Time] = Timestamp
+        ' Other names used by 059
+        [POFIELD] = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1489,6 +1550,8 @@ Public Class Message
         [CurrencyType]
         [PriceDecimal]
         [Timestamp]
+        ' Other names used by 059
+        [MARKETSTATUS] = Status
     End Enum
     Enum TFEX_3N
         [Symbol]
@@ -1521,6 +1584,8 @@ Public Class Message
         [ChangeType] = SettlePriceType
         [Last] = Settle
         [OpenInt] = OpenInterest
+        ' Other names used by 059
+        [SPECTYPE] = SettlePriceType
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1629,6 +1694,10 @@ Public Class Message
         [Chg] = Change
         [Open] = OpenPrice
         [Time] = Timestamp
+        ' Other names used by 059
+        [HI] = High
+        [VALUE] = AccumValue
+        [VOLUME] = AccumVolume
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1666,6 +1735,8 @@ Public Class Message
         ' Other names used by 024
         [Ceiling] = UpperpriceLimit
         [Floor] = LowerpriceLimit
+        ' Other names used by 059
+        [MARKETSTATUS] = Status
     End Enum
 
     Enum TFEX_5P
@@ -1741,6 +1812,9 @@ Public Class Message
         [LastPrice] = Trade
         [PreviousClose] = Prev
         [PriceChg] = PChg
+        ' Other names used by 059
+        [LAST] = Trade
+        [PRIOR] = Prev
     End Enum
 
     ''' <summary>

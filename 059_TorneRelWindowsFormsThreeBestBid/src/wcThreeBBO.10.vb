@@ -14,7 +14,6 @@ Partial Public Class wcThreeBBO
     Public Delegate Sub GetDateTimeServerEventHandler()
     Public Delegate Sub GetParameterEventHandler(Symbol As String)
     Public Delegate Sub GetUnderLyingEventHandler(Symbol As String)
-    Private Delegate Sub HideOpenPriceDialogHandler()
     Public Delegate Sub ItemChangeEventHandler(Symbol As String, BidOfferType As enumBidOfferType)
     Public Delegate Sub LoadCompleteEventHandler(Symbol As String, TypeSymbol As String)
     Public Delegate Sub MouseLeaveColumnEventHandler(bTooltimActive As Boolean)
@@ -26,7 +25,6 @@ Partial Public Class wcThreeBBO
     Public Delegate Sub SendErrorMsgEventHandler(SubName As String, ErrorMsg As String)
     Private Delegate Sub SetPremiumOrderBookStateStyleHandler()
     Public Delegate Sub StartGetWsEventHandler(Symbol As String, TypeSymbol As String)
-    Private Delegate Sub StartTimeInituiialOpenPriceHandler()
     Public Delegate Sub TextFormChangeEventHandler(symbol As String, TypeSymbol As String, Status As String)
     Public Delegate Sub UpdateMarketStatusSETEventHandler(dictTempMarketStatus As Dictionary(Of String, String), dictTempFlag As Dictionary(Of String, String))
 

@@ -17,7 +17,6 @@ Partial Public Class wcThreeBBO
 #Region "Properties"
 
 
-    Public Property Parameter As Integer
 
 
 #End Region

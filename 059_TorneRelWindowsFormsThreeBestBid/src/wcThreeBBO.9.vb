@@ -528,7 +528,7 @@ SET_POPC_LABEL:
         InitialOpenPriceDialog()
     End Sub
 
-    Private Sub tmClearPoBgColor_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tmClearPoBgColor_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmClearPoBgColor.Tick
         Try
             RaiseEvent GetDateTimeServer()
             Dim bIsDisplayPoTime As Boolean = IsDisplayPoTime()
