@@ -1,12 +1,22 @@
 ''' <summary>
 ''' What this ten-level copy of the control calls and did not hold, as 058 has it, on this copy's
 ''' layout: the PO cell (4,4), the premium/status cell (3,2)-(4,2) and the PO/Acc volume cell
-''' (11,3)-(12,3); the IPO price lookup, the market-status fetch (Cmd 0150) and the PO highlight
+''' (11,3)-(12,3); the constructor, the IPO price lookup, the market-status fetch (Cmd 0150) and the PO highlight
 ''' times that the host sets.
 ''' </summary>
 Partial Public Class wcThreeBBO
 
     Public Event StartGetWsChangeState(ByVal Symbol As String, ByVal TypeSymbol As String)
+
+    ''' <summary>The grids exist before any property or click reaches them, as in 058.</summary>
+    Public Sub New()
+        InitializeComponent()
+        mdlFunction.frmMainAppRef = Me
+        oGridList = New Libraries.StockGridView.StockGridList
+        oGraphList = New Libraries.StockGridView.StockGridList
+        oGridListOpenPrice = New Libraries.StockGridView.StockGridList
+        strCurMarketStatus = ""
+    End Sub
 
     ''' <summary>The IPO price of a symbol from dictIPO, which the host sets; 0 when it is not listed.</summary>
     Private Function GetIPOPrice(ByVal strSymbol As String) As Single

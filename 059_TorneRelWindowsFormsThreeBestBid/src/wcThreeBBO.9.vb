@@ -514,7 +514,7 @@ SET_POPC_LABEL:
         End If
     End Sub
 
-    Private Sub PictureBox2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub PictureBox2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
         RaiseEvent Activated()
         If m_SymbolList <> "" Then
             RaiseEvent OpenWith(m_SymbolList)
@@ -522,7 +522,7 @@ SET_POPC_LABEL:
         OnEsc()
     End Sub
 
-    Private Sub wcThreeBBO_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub wcThreeBBO_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseWheel
         oGridList.OnMouseWheel(sender, e)
         oGridListOpenPrice.OnMouseWheel(sender, e)
         InitialOpenPriceDialog()

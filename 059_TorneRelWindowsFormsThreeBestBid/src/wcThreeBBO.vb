@@ -143,7 +143,7 @@ Partial Public Class wcThreeBBO
     Friend WithEvents btnOldSS As System.Windows.Forms.Button
     Friend WithEvents pbOpenPriceDialog As System.Windows.Forms.PictureBox
 
-    Public dictCheckIsOpenStatus As Dictionary(Of String, String)
+    Public dictCheckIsOpenStatus As New Dictionary(Of String, String)
 
     Public WithEvents oGridListOpenPrice As Libraries.StockGridView.StockGridList
     Public WithEvents oGridList As Libraries.StockGridView.StockGridList
@@ -152,8 +152,8 @@ Partial Public Class wcThreeBBO
     ''' If this is reassigned, events from the previous service instance stop reaching this
     ''' control's handlers.
     ''' </summary>
-    Private WithEvents ws As Libraries.WebService.wsRef.Service
-    Private WithEvents wsDesc As Libraries.WebService.wsRef.Service
+    Private WithEvents ws As New Libraries.WebService.wsRef.Service
+    Private WithEvents wsDesc As New Libraries.WebService.wsRef.Service
     Public bLoaded As Boolean
     Private FlagGetWs As Boolean
     Private bIsFirstLoad As Boolean
@@ -167,10 +167,10 @@ Partial Public Class wcThreeBBO
 
     Public arrSign As List(Of String)
     Public arrRightBenefit As List(Of String)
-    Dim arrTextColumn() As String ''store text of Header column
-    Dim arrMinWidthColumn() As Double
-    Dim arrColTName() As String ''store string of Column Name
-    Dim arrColTNameBid() As String
+    Dim arrTextColumn(4) As String ''store text of Header column
+    Dim arrMinWidthColumn(4) As Double
+    Dim arrColTName() As String = {"", "Symbol", "Last", "Chg", "%Chg"} ''store string of Column Name
+    Dim arrColTNameBid() As String = {"", "BidVol", "Bid", "Off", "OffVol"}
     Private gDC As Graphics
 
 
@@ -178,15 +178,15 @@ Partial Public Class wcThreeBBO
 
     Private dblColWidth As Double
     Public dictIPO As Dictionary(Of String, Single)
-    Public dictETFFunds As Dictionary(Of String, String)
-    Private oEncryptDecrypt As Libraries.EncryptCharacter.EncryptCharacter
-    Private dictDisplayPOPC As Dictionary(Of String, String)
-    Private dictDisplayATOATC As Dictionary(Of String, clsItemATOATCMP)
-    Private dictDisplayMP As Dictionary(Of String, clsItemATOATCMP)
+    Public dictETFFunds As New Dictionary(Of String, String)
+    Private oEncryptDecrypt As New Libraries.EncryptCharacter.EncryptCharacter
+    Private dictDisplayPOPC As New Dictionary(Of String, String)
+    Private dictDisplayATOATC As New Dictionary(Of String, clsItemATOATCMP)
+    Private dictDisplayMP As New Dictionary(Of String, clsItemATOATCMP)
     Private dictClassId As Dictionary(Of String, String)
     Private dictMarketId As Dictionary(Of String, String)
     Private strCurMarketStatus As String
-    Private dictDisplayPOPCTfex As Dictionary(Of String, String)
+    Private dictDisplayPOPCTfex As New Dictionary(Of String, String)
     Private timeFlashActive As Integer
 
     ''Event that will be passed to 3BBO Manager
@@ -306,7 +306,7 @@ Partial Public Class wcThreeBBO
 
     Public oListOfSymbolDRx As List(Of String)
     Public oListOfSymbolDR As List(Of String)
-    Private oMsg As Libraries.BroadcastMsg.Message
+    Private oMsg As New Libraries.BroadcastMsg.Message
 
     ''Add Update color Flash BidVol,OffVol On May 10, 2013
     Private oldBidVolSET1 As Double
