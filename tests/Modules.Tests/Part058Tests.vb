@@ -50,7 +50,6 @@ Public Class Part058Tests
 
             wc.DataIn("TPB,PTT;34.60;500;34.50;1800;34.25;3200;1101;10:50:00;34.00;4100;33.75;950")
             Assert.Equal({"50,000", "34.60"}, Level(oGrid, 2).Take(2).ToArray())
-
         End Using
     End Sub
 

@@ -1,12 +1,13 @@
 Imports TorneRel.Libraries.EncryptCharacter
 
-' Stands in for: the server's Cmd 005, the quote of a SET symbol that 058 wcThreeBBO shows.
+' Stands in for: the server's Cmd 005, the quote of a SET symbol that 058 and 059 wcThreeBBO show.
 ' Param: the symbol (data/symbols.txt). Reply: one ";" record of 94 fields, as 058 reads them:
 ' [0] symbol encoded with 071 EncryptCharacter; [1] last; [2] volume; [3] high; [4] low; [5] time
 ' of the last trade; [6] value; [7] open; [8] prev close; [9] change; [10] % change; [13]/[14] buy
 ' and sell volume; [15] average price; [16]-[27] price and volume of bid 1-3, then offer 1-3;
 ' [29] ceiling; [30] floor; [33] secnum; [34] board lot; [35] projected open (0: none);
 ' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
+' [60] base price (prev close); [61]-[70] price and volume of bid 6-10, [71]-[80] of offer 6-10 (the ten-level 059);
 ' [82]/[83] False (no order-book state from SC, no opening prices); the rest blank. Volumes in board
 ' lots; book from data/orderbook.txt, day from data/trades.txt.
 <Cmd("005")>
@@ -18,8 +19,8 @@ Public Class Cmd005
         If arrSymbol Is Nothing Then Throw New ArgumentException("no symbol " & oRequest.Param)
         Dim dblLot As Double = RealtimeFeed.Num(arrSymbol(4)), dblPrev As Double = RealtimeFeed.Num(arrSymbol(5))
         Dim d As OrderBook.DayStats = OrderBook.Day("trades.txt", arrSymbol(0))
-        Dim lstBids As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "B", 5)
-        Dim lstOffers As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "S", 5)
+        Dim lstBids As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "B", 10)
+        Dim lstOffers As List(Of OrderBook.Level) = OrderBook.Levels(arrSymbol(0), "S", 10)
         Dim f(93) As String
         For i As Integer = 0 To 93
             f(i) = ""
@@ -52,6 +53,11 @@ Public Class Cmd005
             f(40 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
             f(42 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
         Next
+        For i As Integer = 5 To 9
+            f(51 + 2 * i) = OrderBook.Fmt(lstBids(i).Price) : f(52 + 2 * i) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
+            f(61 + 2 * i) = OrderBook.Fmt(lstOffers(i).Price) : f(62 + 2 * i) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
+        Next
+        f(60) = OrderBook.Fmt(dblPrev)
         f(58) = "False"
         f(59) = "True"
         f(82) = "False"
