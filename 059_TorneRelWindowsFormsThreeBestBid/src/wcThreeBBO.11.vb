@@ -1,8 +1,8 @@
 ''' <summary>
 ''' What this ten-level copy of the control calls and did not hold, as 058 has it, on this copy's
 ''' layout: the PO cell (4,4), the premium/status cell (3,2)-(4,2) and the PO/Acc volume cell
-''' (11,3)-(12,3); the constructor, the IPO price lookup, the market-status fetch (Cmd 0150) and the PO highlight
-''' times that the host sets.
+''' (11,3)-(12,3); the constructor, the IPO price lookup, the market-status fetch (Cmd 0150), the
+''' PO highlight times that the host sets, and the price click that pre-fills an order.
 ''' </summary>
 Partial Public Class wcThreeBBO
 
@@ -24,6 +24,21 @@ Partial Public Class wcThreeBBO
         If dictIPO IsNot Nothing AndAlso strSymbol IsNot Nothing Then dictIPO.TryGetValue(strSymbol, sngIPO)
         Return sngIPO
     End Function
+
+    ''' <summary>
+    ''' A left press on a bid (column 2) or offer (column 3) price of the ten levels (rows 18-27)
+    ''' pre-fills an order through SendBidOff, as 058 does on its five levels.
+    ''' </summary>
+    Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
+        If e.Button <> MouseButtons.Left OrElse o3BBO Is Nothing OrElse o3BBO.Symbol = "" OrElse Not oGridList.OnMouseDown(e.X, e.Y) Then Exit Sub
+        If oGridList.RowSel >= 18 AndAlso oGridList.RowSel <= 27 Then
+            If oGridList.ColSel = 2 Then
+                RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(oGridList.RowSel, 2), TradeType.BID.ToString().ToUpper())
+            ElseIf oGridList.ColSel = 3 Then
+                RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(oGridList.RowSel, 3), TradeType.OFF.ToString().ToUpper())
+            End If
+        End If
+    End Sub
 
     ''' <summary>"start;end" entries joined by "|": the times the PO cell is highlighted.</summary>
     Public Sub SetTimeDisplayPOBgSET(ByVal strRet As String)
