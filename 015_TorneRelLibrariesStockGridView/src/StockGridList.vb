@@ -1503,6 +1503,16 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names used by 001 AccumulateNvdrRanking
+        TYPE_SORT_NORMAL = IsString
+        ' Other names used by 028, 030, 032
+        [Char] = IsString
+        [Text] = IsString
+        TxtSort = IsString
+        Number = IsNumber
+        Numeric = IsNumber
+        NumberSort = IsNumber
+        [DateTime] = IsDate
         ' 055 ScanTopFundamental
         Normal = IsString
         NumberColumn = IsNumber
@@ -2197,6 +2207,23 @@ Partial Public Class StockGridList
         Right
         ' Other names used by 058
         [MiddleLeft] = Left
+        ' Names used by 001 AccumulateNvdrRanking
+        TEXT_ALIGN_LEFT = Left
+        TEXT_ALIGN_CENTER = Center
+        TEXT_ALIGN_RIGHT = Right
+        ' Names used by 025 FundamantalRanking
+        AlignLeft = Left
+        AlignCenter = Center
+        AlignRight = Right
+        ' Other names used by 028, 032, 062
+        CENTER_LEFT = Left
+        TextLeft = Left
+        flexAlignLeftCenter = Left
+        TextCenter = Center
+        CenterJustify = Center
+        Right_CENTER = Right
+        TextRight = Right
+        flexAlignRightCenter = Right
         ' 055 ScanTopFundamental
         taLeft = Left
         taCenterBottom = Center
@@ -2205,6 +2232,12 @@ Partial Public Class StockGridList
     Public Enum TypeSort
         ASC
         DESC
+        ' Names used by 001 AccumulateNvdrRanking
+        SORT_INCREASING = ASC
+        SORT_DECREASING = DESC
+        ' Other names used by 028, 030, 032
+        Ascending = ASC
+        Descending = DESC
         ' 055 ScanTopFundamental
         Increase = ASC
         Decrease = DESC

@@ -519,6 +519,15 @@ Public Class Message
         [IDX_G6]
         [IDX_G7]
         [IDX_G8]
+        ' Names used by 002 ComparativeRelativeStrength
+        NICB = IDX_G1
+        PETRO = IDX_G2
+        CEMENT = IDX_G3
+        PROPCON = IDX_G4
+        PAPRINT = IDX_G5
+        AGRO = IDX_G6
+        FOOD = IDX_G7
+        TEXTILE = IDX_G8
     End Enum
 
     ''' <summary>
@@ -662,6 +671,10 @@ Public Class Message
         [StatusCodeIS] = MarketID
         [Maturity] = SectorNo
         [LastStockPrice] = Index
+        ' Names used by 002 ComparativeRelativeStrength
+        ALTSRC = MarketID
+        SECID = SectorNo
+        LSTIDXVAL = Index
     End Enum
 
     ''' <summary>
@@ -753,29 +766,58 @@ Public Class Message
         [PercentChg] = PChange
         [Time] = Timestamp
         [PreviousClose] = Prev
-        [High] = Highest
-        [Low] = Lowest
-        [Volume] = AccVolume
-        [Value] = AccValue
-        [BuyVol] = AccBuyVol
-        [SellVol] = AccSellVol
         [Open0] = OpenPrice0
         [Open1] = OpenPrice1
         [Open2] = OpenPrice2
         [OpenVol0] = OpenVolume0
         [OpenVol1] = OpenVolume1
         [OpenVol2] = OpenVolume2
+        ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
+        LASTQTY = ExcVolume
+        ' Name used by 002 ComparativeRelativeStrength
+        BBYPRC = ExcPrice
+        ' Names used by 020 prjMostActiveByPeriod
+        LE_SYMBOL = Share
+        LE_LAST = ExcPrice
+        LE_PREVIOUS_CLOSE = Prev
+        LE_CHANGE = Change
+        LE_VOLUME = ExcVolume
+        ' Names used by 019 prjRanking
+        CHG = Change
+        PCHG = PChange
+        VOL = AccVolume
+        VAL = AccValue
+        VOLUME = AccVolume
+        VALUE = AccValue
+        PERCENT_MKT = PMkt
+        EOD = PMkt
+        HIGH = Highest
+        LOW = Lowest
+        HIGH_PRICE = Highest
+        LOW_PRICE = Lowest
+        OPEN_PRICE = Open
+        PREV_CLOSE = Prev
+        AvgValue5 = AvgVal5
+        AVERAGE_VAL_5 = AvgVal5
+        IMPACT = PointChgSET
+        SET_LE = ExcPrice
+        ' Other names used by 054, 061, 066 (with Symbol and Last below)
+        AccVol = AccVolume
+        TradeVol = AccVolume
+        Chg = Change
+        PChg = PChange
+        Prior = Prev
+        AccVal = AccValue
+        TVOLMA1M = AvgVal5
+        BuyVol = AccBuyVol
+        SellVol = AccSellVol
+        PCMPR = CompVol
         ' 055 ScanTopFundamental
         Symbol = Share
         Last = ExcPrice
         Chge = Change
         Previous = Prev
         ' Other names used by 059
-        [AccVal] = AccValue
-        [AccVol] = AccVolume
-        [Chg] = Change
-        [PCHG] = PChange
-        [PRIOR] = Prev
     End Enum
 
     ''' <summary>
@@ -1137,11 +1179,18 @@ Public Class Message
         [POVol]
         ' Other names used by 058
         [BasePrice] = Prev
-        [Time] = LastUpdated
         [Vol] = POVol
         ' Other names used by 059
         [PO] = Price
         [RcvTime] = LastUpdated
+        ' Names used by 019 prjRanking
+        FIELD0 = Secnum
+        PoPrice = Price
+        Time = LastUpdated
+        FIELD4 = Prev
+        HIGH = HighPO
+        LOW = LowPO
+        Density = PChg
     End Enum
 
 
@@ -1586,6 +1635,14 @@ Public Class Message
         [OpenInt] = OpenInterest
         ' Other names used by 059
         [SPECTYPE] = SettlePriceType
+        ' Names used by 019 prjRanking
+        PrevSellPrice = PriorSettle
+        PriceChg = Settle
+        DayVolume = TotalVolume
+        OpenInterestVol = OpenInterest
+        TradingSign = SettlePriceType
+        CeilingPrice = Ceiling
+        FloorPrice = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1698,6 +1755,13 @@ Public Class Message
         [HI] = High
         [VALUE] = AccumValue
         [VOLUME] = AccumVolume
+        ' Names used by 019 prjRanking
+        LastTradePrice = Last
+        PriceChg = Change
+        HighPrice = High
+        LowPrice = Low
+        OpenIntVol = AccumVolume
+        TradingValue = AccumValue
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1737,6 +1801,9 @@ Public Class Message
         [Floor] = LowerpriceLimit
         ' Other names used by 059
         [MARKETSTATUS] = Status
+        ' Names used by 019 prjRanking
+        CeilingPrice = UpperpriceLimit
+        FloorPrice = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

@@ -33,6 +33,12 @@ Partial Public Class wcRanking
         InVisible = 0
         Enable = 1
         Disable = 2
+        ' Names the 069 Ranking window uses (Ranking.2, .6, .7, .8): hidden, or shown greyed
+        None = InVisible
+        NoPermission = InVisible
+        Visible = Disable
+        Limit = Disable
+        Disabled = Disable
     End Enum
 
     Private Enum enumRankingGroup As Integer
@@ -41,6 +47,18 @@ Partial Public Class wcRanking
         GroupTfex = 2
         GroupPO = 3
         GroupSwing = 4
+        ' Names of the groups in UpdateGrid (enumGroup), UpdateGlobalValue (eRankingGroup) and
+        ' DataIn (enum_RankingGroup)
+        Equity = GroupMainboard
+        Stock = GroupMainboard
+        MAIN_BOARD_TFEX = GroupMainboard
+        Impact = GroupImpact
+        TFEX = GroupTfex
+        Portfolio = GroupPO
+        ActivePO = GroupPO
+        Project = GroupSwing
+        NVDR = GroupSwing
+        MOST_SWING = GroupSwing
     End Enum
 
     Public Enum enumRankingType As Integer
@@ -90,10 +108,137 @@ Partial Public Class wcRanking
         ETFValue = 43
         ETFGainer = 44
         ETFLoser = 45
+        ' Names the 069 Ranking window uses (Ranking.vb, .3, .5) for the same rankings
+        SET_VOLUME = MainboardVolume
+        MostActiveMainBoardVolume = MainboardVolume
+        SET_VALUE = MainboardValue
+        MostActiveMainBoardValue = MainboardValue
+        SET_GAINER = MainboardGainer
+        MostActiveMainBoardGainer = MainboardGainer
+        SET_LOSER = MainboardLoser
+        MostActiveMainBoardLoser = MainboardLoser
+        FOREIGN_VOLUME = ForeignVolume
+        MostActiveForeignVolume = ForeignVolume
+        VolumeForeign = ForeignVolume
+        FOREIGN_VALUE = ForeignValue
+        MostActiveForeignValue = ForeignValue
+        ValueForeign = ForeignValue
+        FOREIGN_GAIN = ForeignGainer
+        MostActiveForeignGainer = ForeignGainer
+        GainerForeign = ForeignGainer
+        FOREIGN_LOSS = ForeignLoser
+        MostActiveForeignLoser = ForeignLoser
+        LoserForeign = ForeignLoser
+        SET50_VOLUME = MAIVolume
+        MostActiveMAIVolume = MAIVolume
+        SET50_VALUE = MAIValue
+        MostActiveMAIValue = MAIValue
+        SET50_GAINER = MAIGainer
+        MostActiveMAIGainer = MAIGainer
+        SET50_LOSER = MAILoser
+        MostActiveMAILoser = MAILoser
+        SET_POSITIVEIMPACT = ImpactGainer
+        SET_NEGATIVEIMPACT = ImpactLoser
+        TFEX_GAINER = TfexGainer
+        MostActiveGainerTFEX = TfexGainer
+        GainerTFEX = TfexGainer
+        TFEX_LOSER = TfexLoser
+        MostActiveLoserTFEX = TfexLoser
+        LoserTFEX = TfexLoser
+        TFEX_VOLUME = TfexVolume
+        MostActiveVolumeTFEX = TfexVolume
+        VolumeTFEX = TfexVolume
+        TFEX_VALUE = TfexValue
+        MostActiveValueTFEX = TfexValue
+        ValueTFEX = TfexValue
+        TFEX_OPENINT = TfexOpenInt
+        MostActiveOpenIntTFEX = TfexOpenInt
+        OpenInterestTFEX = TfexOpenInt
+        TFEXOPT_GAINER = TfexGainer_Option
+        MostActiveGainerTFEXOption = TfexGainer_Option
+        TFEXOPT_LOSER = TfexLoser_Option
+        MostActiveLoserTFEXOption = TfexLoser_Option
+        TFEXOPT_VOLUME = TfexVolume_Option
+        MostActiveVolumeTFEXOption = TfexVolume_Option
+        TFEXOPT_VALUE = TfexValue_Option
+        MostActiveValueTFEXOption = TfexValue_Option
+        TFEXOPT_OPENINT = TfexOpenInt_Option
+        MostActiveOpenIntTFEXOption = TfexOpenInt_Option
+        PROJECT_OPEN_GAIN = ProjectOpenGainer
+        GainerATO = ProjectOpenGainer
+        PROJECT_OPEN_LOSS = ProjectOpenLoser
+        LoserATO = ProjectOpenLoser
+        SET_SWING = SwingMainboard
+        FOREIGN_SWING = SwingForeign
+        SET50_SWING = SwingMAI
+        TFEX_SINGLE_GAINER = TfexGainer_SingleStk
+        MostActiveGainerTfexSingleStk = TfexGainer_SingleStk
+        TFEX_SINGLE_LOSER = TfexLoser_SingleStk
+        MostActiveLoserTfexSingleStk = TfexLoser_SingleStk
+        TFEX_SINGLE_VOL = TfexVolume_SingleStk
+        MostActiveVolumeTfexSingleStk = TfexVolume_SingleStk
+        TFEX_SINGLE_VALUE = TfexValue_SingleStk
+        MostActiveValueTfexSingleStk = TfexValue_SingleStk
+        TFEX_SINGLE_OPENINT = TfexOpenInt_SingleStk
+        MostActiveOpenIntTfexSingleStk = TfexOpenInt_SingleStk
+        RK_WARRANT_VOL = DerivativeVolume
+        MostActiveDerivativeBoardVolume = DerivativeVolume
+        VolumeDW = DerivativeVolume
+        RK_WARRANT_VALUE = DerivativeValue
+        MostActiveDerivativeBoardValue = DerivativeValue
+        RK_WARRANT_GAINER = DerivativeGainer
+        MostActiveDerivativeBoardGainer = DerivativeGainer
+        GainerDW = DerivativeGainer
+        RK_WARRANT_LOSER = DerivativeLoser
+        MostActiveDerivativeBoardLoser = DerivativeLoser
+        LoserDW = DerivativeLoser
+        RK_DR_VOL = DRVolume
+        MostActiveDRBoardVolume = DRVolume
+        RK_DR_VALUE = DRValue
+        MostActiveDRBoardValue = DRValue
+        RK_DR_GAINER = DRGainer
+        MostActiveDRBoardGainer = DRGainer
+        RK_DR_LOSER = DRLoser
+        MostActiveDRBoardLoser = DRLoser
+        RK_ETF_VOL = ETFVolume
+        MostActiveETFBoardVolume = ETFVolume
+        RK_ETF_VALUE = ETFValue
+        MostActiveETFBoardValue = ETFValue
+        RK_ETF_GAINER = ETFGainer
+        MostActiveETFBoardGainer = ETFGainer
+        RK_ETF_LOSER = ETFLoser
+        MostActiveETFBoardLoser = ETFLoser
+        ' Rankings of other versions of the window that this control does not have; no type is one
+        MostActiveFuture = 46
+        MostActiveOption = 47
+        MostActiveSingleStk = 48
+        SwingTFEX = 49
+        GainerBigLot = 50
+        LoserBigLot = 51
+        VolumeBigLot = 52
+        ValueBigLot = 53
+        XD_GAINER = 54
+        XD_LOSER = 55
+        XD_VALUE = 56
+        XD_VOLUME = 57
+        XR_GAINER = 58
+        XR_LOSER = 59
+        XR_VALUE = 60
+        XR_VOLUME = 61
+        XB_GAINER = 62
+        XB_LOSER = 63
+        XB_VALUE = 64
+        XB_VOLUME = 65
+        XP_GAINER = 66
+        XP_LOSER = 67
+        XP_VALUE = 68
+        XP_VOLUME = 69
+        MostUsedByValueBroker = 70
+        MostUsedByCompanyBroker = 71
+        MostUsedByDomesticInvestor = 72
+        MostUsedByForeignInvestor = 73
     End Enum
 
-    Public Property ChgPChgImpactStyle As enumChgPChgStyle
-    Public Property HeaderBgColor As Color
 
     ''' <summary>
     ''' Builds a number format from the decimals in strLast. More than two decimals keeps every

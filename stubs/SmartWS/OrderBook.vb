@@ -72,8 +72,4 @@ Public Module OrderBook
         Return dtm
     End Function
 
-    Public Function Fmt(ByVal dbl As Double, Optional ByVal strFormat As String = "0.00") As String
-        Return RealtimeFeed.Fmt(dbl, strFormat)
-    End Function
-
 End Module

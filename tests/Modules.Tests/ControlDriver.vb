@@ -1,20 +1,14 @@
 Imports System.Reflection
 Imports System.Threading
 
+' Windows Forms under Mono serves one test thread at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs a hosted control the way its 069 window does on the test thread: the control gets a
 ''' handle, and Windows Forms events are pumped while its web-service reply is awaited.
 ''' </summary>
 Public Module ControlDriver
-
-    ''' <summary>
-    ''' The control at the size of a module window, with its handle, as the host's AddControl
-    ''' leaves it before the window is shown.
-    ''' </summary>
-    Public Sub Host(ByVal oControl As Control)
-        oControl.Size = New Size(900, 600)
-        oControl.CreateControl()
-    End Sub
 
     ''' <summary>Pumps events until the condition holds; False after the timeout.</summary>
     Public Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
@@ -34,6 +28,17 @@ Public Module ControlDriver
         Dim oField As FieldInfo = obj.GetType().GetField(strName, Flags)
         If oField Is Nothing Then oField = obj.GetType().GetField("_" & strName, Flags)
         Return oField.GetValue(obj)
+    End Function
+
+    ''' <summary>A host form of the size the MDI child gives it, holding the control docked.</summary>
+    Public Function Host(ByVal oControl As Control) As Form
+        ' The web-service replies come back on this thread's message loop, as on the program's.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim oForm As New Form With {.Width = 900, .Height = 600, .ShowInTaskbar = False}
+        oControl.Dock = DockStyle.Fill
+        oForm.Controls.Add(oControl)
+        oForm.Show()
+        Return oForm
     End Function
 
 End Module

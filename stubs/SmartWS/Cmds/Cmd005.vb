@@ -26,38 +26,38 @@ Public Class Cmd005
             f(i) = ""
         Next
         f(0) = New EncryptCharacter().Encode(arrSymbol(0))
-        f(1) = OrderBook.Fmt(d.Last)
-        f(2) = OrderBook.Fmt(d.Volume / dblLot, "0")
-        f(3) = OrderBook.Fmt(d.High)
-        f(4) = OrderBook.Fmt(d.Low)
+        f(1) = RealtimeFeed.Fmt(d.Last)
+        f(2) = RealtimeFeed.Fmt(d.Volume / dblLot, "0")
+        f(3) = RealtimeFeed.Fmt(d.High)
+        f(4) = RealtimeFeed.Fmt(d.Low)
         f(5) = If(d.Time = "", "00:00:00", d.Time)
-        f(6) = OrderBook.Fmt(d.Value)
-        f(7) = OrderBook.Fmt(d.Open)
-        f(8) = OrderBook.Fmt(dblPrev)
-        f(9) = OrderBook.Fmt(If(d.Last = 0, 0, d.Last - dblPrev))
-        f(10) = OrderBook.Fmt(If(d.Last = 0, 0, (d.Last - dblPrev) * 100 / dblPrev))
-        f(13) = OrderBook.Fmt(d.BuyVolume / dblLot, "0")
-        f(14) = OrderBook.Fmt(d.SellVolume / dblLot, "0")
-        f(15) = OrderBook.Fmt(If(d.Volume = 0, 0, d.Value / d.Volume))
+        f(6) = RealtimeFeed.Fmt(d.Value)
+        f(7) = RealtimeFeed.Fmt(d.Open)
+        f(8) = RealtimeFeed.Fmt(dblPrev)
+        f(9) = RealtimeFeed.Fmt(If(d.Last = 0, 0, d.Last - dblPrev))
+        f(10) = RealtimeFeed.Fmt(If(d.Last = 0, 0, (d.Last - dblPrev) * 100 / dblPrev))
+        f(13) = RealtimeFeed.Fmt(d.BuyVolume / dblLot, "0")
+        f(14) = RealtimeFeed.Fmt(d.SellVolume / dblLot, "0")
+        f(15) = RealtimeFeed.Fmt(If(d.Volume = 0, 0, d.Value / d.Volume))
         For i As Integer = 0 To 2
-            f(16 + 2 * i) = OrderBook.Fmt(lstBids(i).Price) : f(17 + 2 * i) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
-            f(22 + 2 * i) = OrderBook.Fmt(lstOffers(i).Price) : f(23 + 2 * i) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
+            f(16 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Price) : f(17 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0")
+            f(22 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Price) : f(23 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")
         Next
         f(28) = "0"
-        f(29) = OrderBook.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False))
-        f(30) = OrderBook.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True))
+        f(29) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False))
+        f(30) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True))
         f(33) = arrSymbol(1)
         f(34) = arrSymbol(4)
         f(35) = "0"
         For i As Integer = 3 To 4
-            f(40 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
-            f(42 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
+            f(40 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0")
+            f(42 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")
         Next
         For i As Integer = 5 To 9
-            f(51 + 2 * i) = OrderBook.Fmt(lstBids(i).Price) : f(52 + 2 * i) = OrderBook.Fmt(lstBids(i).Volume / dblLot, "0")
-            f(61 + 2 * i) = OrderBook.Fmt(lstOffers(i).Price) : f(62 + 2 * i) = OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")
+            f(51 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Price) : f(52 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0")
+            f(61 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Price) : f(62 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")
         Next
-        f(60) = OrderBook.Fmt(dblPrev)
+        f(60) = RealtimeFeed.Fmt(dblPrev)
         f(58) = "False"
         f(59) = "True"
         f(82) = "False"

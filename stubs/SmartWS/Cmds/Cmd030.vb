@@ -24,19 +24,19 @@ Public Class Cmd030
         Dim lstFields As New List(Of String) From {New EncryptCharacter().Encode(arrSymbol(0))}
         For Each lst As List(Of OrderBook.Level) In {lstBids, lstOffers}
             For i As Integer = 0 To 2
-                lstFields.Add(OrderBook.Fmt(lst(i).Price))
-                lstFields.Add(OrderBook.Fmt(lst(i).Volume / dblLot, "0"))
+                lstFields.Add(RealtimeFeed.Fmt(lst(i).Price))
+                lstFields.Add(RealtimeFeed.Fmt(lst(i).Volume / dblLot, "0"))
             Next
         Next
         lstFields.Add("")
-        lstFields.Add(OrderBook.Fmt(dblPrev))
-        lstFields.Add(OrderBook.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)))
-        lstFields.Add(OrderBook.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)))
+        lstFields.Add(RealtimeFeed.Fmt(dblPrev))
+        lstFields.Add(RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)))
+        lstFields.Add(RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)))
         lstFields.Add(If(arrName Is Nothing, arrSymbol(0), arrName(1)))
         lstFields.Add(arrSymbol(4))
-        lstFields.Add(OrderBook.Fmt(OrderBook.Day("trades.txt", arrSymbol(0)).Last))
+        lstFields.Add(RealtimeFeed.Fmt(OrderBook.Day("trades.txt", arrSymbol(0)).Last))
         For i As Integer = 3 To 9
-            lstFields.AddRange({OrderBook.Fmt(lstBids(i).Price), OrderBook.Fmt(lstBids(i).Volume / dblLot, "0"), OrderBook.Fmt(lstOffers(i).Price), OrderBook.Fmt(lstOffers(i).Volume / dblLot, "0")})
+            lstFields.AddRange({RealtimeFeed.Fmt(lstBids(i).Price), RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0"), RealtimeFeed.Fmt(lstOffers(i).Price), RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")})
         Next
         lstFields.Add("")
         lstFields.Add("False")

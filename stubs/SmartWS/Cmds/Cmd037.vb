@@ -23,34 +23,34 @@ Public Class Cmd037
             f(i) = ""
         Next
         f(0) = arrSeries(0)
-        f(1) = OrderBook.Fmt(d.Last)
-        f(2) = OrderBook.Fmt(If(d.Last = 0, 0, d.Last - dblPrev))
-        f(3) = OrderBook.Fmt(If(d.Last = 0, 0, (d.Last - dblPrev) * 100 / dblPrev))
+        f(1) = RealtimeFeed.Fmt(d.Last)
+        f(2) = RealtimeFeed.Fmt(If(d.Last = 0, 0, d.Last - dblPrev))
+        f(3) = RealtimeFeed.Fmt(If(d.Last = 0, 0, (d.Last - dblPrev) * 100 / dblPrev))
         For i As Integer = 0 To 2
-            f(4 + 2 * i) = OrderBook.Fmt(lstBids(i).Volume, "0") : f(5 + 2 * i) = OrderBook.Fmt(lstBids(i).Price)
-            f(10 + 2 * i) = OrderBook.Fmt(lstOffers(i).Volume, "0") : f(11 + 2 * i) = OrderBook.Fmt(lstOffers(i).Price)
+            f(4 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Volume, "0") : f(5 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Price)
+            f(10 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Volume, "0") : f(11 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Price)
         Next
-        f(16) = OrderBook.Fmt(d.Volume, "0")
-        f(17) = OrderBook.Fmt(d.Value * RealtimeFeed.Num(arrSeries(4)))
+        f(16) = RealtimeFeed.Fmt(d.Volume, "0")
+        f(17) = RealtimeFeed.Fmt(d.Value * RealtimeFeed.Num(arrSeries(4)))
         f(18) = "0"
-        f(19) = OrderBook.Fmt(dblPrev)
+        f(19) = RealtimeFeed.Fmt(dblPrev)
         f(20) = "0"
         f(21) = If(d.Time = "", "00:00:00", d.Time)
-        f(22) = OrderBook.Fmt(d.Open)
-        f(23) = OrderBook.Fmt(d.High)
-        f(24) = OrderBook.Fmt(d.Low)
-        f(25) = OrderBook.Fmt(dblPrev)
-        f(26) = OrderBook.Fmt(If(d.Volume = 0, 0, d.Value / d.Volume))
+        f(22) = RealtimeFeed.Fmt(d.Open)
+        f(23) = RealtimeFeed.Fmt(d.High)
+        f(24) = RealtimeFeed.Fmt(d.Low)
+        f(25) = RealtimeFeed.Fmt(dblPrev)
+        f(26) = RealtimeFeed.Fmt(If(d.Volume = 0, 0, d.Value / d.Volume))
         f(27) = OrderBook.Expiry(arrSeries(0)).ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
         f(28) = d.Deals.ToString()
-        f(29) = OrderBook.Fmt(d.BuyVolume, "0")
-        f(30) = OrderBook.Fmt(d.SellVolume, "0")
-        f(31) = OrderBook.Fmt(dblPrev * 1.3)
-        f(32) = OrderBook.Fmt(dblPrev * 0.7)
+        f(29) = RealtimeFeed.Fmt(d.BuyVolume, "0")
+        f(30) = RealtimeFeed.Fmt(d.SellVolume, "0")
+        f(31) = RealtimeFeed.Fmt(dblPrev * 1.3)
+        f(32) = RealtimeFeed.Fmt(dblPrev * 0.7)
         f(33) = "0"
         For i As Integer = 3 To 4
-            f(39 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Volume, "0") : f(40 + 4 * (i - 3)) = OrderBook.Fmt(lstBids(i).Price)
-            f(41 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Volume, "0") : f(42 + 4 * (i - 3)) = OrderBook.Fmt(lstOffers(i).Price)
+            f(39 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Volume, "0") : f(40 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Price)
+            f(41 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Volume, "0") : f(42 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Price)
         Next
         f(47) = arrSeries(4)
         f(51) = arrSeries(1)

@@ -15,18 +15,18 @@ Public Class Cmd070
         Dim lstOffers As List(Of OrderBook.Level) = OrderBook.Levels(arrSeries(0), "S", 5)
         Dim dblPrev As Double = RealtimeFeed.Num(arrSeries(5))
 
-        Dim lstFields As New List(Of String) From {arrSeries(0), OrderBook.Fmt(OrderBook.Day("tfex_trades.txt", arrSeries(0)).Last)}
+        Dim lstFields As New List(Of String) From {arrSeries(0), RealtimeFeed.Fmt(OrderBook.Day("tfex_trades.txt", arrSeries(0)).Last)}
         For Each lst As List(Of OrderBook.Level) In {lstBids, lstOffers}
             For i As Integer = 0 To 2
-                lstFields.Add(OrderBook.Fmt(lst(i).Price))
-                lstFields.Add(OrderBook.Fmt(lst(i).Volume, "0"))
+                lstFields.Add(RealtimeFeed.Fmt(lst(i).Price))
+                lstFields.Add(RealtimeFeed.Fmt(lst(i).Volume, "0"))
             Next
         Next
-        lstFields.AddRange({OrderBook.Fmt(dblPrev), "", OrderBook.Fmt(dblPrev * 1.3), OrderBook.Fmt(dblPrev * 0.7)})
+        lstFields.AddRange({RealtimeFeed.Fmt(dblPrev), "", RealtimeFeed.Fmt(dblPrev * 1.3), RealtimeFeed.Fmt(dblPrev * 0.7)})
         For Each lst As List(Of OrderBook.Level) In {lstBids, lstOffers}
             For i As Integer = 3 To 4
-                lstFields.Add(OrderBook.Fmt(lst(i).Price))
-                lstFields.Add(OrderBook.Fmt(lst(i).Volume, "0"))
+                lstFields.Add(RealtimeFeed.Fmt(lst(i).Price))
+                lstFields.Add(RealtimeFeed.Fmt(lst(i).Volume, "0"))
             Next
         Next
         lstFields.Add(arrSeries(1))

@@ -13,8 +13,8 @@ Public Class Cmd087
         Dim lstFields As New List(Of String) From {arrCombination(0), arrCombination(1), arrCombination(2)}
         For Each strSide As String In {"B", "S"}
             For Each oLevel As OrderBook.Level In OrderBook.Levels(arrCombination(0), strSide, 5)
-                lstFields.Add(OrderBook.Fmt(oLevel.Volume, "0"))
-                lstFields.Add(OrderBook.Fmt(oLevel.Price))
+                lstFields.Add(RealtimeFeed.Fmt(oLevel.Volume, "0"))
+                lstFields.Add(RealtimeFeed.Fmt(oLevel.Price))
             Next
         Next
         For Each strLeg As String In {arrCombination(1), arrCombination(2)}

@@ -23,7 +23,7 @@ Public Class Cmd089
         Dim lstRows As New List(Of String)
         For Each dblStrike As Double In lstStrikes
             For Each strRight As String In {"C", "P"}
-                lstRows.Add(OptionRow(strSeries & strRight & OrderBook.Fmt(dblStrike, "0.##"), dblStrike))
+                lstRows.Add(OptionRow(strSeries & strRight & RealtimeFeed.Fmt(dblStrike, "0.##"), dblStrike))
             Next
         Next
 
@@ -34,7 +34,7 @@ Public Class Cmd089
 
         Dim dtmExpiry As Date = OrderBook.Expiry(strSeries)
 
-        Return String.Join("#", lstRows) & "|" & dtmExpiry.ToString("yyyy-MM-dd") & "|" & OrderBook.Fmt(dblATM, "0.##") & "|" &
+        Return String.Join("#", lstRows) & "|" & dtmExpiry.ToString("yyyy-MM-dd") & "|" & RealtimeFeed.Fmt(dblATM, "0.##") & "|" &
             (dtmExpiry - Date.Today).Days & "|" & lstOptions(0)(2) & "|" & lstOptions(0)(1)
     End Function
 
@@ -45,9 +45,9 @@ Public Class Cmd089
         Dim d As OrderBook.DayStats = OrderBook.Day("tfex_trades.txt", strSymbol)
         Dim oBid As OrderBook.Level = OrderBook.Levels(strSymbol, "B", 1)(0)
         Dim oAsk As OrderBook.Level = OrderBook.Levels(strSymbol, "S", 1)(0)
-        Return String.Join(";", strSymbol, OrderBook.Fmt(dblStrike, "0.##"), OrderBook.Fmt(d.Last), OrderBook.Fmt(If(d.Last = 0, 0, d.Last - dblPrev)),
-                           OrderBook.Fmt(oBid.Price), OrderBook.Fmt(oBid.Volume, "0"), OrderBook.Fmt(oAsk.Price), OrderBook.Fmt(oAsk.Volume, "0"),
-                           d.Time, OrderBook.Fmt(d.Volume, "0"), OrderBook.Fmt(dblPrev), "0", "0")
+        Return String.Join(";", strSymbol, RealtimeFeed.Fmt(dblStrike, "0.##"), RealtimeFeed.Fmt(d.Last), RealtimeFeed.Fmt(If(d.Last = 0, 0, d.Last - dblPrev)),
+                           RealtimeFeed.Fmt(oBid.Price), RealtimeFeed.Fmt(oBid.Volume, "0"), RealtimeFeed.Fmt(oAsk.Price), RealtimeFeed.Fmt(oAsk.Volume, "0"),
+                           d.Time, RealtimeFeed.Fmt(d.Volume, "0"), RealtimeFeed.Fmt(dblPrev), "0", "0")
     End Function
 
 End Class
