@@ -554,6 +554,13 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -579,6 +586,13 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -653,6 +667,15 @@ Public Class Message
         [NoChg]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        TYPE = Filler
+        LAST = Index
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = idxTime
 
         ' Other names used by 058
         [IndexCode] = SectorNo
@@ -665,9 +688,7 @@ Public Class Message
         ' Other names used by 059
         [INSTRUMENT] = MarketID
         [INDICES_CODE] = SectorNo
-        [LAST] = Index
         [PCHG] = PercentChange
-        [CHG] = Change
         [StatusCodeIS] = MarketID
         [Maturity] = SectorNo
         [LastStockPrice] = Index
@@ -772,6 +793,27 @@ Public Class Message
         [OpenVol0] = OpenVolume0
         [OpenVol1] = OpenVolume1
         [OpenVol2] = OpenVolume2
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
+        ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
+        Symbol_0 = Share
+        Sym = Share
+        Last_1 = ExcPrice
+        Volume_2 = AccVolume
+        AccVol = AccVolume
+        Acc_Vol = AccVolume
+        High_3 = Highest
+        Low_4 = Lowest
+        Trade_Time = Timestamp
+        Value_7 = AccValue
+        AccVal = AccValue
+        Open_8 = Open
+        Prev_9 = Prev
+        PrevCp = Prev
+        Closed_Price = Prev
+        Chg_10 = Change
+        Percent_12 = PMkt
+        Impact_16 = PointChgSET
+        Buy_Sell = Side
         ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
@@ -801,13 +843,9 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with Symbol and Last below)
-        AccVol = AccVolume
+        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
-        Chg = Change
-        PChg = PChange
         Prior = Prev
-        AccVal = AccValue
         TVOLMA1M = AvgVal5
         BuyVol = AccBuyVol
         SellVol = AccSellVol
@@ -878,6 +916,12 @@ Public Class Message
         [NVDR] = Delist
         [STWarning] = SysCtrlCode
         [OrderBookStateCode] = OrderBookState
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
+        QU_0 = Secnum
+        SYM = Secnum
+        Ceil_10 = Ceiling
+        Ceil = Ceiling
+        Floor_11 = Floor
     End Enum
 
     ''' <summary>
@@ -974,6 +1018,7 @@ Public Class Message
         [State] = SystemControlCode
         ' Other names used by 059
         [StockMarketStatus] = SystemControlCode
+        ' Name used by 049 PriceSetMultiPage
     End Enum
 
     ''' <summary>
@@ -1064,6 +1109,8 @@ Public Class Message
         [Off8Vol] = LotVol8
         [Off9Vol] = LotVol9
         [Off10Vol] = LotVol10
+        ' Names used by 049 PriceSetMultiPage
+        Vol = LotVol1
     End Enum
 
     ''' <summary>
@@ -1139,6 +1186,11 @@ Public Class Message
         [Bid8Vol] = LotVol8
         [Bid9Vol] = LotVol9
         [Bid10Vol] = LotVol10
+        ' Names used by 049 PriceSetMultiPage
+        Sym = Share
+        Vol = LotVol1
+        NBPrice = Price1
+        OFPrice = Price1
     End Enum
 
     Enum SET_PD
@@ -1183,6 +1235,8 @@ Public Class Message
         ' Other names used by 059
         [PO] = Price
         [RcvTime] = LastUpdated
+        ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
+        PRIOR = Prev
         ' Names used by 019 prjRanking
         FIELD0 = Secnum
         PoPrice = Price
@@ -1572,6 +1626,8 @@ Public Class Message
         [Time] = Timestamp
         ' Other names used by 059
         [POFIELD] = Price
+        ' Names used by 050 PriceTfexMultiPages
+        MaxPOTime = Timestamp
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1635,6 +1691,9 @@ Public Class Message
         [OpenInt] = OpenInterest
         ' Other names used by 059
         [SPECTYPE] = SettlePriceType
+        ' Names used by 050 PriceTfexMultiPages
+        OInt = OpenInterest
+        SymbolStatus = Status3N
         ' Names used by 019 prjRanking
         PrevSellPrice = PriorSettle
         PriceChg = Settle
@@ -1693,6 +1752,9 @@ Public Class Message
         [Vol3] = Volume3
         [Vol4] = Volume4
         [Vol5] = Volume5
+        ' Names used by 050 PriceTfexMultiPages
+        BidOffVol = Volume1
+        BestBidOffer = Price1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1755,6 +1817,12 @@ Public Class Message
         [HI] = High
         [VALUE] = AccumValue
         [VOLUME] = AccumVolume
+        ' Names used by 050 PriceTfexMultiPages and 060 Tickers
+        Accu_Value = AccumValue
+        Trade_Time = Timestamp
+        Buy_Sell = Side
+        Trade_Vol = LastVolume
+        Last_Price = Last
         ' Names used by 019 prjRanking
         LastTradePrice = Last
         PriceChg = Change
@@ -1801,6 +1869,7 @@ Public Class Message
         [Floor] = LowerpriceLimit
         ' Other names used by 059
         [MARKETSTATUS] = Status
+        ' Names used by 050 PriceTfexMultiPages
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
@@ -1850,6 +1919,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1862,6 +1935,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1882,6 +1959,9 @@ Public Class Message
         ' Other names used by 059
         [LAST] = Trade
         [PRIOR] = Prev
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
     End Enum
 
     ''' <summary>

@@ -1,6 +1,6 @@
 Imports System.Drawing
 Imports System.Threading
-Imports clsGridList.clsGridList
+Imports clsGridList
 Imports TorneRel.Libraries.BroadcastMsg
 Imports System.Timers
 

@@ -33,9 +33,9 @@ Public Class Cmd0013
         Dim lstRows As New List(Of String)
         For Each q As Market.Quote In lstBoard.Where(Function(x) x.AvgVal5 >= dblMinimum).OrderByDescending(rank).Take(30)
             Dim dblChg As Double = If(bSwing, q.High - q.Low, q.Chg)
-            lstRows.Add(String.Join(";", {Encode(q.Symbol), Fmt(q.Last), Fmt(dblChg), Fmt(dblChg * 100 / q.Prev), Fmt(q.Value * 100 / dblBoardValue, "0.0000"),
-                                          Fmt(q.Open), Fmt(q.High), Fmt(q.Low), Fmt(q.Prev), Fmt(q.Volume / q.BoardLot, "0"), Fmt(q.Value / 1000, "0"),
-                                          Fmt(q.Ceiling), Fmt(q.Floor), Fmt(q.BoardLot, "0"), Fmt(q.AvgVal5 / 1000, "0")}))
+            lstRows.Add(String.Join(";", {Encode(q.Symbol), Market.Fmt(q.Last), Market.Fmt(dblChg), Market.Fmt(dblChg * 100 / q.Prev), Market.Fmt(q.Value * 100 / dblBoardValue, "0.0000"),
+                                          Market.Fmt(q.Open), Market.Fmt(q.High), Market.Fmt(q.Low), Market.Fmt(q.Prev), Market.Fmt(q.Volume / q.BoardLot, "0"), Market.Fmt(q.Value / 1000, "0"),
+                                          Market.Fmt(q.Ceiling), Market.Fmt(q.Floor), Market.Fmt(q.BoardLot, "0"), Market.Fmt(q.AvgVal5 / 1000, "0")}))
         Next
         Return String.Join("|", lstRows) & "#"
     End Function

@@ -14,8 +14,8 @@ Public Class Cmd0037
         Dim lstRows As New List(Of String)
         For Each q As Market.Quote In Market.Quotes().Where(Function(x) x.XDDays >= 0 AndAlso x.Dividend > 0 AndAlso x.AvgVal5 >= dblMinimum).
                                                    OrderByDescending(Function(x) x.Dividend / x.Prev)
-            lstRows.Add(q.Symbol & ";" & Fmt(q.Prev) & ";" & Fmt(q.Dividend) & ";" & Fmt(q.Dividend * 100 / q.Prev) & ";" &
-                        Date.Today.AddDays(q.XDDays).ToString("dd MMM yyyy", CultureInfo.InvariantCulture) & ";" & Fmt(q.AvgVal5 / 1000000, "#,##0.00"))
+            lstRows.Add(q.Symbol & ";" & Market.Fmt(q.Prev) & ";" & Market.Fmt(q.Dividend) & ";" & Market.Fmt(q.Dividend * 100 / q.Prev) & ";" &
+                        Date.Today.AddDays(q.XDDays).ToString("dd MMM yyyy", CultureInfo.InvariantCulture) & ";" & Market.Fmt(q.AvgVal5 / 1000000, "#,##0.00"))
         Next
         Return String.Join("|", lstRows)
     End Function

@@ -72,9 +72,9 @@ Public Class Cmd012
             Dim intDay As Integer = lstRows.FindIndex(Function(r) ParseDate(r(0)) = dtDay)
             If intDay < 1 Then Continue For
             Dim arrRow As String() = lstRows(intDay)
-            Dim oQuote As New Quote With {.Symbol = arrSymbol(0), .BoardLot = Num(arrSymbol(4)), .Prev = Num(lstRows(intDay - 1)(5)),
-                .Open = Num(arrRow(2)), .High = Num(arrRow(3)), .Low = Num(arrRow(4)), .Last = Num(arrRow(5)), .Volume = Num(arrRow(6)), .Value = Num(arrRow(7)),
-                .AvgValue5 = lstRows.Take(intDay + 1).Skip(Math.Max(0, intDay - 4)).Average(Function(r) Num(r(7)))}
+            Dim oQuote As New Quote With {.Symbol = arrSymbol(0), .BoardLot = Quotes.Num(arrSymbol(4)), .Prev = Quotes.Num(lstRows(intDay - 1)(5)),
+                .Open = Quotes.Num(arrRow(2)), .High = Quotes.Num(arrRow(3)), .Low = Quotes.Num(arrRow(4)), .Last = Quotes.Num(arrRow(5)), .Volume = Quotes.Num(arrRow(6)), .Value = Quotes.Num(arrRow(7)),
+                .AvgValue5 = lstRows.Take(intDay + 1).Skip(Math.Max(0, intDay - 4)).Average(Function(r) Quotes.Num(r(7)))}
             If bFiltered AndAlso oQuote.AvgValue5 < 10000000 Then Continue For
             lstQuotes.Add(oQuote)
         Next
@@ -92,13 +92,13 @@ Public Class Cmd012
         Dim oEncrypt As New EncryptCharacter()
         Dim lstRows2 As New List(Of String)
         For Each q As Quote In lstRanked
-            Dim strCommon As String = String.Join(";", Fmt(q.Open), Fmt(q.High), Fmt(q.Low))
-            Dim strTail As String = String.Join(";", Fmt(q.Volume / q.BoardLot, "0"), Fmt(q.Value / 1000, "0.00"), Fmt(q.Prev * 1.3), Fmt(q.Prev * 0.7), Fmt(q.BoardLot, "0"))
-            Dim strPMkt As String = Fmt(If(dblTotalValue = 0, 0, q.Value * 100 / dblTotalValue))
+            Dim strCommon As String = String.Join(";", Quotes.Fmt(q.Open), Quotes.Fmt(q.High), Quotes.Fmt(q.Low))
+            Dim strTail As String = String.Join(";", Quotes.Fmt(q.Volume / q.BoardLot, "0"), Quotes.Fmt(q.Value / 1000, "0.00"), Quotes.Fmt(q.Prev * 1.3), Quotes.Fmt(q.Prev * 0.7), Quotes.Fmt(q.BoardLot, "0"))
+            Dim strPMkt As String = Quotes.Fmt(If(dblTotalValue = 0, 0, q.Value * 100 / dblTotalValue))
             If strKind.StartsWith("impact") Then
-                lstRows2.Add(String.Join(";", oEncrypt.Encode(q.Symbol), Fmt(q.Last - q.Prev), Fmt(q.Last), Fmt(q.Last - q.Prev), Fmt(q.Prev), strCommon, strPMkt, strTail))
+                lstRows2.Add(String.Join(";", oEncrypt.Encode(q.Symbol), Quotes.Fmt(q.Last - q.Prev), Quotes.Fmt(q.Last), Quotes.Fmt(q.Last - q.Prev), Quotes.Fmt(q.Prev), strCommon, strPMkt, strTail))
             Else
-                lstRows2.Add(String.Join(";", oEncrypt.Encode(q.Symbol), Fmt(q.Last), Fmt(q.Last - q.Prev), Fmt((q.Last - q.Prev) * 100 / q.Prev), strPMkt, strCommon, Fmt(q.Prev), strTail))
+                lstRows2.Add(String.Join(";", oEncrypt.Encode(q.Symbol), Quotes.Fmt(q.Last), Quotes.Fmt(q.Last - q.Prev), Quotes.Fmt((q.Last - q.Prev) * 100 / q.Prev), strPMkt, strCommon, Quotes.Fmt(q.Prev), strTail))
             End If
         Next
         Return String.Join("|", lstRows2) & "#"

@@ -31,7 +31,7 @@ Public Class Cmd058
             lstRanked = lstItems.OrderByDescending(Function(x) x.Value).ToList()
         End If
         Return Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & "#" &
-               String.Join(",", lstRanked.Take(30).Select(Function(x) Encode(x.Key) & ";" & Fmt(x.Value)))
+               String.Join(",", lstRanked.Take(30).Select(Function(x) Encode(x.Key) & ";" & Market.Fmt(x.Value)))
     End Function
 
 End Class

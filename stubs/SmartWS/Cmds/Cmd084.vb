@@ -32,9 +32,9 @@ Public Class Cmd084
                                             If(bBuy, q.BuyVolume > q.SellVolume, q.SellVolume > q.BuyVolume) AndAlso
                                             q.Volume / q.BoardLot > dblVolume AndAlso q.Value / 1000 > dblValue AndAlso q.AvgVal5 / 1000 > dblAvgVal5).
                                   OrderByDescending(percent).ThenBy(Function(q) q.Symbol)
-        Return String.Join("#", lst.Select(Function(q) String.Join(";", {Encode(q.Symbol), Fmt(q.Last), Fmt(q.Chg), Fmt(q.Prev),
-            Fmt(q.BuyVolume * 100 / q.Volume), Fmt(q.SellVolume * 100 / q.Volume), Fmt(q.Volume / q.BoardLot, "0"), Fmt(q.Value / 1000, "0"),
-            Fmt(q.Ceiling), Fmt(q.Floor), Fmt(q.BoardLot, "0")})))
+        Return String.Join("#", lst.Select(Function(q) String.Join(";", {Encode(q.Symbol), Market.Fmt(q.Last), Market.Fmt(q.Chg), Market.Fmt(q.Prev),
+            Market.Fmt(q.BuyVolume * 100 / q.Volume), Market.Fmt(q.SellVolume * 100 / q.Volume), Market.Fmt(q.Volume / q.BoardLot, "0"), Market.Fmt(q.Value / 1000, "0"),
+            Market.Fmt(q.Ceiling), Market.Fmt(q.Floor), Market.Fmt(q.BoardLot, "0")})))
     End Function
 
     ''' <summary>A blank threshold is none.</summary>
