@@ -1523,6 +1523,7 @@ Partial Public Class StockGridList
         None = -1
         TCSNoCase = IsString
         TCSNone = -1
+        ' Other names used by 059 (no sort type: 058 passes -1 in the same call)
     End Enum
 
     ''' <summary>
@@ -2210,6 +2211,8 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Other names used by 058
+        [MiddleLeft] = Left
         ' Names used by 001 AccumulateNvdrRanking
         TEXT_ALIGN_LEFT = Left
         TEXT_ALIGN_CENTER = Center

@@ -680,16 +680,29 @@ Public Class Message
         PERCENT_CHG = PercentChange
         MARKET_TIME = idxTime
 
+        ' Other names used by 058
+        [IndexCode] = SectorNo
+        [IndexValue] = Index
+        [LastPrice] = Index
+        [PriceChg] = PercentChange
+        [SecType] = MarketID
+        [Status] = MarketID
+        [Symbol] = SectorNo
+        ' Other names used by 059
+        [INSTRUMENT] = MarketID
+        [INDICES_CODE] = SectorNo
+        [PCHG] = PercentChange
+        [StatusCodeIS] = MarketID
+        [Maturity] = SectorNo
+        [LastStockPrice] = Index
         ' Names used by 002 ComparativeRelativeStrength
         ALTSRC = MarketID
         SECID = SectorNo
         LSTIDXVAL = Index
         ' Names used by 009 BetaView and 041 FuturesAnalysis
         [Market] = MarketID
-        [IndexCode] = SectorNo
         [MarketDomain] = MarketID
         [MarketRefCd] = SectorNo
-        [IndexValue] = Index
     End Enum
 
     ''' <summary>
@@ -770,6 +783,23 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Other names used by 024
+        [LastDealPrice] = ExcPrice
+        [PrevPrice] = Prev
+        ' Other names used by 058
+        [SymbolID] = Share
+        [pricechange] = PChange
+        [Shortname] = Share
+        [LastPrice] = ExcPrice
+        [PercentChg] = PChange
+        [Time] = Timestamp
+        [PreviousClose] = Prev
+        [Open0] = OpenPrice0
+        [Open1] = OpenPrice1
+        [Open2] = OpenPrice2
+        [OpenVol0] = OpenVolume0
+        [OpenVol1] = OpenVolume1
+        [OpenVol2] = OpenVolume2
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
         ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
         Symbol_0 = Share
@@ -780,7 +810,6 @@ Public Class Message
         Acc_Vol = AccVolume
         High_3 = Highest
         Low_4 = Lowest
-        Time = Timestamp
         Trade_Time = Timestamp
         Value_7 = AccValue
         AccVal = AccValue
@@ -834,8 +863,8 @@ Public Class Message
         Chge = Change
         Previous = Prev
         ' Names used by 009 BetaView, 037 BetaViewBySector and 041 FuturesAnalysis
-        [LastPrice] = ExcPrice
         [IndexValue] = ExcPrice
+        ' Other names used by 059
     End Enum
 
     ''' <summary>
@@ -869,13 +898,39 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Other names used by 024
+        [Symbol] = Secnum
+        [StateCode] = OrderBookState
+        ' Other names used by 058
+        [IpoFlag] = IPOPrice
+        [C_IE_Flag] = Suspension
+        [Caf_Cash_flag] = Notice
+        [Market] = Meeting
+        [OptionFlag] = Benefit
+        [C_Delta_Flag] = Split
+        [AltFlag] = HaltFlag
+        [FutureFlag] = Delist
+        [TradingPhase] = SysCtrlCode
+        [Match_Status] = OrderBookState
+        [C_Reset_line] = Ceiling
+        [F_Reset_Line] = Floor
+        ' Other names used by 059
+        [IPO] = IPOPrice
+        [SpecialStatus] = Suspension
+        [Other] = Notice
+        [OrderBookType] = Meeting
+        [Precaution] = Benefit
+        [ETFName] = Split
+        [Halt] = HaltFlag
+        [NVDR] = Delist
+        [STWarning] = SysCtrlCode
+        [OrderBookStateCode] = OrderBookState
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
         QU_0 = Secnum
         SYM = Secnum
         Ceil_10 = Ceiling
         Ceil = Ceiling
         Floor_11 = Floor
-        OrderBookStateCode = OrderBookState
     End Enum
 
     ''' <summary>
@@ -936,6 +991,8 @@ Public Class Message
         [Secnum]
         [AVGPrice]
         [Timestamp]
+        ' Other names used by 058
+        [Average] = AVGPrice
     End Enum
 
     ''' <summary>
@@ -949,6 +1006,10 @@ Public Class Message
         [Price]
         [Board]
         [Timestamp]
+        ' Other names used by 058
+        [Side] = Board
+        ' Other names used by 059
+        [Vol] = Volume
     End Enum
 
     ''' <summary>
@@ -959,8 +1020,14 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Other names used by 024
+        [SC] = SystemControlCode
+        [mktstatus] = SystemControlCode
+        ' Other names used by 058
+        [State] = SystemControlCode
+        ' Other names used by 059
+        [StockMarketStatus] = SystemControlCode
         ' Name used by 049 PriceSetMultiPage
-        SC = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -1009,9 +1076,50 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Other names used by 024
+        [Symbol] = Share
+        [TimeOfServer] = Timestamp
+        [Off1] = Price1
+        [OffVol1] = LotVol1
+        [Off2] = Price2
+        [OffVol2] = LotVol2
+        [Off3] = Price3
+        [OffVol3] = LotVol3
+        [Off4] = Price4
+        [OffVol4] = LotVol4
+        [Off5] = Price5
+        [OffVol5] = LotVol5
+        [Off6] = Price6
+        [OffVol6] = LotVol6
+        [Off7] = Price7
+        [OffVol7] = LotVol7
+        [Off8] = Price8
+        [OffVol8] = LotVol8
+        [Off9] = Price9
+        [OffVol9] = LotVol9
+        [Off10] = Price10
+        [OffVol10] = LotVol10
+        ' Other names used by 058
+        [Shortname] = Share
+        [Time] = Timestamp
+        [Off_VOL1] = LotVol1
+        [Off_VOL2] = LotVol2
+        [Off_VOL3] = LotVol3
+        [Off_VOL4] = LotVol4
+        [Off_VOL5] = LotVol5
+        ' Other names used by 059
+        [Off1Vol] = LotVol1
+        [Off2Vol] = LotVol2
+        [Off3Vol] = LotVol3
+        [Off4Vol] = LotVol4
+        [Off5Vol] = LotVol5
+        [Off6Vol] = LotVol6
+        [Off7Vol] = LotVol7
+        [Off8Vol] = LotVol8
+        [Off9Vol] = LotVol9
+        [Off10Vol] = LotVol10
         ' Names used by 049 PriceSetMultiPage
         Vol = LotVol1
-        Time = Timestamp
     End Enum
 
     ''' <summary>
@@ -1045,12 +1153,53 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Other names used by 024
+        [Symbol] = Share
+        [TimeOfServer] = Timestamp
+        [Bid1] = Price1
+        [BidVol1] = LotVol1
+        [Bid2] = Price2
+        [BidVol2] = LotVol2
+        [Bid3] = Price3
+        [BidVol3] = LotVol3
+        [Bid4] = Price4
+        [BidVol4] = LotVol4
+        [Bid5] = Price5
+        [BidVol5] = LotVol5
+        [Bid6] = Price6
+        [BidVol6] = LotVol6
+        [Bid7] = Price7
+        [BidVol7] = LotVol7
+        [Bid8] = Price8
+        [BidVol8] = LotVol8
+        [Bid9] = Price9
+        [BidVol9] = LotVol9
+        [Bid10] = Price10
+        [BidVol10] = LotVol10
+        ' Other names used by 058
+        [Shortname] = Share
+        [Time] = Timestamp
+        [Bid_VOL1] = LotVol1
+        [Bid_VOL2] = LotVol2
+        [Bid_VOL3] = LotVol3
+        [Bid_VOL4] = LotVol4
+        [Bid_VOL5] = LotVol5
+        ' Other names used by 059
+        [Bid1Vol] = LotVol1
+        [Bid2Vol] = LotVol2
+        [Bid3Vol] = LotVol3
+        [Bid4Vol] = LotVol4
+        [Bid5Vol] = LotVol5
+        [Bid6Vol] = LotVol6
+        [Bid7Vol] = LotVol7
+        [Bid8Vol] = LotVol8
+        [Bid9Vol] = LotVol9
+        [Bid10Vol] = LotVol10
         ' Names used by 049 PriceSetMultiPage
         Sym = Share
         Vol = LotVol1
         NBPrice = Price1
         OFPrice = Price1
-        Time = Timestamp
     End Enum
 
     Enum SET_PD
@@ -1060,6 +1209,9 @@ Public Class Message
         [Price]
         [Board]
         [LastUpdated]
+        ' Other names used by 058
+        [Side] = Board
+        [Volume] = Vol
     End Enum
 
     Enum SET_LO
@@ -1086,8 +1238,13 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Other names used by 058
+        [BasePrice] = Prev
+        [Vol] = POVol
+        ' Other names used by 059
+        [PO] = Price
+        [RcvTime] = LastUpdated
         ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
-        PO = Price
         PRIOR = Prev
         ' Names used by 019 prjRanking
         FIELD0 = Secnum
@@ -1429,6 +1586,10 @@ Public Class Message
         [Price]
         [Volume]
         [Type]
+        ' Other names used by 058
+        [vol] = Volume
+        ' Other names used by 059
+        [QUANTITY] = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1460,14 +1621,22 @@ Public Class Message
         [Timestamp]
         [Price]
         [Volume]
+        ' Other names used by 058
+        [vol] = Volume
+        ' Other names used by 059
+        [QUANTITY] = Volume
     End Enum
     Enum TFEX_3H
         [Symbol]
         [Price]
         [Timestamp]
+        ' Other names used by 058
+        [PO] = Price
+        [Time] = Timestamp
+        ' Other names used by 059
+        [POFIELD] = Price
         ' Names used by 050 PriceTfexMultiPages
         MaxPOTime = Timestamp
-        Po = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1495,6 +1664,8 @@ Public Class Message
         [CurrencyType]
         [PriceDecimal]
         [Timestamp]
+        ' Other names used by 059
+        [MARKETSTATUS] = Status
     End Enum
     Enum TFEX_3N
         [Symbol]
@@ -1515,6 +1686,20 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [UnderlyingSettlementPrice] = Settle
+        [UnderlyingSessionId] = SettlePriceType
+        [UnderlyingNearTermStrikePrice] = Ceiling
+        [UnderlyingNearTermStrikePrice1] = Floor
+        ' Other names used by 024
+        [Reference] = PriorSettle
+        ' Other names used by 058
+        [ChangeType] = SettlePriceType
+        [Last] = Settle
+        [OpenInt] = OpenInterest
+        ' Other names used by 059
+        [SPECTYPE] = SettlePriceType
         ' Names used by 050 PriceTfexMultiPages
         OInt = OpenInterest
         SymbolStatus = Status3N
@@ -1544,9 +1729,42 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [Price] = Price1
+        [Quantity] = Volume1
+        [Time] = Timestamp
+        ' Other names used by 024
+        [BidOff] = Side
+        [TimeOfServer] = Timestamp
+        [BidPri1] = Price1
+        [BidVol1] = Volume1
+        [OffPri1] = Price1
+        [OffVol1] = Volume1
+        [BidPri2] = Price2
+        [BidVol2] = Volume2
+        [OffPri2] = Price2
+        [OffVol2] = Volume2
+        [BidPri3] = Price3
+        [BidVol3] = Volume3
+        [OffPri3] = Price3
+        [OffVol3] = Volume3
+        [BidPri4] = Price4
+        [BidVol4] = Volume4
+        [OffPri4] = Price4
+        [OffVol4] = Volume4
+        [BidPri5] = Price5
+        [BidVol5] = Volume5
+        [OffPri5] = Price5
+        [OffVol5] = Volume5
+        ' Other names used by 058
+        [OfferBid] = Side
+        [Vol1] = Volume1
+        [Vol2] = Volume2
+        [Vol3] = Volume3
+        [Vol4] = Volume4
+        [Vol5] = Volume5
         ' Names used by 050 PriceTfexMultiPages
-        BidOff = Side
-        Time = Timestamp
         BidOffVol = Volume1
         BestBidOffer = Price1
     End Enum
@@ -1564,6 +1782,19 @@ Public Class Message
         [Price5]
         [Volume5]
         [TimeStamp]
+        ' Other names used by 023
+        [Offer_Bid_Side] = Side
+        [Time] = TimeStamp
+        [Bid_Volume1] = Volume1
+        [Bid_Volume2] = Volume2
+        [Bid_Volume3] = Volume3
+        [Bid_Volume4] = Volume4
+        [Bid_Volume5] = Volume5
+        [Bid_Price1] = Price1
+        [Bid_Price2] = Price2
+        [Bid_Price3] = Price3
+        [Bid_Price4] = Price4
+        [Bid_Price5] = Price5
     End Enum
     Enum TFEX_3S
         [Symbol]
@@ -1583,12 +1814,23 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [LastPrice] = Last
+        [NetChange] = Change
+        [AccVolume] = AccumVolume
+        ' Other names used by 058
+        [AccVal] = AccumValue
+        [AccVol] = AccumVolume
+        [Chg] = Change
+        [Open] = OpenPrice
+        [Time] = Timestamp
+        ' Other names used by 059
+        [HI] = High
+        [VALUE] = AccumValue
+        [VOLUME] = AccumVolume
         ' Names used by 050 PriceTfexMultiPages and 060 Tickers
-        Chg = Change
-        AccVol = AccumVolume
-        AccVal = AccumValue
         Accu_Value = AccumValue
-        Time = Timestamp
         Trade_Time = Timestamp
         Buy_Sell = Side
         Trade_Vol = LastVolume
@@ -1601,7 +1843,6 @@ Public Class Message
         OpenIntVol = AccumVolume
         TradingValue = AccumValue
         ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
-        [LastPrice] = Last
         [AccSameMonVol] = AccumVolume
     End Enum
     Enum TFEX_3X
@@ -1631,9 +1872,18 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Other names used by 023
+        [Series1_Status] = Status
+        ' Other names used by 068
+        [UnderlyingSymbolSeries] = Symbol
+        [NearTermStrikePrice] = UpperpriceLimit
+        [NearTermStrikePrice1] = LowerpriceLimit
+        ' Other names used by 024
+        [Ceiling] = UpperpriceLimit
+        [Floor] = LowerpriceLimit
+        ' Other names used by 059
+        [MARKETSTATUS] = Status
         ' Names used by 050 PriceTfexMultiPages
-        Ceiling = UpperpriceLimit
-        Floor = LowerpriceLimit
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
@@ -1718,10 +1968,17 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Other names used by 058
+        [Commodity] = Symbol
+        [LastPrice] = Trade
+        [PreviousClose] = Prev
+        [PriceChg] = PChg
+        ' Other names used by 059
+        [LAST] = Trade
+        [PRIOR] = Prev
         ' Names used by 067 prjPriceHL
         SYM = Symbol
         OPEN = OpenPrice
-        LAST = Trade
     End Enum
 
     ''' <summary>

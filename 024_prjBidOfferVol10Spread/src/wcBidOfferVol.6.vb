@@ -1,6 +1,5 @@
 Imports System.Drawing
 Imports System.Threading
-Imports System.Windows.Forms
 Imports clsGridList
 Imports TorneRel.Libraries.BroadcastMsg
 Imports System.Timers

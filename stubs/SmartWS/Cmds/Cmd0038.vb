@@ -23,16 +23,16 @@ Public Class Cmd0038
             ' Symbol;Underlying;ShareType;Exercise;Ratio;ExpirationDays;Prev;Last;Volume;Value;BoardLot;AvgVal5
             If Not lstTypes.Contains(arr(2)) Then Continue For
             Dim oUnderlying As Market.Quote = dictUnderlying(arr(1))
-            Dim dblExercise As Double = Num(arr(3)), dblRatio As Double = Num(arr(4)), intDays As Integer = CInt(arr(5))
-            Dim dblPrev As Double = Num(arr(6)), dblLast As Double = Num(arr(7)), dblLot As Double = Num(arr(10))
+            Dim dblExercise As Double = Market.Num(arr(3)), dblRatio As Double = Market.Num(arr(4)), intDays As Integer = CInt(arr(5))
+            Dim dblPrev As Double = Market.Num(arr(6)), dblLast As Double = Market.Num(arr(7)), dblLot As Double = Market.Num(arr(10))
             Dim dblPremium As Double = (dblLast / dblRatio + dblExercise - oUnderlying.Price) * 100 / oUnderlying.Price
             Dim dblPremiumOnPrev As Double = (dblLast / dblRatio + dblExercise - oUnderlying.Prev) * 100 / oUnderlying.Prev
             Dim dblChg As Double = If(dblPrev = 0, 0, dblLast - dblPrev)
-            Dim f As String() = {Encode(arr(0)), Fmt(dblLast), Fmt(dblChg), Fmt(If(dblPrev = 0, 0, dblChg * 100 / dblPrev)),
-                                 Fmt(dblPremium), Fmt(dblPremiumOnPrev), Fmt((oUnderlying.Price - dblExercise) * 100 / dblExercise),
-                                 Fmt(Num(arr(8)) / dblLot, "0"), Fmt(Num(arr(9)) / 1000, "#,##0.00"), Fmt(Num(arr(11)) / 1000, "#,##0.00"),
-                                 Fmt(dblPrev), "", Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)), Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)),
-                                 Fmt(dblLot, "0"), CStr(intDays), Date.Today.AddDays(intDays).ToString("dd MMM yyyy", CultureInfo.InvariantCulture)}
+            Dim f As String() = {Encode(arr(0)), Market.Fmt(dblLast), Market.Fmt(dblChg), Market.Fmt(If(dblPrev = 0, 0, dblChg * 100 / dblPrev)),
+                                 Market.Fmt(dblPremium), Market.Fmt(dblPremiumOnPrev), Market.Fmt((oUnderlying.Price - dblExercise) * 100 / dblExercise),
+                                 Market.Fmt(Market.Num(arr(8)) / dblLot, "0"), Market.Fmt(Market.Num(arr(9)) / 1000, "#,##0.00"), Market.Fmt(Market.Num(arr(11)) / 1000, "#,##0.00"),
+                                 Market.Fmt(dblPrev), "", Market.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)), Market.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)),
+                                 Market.Fmt(dblLot, "0"), CStr(intDays), Date.Today.AddDays(intDays).ToString("dd MMM yyyy", CultureInfo.InvariantCulture)}
             lstRows.Add(New KeyValuePair(Of Double, String)(dblPremium, String.Join(";", f)))
         Next
         Return String.Join("|", lstRows.OrderByDescending(Function(x) x.Key).Take(30).Select(Function(x) x.Value))

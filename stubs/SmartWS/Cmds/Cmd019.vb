@@ -20,8 +20,8 @@ Public Class Cmd019
             Dim arrIndex As String() = Nothing
             Dim strCeiling As String = "0", strFloor As String = "0"
             If dictDay.TryGetValue(Quotes.Key(strSymbol), q) Then
-                strCeiling = Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False))
-                strFloor = Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True))
+                strCeiling = Market.Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False))
+                strFloor = Market.Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True))
             ElseIf dictIndices.TryGetValue(Quotes.Key(strSymbol), arrIndex) Then
                 ' Symbol;Prev;Open;High;Low;Last;Time
                 q = New DayQuote With {.Symbol = arrIndex(0), .Prev = Market.Num(arrIndex(1)), .Open = Market.Num(arrIndex(2)),
@@ -31,8 +31,8 @@ Public Class Cmd019
                 Continue For
             End If
             lstRows.Add(String.Join(";", {
-                oEncrypt.Encode(q.Symbol), Fmt(q.Prev), Fmt(q.Open), Fmt(q.High), Fmt(q.Low), Fmt(q.Last),
-                Fmt(q.Chg), Fmt(q.PChg), q.Time, strCeiling, strFloor}))
+                oEncrypt.Encode(q.Symbol), Market.Fmt(q.Prev), Market.Fmt(q.Open), Market.Fmt(q.High), Market.Fmt(q.Low), Market.Fmt(q.Last),
+                Market.Fmt(q.Chg), Market.Fmt(q.PChg), q.Time, strCeiling, strFloor}))
         Next
         Return String.Join("|", lstRows)
     End Function

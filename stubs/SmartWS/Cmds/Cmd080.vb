@@ -28,8 +28,8 @@ Public Class Cmd080
         Dim lst As IEnumerable(Of Market.Quote) = Market.Quotes().Where(Function(q) inGroup(q) AndAlso q.EPS > 0 AndAlso q.AvgVal5 >= dblMinimum)
         lst = If(bAsc, lst.OrderBy(Function(q) q.Price / q.EPS), lst.OrderByDescending(Function(q) q.Price / q.EPS))
         Return Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & "#" &
-               String.Join("|", lst.Take(30).Select(Function(q) String.Join(";", {Encode(q.Symbol), Fmt(q.Value / 1000, "0"), Fmt(q.Last), Fmt(q.Chg),
-                   Fmt(q.Price / q.EPS), Fmt(q.Ceiling), Fmt(q.Floor), Fmt(q.AvgVal5 / 1000), Fmt(q.Volume / q.BoardLot, "0"), Fmt(q.Prev), Fmt(q.BoardLot, "0")})))
+               String.Join("|", lst.Take(30).Select(Function(q) String.Join(";", {Encode(q.Symbol), Market.Fmt(q.Value / 1000, "0"), Market.Fmt(q.Last), Market.Fmt(q.Chg),
+                   Market.Fmt(q.Price / q.EPS), Market.Fmt(q.Ceiling), Market.Fmt(q.Floor), Market.Fmt(q.AvgVal5 / 1000), Market.Fmt(q.Volume / q.BoardLot, "0"), Market.Fmt(q.Prev), Market.Fmt(q.BoardLot, "0")})))
     End Function
 
 End Class

@@ -27,14 +27,14 @@ Public Class Cmd083
         For Each q As Market.Quote In Market.Quotes()
             Dim arrDays = lstDaily.Where(Function(a) a(1) = q.Symbol).ToDictionary(Function(a) CInt(a(0)))
             Dim lstBefore = Enumerable.Range(intDay + 1, 5).Select(Function(n) arrDays(n)).ToList()
-            Dim dblAvgVol5 As Double = lstBefore.Average(Function(a) Num(a(3))) / q.BoardLot
-            Dim dblAvgVal5 As Double = lstBefore.Average(Function(a) Num(a(4))) / 1000
-            Dim dblPrev As Double = Num(lstBefore(0)(2))
+            Dim dblAvgVol5 As Double = lstBefore.Average(Function(a) Market.Num(a(3))) / q.BoardLot
+            Dim dblAvgVal5 As Double = lstBefore.Average(Function(a) Market.Num(a(4))) / 1000
+            Dim dblPrev As Double = Market.Num(lstBefore(0)(2))
             Dim dblVolume, dblLast, dblBuy, dblSell As Double
             If intDay = 0 Then
                 dblVolume = q.Volume / q.BoardLot : dblLast = q.Last : dblBuy = q.BuyVolume : dblSell = q.SellVolume
             Else
-                dblVolume = Num(arrDays(intDay)(3)) / q.BoardLot : dblLast = Num(arrDays(intDay)(2))
+                dblVolume = Market.Num(arrDays(intDay)(3)) / q.BoardLot : dblLast = Market.Num(arrDays(intDay)(2))
             End If
             Dim dblChg As Double = If(dblLast = 0, 0, dblLast - dblPrev), dblPChg As Double = dblChg * 100 / dblPrev
             Dim dblPCMPR As Double = dblVolume * 100 / dblAvgVol5
@@ -45,9 +45,9 @@ Public Class Cmd083
                 Dim dblLimit As Double = Double.Parse(arrParam(5), NumberStyles.Number, CultureInfo.InvariantCulture)
                 If If(arrParam(7) = ">=", dblPChg < dblLimit, dblPChg > dblLimit) Then Continue For
             End If
-            lstRows.Add(New KeyValuePair(Of Double, String)(dblPCMPR, String.Join(";", {Encode(q.Symbol), Fmt(dblPrev), Fmt(dblAvgVol5), Fmt(dblAvgVal5),
-                Fmt(dblVolume, "0"), Fmt(dblPCMPR), Fmt(dblLast), Fmt(dblChg), Fmt(dblPChg), Fmt(dblPBuy), Fmt(dblPSell), Fmt(q.Volume / q.BoardLot, "0"),
-                Fmt(q.Ceiling), Fmt(q.Floor), Fmt(q.BoardLot, "0"), Fmt(q.IPO)})))
+            lstRows.Add(New KeyValuePair(Of Double, String)(dblPCMPR, String.Join(";", {Encode(q.Symbol), Market.Fmt(dblPrev), Market.Fmt(dblAvgVol5), Market.Fmt(dblAvgVal5),
+                Market.Fmt(dblVolume, "0"), Market.Fmt(dblPCMPR), Market.Fmt(dblLast), Market.Fmt(dblChg), Market.Fmt(dblPChg), Market.Fmt(dblPBuy), Market.Fmt(dblPSell), Market.Fmt(q.Volume / q.BoardLot, "0"),
+                Market.Fmt(q.Ceiling), Market.Fmt(q.Floor), Market.Fmt(q.BoardLot, "0"), Market.Fmt(q.IPO)})))
         Next
         Return String.Join("|", lstRows.OrderByDescending(Function(x) x.Key).Take(30).Select(Function(x) x.Value))
     End Function
