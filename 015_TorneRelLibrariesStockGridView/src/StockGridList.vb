@@ -1503,6 +1503,12 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names used by 039, 047, 048 (None and AscDsc give no type: the column keeps its own)
+        None = -1
+        AscDsc = -1
+        [String] = IsString
+        DateHHmmss = IsDate
+        DateddMMyyyy = IsDate
     End Enum
 
     ''' <summary>
@@ -2190,10 +2196,20 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Names used by 039 and 047
+        alignLeftCenter = Left
+        alignCenterCenter = Center
+        alignRightCenter = Right
+        LeftCenter = Left
+        RightCenter = Right
+        flexAlignLeftCenter = Left
+        flexAlignRightCenter = Right
     End Enum
     Public Enum TypeSort
         ASC
         DESC
+        ' Name used by 048
+        DSC = DESC
     End Enum
 
 
