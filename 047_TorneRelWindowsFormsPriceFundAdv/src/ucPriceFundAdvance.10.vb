@@ -468,15 +468,6 @@ Partial Public Class ucPriceFundAdvance
     Public m_FlashBidOffVol As Boolean = False
     Public oControlType As enumControlType = enumControlType.PriceAdvance
 
-    Public Delegate Sub DragEventHandler(SymbolName As String, ForeColor As Color)
-    Public Delegate Sub DoubleClickColumnEventHandler(Symbol As String, RowIndex As Integer, ColIndex As Integer, method As String, remark As String)
-    Public Delegate Sub ActivatedEventHandler()
-    Public Delegate Sub GetDateTimeServerEventHandler()
-    Public Delegate Sub MouseOverColumnEventHandler(ByVal strColumnHeader As String)
-    Public Delegate Sub OpenWithEventHandler(ByVal strSymbol As String)
-    Public Delegate Sub SetCutomizeSymbolGroupEventHandler()
-    Public Delegate Sub SaveSortColumnEventHandler(ByVal strSortColumn As String, ByVal strTypeSort As String)
-    Public Delegate Sub OpenFactSheetUrlEventHandler(Symbol As String, FactSheet As String)
 
     Dim oEncryptDecrypt As New EncryptCharacter.EncryptCharacter
     Public MaxTimeStampPO As String = ""

@@ -5,7 +5,6 @@ Imports TorneRel.Libraries.WebService.wsRef
 Partial Public Class ucPriceFundAdvance
     Inherits System.Windows.Forms.UserControl
 
-    Public Property SaveColumn As String 'Columne save
 
     ''' <summary>
     ''' Sets the cursor for the cell under the mouse. MouseLeaveColumn is always raised first, and

@@ -433,9 +433,9 @@ Partial Public Class ucPriceFundAdvance
                 ' Otherwise rows are cleared and redrawn from stored data. Rows are cleared only
                 ' if column 1 has text. ActiveSymbol is left on the last row visited.
                 For Each oSymbol As clsSymbol In oPages.ActivePage.Symbols.Values
-                    If oGridList.get_TextMatrix(oSymbol.Row, 1) <> "" Then
+                    If oGridList.TextMatrix(oSymbol.Row, 1) <> "" Then
                         For i As Integer = 0 To oGridList.Columns.Count - 1
-                            oGridList.set_TextMatrix(oSymbol.Row, i + 1, "")
+                            oGridList.TextMatrix(oSymbol.Row, i + 1) = ""
                         Next
                     End If
                     oPages.ActiveSymbol = oSymbol

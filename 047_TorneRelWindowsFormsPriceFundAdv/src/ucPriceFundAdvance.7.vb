@@ -12,8 +12,6 @@ Partial Public Class ucPriceFundAdvance
     Inherits System.Windows.Forms.UserControl
 
 #Region "Declare variables"
-    Public Property CurMarketStatus As String
-    Public Property KeyAuth As String
 
 #Region "Color Config"
 

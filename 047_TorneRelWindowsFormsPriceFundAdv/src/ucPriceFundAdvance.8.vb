@@ -16,6 +16,25 @@ Partial Public Class ucPriceFundAdvance
 
 #Region "Method"
     ''' <summary>
+    ''' The grid column of a row model's cell key ("col_nav", "col_return_1m", "colAlpha" ...).
+    ''' DrawHeadTable adds one column a ParamPriceFundAdvance member in enum order, from column 1.
+    ''' </summary>
+    Public Function ColumIDColumn(ByVal strKey As String) As Integer
+        Dim strName As String = strKey.Substring(If(strKey.StartsWith("col_"), 4, 3)).Replace("_", "").ToUpper
+        Select Case strName
+            Case "FEFACT" : strName = "FrontendFeeFactSheet"
+            Case "BAFACT" : strName = "BackendFeeFactSheet"
+            Case "SWIFACT" : strName = "SwitchingInFactSheet"
+            Case "SWOFACT" : strName = "SwitchingOutFactSheet"
+            Case "FEEFACT" : strName = "ManagementFeeFactSheet"
+            Case "TOTFACT" : strName = "TotalFeeFactSheet"
+            Case Else
+                If strName.StartsWith("RETURN") Then strName = "ReturnPer" & strName.Substring(6)
+        End Select
+        Return CInt([Enum].Parse(GetType(ParamPriceFundAdvance), strName, True)) + 1
+    End Function
+
+    ''' <summary>
     ''' Maps an internal field key to the heading shown to users. Matching is case-insensitive
     ''' because both sides are upper-cased. An unknown key comes back unchanged, so a caller cannot
     ''' tell it apart from a key that has no heading. A Nothing key throws inside the Try, is
