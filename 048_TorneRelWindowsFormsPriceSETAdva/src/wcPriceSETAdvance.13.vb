@@ -9,9 +9,6 @@ Partial Public Class wcPriceSETAdvance
 
     'PO/ PC
 
-    Public Property CurrentSortType As String
-    Public Property CurrentSortColumn As String
-    Public Property SaveColumn As String
 
 #Region " Event "
 

@@ -339,14 +339,14 @@ Partial Public Class wcPriceSETAdvance
 
 #End Region
 
-    Dim WithEvents oGridList As New StockGridList '<< stockgridview.dll   
+    Public WithEvents oGridList As New StockGridList '<< stockgridview.dll   
     ''' <summary>
     ''' The column names follow the declaration order of ParamPriceSETAdvance.
     ''' </summary>
     Dim arrColNames() As String = System.Enum.GetNames(GetType(ParamPriceSETAdvance))
     Dim arrColWidth() As Double = New Double() {0, 7, 9, 11}
-    Dim bLoaded As Boolean = False
-    Dim bGetWs As Boolean = True
+    Public bLoaded As Boolean = False
+    Public bGetWs As Boolean = True
     Dim bIsKeyDown As Boolean = False '-> get Service when Keyup or Press "ENTER"
     Dim bIsMouseWheel As Boolean = False '-> mouse scroll in combobox
     Dim strTimeOfServer As String = ""
@@ -385,7 +385,6 @@ Partial Public Class wcPriceSETAdvance
     Dim strCurrentSelected As String = ""
 
     'Services'
-    Dim wsDesc As New TorneRel.Libraries.WebService.wsRef.Service
 
 
     Dim dictDisplayMP As New Dictionary(Of String, clsTimeItem)  ' Key = Column index, Value = clsTimeItem
@@ -396,13 +395,11 @@ Partial Public Class wcPriceSETAdvance
     'Services Call GetDesc'
 
 
-    Dim ws As New TorneRel.Libraries.WebService.wsRef.Service
-    Dim load_ws As New TorneRel.Libraries.WebService.wsRef.Service
     Dim strDragSymbol As String = ""
 
 #Region "ComboBoxAutoComplete"
     Dim m_SymbolList As String = ""
-    Dim nPageIndex As Integer = 0
+    Public nPageIndex As Integer = 0
 
 #End Region
 
@@ -424,7 +421,13 @@ Partial Public Class wcPriceSETAdvance
     Dim bTradingSet As Boolean = False
     Dim strMaxPOTimeSET As String = ""
 
-    Private bCheckIsSelectOpenSymbol As Boolean = False
+    Public bCheckIsSelectOpenSymbol As Boolean = False
+    ''' <summary>
+    ''' Set by the host window like on its other price boards (DR symbols, order-book state flag).
+    ''' </summary>
+    Public oListOfSymbolDRx As New List(Of String)
+    Public Property SupportOrderBookState As Boolean
+    Private m_AppServerLoadingValue As Integer = 0
     Private oEncryptDecrypt As New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
 
 

@@ -13,8 +13,8 @@ Partial Public Class wcPriceSETAdvance
     ''' Two separate service proxies. Every connection setting below is applied to both of them and
     ''' to wsDesc, so all three stay in step.
     ''' </summary>
-    Private WithEvents ws As TorneRel.Libraries.WebService.wsRef.Service
-    Private WithEvents load_ws As TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents ws As New TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents load_ws As New TorneRel.Libraries.WebService.wsRef.Service
 
 #Region "Webservice"
     Public Property IsSupportSETTHSIChangeName() As Boolean

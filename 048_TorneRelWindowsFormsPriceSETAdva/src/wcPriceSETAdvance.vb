@@ -24,7 +24,7 @@ Partial Public Class wcPriceSETAdvance
     ''' WithEvents lets this class handle the proxy's events through Handles clauses. Reassigning
     ''' the field rebinds those handlers to the new proxy.
     ''' </summary>
-    Private WithEvents wsDesc As TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents wsDesc As New TorneRel.Libraries.WebService.wsRef.Service
 
 #End Region
 
