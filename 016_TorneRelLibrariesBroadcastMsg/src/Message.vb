@@ -645,6 +645,10 @@ Public Class Message
         [High]
         [Low]
 
+        ' Names used by 048 PriceSETAdvance
+        [SectorCode] = MarketID
+        [MaturityCode] = SectorNo
+        [Last] = Index
     End Enum
 
     ''' <summary>
@@ -725,6 +729,23 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Names used by 048 PriceSETAdvance
+        [Symbol] = Share
+        [StockLastSalePrice] = ExcPrice
+        [StockPriceChange] = Change
+        [PercentageChange] = PChange
+        [StockMarketOpenPrice] = Open
+        [StockHighestSalePrice] = Highest
+        [StockLowestSalePrice] = Lowest
+        [StockMarketClosePrice] = Prev
+        [StockVolumeOfBuyQuote] = AccBuyVol
+        [StockVolumeOfSellQuote] = AccSellVol
+        [StockTotalTradeValue] = AccValue
+        [StockTotalTradeVolume] = AccVolume
+        [Percentage1] = PMkt
+        [Percentage2] = CompVol
+        [StockLastSaleTime] = Timestamp
+        [ImpactCost] = PointChgSET
     End Enum
 
     ''' <summary>
@@ -758,6 +779,16 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Names used by 048 PriceSETAdvance
+        [InitialPublicOffer] = IPOPrice
+        [Forceatc] = Suspension
+        [BestBidAskflags] = Notice
+        [StopOrderMarketStatus] = Meeting
+        [StopOrderType] = Benefit
+        [StopOrderSplit] = Split
+        [TradingFlag] = HaltFlag
+        [OddlotMarketStatus] = OtherFlag
+        [Oddlot] = Stabilization
     End Enum
 
     ''' <summary>
@@ -818,6 +849,8 @@ Public Class Message
         [Secnum]
         [AVGPrice]
         [Timestamp]
+        ' Names used by 048 PriceSETAdvance
+        [StockVolumeWeightedAveragePrice] = AVGPrice
     End Enum
 
     ''' <summary>
@@ -831,6 +864,8 @@ Public Class Message
         [Price]
         [Board]
         [Timestamp]
+        ' Names used by 048 PriceSETAdvance
+        [BuySell] = Board
     End Enum
 
     ''' <summary>
@@ -841,6 +876,8 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Names used by 048 PriceSETAdvance
+        [Symbol] = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -889,6 +926,29 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 048 PriceSETAdvance
+        [InstrumentID] = Share
+        [PriceIndicator] = Timestamp
+        [Sell1] = Price1
+        [Sell2] = Price2
+        [Sell3] = Price3
+        [Sell4] = Price4
+        [Sell5] = Price5
+        [Sell6] = Price6
+        [Sell7] = Price7
+        [Sell8] = Price8
+        [Sell9] = Price9
+        [Sell10] = Price10
+        [SellQty1] = LotVol1
+        [SellQty2] = LotVol2
+        [SellQty3] = LotVol3
+        [SellQty4] = LotVol4
+        [SellQty5] = LotVol5
+        [SellQty6] = LotVol6
+        [SellQty7] = LotVol7
+        [SellQty8] = LotVol8
+        [SellQty9] = LotVol9
+        [SellQty10] = LotVol10
     End Enum
 
     ''' <summary>
@@ -922,6 +982,29 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 048 PriceSETAdvance
+        [InstrumentID] = Share
+        [PriceIndicator] = Timestamp
+        [Buy1] = Price1
+        [Buy2] = Price2
+        [Buy3] = Price3
+        [Buy4] = Price4
+        [Buy5] = Price5
+        [Buy6] = Price6
+        [Buy7] = Price7
+        [Buy8] = Price8
+        [Buy9] = Price9
+        [Buy10] = Price10
+        [BuyQty1] = LotVol1
+        [BuyQty2] = LotVol2
+        [BuyQty3] = LotVol3
+        [BuyQty4] = LotVol4
+        [BuyQty5] = LotVol5
+        [BuyQty6] = LotVol6
+        [BuyQty7] = LotVol7
+        [BuyQty8] = LotVol8
+        [BuyQty9] = LotVol9
+        [BuyQty10] = LotVol10
     End Enum
 
     Enum SET_PD
@@ -931,6 +1014,8 @@ Public Class Message
         [Price]
         [Board]
         [LastUpdated]
+        ' Names used by 048 PriceSETAdvance
+        [BuySell] = Board
     End Enum
 
     Enum SET_LO
@@ -957,6 +1042,11 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 048 PriceSETAdvance
+        [TimeOfPrice] = LastUpdated
+        [StockPriceIndicative] = Price
+        [BuySell] = POVol
+        [MarketStockPreviousClosingPrice] = Prev
     End Enum
 
 
@@ -1289,6 +1379,8 @@ Public Class Message
         [Price]
         [Volume]
         [Type]
+        ' Names used by 048 PriceSETAdvance
+        [BlockTradeVol] = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1320,11 +1412,15 @@ Public Class Message
         [Timestamp]
         [Price]
         [Volume]
+        ' Names used by 048 PriceSETAdvance
+        [BlockTradeVol] = Volume
     End Enum
     Enum TFEX_3H
         [Symbol]
         [Price]
         [Timestamp]
+        ' Names used by 048 PriceSETAdvance
+        [IndicativePrice] = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1372,6 +1468,9 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Names used by 048 PriceSETAdvance
+        [OpenIntrest] = OpenInterest
+        [ContractStatus] = Status3N
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1387,6 +1486,8 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Names used by 048 PriceSETAdvance
+        [Time] = Timestamp
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1421,6 +1522,12 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Names used by 048 PriceSETAdvance
+        [Chg] = Change
+        [Open] = OpenPrice
+        [Volume] = AccumVolume
+        [Value] = AccumValue
+        [Time] = Timestamp
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1449,6 +1556,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 048 PriceSETAdvance
+        [Ceiling] = UpperpriceLimit
+        [Floor] = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P
