@@ -5,7 +5,8 @@ Imports System.Globalization
 ' user (Key); the columns are named by their number in 048's ParamPriceSETAdvance. Reply, compressed
 ' the same way: one row a symbol entry in order, "|"-separated (an empty row for an empty or
 ' unknown entry), each "column;value" pairs joined by "#", the symbol (column 0, encoded with
-' EncryptCharacter) first. Quotes are the day so far: data/symbols.txt and the trades of
+' EncryptCharacter) first. Symbol, Secnum, Prev, board lot, ceiling and floor come with every row,
+' as the board's row writer reads them whatever columns it shows. Quotes are the day so far: data/symbols.txt and the trades of
 ' data/trades.txt up to the server's time of day. Columns the data hold nothing for are left out.
 <Cmd("#092_C")>
 Public Class Cmd092C
@@ -25,7 +26,7 @@ Public Class Cmd092C
                 Continue For
             End If
             Dim dictQuote As Dictionary(Of Integer, String) = Quote(arrSymbol)
-            lstRows.Add(String.Join("#", {0}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
+            lstRows.Add(String.Join("#", {0, 1, 5, 33, 34, 35}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
         Next
         oCompress.UnCompressed = String.Join("|", lstRows)
         Return oCompress.Compressed

@@ -1,0 +1,39 @@
+Imports System.Reflection
+Imports System.Threading
+
+''' <summary>
+''' Runs a hosted control the way its 069 window does on the test thread: the control gets a
+''' handle, and Windows Forms events are pumped while its web-service reply is awaited.
+''' </summary>
+Public Module ControlDriver
+
+    ''' <summary>Pumps events until the condition holds; False after the timeout.</summary>
+    Public Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
+        Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
+        While Not condition()
+            If Date.Now > dtmEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Application.DoEvents()
+        Return True
+    End Function
+
+    ''' <summary>A private field of the control, such as its grid (WithEvents ones too).</summary>
+    Public Function FieldOf(ByVal obj As Object, ByVal strName As String) As Object
+        Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.IgnoreCase
+        Dim oField As FieldInfo = obj.GetType().GetField(strName, Flags)
+        If oField Is Nothing Then oField = obj.GetType().GetField("_" & strName, Flags)
+        Return oField.GetValue(obj)
+    End Function
+
+    ''' <summary>A host form of the size the MDI child gives it, holding the control docked.</summary>
+    Public Function Host(ByVal oControl As Control) As Form
+        Dim oForm As New Form With {.Width = 900, .Height = 600, .ShowInTaskbar = False}
+        oControl.Dock = DockStyle.Fill
+        oForm.Controls.Add(oControl)
+        oForm.Show()
+        Return oForm
+    End Function
+
+End Module

@@ -1,0 +1,49 @@
+Imports TorneRel.Windows.Forms.PriceSETAdvance
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part048Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>Created and loaded as 069 PriceSETAdvance does for a user with the SET board.</summary>
+    Private Function NewBoard() As wcPriceSETAdvance
+        Dim oBoard As New wcPriceSETAdvance With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .IsPermissionSET = True, .IsPermissionTFEX = False,
+                                                  .SymbolSetAndMai = New List(Of String) From {"PTT", "AOT", "KBANK", "BE8"}, .SymbolTfex = New List(Of String)}
+        ' The user's column profile, as the window hands on the saved template: name;width#...
+        oBoard.SaveColumn = "Symbol;80#Last;60#Prev;60#Ceiling;60#Floor;60#BoardLot;60"
+        Host(oBoard)
+        oBoard.InnitialPages(1, 5)
+        oBoard.LoadControl()
+        Return oBoard
+    End Function
+
+    <Fact>
+    Public Sub ShowsAPageOfStocksInTheProfilesColumnsFromTheServer()
+        Dim oBoard As wcPriceSETAdvance = NewBoard()
+        oBoard.LoadSymbolList("PTT;AOT;;", 0)
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(2, idx.Prev) <> ""))
+        ' data/symbols.txt: PTT closed at 34.25 the day before; the limits are +-30 % on the tick.
+        Assert.Equal("PTT", oBoard.oGridList.TextMatrix(1, idx.Symbol))
+        Assert.Equal(34.25, CDbl(oBoard.oGridList.TextMatrix(1, idx.Prev)))
+        Assert.Equal(44.5, CDbl(oBoard.oGridList.TextMatrix(1, idx.Ceiling)))
+        Assert.Equal(24.0, CDbl(oBoard.oGridList.TextMatrix(1, idx.Floor)))
+        Assert.Equal("AOT", oBoard.oGridList.TextMatrix(2, idx.Symbol))
+        Assert.Equal(61.5, CDbl(oBoard.oGridList.TextMatrix(2, idx.Prev)))
+        Assert.Equal("", oBoard.oGridList.TextMatrix(3, idx.Symbol))
+    End Sub
+
+    <Fact>
+    Public Sub ASymbolTheServerDoesNotKnowLeavesItsRowEmpty()
+        Dim oBoard As wcPriceSETAdvance = NewBoard()
+        oBoard.LoadSymbolList("NOSUCH;KBANK", 0)
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(2, idx.Prev) <> ""))
+        Assert.Equal("KBANK", oBoard.oGridList.TextMatrix(2, idx.Symbol))
+        Assert.Equal("", oBoard.oGridList.TextMatrix(1, idx.Prev))
+    End Sub
+
+End Class
