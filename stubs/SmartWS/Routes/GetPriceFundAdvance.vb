@@ -50,7 +50,7 @@ Public Class GetPriceFundAdvance
             Case 17 : Return f(10)
             Case 18 : Return f(12)
             Case 19 To 24 : Return f(26 + intCol - 19)   ' fees, fact sheet
-            Case 25 To 42 : Return Funds.Measure(f(0), "1Y", intCol - 24)
+            Case 25 To 42 : Return Funds.Measure(f(0), "YTD", intCol - 24)   ' the board shows the year-to-date measures
             Case 43 : Return f(1)
             Case 44 : Return f(7)
             Case 45 : Return If(f(11) = "Y", "True", "False")
