@@ -395,6 +395,11 @@ Public Enum enumControlType
     SmartRanking
     ' Name used for the price board by the column dialog code
     InstantPageXML = PriceAdvance
+    ' Names the 069 PriceSETAdvance window uses
+    PriceSETAdvance = PriceAdvance
+    Price = PriceAdvance
+    PricePlus = PriceAdvance
+    PriceSmartRanking = SmartRanking
 End Enum
 
 Public Enum enumCustomize
@@ -412,6 +417,8 @@ Public Enum enumSymbolType
     None
     SetMai
     Tfex
+    ' Name the 069 PriceSETAdvance window uses
+    [SET] = SetMai
 End Enum
 
 Public Enum idx

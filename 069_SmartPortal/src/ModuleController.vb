@@ -660,7 +660,7 @@ Public Class ModuleController
                     Dim frmBidOfferSet10 As New frmBidOfferSet10
                     ElementWin = frmBidOfferSet10
                 Case FeatureType.PriceFundAdvance
-                    Dim wcPriceFundAdvance As New wcFundPriceAdvance
+                    Dim wcPriceFundAdvance As New PriceFundAdvance
                     ElementWin = wcPriceFundAdvance
                 Case FeatureType.FundScreener
                     ElementWin = New wcFundScreener
