@@ -378,10 +378,10 @@ Partial Public Class wcPriceSETAdvance
     Dim timeFlashActice As Integer = 500
     Dim strPO_PC As String = "PO/C"
     Dim strPO_PC_Volume As String = "PO/CVol"
-    Friend oSymbolTypes As New List(Of String)
-    Friend oIndustrys As New List(Of String)
-    Friend oSectors As New List(Of String)
-    Friend oTfexs As New List(Of String)
+    Public oSymbolTypes As New List(Of String)
+    Public oIndustrys As New List(Of String)
+    Public oSectors As New List(Of String)
+    Public oTfexs As New List(Of String)
     Dim strCurrentSelected As String = ""
 
     'Services'
