@@ -47,5 +47,8 @@ Namespace Global.TorneRel.Windows.Forms.StockChart
         End Property
 
         Public Property sTaxType As String = ""
+
+        ''' <summary>Where the fund's fact sheet is downloaded from (the portal's fund menu).</summary>
+        Public Property FactSheetUrl As String = ""
     End Class
 End Namespace
