@@ -2209,14 +2209,12 @@ Partial Public Class StockGridList
         Left
         Center
         Right
-        ' Names used by 039 and 047
+        ' Names used by 039 and 047 (047 also uses flexAlignLeftCenter and flexAlignRightCenter below)
         alignLeftCenter = Left
         alignCenterCenter = Center
         alignRightCenter = Right
         LeftCenter = Left
         RightCenter = Right
-        flexAlignLeftCenter = Left
-        flexAlignRightCenter = Right
         ' Names used by 001 AccumulateNvdrRanking
         TEXT_ALIGN_LEFT = Left
         TEXT_ALIGN_CENTER = Center

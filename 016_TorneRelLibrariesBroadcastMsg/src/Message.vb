@@ -742,8 +742,7 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
-        ' Names used by 048 PriceSETAdvance
-        [Symbol] = Share
+        ' Names used by 048 PriceSETAdvance (with Symbol below)
         [StockLastSalePrice] = ExcPrice
         [StockPriceChange] = Change
         [PercentageChange] = PChange
@@ -788,11 +787,9 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with Symbol and Last below)
+        ' Other names used by 054, 061, 066 (with Symbol and Last below, Chg and PChg above)
         AccVol = AccVolume
         TradeVol = AccVolume
-        Chg = Change
-        PChg = PChange
         Prior = Prev
         AccVal = AccValue
         TVOLMA1M = AvgVal5

@@ -32,6 +32,8 @@ Public Class Part048Tests
         Assert.Equal(34.25, CDbl(oBoard.oGridList.TextMatrix(1, idx.Prev)))
         Assert.Equal(44.5, CDbl(oBoard.oGridList.TextMatrix(1, idx.Ceiling)))
         Assert.Equal(24.0, CDbl(oBoard.oGridList.TextMatrix(1, idx.Floor)))
+        ' data/trades.txt: PTT last traded at 34.75.
+        Assert.Equal(34.75, CDbl(oBoard.oGridList.TextMatrix(1, idx.Last)))
         Assert.Equal("AOT", oBoard.oGridList.TextMatrix(2, idx.Symbol))
         Assert.Equal(61.5, CDbl(oBoard.oGridList.TextMatrix(2, idx.Prev)))
         Assert.Equal("", oBoard.oGridList.TextMatrix(3, idx.Symbol))

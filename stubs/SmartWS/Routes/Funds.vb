@@ -1,8 +1,8 @@
 Imports Newtonsoft.Json
 
 ' Stands in for: the vendor's mutual-fund database behind the REST fund API (data/funds.txt and
-' data/fund_indicators.txt). Symbols leave the server encoded with the project's own
-' EncryptCharacter, as the clients decode them.
+' data/fund_indicators.txt). Symbols leave the server encoded (Market.Encode), as the clients
+' decode them.
 Public Module Funds
 
     ''' <summary>Return periods in the order of their columns in funds.txt (from column 15).</summary>
@@ -11,8 +11,6 @@ Public Module Funds
     ''' <summary>The 18 measures in the order of fund_indicators.txt (from column 2), numbered from 1 as the clients number them.</summary>
     Public ReadOnly Indicators As String() = {"UpCapture", "ExcessReturn", "Skewness", "StandardDeviation", "DownsideDeviation", "RSquare", "Beta", "DownCapture", "PainRatio", "MaximumDrawdown", "Kurtosis", "ValueAtRisk", "SharpRatio", "SortinoRatio", "Alpha", "InformationRatio", "PainIndex", "Omega"}
 
-    Private ReadOnly oEncrypt As New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
-
     Public Function All() As List(Of String())
         Return DataStore.Rows("funds.txt")
     End Function
@@ -20,10 +18,6 @@ Public Module Funds
     ''' <summary>The fund's row, or Nothing for an unknown or empty symbol.</summary>
     Public Function Find(ByVal strSymbol As String) As String()
         Return All().FirstOrDefault(Function(f) f(0).Equals(strSymbol.Trim(), StringComparison.OrdinalIgnoreCase))
-    End Function
-
-    Public Function Encode(ByVal strSymbol As String) As String
-        Return oEncrypt.Encode(strSymbol)
     End Function
 
     ''' <summary>The fund's return (%) over the period, "" when the period is unknown.</summary>
@@ -40,7 +34,8 @@ Public Module Funds
         Return ""
     End Function
 
-    Public Function Num(ByVal strValue As String) As Decimal
+    ''' <summary>A figure of the data files as a Decimal, so NAVs keep their four places.</summary>
+    Public Function Dec(ByVal strValue As String) As Decimal
         Return Decimal.Parse(strValue, Globalization.CultureInfo.InvariantCulture)
     End Function
 

@@ -36,12 +36,12 @@ Public Class GetFundRanking
         Dim oOrder As JToken = lstConditions.FirstOrDefault(Function(c) CInt(c("order")) <> 0)
         If oOrder IsNot Nothing Then
             Dim strPeriod As String = CStr(oOrder("IndicatorsType"))
-            Dim fnKey As Func(Of KeyValuePair(Of String(), Dictionary(Of String, String)), Decimal) = Function(r) If(r.Value(strPeriod) = "", Decimal.MinValue, Funds.Num(r.Value(strPeriod)))
+            Dim fnKey As Func(Of KeyValuePair(Of String(), Dictionary(Of String, String)), Decimal) = Function(r) If(r.Value(strPeriod) = "", Decimal.MinValue, Funds.Dec(r.Value(strPeriod)))
             lstRows = If(CInt(oOrder("order")) = 1, lstRows.OrderByDescending(fnKey), lstRows.OrderBy(fnKey)).ToList()
         End If
 
         Return Funds.Envelope(lstRows.Select(Function(r) New With {
-            .Symbol = Funds.Encode(r.Key(0)), .Nav = r.Key(8), .Chg = (Funds.Num(r.Key(8)) - Funds.Num(r.Key(9))).ToString(Globalization.CultureInfo.InvariantCulture),
+            .Symbol = Market.Encode(r.Key(0)), .Nav = r.Key(8), .Chg = (Funds.Dec(r.Key(8)) - Funds.Dec(r.Key(9))).ToString(Globalization.CultureInfo.InvariantCulture),
             .PreNav = r.Key(9), .Indicators = intIndicator.ToString(),
             .dataModel = r.Value.Select(Function(v) New With {.key = v.Key, .value = v.Value}).ToList()}).ToList())
     End Function
@@ -50,9 +50,9 @@ Public Class GetFundRanking
     Private Function Meets(ByVal strValue As String, ByVal intComparison As Integer, ByVal oVale As JToken) As Boolean
         If intComparison = 0 Then Return True
         If strValue = "" Then Return False
-        Dim decValue As Decimal = Funds.Num(strValue)
-        Dim dec1 As Decimal = Funds.Num(CStr(oVale("value1")).Replace(",", ""))
-        Dim dec2 As Decimal = If(intComparison >= 7, Funds.Num(CStr(oVale("value2")).Replace(",", "")), 0D)
+        Dim decValue As Decimal = Funds.Dec(strValue)
+        Dim dec1 As Decimal = Funds.Dec(CStr(oVale("value1")).Replace(",", ""))
+        Dim dec2 As Decimal = If(intComparison >= 7, Funds.Dec(CStr(oVale("value2")).Replace(",", "")), 0D)
         Select Case intComparison
             Case 1 : Return decValue = dec1
             Case 2 : Return decValue <> dec1

@@ -37,9 +37,9 @@ Public Class GetPriceFundAdvance
 
     ''' <summary>The value of a column of 047's ParamPriceFundAdvance, Nothing for one the data hold none of.</summary>
     Private Function ColumnValue(ByVal f As String(), ByVal intCol As Integer) As String
-        Dim decNav As Decimal = Funds.Num(f(8)), decPrev As Decimal = Funds.Num(f(9))
+        Dim decNav As Decimal = Funds.Dec(f(8)), decPrev As Decimal = Funds.Dec(f(9))
         Select Case intCol
-            Case 0 : Return Funds.Encode(f(0))
+            Case 0 : Return Market.Encode(f(0))
             Case 1 : Return f(5)
             Case 2 : Return f(4)
             Case 3 : Return f(8)
