@@ -314,6 +314,8 @@ End Enum
 Public Enum enumControlType
     PriceAdvance
     SmartRanking
+    ' Name the 069 PriceFundAdvance window uses
+    PriceFundAdvance = PriceAdvance
 End Enum
 
 ''' <summary>

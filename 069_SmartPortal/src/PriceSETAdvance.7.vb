@@ -335,4 +335,50 @@ Partial Public Class PriceSETAdvance
 
 #End Region
 
+#Region "Handlers joined"
+
+    ''' <summary>
+    ''' The favorites profiles are read when the window shows, and once more through
+    ''' tmReInitialProfile, as on the fund board.
+    ''' </summary>
+    Private Sub PriceSETAdvance_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+        If Not Authorize Then Exit Sub
+        InitialProfile()
+        If tmReInitialProfile IsNot Nothing Then tmReInitialProfile.Start()
+    End Sub
+
+    Private Sub tmReInitialProfile_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tmReInitialProfile.Elapsed
+        Try
+            If Authorize Then InitialProfile()
+        Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        Finally
+            tmReInitialProfile.Dispose()
+            tmReInitialProfile = Nothing
+        End Try
+    End Sub
+
+    Private Sub ToolStripButtonUnsorted_Click(sender As Object, e As EventArgs) Handles ToolStripButtonUnsorted.Click
+        If Not Authorize Then Exit Sub
+        If wcPriceSETAdvance1.oGridList.CurrentColumnSort Is Nothing Then Exit Sub
+        wcPriceSETAdvance1.Unsorted()
+    End Sub
+
+    ''' <summary>
+    ''' A picked favorites profile gives the board its columns and sort.
+    ''' </summary>
+    Private Sub ToolStripComboBoxFavoritesColumn_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ToolStripComboBoxFavoritesColumn.SelectedIndexChanged
+        Try
+            Dim strName As String = CStr(ToolStripComboBoxFavoritesColumn.SelectedItem)
+            If strName Is Nothing OrElse Not wcPriceSETAdvance1.dictAllProfile.ContainsKey(strName) Then Exit Sub
+            Dim oProfile As TorneRel.Windows.Forms.PriceSETAdvance.clsProfile = wcPriceSETAdvance1.dictAllProfile(strName)
+            wcPriceSETAdvance1.SaveColumn = oProfile.SaveColumns
+            wcPriceSETAdvance1.LoadFavoritesColumn(oProfile.CurrentSortColumn, oProfile.CurrentSortType)
+        Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+#End Region
+
 End Class
