@@ -48,4 +48,18 @@ Public Class Part048Tests
         Assert.Equal("", oBoard.oGridList.TextMatrix(1, idx.Prev))
     End Sub
 
+    <Fact>
+    Public Sub TheColumnDialogSetsTheColumnsShownAndFetched()
+        Dim oBoard As wcPriceSETAdvance = NewBoard()
+        oBoard.LoadSymbolList("PTT", 0)
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(1, idx.Prev) <> ""))
+        ' What the dialog hands back when the user keeps Symbol, Last and High, in that order, and presses OK.
+        Dim oDialog As frmCustomizeColumn = CType(FieldOf(oBoard, "FrmCustomize"), frmCustomizeColumn)
+        oDialog.lBoxSelect.Items.AddRange(New Object() {"Symbol", "Last", "High"})
+        oDialog.ClickOK()
+        Assert.Equal({"Symbol", "Last", "High"}, oBoard.oGridList.ListColumnName.Select(Function(c) c.Name).ToArray())
+        Assert.True(PumpUntil(Function() Val(oBoard.oGridList.TextMatrix(1, idx.High)) <> 0))
+        Assert.Equal(34.75, CDbl(oBoard.oGridList.TextMatrix(1, idx.High)))
+    End Sub
+
 End Class
