@@ -554,6 +554,13 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -579,6 +586,13 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -653,6 +667,15 @@ Public Class Message
         [NoChg]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        TYPE = Filler
+        LAST = Index
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = idxTime
 
         ' Names used by 048 PriceSETAdvance
         [SectorCode] = MarketID
@@ -758,6 +781,28 @@ Public Class Message
         [Percentage2] = CompVol
         [StockLastSaleTime] = Timestamp
         [ImpactCost] = PointChgSET
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
+        ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
+        Symbol_0 = Share
+        Sym = Share
+        Last_1 = ExcPrice
+        Volume_2 = AccVolume
+        AccVol = AccVolume
+        Acc_Vol = AccVolume
+        High_3 = Highest
+        Low_4 = Lowest
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Value_7 = AccValue
+        AccVal = AccValue
+        Open_8 = Open
+        Prev_9 = Prev
+        PrevCp = Prev
+        Closed_Price = Prev
+        Chg_10 = Change
+        Percent_12 = PMkt
+        Impact_16 = PointChgSET
+        Buy_Sell = Side
         ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
@@ -789,9 +834,9 @@ Public Class Message
         SET_LE = ExcPrice
         ' Other names used by 054, 061, 066 (with Symbol and Last below, Chg and PChg above)
         AccVol = AccVolume
+        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
-        AccVal = AccValue
         TVOLMA1M = AvgVal5
         BuyVol = AccBuyVol
         SellVol = AccSellVol
@@ -844,6 +889,13 @@ Public Class Message
         [TradingFlag] = HaltFlag
         [OddlotMarketStatus] = OtherFlag
         [Oddlot] = Stabilization
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
+        QU_0 = Secnum
+        SYM = Secnum
+        Ceil_10 = Ceiling
+        Ceil = Ceiling
+        Floor_11 = Floor
+        OrderBookStateCode = OrderBookState
     End Enum
 
     ''' <summary>
@@ -933,6 +985,8 @@ Public Class Message
         [MarketCode]
         ' Names used by 048 PriceSETAdvance
         [Symbol] = SystemControlCode
+        ' Name used by 049 PriceSetMultiPage
+        SC = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -1004,6 +1058,9 @@ Public Class Message
         [SellQty8] = LotVol8
         [SellQty9] = LotVol9
         [SellQty10] = LotVol10
+        ' Names used by 049 PriceSetMultiPage
+        Vol = LotVol1
+        Time = Timestamp
     End Enum
 
     ''' <summary>
@@ -1060,6 +1117,12 @@ Public Class Message
         [BuyQty8] = LotVol8
         [BuyQty9] = LotVol9
         [BuyQty10] = LotVol10
+        ' Names used by 049 PriceSetMultiPage
+        Sym = Share
+        Vol = LotVol1
+        NBPrice = Price1
+        OFPrice = Price1
+        Time = Timestamp
     End Enum
 
     Enum SET_PD
@@ -1102,6 +1165,9 @@ Public Class Message
         [StockPriceIndicative] = Price
         [BuySell] = POVol
         [MarketStockPreviousClosingPrice] = Prev
+        ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
+        PO = Price
+        PRIOR = Prev
         ' Names used by 019 prjRanking
         FIELD0 = Secnum
         PoPrice = Price
@@ -1484,6 +1550,9 @@ Public Class Message
         [Timestamp]
         ' Names used by 048 PriceSETAdvance
         [IndicativePrice] = Price
+        ' Names used by 050 PriceTfexMultiPages
+        MaxPOTime = Timestamp
+        Po = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1534,6 +1603,9 @@ Public Class Message
         ' Names used by 048 PriceSETAdvance
         [OpenIntrest] = OpenInterest
         [ContractStatus] = Status3N
+        ' Names used by 050 PriceTfexMultiPages
+        OInt = OpenInterest
+        SymbolStatus = Status3N
         ' Names used by 019 prjRanking
         PrevSellPrice = PriorSettle
         PriceChg = Settle
@@ -1559,6 +1631,11 @@ Public Class Message
         [Volume5]
         ' Names used by 048 PriceSETAdvance
         [Time] = Timestamp
+        ' Names used by 050 PriceTfexMultiPages
+        BidOff = Side
+        Time = Timestamp
+        BidOffVol = Volume1
+        BestBidOffer = Price1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1599,6 +1676,16 @@ Public Class Message
         [Volume] = AccumVolume
         [Value] = AccumValue
         [Time] = Timestamp
+        ' Names used by 050 PriceTfexMultiPages and 060 Tickers
+        Chg = Change
+        AccVol = AccumVolume
+        AccVal = AccumValue
+        Accu_Value = AccumValue
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Buy_Sell = Side
+        Trade_Vol = LastVolume
+        Last_Price = Last
         ' Names used by 019 prjRanking
         LastTradePrice = Last
         PriceChg = Change
@@ -1637,6 +1724,9 @@ Public Class Message
         ' Names used by 048 PriceSETAdvance
         [Ceiling] = UpperpriceLimit
         [Floor] = LowerpriceLimit
+        ' Names used by 050 PriceTfexMultiPages
+        Ceiling = UpperpriceLimit
+        Floor = LowerpriceLimit
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
@@ -1686,6 +1776,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1698,6 +1792,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1710,6 +1808,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
 
     ''' <summary>
