@@ -680,7 +680,6 @@ Public Class Message
         ' Names used by 048 PriceSETAdvance
         [SectorCode] = MarketID
         [MaturityCode] = SectorNo
-        [Last] = Index
         ' Names used by 002 ComparativeRelativeStrength
         ALTSRC = MarketID
         SECID = SectorNo
@@ -832,8 +831,6 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with Symbol and Last below, Chg and PChg above)
-        AccVol = AccVolume
         ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
@@ -1630,7 +1627,6 @@ Public Class Message
         [Price5]
         [Volume5]
         ' Names used by 048 PriceSETAdvance
-        [Time] = Timestamp
         ' Names used by 050 PriceTfexMultiPages
         BidOff = Side
         Time = Timestamp
@@ -1671,11 +1667,9 @@ Public Class Message
         [SellValue]
         [Avg]
         ' Names used by 048 PriceSETAdvance
-        [Chg] = Change
         [Open] = OpenPrice
         [Volume] = AccumVolume
         [Value] = AccumValue
-        [Time] = Timestamp
         ' Names used by 050 PriceTfexMultiPages and 060 Tickers
         Chg = Change
         AccVol = AccumVolume
@@ -1722,8 +1716,6 @@ Public Class Message
         [Contractsize]
         [SendDate]
         ' Names used by 048 PriceSETAdvance
-        [Ceiling] = UpperpriceLimit
-        [Floor] = LowerpriceLimit
         ' Names used by 050 PriceTfexMultiPages
         Ceiling = UpperpriceLimit
         Floor = LowerpriceLimit
