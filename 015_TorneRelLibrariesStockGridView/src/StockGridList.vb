@@ -1503,6 +1503,12 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names used by 039, 047, 048 (None and AscDsc give no type: the column keeps its own)
+        None = -1
+        AscDsc = -1
+        [String] = IsString
+        DateHHmmss = IsDate
+        DateddMMyyyy = IsDate
         ' Names used by 001 AccumulateNvdrRanking
         TYPE_SORT_NORMAL = IsString
         ' Other names used by 028, 030, 032
@@ -2213,6 +2219,12 @@ Partial Public Class StockGridList
         Right
         ' Other names used by 058
         [MiddleLeft] = Left
+        ' Names used by 039 and 047 (047 also uses flexAlignLeftCenter and flexAlignRightCenter below)
+        alignLeftCenter = Left
+        alignCenterCenter = Center
+        alignRightCenter = Right
+        LeftCenter = Left
+        RightCenter = Right
         ' Names used by 001 AccumulateNvdrRanking
         TEXT_ALIGN_LEFT = Left
         TEXT_ALIGN_CENTER = Center
@@ -2245,6 +2257,8 @@ Partial Public Class StockGridList
     Public Enum TypeSort
         ASC
         DESC
+        ' Name used by 048
+        DSC = DESC
         ' Names used by 001 AccumulateNvdrRanking
         SORT_INCREASING = ASC
         SORT_DECREASING = DESC

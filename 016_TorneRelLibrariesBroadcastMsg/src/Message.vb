@@ -695,6 +695,9 @@ Public Class Message
         [StatusCodeIS] = MarketID
         [Maturity] = SectorNo
         [LastStockPrice] = Index
+        ' Names used by 048 PriceSETAdvance
+        [SectorCode] = MarketID
+        [MaturityCode] = SectorNo
         ' Names used by 002 ComparativeRelativeStrength
         ALTSRC = MarketID
         SECID = SectorNo
@@ -800,6 +803,22 @@ Public Class Message
         [OpenVol0] = OpenVolume0
         [OpenVol1] = OpenVolume1
         [OpenVol2] = OpenVolume2
+        ' Names used by 048 PriceSETAdvance (with Symbol below)
+        [StockLastSalePrice] = ExcPrice
+        [StockPriceChange] = Change
+        [PercentageChange] = PChange
+        [StockMarketOpenPrice] = Open
+        [StockHighestSalePrice] = Highest
+        [StockLowestSalePrice] = Lowest
+        [StockMarketClosePrice] = Prev
+        [StockVolumeOfBuyQuote] = AccBuyVol
+        [StockVolumeOfSellQuote] = AccSellVol
+        [StockTotalTradeValue] = AccValue
+        [StockTotalTradeVolume] = AccVolume
+        [Percentage1] = PMkt
+        [Percentage2] = CompVol
+        [StockLastSaleTime] = Timestamp
+        [ImpactCost] = PointChgSET
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
         ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
         Symbol_0 = Share
@@ -925,6 +944,16 @@ Public Class Message
         [NVDR] = Delist
         [STWarning] = SysCtrlCode
         [OrderBookStateCode] = OrderBookState
+        ' Names used by 048 PriceSETAdvance
+        [InitialPublicOffer] = IPOPrice
+        [Forceatc] = Suspension
+        [BestBidAskflags] = Notice
+        [StopOrderMarketStatus] = Meeting
+        [StopOrderType] = Benefit
+        [StopOrderSplit] = Split
+        [TradingFlag] = HaltFlag
+        [OddlotMarketStatus] = OtherFlag
+        [Oddlot] = Stabilization
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
         QU_0 = Secnum
         SYM = Secnum
@@ -993,6 +1022,8 @@ Public Class Message
         [Timestamp]
         ' Other names used by 058
         [Average] = AVGPrice
+        ' Names used by 048 PriceSETAdvance
+        [StockVolumeWeightedAveragePrice] = AVGPrice
     End Enum
 
     ''' <summary>
@@ -1010,6 +1041,8 @@ Public Class Message
         [Side] = Board
         ' Other names used by 059
         [Vol] = Volume
+        ' Names used by 048 PriceSETAdvance
+        [BuySell] = Board
     End Enum
 
     ''' <summary>
@@ -1027,6 +1060,8 @@ Public Class Message
         [State] = SystemControlCode
         ' Other names used by 059
         [StockMarketStatus] = SystemControlCode
+        ' Names used by 048 PriceSETAdvance
+        [Symbol] = SystemControlCode
         ' Name used by 049 PriceSetMultiPage
     End Enum
 
@@ -1118,6 +1153,29 @@ Public Class Message
         [Off8Vol] = LotVol8
         [Off9Vol] = LotVol9
         [Off10Vol] = LotVol10
+        ' Names used by 048 PriceSETAdvance
+        [InstrumentID] = Share
+        [PriceIndicator] = Timestamp
+        [Sell1] = Price1
+        [Sell2] = Price2
+        [Sell3] = Price3
+        [Sell4] = Price4
+        [Sell5] = Price5
+        [Sell6] = Price6
+        [Sell7] = Price7
+        [Sell8] = Price8
+        [Sell9] = Price9
+        [Sell10] = Price10
+        [SellQty1] = LotVol1
+        [SellQty2] = LotVol2
+        [SellQty3] = LotVol3
+        [SellQty4] = LotVol4
+        [SellQty5] = LotVol5
+        [SellQty6] = LotVol6
+        [SellQty7] = LotVol7
+        [SellQty8] = LotVol8
+        [SellQty9] = LotVol9
+        [SellQty10] = LotVol10
         ' Names used by 049 PriceSetMultiPage
         Vol = LotVol1
     End Enum
@@ -1195,6 +1253,29 @@ Public Class Message
         [Bid8Vol] = LotVol8
         [Bid9Vol] = LotVol9
         [Bid10Vol] = LotVol10
+        ' Names used by 048 PriceSETAdvance
+        [InstrumentID] = Share
+        [PriceIndicator] = Timestamp
+        [Buy1] = Price1
+        [Buy2] = Price2
+        [Buy3] = Price3
+        [Buy4] = Price4
+        [Buy5] = Price5
+        [Buy6] = Price6
+        [Buy7] = Price7
+        [Buy8] = Price8
+        [Buy9] = Price9
+        [Buy10] = Price10
+        [BuyQty1] = LotVol1
+        [BuyQty2] = LotVol2
+        [BuyQty3] = LotVol3
+        [BuyQty4] = LotVol4
+        [BuyQty5] = LotVol5
+        [BuyQty6] = LotVol6
+        [BuyQty7] = LotVol7
+        [BuyQty8] = LotVol8
+        [BuyQty9] = LotVol9
+        [BuyQty10] = LotVol10
         ' Names used by 049 PriceSetMultiPage
         Sym = Share
         Vol = LotVol1
@@ -1212,6 +1293,8 @@ Public Class Message
         ' Other names used by 058
         [Side] = Board
         [Volume] = Vol
+        ' Names used by 048 PriceSETAdvance
+        [BuySell] = Board
     End Enum
 
     Enum SET_LO
@@ -1244,6 +1327,11 @@ Public Class Message
         ' Other names used by 059
         [PO] = Price
         [RcvTime] = LastUpdated
+        ' Names used by 048 PriceSETAdvance
+        [TimeOfPrice] = LastUpdated
+        [StockPriceIndicative] = Price
+        [BuySell] = POVol
+        [MarketStockPreviousClosingPrice] = Prev
         ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
         PRIOR = Prev
         ' Names used by 019 prjRanking
@@ -1590,6 +1678,8 @@ Public Class Message
         [vol] = Volume
         ' Other names used by 059
         [QUANTITY] = Volume
+        ' Names used by 048 PriceSETAdvance
+        [BlockTradeVol] = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1625,6 +1715,8 @@ Public Class Message
         [vol] = Volume
         ' Other names used by 059
         [QUANTITY] = Volume
+        ' Names used by 048 PriceSETAdvance
+        [BlockTradeVol] = Volume
     End Enum
     Enum TFEX_3H
         [Symbol]
@@ -1635,6 +1727,8 @@ Public Class Message
         [Time] = Timestamp
         ' Other names used by 059
         [POFIELD] = Price
+        ' Names used by 048 PriceSETAdvance
+        [IndicativePrice] = Price
         ' Names used by 050 PriceTfexMultiPages
         MaxPOTime = Timestamp
     End Enum
@@ -1700,6 +1794,9 @@ Public Class Message
         [OpenInt] = OpenInterest
         ' Other names used by 059
         [SPECTYPE] = SettlePriceType
+        ' Names used by 048 PriceSETAdvance
+        [OpenIntrest] = OpenInterest
+        [ContractStatus] = Status3N
         ' Names used by 050 PriceTfexMultiPages
         OInt = OpenInterest
         SymbolStatus = Status3N
@@ -1764,6 +1861,7 @@ Public Class Message
         [Vol3] = Volume3
         [Vol4] = Volume4
         [Vol5] = Volume5
+        ' Names used by 048 PriceSETAdvance
         ' Names used by 050 PriceTfexMultiPages
         BidOffVol = Volume1
         BestBidOffer = Price1
@@ -1829,6 +1927,10 @@ Public Class Message
         [HI] = High
         [VALUE] = AccumValue
         [VOLUME] = AccumVolume
+        ' Names used by 048 PriceSETAdvance
+        [Open] = OpenPrice
+        [Volume] = AccumVolume
+        [Value] = AccumValue
         ' Names used by 050 PriceTfexMultiPages and 060 Tickers
         Accu_Value = AccumValue
         Trade_Time = Timestamp
@@ -1883,6 +1985,7 @@ Public Class Message
         [Floor] = LowerpriceLimit
         ' Other names used by 059
         [MARKETSTATUS] = Status
+        ' Names used by 048 PriceSETAdvance
         ' Names used by 050 PriceTfexMultiPages
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
