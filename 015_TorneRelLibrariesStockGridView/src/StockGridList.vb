@@ -1503,6 +1503,24 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Other names of the callers: -1 keeps the column's type (InitialEditColumn)
+        ' 013 prjLastOddLot
+        NonSortColumn = -1
+        StringColumnSort = IsString
+        ValueColumnSort = IsNumber
+        ' 018 BlockTradeSummary
+        SortText = IsString
+        SortInteger = IsNumber
+        ' 064 TradeReportSummary, 031 TradeLog
+        None = -1
+        TypeInvisible = -1
+        [String] = IsString
+        TypeAlphabet = IsString
+        Numberic = IsNumber
+        TypeNumeric = IsNumber
+        [DateTime] = IsDate
+        ' 007 AlertPopup
+        OrderASC = IsString
     End Enum
 
     ''' <summary>
@@ -2190,10 +2208,32 @@ Partial Public Class StockGridList
         Left
         Center
         Right
+        ' Other names of the callers
+        ' 013 prjLastOddLot
+        LeftTextAlign = Left
+        CenterTextAlign = Center
+        RightTextAlign = Right
+        ' 018 BlockTradeSummary
+        LeftMiddle = Left
+        CenterMiddle = Center
+        RightMiddle = Right
+        MiddleCenter = Center
+        ' 064 TradeReportSummary
+        LeftCenter = Left
+        CenterCenter = Center
+        RightCenter = Right
+        Centers = Center
+        ' 007 AlertPopup
+        Middle = Center
+        ' 031 TradeLog
+        UserDefine = Left
     End Enum
     Public Enum TypeSort
         ASC
         DESC
+        ' Other names of the callers: 018 BlockTradeSummary, 064 TradeReportSummary
+        Ascending = ASC
+        Descending = DESC
     End Enum
 
 
