@@ -6,6 +6,10 @@ Public Module HotkeyModule
     ''' </summary>
     Public _HotKeyName(400) As String
     Public _dictHotKeys As New Dictionary(Of Integer, String)
+    ' The names are filled once, before the panel or the host first reads them.
+    Sub New()
+        Init_HotKeyName()
+    End Sub
     ''' <summary>
     ''' Returns the exception's stack trace as text, with file and line numbers where debug symbols
     ''' are present. Returns an empty string if the trace cannot be built.

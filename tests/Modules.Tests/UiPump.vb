@@ -1,3 +1,6 @@
+' WinForms controls of one test run share one message loop: the tests run one at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Runs the WinForms message loop on the test thread while a control waits for replies.</summary>
 Public Module UiPump
 
