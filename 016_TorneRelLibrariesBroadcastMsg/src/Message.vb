@@ -1289,6 +1289,11 @@ Public Class Message
         [Price]
         [Volume]
         [Type]
+        ' Other names of the callers: 018 BlockTradeSummary
+        BLKTRD_DEAL_SYMBOL = Symbol
+        BLKTRD_DEAL_TIME = Timestamp
+        BLKTRD_DEAL_PRICE = Price
+        BLKTRD_DEAL_VOLUME = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1320,6 +1325,11 @@ Public Class Message
         [Timestamp]
         [Price]
         [Volume]
+        ' Other names of the callers: 018 BlockTradeSummary
+        BLKTRD_DEAL_SYMBOL = Symbol
+        BLKTRD_DEAL_TIME = Timestamp
+        BLKTRD_DEAL_PRICE = Price
+        BLKTRD_DEAL_VOLUME = Volume
     End Enum
     Enum TFEX_3H
         [Symbol]

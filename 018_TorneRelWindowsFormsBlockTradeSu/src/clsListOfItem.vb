@@ -259,11 +259,11 @@ Public Class clsListOfItem
                 ' rest are right-aligned.
                 For intCols As Integer = 1 To oGridDeal.Columns.Count
                     If intCols = 2 Then
-                        oGridDeal.SetTextAlignMatrix(.RowDeal, intCols, StockGridList.TextAlign.LeftMiddle)
+                        oGridDeal.TextAlignMatrix(.RowDeal, intCols) = StockGridList.TextAlign.LeftMiddle
                     ElseIf intCols = 7 OrElse intCols = 1 Then
-                        oGridDeal.SetTextAlignMatrix(.RowDeal, intCols, StockGridList.TextAlign.CenterMiddle)
+                        oGridDeal.TextAlignMatrix(.RowDeal, intCols) = StockGridList.TextAlign.CenterMiddle
                     Else
-                        oGridDeal.SetTextAlignMatrix(.RowDeal, intCols, StockGridList.TextAlign.RightMiddle)
+                        oGridDeal.TextAlignMatrix(.RowDeal, intCols) = StockGridList.TextAlign.RightMiddle
                     End If
                 Next
                 oGridDeal.TextMatrix(.RowDeal, 1) = .NoDeal
@@ -302,9 +302,9 @@ Public Class clsListOfItem
                     .RowSummary = oGridSummary.Rows
                     .NoSummary = oGridSummary.Rows
                 End If
-                oGridSummary.SetTextAlignMatrix(.RowSummary, 1, StockGridList.TextAlign.LeftMiddle)
-                oGridSummary.SetTextAlignMatrix(.RowSummary, 2, StockGridList.TextAlign.RightMiddle)
-                oGridSummary.SetTextAlignMatrix(.RowSummary, 3, StockGridList.TextAlign.RightMiddle)
+                oGridSummary.TextAlignMatrix(.RowSummary, 1) = StockGridList.TextAlign.LeftMiddle
+                oGridSummary.TextAlignMatrix(.RowSummary, 2) = StockGridList.TextAlign.RightMiddle
+                oGridSummary.TextAlignMatrix(.RowSummary, 3) = StockGridList.TextAlign.RightMiddle
                 oGridSummary.TextMatrix(.RowSummary, 1) = .SymbolSummary
                 oGridSummary.TextMatrix(.RowSummary, 2) = FormatNumber(.VolumeSummary, 0, TriState.True)
                 oGridSummary.TextMatrix(.RowSummary, 3) = FormatNumber(CDbl(.ValueSummary) / 1000000, 2, TriState.True)
