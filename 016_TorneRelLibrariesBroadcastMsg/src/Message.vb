@@ -1492,6 +1492,26 @@ Public Class Message
         [ServiceID]
         [PostTo]
         [efinColumnFile]
+        ' Other names of the callers: 045 NewsBar (004 AlertSettings: Category)
+        Editor = SourceID
+        SymbolList = Security
+        Headline = Title
+        Category = CategoryID
+        SubTypeNews = NewsID
+        Time = PostDate
+        ByteContent = Language
+        NewsCode = NewsOption
+        ' 011 NewsBCS
+        news_time = PostDate
+        head_line = Title
+        service_id = PostTo
+        id = NewsID
+        lang = Language
+        service_symbol = ServiceID
+        ' 004 AlertSettings
+        KEY = SourceID
+        SYMBOL = Security
+        SUMMARY = Language
     End Enum
 
     Enum FOREIGN_FRIDX

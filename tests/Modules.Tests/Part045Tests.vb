@@ -1,0 +1,47 @@
+Imports TorneRel.Windows.Forms.NewsBar
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part045Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>The news bar set up as 069 NewsBar.vb does it; showing it loads the headlines.</summary>
+    Private Function ShownBar(ByVal oForm As Form, ByVal strFilterSymbol As String) As ListView
+        Dim wc As New wcNewsBar With {.StartDate = Date.Today.ToString("yyyy-MM-dd"), .EndDate = Date.Today.ToString("yyyy-MM-dd"),
+                                      .CurrentDate = Date.Today.ToString("yyyy-MM-dd"), .KeyAuth = "USER", .URL = oFixture.ServiceUrl,
+                                      .NewsNumber = 10, .FilterSymbol = strFilterSymbol, .Dock = DockStyle.Fill}
+        oForm.Controls.Add(wc)
+        oForm.Show()
+        Dim lv = CType(wc.Controls.Find("ListViewNews", True)(0), ListView)
+        Assert.True(PumpUntil(Function() lv.Items.Count > 0))
+        Return lv
+    End Function
+
+    <Fact>
+    Public Sub ListsTheHeadlinesNewestFirstWithTheDateOfOlderOnes()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv = ShownBar(oForm, "")
+            ' data/news.txt: 4 headlines of the bar's default source 0200, the newest at 10:45:55
+            ' today, two of yesterday
+            Assert.Equal(4, lv.Items.Count)
+            Assert.StartsWith("10:45:55", lv.Items(0).SubItems(1).Text)
+            Assert.EndsWith("[ ETRON ]  DELTA announces a board resolution", lv.Items(0).SubItems(1).Text)
+            Assert.StartsWith(Date.Today.AddDays(-1).ToString("dd/MM/yy") & " 17:05:30", lv.Items(2).SubItems(1).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ASymbolWithNoNewsShowsNotFound()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv = ShownBar(oForm, "SCC")
+            Assert.Equal(1, lv.Items.Count)
+            Assert.Equal("Not Found...", lv.Items(0).SubItems(1).Text)
+        End Using
+    End Sub
+
+End Class
