@@ -1,3 +1,5 @@
+' The shape that 069 and 006 use under prjNews.
+Namespace Global.prjNews
 Public Class GetTradeLineStatusItem
     Public status_code As String = ""
     Public cmd As String = ""
@@ -12,3 +14,4 @@ Public Class GetTradeLineStatusResult
     ''' </summary>
     Public timestamp As String = Now.ToString("yyyy-MM-dd HH:mm:ss")
 End Class
+End Namespace

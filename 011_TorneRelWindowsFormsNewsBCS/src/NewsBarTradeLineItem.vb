@@ -1,3 +1,5 @@
+' The shape that 069 and 006 use under prjNews.
+Namespace Global.prjNews
 Public Class NewsBarTradeLineItem
     Public title As String = ""
     Public id As String = ""
@@ -28,3 +30,4 @@ Public Class NewsBarTradeLineItem
     ''' </summary>
     Public display As Boolean = True
 End Class
+End Namespace

@@ -1,5 +1,7 @@
 Imports System.Xml.Serialization
 Imports System.IO
+' The shape that 069 and 006 use under prjNews.
+Namespace Global.prjNews
 Public Class clsNewsID
     Private _NewsID As String
     Public Property NewsID() As String
@@ -59,3 +61,4 @@ Public Class clsNewsIDList
         Return False
     End Function
 End Class
+End Namespace

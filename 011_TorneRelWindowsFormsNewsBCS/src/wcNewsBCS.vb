@@ -962,7 +962,7 @@ Public Class wcNewsBCS
 
                 ' These calls are synchronous and block the calling thread until the service
                 ' answers.
-                m_CurrentDate = ws.ReturnValue(m_KeyAuth, "200", "")
+                CurrentDate = ws.ReturnValue(m_KeyAuth, "200", "")
                 SetBgColor()
                 SetFont()
 

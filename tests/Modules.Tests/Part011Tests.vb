@@ -1,0 +1,56 @@
+Imports TorneRel.Windows.Forms.NewsBCS
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part011Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    Private Shared Function RowText(ByVal oItem As ListViewItem) As String
+        Return String.Join("|", oItem.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
+    End Function
+
+    ''' <summary>The broker-news list of customer 07, started with InitialBCS as its host does.</summary>
+    Private Function LoadedList(ByVal oForm As Form, ByRef lv As ListView) As wcNewsBCS
+        Dim wc As New wcNewsBCS With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .CustomerID = "07",
+                                      .XMLPath = IO.Path.Combine(IO.Path.GetTempPath(), "Part011Tests"), .Dock = DockStyle.Fill}
+        oForm.Controls.Add(wc)
+        oForm.Show()
+        wc.InitialBCS()
+        Dim lvNews = CType(wc.Controls.Find("ListViewNews", True)(0), ListView)
+        Assert.True(PumpUntil(Function() lvNews.Items.Count > 0))
+        lv = lvNews
+        Return wc
+    End Function
+
+    <Fact>
+    Public Sub ListsTheCustomersBrokerNewsNewestFirst()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv As ListView = Nothing
+            LoadedList(oForm, lv)
+            ' data/broker_news.txt: customer 07 has 4 messages, the newest 7004 at 11:05:10 today
+            Assert.Equal(4, lv.Items.Count)
+            Assert.Contains("11:05 [ Research ] Mid-day market wrap", RowText(lv.Items(0)))
+            Assert.Contains(Date.Today.AddDays(-1).ToString("dd/MM/yy") & " 16:20 [ Research ] Daily strategy: energy sector", RowText(lv.Items(3)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LiveNewsOfThisCustomerIsAddedAndOfAnotherIgnored()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv As ListView = Nothing
+            Dim wc = LoadedList(oForm, lv)
+            Dim strToday = Date.Today.ToString("yyyy-MM-dd")
+            ' NH fields: Security#Title#PostDate#NewsID#...#Alert(13)#ServiceID(14)#PostTo(15)#
+            wc.DataIn("NH,#Other broker news#" & strToday & " 11:29:00#8010##########N#S02#BC08#")
+            wc.DataIn("NH,#PTT block deal#" & strToday & " 11:30:00#7010##########N#S01#BC07#")
+            Assert.Equal(5, lv.Items.Count)
+            Assert.Contains("11:30:00 [ Research ] PTT block deal", RowText(lv.Items(0)))
+        End Using
+    End Sub
+
+End Class
