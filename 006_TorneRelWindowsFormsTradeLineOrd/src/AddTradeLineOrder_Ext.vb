@@ -25,4 +25,7 @@ End Enum
 Public Enum enumActionAddTradeLineOrder
     initialize_data = 0
     add_new = 1
+    ' Other names of the callers: 069 frmTradeLineOrder, StockChart
+    FirstLoad = initialize_data
+    NewTradeLineOrder = add_new
 End Enum
