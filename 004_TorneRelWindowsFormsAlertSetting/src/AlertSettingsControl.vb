@@ -503,10 +503,10 @@ Public Class AlertSettingsControl
                 Case "NH"
                     MsgNewsID = oMsg.GetValue(Message.NEWS_NH.KEY)
                     strSymbol = oMsg.GetValue(Message.NEWS_NH.SYMBOL)
-                    strTime = oMsg.GetValue(Message.NEWS_NH.TITLE)
+                    strTime = oMsg.GetValue(Message.NEWS_NH.PostDate)
                     strExpire = oMsg.GetValue(Message.NEWS_NH.CATEGORY)
-                    strTitleNews = oMsg.GetValue(Message.NEWS_NH.DATE)
-                    strNewsId = oMsg.GetValue(Message.NEWS_NH.TIME)
+                    strTitleNews = oMsg.GetValue(Message.NEWS_NH.Title)
+                    strNewsId = oMsg.GetValue(Message.NEWS_NH.NewsID)
                     strSummary = oMsg.GetValue(Message.NEWS_NH.SUMMARY)
 
                     If strTime Is Nothing Then strTime = ""

@@ -1,11 +1,18 @@
 Public Enum PopupStyle
     PopUpOutSide = 0
     PopUpInside = 1
+    ' Other names of the callers: 069 frmAlertSetting, StockChart, mdiPortal
+    Floating = PopUpOutSide
+    Normal = PopUpOutSide
+    Docking = PopUpInside
+    Panel = PopUpInside
 End Enum
 Public Enum enumFrequency
     [Disable] = 0
     [Once] = 1
     [Continues] = 5
+    ' Other name of the callers: Condition.Active (at or below Pause a rule is off)
+    [Pause] = [Disable]
 End Enum
 
 Module mdlMains

@@ -725,6 +725,12 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Other names of the callers: 004 AlertSettings
+        SYMBOL = Share
+        PCHG = PChange
+        LAST = ExcPrice
+        VALUE = ExcVolume
+        TIME = Timestamp
     End Enum
 
     ''' <summary>
@@ -931,6 +937,11 @@ Public Class Message
         [Price]
         [Board]
         [LastUpdated]
+        ' Other names of the callers: 004 AlertSettings
+        LD_TYPE = Board
+        TIMESTAMP = LastUpdated
+        LAST_DPRICE = Price
+        PDVALUE = Vol
     End Enum
 
     Enum SET_LO
@@ -1330,6 +1341,8 @@ Public Class Message
         BLKTRD_DEAL_TIME = Timestamp
         BLKTRD_DEAL_PRICE = Price
         BLKTRD_DEAL_VOLUME = Volume
+        ' 004 AlertSettings
+        LAST = Price
     End Enum
     Enum TFEX_3H
         [Symbol]
@@ -1431,6 +1444,10 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Other names of the callers: 004 AlertSettings
+        VALUE = LastValue
+        VOLUME = LastVolume
+        TIME = Timestamp
     End Enum
     Enum TFEX_3X
         [Symbol]

@@ -18,7 +18,7 @@ Namespace My.Resources
         Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
-                    resourceMan = New Global.System.Resources.ResourceManager("{root}.Resources", GetType(Resources).Assembly)
+                    resourceMan = New Global.System.Resources.ResourceManager("TorneRel.Windows.Forms.TradeLineOrder.Resources", GetType(Resources).Assembly)
                 End If
                 Return resourceMan
             End Get
