@@ -942,6 +942,10 @@ Public Class Message
         TIMESTAMP = LastUpdated
         LAST_DPRICE = Price
         PDVALUE = Vol
+        ' 064 TradeReportSummary (TimeStamp above)
+        SymbolKey = Board
+        ConfirmNo = ConfirmNum
+        Volume = Vol
     End Enum
 
     Enum SET_LO
