@@ -731,6 +731,10 @@ Public Class Message
         LAST = ExcPrice
         VALUE = ExcVolume
         TIME = Timestamp
+        ' 031 TradeLog (Symbol, Time and Last above)
+        PreviousClose = Prev
+        Volume = ExcVolume
+        SideOfTrade = Side
     End Enum
 
     ''' <summary>
@@ -1399,6 +1403,9 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Other names of the callers: 031 TradeLog
+        Chartist = Ceiling
+        Chartose = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1452,6 +1459,10 @@ Public Class Message
         VALUE = LastValue
         VOLUME = LastVolume
         TIME = Timestamp
+        ' 031 TradeLog (Volume above)
+        [DateTime] = Timestamp
+        Price = Last
+        Chg = Change
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1480,6 +1491,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Other names of the callers: 031 TradeLog
+        Chartist = UpperpriceLimit
+        Chartose = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P

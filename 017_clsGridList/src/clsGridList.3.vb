@@ -30,6 +30,10 @@ Partial Public Class clsGridList
         RightCenter = Right
         RightMiddle = Right
         TextAlignRight = Right
+        ' 031 TradeLog
+        LeftCell = Left
+        CenterCell = Center
+        RightCell = Right
     End Enum
 
 End Class

@@ -17,4 +17,7 @@ End Enum
 Public Enum enumTradeLogType
     TradeLogSET
     TradeLogTFEX
+    ' Other names of the callers: 069 TradeLog
+    [SET] = TradeLogSET
+    TFEX = TradeLogTFEX
 End Enum

@@ -17,7 +17,7 @@ Partial Public Class wcTradeLog
     ''' WithEvents lets this class handle the service's events with Handles clauses; assigning
     ''' another instance moves those handlers to it.
     ''' </summary>
-    Private WithEvents WebService As TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents WebService As New TorneRel.Libraries.WebService.wsRef.Service
 
 #End Region
 

@@ -5,9 +5,9 @@ Imports TorneRel.Libraries.StockGridView
 Partial Public Class wcTradeLog
     Inherits System.Windows.Forms.UserControl
 #Region "Text Column Graph Constant"
-    Dim strStartDateDataDRx As String = ""
-    Dim strEndDateDataDRx As String = ""
-    Dim arrListOfSymbolDRx As List(Of String) = New List(Of String)
+    Public strStartDateDataDRx As String = ""
+    Public strEndDateDataDRx As String = ""
+    Public arrListOfSymbolDRx As List(Of String) = New List(Of String)
 
 #End Region
 
@@ -80,7 +80,6 @@ Partial Public Class wcTradeLog
     Public ColWidth_Grid() As Double = {0, 20, 22, 20, 5, 12, 21}
 
     Public bGetWs As Boolean = True
-    Dim WebService As New TorneRel.Libraries.WebService.wsRef.Service
     ''' <summary>
     ''' Field initializers run before the body of New, so this object receives Me before
     ''' InitializeComponent has created the controls.
@@ -88,7 +87,7 @@ Partial Public Class wcTradeLog
     Dim oListOfSymbol As clsListOfSymbol = New TorneRel.Windows.Forms.TradeLog.clsListOfSymbol(Me)
     Dim bFirst As Boolean = True
 
-    Dim CurrentPage As Integer = 1
+    Friend CurrentPage As Integer = 1
     Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = New TorneRel.Libraries.BroadcastMsg.Message
     Public CountRow As Integer = 30
     Public ActivePicturebox As String = ""

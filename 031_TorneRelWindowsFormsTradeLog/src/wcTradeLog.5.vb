@@ -263,8 +263,8 @@ Partial Public Class wcTradeLog
             End If
             ' CDate throws if a time cannot be parsed. The Finally still sends the raw strings
             ' through SendStartEndTime.
-            dtpStart.Text = Format(CDate(m_StartTime), "HH:mm:ss")
-            dtpEnd.Text = Format(CDate(m_EndTime), "HH:mm:ss")
+            dtpStart.Text = Strings.Format(CDate(m_StartTime), "HH:mm:ss")
+            dtpEnd.Text = Strings.Format(CDate(m_EndTime), "HH:mm:ss")
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().ToString, ex.Message & ", " & GetErrorLineNumber(ex))
@@ -470,7 +470,7 @@ Partial Public Class wcTradeLog
             Catch
             End Try
 
-            If InStr(strRet, "ERROR") > 0 AndAlso InStr(strRet, "Error") > 0 Then
+            If InStr(strRet, "ERROR") > 0 OrElse InStr(strRet, "Error") > 0 Then
                 'clear old data
                 ClearValueGrid()
                 ' Exit Sub still runs the Finally block, so bGetWs is reset, controls are
@@ -551,7 +551,7 @@ Partial Public Class wcTradeLog
                         .Volume = ChkVal(arrText(4))
                         ' CDate throws on a time that cannot be parsed, aborting the rest of the
                         ' reply the same way a short trade does.
-                        .Time = Format(CDate(arrText(6)), "HH:mm:ss")
+                        .Time = Strings.Format(CDate(arrText(6)), "HH:mm:ss")
                     End With
                     ' Inserting at 0 reverses the reply order, so the last trade in the reply ends
                     ' up first in Symbols.
