@@ -143,7 +143,7 @@ Public Class RealtimeFeed
     End Function
 
     ''' <summary>A price moved onto the SET tick size of its band, down or up.</summary>
-    Private Shared Function ToTick(ByVal dblPrice As Double, ByVal bUp As Boolean) As Double
+    Friend Shared Function ToTick(ByVal dblPrice As Double, ByVal bUp As Boolean) As Double
         Dim dblTick As Double
         Select Case dblPrice
             Case Is < 2 : dblTick = 0.01

@@ -1,0 +1,49 @@
+Imports TorneRel.Windows.Forms.TradeLog
+Imports Xunit
+
+<Collection("SmartWS")>
+Public Class Part031Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    ''' <summary>The trade log as 069 TradeLog.vb sets it up, loaded on one SET symbol.</summary>
+    Private Function LoadedLog(ByVal oForm As Form, ByVal strSymbol As String) As wcTradeLog
+        Dim wc As New wcTradeLog With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl, .SetMyTimeOut = 10000, .Dock = DockStyle.Fill,
+                                       .SymbolListSET = New List(Of String) From {"PTT", "AOT", "KBANK"},
+                                       .SymbolListTFEX = New List(Of String) From {"S50Z26"}}
+        Dim bDone As Boolean
+        AddHandler wc.LoadComplete, Sub(s, t) bDone = True
+        oForm.Controls.Add(wc)
+        oForm.Show()
+        wc.TradeLogType = enumTradeLogType.SET
+        wc.SymbolList = strSymbol
+        wc.LoadControl()
+        Assert.True(PumpUntil(Function() bDone))
+        Return wc
+    End Function
+
+    <Fact>
+    Public Sub ListsTheSymbolsTradesNewestFirst()
+        Using oForm As New Form With {.Width = 500, .Height = 700}
+            Dim wc = LoadedLog(oForm, "PTT")
+            ' data/trades.txt: PTT 120000 @ 34.50 B at 10:00:05, 60000 @ 34.25 S, 200000 @ 34.75 B at 10:05:30
+            Assert.Equal(3, wc.oGridlist.Rows)
+            Assert.StartsWith("10:05:30", wc.oGridlist.TextMatrix(1, 1))
+            Assert.Contains("10:00:05", wc.oGridlist.TextMatrix(3, 1))
+            Assert.Equal("3", wc.oGridHead.TextMatrix(2, Grid_Col.txtNoTrade))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnUnknownSymbolLeavesTheListEmpty()
+        Using oForm As New Form With {.Width = 500, .Height = 700}
+            Dim wc = LoadedLog(oForm, "NOPE")
+            Assert.Equal(0, wc.oGridlist.Rows)
+        End Using
+    End Sub
+
+End Class
