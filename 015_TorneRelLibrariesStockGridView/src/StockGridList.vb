@@ -1521,6 +1521,11 @@ Partial Public Class StockGridList
         [DateTime] = IsDate
         ' 007 AlertPopup
         OrderASC = IsString
+        ' Names used by 001 AccumulateNvdrRanking
+        TYPE_SORT_NORMAL = IsString
+        ' 055 ScanTopFundamental
+        Normal = IsString
+        NumberColumn = IsNumber
     End Enum
 
     ''' <summary>
@@ -2227,6 +2232,18 @@ Partial Public Class StockGridList
         Middle = Center
         ' 031 TradeLog
         UserDefine = Left
+        ' Names used by 001 AccumulateNvdrRanking
+        TEXT_ALIGN_LEFT = Left
+        TEXT_ALIGN_CENTER = Center
+        TEXT_ALIGN_RIGHT = Right
+        ' Names used by 025 FundamantalRanking
+        AlignLeft = Left
+        AlignCenter = Center
+        AlignRight = Right
+        ' 055 ScanTopFundamental
+        taLeft = Left
+        taCenterBottom = Center
+        taRightBottom = Right
     End Enum
     Public Enum TypeSort
         ASC
@@ -2234,6 +2251,12 @@ Partial Public Class StockGridList
         ' Other names of the callers: 018 BlockTradeSummary, 064 TradeReportSummary
         Ascending = ASC
         Descending = DESC
+        ' Names used by 001 AccumulateNvdrRanking
+        SORT_INCREASING = ASC
+        SORT_DECREASING = DESC
+        ' 055 ScanTopFundamental
+        Increase = ASC
+        Decrease = DESC
     End Enum
 
 

@@ -26,7 +26,7 @@ Public Class Part013Tests
     Public Sub ShowsTheLatestOddLotTradesNewestFirstAndPages()
         Using oForm As New Form With {.Width = 800, .Height = 400}
             Dim wc = LoadedControl(oForm)
-            Dim oGrid = PrivateField(Of StockGridList)(wc, "oGridlist")
+            Dim oGrid = CType(FieldOf(wc, "oGridlist"), StockGridList)
             ' data/oddlots.txt: 12 trades, the last is 500112 KBANK 10 @ 149.00 at 14:48:27
             Assert.Equal(3, wc.MaxPages)
             Assert.Equal("500112", oGrid.TextMatrix(2, 1))

@@ -23,7 +23,7 @@ Public Class Part064Tests
         wc.LoadControl()
         Assert.True(PumpUntil(Function() bDone))
         strRemark = strText
-        Return PrivateField(Of StockGridList)(wc, "oGridlist")
+        Return CType(FieldOf(wc, "oGridlist"), StockGridList)
     End Function
 
     Private Shared Function RowOf(ByVal oGrid As StockGridList, ByVal strSymbol As String) As Integer
