@@ -468,8 +468,8 @@ Public Class AlertSettingsControl
                     decBoardLot = oMsg.GetValue(oMsg.GetFieldCount - 5)      'BOARD LOT
                     If IsNumeric(decBoardLot) = False Then decBoardLot = 100
 
-                    strValue = oMsg.GetValue(Message.SET_LE.LAST) * oMsg.GetValue(Message.SET_LE.VALUE) * decBoardLot
-                    strVolume = oMsg.GetValue(Message.SET_LE.VALUE) * decBoardLot
+                    strValue = oMsg.GetValue(Message.SET_LE.LAST) * oMsg.GetValue(Message.SET_LE.ExcVolume) * decBoardLot
+                    strVolume = oMsg.GetValue(Message.SET_LE.ExcVolume) * decBoardLot
                     strTime = oMsg.GetValue(Message.SET_LE.TIME)
                     strTimestamp = oMsg.GetValue(Message.SET_LE.TIMESTAMP)
 

@@ -738,15 +738,9 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
-        ' Other names of the callers: 004 AlertSettings
-        SYMBOL = Share
-        PCHG = PChange
-        LAST = ExcPrice
-        VALUE = ExcVolume
+        ' Other names of the callers: 004 AlertSettings, 031 TradeLog (and Symbol, Last, PCHG below)
         TIME = Timestamp
-        ' 031 TradeLog (Symbol, Time and Last above)
         PreviousClose = Prev
-        Volume = ExcVolume
         SideOfTrade = Side
         ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume

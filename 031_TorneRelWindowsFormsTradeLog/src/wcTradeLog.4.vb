@@ -269,7 +269,7 @@ Partial Public Class wcTradeLog
                     oSymbol.BoardLot = mdlTradeLogs.ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 5))
 
                     .Time = strTime
-                    .Volume = Format(CDbl(mdlTradeLogs.ChkVal(oMsg.GetValue(Message.SET_LE.Volume))), "#,##0")
+                    .Volume = Format(CDbl(mdlTradeLogs.ChkVal(oMsg.GetValue(Message.SET_LE.ExcVolume))), "#,##0")
                     .Price = Format(CDbl(oMsg.GetValue(Message.SET_LE.Last)), "#,##0.00")
                     .Side = Trim(oMsg.GetValue(Message.SET_LE.SideOfTrade))
 
