@@ -65,9 +65,9 @@ Public Class Condition
     Public Property Active() As Boolean
         Get
             If _Active = False Then Return False
-            ' Frequencies ordered at or below Pause in enumFrequency read as inactive even when
+            ' Frequencies ordered at or below Disable in enumFrequency read as inactive even when
             ' _Active is True, so reordering that enum changes which rules are active.
-            If Me.Frequency <= enumFrequency.Pause Then Return False
+            If Me.Frequency <= enumFrequency.Disable Then Return False
             Return True
         End Get
         Set(ByVal value As Boolean)

@@ -11,8 +11,6 @@ Public Enum enumFrequency
     [Disable] = 0
     [Once] = 1
     [Continues] = 5
-    ' Other name of the callers: Condition.Active (at or below Pause a rule is off)
-    [Pause] = [Disable]
 End Enum
 
 Module mdlMains

@@ -36,6 +36,21 @@ Public Class Part045Tests
     End Sub
 
     <Fact>
+    Public Sub LiveHeadlinesOfTheBarsSourceAreInsertedOnTop()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv = ShownBar(oForm, "")
+            Dim wc = CType(lv.Parent, wcNewsBar)
+            Dim strNow = Date.Today.ToString("yyyy-MM-dd") & " 11:45:00"
+            ' NH fields: Security#Title#PostDate#NewsID#SourceID#CategoryID#Sector#Language#...#NewsOption(10)
+            wc.DataIn("NH,AOT#Other source headline#" & strNow & "#N2001#0500#6800#TRANS#E###0")
+            wc.DataIn("NH,PTT#PTT live headline#" & strNow & "#N2002#0200#6800#ENERG#E###0")
+            Assert.Equal(5, lv.Items.Count)
+            Assert.StartsWith("11:45:00", lv.Items(0).SubItems(1).Text)
+            Assert.EndsWith("[ PTT ]  PTT live headline", lv.Items(0).SubItems(1).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ASymbolWithNoNewsShowsNotFound()
         Using oForm As New Form With {.Width = 700, .Height = 400}
             Dim lv = ShownBar(oForm, "SCC")
