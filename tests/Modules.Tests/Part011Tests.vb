@@ -15,9 +15,11 @@ Public Class Part011Tests
     End Function
 
     ''' <summary>The broker-news list of customer 07, started with InitialBCS as its host does.</summary>
-    Private Function LoadedList(ByVal oForm As Form, ByRef lv As ListView) As wcNewsBCS
+    Private Function LoadedList(ByVal oForm As Form, ByRef lv As ListView, Optional ByVal bTradeLine As Boolean = False) As wcNewsBCS
         Dim wc As New wcNewsBCS With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .CustomerID = "07",
-                                      .XMLPath = IO.Path.Combine(IO.Path.GetTempPath(), "Part011Tests"), .Dock = DockStyle.Fill}
+                                      .XMLPath = IO.Path.Combine(IO.Path.GetTempPath(), "Part011Tests"), .Dock = DockStyle.Fill,
+                                      .IsSupportTradeLineOrder = bTradeLine, .strUserId = "USER"}
+        wc.oListAccountId.Add("A1")
         oForm.Controls.Add(wc)
         oForm.Show()
         wc.InitialBCS()
@@ -36,6 +38,19 @@ Public Class Part011Tests
             Assert.Equal(4, lv.Items.Count)
             Assert.Contains("11:05 [ Research ] Mid-day market wrap", RowText(lv.Items(0)))
             Assert.Contains(Date.Today.AddDays(-1).ToString("dd/MM/yy") & " 16:20 [ Research ] Daily strategy: energy sector", RowText(lv.Items(3)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ListsTheOrderNoticesOfTheUsersAccounts()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv As ListView = Nothing
+            LoadedList(oForm, lv, True)
+            ' data/tradeline_orders.txt: account A1 has TL001 (sent) and TL002 (rejected); A2 is not listed
+            Dim lstRows = lv.Items.Cast(Of ListViewItem).Select(Function(i) RowText(i)).ToList()
+            Assert.Equal(6, lstRows.Count)
+            Assert.Contains(lstRows, Function(r) r.Contains("Order sent: B PTT 1000 @ 34.50"))
+            Assert.Contains(lstRows, Function(r) r.Contains("Order rejected: S AOT 500 @ 61.50"))
         End Using
     End Sub
 
