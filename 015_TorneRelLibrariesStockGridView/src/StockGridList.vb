@@ -1523,6 +1523,14 @@ Partial Public Class StockGridList
         OrderASC = IsString
         ' Names used by 001 AccumulateNvdrRanking
         TYPE_SORT_NORMAL = IsString
+        ' Other names used by 028, 030, 032
+        [Char] = IsString
+        [Text] = IsString
+        TxtSort = IsString
+        Number = IsNumber
+        Numeric = IsNumber
+        NumberSort = IsNumber
+        [DateTime] = IsDate
         ' 055 ScanTopFundamental
         Normal = IsString
         NumberColumn = IsNumber
@@ -2240,6 +2248,15 @@ Partial Public Class StockGridList
         AlignLeft = Left
         AlignCenter = Center
         AlignRight = Right
+        ' Other names used by 028, 032, 062
+        CENTER_LEFT = Left
+        TextLeft = Left
+        flexAlignLeftCenter = Left
+        TextCenter = Center
+        CenterJustify = Center
+        Right_CENTER = Right
+        TextRight = Right
+        flexAlignRightCenter = Right
         ' 055 ScanTopFundamental
         taLeft = Left
         taCenterBottom = Center
@@ -2254,6 +2271,9 @@ Partial Public Class StockGridList
         ' Names used by 001 AccumulateNvdrRanking
         SORT_INCREASING = ASC
         SORT_DECREASING = DESC
+        ' Other names used by 028, 030, 032
+        Ascending = ASC
+        Descending = DESC
         ' 055 ScanTopFundamental
         Increase = ASC
         Decrease = DESC

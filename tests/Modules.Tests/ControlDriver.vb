@@ -1,6 +1,9 @@
 Imports System.Reflection
 Imports System.Threading
 
+' Windows Forms under Mono serves one test thread at a time.
+<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Runs a hosted control the way its 069 window does on the test thread: the control gets a
 ''' handle, and Windows Forms events are pumped while its web-service reply is awaited.
@@ -29,6 +32,8 @@ Public Module ControlDriver
 
     ''' <summary>A host form of the size the MDI child gives it, holding the control docked.</summary>
     Public Function Host(ByVal oControl As Control) As Form
+        ' The web-service replies come back on this thread's message loop, as on the program's.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim oForm As New Form With {.Width = 900, .Height = 600, .ShowInTaskbar = False}
         oControl.Dock = DockStyle.Fill
         oForm.Controls.Add(oControl)
