@@ -1511,14 +1511,13 @@ Partial Public Class StockGridList
         ' 018 BlockTradeSummary
         SortText = IsString
         SortInteger = IsNumber
-        ' 064 TradeReportSummary, 031 TradeLog
+        ' 064 TradeReportSummary (and DateTime below), 031 TradeLog
         None = -1
         TypeInvisible = -1
         [String] = IsString
         TypeAlphabet = IsString
         Numberic = IsNumber
         TypeNumeric = IsNumber
-        [DateTime] = IsDate
         ' 007 AlertPopup
         OrderASC = IsString
         ' Names used by 001 AccumulateNvdrRanking
@@ -2265,13 +2264,10 @@ Partial Public Class StockGridList
     Public Enum TypeSort
         ASC
         DESC
-        ' Other names of the callers: 018 BlockTradeSummary, 064 TradeReportSummary
-        Ascending = ASC
-        Descending = DESC
         ' Names used by 001 AccumulateNvdrRanking
         SORT_INCREASING = ASC
         SORT_DECREASING = DESC
-        ' Other names used by 028, 030, 032
+        ' Other names used by 028, 030, 032 (and 018, 064)
         Ascending = ASC
         Descending = DESC
         ' 055 ScanTopFundamental

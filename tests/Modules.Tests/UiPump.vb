@@ -1,6 +1,3 @@
-' WinForms controls of one test run share one message loop: the tests run one at a time.
-<Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>Answers the message boxes that a control opens while a test drives it.</summary>
 Public Module UiPump
 
