@@ -554,6 +554,13 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -579,6 +586,13 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -653,6 +667,15 @@ Public Class Message
         [NoChg]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        TYPE = Filler
+        LAST = Index
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = idxTime
 
         ' Names used by 002 ComparativeRelativeStrength
         ALTSRC = MarketID
@@ -742,6 +765,28 @@ Public Class Message
         TIME = Timestamp
         PreviousClose = Prev
         SideOfTrade = Side
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
+        ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
+        Symbol_0 = Share
+        Sym = Share
+        Last_1 = ExcPrice
+        Volume_2 = AccVolume
+        AccVol = AccVolume
+        Acc_Vol = AccVolume
+        High_3 = Highest
+        Low_4 = Lowest
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Value_7 = AccValue
+        AccVal = AccValue
+        Open_8 = Open
+        Prev_9 = Prev
+        PrevCp = Prev
+        Closed_Price = Prev
+        Chg_10 = Change
+        Percent_12 = PMkt
+        Impact_16 = PointChgSET
+        Buy_Sell = Side
         ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
@@ -771,11 +816,9 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with Symbol and Last below)
+        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         AccVol = AccVolume
         TradeVol = AccVolume
-        Chg = Change
-        PChg = PChange
         Prior = Prev
         AccVal = AccValue
         TVOLMA1M = AvgVal5
@@ -820,6 +863,13 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
+        QU_0 = Secnum
+        SYM = Secnum
+        Ceil_10 = Ceiling
+        Ceil = Ceiling
+        Floor_11 = Floor
+        OrderBookStateCode = OrderBookState
     End Enum
 
     ''' <summary>
@@ -903,6 +953,8 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Name used by 049 PriceSetMultiPage
+        SC = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -951,6 +1003,9 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 049 PriceSetMultiPage
+        Vol = LotVol1
+        Time = Timestamp
     End Enum
 
     ''' <summary>
@@ -984,6 +1039,12 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names used by 049 PriceSetMultiPage
+        Sym = Share
+        Vol = LotVol1
+        NBPrice = Price1
+        OFPrice = Price1
+        Time = Timestamp
     End Enum
 
     Enum SET_PD
@@ -1028,6 +1089,9 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
+        PO = Price
+        PRIOR = Prev
         ' Names used by 019 prjRanking
         FIELD0 = Secnum
         PoPrice = Price
@@ -1416,6 +1480,9 @@ Public Class Message
         [Symbol]
         [Price]
         [Timestamp]
+        ' Names used by 050 PriceTfexMultiPages
+        MaxPOTime = Timestamp
+        Po = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1466,6 +1533,9 @@ Public Class Message
         ' Other names of the callers: 031 TradeLog
         Chartist = Ceiling
         Chartose = Floor
+        ' Names used by 050 PriceTfexMultiPages
+        OInt = OpenInterest
+        SymbolStatus = Status3N
         ' Names used by 019 prjRanking
         PrevSellPrice = PriorSettle
         PriceChg = Settle
@@ -1489,6 +1559,11 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Names used by 050 PriceTfexMultiPages
+        BidOff = Side
+        Time = Timestamp
+        BidOffVol = Volume1
+        BestBidOffer = Price1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1531,6 +1606,16 @@ Public Class Message
         [DateTime] = Timestamp
         Price = Last
         Chg = Change
+        ' Names used by 050 PriceTfexMultiPages and 060 Tickers
+        Chg = Change
+        AccVol = AccumVolume
+        AccVal = AccumValue
+        Accu_Value = AccumValue
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Buy_Sell = Side
+        Trade_Vol = LastVolume
+        Last_Price = Last
         ' Names used by 019 prjRanking
         LastTradePrice = Last
         PriceChg = Change
@@ -1569,6 +1654,9 @@ Public Class Message
         ' Other names of the callers: 031 TradeLog
         Chartist = UpperpriceLimit
         Chartose = LowerpriceLimit
+        ' Names used by 050 PriceTfexMultiPages
+        Ceiling = UpperpriceLimit
+        Floor = LowerpriceLimit
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
@@ -1638,6 +1726,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1650,6 +1742,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1662,6 +1758,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
 
     ''' <summary>
