@@ -761,10 +761,6 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
-        ' Other names of the callers: 004 AlertSettings, 031 TradeLog (and Symbol, Last, PCHG below)
-        TIME = Timestamp
-        PreviousClose = Prev
-        SideOfTrade = Side
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
         ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
         Symbol_0 = Share
@@ -816,11 +812,9 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
-        AccVol = AccVolume
+        ' Other names used by 054, 061, 066 (with CHG, PCHG, AccVol, AccVal above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
-        AccVal = AccValue
         TVOLMA1M = AvgVal5
         BuyVol = AccBuyVol
         SellVol = AccSellVol
@@ -830,6 +824,9 @@ Public Class Message
         Last = ExcPrice
         Chge = Change
         Previous = Prev
+        ' Other names of 004 AlertSettings and 031 TradeLog
+        PreviousClose = Prev
+        SideOfTrade = Side
     End Enum
 
     ''' <summary>
@@ -1054,12 +1051,11 @@ Public Class Message
         [Price]
         [Board]
         [LastUpdated]
-        ' Other names of the callers: 004 AlertSettings
+        ' Other names of 004 AlertSettings and 064 TradeReportSummary
         LD_TYPE = Board
         TIMESTAMP = LastUpdated
         LAST_DPRICE = Price
         PDVALUE = Vol
-        ' 064 TradeReportSummary (TimeStamp above)
         SymbolKey = Board
         ConfirmNo = ConfirmNum
         Volume = Vol
@@ -1432,7 +1428,7 @@ Public Class Message
         [Price]
         [Volume]
         [Type]
-        ' Other names of the callers: 018 BlockTradeSummary
+        ' Other names of 018 BlockTradeSummary
         BLKTRD_DEAL_SYMBOL = Symbol
         BLKTRD_DEAL_TIME = Timestamp
         BLKTRD_DEAL_PRICE = Price
@@ -1468,12 +1464,11 @@ Public Class Message
         [Timestamp]
         [Price]
         [Volume]
-        ' Other names of the callers: 018 BlockTradeSummary
+        ' Other names of 018 BlockTradeSummary and 004 AlertSettings
         BLKTRD_DEAL_SYMBOL = Symbol
         BLKTRD_DEAL_TIME = Timestamp
         BLKTRD_DEAL_PRICE = Price
         BLKTRD_DEAL_VOLUME = Volume
-        ' 004 AlertSettings
         LAST = Price
     End Enum
     Enum TFEX_3H
@@ -1530,9 +1525,6 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
-        ' Other names of the callers: 031 TradeLog
-        Chartist = Ceiling
-        Chartose = Floor
         ' Names used by 050 PriceTfexMultiPages
         OInt = OpenInterest
         SymbolStatus = Status3N
@@ -1544,6 +1536,9 @@ Public Class Message
         TradingSign = SettlePriceType
         CeilingPrice = Ceiling
         FloorPrice = Floor
+        ' Other names of 031 TradeLog
+        Chartist = Ceiling
+        Chartose = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1598,14 +1593,6 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
-        ' Other names of the callers: 004 AlertSettings
-        VALUE = LastValue
-        VOLUME = LastVolume
-        TIME = Timestamp
-        ' 031 TradeLog (Volume above)
-        [DateTime] = Timestamp
-        Price = Last
-        Chg = Change
         ' Names used by 050 PriceTfexMultiPages and 060 Tickers
         Chg = Change
         AccVol = AccumVolume
@@ -1623,6 +1610,11 @@ Public Class Message
         LowPrice = Low
         OpenIntVol = AccumVolume
         TradingValue = AccumValue
+        ' Other names of 004 AlertSettings and 031 TradeLog
+        VALUE = LastValue
+        VOLUME = LastVolume
+        [DateTime] = Timestamp
+        Price = Last
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1651,15 +1643,15 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
-        ' Other names of the callers: 031 TradeLog
-        Chartist = UpperpriceLimit
-        Chartose = LowerpriceLimit
         ' Names used by 050 PriceTfexMultiPages
         Ceiling = UpperpriceLimit
         Floor = LowerpriceLimit
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
+        ' Other names of 031 TradeLog
+        Chartist = UpperpriceLimit
+        Chartose = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P
@@ -1693,7 +1685,7 @@ Public Class Message
         [ServiceID]
         [PostTo]
         [efinColumnFile]
-        ' Other names of the callers: 045 NewsBar (004 AlertSettings: Category)
+        ' Other names of 045 NewsBar, 011 NewsBCS and 004 AlertSettings
         Editor = SourceID
         SymbolList = Security
         Headline = Title
@@ -1702,14 +1694,12 @@ Public Class Message
         Time = PostDate
         ByteContent = Language
         NewsCode = NewsOption
-        ' 011 NewsBCS
         news_time = PostDate
         head_line = Title
         service_id = PostTo
         id = NewsID
         lang = Language
         service_symbol = ServiceID
-        ' 004 AlertSettings
         KEY = SourceID
         SYMBOL = Security
         SUMMARY = Language
