@@ -813,6 +813,7 @@ Public Class Message
         IMPACT = PointChgSET
         SET_LE = ExcPrice
         ' Other names used by 054, 061, 066 (with CHG, PCHG, AccVol, AccVal above and Symbol, Last below)
+        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
         TVOLMA1M = AvgVal5
