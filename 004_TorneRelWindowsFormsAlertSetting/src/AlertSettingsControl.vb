@@ -468,8 +468,8 @@ Public Class AlertSettingsControl
                     decBoardLot = oMsg.GetValue(oMsg.GetFieldCount - 5)      'BOARD LOT
                     If IsNumeric(decBoardLot) = False Then decBoardLot = 100
 
-                    strValue = oMsg.GetValue(Message.SET_LE.LAST) * oMsg.GetValue(Message.SET_LE.VALUE) * decBoardLot
-                    strVolume = oMsg.GetValue(Message.SET_LE.VALUE) * decBoardLot
+                    strValue = oMsg.GetValue(Message.SET_LE.LAST) * oMsg.GetValue(Message.SET_LE.ExcVolume) * decBoardLot
+                    strVolume = oMsg.GetValue(Message.SET_LE.ExcVolume) * decBoardLot
                     strTime = oMsg.GetValue(Message.SET_LE.TIME)
                     strTimestamp = oMsg.GetValue(Message.SET_LE.TIMESTAMP)
 
@@ -503,10 +503,10 @@ Public Class AlertSettingsControl
                 Case "NH"
                     MsgNewsID = oMsg.GetValue(Message.NEWS_NH.KEY)
                     strSymbol = oMsg.GetValue(Message.NEWS_NH.SYMBOL)
-                    strTime = oMsg.GetValue(Message.NEWS_NH.TITLE)
+                    strTime = oMsg.GetValue(Message.NEWS_NH.PostDate)
                     strExpire = oMsg.GetValue(Message.NEWS_NH.CATEGORY)
-                    strTitleNews = oMsg.GetValue(Message.NEWS_NH.DATE)
-                    strNewsId = oMsg.GetValue(Message.NEWS_NH.TIME)
+                    strTitleNews = oMsg.GetValue(Message.NEWS_NH.Title)
+                    strNewsId = oMsg.GetValue(Message.NEWS_NH.NewsID)
                     strSummary = oMsg.GetValue(Message.NEWS_NH.SUMMARY)
 
                     If strTime Is Nothing Then strTime = ""
@@ -604,8 +604,8 @@ Public Class AlertSettingsControl
                     strPChang = (oMsg.GetValue(Message.TFEX_3S.CHANGE) * 100 / decLastDealPrice)
 
 
-                    strValue = oMsg.GetValue(Message.TFEX_3S.VALUE)
-                    strVolume = oMsg.GetValue(Message.TFEX_3S.VOLUME)
+                    strValue = oMsg.GetValue(Message.TFEX_3S.LastValue)
+                    strVolume = oMsg.GetValue(Message.TFEX_3S.LastVolume)
                     strTime = oMsg.GetValue(Message.TFEX_3S.TIME)
                     strTimestamp = oMsg.GetValue(Message.TFEX_3S.TIMESTAMP)
 

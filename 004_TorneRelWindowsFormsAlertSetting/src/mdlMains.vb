@@ -1,6 +1,11 @@
 Public Enum PopupStyle
     PopUpOutSide = 0
     PopUpInside = 1
+    ' Other names of the callers: 069 frmAlertSetting, StockChart, mdiPortal
+    Floating = PopUpOutSide
+    Normal = PopUpOutSide
+    Docking = PopUpInside
+    Panel = PopUpInside
 End Enum
 Public Enum enumFrequency
     [Disable] = 0

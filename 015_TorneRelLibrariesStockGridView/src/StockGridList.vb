@@ -1509,6 +1509,21 @@ Partial Public Class StockGridList
         [String] = IsString
         DateHHmmss = IsDate
         DateddMMyyyy = IsDate
+        ' Other names of the callers: -1 keeps the column's type (InitialEditColumn)
+        ' 013 prjLastOddLot
+        NonSortColumn = -1
+        StringColumnSort = IsString
+        ValueColumnSort = IsNumber
+        ' 018 BlockTradeSummary
+        SortText = IsString
+        SortInteger = IsNumber
+        ' 064 TradeReportSummary (and DateTime below), 031 TradeLog
+        TypeInvisible = -1
+        TypeAlphabet = IsString
+        Numberic = IsNumber
+        TypeNumeric = IsNumber
+        ' 007 AlertPopup
+        OrderASC = IsString
         ' Names used by 001 AccumulateNvdrRanking
         TYPE_SORT_NORMAL = IsString
         ' Other names used by 028, 030, 032
@@ -1524,9 +1539,7 @@ Partial Public Class StockGridList
         NumberColumn = IsNumber
         ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis and 051 ProbabilityAnalysis
         ' (None and TCSNone give no type: InitialEditColumn keeps the column's own)
-        [String] = IsString
         DOUBLE2 = IsNumber
-        None = -1
         TCSNoCase = IsString
         TCSNone = -1
         ' Other names used by 059 (no sort type: 058 passes -1 in the same call)
@@ -2225,6 +2238,23 @@ Partial Public Class StockGridList
         alignRightCenter = Right
         LeftCenter = Left
         RightCenter = Right
+        ' Other names of the callers
+        ' 013 prjLastOddLot
+        LeftTextAlign = Left
+        CenterTextAlign = Center
+        RightTextAlign = Right
+        ' 018 BlockTradeSummary
+        LeftMiddle = Left
+        CenterMiddle = Center
+        RightMiddle = Right
+        MiddleCenter = Center
+        ' 064 TradeReportSummary
+        CenterCenter = Center
+        Centers = Center
+        ' 007 AlertPopup
+        Middle = Center
+        ' 031 TradeLog
+        UserDefine = Left
         ' Names used by 001 AccumulateNvdrRanking
         TEXT_ALIGN_LEFT = Left
         TEXT_ALIGN_CENTER = Center
@@ -2247,7 +2277,6 @@ Partial Public Class StockGridList
         taCenterBottom = Center
         taRightBottom = Right
         ' Names used by 037 BetaViewBySector, 041 FuturesAnalysis, 051 ProbabilityAnalysis and 053 RevenueAnalysis
-        Middle = Center
         alLeft = Left
         alCenter = Center
         alRight = Right
@@ -2262,7 +2291,7 @@ Partial Public Class StockGridList
         ' Names used by 001 AccumulateNvdrRanking
         SORT_INCREASING = ASC
         SORT_DECREASING = DESC
-        ' Other names used by 028, 030, 032
+        ' Other names used by 028, 030, 032 (and 018, 064)
         Ascending = ASC
         Descending = DESC
         ' 055 ScanTopFundamental

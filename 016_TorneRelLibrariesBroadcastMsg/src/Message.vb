@@ -869,6 +869,7 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
+        ' Other names used by 054, 061, 066 (with CHG, PCHG, AccVol, AccVal above and Symbol, Last below)
         ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
@@ -884,6 +885,8 @@ Public Class Message
         ' Names used by 009 BetaView, 037 BetaViewBySector and 041 FuturesAnalysis
         [IndexValue] = ExcPrice
         ' Other names used by 059
+        ' Other names of 004 AlertSettings and 031 TradeLog
+        SideOfTrade = Side
     End Enum
 
     ''' <summary>
@@ -1295,6 +1298,13 @@ Public Class Message
         [Volume] = Vol
         ' Names used by 048 PriceSETAdvance
         [BuySell] = Board
+        ' Other names of 004 AlertSettings and 064 TradeReportSummary
+        LD_TYPE = Board
+        TIMESTAMP = LastUpdated
+        LAST_DPRICE = Price
+        PDVALUE = Vol
+        SymbolKey = Board
+        ConfirmNo = ConfirmNum
     End Enum
 
     Enum SET_LO
@@ -1680,6 +1690,11 @@ Public Class Message
         [QUANTITY] = Volume
         ' Names used by 048 PriceSETAdvance
         [BlockTradeVol] = Volume
+        ' Other names of 018 BlockTradeSummary
+        BLKTRD_DEAL_SYMBOL = Symbol
+        BLKTRD_DEAL_TIME = Timestamp
+        BLKTRD_DEAL_PRICE = Price
+        BLKTRD_DEAL_VOLUME = Volume
     End Enum
     Enum TFEX_37
         [InstrumentClassID]
@@ -1717,6 +1732,12 @@ Public Class Message
         [QUANTITY] = Volume
         ' Names used by 048 PriceSETAdvance
         [BlockTradeVol] = Volume
+        ' Other names of 018 BlockTradeSummary and 004 AlertSettings
+        BLKTRD_DEAL_SYMBOL = Symbol
+        BLKTRD_DEAL_TIME = Timestamp
+        BLKTRD_DEAL_PRICE = Price
+        BLKTRD_DEAL_VOLUME = Volume
+        LAST = Price
     End Enum
     Enum TFEX_3H
         [Symbol]
@@ -1811,6 +1832,9 @@ Public Class Message
         ' Names used by 041 FuturesAnalysis
         [MaxLimit] = Ceiling
         [MinLimit] = Floor
+        ' Other names of 031 TradeLog
+        Chartist = Ceiling
+        Chartose = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1928,9 +1952,6 @@ Public Class Message
         [VALUE] = AccumValue
         [VOLUME] = AccumVolume
         ' Names used by 048 PriceSETAdvance
-        [Open] = OpenPrice
-        [Volume] = AccumVolume
-        [Value] = AccumValue
         ' Names used by 050 PriceTfexMultiPages and 060 Tickers
         Accu_Value = AccumValue
         Trade_Time = Timestamp
@@ -1946,6 +1967,9 @@ Public Class Message
         TradingValue = AccumValue
         ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
         [AccSameMonVol] = AccumVolume
+        ' Other names of 004 AlertSettings and 031 TradeLog
+        [DateTime] = Timestamp
+        Price = Last
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1993,6 +2017,9 @@ Public Class Message
         ' Names used by 041 FuturesAnalysis and 046 PortfolioTFEX
         [percentCeiling] = UpperpriceLimit
         [percentFloor] = LowerpriceLimit
+        ' Other names of 031 TradeLog
+        Chartist = UpperpriceLimit
+        Chartose = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P
@@ -2026,6 +2053,24 @@ Public Class Message
         [ServiceID]
         [PostTo]
         [efinColumnFile]
+        ' Other names of 045 NewsBar, 011 NewsBCS and 004 AlertSettings
+        Editor = SourceID
+        SymbolList = Security
+        Headline = Title
+        Category = CategoryID
+        SubTypeNews = NewsID
+        Time = PostDate
+        ByteContent = Language
+        NewsCode = NewsOption
+        news_time = PostDate
+        head_line = Title
+        service_id = PostTo
+        id = NewsID
+        lang = Language
+        service_symbol = ServiceID
+        KEY = SourceID
+        SYMBOL = Security
+        SUMMARY = Language
     End Enum
 
     Enum FOREIGN_FRIDX
