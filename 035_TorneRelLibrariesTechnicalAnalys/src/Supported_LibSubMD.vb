@@ -14,7 +14,7 @@ Public Class SysCommand
 	''' <summary>
 	''' The text has the form "name;mapping|name;mapping". Empty segments, such as from a
 	''' trailing "|", are skipped. Each remaining segment must contain a ";" or Tmp(1) throws.
-	''' Text after a second ";" is ignored.
+	''' An optional third field is the IsOptional flag; text after a third ";" is ignored.
 	''' </summary>
 	Public Sub Import(ByVal Text As String)
 		If Text = "" Then
@@ -33,6 +33,7 @@ Public Class SysCommand
 				With TempCommand
 					.Name = Tmp(0)
 					.Mapping = Tmp(1)
+					If Tmp.Length > 2 Then .IsOptional = Tmp(2)
 				End With
 				' Entries are appended to the existing list, so importing the same name twice
 				' keeps both entries.
@@ -62,6 +63,16 @@ Public Class SysCommand
 		End If
 
 		Return R
+	End Function
+
+	' The first command named Name, or Nothing.
+	Public Function GetCommandObject(ByVal Name As String) As Command
+		Return Lists.Find(Function(C) C.Name = Name)
+	End Function
+
+	Public Function GetIsOptional(ByVal Name As String) As String
+		Dim C As Command = GetCommandObject(Name)
+		Return If(C Is Nothing, "", C.IsOptional)
 	End Function
 End Class
 

@@ -69,6 +69,41 @@ Public MustInherit Class Technical
         Modified
         SimpleSmooth
         Smooth
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        SimpleMA = Simple
+        ArithmeticMA = Simple
+        SimpleMovingAverage = Simple
+        MAType_SMA = Simple
+        MAType_Prc_SMA = Simple
+        ExponentialMA = Exponential
+        ExponentialMovingAverage = Exponential
+        MAType_EMA = Exponential
+        WeightedMA = Weighted
+        WeightedMovingAverage = Weighted
+        LinearMA = Weighted
+        MAType_LWMA = Weighted
+        TimeSeriesMovingAverage = TimeSeries
+        MAType_LSMA = TimeSeries
+        TriangularMovingAverage = Triangular
+        VelocityMovingAverage = Variable
+        MAType_VAMA = Variable
+        KAMA = VIDYA
+        MAType_ADAP = VIDYA
+        ModifiedMA = Modified
+        WildersMovingAverage = Smooth
+        MAType_SMMA = Smooth
+        WillSmooth = Smooth
+        GeometricMA = 100
+        HarmonicMA = 101
+        LogarithmicMA = 102
+        QuadraticMA = 103
+        MAType_T3 = 104
+        EnvelopeHigherThousands = 105
+        EnvelopeHigherTenthousands = 106
+        EnvelopeHigherOneHundredthousands = 107
+        EnvelopeLowerThousands = 108
+        EnvelopeLowerTenthousands = 109
+        EnvelopeLowerOneHundredthousands = 110
     End Enum
 
     ''' <summary>
@@ -89,6 +124,13 @@ Public MustInherit Class Technical
         BuyVol = 11
         SellVol
         Symbol = 99
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        avg = Average
+        OpenInterest = OpenInt
+        Comparison = Symbol
+        SP = Symbol
+        Custom = 100
+        UserDefined = Custom
     End Enum
 
     Public Enum LineSizes
@@ -101,6 +143,10 @@ Public MustInherit Class Technical
         Thickest2
         Thickest3
         Thickest4
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        _1 = Thin
+        SIZE_1 = Thin
+        Normal = Thin
     End Enum
 
     Public Enum LineStyles
@@ -123,6 +169,9 @@ Public MustInherit Class Technical
         Custom
         Candle
         eFin
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        Simulation = Simulate
+        FundamentalAnalysis = eFin
     End Enum
 
     Public Enum SymbolTypes
@@ -152,12 +201,23 @@ Public MustInherit Class Technical
     Public Enum CalculationModes
         AllRecords
         PartialRecords
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        CALCULATE_ALL = AllRecords
+        fullCalculate = AllRecords
+        Normal = AllRecords
+        ModeBoth = AllRecords
+        CALCULATE_CURRENT_DATA = PartialRecords
     End Enum
 
     Public Enum SignalPriceModes
         None
         PresentMode
         FutureMode
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        Preview = PresentMode
+        Forecast = FutureMode
+        CAL_ALL_DAYS_NO_RESULT = PresentMode
+        CAL_ONLY_LAST_DAY = FutureMode
     End Enum
 
     Public Enum LabelTypes

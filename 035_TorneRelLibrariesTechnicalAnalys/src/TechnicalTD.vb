@@ -21,6 +21,9 @@ Public Class Command
             _Name = value
         End Set
     End Property
+
+    ' "Y" marks an optional feature (third field of the command list).
+    Public Property IsOptional As String = ""
 End Class
 ''' <summary>
 ''' Trend-exhaustion indicator over closing prices. It produces eight output fields whose order

@@ -120,8 +120,8 @@ Public Class MasterForm
     Protected Friend startLeft, startTop As Single
 
     Private rectTitle As Rectangle
-    Protected Friend pnlClient As Panel
-    Protected Friend pnlRef As Panel
+    Protected Friend pnlClient As System.Windows.Forms.Panel
+    Protected Friend pnlRef As System.Windows.Forms.Panel
     Private PointMouseRect As Rectangle
 
     ''' <summary>

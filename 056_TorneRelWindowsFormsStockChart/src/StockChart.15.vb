@@ -3043,13 +3043,13 @@ Partial Public Class StockChart
                             ' The current max, min, tick and max tick of panel 0 are passed along
                             ' with the chosen scale type. The four scale commands differ only in
                             ' the scale type.
-                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Libraries.CustomGrid.Panel.UserScaleType.Linear)
+                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Panel.UserScaleType.Linear)
                         Case SYS_SCALELOG
-                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Libraries.CustomGrid.Panel.UserScaleType.Log)
+                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Panel.UserScaleType.Log)
                         Case SYS_SCALEPERCENT
-                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Libraries.CustomGrid.Panel.UserScaleType.PChange)
+                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Panel.UserScaleType.PChange)
                         Case SYS_SCALEPERCENTTIC
-                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Libraries.CustomGrid.Panel.UserScaleType.PChangeByTic)
+                            UpdateScale(AxStockChartX1.GetMaxY(0), AxStockChartX1.GetMinY(0), AxStockChartX1.GetTickY(0), AxStockChartX1.YScaleMaxTick(0), ActiveChart.Panels(0).AutoScale, Panel.UserScaleType.PChangeByTic)
                         Case SYS_STANDARD
                             ControlState = ControlStates.UserChangePriceStyle
                             ' SYS_STANDARD neither selects a PriceStyle nor clears

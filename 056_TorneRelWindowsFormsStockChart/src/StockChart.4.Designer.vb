@@ -65,5 +65,5 @@ Partial Class StockChart
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents Panel4 As System.Windows.Forms.Panel
-    Friend WithEvents PanelBuy As Panel
+    Friend WithEvents PanelBuy As System.Windows.Forms.Panel
 End Class

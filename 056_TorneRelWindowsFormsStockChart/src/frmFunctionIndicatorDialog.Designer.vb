@@ -911,8 +911,8 @@ Partial Class frmFunctionIndicatorDialog
     Friend WithEvents Timer1 As Timer
     Friend WithEvents btnAddNew As Button
     Friend WithEvents GroupBox3 As GroupBox
-    Friend WithEvents PanelListIndy As Panel
-    Friend WithEvents PanelEdit As Panel
-    Friend WithEvents lblParamDetail As Panel
+    Friend WithEvents PanelListIndy As System.Windows.Forms.Panel
+    Friend WithEvents PanelEdit As System.Windows.Forms.Panel
+    Friend WithEvents lblParamDetail As System.Windows.Forms.Panel
     Friend WithEvents Label1 As Label
 End Class

@@ -114,9 +114,9 @@ Partial Public Class frmIndicatorDialog
     Friend WithEvents GroupBox3 As GroupBox
     Friend WithEvents lblParamDetail As Label
     Friend WithEvents Button2 As Button
-    Friend WithEvents PanelListIndy As Panel
-    Friend WithEvents PanelEdit As Panel
-    Friend WithEvents Panel2 As Panel
+    Friend WithEvents PanelListIndy As System.Windows.Forms.Panel
+    Friend WithEvents PanelEdit As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents cmbLineSize6 As ComboBox
     Friend WithEvents cmbLineSize5 As ComboBox
     Friend WithEvents cmbLineSize4 As ComboBox

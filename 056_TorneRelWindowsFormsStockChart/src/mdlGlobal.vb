@@ -125,7 +125,7 @@ Public Module mdlGlobal
     ''' </summary>
     Public Function CheckLimitAddIndicator(ByVal chart As StockChart, Optional ByVal strCommand As String = "") As Boolean
         'Check special case limit add indicator.
-        Dim oCommand As Command = Nothing
+        Dim oCommand As TorneRel.Libraries.TechnicalAnalysis.Command = Nothing
         Dim bCheckLimitNumber As Boolean = False
         Dim bIsCheckResult As Boolean = True
         Dim iCurrentIndNumber As String = ""
