@@ -192,15 +192,16 @@ Public Class Chart
     Public CurrentPriceStyle As New PriceStyle(PriceStyle.PriceStyles.Candle)
     Public AutoChangePriceStyleByPeriod As Boolean = True
     Public ScaleType As Panel.UserScaleType = Panel.UserScaleType.Linear
-    ' Per symbol: the OLE colour of each price series (-1: none of its own) and its line type.
-    Public OleLineColorOpen(MaxSymbols - 1) As Integer
-    Public OleLineColorHigh(MaxSymbols - 1) As Integer
-    Public OleLineColorLow(MaxSymbols - 1) As Integer
-    Public OleLineColorClose(MaxSymbols - 1) As Integer
-    Public LineTypeOpen(MaxSymbols - 1) As Integer
-    Public LineTypeHigh(MaxSymbols - 1) As Integer
-    Public LineTypeLow(MaxSymbols - 1) As Integer
-    Public LineTypeClose(MaxSymbols - 1) As Integer
+    ' Per symbol (one entry for each of up to MaxSymbols): the OLE colour of each price series
+    ' (-1: none of its own) and its line type.
+    Public OleLineColorOpen As New List(Of Integer)(Enumerable.Repeat(-1, MaxSymbols))
+    Public OleLineColorHigh As New List(Of Integer)(Enumerable.Repeat(-1, MaxSymbols))
+    Public OleLineColorLow As New List(Of Integer)(Enumerable.Repeat(-1, MaxSymbols))
+    Public OleLineColorClose As New List(Of Integer)(Enumerable.Repeat(-1, MaxSymbols))
+    Public LineTypeOpen As New List(Of Integer)(Enumerable.Repeat(0, MaxSymbols))
+    Public LineTypeHigh As New List(Of Integer)(Enumerable.Repeat(0, MaxSymbols))
+    Public LineTypeLow As New List(Of Integer)(Enumerable.Repeat(0, MaxSymbols))
+    Public LineTypeClose As New List(Of Integer)(Enumerable.Repeat(0, MaxSymbols))
     Public Const MaxSymbols As Integer = 20
 #End Region
 

@@ -33,14 +33,14 @@ End Class
 
 ''' <summary>A series drawn on the chart: a price field of a symbol or a field of an indicator.</summary>
 Public Class Serie
-    Public Name As String = ""
-    Public DisplayName As String = ""
-    Public FieldName As String = ""
-    Public Data As Field
-    Public Panel As Panel
-    Public Visible As Boolean = True
-    Public HiddenOnPointLine As Boolean
-    Public IsBuySell As Boolean
+    Public Property Name As String = ""
+    Public Property DisplayName As String = ""
+    Public Property FieldName As String = ""
+    Public Property Data As Field
+    Public Property Panel As Panel
+    Public Property Visible As Boolean = True
+    Public Property HiddenOnPointLine As Boolean
+    Public Property IsBuySell As Boolean
 
     Public Overrides Function ToString() As String
         Return DisplayName

@@ -13,7 +13,7 @@ Imports System.Web.UI
 Imports TorneRel.Libraries.TechnicalAnalysis.StockChart.TA_MovingAverage
 
 Partial Public Class StockChart
-    Inherits UserControl
+    Inherits System.Windows.Forms.UserControl
     Public WithEvents frmOrder As FormOredrList
 
 

@@ -8,14 +8,10 @@ Partial Public Class frmIndicatorDialog
     Public autoSelectMaker As String = ""
     Public autoSelectExpert As String = ""
     ''' <summary>
-    ''' The dialog starts in the AddNew state. Code must set ShowProperties explicitly to treat it
-    ''' as editing an existing indicator.
+    ''' The dialog starts in the AddNew state (PropertiesState is in frmIndicatorDialog.7.vb). Code
+    ''' must set Update explicitly to treat it as editing an existing indicator.
     ''' </summary>
     Private FormStatus As PropertiesState = PropertiesState.AddNew
-    Private Enum PropertiesState
-        AddNew = 0
-        ShowProperties = 1
-    End Enum
 #Region "Private members"
     ''' <summary>
     ''' These lists are created with the form, so they start out empty rather than Nothing.

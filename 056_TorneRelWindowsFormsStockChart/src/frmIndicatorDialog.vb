@@ -156,6 +156,14 @@ Partial Public Class frmIndicatorDialog
     Private Submitted As Boolean
 
     Private _MainChart As StockChart
+    Public Property MainChart() As StockChart
+        Get
+            Return _MainChart
+        End Get
+        Set(ByVal value As StockChart)
+            _MainChart = value
+        End Set
+    End Property
     ''' <summary>
     ''' This defaults to 0, which is also the first valid index, so it cannot by itself signal that
     ''' nothing is selected.

@@ -1,8 +1,6 @@
 Partial Public Class frmIndicatorDialog2
     Inherits MasterForm
 
-    Public Property MainChart As StockChart
-
     ''' <summary>
     ''' Ignored while b_load is False, so values set on the combo before loading completes do not
     ''' rewrite any series.

@@ -68,15 +68,8 @@ Partial Public Class frmIndicatorDialog2
     ''' </summary>
     Private Submitted As Boolean
     ''' <summary>
-    ''' Add and Edit are the only states, so any code testing this must treat every value other than
-    ''' Edit as Add.
-    ''' </summary>
-    Private Enum PropertiesState
-        Add
-        Edit
-    End Enum
-    ''' <summary>
-    ''' Without an explicit assignment this holds Add, the first member with value 0.
+    ''' Without an explicit assignment this holds Loading, the first member of PropertiesState
+    ''' (frmIndicatorDialog2.7.vb) with value 0.
     ''' </summary>
     Private FormStatus As PropertiesState
 

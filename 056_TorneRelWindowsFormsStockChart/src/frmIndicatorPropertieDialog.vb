@@ -3,6 +3,7 @@
 ''' rows follow Indicators order, so row index equals indicator index.
 ''' </summary>
 Public Class frmIndicatorPropertieDialog
+    Public Property MainChart As StockChart
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
 
