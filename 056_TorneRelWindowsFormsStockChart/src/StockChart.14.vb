@@ -382,7 +382,7 @@ RecheckingCache:
                 ' PeriodLimitRecordCalendarView records, the chart switches to default-record
                 ' display. UseLimitCalendarView is turned off so the switch does not repeat.
                 ' Errors here are ignored.
-                If (booFlagUserDelete = False AndAlso UseLimitCalendarView AndAlso AlwayDisplayDefaultRecord = False AndAlso PeriodType = Period.Daily AndAlso PeriodIntervals <= PeriodLimitCalendarView AndAlso ActiveProxy.GetItemCount > PeriodLimitRecordCalendarView) Then
+                If (booFlagUserDelete = False AndAlso UseLimitCalendarView AndAlso AlwayDisplayDefaultRecord = False AndAlso PeriodType = Chart.Period.Day AndAlso PeriodIntervals <= PeriodLimitCalendarView AndAlso ActiveProxy.GetItemCount > PeriodLimitRecordCalendarView) Then
                     AlwayDisplayDefaultRecord = True
                     UseLimitCalendarView = False
                 End If
