@@ -519,6 +519,16 @@ Public Class Message
         [IDX_G6]
         [IDX_G7]
         [IDX_G8]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_E = IDX_G1
+        FIELD_F = IDX_G2
+        FIELD_G = IDX_G3
+        FIELD_H = IDX_G4
+        FIELD_I = IDX_G5
+        FIELD_J = IDX_G6
+        FIELD_K = IDX_G7
+        FIELD_L = IDX_G8
+        FIELD_time = IDX_Time
     End Enum
 
     ''' <summary>
@@ -545,6 +555,11 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_accvol = TotSharesTraded
+        FIELD_accval = VTotValTraded
+        FIELD_Index = [Index]
+        FIELD_time = IdxTime
     End Enum
 
     ''' <summary>
@@ -570,6 +585,11 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_accvol = TotSharesTraded
+        FIELD_accval = VTotValTraded
+        FIELD_Index = [Index]
+        FIELD_time = IdxTime
     End Enum
 
     ''' <summary>
@@ -645,6 +665,12 @@ Public Class Message
         [High]
         [Low]
 
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_index_group = SectorNo
+        FIELD_accvol = TotSharesTraded
+        FIELD_accval = VTotValTraded
+        FIELD_Index = [Index]
+        FIELD_time = idxTime
     End Enum
 
     ''' <summary>
@@ -655,6 +681,10 @@ Public Class Message
         [SectorValues]
         [Date]
         [Time]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_M = SectorValues
+        FIELD_D = [Date]
+        FIELD_E = [Time]
     End Enum
 
     ''' <summary>
@@ -675,6 +705,10 @@ Public Class Message
         [IndustryValues]
         [Date]
         [Time]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_msg = IndustryValues
+        FIELD_date = [Date]
+        FIELD_time = [Time]
     End Enum
 
     ''' <summary>
@@ -725,6 +759,23 @@ Public Class Message
         [TimestampNight]
         [OpenPrice0]
         [OpenVolume0]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_symbol = [Share]
+        SYMBOL = Share
+        FIELD_lprice = ExcPrice
+        LP = ExcPrice
+        FIELD_vol = ExcVolume
+        FIELD_accvol = AccVolume
+        FIELD_accval = AccValue
+        FIELD_high = Highest
+        FIELD_low = Lowest
+        FIELD_oprice = [Open]
+        FIELD_time = [Timestamp]
+        FIELD_change = Change
+        SET_CHG = Change
+        FIELD_pchange = PChange
+        SET_PCHG = PChange
+        FIELD_side = [Side]
     End Enum
 
     ''' <summary>
@@ -889,6 +940,10 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_symbol = [Share]
+        FIELD_pri = Price1
+        FIELD_vol = LotVol1
     End Enum
 
     ''' <summary>
@@ -922,6 +977,10 @@ Public Class Message
         [LotVol9]
         [Price10]
         [LotVol10]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_symbol = [Share]
+        FIELD_pri = Price1
+        FIELD_vol = LotVol1
     End Enum
 
     Enum SET_PD
@@ -1372,6 +1431,12 @@ Public Class Message
         [Ceiling]
         [Floor]
         [Status3N]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_date = TradingDate
+        FIELD_ID = [Symbol]
+        FIELD_S = Settle
+        FIELD_IP = OpenInterest
+        FIELD_time = Timestampe
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1387,6 +1452,11 @@ Public Class Message
         [Volume4]
         [Price5]
         [Volume5]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_ID = [Symbol]
+        FIELD_SB = [Side]
+        FIELD_P = Price1
+        FIELD_V = Volume1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1421,6 +1491,15 @@ Public Class Message
         [BuyValue]
         [SellValue]
         [Avg]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_ID = [Symbol]
+        FIELD_S = [Last]
+        FIELD_VOL = LastVolume
+        FIELD_ACCVOL = AccumVolume
+        FIELD_VAL = AccumValue
+        FIELD_BVR = LastValue
+        FIELD_DATE = [Timestamp]
+        FIELD_SB = [Side]
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1482,6 +1561,8 @@ Public Class Message
         [ServiceID]
         [PostTo]
         [efinColumnFile]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_context = NewsOption
     End Enum
 
     Enum FOREIGN_FRIDX
@@ -1495,6 +1576,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_S = [Symbol]
+        FIELD_M = Trade
+        FIELD_time2 = [Time]
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1507,6 +1592,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_C = [Symbol]
+        FIELD_A = Trade
+        FIELD_time = [Time]
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1519,6 +1608,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_DS = [Symbol]
+        FIELD_CP = Trade
+        FIELD_time = [Time]
     End Enum
 
     ''' <summary>
