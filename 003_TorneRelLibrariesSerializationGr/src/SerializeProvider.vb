@@ -143,3 +143,14 @@ Public Class SerializeProvider
 
     Private _Filename As String = ""
 End Class
+
+' The area display types that 056 (TorneRel.Windows.Forms.StockChart) sends to the chart under this
+' name; the values are those of 035's LineSerie.LineSerieTypes of the same names.
+Public Enum AttributeEnumType
+    Area_From_Point = 101
+    Area_From_Point_Close = 102
+    Step_Area_Close = 180
+    Step_Area_Close_Open = 181
+    Step_Area_Open = 182
+    Step_Area_Open_Close = 183
+End Enum

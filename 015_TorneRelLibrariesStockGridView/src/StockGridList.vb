@@ -1503,6 +1503,10 @@ Partial Public Class StockGridList
         IsString
         IsNumber
         IsDate
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        StockBasicIndicator = IsNumber
+        DateAscending = IsDate
+        TextAscending = IsString
     End Enum
 
     ''' <summary>

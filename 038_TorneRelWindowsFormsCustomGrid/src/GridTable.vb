@@ -97,4 +97,24 @@ Public Class GridTable
         End Set
     End Property
 
+    ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses: the text colour of a cell, and the
+    ' back colour of every cell of a row.
+    Public Property TextMatrixForeColor(ByVal RowIndex As Integer, ByVal ColumnIndex As Integer) As Color
+        Get
+            Return Item(RowIndex, ColumnIndex)
+        End Get
+        Set(ByVal value As Color)
+            Item(RowIndex, ColumnIndex) = value
+        End Set
+    End Property
+
+    Public WriteOnly Property RowBackColor(ByVal RowIndex As Integer) As Color
+        Set(ByVal value As Color)
+            If RowIndex < 0 OrElse RowIndex >= Rows.Count Then Exit Property
+            For c As Integer = 0 To Rows(RowIndex).Items.Count - 1
+                TextMatrixBackColor(RowIndex, c) = value
+            Next
+        End Set
+    End Property
+
 End Class

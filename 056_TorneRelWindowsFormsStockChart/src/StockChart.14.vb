@@ -80,7 +80,7 @@ Partial Public Class StockChart
                         Dim f As FileInfo = New FileInfo(CacheFilename)
                         If f.Exists Then
                             Dim strData As String = My.Computer.FileSystem.ReadAllText(CacheFilename)
-                            strData = SerializeProvider.CompressData(strData)
+                            strData = TorneRel.Libraries.Serialization.Graph.SerializeProvider.CompressData(strData)
                             My.Computer.FileSystem.WriteAllText(String.Concat(CacheFilename, "_EFIN"), strData, False)
                             ' The plain file is deleted only after the compressed copy is written.
                             ' If the write throws, the original stays and is converted on the next
@@ -112,7 +112,7 @@ Partial Public Class StockChart
                             ' new proxy.
                             If ActiveChart.PeriodType <> Chart.Period.Intraday Then
                                 ' Serialized cached data
-                                ActiveProxy = SerializeProvider.Load(CacheFilename, GetType(Proxy))
+                                ActiveProxy = TorneRel.Libraries.Serialization.Graph.SerializeProvider.Load(CacheFilename, GetType(Proxy))
                                 Try
                                     ' Only a cache saved as version "2.0" is reused. Any other
                                     ' version, or a load that throws, is replaced with a new
