@@ -122,7 +122,7 @@ Public Class Chart
     Public PrevSymbol As String = ""
     Public LastSymbol As String = ""
     Public ActiveSymbolType As SymbolTypes = SymbolTypes.SymbolUnknown
-    Public ActiveSymbolBroadcastIndex As String = ""
+    Public ActiveSymbolBroadcastIndex As Integer
     Public Title As String = ""
     Public BoardLot As String = ""
     Public Multiplier As String = ""
@@ -438,6 +438,101 @@ Public Class Chart
         End While
         target(symbolIndex) = db
     End Sub
+
+    ''' <summary>
+    ''' The bars of the current price style built from a symbol's records, as date, open, high,
+    ''' low, close and volume lines ("|" between records): Heikin-Ashi smooths each bar with the
+    ''' previous one; Renko and point and figure add a box for each box-size move (a reversal needs
+    ''' Params(1) boxes); Kagi adds a line when the close reverses by the box size; three-line break
+    ''' adds a line when the close passes the last line (or reverses past the last Params(0) lines).
+    ''' The standard styles keep the records as they are.
+    ''' </summary>
+    Public Function GetPriceStyleData(ByVal source As Database) As Database
+        Dim rs As Recordset = source.GetRecordSet
+        Dim n As Integer = CInt(source.GetRecordCount)
+        Dim bars As New List(Of String)
+        Dim style As PriceStyle.PriceStyles = CurrentPriceStyle.Style
+        Dim box As Double = Math.Max(CurrentPriceStyle.Params(0), 0.0001)
+        Dim reversal As Integer = CInt(Math.Max(1, If(CurrentPriceStyle.Params.Length > 1, CurrentPriceStyle.Params(1), 1)))
+        Dim haOpen As Double = 0, haClose As Double = 0
+        Dim lastTop As Double = 0, lastBottom As Double = 0, direction As Integer = 0
+        Dim lines As New List(Of Double())
+        For i As Integer = 0 To n - 1
+            Dim d As String = rs.Fields(0).Items(i)
+            Dim o As Double = ToDouble(rs.Fields(1).Items(i)), h As Double = ToDouble(rs.Fields(2).Items(i))
+            Dim l As Double = ToDouble(rs.Fields(3).Items(i)), c As Double = ToDouble(rs.Fields(4).Items(i))
+            Dim v As Double = ToDouble(rs.Fields(5).Items(i))
+            Select Case style
+                Case PriceStyle.PriceStyles.HEIKINASHI
+                    Dim nc As Double = (o + h + l + c) / 4
+                    Dim no As Double = If(i = 0, (o + c) / 2, (haOpen + haClose) / 2)
+                    haOpen = no : haClose = nc
+                    bars.Add(Bar(d, no, Math.Max(h, Math.Max(no, nc)), Math.Min(l, Math.Min(no, nc)), nc, v))
+                Case PriceStyle.PriceStyles.Renko, PriceStyle.PriceStyles.PointFigure
+                    If i = 0 Then
+                        lastTop = c : lastBottom = c
+                        Continue For
+                    End If
+                    Dim need As Integer = If(style = PriceStyle.PriceStyles.PointFigure, reversal, 1)
+                    ' Up boxes
+                    While c >= lastTop + box AndAlso (direction >= 0 OrElse c >= lastTop + box * need)
+                        bars.Add(Bar(d, lastTop, lastTop + box, lastTop, lastTop + box, v))
+                        lastBottom = lastTop : lastTop += box : direction = 1
+                    End While
+                    ' Down boxes
+                    While c <= lastBottom - box AndAlso (direction <= 0 OrElse c <= lastBottom - box * need)
+                        bars.Add(Bar(d, lastBottom, lastBottom, lastBottom - box, lastBottom - box, v))
+                        lastTop = lastBottom : lastBottom -= box : direction = -1
+                    End While
+                Case PriceStyle.PriceStyles.Kagi
+                    If i = 0 Then
+                        lastTop = c : lastBottom = c
+                        bars.Add(Bar(d, c, c, c, c, v))
+                        Continue For
+                    End If
+                    Dim last As Double = ToDouble(bars(bars.Count - 1).Split(","c)(4))
+                    If (direction >= 0 AndAlso c > last) OrElse (direction <= 0 AndAlso c < last) Then
+                        Dim prev As String() = bars(bars.Count - 1).Split(","c)
+                        If direction = 0 Then direction = If(c > last, 1, -1)
+                        bars(bars.Count - 1) = Bar(prev(0), ToDouble(prev(1)), Math.Max(ToDouble(prev(1)), c), Math.Min(ToDouble(prev(1)), c), c, ToDouble(prev(5)) + v)
+                    ElseIf Math.Abs(c - last) >= box Then
+                        bars.Add(Bar(d, last, Math.Max(last, c), Math.Min(last, c), c, v))
+                        direction = If(c > last, 1, -1)
+                    End If
+                Case PriceStyle.PriceStyles.ThreeLineBreak
+                    Dim count As Integer = CInt(Math.Max(1, CurrentPriceStyle.Params(0)))
+                    If lines.Count = 0 Then
+                        lines.Add(New Double() {o, c})
+                        bars.Add(Bar(d, o, Math.Max(o, c), Math.Min(o, c), c, v))
+                        Continue For
+                    End If
+                    Dim lastLine As Double() = lines(lines.Count - 1)
+                    Dim up As Boolean = lastLine(1) >= lastLine(0)
+                    Dim hi As Double = Double.MinValue, lo As Double = Double.MaxValue
+                    For k As Integer = Math.Max(0, lines.Count - count) To lines.Count - 1
+                        hi = Math.Max(hi, Math.Max(lines(k)(0), lines(k)(1)))
+                        lo = Math.Min(lo, Math.Min(lines(k)(0), lines(k)(1)))
+                    Next
+                    Dim top As Double = Math.Max(lastLine(0), lastLine(1)), bottom As Double = Math.Min(lastLine(0), lastLine(1))
+                    Dim newOpen As Double = Double.NaN
+                    If (up AndAlso c > top) OrElse (Not up AndAlso c > hi) Then newOpen = top
+                    If (Not up AndAlso c < bottom) OrElse (up AndAlso c < lo) Then newOpen = bottom
+                    If Not Double.IsNaN(newOpen) Then
+                        lines.Add(New Double() {newOpen, c})
+                        bars.Add(Bar(d, newOpen, Math.Max(newOpen, c), Math.Min(newOpen, c), c, v))
+                    End If
+                Case Else
+                    bars.Add(Bar(d, o, h, l, c, v))
+            End Select
+        Next
+        Dim db As New Database
+        If bars.Count > 0 Then db.OpenDatabase(String.Join("|", bars), ",")
+        Return db
+    End Function
+
+    Private Shared Function Bar(ByVal d As String, ByVal o As Double, ByVal h As Double, ByVal l As Double, ByVal c As Double, ByVal v As Double) As String
+        Return String.Join(",", d, CStr(Math.Round(o, 4)), CStr(Math.Round(h, 4)), CStr(Math.Round(l, 4)), CStr(Math.Round(c, 4)), CStr(v))
+    End Function
 
     Private Shared Function ToDouble(ByVal s As String) As Double
         Dim v As Double

@@ -57,16 +57,22 @@ Public Class frmChangePeriod
         AcceptButton = btnOK
     End Sub
 
-    Public ReadOnly Property StartDate() As String
+    Public Property StartDate() As String
         Get
             Return dtStart.Value.ToString("yyyy-MM-dd")
         End Get
+        Set(ByVal value As String)
+            If IsDate(value) Then dtStart.Value = CDate(value)
+        End Set
     End Property
 
-    Public ReadOnly Property EndDate() As String
+    Public Property EndDate() As String
         Get
             Return dtEnd.Value.ToString("yyyy-MM-dd")
         End Get
+        Set(ByVal value As String)
+            If IsDate(value) Then dtEnd.Value = CDate(value)
+        End Set
     End Property
 End Class
 

@@ -57,7 +57,7 @@ Partial Public Class StockChart
 
             ' Initialized chart
             If ActiveChart Is Nothing Then
-                ActiveChart = New Chart
+                ActiveChart = New Chart(ChartPermission)
             End If
 
             CheckSynServerDate()

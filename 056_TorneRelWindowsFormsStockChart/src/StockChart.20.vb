@@ -232,7 +232,7 @@ Partial Public Class StockChart
             ActiveChart.ActiveTool.MethodType = Tool.Methods.Midpoint
             ' This throws if no tool is active. The exception is logged and nothing is changed on
             ' the chart.
-            AxStockChartX1.ObjectMethodStyle(Component.Tool, ActiveChart.ActiveTool.ToolName) = ActiveChart.ActiveTool.MethodType
+            AxStockChartX1.ObjectMethodStyle(STOCKCHARTXLib.ObjectType.OBJECT_TOOL, ActiveChart.ActiveTool.ToolName) = ActiveChart.ActiveTool.MethodType
             RefreshDrawingGraph(False)
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
@@ -244,7 +244,7 @@ Partial Public Class StockChart
             ' Same order as the Midpoint handler: set the tool object, copy it to the control,
             ' then redraw.
             ActiveChart.ActiveTool.MethodType = Tool.Methods.Mean
-            AxStockChartX1.ObjectMethodStyle(Component.Tool, ActiveChart.ActiveTool.ToolName) = ActiveChart.ActiveTool.MethodType
+            AxStockChartX1.ObjectMethodStyle(STOCKCHARTXLib.ObjectType.OBJECT_TOOL, ActiveChart.ActiveTool.ToolName) = ActiveChart.ActiveTool.MethodType
             RefreshDrawingGraph(False)
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)

@@ -677,5 +677,22 @@ Namespace AxSTOCKCHARTXLib
         Public Function get_YScaleMaxTick(index As Integer) As Integer
             Return YScaleMaxTick(index)
         End Function
+
+        Public Sub set_ObjectColor(type As Integer, name As String, value As Integer)
+            ObjectColor(type, name) = value
+        End Sub
+
+        ''' <summary>The least step of a panel's value scale (0: automatic).</summary>
+        Public Sub SetYScaleMinTick(panel As Integer, value As Double)
+            SetPanelProp("MIN_TICK", panel, value <> 0, value, 0, "")
+        End Sub
+
+        ''' <summary>Back to the automatic value scale of a panel: its fixed limits and units are dropped.</summary>
+        Public Sub ResetYScale(panel As Integer)
+            For Each key As String In {"MAX_FIXED", "MIN_FIXED", "MINOR_UNIT", "MAJOR_UNIT", "MIN_TICK"}
+                SetPanelProp(key, panel, False, 0, 0, "")
+            Next
+            Invalidate()
+        End Sub
     End Class
 End Namespace
