@@ -441,7 +441,7 @@ Public Class Chart
 
     ''' <summary>
     ''' The bars of the current price style built from a symbol's records, as date, open, high,
-    ''' low, close and volume lines ("|" between records): Heikin-Ashi smooths each bar with the
+    ''' low, close, volume and value lines ("|" between records): Heikin-Ashi smooths each bar with the
     ''' previous one; Renko and point and figure add a box for each box-size move (a reversal needs
     ''' Params(1) boxes); Kagi adds a line when the close reverses by the box size; three-line break
     ''' adds a line when the close passes the last line (or reverses past the last Params(0) lines).
@@ -461,13 +461,13 @@ Public Class Chart
             Dim d As String = rs.Fields(0).Items(i)
             Dim o As Double = ToDouble(rs.Fields(1).Items(i)), h As Double = ToDouble(rs.Fields(2).Items(i))
             Dim l As Double = ToDouble(rs.Fields(3).Items(i)), c As Double = ToDouble(rs.Fields(4).Items(i))
-            Dim v As Double = ToDouble(rs.Fields(5).Items(i))
+            Dim v As Double = ToDouble(rs.Fields(5).Items(i)), val As Double = ToDouble(rs.Fields(6).Items(i))
             Select Case style
                 Case PriceStyle.PriceStyles.HEIKINASHI
                     Dim nc As Double = (o + h + l + c) / 4
                     Dim no As Double = If(i = 0, (o + c) / 2, (haOpen + haClose) / 2)
                     haOpen = no : haClose = nc
-                    bars.Add(Bar(d, no, Math.Max(h, Math.Max(no, nc)), Math.Min(l, Math.Min(no, nc)), nc, v))
+                    bars.Add(Bar(d, no, Math.Max(h, Math.Max(no, nc)), Math.Min(l, Math.Min(no, nc)), nc, v, val))
                 Case PriceStyle.PriceStyles.Renko, PriceStyle.PriceStyles.PointFigure
                     If i = 0 Then
                         lastTop = c : lastBottom = c
@@ -476,34 +476,34 @@ Public Class Chart
                     Dim need As Integer = If(style = PriceStyle.PriceStyles.PointFigure, reversal, 1)
                     ' Up boxes
                     While c >= lastTop + box AndAlso (direction >= 0 OrElse c >= lastTop + box * need)
-                        bars.Add(Bar(d, lastTop, lastTop + box, lastTop, lastTop + box, v))
+                        bars.Add(Bar(d, lastTop, lastTop + box, lastTop, lastTop + box, v, val))
                         lastBottom = lastTop : lastTop += box : direction = 1
                     End While
                     ' Down boxes
                     While c <= lastBottom - box AndAlso (direction <= 0 OrElse c <= lastBottom - box * need)
-                        bars.Add(Bar(d, lastBottom, lastBottom, lastBottom - box, lastBottom - box, v))
+                        bars.Add(Bar(d, lastBottom, lastBottom, lastBottom - box, lastBottom - box, v, val))
                         lastTop = lastBottom : lastBottom -= box : direction = -1
                     End While
                 Case PriceStyle.PriceStyles.Kagi
                     If i = 0 Then
                         lastTop = c : lastBottom = c
-                        bars.Add(Bar(d, c, c, c, c, v))
+                        bars.Add(Bar(d, c, c, c, c, v, val))
                         Continue For
                     End If
                     Dim last As Double = ToDouble(bars(bars.Count - 1).Split(","c)(4))
                     If (direction >= 0 AndAlso c > last) OrElse (direction <= 0 AndAlso c < last) Then
                         Dim prev As String() = bars(bars.Count - 1).Split(","c)
                         If direction = 0 Then direction = If(c > last, 1, -1)
-                        bars(bars.Count - 1) = Bar(prev(0), ToDouble(prev(1)), Math.Max(ToDouble(prev(1)), c), Math.Min(ToDouble(prev(1)), c), c, ToDouble(prev(5)) + v)
+                        bars(bars.Count - 1) = Bar(prev(0), ToDouble(prev(1)), Math.Max(ToDouble(prev(1)), c), Math.Min(ToDouble(prev(1)), c), c, ToDouble(prev(5)) + v, ToDouble(prev(6)) + val)
                     ElseIf Math.Abs(c - last) >= box Then
-                        bars.Add(Bar(d, last, Math.Max(last, c), Math.Min(last, c), c, v))
+                        bars.Add(Bar(d, last, Math.Max(last, c), Math.Min(last, c), c, v, val))
                         direction = If(c > last, 1, -1)
                     End If
                 Case PriceStyle.PriceStyles.ThreeLineBreak
                     Dim count As Integer = CInt(Math.Max(1, CurrentPriceStyle.Params(0)))
                     If lines.Count = 0 Then
                         lines.Add(New Double() {o, c})
-                        bars.Add(Bar(d, o, Math.Max(o, c), Math.Min(o, c), c, v))
+                        bars.Add(Bar(d, o, Math.Max(o, c), Math.Min(o, c), c, v, val))
                         Continue For
                     End If
                     Dim lastLine As Double() = lines(lines.Count - 1)
@@ -519,10 +519,10 @@ Public Class Chart
                     If (Not up AndAlso c < bottom) OrElse (up AndAlso c < lo) Then newOpen = bottom
                     If Not Double.IsNaN(newOpen) Then
                         lines.Add(New Double() {newOpen, c})
-                        bars.Add(Bar(d, newOpen, Math.Max(newOpen, c), Math.Min(newOpen, c), c, v))
+                        bars.Add(Bar(d, newOpen, Math.Max(newOpen, c), Math.Min(newOpen, c), c, v, val))
                     End If
                 Case Else
-                    bars.Add(Bar(d, o, h, l, c, v))
+                    bars.Add(Bar(d, o, h, l, c, v, val))
             End Select
         Next
         Dim db As New Database
@@ -530,8 +530,8 @@ Public Class Chart
         Return db
     End Function
 
-    Private Shared Function Bar(ByVal d As String, ByVal o As Double, ByVal h As Double, ByVal l As Double, ByVal c As Double, ByVal v As Double) As String
-        Return String.Join(",", d, CStr(Math.Round(o, 4)), CStr(Math.Round(h, 4)), CStr(Math.Round(l, 4)), CStr(Math.Round(c, 4)), CStr(v))
+    Private Shared Function Bar(ByVal d As String, ByVal o As Double, ByVal h As Double, ByVal l As Double, ByVal c As Double, ByVal v As Double, ByVal val As Double) As String
+        Return String.Join(",", d, CStr(Math.Round(o, 4)), CStr(Math.Round(h, 4)), CStr(Math.Round(l, 4)), CStr(Math.Round(c, 4)), CStr(v), CStr(val))
     End Function
 
     Private Shared Function ToDouble(ByVal s As String) As Double

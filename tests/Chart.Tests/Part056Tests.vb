@@ -1,6 +1,7 @@
 Imports TorneRel.Libraries.TechnicalAnalysis
 Imports TorneRel.Windows.Forms.StockChart
 Imports Xunit
+Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
 
 Public Class Part056Tests
 
@@ -8,7 +9,7 @@ Public Class Part056Tests
     Private Shared Function Records(ParamArray bars() As String) As Database
         Dim lines As New List(Of String)
         For i As Integer = 0 To bars.Length - 1
-            lines.Add(New Date(2024, 1, 1).AddDays(i).ToString("yyyy-MM-dd") & "," & bars(i) & ",100")
+            lines.Add(New Date(2024, 1, 1).AddDays(i).ToString("yyyy-MM-dd") & "," & bars(i) & ",100,1000")
         Next
         Dim db As New Database
         db.OpenDatabase(String.Join("|", lines), ",")
@@ -21,13 +22,68 @@ Public Class Part056Tests
     End Function
 
     <Fact>
-    Public Sub ControlStartsWithThePeriodSettingsAndAChart()
-        Using chart As New StockChart
-            chart.CreateControl()
-            chart.Initial()
-            Assert.NotNull(chart.ActiveChart)
-            Assert.Equal(7, chart.ChartPermission.PeriodConfigs.Count)
-            Assert.Same(chart.ChartPermission, chart.ActiveChart.ChartPermission)
+    Public Sub PeriodChangeTakesThePriceStyleThePeriodIsSetUpWith()
+        Using control As New StockChart
+            control.CreateControl()
+            control.Initial()
+            Dim chart As ChartModel = control.ActiveChart
+            chart.PeriodType = ChartModel.Period.Intraday
+            chart.ChangePriceStyleByPeriod()
+            Assert.Equal(PriceStyle.PriceStyles.Line, chart.CurrentPriceStyle.Style)
+            Assert.Equal(ChartModel.ChartViewStyleType.Line, chart.ChartType)
+            chart.PeriodType = ChartModel.Period.Week
+            chart.ChangePriceStyleByPeriod()
+            Assert.Equal(PriceStyle.PriceStyles.Candle, chart.CurrentPriceStyle.Style)
+            Assert.Equal(ChartModel.ChartViewStyleType.Candle, chart.ChartType)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub HeikinAshiBarsAverageEachRecordWithThePreviousBar()
+        Dim chart As New ChartModel
+        chart.SelectPriceStyle(PriceStyle.PriceStyles.HEIKINASHI)
+        Dim bars As Database = chart.GetPriceStyleData(Records("10,14,8,12", "12,16,11,15"))
+        Dim rs As Recordset = bars.GetRecordSet
+        ' First bar: open (10 + 12) / 2, close (10 + 14 + 8 + 12) / 4.
+        Assert.Equal(11.0, CDbl(rs.GetValue("Open", 0)), 4)
+        Assert.Equal(11.0, CDbl(rs.GetValue("Close", 0)), 4)
+        ' Second bar opens at the middle of the first bar and closes at its own average.
+        Assert.Equal(11.0, CDbl(rs.GetValue("Open", 1)), 4)
+        Assert.Equal(13.5, CDbl(rs.GetValue("Close", 1)), 4)
+        Assert.Equal(16.0, CDbl(rs.GetValue("High", 1)), 4)
+    End Sub
+
+    <Fact>
+    Public Sub RenkoDrawsABoxForEachBoxSizeMoveAndReversesAfterTwoBoxes()
+        Dim chart As New ChartModel
+        chart.SelectPriceStyle(PriceStyle.PriceStyles.Renko)
+        Assert.Equal(ChartModel.ChartPriceStyleType.Renko, chart.ChartPriceStyle)
+        chart.CurrentPriceStyle.Params(0) = 1
+        Dim bars As Database = chart.GetPriceStyleData(Records("10,10,10,10", "11,11,11,11", "12.5,12.5,12.5,12.5", "11.5,11.5,11.5,11.5", "9,9,9,9"))
+        ' Up to 11 and 12; 11.5 is no reversal; 9 brings two down boxes, to 10 and 9.
+        Assert.Equal(New Double() {11, 12, 10, 9}, Closes(bars))
+    End Sub
+
+    <Fact>
+    Public Sub ThreeLineBreakAddsALineOnlyWhenTheCloseBreaksOut()
+        Dim chart As New ChartModel
+        chart.SelectPriceStyle(PriceStyle.PriceStyles.ThreeLineBreak)
+        Dim bars As Database = chart.GetPriceStyleData(Records("10,11,9,11", "11,12,10,12", "12,12,11,11.5", "11,13,11,13", "13,13,9,9.5"))
+        ' 11.5 stays inside the last line; 9.5 is below the lowest of the last three lines.
+        Assert.Equal(New Double() {11, 12, 13, 9.5}, Closes(bars))
+    End Sub
+
+    <Fact>
+    Public Sub ComparedSymbolIsScaledAsPercentChange()
+        Dim chart As New ChartModel
+        chart.Symbols.AddRange({"AAA", "BBB"})
+        chart.Data.Add(Records("100,100,100,100", "110,110,110,110"))
+        chart.Data.Add(Records("20,20,20,20", "21,22,19,21", "18.9,18.9,18.9,18.9"))
+        chart.CalculateScalePChg(1, True, False)
+        Assert.Equal(New Double() {0, 5, -5.5}, Closes(chart.DataPChg(1)))
+        Assert.Equal(10.0, CDbl(chart.DataPChg(1).GetRecordSet.GetValue("High", 1)), 4)
+        ' By tick each close is measured against the close before it.
+        chart.CalculateScalePChg(1, False, True)
+        Assert.Equal(New Double() {0, 5, -10}, Closes(chart.DataPChgTic(1)))
     End Sub
 End Class
