@@ -14,7 +14,7 @@ Imports TorneRel.Libraries.WebServiceAPI
 Partial Public Class StockChart
     Inherits UserControl
 
-    Private Sub AxStockChartX1_SelectSeries(ByVal sender As System.Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_SelectSeriesEvent)
+    Private Sub AxStockChartX1_SelectSeries(ByVal sender As System.Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_SelectSeriesEvent) Handles AxStockChartX1.SelectSeries
 
         Try
             ' These are reset before branching, so they stay hidden or disabled unless the branch
@@ -119,7 +119,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub AxStockChartX1_SerieOvered(ByVal sender As System.Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_SeriesOveredEvent)
+    Private Sub AxStockChartX1_SerieOvered(ByVal sender As System.Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_SeriesOveredEvent) Handles AxStockChartX1.SeriesOvered
         Try
             ' OverSerie decides ActiveOverIndicator. ShowMenuChart later makes it the active
             ' indicator, so a hover that matches no indicator leaves the remove item hidden.
@@ -148,7 +148,7 @@ Partial Public Class StockChart
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
     End Sub
-    Private Sub AxStockChartX1_ResizePanelComplete(sender As Object, e As EventArgs)
+    Private Sub AxStockChartX1_ResizePanelComplete(sender As Object, e As EventArgs) Handles AxStockChartX1.ResizePanelComplete
         Try
             Try
                 ' Records the control height when a panel drag ends, before the panels are laid
@@ -164,7 +164,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub AxStockChartX1_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub AxStockChartX1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles AxStockChartX1.Resize
         Try
             ' Both resize events clear ChartLoading before UpdatePanel(False).
             AxStockChartX1.ChartLoading = False
@@ -329,7 +329,7 @@ Partial Public Class StockChart
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
     End Sub
-    Private Sub AxStockChartX1_OnBoxRButtonDown(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnBoxRButtonDownEvent)
+    Private Sub AxStockChartX1_OnBoxRButtonDown(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnBoxRButtonDownEvent) Handles AxStockChartX1.OnBoxRButtonDown
         Try
             ' While PointLineChangeStat is True, a right click on the box opens no menu.
             If PointLineChangeStat = True Then
@@ -343,7 +343,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub AxStockChartX1_OnKeyDown(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnKeyDownEvent)
+    Private Sub AxStockChartX1_OnKeyDown(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnKeyDownEvent) Handles AxStockChartX1.OnKeyDown
         Try
             ' usingKeyUpDown is a guard shared with OnKeyUp, so a key event that arrives while the
             ' other handler is still running is dropped. Every path out of the key handlers has to
@@ -428,7 +428,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub AxStockChartX1_OnClick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub AxStockChartX1_OnClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles AxStockChartX1.OnClick
         Try
             ' A left click on the chart closes the tool menu.
             ContextTool.Hide()
@@ -438,13 +438,13 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub AxStockChartX1_OnError(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnErrorEvent)
+    Private Sub AxStockChartX1_OnError(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnErrorEvent) Handles AxStockChartX1.OnError
         ' Errors from the ActiveX control are passed on to the host through SendErrorMsg, not
         ' written to the log.
         RaiseEvent SendErrorMsg("AxStockChartX_OnError", e.description)
     End Sub
 
-    Private Sub AxStockChartX1_OnKeyUp(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnKeyUpEvent)
+    Private Sub AxStockChartX1_OnKeyUp(ByVal sender As Object, ByVal e As AxSTOCKCHARTXLib._DStockChartXEvents_OnKeyUpEvent) Handles AxStockChartX1.OnKeyUp
         Try
             If usingKeyUpDown = True Then
                 Exit Sub
@@ -468,7 +468,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub AxStockChartX1_OnRButtonDown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub AxStockChartX1_OnRButtonDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles AxStockChartX1.OnRButtonDown
         Try
             Try
 

@@ -123,10 +123,13 @@ Partial Public Class StockChart
         End Set
     End Property
 
-    Public ReadOnly Property LoadingTemplate() As Boolean
+    Public Property LoadingTemplate() As Boolean
         Get
             Return userLoadTemplate
         End Get
+        Set(ByVal value As Boolean)
+            userLoadTemplate = value
+        End Set
     End Property
 
     Public Property NewWindowForCompare() As Boolean
@@ -376,11 +379,18 @@ Partial Public Class StockChart
 #End Region
 
 #Region "Symbols"
-    ''' <summary>Adds a symbol to compare with the chart's (the command text "A,B" loads both).</summary>
+    ''' <summary>Makes a symbol the active one of the chart (in place of the active symbol), ready to load.</summary>
     Public Sub AddSymbol(ByVal symbol As String)
         If String.IsNullOrEmpty(symbol) Then Exit Sub
-        If ActiveChart.Symbols.Count >= ChartPermission.LimitCompareSymbol + 1 Then Exit Sub
-        EnterCommand(String.Join(",", ActiveChart.Symbols) & "," & symbol)
+        If ActiveChart Is Nothing Then ActiveChart = New Chart(ChartPermission)
+        If ActiveChart.Symbols.Count = 0 Then
+            ActiveChart.Symbols.Add(symbol)
+            ActiveChart.DataIndex = 0
+        Else
+            ActiveChart.PrevSymbol = ActiveChart.ActiveSymbol
+            ActiveChart.Symbols(ActiveChart.DataIndex) = symbol
+        End If
+        ActiveChart.ActiveSymbol = symbol
     End Sub
 
     ''' <summary>Opens the next symbol of the symbol list after the active one.</summary>
