@@ -216,6 +216,12 @@ Partial Public Class StockChart
 #End Region
 
 #Region "Start and errors"
+    Public Sub New()
+        ' Errors raised while the designer builds the control are sent through this chart.
+        frmMainApp = Me
+        InitializeComponent()
+    End Sub
+
     ''' <summary>Prepares the control for its first command: the chart, the status strip, the periods and the commands.</summary>
     Public Sub Initial()
         frmMainApp = Me
