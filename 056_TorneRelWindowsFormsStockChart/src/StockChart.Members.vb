@@ -407,9 +407,10 @@ Partial Public Class StockChart
         EnterCommand(symbols((i + 1) Mod symbols.Length))
     End Sub
 
-    ''' <summary>The space bar opens the symbol typed so far.</summary>
+    ''' <summary>The command box gives up the keyboard: focus goes back to the chart and the host takes the space bar again.</summary>
     Public Sub OnSpacebar()
-        If cmbSymbol.Text.Trim <> "" Then EnterCommand(cmbSymbol.Text.Trim)
+        AxStockChartX1.Focus()
+        RaiseEvent RegisSpacebar()
     End Sub
 
     Private Shared ReadOnly CompareColors() As Color = {Color.Blue, Color.OrangeRed, Color.Green, Color.Purple, Color.Brown, Color.DeepPink, Color.Teal, Color.Olive}
@@ -950,6 +951,16 @@ Partial Public Class frmIndicatorDialog
         Next
         TreeViewExpert.Sort()
         TreeViewExpert.EndUpdate()
+    End Sub
+
+    ' An unconfirmed close leaves no indicator; the chart gets the focus back (as in frmIndicatorDialog2).
+    Private Sub frmIndicatorDialog_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If Not Submitted Then objProp = Nothing
+    End Sub
+
+    Private Sub frmIndicatorDialog_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        Submitted = False
+        If _MainChart IsNot Nothing Then _MainChart.Select()
     End Sub
 End Class
 
