@@ -124,9 +124,9 @@ Public Class Chart
     Public ActiveSymbolType As SymbolTypes = SymbolTypes.SymbolUnknown
     Public ActiveSymbolBroadcastIndex As Integer
     Public Title As String = ""
-    Public BoardLot As String = ""
-    Public Multiplier As String = ""
-    Public ConversionRatio As String = ""
+    Public BoardLot As Short
+    Public Multiplier As Integer
+    Public ConversionRatio As Double
     Public ReferredSymbol As String = ""
     Public UnderlyingSymbol As String = ""
     Public LastUnderlying As String = ""
@@ -170,7 +170,17 @@ Public Class Chart
     Public Indicators As New List(Of Indicator)
     Public ActiveIndicator As Indicator
     Public ActiveOverIndicator As Indicator
-    Public SelectedIndicatorIndex As Integer = -1
+    Private _SelectedIndicatorIndex As Integer = -1
+    ''' <summary>The position of the selected indicator; selecting one makes it the active indicator.</summary>
+    Public Property SelectedIndicatorIndex() As Integer
+        Get
+            Return _SelectedIndicatorIndex
+        End Get
+        Set(ByVal value As Integer)
+            _SelectedIndicatorIndex = value
+            If value >= 0 AndAlso value < Indicators.Count Then ActiveIndicator = Indicators(value)
+        End Set
+    End Property
     Public TechnicalWaiting As New List(Of Technical)
     Public ActiveSerie As Serie
     Public ActiveTool As Tool

@@ -643,6 +643,7 @@ Partial Public Class StockChart
 
     ''' <summary>Keeps the chart's panel bounds and the component's in step.</summary>
     Public Sub UpdatePanel(ByVal fromChart As Boolean)
+        If ActiveChart Is Nothing Then Exit Sub
         For i As Integer = 0 To Math.Min(ActiveChart.Panels.Count, AxStockChartX1.PanelCount) - 1
             If fromChart Then
                 AxStockChartX1.set_PanelY1(i, CInt(ActiveChart.Panels(i).PanelY1))

@@ -1,5 +1,7 @@
 Imports TorneRel.Libraries.TechnicalAnalysis
 Imports TorneRel.Windows.Forms.StockChart
+Imports System.Drawing
+Imports System.Windows.Forms
 Imports Xunit
 Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
 
@@ -85,5 +87,62 @@ Public Class Part056Tests
         ' By tick each close is measured against the close before it.
         chart.CalculateScalePChg(1, False, True)
         Assert.Equal(New Double() {0, 5, -10}, Closes(chart.DataPChgTic(1)))
+    End Sub
+    ' A control with the command list the server sends and one symbol's records loaded.
+    Private Shared Function LoadedControl() As StockChart
+        Dim host As New Form
+        Dim control As New StockChart
+        host.Controls.Add(control)
+        host.Show()
+        control.CommandString = ".SMA;IND_SMAV|.W;SYS_WEEK|.CANDLE;SYS_CANDLE"
+        control.Initial()
+        control.AddSymbol("AAA")
+        control.ActiveChart.Data.Add(Records("10,11,9,10", "11,12,10,11", "12,13,11,12", "13,14,12,13", "14,15,13,14"))
+        Return control
+    End Function
+
+    <Fact>
+    Public Sub CommandLineEntryAddsAnIndicatorAndRemovingTakesItOff()
+        Using control As StockChart = LoadedControl()
+            control.EnterCommand(".SMA")
+            Assert.Equal(1, control.ActiveChart.Indicators.Count)
+            Dim serie As String = control.ActiveChart.Indicators(0).Series(0).Name
+            Assert.True(control.AxStockChart.GetPanelBySeriesName(serie) >= 0)
+            control.RemoveLastIndicator()
+            Assert.Empty(control.ActiveChart.Indicators)
+            Assert.Equal(-1, control.AxStockChart.GetPanelBySeriesName(serie))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnknownCommandAddsNothing()
+        Using control As StockChart = LoadedControl()
+            control.EnterCommand(".NOSUCH")
+            Assert.Empty(control.ActiveChart.Indicators)
+            Assert.Empty(control.ActiveChart.TechnicalWaiting)
+        End Using
+    End Sub
+    <Fact>
+    Public Sub PeriodCommandChangesThePeriodAndItsPriceStyle()
+        Using control As StockChart = LoadedControl()
+            control.ActiveChart.PeriodType = ChartModel.Period.Intraday
+            control.ActiveChart.ChangePriceStyleByPeriod()
+            control.EnterCommand(".W")
+            Assert.Equal(ChartModel.Period.Week, control.ActiveChart.PeriodType)
+            Assert.Equal(PriceStyle.PriceStyles.Candle, control.ActiveChart.CurrentPriceStyle.Style)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawingToolIsKeptOnItsPanelUntilRemoved()
+        Using control As StockChart = LoadedControl()
+            control.CreateLineStudy(0, "Trend1", TorneRel.Windows.Forms.StockChart.LineStudy.TrendLine, 1, 10, 5, 14, Color.Blue, 0, 1, 0, False, False, 0, "", False, Nothing, False)
+            Dim tool As Tool = control.ActiveChart.Panels(0).Tools.Single()
+            Assert.Equal(14.0, tool.EndValue)
+            control.ActiveChart.ActiveTool = tool
+            control.RemoveTool()
+            Assert.Empty(control.ActiveChart.Panels(0).Tools)
+            Assert.Null(control.ActiveChart.ActiveTool)
+        End Using
     End Sub
 End Class
