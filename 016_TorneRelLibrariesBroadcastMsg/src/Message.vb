@@ -529,6 +529,15 @@ Public Class Message
         FIELD_K = IDX_G7
         FIELD_L = IDX_G8
         FIELD_time = IDX_Time
+        ' Names used by 002 ComparativeRelativeStrength
+        NICB = IDX_G1
+        PETRO = IDX_G2
+        CEMENT = IDX_G3
+        PROPCON = IDX_G4
+        PAPRINT = IDX_G5
+        AGRO = IDX_G6
+        FOOD = IDX_G7
+        TEXTILE = IDX_G8
     End Enum
 
     ''' <summary>
@@ -671,6 +680,10 @@ Public Class Message
         FIELD_accval = VTotValTraded
         FIELD_Index = [Index]
         FIELD_time = idxTime
+        ' Names used by 002 ComparativeRelativeStrength
+        ALTSRC = MarketID
+        SECID = SectorNo
+        LSTIDXVAL = Index
     End Enum
 
     ''' <summary>
@@ -776,6 +789,51 @@ Public Class Message
         FIELD_pchange = PChange
         SET_PCHG = PChange
         FIELD_side = [Side]
+        ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
+        LASTQTY = ExcVolume
+        ' Name used by 002 ComparativeRelativeStrength
+        BBYPRC = ExcPrice
+        ' Names used by 020 prjMostActiveByPeriod
+        LE_SYMBOL = Share
+        LE_LAST = ExcPrice
+        LE_PREVIOUS_CLOSE = Prev
+        LE_CHANGE = Change
+        LE_VOLUME = ExcVolume
+        ' Names used by 019 prjRanking
+        CHG = Change
+        PCHG = PChange
+        VOL = AccVolume
+        VAL = AccValue
+        VOLUME = AccVolume
+        VALUE = AccValue
+        PERCENT_MKT = PMkt
+        EOD = PMkt
+        HIGH = Highest
+        LOW = Lowest
+        HIGH_PRICE = Highest
+        LOW_PRICE = Lowest
+        OPEN_PRICE = Open
+        PREV_CLOSE = Prev
+        AvgValue5 = AvgVal5
+        AVERAGE_VAL_5 = AvgVal5
+        IMPACT = PointChgSET
+        SET_LE = ExcPrice
+        ' Other names used by 054, 061, 066 (with Symbol and Last below)
+        AccVol = AccVolume
+        TradeVol = AccVolume
+        Chg = Change
+        PChg = PChange
+        Prior = Prev
+        AccVal = AccValue
+        TVOLMA1M = AvgVal5
+        BuyVol = AccBuyVol
+        SellVol = AccSellVol
+        PCMPR = CompVol
+        ' 055 ScanTopFundamental
+        Symbol = Share
+        Last = ExcPrice
+        Chge = Change
+        Previous = Prev
     End Enum
 
     ''' <summary>
@@ -1016,6 +1074,14 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 019 prjRanking
+        FIELD0 = Secnum
+        PoPrice = Price
+        Time = LastUpdated
+        FIELD4 = Prev
+        HIGH = HighPO
+        LOW = LowPO
+        Density = PChg
     End Enum
 
 
@@ -1437,6 +1503,14 @@ Public Class Message
         FIELD_S = Settle
         FIELD_IP = OpenInterest
         FIELD_time = Timestampe
+        ' Names used by 019 prjRanking
+        PrevSellPrice = PriorSettle
+        PriceChg = Settle
+        DayVolume = TotalVolume
+        OpenInterestVol = OpenInterest
+        TradingSign = SettlePriceType
+        CeilingPrice = Ceiling
+        FloorPrice = Floor
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1500,6 +1574,13 @@ Public Class Message
         FIELD_BVR = LastValue
         FIELD_DATE = [Timestamp]
         FIELD_SB = [Side]
+        ' Names used by 019 prjRanking
+        LastTradePrice = Last
+        PriceChg = Change
+        HighPrice = High
+        LowPrice = Low
+        OpenIntVol = AccumVolume
+        TradingValue = AccumValue
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -1528,6 +1609,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 019 prjRanking
+        CeilingPrice = UpperpriceLimit
+        FloorPrice = LowerpriceLimit
     End Enum
 
     Enum TFEX_5P
