@@ -774,7 +774,6 @@ Public Class Message
         [OpenVolume0]
         ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
         FIELD_symbol = [Share]
-        SYMBOL = Share
         FIELD_lprice = ExcPrice
         LP = ExcPrice
         FIELD_vol = ExcVolume
@@ -821,8 +820,6 @@ Public Class Message
         ' Other names used by 054, 061, 066 (with Symbol and Last below)
         AccVol = AccVolume
         TradeVol = AccVolume
-        Chg = Change
-        PChg = PChange
         Prior = Prev
         AccVal = AccValue
         TVOLMA1M = AvgVal5
