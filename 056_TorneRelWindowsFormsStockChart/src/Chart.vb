@@ -112,6 +112,71 @@ Public Class Chart
         FullDate
     End Enum
 
+#Region "Host settings"
+    ' The period settings of the host's chart settings, in its order.
+    Public Enum TypePeriod
+        DEFAULT_DAY
+        DEFAULT_INTRADAY
+        DEFAULT_MINUTE
+        DEFAULT_MONTH
+        DEFAULT_QUARTER
+        DEFAULT_WEEK
+        DEFAULT_YEAR
+    End Enum
+
+    ' The line of the grids (XGRID_TYPE, YGRID_TYPE).
+    Public Enum TypeGrid
+        Solid = 0
+        Dash = 1
+        point = 2
+        ThinDotSmall = 3
+        DashDotRound = 4
+        ThinDotRound = 6
+    End Enum
+
+    ' The custom formulas (Indicator Maker) by name.
+    Public Formulas As New Dictionary(Of String, Formula)
+    ' The settings of each price style as the host keeps them.
+    Public PriceStyles As New List(Of PriceStyle)(From s As PriceStyle.PriceStyles In [Enum].GetValues(GetType(PriceStyle.PriceStyles)) Select New PriceStyle(s))
+    ' Symbols whose indicators take the IR (investor relations) data too.
+    Public IRPlusSymbol As New List(Of String)
+    Public RealtimePortalTheme As Boolean
+    Public StartLastVisibleRecord As Integer
+    ' The look before a theme was applied, put back when the theme is turned off.
+    Public Old_Background As Color
+    Public Old_BGPointLine As Color
+    Public Old_DatePointLine As Color
+    Public Old_GridColor As Color
+    Public Old_OHLCColor As Color
+    Public Old_PanelTitle As Color
+    Public Old_ForeColor As Color
+    Public Old_XGridType As Integer
+    Public Old_YGridType As Integer
+    ' The pre-open (ATO) and pre-close (ATC) session times, "HH:mm:ss-HH:mm:ss" each, ";" between them.
+    Public ATOTime As String = ""
+    Public ATCTime As String = ""
+
+    Public Sub SetATO_ATC_Time(ByVal text As String)
+        If String.IsNullOrEmpty(text) Then Exit Sub
+        Dim parts() As String = text.Split(";"c)
+        ATOTime = parts(0)
+        If parts.Length > 1 Then ATCTime = parts(1)
+    End Sub
+
+    ''' <summary>A real-time message concerns this chart when it names one of its symbols (or, without a symbol field, its index or sector).</summary>
+    Public Function IsAcceptMessage(ByVal m As TorneRel.Libraries.BroadcastMsg.Message) As Boolean
+        If m Is Nothing OrElse Symbols.Count = 0 Then Return False
+        If m.GetFieldCount = 0 Then Return False
+        Dim first As String = m.GetValue(0)
+        If Symbols.Contains(first) Then Return True
+        Select Case m.MsgType
+            Case "IU", "MIU", "IS", "IVV", "IV", "SIV", "NH", "FRIDX", "FOREX", "COMM", "COMMOD"
+                Return True
+        End Select
+        Return False
+    End Function
+#End Region
+
 #Region "Symbols and data"
     Public Symbols As New List(Of String)
     Public Data As New List(Of Database)
@@ -199,7 +264,7 @@ Public Class Chart
 #Region "Price style"
     Public ChartType As ChartViewStyleType = ChartViewStyleType.Candle
     Public ChartPriceStyle As ChartPriceStyleType = ChartPriceStyleType.Standard
-    Public CurrentPriceStyle As New PriceStyle(PriceStyle.PriceStyles.Candle)
+    Public CurrentPriceStyle As PriceStyle = PriceStyles(0)
     Public AutoChangePriceStyleByPeriod As Boolean = True
     Public ScaleType As Panel.UserScaleType = Panel.UserScaleType.Linear
     ' Per symbol (one entry for each of up to MaxSymbols): the OLE colour of each price series
@@ -355,10 +420,10 @@ Public Class Chart
         End Get
     End Property
 
-    ''' <summary>Makes the price style with this name current (a new one keeps its defaults).</summary>
+    ''' <summary>Makes the price style with this name current, with the settings the chart keeps for it.</summary>
     Public Sub SelectPriceStyle(ByVal style As PriceStyle.PriceStyles)
         If CurrentPriceStyle Is Nothing OrElse CurrentPriceStyle.Style <> style Then
-            CurrentPriceStyle = New PriceStyle(style)
+            CurrentPriceStyle = If(PriceStyles.Find(Function(p) p.Style = style), New PriceStyle(style))
         End If
         Select Case style
             Case PriceStyle.PriceStyles.PointFigure : ChartPriceStyle = ChartPriceStyleType.PointFigure

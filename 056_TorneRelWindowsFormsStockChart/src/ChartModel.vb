@@ -70,14 +70,25 @@ Public Class PriceStyle
     Public Params() As Double = {1, 3}
     Public AutoParameter As Boolean = True
     Public UseCandleOutline As Boolean
+    Public AllowCandleOutline As Boolean = True
+    Public DependOnVolume As Boolean
+    Public ChartPriceStyle As Integer
+    Public PriceStyleName As String = ""
+    Public Weight As Integer = 1
     Public UpColor As Color = Color.Green
     Public DownColor As Color = Color.Red
+    Public NoChgColor As Color = Color.Black
+    Public UpOutlineColor As Color = Color.Green
+    Public DownOutlineColor As Color = Color.Red
+    Public UpBgOutlineColor As Color = Color.Green
+    Public DownBgOutlineColor As Color = Color.Red
 
     Public Sub New()
     End Sub
 
     Public Sub New(ByVal style As PriceStyles)
         Me.Style = style
+        PriceStyleName = style.ToString
         If style = PriceStyles.ThreeLineBreak Then Params = New Double() {3, 0}
     End Sub
 End Class

@@ -323,14 +323,15 @@ Partial Public Class StockChart
         End Set
     End Property
 
-    ' The settings of each price style as the host saved them.
-    Private ReadOnly priceStyleConfigs As New Dictionary(Of PriceStyle.PriceStyles, PriceStyle)
-
-    ''' <summary>The stored settings of a price style; the chart takes them when it selects that style.</summary>
+    ''' <summary>The settings of a price style that the chart keeps; the chart takes them when it selects that style.</summary>
     Public ReadOnly Property ConfigPriceStyles(ByVal style As PriceStyle.PriceStyles) As PriceStyle
         Get
-            If Not priceStyleConfigs.ContainsKey(style) Then priceStyleConfigs(style) = New PriceStyle(style)
-            Return priceStyleConfigs(style)
+            Dim p As PriceStyle = ActiveChart.PriceStyles.Find(Function(x) x.Style = style)
+            If p Is Nothing Then
+                p = New PriceStyle(style)
+                ActiveChart.PriceStyles.Add(p)
+            End If
+            Return p
         End Get
     End Property
 
