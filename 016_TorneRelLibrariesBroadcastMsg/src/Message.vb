@@ -569,6 +569,13 @@ Public Class Message
         FIELD_accval = VTotValTraded
         FIELD_Index = [Index]
         FIELD_time = IdxTime
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -599,6 +606,13 @@ Public Class Message
         FIELD_accval = VTotValTraded
         FIELD_Index = [Index]
         FIELD_time = IdxTime
+        ' Names used by 067 prjPriceHL
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -673,6 +687,15 @@ Public Class Message
         [NoChg]
         [High]
         [Low]
+        ' Names used by 067 prjPriceHL
+        TYPE = Filler
+        LAST = Index
+        VOL = TotSharesTraded
+        NadirIN = Low
+        ZenithIN = High
+        CHG = Change
+        PERCENT_CHG = PercentChange
+        MARKET_TIME = idxTime
 
         ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
         FIELD_index_group = SectorNo
@@ -788,6 +811,28 @@ Public Class Message
         FIELD_pchange = PChange
         SET_PCHG = PChange
         FIELD_side = [Side]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
+        ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
+        Symbol_0 = Share
+        Sym = Share
+        Last_1 = ExcPrice
+        Volume_2 = AccVolume
+        AccVol = AccVolume
+        Acc_Vol = AccVolume
+        High_3 = Highest
+        Low_4 = Lowest
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Value_7 = AccValue
+        AccVal = AccValue
+        Open_8 = Open
+        Prev_9 = Prev
+        PrevCp = Prev
+        Closed_Price = Prev
+        Chg_10 = Change
+        Percent_12 = PMkt
+        Impact_16 = PointChgSET
+        Buy_Sell = Side
         ' Name used by 001 AccumulateNvdrRanking (with Symbol and Last)
         LASTQTY = ExcVolume
         ' Name used by 002 ComparativeRelativeStrength
@@ -817,11 +862,9 @@ Public Class Message
         AVERAGE_VAL_5 = AvgVal5
         IMPACT = PointChgSET
         SET_LE = ExcPrice
-        ' Other names used by 054, 061, 066 (with Symbol and Last below)
-        AccVol = AccVolume
+        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
-        AccVal = AccValue
         TVOLMA1M = AvgVal5
         BuyVol = AccBuyVol
         SellVol = AccSellVol
@@ -864,6 +907,13 @@ Public Class Message
         [FullHalt]
         [Expired]
         [OrderBookState]
+        ' Names used by 012 ImpactStock, 049 PriceSetMultiPage and 067 prjPriceHL
+        QU_0 = Secnum
+        SYM = Secnum
+        Ceil_10 = Ceiling
+        Ceil = Ceiling
+        Floor_11 = Floor
+        OrderBookStateCode = OrderBookState
     End Enum
 
     ''' <summary>
@@ -947,6 +997,8 @@ Public Class Message
         [SystemControlCode]
         [Timestamp]
         [MarketCode]
+        ' Name used by 049 PriceSetMultiPage
+        SC = SystemControlCode
     End Enum
 
     ''' <summary>
@@ -999,6 +1051,9 @@ Public Class Message
         FIELD_symbol = [Share]
         FIELD_pri = Price1
         FIELD_vol = LotVol1
+        ' Names used by 049 PriceSetMultiPage
+        Vol = LotVol1
+        Time = Timestamp
     End Enum
 
     ''' <summary>
@@ -1036,6 +1091,12 @@ Public Class Message
         FIELD_symbol = [Share]
         FIELD_pri = Price1
         FIELD_vol = LotVol1
+        ' Names used by 049 PriceSetMultiPage
+        Sym = Share
+        Vol = LotVol1
+        NBPrice = Price1
+        OFPrice = Price1
+        Time = Timestamp
     End Enum
 
     Enum SET_PD
@@ -1071,6 +1132,9 @@ Public Class Message
         [LowPO]
         [PChg]
         [POVol]
+        ' Names used by 049 PriceSetMultiPage (Time stands with 019's)
+        PO = Price
+        PRIOR = Prev
         ' Names used by 019 prjRanking
         FIELD0 = Secnum
         PoPrice = Price
@@ -1447,6 +1511,9 @@ Public Class Message
         [Symbol]
         [Price]
         [Timestamp]
+        ' Names used by 050 PriceTfexMultiPages
+        MaxPOTime = Timestamp
+        Po = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
@@ -1500,6 +1567,9 @@ Public Class Message
         FIELD_S = Settle
         FIELD_IP = OpenInterest
         FIELD_time = Timestampe
+        ' Names used by 050 PriceTfexMultiPages
+        OInt = OpenInterest
+        SymbolStatus = Status3N
         ' Names used by 019 prjRanking
         PrevSellPrice = PriorSettle
         PriceChg = Settle
@@ -1528,6 +1598,11 @@ Public Class Message
         FIELD_SB = [Side]
         FIELD_P = Price1
         FIELD_V = Volume1
+        ' Names used by 050 PriceTfexMultiPages
+        BidOff = Side
+        Time = Timestamp
+        BidOffVol = Volume1
+        BestBidOffer = Price1
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -1571,6 +1646,16 @@ Public Class Message
         FIELD_BVR = LastValue
         FIELD_DATE = [Timestamp]
         FIELD_SB = [Side]
+        ' Names used by 050 PriceTfexMultiPages and 060 Tickers
+        Chg = Change
+        AccVol = AccumVolume
+        AccVal = AccumValue
+        Accu_Value = AccumValue
+        Time = Timestamp
+        Trade_Time = Timestamp
+        Buy_Sell = Side
+        Trade_Vol = LastVolume
+        Last_Price = Last
         ' Names used by 019 prjRanking
         LastTradePrice = Last
         PriceChg = Change
@@ -1606,6 +1691,9 @@ Public Class Message
         [Referenceprice]
         [Contractsize]
         [SendDate]
+        ' Names used by 050 PriceTfexMultiPages
+        Ceiling = UpperpriceLimit
+        Floor = LowerpriceLimit
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit
@@ -1661,6 +1749,10 @@ Public Class Message
         FIELD_S = [Symbol]
         FIELD_M = Trade
         FIELD_time2 = [Time]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -1677,6 +1769,10 @@ Public Class Message
         FIELD_C = [Symbol]
         FIELD_A = Trade
         FIELD_time = [Time]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -1693,6 +1789,10 @@ Public Class Message
         FIELD_DS = [Symbol]
         FIELD_CP = Trade
         FIELD_time = [Time]
+        ' Names used by 067 prjPriceHL
+        SYM = Symbol
+        OPEN = OpenPrice
+        LAST = Trade
     End Enum
 
     ''' <summary>
