@@ -1524,6 +1524,10 @@ Partial Public Class StockGridList
         TypeNumeric = IsNumber
         ' 007 AlertPopup
         OrderASC = IsString
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        StockBasicIndicator = IsNumber
+        DateAscending = IsDate
+        TextAscending = IsString
         ' Names used by 001 AccumulateNvdrRanking
         TYPE_SORT_NORMAL = IsString
         ' Other names used by 028, 030, 032

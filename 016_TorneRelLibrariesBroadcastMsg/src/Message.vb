@@ -519,6 +519,16 @@ Public Class Message
         [IDX_G6]
         [IDX_G7]
         [IDX_G8]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_E = IDX_G1
+        FIELD_F = IDX_G2
+        FIELD_G = IDX_G3
+        FIELD_H = IDX_G4
+        FIELD_I = IDX_G5
+        FIELD_J = IDX_G6
+        FIELD_K = IDX_G7
+        FIELD_L = IDX_G8
+        FIELD_time = IDX_Time
         ' Names used by 002 ComparativeRelativeStrength
         NICB = IDX_G1
         PETRO = IDX_G2
@@ -554,6 +564,11 @@ Public Class Message
         [IdxSET100]
         [High]
         [Low]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_accvol = TotSharesTraded
+        FIELD_accval = VTotValTraded
+        FIELD_Index = [Index]
+        FIELD_time = IdxTime
         ' Names used by 067 prjPriceHL
         VOL = TotSharesTraded
         NadirIN = Low
@@ -589,6 +604,11 @@ Public Class Message
         [IdxTime]
         [High]
         [Low]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_accvol = TotSharesTraded
+        FIELD_accval = VTotValTraded
+        FIELD_Index = [Index]
+        FIELD_time = IdxTime
         ' Names used by 067 prjPriceHL
         VOL = TotSharesTraded
         NadirIN = Low
@@ -698,6 +718,12 @@ Public Class Message
         ' Names used by 048 PriceSETAdvance
         [SectorCode] = MarketID
         [MaturityCode] = SectorNo
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_index_group = SectorNo
+        FIELD_accvol = TotSharesTraded
+        FIELD_accval = VTotValTraded
+        FIELD_Index = [Index]
+        FIELD_time = idxTime
         ' Names used by 002 ComparativeRelativeStrength
         ALTSRC = MarketID
         SECID = SectorNo
@@ -716,6 +742,10 @@ Public Class Message
         [SectorValues]
         [Date]
         [Time]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_M = SectorValues
+        FIELD_D = [Date]
+        FIELD_E = [Time]
     End Enum
 
     ''' <summary>
@@ -736,6 +766,10 @@ Public Class Message
         [IndustryValues]
         [Date]
         [Time]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_msg = IndustryValues
+        FIELD_date = [Date]
+        FIELD_time = [Time]
     End Enum
 
     ''' <summary>
@@ -819,6 +853,22 @@ Public Class Message
         [Percentage2] = CompVol
         [StockLastSaleTime] = Timestamp
         [ImpactCost] = PointChgSET
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_symbol = [Share]
+        FIELD_lprice = ExcPrice
+        LP = ExcPrice
+        FIELD_vol = ExcVolume
+        FIELD_accvol = AccVolume
+        FIELD_accval = AccValue
+        FIELD_high = Highest
+        FIELD_low = Lowest
+        FIELD_oprice = [Open]
+        FIELD_time = [Timestamp]
+        FIELD_change = Change
+        SET_CHG = Change
+        FIELD_pchange = PChange
+        SET_PCHG = PChange
+        FIELD_side = [Side]
         ' Names used by 012 ImpactStock, 049 PriceSetMultiPage, 060 Tickers and 067 prjPriceHL (their
         ' Symbol, Last, Chg, PChg, HIGH and LOW stand with 019's and 055's)
         Symbol_0 = Share
@@ -1179,6 +1229,10 @@ Public Class Message
         [SellQty8] = LotVol8
         [SellQty9] = LotVol9
         [SellQty10] = LotVol10
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_symbol = [Share]
+        FIELD_pri = Price1
+        FIELD_vol = LotVol1
         ' Names used by 049 PriceSetMultiPage
         Vol = LotVol1
     End Enum
@@ -1279,6 +1333,10 @@ Public Class Message
         [BuyQty8] = LotVol8
         [BuyQty9] = LotVol9
         [BuyQty10] = LotVol10
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_symbol = [Share]
+        FIELD_pri = Price1
+        FIELD_vol = LotVol1
         ' Names used by 049 PriceSetMultiPage
         Sym = Share
         Vol = LotVol1
@@ -1818,6 +1876,12 @@ Public Class Message
         ' Names used by 048 PriceSETAdvance
         [OpenIntrest] = OpenInterest
         [ContractStatus] = Status3N
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_date = TradingDate
+        FIELD_ID = [Symbol]
+        FIELD_S = Settle
+        FIELD_IP = OpenInterest
+        FIELD_time = Timestampe
         ' Names used by 050 PriceTfexMultiPages
         OInt = OpenInterest
         SymbolStatus = Status3N
@@ -1886,6 +1950,11 @@ Public Class Message
         [Vol4] = Volume4
         [Vol5] = Volume5
         ' Names used by 048 PriceSETAdvance
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_ID = [Symbol]
+        FIELD_SB = [Side]
+        FIELD_P = Price1
+        FIELD_V = Volume1
         ' Names used by 050 PriceTfexMultiPages
         BidOffVol = Volume1
         BestBidOffer = Price1
@@ -1952,6 +2021,15 @@ Public Class Message
         [VALUE] = AccumValue
         [VOLUME] = AccumVolume
         ' Names used by 048 PriceSETAdvance
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_ID = [Symbol]
+        FIELD_S = [Last]
+        FIELD_VOL = LastVolume
+        FIELD_ACCVOL = AccumVolume
+        FIELD_VAL = AccumValue
+        FIELD_BVR = LastValue
+        FIELD_DATE = [Timestamp]
+        FIELD_SB = [Side]
         ' Names used by 050 PriceTfexMultiPages and 060 Tickers
         Accu_Value = AccumValue
         Trade_Time = Timestamp
@@ -2071,6 +2149,8 @@ Public Class Message
         KEY = SourceID
         SYMBOL = Security
         SUMMARY = Language
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_context = NewsOption
     End Enum
 
     Enum FOREIGN_FRIDX
@@ -2084,6 +2164,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_S = [Symbol]
+        FIELD_M = Trade
+        FIELD_time2 = [Time]
         ' Names used by 067 prjPriceHL
         SYM = Symbol
         OPEN = OpenPrice
@@ -2100,6 +2184,10 @@ Public Class Message
         [PChg]
         [Time]
         [DateTime]
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_C = [Symbol]
+        FIELD_A = Trade
+        FIELD_time = [Time]
         ' Names used by 067 prjPriceHL
         SYM = Symbol
         OPEN = OpenPrice
@@ -2124,6 +2212,10 @@ Public Class Message
         ' Other names used by 059
         [LAST] = Trade
         [PRIOR] = Prev
+        ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
+        FIELD_DS = [Symbol]
+        FIELD_CP = Trade
+        FIELD_time = [Time]
         ' Names used by 067 prjPriceHL
         SYM = Symbol
         OPEN = OpenPrice

@@ -114,9 +114,9 @@ Partial Public Class frmIndicatorDialog
     Friend WithEvents GroupBox3 As GroupBox
     Friend WithEvents lblParamDetail As Label
     Friend WithEvents Button2 As Button
-    Friend WithEvents PanelListIndy As Panel
-    Friend WithEvents PanelEdit As Panel
-    Friend WithEvents Panel2 As Panel
+    Friend WithEvents PanelListIndy As System.Windows.Forms.Panel
+    Friend WithEvents PanelEdit As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents cmbLineSize6 As ComboBox
     Friend WithEvents cmbLineSize5 As ComboBox
     Friend WithEvents cmbLineSize4 As ComboBox
@@ -156,6 +156,14 @@ Partial Public Class frmIndicatorDialog
     Private Submitted As Boolean
 
     Private _MainChart As StockChart
+    Public Property MainChart() As StockChart
+        Get
+            Return _MainChart
+        End Get
+        Set(ByVal value As StockChart)
+            _MainChart = value
+        End Set
+    End Property
     ''' <summary>
     ''' This defaults to 0, which is also the first valid index, so it cannot by itself signal that
     ''' nothing is selected.

@@ -1,0 +1,148 @@
+Imports TorneRel.Libraries.TechnicalAnalysis
+Imports TorneRel.Windows.Forms.StockChart
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Xunit
+Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
+
+Public Class Part056Tests
+
+    ' Daily records "open,high,low,close" from 2024-01-01, volume 100.
+    Private Shared Function Records(ParamArray bars() As String) As Database
+        Dim lines As New List(Of String)
+        For i As Integer = 0 To bars.Length - 1
+            lines.Add(New Date(2024, 1, 1).AddDays(i).ToString("yyyy-MM-dd") & "," & bars(i) & ",100,1000")
+        Next
+        Dim db As New Database
+        db.OpenDatabase(String.Join("|", lines), ",")
+        Return db
+    End Function
+
+    Private Shared Function Closes(db As Database) As Double()
+        Dim rs As Recordset = db.GetRecordSet
+        Return Enumerable.Range(0, CInt(db.GetRecordCount)).Select(Function(i) CDbl(rs.GetValue("Close", i))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub PeriodChangeTakesThePriceStyleThePeriodIsSetUpWith()
+        Using control As New StockChart
+            control.CreateControl()
+            control.Initial()
+            Dim chart As ChartModel = control.ActiveChart
+            chart.PeriodType = ChartModel.Period.Intraday
+            chart.ChangePriceStyleByPeriod()
+            Assert.Equal(PriceStyle.PriceStyles.Line, chart.CurrentPriceStyle.Style)
+            Assert.Equal(ChartModel.ChartViewStyleType.Line, chart.ChartType)
+            chart.PeriodType = ChartModel.Period.Week
+            chart.ChangePriceStyleByPeriod()
+            Assert.Equal(PriceStyle.PriceStyles.Candle, chart.CurrentPriceStyle.Style)
+            Assert.Equal(ChartModel.ChartViewStyleType.Candle, chart.ChartType)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub HeikinAshiBarsAverageEachRecordWithThePreviousBar()
+        Dim chart As New ChartModel
+        chart.SelectPriceStyle(PriceStyle.PriceStyles.HEIKINASHI)
+        Dim bars As Database = chart.GetPriceStyleData(Records("10,14,8,12", "12,16,11,15"))
+        Dim rs As Recordset = bars.GetRecordSet
+        ' First bar: open (10 + 12) / 2, close (10 + 14 + 8 + 12) / 4.
+        Assert.Equal(11.0, CDbl(rs.GetValue("Open", 0)), 4)
+        Assert.Equal(11.0, CDbl(rs.GetValue("Close", 0)), 4)
+        ' Second bar opens at the middle of the first bar and closes at its own average.
+        Assert.Equal(11.0, CDbl(rs.GetValue("Open", 1)), 4)
+        Assert.Equal(13.5, CDbl(rs.GetValue("Close", 1)), 4)
+        Assert.Equal(16.0, CDbl(rs.GetValue("High", 1)), 4)
+    End Sub
+
+    <Fact>
+    Public Sub RenkoDrawsABoxForEachBoxSizeMoveAndReversesAfterTwoBoxes()
+        Dim chart As New ChartModel
+        chart.SelectPriceStyle(PriceStyle.PriceStyles.Renko)
+        Assert.Equal(ChartModel.ChartPriceStyleType.Renko, chart.ChartPriceStyle)
+        chart.CurrentPriceStyle.Params(0) = 1
+        Dim bars As Database = chart.GetPriceStyleData(Records("10,10,10,10", "11,11,11,11", "12.5,12.5,12.5,12.5", "11.5,11.5,11.5,11.5", "9,9,9,9"))
+        ' Up to 11 and 12; 11.5 is no reversal; 9 brings two down boxes, to 10 and 9.
+        Assert.Equal(New Double() {11, 12, 10, 9}, Closes(bars))
+    End Sub
+
+    <Fact>
+    Public Sub ThreeLineBreakAddsALineOnlyWhenTheCloseBreaksOut()
+        Dim chart As New ChartModel
+        chart.SelectPriceStyle(PriceStyle.PriceStyles.ThreeLineBreak)
+        Dim bars As Database = chart.GetPriceStyleData(Records("10,11,9,11", "11,12,10,12", "12,12,11,11.5", "11,13,11,13", "13,13,9,9.5"))
+        ' 11.5 stays inside the last line; 9.5 is below the lowest of the last three lines.
+        Assert.Equal(New Double() {11, 12, 13, 9.5}, Closes(bars))
+    End Sub
+
+    <Fact>
+    Public Sub ComparedSymbolIsScaledAsPercentChange()
+        Dim chart As New ChartModel
+        chart.Symbols.AddRange({"AAA", "BBB"})
+        chart.Data.Add(Records("100,100,100,100", "110,110,110,110"))
+        chart.Data.Add(Records("20,20,20,20", "21,22,19,21", "18.9,18.9,18.9,18.9"))
+        chart.CalculateScalePChg(1, True, False)
+        Assert.Equal(New Double() {0, 5, -5.5}, Closes(chart.DataPChg(1)))
+        Assert.Equal(10.0, CDbl(chart.DataPChg(1).GetRecordSet.GetValue("High", 1)), 4)
+        ' By tick each close is measured against the close before it.
+        chart.CalculateScalePChg(1, False, True)
+        Assert.Equal(New Double() {0, 5, -10}, Closes(chart.DataPChgTic(1)))
+    End Sub
+    ' A control with the command list the server sends and one symbol's records loaded.
+    Private Shared Function LoadedControl() As StockChart
+        Dim host As New Form
+        Dim control As New StockChart
+        host.Controls.Add(control)
+        host.Show()
+        control.CommandString = ".SMA;IND_SMAV|.W;SYS_WEEK|.CANDLE;SYS_CANDLE"
+        control.Initial()
+        control.AddSymbol("AAA")
+        control.ActiveChart.Data.Add(Records("10,11,9,10", "11,12,10,11", "12,13,11,12", "13,14,12,13", "14,15,13,14"))
+        Return control
+    End Function
+
+    <Fact>
+    Public Sub CommandLineEntryAddsAnIndicatorAndRemovingTakesItOff()
+        Using control As StockChart = LoadedControl()
+            control.EnterCommand(".SMA")
+            Assert.Equal(1, control.ActiveChart.Indicators.Count)
+            Dim serie As String = control.ActiveChart.Indicators(0).Series(0).Name
+            Assert.True(control.AxStockChart.GetPanelBySeriesName(serie) >= 0)
+            control.RemoveLastIndicator()
+            Assert.Empty(control.ActiveChart.Indicators)
+            Assert.Equal(-1, control.AxStockChart.GetPanelBySeriesName(serie))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnknownCommandAddsNothing()
+        Using control As StockChart = LoadedControl()
+            control.EnterCommand(".NOSUCH")
+            Assert.Empty(control.ActiveChart.Indicators)
+            Assert.Empty(control.ActiveChart.TechnicalWaiting)
+        End Using
+    End Sub
+    <Fact>
+    Public Sub PeriodCommandChangesThePeriodAndItsPriceStyle()
+        Using control As StockChart = LoadedControl()
+            control.ActiveChart.PeriodType = ChartModel.Period.Intraday
+            control.ActiveChart.ChangePriceStyleByPeriod()
+            control.EnterCommand(".W")
+            Assert.Equal(ChartModel.Period.Week, control.ActiveChart.PeriodType)
+            Assert.Equal(PriceStyle.PriceStyles.Candle, control.ActiveChart.CurrentPriceStyle.Style)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawingToolIsKeptOnItsPanelUntilRemoved()
+        Using control As StockChart = LoadedControl()
+            control.CreateLineStudy(0, "Trend1", TorneRel.Windows.Forms.StockChart.LineStudy.TrendLine, 1, 10, 5, 14, Color.Blue, 0, 1, 0, False, False, 0, "", False, Nothing, False)
+            Dim tool As Tool = control.ActiveChart.Panels(0).Tools.Single()
+            Assert.Equal(14.0, tool.EndValue)
+            control.ActiveChart.ActiveTool = tool
+            control.RemoveTool()
+            Assert.Empty(control.ActiveChart.Panels(0).Tools)
+            Assert.Null(control.ActiveChart.ActiveTool)
+        End Using
+    End Sub
+End Class
