@@ -254,14 +254,3 @@ Public Class TradeLineOrderItemMovePosition
     Public OldVol As Decimal
 End Class
 
-''' <summary>A fund symbol as the fund lists hold it.</summary>
-Public Class SymbolFundItem
-    Public Property Symbol As String = ""
-    Public Property Name As String = ""
-    Public Property sID As String = ""
-    Public Property sNameEn As String = ""
-    Public Property sPCID As String = ""
-    Public Property sAIMCID As String = ""
-    Public Property sTaxType As String = ""
-    Public Property FactSheetUrl As String = ""
-End Class
