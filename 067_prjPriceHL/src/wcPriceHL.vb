@@ -1356,7 +1356,7 @@ SkipCalculate:
                 ' low is 18 fields.
                 Case "IS"
                     Dim strIS_Type As String = oMsg.GetValue(Message.SET_IS.TYPE)
-                    Dim strIS_Index As String = oMsg.GetValue(Message.SET_IS.INDEX)
+                    Dim strIS_Index As String = oMsg.GetValue(Message.SET_IS.SectorNo)
                     Dim strIU As String() = Split(Text, ",")
                     Dim strSubIS As String() = Split(strIU(1), ";")
                     If strIS_Type = "A" AndAlso strIS_Index = "95" Then
