@@ -442,7 +442,20 @@ Partial Public Class StockChart
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Sets ActiveChart.ProxyString from the cache: the newest records to display, or the records
+    ''' from StartDate to EndDate (whole days for intraday and minute periods).
+    ''' </summary>
     Private Sub PrepareProxyString(ByVal StartDate As String, ByVal EndDate As String)
+        If AlwayDisplayDefaultRecord AndAlso Not ActiveChart.userChangePeriod Then
+            ActiveChart.ProxyString = ActiveProxy.GetProxyStringByRecords(If(ActiveProxy.DisplayRecords > 0, ActiveProxy.DisplayRecords, ActiveProxy.GetItemCount), False)
+        Else
+            If ActiveChart.PeriodType = Chart.Period.Intraday OrElse ActiveChart.PeriodType = Chart.Period.Minute Then
+                StartDate &= " 00:00:00"
+                EndDate &= " 23:59:59"
+            End If
+            ActiveChart.ProxyString = ActiveProxy.GetProxyString(StartDate, EndDate, False)
+        End If
     End Sub
     ''' <summary>
     ''' Updates the cached proxy from row text and widens its stored date range.

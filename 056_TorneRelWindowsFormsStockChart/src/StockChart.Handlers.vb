@@ -367,5 +367,10 @@ Partial Public Class StockChart
     Private Sub UpdateProxyWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles UpdateProxyWorker.DoWork
         If ActiveProxy IsNot Nothing AndAlso CachePath <> "" Then ActiveProxy.Save(ActiveProxy.Filename)
     End Sub
+
+    ''' <summary>Loads the symbol that LoadSymbol set up: the cache check, then the records still missing.</summary>
+    Private Sub Worker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles Worker.DoWork
+        CacheChecking()
+    End Sub
 #End Region
 End Class

@@ -319,11 +319,58 @@ Partial Public Class StockChart
         If globalServerDate = "" Then globalServerDate = Now.ToString("yyyy-MM-dd")
     End Sub
 
+    ''' <summary>The Cmd of the chart history; the stand-in server's own code (the callers name none).</summary>
+    Public Const ChartHistoryCmd As String = "0056"
+
+    ''' <summary>
+    ''' Asks the web service for the active symbol's records of the range still to retrieve
+    ''' ("SYMBOL|period|interval|start|end"); without a service the cached records are shown.
+    ''' </summary>
+    Public Sub RefreshData()
+        If String.IsNullOrEmpty(Url) Then
+            LoadProxyData()
+            Exit Sub
+        End If
+        If m_Ws Is Nothing Then m_Ws = New TorneRel.Libraries.WebService.wsRef.Service
+        m_Ws.Url = Url
+        IsWsLoading = True
+        m_Ws.ReturnValueAsync(KeyAuth, ChartHistoryCmd, String.Join("|", ActiveChart.ActiveSymbol, CInt(ActiveChart.PeriodType), ActiveChart.PeriodIntervals, ActiveProxy.StartDateRetrieve, ActiveProxy.EndDateRetrieve))
+    End Sub
+
+    ''' <summary>
+    ''' The history reply, read as frmDownloadManagerOverlay reads it: the records merge into the
+    ''' cache and the chart shows the range asked for.
+    ''' </summary>
+    Private Sub m_Ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles m_Ws.ReturnValueCompleted
+        IsWsLoading = False
+        If e.Cancelled Then Exit Sub
+        Dim text As String = If(e.Error Is Nothing, e.Result, "")
+        If text <> "" AndAlso UsingCompressionTransfer Then
+            Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
+            oCompressString.Passphrase = KeyAuth
+            oCompressString.Compressed = text
+            text = oCompressString.UnCompressed
+        End If
+        Dim arr() As String = text.Split("#"c)
+        If arr.Length > 1 AndAlso arr(1) <> "" Then ActiveChart.Title = String.Format("{0} [{1}]", arr(1), ActiveChart.PeriodTypeString)
+        If arr.Length > 2 AndAlso arr(2) <> "" Then ActiveChart.ActiveSymbolBroadcastIndex = arr(2)
+        If arr.Length > 3 AndAlso arr(3) <> "" Then ActiveChart.ActiveSymbolType = arr(3)
+        If arr.Length > 4 AndAlso arr(4) <> "" Then ActiveChart.BoardLot = arr(4)
+        If arr.Length > 5 AndAlso arr(5) <> "" Then ActiveChart.Multiplier = arr(5)
+        If arr.Length > 6 AndAlso arr(6) <> "" Then ActiveChart.ConversionRatio = arr(6)
+        If arr(0) <> "" Then
+            ActiveProxy.UpdateProxyData(arr(0))
+            UpdateProxyData(arr(0), True)
+        End If
+        PrepareProxyString(ActiveChart.StartDate, ActiveChart.EndDate)
+        LoadProxyData()
+    End Sub
+
     ''' <summary>
     ''' Turns the cached records of the active symbol (ActiveChart.ProxyString, records split by
     ''' "|" and fields by ",") into the chart's data and goes on loading the chart.
     ''' </summary>
-    Public Sub RefreshData()
+    Private Sub LoadProxyData()
         If ActiveProxy IsNot Nothing AndAlso ActiveChart.ProxyString = "" AndAlso ActiveProxy.GetItemCount > 0 Then
             ActiveChart.ProxyString = ActiveProxy.GetProxyStringByRecords(ActiveProxy.GetItemCount, False)
         End If

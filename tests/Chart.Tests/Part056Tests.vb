@@ -2,10 +2,18 @@ Imports TorneRel.Libraries.TechnicalAnalysis
 Imports TorneRel.Windows.Forms.StockChart
 Imports System.Drawing
 Imports System.Windows.Forms
+Imports System.IO
 Imports Xunit
 Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
 
+<Collection("SmartWS")>
 Public Class Part056Tests
+
+    Private ReadOnly oServer As ServerFixture
+
+    Public Sub New(server As ServerFixture)
+        oServer = server
+    End Sub
 
     ' Daily records "open,high,low,close" from 2024-01-01, volume 100.
     Private Shared Function Records(ParamArray bars() As String) As Database
@@ -143,6 +151,60 @@ Public Class Part056Tests
             control.RemoveTool()
             Assert.Empty(control.ActiveChart.Panels(0).Tools)
             Assert.Null(control.ActiveChart.ActiveTool)
+        End Using
+    End Sub
+
+    ' The control as the chart window sets it up (KeyAuth, Url at the stand-in, a cache folder),
+    ' hosted on a shown form; Open enters a command and pumps events until the load ends.
+    Private Function ServerControl() As StockChart
+        Dim host As New Form
+        Dim control As New StockChart
+        host.Controls.Add(control)
+        host.Show()
+        control.KeyAuth = "USER"
+        control.Url = oServer.ServiceUrl
+        control.CachePath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(control.CachePath)
+        control.Initial()
+        AddHandler control.SymbolNotFound, Sub() bNotFound = True
+        Return control
+    End Function
+
+    Private bNotFound As Boolean
+
+    Private Sub Open(control As StockChart, command As String, ready As Func(Of Boolean))
+        bNotFound = False
+        control.EnterCommand(command)
+        Dim dtmUntil As Date = Now.AddSeconds(20)
+        While Not (bNotFound OrElse ready()) AndAlso Now < dtmUntil
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+    End Sub
+
+    Private Shared Function Bars(control As StockChart) As Database
+        Return If(control.ActiveChart.Data.Count > 0, control.ActiveChart.Data(0), Nothing)
+    End Function
+
+    Private Shared Function HasBars(control As StockChart) As Boolean
+        Return Bars(control) IsNot Nothing AndAlso Bars(control).GetRecordCount > 0
+    End Function
+
+    <Fact>
+    Public Sub OpeningASymbolLoadsItsDailyBarsFromTheServer()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() HasBars(control))
+            Dim rows = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").ToList()
+            Assert.Equal(rows.Count, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(CDbl(rows.Last()(5)), Closes(Bars(control)).Last(), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnknownSymbolRaisesSymbolNotFound()
+        Using control As StockChart = ServerControl()
+            Open(control, "NOSUCH", Function() HasBars(control))
+            Assert.True(bNotFound)
         End Using
     End Sub
 End Class

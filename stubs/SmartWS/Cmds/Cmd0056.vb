@@ -1,0 +1,63 @@
+Imports System.Globalization
+
+' Stands in for: the server's chart history, which 056 StockChart (RefreshData) asks for; the
+' callers name no code, so 0056 is this stand-in's own. Param: "SYMBOL|period|interval|start|end"
+' (period as 056 Chart.Period: 1 intraday, 2 minute, 3 day ...; dates yyyy-MM-dd). Reply:
+' "records#title#broadcast index#symbol type#board lot#multiplier#conversion ratio" with records
+' "date,open,high,low,close,volume,value" joined by "|", oldest first. Daily and longer periods
+' take the days of data/history.txt in the range; intraday and minute periods build bars of
+' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An
+' unknown symbol gives "######" (no history).
+<Cmd("0056")>
+Public Class Cmd0056
+    Inherits HistoryCmd
+    Implements ICmd
+
+    Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
+        Dim arrParam As String() = oRequest.Param.Split("|"c)
+        Dim strSymbol As String = arrParam(0).Trim()
+        Dim arrSymbol As String() = Nothing
+        If Not Symbols().TryGetValue(strSymbol, arrSymbol) Then Return "######"
+        Dim intPeriod As Integer = CInt(arrParam(1))
+        Dim lstRecords As New List(Of String)
+        If intPeriod <= 2 Then
+            Dim intInterval As Integer = Math.Max(1, CInt(Val(arrParam(2))))
+            Dim dictBars As New SortedDictionary(Of Integer, Double())
+            For Each arr As String() In DataStore.Rows("trades.txt")
+                ' Time;Symbol;Price;Volume;Side
+                If Not String.Equals(arr(1), strSymbol, StringComparison.OrdinalIgnoreCase) Then Continue For
+                Dim intSlot As Integer = CInt(Math.Floor(DataStore.Minutes(arr(0)) / intInterval)) * intInterval
+                Dim dblPrice As Double = Num(arr(2))
+                Dim dblVolume As Double = Num(arr(3))
+                Dim bar As Double() = Nothing
+                If Not dictBars.TryGetValue(intSlot, bar) Then
+                    dictBars(intSlot) = {dblPrice, dblPrice, dblPrice, dblPrice, dblVolume, dblPrice * dblVolume}
+                Else
+                    bar(1) = Math.Max(bar(1), dblPrice)
+                    bar(2) = Math.Min(bar(2), dblPrice)
+                    bar(3) = dblPrice
+                    bar(4) += dblVolume
+                    bar(5) += dblPrice * dblVolume
+                End If
+            Next
+            For Each kv As KeyValuePair(Of Integer, Double()) In dictBars
+                Dim strTime As String = Date.Today.AddMinutes(kv.Key).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
+                lstRecords.Add(strTime & "," & String.Join(",", kv.Value.Take(4).Select(Function(d) Fmt(d))) & "," & Fmt(kv.Value(4), "0") & "," & Fmt(kv.Value(5), "0"))
+            Next
+        Else
+            Dim dtFrom As Date = If(arrParam.Length > 3 AndAlso arrParam(3) <> "", ParseDate(arrParam(3)), Date.MinValue)
+            Dim dtTo As Date = If(arrParam.Length > 4 AndAlso arrParam(4) <> "", ParseDate(arrParam(4)), Date.MaxValue)
+            Dim lstRows As List(Of String()) = Nothing
+            If Daily().TryGetValue(strSymbol, lstRows) Then
+                ' Date;Symbol;Open;High;Low;Close;Volume;Value
+                For Each arr As String() In lstRows
+                    Dim dt As Date = ParseDate(arr(0))
+                    If dt >= dtFrom AndAlso dt <= dtTo Then lstRecords.Add(arr(0) & "," & arr(2) & "," & arr(3) & "," & arr(4) & "," & arr(5) & "," & arr(6) & "," & arr(7))
+                Next
+            End If
+        End If
+        ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
+        Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#1#" & arrSymbol(4) & "#1#1"
+    End Function
+
+End Class
