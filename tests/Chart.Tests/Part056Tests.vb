@@ -207,4 +207,44 @@ Public Class Part056Tests
             Assert.True(bNotFound)
         End Using
     End Sub
+
+    ' PTT's trades of the day in data/trades.txt (Time;Symbol;Price;Volume;Side).
+    Private Shared Function PttTrades() As List(Of String())
+        Return SmartWS.DataStore.Rows("trades.txt").Where(Function(r) r(1) = "PTT").ToList()
+    End Function
+
+    ' PTT opened, then switched to 1-minute bars.
+    Private Function MinuteControl() As StockChart
+        Dim control As StockChart = ServerControl()
+        Open(control, "PTT", Function() HasBars(control))
+        Open(control, "1", Function() control.ActiveChart.PeriodType = ChartModel.Period.Minute AndAlso HasBars(control) AndAlso CStr(Bars(control).GetRecordSet.GetField("Date").Items(0)).Contains(":"))
+        Return control
+    End Function
+
+    <Fact>
+    Public Sub MinutePeriodBuildsBarsFromTheDaysTrades()
+        Using control As StockChart = MinuteControl()
+            Dim minutes = PttTrades().Select(Function(r) r(0).Substring(0, 5)).Distinct().Count()
+            Assert.Equal(minutes, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(CDbl(PttTrades().Last()(2)), Closes(Bars(control)).Last(), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LiveTradeInTheLastMinuteUpdatesTheLastBar()
+        Using control As StockChart = MinuteControl()
+            Dim count As Integer = CInt(Bars(control).GetRecordCount)
+            Dim last As String() = PttTrades().Last()
+            Dim price As Double = CDbl(last(2)) + 1
+            Dim f(44) As String
+            For i As Integer = 0 To 44
+                f(i) = "0"
+            Next
+            f(0) = "PTT" : f(1) = price.ToString("0.00") : f(5) = "10" : f(6) = last(0)
+            control.DataIn("LE," & String.Join(";", f))
+            Assert.Equal(count, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(price, Closes(Bars(control)).Last(), 4)
+            Assert.Equal(price, CDbl(Bars(control).GetRecordSet.GetValue("High", count - 1)), 4)
+        End Using
+    End Sub
 End Class

@@ -3,7 +3,8 @@ Imports System.Globalization
 ' Stands in for: the server's chart history, which 056 StockChart (RefreshData) asks for; the
 ' callers name no code, so 0056 is this stand-in's own. Param: "SYMBOL|period|interval|start|end"
 ' (period as 056 Chart.Period: 1 intraday, 2 minute, 3 day ...; dates yyyy-MM-dd). Reply:
-' "records#title#broadcast index#symbol type#board lot#multiplier#conversion ratio" with records
+' "records#title#broadcast index#symbol type#board lot#multiplier#conversion ratio#####trading
+' date" (today, the day whose trades replay) with records
 ' "date,open,high,low,close,volume,value" joined by "|", oldest first. Daily and longer periods
 ' take the days of data/history.txt in the range; intraday and minute periods build bars of
 ' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An
@@ -57,7 +58,7 @@ Public Class Cmd0056
             End If
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
-        Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#1#" & arrSymbol(4) & "#1#1"
+        Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#1#" & arrSymbol(4) & "#1#1#####" & DayText(Date.Today)
     End Function
 
 End Class
