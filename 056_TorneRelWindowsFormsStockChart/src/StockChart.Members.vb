@@ -314,8 +314,22 @@ Partial Public Class StockChart
         If ActiveChart IsNot Nothing AndAlso globalServerDate <> "" Then ActiveChart.ServerDate = globalServerDate
     End Sub
 
-    ''' <summary>Until the server's date is known (the host sets ServerDate), the machine's date stands for it.</summary>
+    ''' <summary>
+    ''' Until the host sets ServerDate, the server's date is asked for (Cmd 200, "yyyy-MM-dd
+    ''' HH:mm:ss"); without a service, or when it gives none, the machine's date stands for it.
+    ''' </summary>
     Public Sub RequestServerDate()
+        If globalServerDate <> "" Then Exit Sub
+        If Not String.IsNullOrEmpty(Url) Then
+            If Ws_SERV_DATE Is Nothing Then Ws_SERV_DATE = New TorneRel.Libraries.WebService.wsRef.Service
+            Ws_SERV_DATE.Url = Url
+            Try
+                Dim reply As String = Ws_SERV_DATE.ReturnValue(KeyAuth, "200", "")
+                If reply IsNot Nothing AndAlso reply.Length >= 10 Then globalServerDate = reply.Substring(0, 10)
+            Catch ex As Exception
+                AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
+            End Try
+        End If
         If globalServerDate = "" Then globalServerDate = Now.ToString("yyyy-MM-dd")
     End Sub
 
