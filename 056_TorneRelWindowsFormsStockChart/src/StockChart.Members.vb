@@ -398,7 +398,7 @@ Partial Public Class StockChart
         If ActiveChart.ProxyString <> "" Then db.OpenDatabase(ActiveChart.ProxyString, ",")
         ActiveChart.Data(ActiveChart.DataIndex) = db
         If db.GetRecordCount = 0 AndAlso ActiveChart.Symbols.Count <= 1 Then
-            RaiseEvent SymbolNotFound()
+            OnDataNotFound()
             Exit Sub
         End If
         ContinueLoadChart()
