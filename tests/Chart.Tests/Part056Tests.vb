@@ -163,7 +163,7 @@ Public Class Part056Tests
         host.Show()
         control.KeyAuth = "USER"
         control.Url = oServer.ServiceUrl
-        control.CachePath = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))
+        control.CachePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cache", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(control.CachePath)
         control.Initial()
         AddHandler control.SymbolNotFound, Sub() bNotFound = True
@@ -245,6 +245,20 @@ Public Class Part056Tests
             Assert.Equal(count, CInt(Bars(control).GetRecordCount))
             Assert.Equal(price, Closes(Bars(control)).Last(), 4)
             Assert.Equal(price, CDbl(Bars(control).GetRecordSet.GetValue("High", count - 1)), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReopeningASymbolMergesTheServersRecordsWithItsCache()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() HasBars(control))
+            Dim count As Integer = CInt(Bars(control).GetRecordCount)
+            Dim pttClose As Double = Closes(Bars(control)).Last()
+            Open(control, "AOT", Function() HasBars(control) AndAlso Closes(Bars(control)).Last() <> pttClose)
+            Open(control, "PTT", Function() HasBars(control) AndAlso Closes(Bars(control)).Last() = pttClose)
+            Assert.Equal(pttClose, Closes(Bars(control)).Last())
+            Assert.True(File.Exists(control.CacheFilename & "_EFIN"))
+            Assert.Equal(count, CInt(Bars(control).GetRecordCount))
         End Using
     End Sub
 End Class
