@@ -2,10 +2,18 @@ Imports TorneRel.Libraries.TechnicalAnalysis
 Imports TorneRel.Windows.Forms.StockChart
 Imports System.Drawing
 Imports System.Windows.Forms
+Imports System.IO
 Imports Xunit
 Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
 
+<Collection("SmartWS")>
 Public Class Part056Tests
+
+    Private ReadOnly oServer As ServerFixture
+
+    Public Sub New(server As ServerFixture)
+        oServer = server
+    End Sub
 
     ' Daily records "open,high,low,close" from 2024-01-01, volume 100.
     Private Shared Function Records(ParamArray bars() As String) As Database
@@ -143,6 +151,114 @@ Public Class Part056Tests
             control.RemoveTool()
             Assert.Empty(control.ActiveChart.Panels(0).Tools)
             Assert.Null(control.ActiveChart.ActiveTool)
+        End Using
+    End Sub
+
+    ' The control as the chart window sets it up (KeyAuth, Url at the stand-in, a cache folder),
+    ' hosted on a shown form; Open enters a command and pumps events until the load ends.
+    Private Function ServerControl() As StockChart
+        Dim host As New Form
+        Dim control As New StockChart
+        host.Controls.Add(control)
+        host.Show()
+        control.KeyAuth = "USER"
+        control.Url = oServer.ServiceUrl
+        control.CachePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cache", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(control.CachePath)
+        control.Initial()
+        AddHandler control.SymbolNotFound, Sub() bNotFound = True
+        Return control
+    End Function
+
+    Private bNotFound As Boolean
+
+    Private Sub Open(control As StockChart, command As String, ready As Func(Of Boolean))
+        bNotFound = False
+        control.EnterCommand(command)
+        Dim dtmUntil As Date = Now.AddSeconds(20)
+        While Not (bNotFound OrElse ready()) AndAlso Now < dtmUntil
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        End While
+    End Sub
+
+    Private Shared Function Bars(control As StockChart) As Database
+        Return If(control.ActiveChart.Data.Count > 0, control.ActiveChart.Data(0), Nothing)
+    End Function
+
+    Private Shared Function HasBars(control As StockChart) As Boolean
+        Return Bars(control) IsNot Nothing AndAlso Bars(control).GetRecordCount > 0
+    End Function
+
+    <Fact>
+    Public Sub OpeningASymbolLoadsItsDailyBarsFromTheServer()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() HasBars(control))
+            Dim rows = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").ToList()
+            Assert.Equal(rows.Count, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(CDbl(rows.Last()(5)), Closes(Bars(control)).Last(), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UnknownSymbolRaisesSymbolNotFound()
+        Using control As StockChart = ServerControl()
+            Open(control, "NOSUCH", Function() HasBars(control))
+            Assert.True(bNotFound)
+        End Using
+    End Sub
+
+    ' PTT's trades of the day in data/trades.txt (Time;Symbol;Price;Volume;Side).
+    Private Shared Function PttTrades() As List(Of String())
+        Return SmartWS.DataStore.Rows("trades.txt").Where(Function(r) r(1) = "PTT").ToList()
+    End Function
+
+    ' PTT opened, then switched to 1-minute bars.
+    Private Function MinuteControl() As StockChart
+        Dim control As StockChart = ServerControl()
+        Open(control, "PTT", Function() HasBars(control))
+        Open(control, "1", Function() control.ActiveChart.PeriodType = ChartModel.Period.Minute AndAlso HasBars(control) AndAlso CStr(Bars(control).GetRecordSet.GetField("Date").Items(0)).Contains(":"))
+        Return control
+    End Function
+
+    <Fact>
+    Public Sub MinutePeriodBuildsBarsFromTheDaysTrades()
+        Using control As StockChart = MinuteControl()
+            Dim minutes = PttTrades().Select(Function(r) r(0).Substring(0, 5)).Distinct().Count()
+            Assert.Equal(minutes, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(CDbl(PttTrades().Last()(2)), Closes(Bars(control)).Last(), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LiveTradeInTheLastMinuteUpdatesTheLastBar()
+        Using control As StockChart = MinuteControl()
+            Dim count As Integer = CInt(Bars(control).GetRecordCount)
+            Dim last As String() = PttTrades().Last()
+            Dim price As Double = CDbl(last(2)) + 1
+            Dim f(44) As String
+            For i As Integer = 0 To 44
+                f(i) = "0"
+            Next
+            f(0) = "PTT" : f(1) = price.ToString("0.00") : f(5) = "10" : f(6) = last(0)
+            control.DataIn("LE," & String.Join(";", f))
+            Assert.Equal(count, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(price, Closes(Bars(control)).Last(), 4)
+            Assert.Equal(price, CDbl(Bars(control).GetRecordSet.GetValue("High", count - 1)), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReopeningASymbolMergesTheServersRecordsWithItsCache()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() HasBars(control))
+            Dim count As Integer = CInt(Bars(control).GetRecordCount)
+            Dim pttClose As Double = Closes(Bars(control)).Last()
+            Open(control, "AOT", Function() HasBars(control) AndAlso Closes(Bars(control)).Last() <> pttClose)
+            Open(control, "PTT", Function() HasBars(control) AndAlso Closes(Bars(control)).Last() = pttClose)
+            Assert.Equal(pttClose, Closes(Bars(control)).Last())
+            Assert.True(File.Exists(control.CacheFilename & "_EFIN"))
+            Assert.Equal(count, CInt(Bars(control).GetRecordCount))
         End Using
     End Sub
 End Class
