@@ -9,7 +9,7 @@ Partial Public Class frmMainModule
 #Region "Private Member Variables "
 #End Region
 
-    Public WithEvents Controller As ModuleController
+    Private WithEvents _Controller As ModuleController
     ''' <summary>
     ''' Assigning this WithEvents field attaches any Handles TimerPrinting clauses to the new
     ''' instance, so the timer is created once on first use and then reused by the print and copy

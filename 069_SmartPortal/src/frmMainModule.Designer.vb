@@ -176,8 +176,6 @@ Partial Class frmMainModule
     Private _bAuthorize As Boolean
     Private _bBuildIn As Boolean
     Private WithEvents _RefControl As System.Object
-    <System.Xml.Serialization.XmlIgnore()>
-    Public dictReceiveMsg As Dictionary(Of String, String)
     Private B_Loaded As Boolean
     Private bIsDataIn As Boolean
     Private NewModule As ModuleController

@@ -1,0 +1,115 @@
+' The members of the module base that the module windows override or call and that no part of
+' frmMainModule declared (lifecycle: ModuleController.LoadElementContent runs NewControl, the
+' Controller setter runs LoadTemplate, Template calls UpdateController before it saves).
+
+Partial Public Class frmMainModule
+
+    ''' <summary>Creates the hosted control; each module overrides it.</summary>
+    Public Overridable Sub NewControl()
+    End Sub
+
+    ''' <summary>Reads Controller.Parameters and Pages into the control; each module overrides it.</summary>
+    Public Overridable Sub LoadTemplate() Implements IFormModule.LoadTemplate
+    End Sub
+
+    ''' <summary>Writes the control's state back into Controller before the template is saved.</summary>
+    Public Overridable Sub UpdateController()
+    End Sub
+
+    ''' <summary>Runs after a symbol-list refresh (mdiPortal) and when the window loads.</summary>
+    Public Overridable Sub BackGroundProcess()
+    End Sub
+
+    ''' <summary>Keeps the control's state in Controller and marks the active template as changed.</summary>
+    Protected Overridable Sub UpdateTemplate()
+        UpdateController()
+        If TemplateList IsNot Nothing AndAlso TemplateList.ActiveTemplate IsNot Nothing Then
+            TemplateList.ActiveTemplate.IsCanUpdate = True
+        End If
+    End Sub
+
+    ''' <summary>The symbol the Open-With menu items act on (the control's OpenWith event).</summary>
+    Protected Overridable Sub SetValue_OpenWith(ByVal Symbol As String)
+        OpenWithSymbol = Symbol
+    End Sub
+
+    ''' <summary>The window's standard menu: arrange, link 1-4, clone and appearance, on the hosted control.</summary>
+    Protected Overridable Sub AddContextMenu()
+        Try
+            With Me.ContextMenuStrip1
+                Me.RangeToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_BRING_TO_FRONT, Nothing, AddressOf ArrangeToolStriptMenuItem_Click)
+                Me.RangeToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_SEND_TO_BACK, Nothing, AddressOf ArrangeToolStriptMenuItem_Click)
+                LinkToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_LINK_1, Nothing, AddressOf Me.LinkToolStripMenuItem_Click)
+                LinkToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_LINK_2, Nothing, AddressOf Me.LinkToolStripMenuItem_Click)
+                LinkToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_LINK_3, Nothing, AddressOf Me.LinkToolStripMenuItem_Click)
+                LinkToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_LINK_4, Nothing, AddressOf Me.LinkToolStripMenuItem_Click)
+                .Items.Add(My.Resources.resContextMenu.TEXT_MENU_CLONE).Name = My.Resources.resContextMenu.TEXT_MENU_CLONE
+                Me.AppearanceToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_FONT, Nothing, AddressOf Me.AppearanceToolStripMenuItem_Click)
+                Me.AppearanceToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_FONT_COLOR, Nothing, AddressOf Me.AppearanceToolStripMenuItem_Click)
+                Me.AppearanceToolStripMenuItem.DropDownItems.Add(My.Resources.resContextMenu.TEXT_MENU_BG_COLOR, Nothing, AddressOf Me.AppearanceToolStripMenuItem_Click)
+            End With
+            If TypeOf RefControl Is Control Then
+                CType(RefControl, Control).ContextMenuStrip = ContextMenuStrip1
+            End If
+        Catch ex As Exception
+            AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+    Protected Sub ArrangeToolStriptMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If CType(sender, ToolStripItem).Text = My.Resources.resContextMenu.TEXT_MENU_BRING_TO_FRONT Then
+            Me.BringToFront()
+        Else
+            Me.SendToBack()
+        End If
+    End Sub
+
+    ''' <summary>The help item (ContextMenuStrip1_ItemClicked opens the help page for it).</summary>
+    Protected Sub CreateMenuHelpOnline()
+        ContextMenuStrip1.Items.Add(My.Resources.resContextMenu.TEXT_HELP)
+    End Sub
+
+    ''' <summary>The knowledge-community item (ContextMenuStrip1_ItemClicked opens its page).</summary>
+    Protected Sub CreateCommunity()
+        ContextMenuStrip1.Items.Add(My.Resources.resContextMenu.TEXT_EFIN_KNOWLEDGE)
+    End Sub
+
+    ''' <summary>Puts a control on the window, under the loading panel.</summary>
+    Protected Sub AddControl(ByVal ctrl As Control)
+        Me.Controls.Add(ctrl)
+        pnlLoading.BringToFront()
+    End Sub
+
+    Protected Sub SetShowLoading()
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MethodInvoker(AddressOf SetShowLoading))
+            Return
+        End If
+        pnlLoading.Left = (Me.Width - pnlLoading.Width) \ 2
+        pnlLoading.Top = (Me.Height - pnlLoading.Height) \ 2
+        pnlLoading.Visible = True
+        pnlLoading.BringToFront()
+    End Sub
+
+    Protected Sub SetHideLoading()
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New MethodInvoker(AddressOf SetHideLoading))
+            Return
+        End If
+        pnlLoading.Visible = False
+    End Sub
+
+    ''' <summary>The control has loaded data for a symbol: the loading panel goes and the title shows the caption and symbol.</summary>
+    Protected Sub LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String)
+        SetHideLoading()
+        If Controller IsNot Nothing Then
+            SetTextForm(Controller.Caption & If(String.IsNullOrEmpty(Symbol), "", " " & Symbol))
+        End If
+    End Sub
+
+    ''' <summary>An error the hosted control reports goes to the program's error log.</summary>
+    Protected Sub SendErrorMsg(ByVal SubName As String, ByVal ErrorMsg As String)
+        AddErrorToLog(Me.GetType.ToString & ", " & SubName & " : " & ErrorMsg)
+    End Sub
+
+End Class
