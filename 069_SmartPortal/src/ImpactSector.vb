@@ -41,7 +41,7 @@ Public Class ImpactSector
             ' ControlPanels is only replaced when Authorize is True. Otherwise it keeps whatever
             ' value it already had.
             If Authorize = True Then
-                ControlPanels = New List(Of Panel)()
+                ControlPanels = New List(Of System.Windows.Forms.Panel)()
                 ControlPanels.Add(wcImpactBySector1.Panel)
             End If
         Catch ex As Exception

@@ -37,8 +37,8 @@ Public Class MasterForm
     Protected Friend startLeft, startTop As Single
 
     Private rectTitle As Rectangle
-    Protected WithEvents pnlClient As Panel
-    Protected Friend pnlRef As Panel
+    Protected WithEvents pnlClient As System.Windows.Forms.Panel
+    Protected Friend pnlRef As System.Windows.Forms.Panel
     Private PointMouseRect As Rectangle
     Private WithEvents tm As Timer
     Private bLoad As Boolean

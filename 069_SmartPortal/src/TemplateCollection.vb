@@ -1611,7 +1611,7 @@ Public Class TemplateCollection
                 frmHotKeyListView.UpdateHotKey(_name, _strShowHotkey)
             End If
             Dim bStandardTemplate As Boolean = False
-            Dim controls As Panel = Nothing
+            Dim controls As System.Windows.Forms.Panel = Nothing
             Dim _LastHotKey As Integer = 0
             Dim _LastName As String = ""
 

@@ -5,16 +5,16 @@ Imports System.Text
 ''' section.
 ''' </summary>
 Public Class clsQuickBarMenu
-    Public Panel As New Panel
+    Public Panel As New System.Windows.Forms.Panel
 
     Friend ToolStrip As New ToolStrip
     Public ToolStripLabel As New ToolStripLabel
     Public ButtonClose As New ToolStripButton
     Public PinQuickBar As New ToolStripButton
 
-    Friend pnlTop As New Panel
-    Public pnlRefresh As New Panel
-    Public pnlLoading As New Panel
+    Friend pnlTop As New System.Windows.Forms.Panel
+    Public pnlRefresh As New System.Windows.Forms.Panel
+    Public pnlLoading As New System.Windows.Forms.Panel
 
     Friend TabControl As New TabControl
     Friend SplitterQuickBar As New Splitter
@@ -34,7 +34,7 @@ Public Class clsQuickBarMenu
         Try
             Dim TabPage As TabPage
             Dim DataGridView As DataGridView
-            Dim PanelRelate As Panel
+            Dim PanelRelate As System.Windows.Forms.Panel
             Dim CellStyle As DataGridViewCellStyle
             Dim Row As DataGridViewRow
             Dim objTitleList() As String
@@ -69,7 +69,7 @@ Public Class clsQuickBarMenu
 
                 TabPage = New TabPage()
 
-                PanelRelate = New Panel()
+                PanelRelate = New System.Windows.Forms.Panel()
                 TabPage.Controls.Add(PanelRelate)
 
                 TabPage.Location = New System.Drawing.Point(4, 22)

@@ -41,16 +41,16 @@ Partial Class frmDialogSetting
     Friend WithEvents CheckBox_Tooltip As CheckBox
     Friend WithEvents GroupBox3 As GroupBox
     Friend WithEvents cbHotkey As CheckBox
-    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents CheckBox_BCS_NewsBar As CheckBox
     Friend WithEvents GroupBox4 As GroupBox
-    Friend WithEvents Panel_Color As Panel
+    Friend WithEvents Panel_Color As System.Windows.Forms.Panel
     Friend WithEvents rb_color_Current As RadioButton
     Friend WithEvents rb_color_all As RadioButton
-    Friend WithEvents Panel_font As Panel
+    Friend WithEvents Panel_font As System.Windows.Forms.Panel
     Friend WithEvents rb_font_current As RadioButton
     Friend WithEvents rb_font_all As RadioButton
-    Friend WithEvents Panel_restore As Panel
+    Friend WithEvents Panel_restore As System.Windows.Forms.Panel
     Friend WithEvents rb_restore_current As RadioButton
     Friend WithEvents rb_restore_all As RadioButton
 End Class

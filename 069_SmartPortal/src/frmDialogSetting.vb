@@ -39,7 +39,7 @@ Partial Class frmDialogSetting
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents ComboBoxtheme As ComboBox
     Friend WithEvents TabPage3 As TabPage
-    Friend WithEvents Panel4 As Panel
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
     Friend WithEvents Label7 As Label
     Friend WithEvents cbSizeControl As ComboBox
     Friend WithEvents Label8 As Label
@@ -50,10 +50,10 @@ Partial Class frmDialogSetting
     Friend WithEvents tbDomain As TextBox
     Friend WithEvents Label9 As Label
     Friend WithEvents GroupBoxAuthenDomain As GroupBox
-    Friend WithEvents Panel6 As Panel
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
     Friend WithEvents rb_bc_2 As RadioButton
     Friend WithEvents rb_bc_1 As RadioButton
-    Friend WithEvents Panel5 As Panel
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
     Friend WithEvents rb_ws_2 As RadioButton
     Friend WithEvents rb_ws_1 As RadioButton
     Friend WithEvents Label12 As Label

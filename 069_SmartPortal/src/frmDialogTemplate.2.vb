@@ -212,7 +212,7 @@ Partial Public Class frmDialogTemplate
 
 #End Region
 
-    Public Sub SetNewPositionControl(ByVal _panelEdit As Panel)
+    Public Sub SetNewPositionControl(ByVal _panelEdit As System.Windows.Forms.Panel)
         Try
             Dim nYTemplate As Integer = 0
             For m As Integer = 0 To _panelEdit.Controls.Count - 1

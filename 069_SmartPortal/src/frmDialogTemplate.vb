@@ -74,7 +74,7 @@ Imports TorneRel.Windows.Forms
     Friend WithEvents cbAlwayChecktemplateserver As System.Windows.Forms.CheckBox
 
     Dim b_load As Boolean
-    Public PanelActive As Panel
+    Public PanelActive As System.Windows.Forms.Panel
     Public bFirstload As Boolean
 
     ''' <summary>

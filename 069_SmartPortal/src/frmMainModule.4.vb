@@ -212,7 +212,7 @@ Partial Public Class frmMainModule
             End If
 
             If Not ControlPanels Is Nothing Then
-                For Each oPanel As Panel In ControlPanels
+                For Each oPanel As System.Windows.Forms.Panel In ControlPanels
                     oPanel.BackColor = MainColor.BgColorToolStrip
                     oPanel.ForeColor = MainColor.FontColorToolStrip
                 Next

@@ -107,6 +107,16 @@ Partial Public Class frmMainModule
         End If
     End Sub
 
+    ''' <summary>Gives the space bar back to the program's hot keys (a text box lost the focus).</summary>
+    Protected Sub RegisSpacebar()
+        RegisterHotKey(frmMainAppRef.Handle)
+    End Sub
+
+    ''' <summary>Frees the space bar for typing (a text box has the focus).</summary>
+    Protected Sub UnRegisSpacebar()
+        UnregisterHotKey(frmMainAppRef.Handle)
+    End Sub
+
     ''' <summary>An error the hosted control reports goes to the program's error log.</summary>
     Protected Sub SendErrorMsg(ByVal SubName As String, ByVal ErrorMsg As String)
         AddErrorToLog(Me.GetType.ToString & ", " & SubName & " : " & ErrorMsg)

@@ -154,7 +154,7 @@ Partial Class frmMainModule
     Private _OpenWithSymbol As String
 
     Protected RefControlToolStrips As List(Of ToolStrip)
-    Protected RefControlPanels As List(Of Panel)
+    Protected RefControlPanels As List(Of System.Windows.Forms.Panel)
     Protected RefControlComboBoxs As List(Of ComboBox)
     Protected RefControlToolStripComboBoxs As List(Of ToolStripComboBox)
     Protected RefControlTextBoxs As List(Of TextBox)

@@ -50,11 +50,11 @@ Partial Public Class frmMainModule
             RefControlToolStrips = Value
         End Set
     End Property
-    Public Property ControlPanels As List(Of Panel)
+    Public Property ControlPanels As List(Of System.Windows.Forms.Panel)
         Get
             Return RefControlPanels
         End Get
-        Set(Value As List(Of Panel))
+        Set(Value As List(Of System.Windows.Forms.Panel))
             RefControlPanels = Value
         End Set
     End Property

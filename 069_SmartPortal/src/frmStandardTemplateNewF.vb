@@ -250,8 +250,8 @@ Public Class frmStandardTemplateNewF
                 Exit Sub
             End If
 
-            If TypeOf oitem Is Panel Then
-                CType(oitem, Panel).Visible = bRet
+            If TypeOf oitem Is System.Windows.Forms.Panel Then
+                CType(oitem, System.Windows.Forms.Panel).Visible = bRet
                 Exit Sub
             End If
 

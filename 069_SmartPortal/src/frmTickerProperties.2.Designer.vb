@@ -1,14 +1,14 @@
 Partial Class frmTickerProperties
     Inherits SmartPortal.MasterForm
 
-    Friend WithEvents pnlTop As Panel
+    Friend WithEvents pnlTop As System.Windows.Forms.Panel
     Friend WithEvents rdbFilter As RadioButton
     Friend WithEvents rdbAll As RadioButton
     Friend WithEvents rdbStock As RadioButton
     Friend WithEvents rdbPortfolio As RadioButton
     Friend WithEvents rdbBoard As RadioButton
-    Friend WithEvents pnlFilter As Panel
-    Friend WithEvents pnlButtom As Panel
+    Friend WithEvents pnlFilter As System.Windows.Forms.Panel
+    Friend WithEvents pnlButtom As System.Windows.Forms.Panel
     Friend WithEvents lbDisplayProperties As Label
     Friend WithEvents lbColumns As Label
     Friend WithEvents lbFilterDetail As Label
@@ -22,18 +22,18 @@ Partial Class frmTickerProperties
     Friend WithEvents ckbSet50 As CheckBox
     Friend WithEvents ckbIndustry As CheckBox
     Friend WithEvents ckbMai As CheckBox
-    Friend WithEvents pnlAll As Panel
+    Friend WithEvents pnlAll As System.Windows.Forms.Panel
     Friend WithEvents lbAllDetail As Label
-    Friend WithEvents pnlBoard As Panel
+    Friend WithEvents pnlBoard As System.Windows.Forms.Panel
     Friend WithEvents lbBoardDetail As Label
-    Friend WithEvents pnlStock As Panel
+    Friend WithEvents pnlStock As System.Windows.Forms.Panel
     Friend WithEvents lbStockDetail As Label
     Friend WithEvents lbSymbol As Label
     Friend WithEvents cmbSymbol As ComboBox
     Friend WithEvents btnClear As Button
     Friend WithEvents btnRemove As Button
     Friend WithEvents btnAdd As Button
-    Friend WithEvents pnlPortfolio As Panel
+    Friend WithEvents pnlPortfolio As System.Windows.Forms.Panel
     Friend WithEvents lbPortfilioDetail As Label
     Friend WithEvents cmbSide As ComboBox
     Friend WithEvents cmbStyle As ComboBox
@@ -46,13 +46,13 @@ Partial Class frmTickerProperties
     Friend WithEvents cklbColumn As CheckedListBox
     Friend WithEvents TreeViewIndustry As TreeView
     Friend WithEvents ListBoxSymbol As ListBox
-    Friend WithEvents pnlChg As Panel
-    Friend WithEvents pnlFilterGroup As Panel
+    Friend WithEvents pnlChg As System.Windows.Forms.Panel
+    Friend WithEvents pnlFilterGroup As System.Windows.Forms.Panel
     Friend WithEvents chkSETHD As CheckBox
     Friend WithEvents cmbColorStyle As ComboBox
     Friend WithEvents lblSideStyle As Label
     Friend WithEvents lblColor As Label
-    Friend WithEvents Panel1 As Panel
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents ckbDerivativeWarrant As CheckBox
     Friend WithEvents chksSET As CheckBox
 End Class

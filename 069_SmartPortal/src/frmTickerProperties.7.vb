@@ -115,7 +115,7 @@ Partial Class frmTickerProperties
     ''' Every control in pnl must be a CheckBox. Any other control makes the loop cast throw, which
     ''' is caught and logged, and the remaining boxes keep their designer styling.
     ''' </summary>
-    Private Sub SetCheckBoxsPosition(ByRef pnl As Panel)
+    Private Sub SetCheckBoxsPosition(ByRef pnl As System.Windows.Forms.Panel)
         Try
 
             Dim chk As CheckBox

@@ -132,8 +132,8 @@ Public Class frmViewStockAnalysisPackageF
 				CType(oitem, TabPage).Visible = bRet
 			ElseIf TypeOf oitem Is Button Then
 				CType(oitem, Button).Visible = bRet
-			ElseIf TypeOf oitem Is Panel Then
-				CType(oitem, Panel).Visible = bRet
+			ElseIf TypeOf oitem Is System.Windows.Forms.Panel Then
+				CType(oitem, System.Windows.Forms.Panel).Visible = bRet
 			ElseIf TypeOf oitem Is TextBox Then
 				CType(oitem, TextBox).Visible = bRet
 			ElseIf TypeOf oitem Is ComboBox Then

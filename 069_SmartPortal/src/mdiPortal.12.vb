@@ -222,7 +222,7 @@ Partial Public Class mdiPortal
         Try
 
             Dim listOfTemplate As New List(Of String)
-            Dim oBtn As Button
+            Dim oBtn As System.Windows.Forms.Button
             Dim oFrm As frmDisplayNewTemplate = Nothing
             Dim strTemplate As String = ""
             Dim strBTN As String
@@ -409,12 +409,12 @@ Partial Public Class mdiPortal
             ''get data with this panel
             Dim strTag As String
             strTag = ""
-            strTag = CStr(CType(sender, Button).Tag).Trim
+            strTag = CStr(CType(sender, System.Windows.Forms.Button).Tag).Trim
 
             If strTag.Trim <> "" AndAlso dictQuickBar.ContainsKey(strTag) Then
-                Dim oPanel As Panel = Nothing
+                Dim oPanel As System.Windows.Forms.Panel = Nothing
                 If dictQuickBar(strTag).GetType Is GetType(clsQuickBarMenu) Then
-                    oPanel = CType(CType(dictQuickBar(strTag), clsQuickBarMenu).Panel, Panel)
+                    oPanel = CType(CType(dictQuickBar(strTag), clsQuickBarMenu).Panel, System.Windows.Forms.Panel)
                 End If
                 ' bIsGetQuickBar is cleared before the request, so further clicks send nothing
                 ' while it stays False.

@@ -200,7 +200,7 @@ Partial Public Class mdiPortal
                 ' bIsUseNewWebBrowser.
                 If MainConfig.Session_WebID = "" Then
                     If WebBrowserMain2 Is Nothing Then
-                        WebBrowserMain2 = New WebBrowser
+                        WebBrowserMain2 = New System.Windows.Forms.WebBrowser
                     End If
                     WebBrowserMain2.ScriptErrorsSuppressed = True
                     strUrlStampSession = AppendConfigUrl(strUrlConfig, "userid=" & MainConfig.UserID)

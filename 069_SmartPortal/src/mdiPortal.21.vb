@@ -13,7 +13,7 @@ Partial Public Class mdiPortal
 
 #Region " Quick bar setting "
     Private Sub QuickBarMenu_Hit(ByVal strCaption As String)
-        Dim temp As Panel
+        Dim temp As System.Windows.Forms.Panel
         Dim strCode As String
         Dim arrTemp() As String
 
@@ -179,7 +179,7 @@ Partial Public Class mdiPortal
                 dictQuickBar.Item(strCaption).pnlLoading.Visible = False
             ElseIf Trim(strRet) <> "" AndAlso InStr(strRet.ToLower, "exception") > 0 Then
                 'get data fail show button refresh
-                strCaption = CType(ObjectPanel, Panel).Name
+                strCaption = CType(ObjectPanel, System.Windows.Forms.Panel).Name
                 ' This marker is not passed to the panel on this path. The refresh button is shown
                 ' instead.
                 strData = strCaption & "#"
@@ -188,7 +188,7 @@ Partial Public Class mdiPortal
                 dictQuickBar.Item(strCaption).pnlLoading.Visible = False
             Else
                 'no data recieve show error
-                strCaption = CType(ObjectPanel, Panel).Name
+                strCaption = CType(ObjectPanel, System.Windows.Forms.Panel).Name
                 strData = strCaption & "#"
                 ' The caption followed by "#" is handed to the panel as its empty-content marker.
                 dictQuickBar.Item(strCaption).SetDataTopanel(strData)

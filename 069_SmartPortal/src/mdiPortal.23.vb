@@ -12,7 +12,7 @@ Partial Public Class mdiPortal
 
         Try
             e.Node.SelectedImageIndex = 1    'เพื่อไม่ให้สีฟ้าของ Node
-            Dim mdiPanel = CType(e.Node.Tag, Panel)
+            Dim mdiPanel = CType(e.Node.Tag, System.Windows.Forms.Panel)
             mdiPanel.BringToFront()
             ' Kept in its own Try so a failure here still lets the panel be shown and its browser
             ' be loaded.

@@ -152,7 +152,7 @@ Partial Public Class mdiPortal
     ''' Searches frmTemplate.pnlUser for an ucTemplateUpload whose Tag template name matches,
     ''' ignoring case; returns -1 when there is no match or _panel is Nothing.
     ''' </summary>
-    Public Function GetIndexControlTemplateByName(_name As String, _panel As Panel)
+    Public Function GetIndexControlTemplateByName(_name As String, _panel As System.Windows.Forms.Panel)
         Dim result As Integer = -1
         Try
             If _panel IsNot Nothing Then

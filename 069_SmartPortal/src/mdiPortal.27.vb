@@ -62,7 +62,7 @@ Partial Public Class mdiPortal
 	''' per tick, so a long list appears gradually with a progress count instead of blocking the
 	''' window in one go.
 	''' </summary>
-	Private Sub InitializeTemplateButtons(ByVal oTemplates As List(Of String), oPanel As Panel, ByVal bIsLocked As Boolean)
+	Private Sub InitializeTemplateButtons(ByVal oTemplates As List(Of String), oPanel As System.Windows.Forms.Panel, ByVal bIsLocked As Boolean)
 		Try
 			Dim intHotKeyNum As Integer = 0
 			Dim ButtonTmp As Button = Nothing
@@ -166,7 +166,7 @@ Partial Public Class mdiPortal
 		' at the same time.
 		If (bIsRenderTemplatePanel = True) Then Exit Sub
 		bIsRenderTemplatePanel = True
-		Dim oPanel As Panel = CType(CType(sender, Windows.Forms.Timer).Tag, Panel)
+		Dim oPanel As System.Windows.Forms.Panel = CType(CType(sender, Windows.Forms.Timer).Tag, System.Windows.Forms.Panel)
 		Try
 			Dim oListAllTemplateButtonsTmp = oListAllTemplateButtons.Dequeue
 			If (oListAllTemplateButtonsTmp IsNot Nothing) Then ApplyTemplateButtonsToPanel(oListAllTemplateButtonsTmp, oPanel)
@@ -182,12 +182,12 @@ Partial Public Class mdiPortal
 			bIsRenderTemplatePanel = False
 		End Try
 	End Sub
-	Delegate Sub SetPanelSuspendLayoutHandler(oPanel As Panel)
+	Delegate Sub SetPanelSuspendLayoutHandler(oPanel As System.Windows.Forms.Panel)
 	''' <summary>
 	''' Re-invokes itself on the UI thread when called from another thread, because layout must be
 	''' suspended on the thread that owns the panel.
 	''' </summary>
-	Private Sub SetPanelSuspendLayout(ByVal oPanel As Panel)
+	Private Sub SetPanelSuspendLayout(ByVal oPanel As System.Windows.Forms.Panel)
 		Try
 			If Me.InvokeRequired Then
 				Dim d As New SetPanelSuspendLayoutHandler(AddressOf SetPanelSuspendLayout)
@@ -199,8 +199,8 @@ Partial Public Class mdiPortal
 			AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
 		End Try
 	End Sub
-	Delegate Sub SetPanelResumeLayoutHandler(oPanel As Panel)
-	Private Sub SetPanelResumeLayout(ByVal oPanel As Panel)
+	Delegate Sub SetPanelResumeLayoutHandler(oPanel As System.Windows.Forms.Panel)
+	Private Sub SetPanelResumeLayout(ByVal oPanel As System.Windows.Forms.Panel)
 		Try
 			If Me.InvokeRequired Then
 				Dim d As New SetPanelResumeLayoutHandler(AddressOf SetPanelResumeLayout)
@@ -216,7 +216,7 @@ Partial Public Class mdiPortal
 	''' Layout is suspended around AddRange so the docked buttons in the batch are laid out once
 	''' rather than once per button.
 	''' </summary>
-	Private Sub ApplyTemplateButtonsToPanel(ByVal oButtons As List(Of Button), oPanel As Panel)
+	Private Sub ApplyTemplateButtonsToPanel(ByVal oButtons As List(Of Button), oPanel As System.Windows.Forms.Panel)
 		Try
 			oPanel.SuspendLayout()
 			oPanel.Controls.AddRange(oButtons.ToArray())

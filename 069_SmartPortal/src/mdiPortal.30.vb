@@ -326,8 +326,8 @@ Partial Public Class mdiPortal
     ''' </summary>
     Private Delegate Sub AddChartComboBoxHandler(strName As String)
     Public Delegate Sub AddFrmAlertPopupHandler()
-    Private Delegate Sub AddNewLinkProcessHandler(strTempName As String, strHotKeyId As Integer, oParentPanel As Panel)
-    Private Delegate Sub ApplyTemplateButtonsToPanelHandler(oButtons As List(Of Button), oPanel As Panel)
+    Private Delegate Sub AddNewLinkProcessHandler(strTempName As String, strHotKeyId As Integer, oParentPanel As System.Windows.Forms.Panel)
+    Private Delegate Sub ApplyTemplateButtonsToPanelHandler(oButtons As List(Of Button), oPanel As System.Windows.Forms.Panel)
 
     Public Structure BrokerMsg
         Public NewId As String
@@ -359,8 +359,6 @@ Partial Public Class mdiPortal
     Private Delegate Sub ClickedUrlRemindUserExpiredHandler(strUrl As String)
     Private Delegate Sub CloseMenuStripHandler()
     Public Delegate Sub CreateAutoCompleteCallback()
-    Private Delegate Sub CreateTabControlHandler(str As String, T As Template)
-    Private Delegate Sub CreateTabControlStartUpHandler(str As String)
     ''' <summary>
     ''' Text is passed ByRef, so a target may replace the caller's string.
     ''' </summary>
@@ -371,13 +369,10 @@ Partial Public Class mdiPortal
     ''' the window reference.
     ''' </summary>
     Public Delegate Sub DataInWindow(ByRef win As ModuleController, ByRef Text As String, ByRef MsgType As String, ByRef Symbol As String)
-    Public Delegate Sub DialogLoadingHandler()
     Public Delegate Sub DisableMenuStripCallback(MenuItem As ToolStripMenuItem)
     Private Delegate Sub DisplayLogingWindowHandler()
     Private Delegate Sub DisplayMsgBoxHandler(strMsg As String, oButton As MsgBoxStyle, oIcon As MsgBoxResult, strCaption As String)
     Private Delegate Sub DisplayefinBarTradeLoginHandler(strMsg As String, bShowFormLogin As Boolean)
-    Private Delegate Sub DoFlagRealtimeDataHandler()
-    Private Delegate Sub DoReceiveDataHandler()
 
     ''' <summary>
     ''' An unset value of this type is file, since enums default to 0.
@@ -390,10 +385,8 @@ Partial Public Class mdiPortal
     Public Delegate Sub GetLastIRPanelCallBack()
     Private Delegate Sub Group3PBHandler()
     Private Delegate Sub Group3PSHandler()
-    Public Delegate Sub HideDialogLoadingHandler()
     Public Delegate Sub InitialTempDataHandler(Temp As String)
     Private Delegate Sub Initiali2TradeInfoResultHandler(strResult As String)
-    Public Delegate Sub Ipdaemons1CallBack(doShow As Boolean)
     Public Delegate Sub IpportHandler()
     Public Delegate Sub LoadChartComboboxCallback()
     Private Delegate Sub LoadImportTemplateHandler()
@@ -440,7 +433,6 @@ Partial Public Class mdiPortal
     Private Delegate Sub SendMsgToClientWindowsHandler(oRet As Object)
     Public Delegate Sub SendSymbolLinkHandler(symbol As String)
     Public Delegate Sub SetAlertPopupSizeHandler()
-    Private Delegate Sub SetButtonStyleAZHandler()
     Private Delegate Sub SetConfirmEnabledContextMenuHandler(oitem As ToolStripItem)
     Private Delegate Sub SetControlBackColorHandler(oitem As Object, oColor As Color)
     Private Delegate Sub SetControlEnabledHandler(oitem As Object, bRet As Boolean)
@@ -450,17 +442,13 @@ Partial Public Class mdiPortal
     Public Delegate Sub SetGeneralCallback(T As Template)
     Public Delegate Sub SetGeneralConfigHandler()
     Private Delegate Sub SetMaxTimestampDRxToStockChartHandler(strTimestamp As String)
-    Private Delegate Sub SetNameToolStripBrowserHandler(w As ModuleController)
     Private Delegate Sub SetPanelBackColorWebBrowserHandler()
-    Private Delegate Sub SetPanelResumeLayoutHandler(oPanel As Panel)
-    Private Delegate Sub SetPanelSuspendLayoutHandler(oPanel As Panel)
     Public Delegate Sub SetProxyDeleagateCallBack()
     Private Delegate Sub SetSmartStmpSessionProcessHandler()
     Public Delegate Sub SetThemeControlCallBack()
     Public Delegate Sub SetThemeControlCallBack2()
     Public Delegate Sub SetThemeControlCallBack3()
     Public Delegate Sub SetThemeControlCallBack4()
-    Public Delegate Sub SetValueToIpportCallback()
     Private Delegate Sub SetWebBrowserPropertiesHandler()
     Private Delegate Sub ShowDescriptionProcessHandler(bAction As Boolean)
     Private Delegate Sub SortTemplateAZHandler()

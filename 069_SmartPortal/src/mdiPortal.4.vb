@@ -25,7 +25,7 @@ Partial Public Class mdiPortal
             MainConfig.KeyAuth = ""
 
             If (WebBrowserMainConfig Is Nothing) Then
-                WebBrowserMainConfig = New WebBrowser
+                WebBrowserMainConfig = New System.Windows.Forms.WebBrowser
             End If
 
             If (bIsUseNewWebBrowser AndAlso oWebBrowserMainConfigNew Is Nothing) Then

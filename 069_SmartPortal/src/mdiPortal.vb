@@ -675,9 +675,9 @@ Partial Public Class mdiPortal
     Friend WithEvents bgWorkerPressHotkey As System.ComponentModel.BackgroundWorker
 
     'QuickBar's Panel
-    Dim PanelRelatedInfoQB As Panel
-    Dim PanelBrokerQB As Panel
-    Dim PanelStockFocusQB As Panel
+    Dim PanelRelatedInfoQB As System.Windows.Forms.Panel
+    Dim PanelBrokerQB As System.Windows.Forms.Panel
+    Dim PanelStockFocusQB As System.Windows.Forms.Panel
     ''' <summary>
     ''' Calls through an Object-typed field use late binding. That compiles only with Option Strict
     ''' Off, and a member that is not there fails at run time with MissingMemberException.

@@ -396,7 +396,7 @@ Partial Module mdlFunctions
         Try
 
             ' The browser is created once and reused for every later hit.
-            If WebBrowserTruehit Is Nothing Then WebBrowserTruehit = New WebBrowser
+            If WebBrowserTruehit Is Nothing Then WebBrowserTruehit = New System.Windows.Forms.WebBrowser
             WebBrowserTruehit.ScriptErrorsSuppressed = True
 
             If dictPermission.ContainsKey(FeatureType.TrueHitStat) AndAlso Not WebBrowserTruehit Is Nothing Then

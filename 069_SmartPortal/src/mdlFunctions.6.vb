@@ -35,14 +35,4 @@ Partial Module mdlFunctions
         Return Value.Replace("&166", "|").Replace("&59", ";").Replace("&44", ",").Replace("&34", Chr(34)).Replace("&39", "'").Replace("&58", ":").Replace("&35", "#").Replace("&nbsp;", " ")
     End Function
 
-    ''' <summary>Gives the space bar back to the program's hot keys (a text box lost the focus).</summary>
-    Public Sub RegisSpacebar()
-        RegisterHotKey(frmMainAppRef.Handle)
-    End Sub
-
-    ''' <summary>Frees the space bar for typing (a text box has the focus).</summary>
-    Public Sub UnRegisSpacebar()
-        UnregisterHotKey(frmMainAppRef.Handle)
-    End Sub
-
 End Module

@@ -261,8 +261,8 @@ Module mdlMain
     Public dictIPO As New Dictionary(Of String, Single)
     Public TemplateList As TemplateCollection = New TemplateCollection
 
-    Public WebBrowserTruehit As WebBrowser = Nothing
-    Public WebBrowserMain2 As WebBrowser = Nothing
+    Public WebBrowserTruehit As System.Windows.Forms.WebBrowser = Nothing
+    Public WebBrowserMain2 As System.Windows.Forms.WebBrowser = Nothing
     Public CommandString As String = ""
     Public m_BoardcastList As New clsBoardcastList
     Public arrSymbolListSetMaiExcludeDW As List(Of String)

@@ -112,7 +112,7 @@ Partial Class ucTemplateUpload
     Friend WithEvents lblOwner As Label
     Friend WithEvents lblUpdate As Label
     Friend WithEvents lblHotkey As Label
-    Public WithEvents Panel1 As Panel
+    Public WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents lblDetail As Label
     Friend WithEvents lblTemplateName As Label
     Friend WithEvents ToolTip1 As ToolTip
