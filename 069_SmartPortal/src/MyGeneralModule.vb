@@ -472,6 +472,14 @@ Public Enum FeatureType
     FundWsToken = 10002
     ' Name used by BetaViewBySector for the chart window it opens
     TEXT_SINGLE_CHART_LIST = Graph
+    ' Other names the callers use for the members above.
+    tordanoTradeBuySellWidget = efinTradeBuySellWidget
+    fenriVanBuySellWidget = efinTradeBuySellWidget
+    tordaNoTrade = eFinTrade
+    fenriVan = eFinTrade
+    EfinanceThaiTV = SeldaraThaiTV
+    ObviNexTV = SeldaraThaiTV
+    LINK = SmartBrowser
 End Enum
 
 ''' <summary>
