@@ -12,6 +12,17 @@ Partial Public Class frmMainModule
     Public Overridable Sub LoadTemplate() Implements IFormModule.LoadTemplate
     End Sub
 
+    ''' <summary>
+    ''' The page layout of a new multi-page window (Title and Name say which). No layout dialog
+    ''' exists in the program, so the window takes the default rows, columns and pages.
+    ''' </summary>
+    Public Sub SetMatrixCollection(ByVal Title As String, ByVal Name As String, Optional ByVal DefaultRows As Integer = 0, Optional ByVal MinR As Integer = 0, Optional ByVal MaxR As Integer = 0, Optional ByVal DefaultCols As Integer = 0, Optional ByVal MinC As Integer = 0, Optional ByVal MaxC As Integer = 0, Optional ByVal DefaultPages As Integer = 0, Optional ByVal MinPage As Integer = 0, Optional ByVal MaxPage As Integer = 0, Optional ByVal isSectorIndex As Boolean = False) Implements IFormModule.SetMatrixCollection
+        SetRows = DefaultRows
+        SetColumns = DefaultCols
+        SetPages = DefaultPages
+        _DialogCancelled = False
+    End Sub
+
     ''' <summary>Writes the control's state back into Controller before the template is saved.</summary>
     Public Overridable Sub UpdateController()
     End Sub

@@ -35,4 +35,41 @@ Partial Module mdlFunctions
         Return Value.Replace("&166", "|").Replace("&59", ";").Replace("&44", ",").Replace("&34", Chr(34)).Replace("&39", "'").Replace("&58", ":").Replace("&35", "#").Replace("&nbsp;", " ")
     End Function
 
+    ''' <summary>
+    ''' Opens a window of a feature in a template: a ModuleController with the position and size
+    ''' (percentages of the MDI area), the initial value (symbol, URL or link) and the caption,
+    ''' created through CreateNewForm and added to the template's windows.
+    ''' </summary>
+    Public Function CreateClientForm(ByVal oTemplate As Template, ByVal FeatureTypeId As FeatureType, ByVal Left As Single, ByVal Top As Single, ByVal Width As Single, ByVal Height As Single, ByVal Builtin As Boolean, ByVal InitialValue As String, Optional ByVal doCompare As Boolean = False) As ModuleController
+        Dim oController As ModuleController = Nothing
+        Try
+            If oTemplate Is Nothing Then Return Nothing
+            oController = New ModuleController
+            With oController
+                .FeatureTypeId = FeatureTypeId
+                .Left = Left
+                .Top = Top
+                .Width = Width
+                .Height = Height
+                .Builtin = Builtin
+                .InitialValue = InitialValue
+                .Caption = GetWindowCaption(FeatureTypeId)
+                .ParentTemplate = oTemplate.Name
+                .doCompare = doCompare
+                .CreateNewForm()
+            End With
+            oTemplate.CurrentForm = oController
+            oTemplate.Windows.Add(oController)
+            If oController.Form IsNot Nothing Then oController.Form.RefreshProperties()
+        Catch ex As Exception
+            AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+        Return oController
+    End Function
+
+    ''' <summary>Opens a web page of the program (help, news, company pages) in a browser window of the active template.</summary>
+    Public Sub DetectOpenLinkUrl(ByVal Url As String)
+        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SmartBrowser, 5, 3, 85, 92, False, Url, False)
+    End Sub
+
 End Module
