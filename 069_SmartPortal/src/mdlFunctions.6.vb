@@ -72,4 +72,9 @@ Partial Module mdlFunctions
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SmartBrowser, 5, 3, 85, 92, False, Url, False)
     End Sub
 
+    ''' <summary>A standard template is one of the built-in layouts that GetTemplateID names.</summary>
+    Public Function IsStandardTemplate(ByVal TemplateName As String) As Boolean
+        Return GetTemplateID(TemplateName) <> FeatureType.None
+    End Function
+
 End Module

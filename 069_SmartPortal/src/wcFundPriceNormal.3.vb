@@ -3,11 +3,7 @@ Imports TorneRel.Windows.Forms.PriceFundMultiPage.ucPriceFundMultiPage
 Partial Public Class wcFundPriceNormal
     Inherits SmartPortal.frmMainModule
 
-    Private MinP As String
-    Private MaxP As String
 
-    Private MinR As String
-    Private MaxR As String
 
     Private Sub AddSetColorControls()
         Try

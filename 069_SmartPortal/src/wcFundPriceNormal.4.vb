@@ -1,7 +1,6 @@
 Imports TorneRel.Windows.Forms.PriceFundMultiPage
 Partial Public Class wcFundPriceNormal
     Inherits frmMainModule
-    Private Property TextBoxName As System.Windows.Forms.ToolStripTextBox
 
     ''' <summary>
     ''' The position counts only ToolStripButtons, so separators and the rename text box don't shift
