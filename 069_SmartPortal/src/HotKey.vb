@@ -24,7 +24,7 @@ Public Class HotKey
     Private _Hotkey As Integer = 0
 
     <Xml.Serialization.XmlAttribute("HotKey")>
-    Public Property HotKey1() As Integer
+    Public Property cb() As Integer
         Get
             Return _Hotkey
         End Get
