@@ -86,7 +86,6 @@ Partial Public Class StockChart
             End Try
         End If
     End Sub
-    Private Delegate Sub LoadTradeLineOrderToThisChartHandler(ByVal tempSymbol As String, ByVal bClearAll As Boolean)
     ''' <summary>
     ''' Runs on the UI thread, because DoWork reaches it through Invoke. The symbol passed in is
     ''' compared with the chart's active symbol, both trimmed and upper-cased. If both are non-empty

@@ -75,6 +75,10 @@ Partial Public Class frmMainModule
         End If
     End Sub
 
+    ''' <summary>The window's menu is about to open; modules with symbol-dependent items override it.</summary>
+    Protected Overridable Sub ContextMenuStrip1_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
+    End Sub
+
     ''' <summary>The help item (ContextMenuStrip1_ItemClicked opens the help page for it).</summary>
     Protected Sub CreateMenuHelpOnline()
         ContextMenuStrip1.Items.Add(My.Resources.resContextMenu.TEXT_HELP)
