@@ -154,7 +154,7 @@ Partial Class frmMainModule
     Private _OpenWithSymbol As String
 
     Protected RefControlToolStrips As List(Of ToolStrip)
-    Protected RefControlPanels As List(Of Panel)
+    Protected RefControlPanels As List(Of System.Windows.Forms.Panel)
     Protected RefControlComboBoxs As List(Of ComboBox)
     Protected RefControlToolStripComboBoxs As List(Of ToolStripComboBox)
     Protected RefControlTextBoxs As List(Of TextBox)
@@ -176,8 +176,6 @@ Partial Class frmMainModule
     Private _bAuthorize As Boolean
     Private _bBuildIn As Boolean
     Private WithEvents _RefControl As System.Object
-    <System.Xml.Serialization.XmlIgnore()>
-    Public dictReceiveMsg As Dictionary(Of String, String)
     Private B_Loaded As Boolean
     Private bIsDataIn As Boolean
     Private NewModule As ModuleController
