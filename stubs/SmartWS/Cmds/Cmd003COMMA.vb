@@ -5,11 +5,12 @@ Imports TorneRel.Libraries.Compression
 ' Param: topic|source|category|sector|start|end|newssource|wheredate|prevtype|prevnum|lang|
 ' multimedia|page|filtersymbol|count|exceptcategories|1|TRUE. Of these the source, the news sources
 ' ('a','b'), category and sector (each a comma list, empty = all), the language (L = Thai and English, E or T = that one), the filter
-' symbol, the count and the excepted categories ('a','b') select rows of data/news.txt.
+' symbol, the count and the excepted categories ('a','b') select rows of data/news.txt; the page
+' (from 1) picks which "count" of them come back.
 ' Reply: the records, newest first, joined by ",,", each "#"-separated:
 '   0 sector, 1 headline, 2 "yyyy-MM-dd HH:mm:ss", 3 news id, 4 source, 5 categories, 6 symbol,
 '   7 news id, 8 language, 9 "", 10 subtype, 11 "", 12 news id, 13 "", 14 ""
-' then "|" and the number of records; packed with CompressString, the passphrase being the
+' then "|" and the number of records that the filters select over all pages; packed with CompressString, the passphrase being the
 ' caller's key (the client unpacks it with its KeyAuth).
 <Cmd("#003COMMA")>
 Public Class Cmd003COMMA
@@ -21,6 +22,7 @@ Public Class Cmd003COMMA
         Dim strNewsSource As String = arrParam(6).Replace("'", "")
         Dim strLang As String = arrParam(10), strSymbol As String = arrParam(13).Trim()
         Dim intCount As Integer = If(IsNumeric(arrParam(14)) AndAlso CInt(arrParam(14)) > 0, CInt(arrParam(14)), Integer.MaxValue)
+        Dim intPage As Integer = If(IsNumeric(arrParam(12)) AndAlso CInt(arrParam(12)) > 1, CInt(arrParam(12)), 1)
         Dim lstExcept As New List(Of String)(arrParam(15).Replace("'", "").Split(","c))
         Dim lstRecords As New List(Of String)
         For Each arr As String() In DataStore.Rows("news.txt")
@@ -34,9 +36,9 @@ Public Class Cmd003COMMA
             Dim strDate As String = Date.Today.AddDays(-CInt(arr(0))).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & " " & arr(1)
             lstRecords.Insert(0, String.Join("#", arr(5), arr(9), strDate, arr(2), arr(3), arr(4), arr(6), arr(2), arr(7), "", arr(8), "", arr(2), "", ""))
         Next
-        If lstRecords.Count > intCount Then lstRecords.RemoveRange(intCount, lstRecords.Count - intCount)
+        Dim lstPage As List(Of String) = lstRecords.Skip(CInt(Math.Min(CLng(intPage - 1) * intCount, Integer.MaxValue))).Take(intCount).ToList()
         Dim oCompress As New CompressString(System.Text.Encoding.UTF8) With {.Passphrase = oRequest.Key}
-        oCompress.UnCompressed = String.Join(",,", lstRecords) & "|" & lstRecords.Count
+        oCompress.UnCompressed = String.Join(",,", lstPage) & "|" & lstRecords.Count
         Return oCompress.Compressed
     End Function
 
