@@ -60,8 +60,8 @@ Public Class wcNews
     Private WithEvents ButtonNext As New Button With {.Text = ">", .Width = 30}
     Private WithEvents ButtonSearch As New Button With {.Text = "Search", .Width = 60}
     Private WithEvents ButtonReset As New Button With {.Text = "Reset", .Width = 60}
-    Public ReadOnly Combobox As New ComboBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
-    Public ReadOnly ComboboxHL As New ComboBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
+    Public ReadOnly Combobox As New TextBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
+    Public ReadOnly ComboboxHL As New TextBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
     Public ReadOnly LabelDate As New Label With {.AutoSize = True}
     Private ReadOnly LabelPage As New Label With {.AutoSize = True}
     Private intPage As Integer = 1
