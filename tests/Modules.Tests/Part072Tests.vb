@@ -41,6 +41,13 @@ Public Class Part072Tests
             wc.Language = wcNews.LanguageType.Thai
             wc.Button_search_Click(Nothing, EventArgs.Empty)
             Assert.Equal({"N1005", "N1002"}, Rows(wc).Select(Function(r) r.Split(" "c)(0)))
+            ' one day, as the chart's news marker asks for it
+            wc.Language = wcNews.LanguageType.All
+            wc.WhereDate = wcNews.TypeDate.StartEndDate
+            wc.StartDate = Date.Today.AddDays(-1).ToString("yyyy-MM-dd")
+            wc.EndDate = wc.StartDate
+            wc.Button_search_Click(Nothing, EventArgs.Empty)
+            Assert.Equal({"N1002", "N1001"}, Rows(wc).Select(Function(r) r.Split(" "c)(0)))
         End Using
     End Sub
 
