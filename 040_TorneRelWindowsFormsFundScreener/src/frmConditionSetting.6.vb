@@ -4,10 +4,6 @@ Imports TorneRel.Libraries.WebService
 Partial Public Class frmConditionSetting
     Inherits System.Windows.Forms.Form
 
-    Public Property OldConditions As List(Of Condition)
-    Public Property OldSpecialConditions As List(Of Condition)
-    Public Property TempCriterias As List(Of TempCriteria)
-
     Private Sub tcConditions_SelectedIndexChanged(sender As Object, e As EventArgs) Handles tcConditions.SelectedIndexChanged
         Dim oCmb As ComboBox = Nothing
         Dim oCmbOpt As ComboBox = Nothing

@@ -3,8 +3,6 @@ Imports TorneRel.Libraries.StockGridView
 Partial Public Class frmConditionSetting
     Inherits System.Windows.Forms.Form
 
-    Public Property TempCriterias As List(Of TempCriteria)
-
     Private Delegate Sub InitialBrokerHandler()
     Private Delegate Sub InitialChargeFeeParamsHandler01()
     Private Delegate Sub InitialChargeFeeParamsHandler02()
