@@ -22,4 +22,18 @@ Public Enum enumSymbolGroupType
     DRx = 23
     ETF = 27
     L_I_ETF = 28
+    ' Names that 069 TechnicalAnalysis.vb uses
+    [SET] = _SET
+    SET50 = _SET50
+    SET100 = _SET100
+    mai = _MAI
+    Sector = _SECTOR
+    SETHD = _SETHD
+    sSET = _SSET
+    SETCLMV = _SETCLMV
+    SETTHSI = _SETTHSI
+    SETWB = _SETWB
+    SET50FF = _SET50FF
+    SET100FF = _SET100FF
+    LnIETF = L_I_ETF
 End Enum
