@@ -56,6 +56,7 @@ Public Class wcFundScreener
     Public BgColor As Color = Color.Black
     Public GridColor As Color = Color.DimGray
     Private ofrmCondition As frmConditionSetting
+    Private bGettingParams As Boolean = False
 
     Public Sub New()
         frmMainApp = Me
@@ -152,8 +153,15 @@ Public Class wcFundScreener
         RaiseEvent SetDisplayCriteria(SaveCriteriaName)
     End Sub
 
+    ''' <summary>Loads the parameter definitions once, then asks the host to scan.</summary>
     Public Sub LoadControl()
-        RaiseEvent ReCheckBeforeGetWebService(SaveCriteriaName)
+        If oParams.valuations.Count = 0 AndAlso oParams.performances.Count = 0 Then
+            bGettingParams = True
+            ws.ClearParameters()
+            ws.GetDataValueAsync("", "/GetFundScreenerParams", Method.Get)
+        Else
+            RaiseEvent ReCheckBeforeGetWebService(SaveCriteriaName)
+        End If
     End Sub
 
     Private Sub btnCondition_Click(sender As Object, e As EventArgs) Handles btnCondition.Click
@@ -199,6 +207,12 @@ Public Class wcFundScreener
     Private Sub ws_GetDataValueAsyncCompleted(sender As Object, e As ApiCallEventArgs) Handles ws.GetDataValueAsyncCompleted
         If InvokeRequired Then
             BeginInvoke(New Action(Of Object, ApiCallEventArgs)(AddressOf ws_GetDataValueAsyncCompleted), sender, e)
+            Exit Sub
+        End If
+        If bGettingParams Then
+            bGettingParams = False
+            If e.IsSuccess Then oParams = JsonConvert.DeserializeObject(Of Params)(e.Content)
+            RaiseEvent ReCheckBeforeGetWebService(SaveCriteriaName)
             Exit Sub
         End If
         Try

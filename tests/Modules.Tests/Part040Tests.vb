@@ -25,6 +25,7 @@ Public Class Part040Tests
         wc.LoadControl()
         Assert.True(PumpUntil(Function() bLoaded))
         Dim dgv As DataGridView = CType(FieldOf(wc, "dgvFunds"), DataGridView)
+        Assert.Equal("Return (%) 1Y", GetParamById("RETURN_1Y", enumParamTypes.performance).name)
         Assert.Equal({"KFSDIV", "SCBSET", "TMBGOLD"}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).OrderBy(Function(s) s))
     End Sub
 
