@@ -1,7 +1,6 @@
 Partial Public Class frmConditionSettingCloud
     Inherits System.Windows.Forms.Form
 
-    Public Property RefTotalScan As wcTotalScan
 
     ''' <summary>
     ''' Decides whether the grid and filters still match the preset chosen in cmbDefaultCriteria.

@@ -91,3 +91,9 @@ Public Enum enumSortType
     DESC = 0
     ASC = 1
 End Enum
+
+' The answer of the condition checks in frmConditionSetting, kept in a Boolean.
+Public Enum enumOptions
+    [False] = 0
+    [True] = -1
+End Enum

@@ -4,7 +4,6 @@ Partial Public Class frmConditionSetting
 #Region "Declare variable"
 #Region "Properties"
 
-    Public Property RefTotalScan() As wcTotalScan
 #End Region
 #End Region
 

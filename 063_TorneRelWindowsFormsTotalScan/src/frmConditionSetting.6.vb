@@ -15,11 +15,6 @@ Partial Public Class frmConditionSetting
     Private bInitialIndustry As Boolean = False
     Private bInitialSector As Boolean = False
     Private bAddSuccess As Boolean = False
-    ''' <summary>
-    ''' This must be set before InitialIndicatorProcess runs, which reads dictPeriodTechnical
-    ''' through it without a null check. If it is Nothing, the failure only reaches the log.
-    ''' </summary>
-    Public Property RefTotalScan As wcTotalScan
 
     Private doFlag As Boolean = True
 

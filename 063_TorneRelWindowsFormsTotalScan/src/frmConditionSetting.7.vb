@@ -6,9 +6,7 @@ Imports TorneRel.Libraries.EncryptCharacter
 Partial Public Class frmConditionSetting
     Inherits System.Windows.Forms.Form
 
-    Public Property Temp As List(Of clsTemp)
 
-    Public Property RefTotalScan As wcTotalScan
 
     Private Sub LoadCriteria()
         Try

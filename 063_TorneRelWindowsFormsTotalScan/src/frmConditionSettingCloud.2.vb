@@ -91,7 +91,7 @@ Partial Public Class frmConditionSettingCloud
         End Try
     End Sub
     Private Sub InitialIndustry()
-        Dim strSplitAll, strSplit() As String
+        Dim strSplitAll(), strSplit() As String
         Try
 
             If wcRefTotalScan.ListOfIndustry <> "" Then
@@ -129,7 +129,7 @@ Partial Public Class frmConditionSettingCloud
         End Try
     End Sub
     Private Sub InitialSector()
-        Dim strSplitAll, strSplit() As String
+        Dim strSplitAll(), strSplit() As String
         Try
             If wcRefTotalScan.ListOfSectors <> "" Then
                 If bInitialSector = False Then

@@ -4,11 +4,6 @@ Partial Public Class frmConditionSettingCloud
     Inherits System.Windows.Forms.Form
 
     Private oTemp As New List(Of clsTemp)
-    ''' <summary>
-    ''' Must be set before InitialIndicatorProcess runs. Both the period lists and the indicator
-    ''' build read from it.
-    ''' </summary>
-    Public Property RefTotalScan As wcTotalScan
     Private doFlag As Boolean = True
 
     ''' <summary>

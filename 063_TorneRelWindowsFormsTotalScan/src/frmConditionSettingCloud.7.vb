@@ -1,15 +1,7 @@
 Partial Public Class frmConditionSettingCloud
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Get or set what is the temp are selected
-    ''' </summary>
-    Public Property Temp As List(Of clsTemp)
 
-    ''' <summary>
-    ''' Get or set object total scan
-    ''' </summary>
-    Public Property RefTotalScan As wcTotalScan
 
     Private Sub LoadCriteria()
         Try
@@ -188,7 +180,7 @@ Partial Public Class frmConditionSettingCloud
                     If (frmInputBox Is Nothing) Then
                         frmInputBox = New frmInput
                         If RefTotalScan.IsCloud Then
-                            frmInputBox.Font = New Font(frmInput.Font.FontFamily.Name, 14)
+                            frmInputBox.Font = New Font(frmInputBox.Font.FontFamily.Name, 14)
                         End If
                     End If
                     frmInputBox.ShowDialog()

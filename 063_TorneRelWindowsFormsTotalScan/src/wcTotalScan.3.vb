@@ -670,11 +670,11 @@ Partial Public Class wcTotalScan
                 ' The matrix setters are 1-based: row 1 is the header row and column i shows
                 ' caption i - 1.
                 For i = 1 To arrHeadTableColName.Length
-                    .set_FontBoldMatrix(1, i, True)
-                    .set_TextMatrix(1, i, arrHeadTableColName(i - 1))
-                    .set_BackColorMatrix(1, i, oHeaderBgColor)
-                    .set_ForeColorMatrix(1, i, oFontHeaderColor)
-                    .set_TextAlignMatrix(1, i, StockGridList.TextAlign.MERGE_CENTER)
+                    .FontBoldMatrix(1, i) = True
+                    .TextMatrix(1, i) = arrHeadTableColName(i - 1)
+                    .BackColorMatrix(1, i) = oHeaderBgColor
+                    .ForeColorMatrix(1, i) = oFontHeaderColor
+                    .TextAlignMatrix(1, i) = StockGridList.TextAlign.MERGE_CENTER
                 Next
 
             End With
@@ -715,11 +715,11 @@ Partial Public Class wcTotalScan
             oGridlist.RemoveAllItem()
             oGridlist.AddItem("")
 
-            oGridlist.set_MergeColumnMatrix(2, 1, oGridlist.Cols)
+            oGridlist.MergeColumnMatrix(2, 1) = oGridlist.Cols
 
-            oGridlist.set_TextMatrix(2, 1, "No Matched. " & GetProblemsIndicator())
-            oGridlist.set_TextAlignMatrix(2, 1, StockGridList.TextAlign.MERGE_LEFT)
-            oGridlist.set_ForeColorMatrix(2, 1, Color.Red)
+            oGridlist.TextMatrix(2, 1) = "No Matched. " & GetProblemsIndicator()
+            oGridlist.TextAlignMatrix(2, 1) = StockGridList.TextAlign.MERGE_LEFT
+            oGridlist.ForeColorMatrix(2, 1) = Color.Red
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
         End Try

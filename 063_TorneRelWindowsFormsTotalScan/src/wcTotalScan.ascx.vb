@@ -186,6 +186,22 @@ Partial Public Class wcTotalScan
         Finally
         End Try
     End Sub
+    ''' <summary>
+    ''' The 0092 reply holds the information texts as "name;text|name;text"; they are kept by name
+    ''' for the condition forms. A repeated name keeps its first text.
+    ''' </summary>
+    Private Sub bgInitialInfo_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+        Dim dict As New Dictionary(Of String, String)
+        Try
+            For Each strRow As String In Split(CStr(e.Argument), "|")
+                Dim arr() As String = Split(strRow, ";", 2)
+                If arr.Length = 2 AndAlso arr(0) <> "" AndAlso Not dict.ContainsKey(arr(0)) Then dict.Add(arr(0), arr(1))
+            Next
+            dictInformations = dict
+        Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString, ex)
+        End Try
+    End Sub
     Private Sub bgInitialInfo_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
         Try
             ' sender is the worker that raised the event, so this disposes that same worker.

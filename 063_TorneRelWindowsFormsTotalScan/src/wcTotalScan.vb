@@ -281,15 +281,6 @@ Partial Public Class wcTotalScan
     Dim oFlashColor As System.Drawing.Color
 
     'Variables
-    Dim strListOfIndustry As String
-    ''' <summary>
-    ''' All three names are String, because the trailing As clause applies to each name in the list.
-    ''' </summary>
-    Dim strSector, strIndustry, strSubSymbolType As String '2012/10/29 - Add variable strSubSymbolType to fix issuse when history symbols has changed to Delete Symbol
-    ''' <summary>
-    ''' strCondition is also a String, since it takes its type from the As clause that follows it.
-    ''' </summary>
-    Dim strFieldsIndex As String
     'SavePeriod
     Private oNormalColor As System.Drawing.Color
     'Get Date Time Server (Microsoft)

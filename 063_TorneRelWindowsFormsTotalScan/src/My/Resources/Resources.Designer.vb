@@ -139,9 +139,9 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
-        Friend ReadOnly Property get_info15x15() As System.Drawing.Bitmap
+        Friend ReadOnly Property info15x15() As System.Drawing.Bitmap
             Get
-                Dim obj As Object = ResourceManager.GetObject("get_info15x15", resourceCulture)
+                Dim obj As Object = ResourceManager.GetObject("info15x15", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
