@@ -2286,6 +2286,9 @@ Partial Public Class StockGridList
         alRight = Right
         TextAlignCenter = Center
         TextAlignRight = Right
+        ' 063 TotalScan
+        MERGE_CENTER = Center
+        MERGE_LEFT = Left
     End Enum
     Public Enum TypeSort
         ASC
@@ -2302,6 +2305,8 @@ Partial Public Class StockGridList
         Increase = ASC
         Decrease = DESC
         ' Name used by 037 BetaViewBySector
+        ' 063 TotalScan
+        [Default] = ASC
     End Enum
 
 
