@@ -101,6 +101,8 @@ Public Class Part056Tests
         Dim host As New Form
         Dim control As New StockChart
         host.Controls.Add(control)
+        ' The host form goes with the control, so no window is left for Mono's shutdown.
+        AddHandler control.Disposed, Sub(sender, e) host.Dispose()
         host.Show()
         control.CommandString = ".SMA;IND_SMAV|.W;SYS_WEEK|.CANDLE;SYS_CANDLE"
         control.Initial()
@@ -160,6 +162,8 @@ Public Class Part056Tests
         Dim host As New Form
         Dim control As New StockChart
         host.Controls.Add(control)
+        ' The host form goes with the control, so no window is left for Mono's shutdown.
+        AddHandler control.Disposed, Sub(sender, e) host.Dispose()
         host.Show()
         control.KeyAuth = "USER"
         control.Url = oServer.ServiceUrl
