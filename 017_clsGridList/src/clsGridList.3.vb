@@ -1,42 +1,3 @@
-Partial Public Class clsGridList
-
-    ''' <summary>
-    ''' Horizontal placement of a cell's or a header's text. The drawing code knows Left, Center and
-    ''' Right; the other names are the ones the hosting controls use for the same three places.
-    ''' </summary>
-    Public Enum TextAlign
-        Left = 0
-        Center = 1
-        Right = 2
-        ' Other names used by the hosting controls
-        AlignLeft = Left
-        Align_Middle_Left = Left
-        flexAlignLeftCenter = Left
-        taMiddleLeft = Left
-        taLeftTop = Left
-        LeftTop = Left
-        LeftBottom = Left
-        AlignCenter = Center
-        Align_Middle_Center = Center
-        flexAlignCenterCenter = Center
-        taMiddleCenter = Center
-        MiddleCenter = Center
-        CenterMiddle = Center
-        TextAlignCenter = Center
-        AlignRight = Right
-        Align_Middle_Right = Right
-        flexAlignRightCenter = Right
-        taMiddleRight = Right
-        RightCenter = Right
-        RightMiddle = Right
-        TextAlignRight = Right
-        ' 031 TradeLog
-        LeftCell = Left
-        CenterCell = Center
-        RightCell = Right
-    End Enum
-
-End Class
 ''' <summary>
 ''' Horizontal placement of a cell's or a header's text. The drawing code knows Left, Center and
 ''' Right; the other names are the ones the hosting controls use for the same three places.
@@ -69,6 +30,10 @@ Public Enum TextAlign
     RightCenter = Right
     RightMiddle = Right
     TextAlignRight = Right
+    ' 031 TradeLog
+    LeftCell = Left
+    CenterCell = Center
+    RightCell = Right
 End Enum
 
 Partial Public Class clsGridList

@@ -3,7 +3,7 @@ Imports System.Math
 Imports TorneRel.Libraries
 Imports TorneRel.Libraries.StockGridView
 Imports clsGridList.clsGridList
-Imports clsGridList.clsGridList.TextAlign
+Imports clsGridList.TextAlign
 Imports TorneRel.Windows.Forms.TradeLog.mdlTradeLogs
 
 Partial Public Class wcTradeLog
