@@ -6,7 +6,7 @@ Public Module DataStore
 
     Public ReadOnly Property Folder As String
         Get
-            Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+            Return Path.Combine(Path.GetDirectoryName(GetType(SmartServer).Assembly.Location), "data")
         End Get
     End Property
 
