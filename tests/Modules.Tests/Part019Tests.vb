@@ -63,6 +63,16 @@ Public Class Part019Tests
     End Sub
 
     <Fact>
+    Public Sub ListsTheTfexFuturesGainersAndTheSingleStockFuturesByValue()
+        ' tfex_trades.txt against tfex_series.txt: S50Z26 +0.17%, GOZ26 +0.17%, S50H27 +0.10%,
+        ' USDZ26 +0.09%; options and single stock futures are ranked apart.
+        Dim oControl As wcRanking = LoadGainers(wcRanking.enumRankingType.TfexGainer)
+        Assert.Equal({"S50Z26", "GOZ26", "S50H27", "USDZ26", ""}, Symbols(oControl, 5))
+        Dim oStock As wcRanking = LoadGainers(wcRanking.enumRankingType.TfexValue_SingleStk)
+        Assert.Equal({"PTTZ26", ""}, Symbols(oStock, 2))
+    End Sub
+
+    <Fact>
     Public Sub NextOnTheLatestDayAsksForNothing()
         Dim oControl As wcRanking = LoadGainers()
         Dim iCount As Integer
