@@ -555,6 +555,11 @@ Partial Public Class wcThreeBBO
                                     End If
                                 End If
                         End Select
+                    Case 12
+                        ' The underlying's cell that shows a hand over a linked security opens its link.
+                        If iCol = 1 AndAlso Not o3BBO Is Nothing AndAlso o3BBO.Symbol <> "" AndAlso oGridList.TextMatrix(12, 1).Trim.ToUpper <> "N/A" AndAlso o3BBO.UrlOfSecurity <> "" Then
+                            RaiseEvent ClickOpenLinkUrl(o3BBO.UrlOfSecurity)
+                        End If
                     Case 7
                         ' The toggle applies only where the header is underlined as clickable.
                         If iCol = 7 AndAlso bDisplayPOVol AndAlso BidOfferType = enumBidOfferType.BBOSet Then

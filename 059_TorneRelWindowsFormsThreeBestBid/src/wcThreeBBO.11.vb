@@ -31,12 +31,32 @@ Partial Public Class wcThreeBBO
     ''' </summary>
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
         If e.Button <> MouseButtons.Left OrElse o3BBO Is Nothing OrElse o3BBO.Symbol = "" OrElse Not oGridList.OnMouseDown(e.X, e.Y) Then Exit Sub
+        ' As in 058: a drag starts from the symbol cell; the underlying's linked cell (16,1) opens its link.
+        If FlagGetWs AndAlso oGridList.RowSel = 2 AndAlso oGridList.ColSel = 1 AndAlso oGridList.TextMatrix(2, 1) <> "" AndAlso oGridList.TextMatrix(2, 1) <> "Enter" Then
+            RaiseEvent Drag(oGridList.TextMatrix(2, 1), oGridList.ForeColorMatrix(2, 1))
+        ElseIf oGridList.RowSel = 16 AndAlso oGridList.ColSel = 1 AndAlso oGridList.TextMatrix(16, 1).Trim() <> "N/A" AndAlso o3BBO.UrlOfSecurity <> "" AndAlso bDisplayRowUnderlyingExchange Then
+            RaiseEvent ClickOpenLinkUrl(o3BBO.UrlOfSecurity)
+        End If
         If oGridList.RowSel >= 18 AndAlso oGridList.RowSel <= 27 Then
             If oGridList.ColSel = 2 Then
                 RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(oGridList.RowSel, 2), TradeType.BID.ToString().ToUpper())
             ElseIf oGridList.ColSel = 3 Then
                 RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(oGridList.RowSel, 3), TradeType.OFF.ToString().ToUpper())
             End If
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' As 058 does: a double-click on the last price (2,2) or the change (2,3) reports the cell; one on
+    ''' the ten bid/offer levels (rows 18-27, the hand cells) opens the bid/offer volume view.
+    ''' </summary>
+    Private Sub PictureBox1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDoubleClick
+        If Not FlagGetWs OrElse m_SymbolList = "" OrElse o3BBO Is Nothing OrElse Not oGridList.OnMouseDown(e.X, e.Y) Then Exit Sub
+        Dim iRow As Integer = oGridList.RowSel, iCol As Integer = oGridList.ColSel
+        If iRow = 2 AndAlso (iCol = 2 OrElse iCol = 3) Then
+            RaiseEvent DoubleClickColumn(m_SymbolList, iRow, iCol, o3BBO.Flag, CStr(o3BBO.CommID))
+        ElseIf e.Button = MouseButtons.Left AndAlso o3BBO.Symbol <> "" AndAlso iRow >= 18 AndAlso iRow <= 27 AndAlso iCol >= 1 AndAlso iCol <= 4 Then
+            RaiseEvent OpenBidOffPVol(m_SymbolList)
         End If
     End Sub
 

@@ -51,6 +51,31 @@ Public Class Part059Tests
         End Using
     End Sub
 
+    ''' <summary>A double-click on a cell of the painted grid, as the mouse gives it.</summary>
+    Private Shared Sub DoubleClick(ByVal pb As PictureBox, ByVal oGrid As StockGridList, ByVal intRow As Integer, ByVal intCol As Integer)
+        Dim e As New MouseEventArgs(MouseButtons.Left, 2, oGrid.GetCellLeft(intRow, intCol) + 2, oGrid.GetCellTop(intRow, intCol) + 2, 0)
+        GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pb, {e})
+    End Sub
+
+    <Fact>
+    Public Sub DoubleClicksOnTheLastPriceAndOnABidLevelReachTheHost()
+        Using wc As wcThreeBBO = Loaded("PTT")
+            Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
+            Dim pb As PictureBox = ControlDriver.FieldOf(wc, "PictureBox1")
+            wc.FindForm().ClientSize = New Size(420, 640)
+            wc.Dock = DockStyle.Fill
+            Application.DoEvents()
+            pb.Refresh()
+            Dim strCell As String = "", strVolume As String = ""
+            AddHandler wc.DoubleClickColumn, Sub(s, r, c, f, id) strCell = s & ";" & r & ";" & c
+            AddHandler wc.OpenBidOffPVol, Sub(s) strVolume = s
+            DoubleClick(pb, oGrid, 2, 2)
+            Assert.Equal(("PTT;2;2", ""), (strCell, strVolume))
+            DoubleClick(pb, oGrid, 20, 2)
+            Assert.Equal("PTT", strVolume)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub ASymbolOutsideTheListKeepsTheShownQuote()
         Using wc As wcThreeBBO = Loaded("PTT")
