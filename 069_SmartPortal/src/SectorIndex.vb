@@ -108,11 +108,11 @@ Public Class SectorIndex
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Public Overrides Property Controller() As TorneRel.Libraries.Serialization.ModuleController
+    Public Overrides Property Controller() As ModuleController
         Get
             Return MyBase.Controller
         End Get
-        Set(ByVal value As TorneRel.Libraries.Serialization.ModuleController)
+        Set(ByVal value As ModuleController)
             MyBase.Controller = value
             ' Assigning a controller loads the template immediately when authorised.
             If Authorize Then
