@@ -316,9 +316,10 @@ Public Class wcSectoralIndices
         End Try
     End Sub
 
-    Private Function FindIndex(ByVal strName As String, ByVal strMarket As String) As clsIndexRow
-        Return oRows.FirstOrDefault(Function(o) String.Equals(o.Name, strName.Trim, StringComparison.OrdinalIgnoreCase) AndAlso
-            (strMarket = "" OrElse String.Equals(o.Market, strMarket.Trim, StringComparison.OrdinalIgnoreCase)))
+    ''' <summary>The rows showing an index (an industry and its one sector may share a name); any market when strMarket is "".</summary>
+    Private Function FindIndex(ByVal strName As String, ByVal strMarket As String) As List(Of clsIndexRow)
+        Return oRows.Where(Function(o) String.Equals(o.Name, strName.Trim, StringComparison.OrdinalIgnoreCase) AndAlso
+            (strMarket = "" OrElse String.Equals(o.Market, strMarket.Trim, StringComparison.OrdinalIgnoreCase))).ToList()
     End Function
 
     ''' <summary>
@@ -329,20 +330,21 @@ Public Class wcSectoralIndices
         Try
             Dim oMsg As New Message
             oMsg.DataInMsg(text)
-            Dim o As clsIndexRow = Nothing
             Select Case oMsg.MsgType
                 Case "IU"
-                    o = FindIndex("SET", "SET")
-                    If o Is Nothing Then Exit Sub
-                    SetFigures(o, oMsg.GetValue(Message.SET_IU.Index), oMsg.GetValue(Message.SET_IU.TotSharesTraded), oMsg.GetValue(Message.SET_IU.VTotValTraded))
+                    For Each o As clsIndexRow In FindIndex("SET", "SET")
+                        SetFigures(o, oMsg.GetValue(Message.SET_IU.Index), oMsg.GetValue(Message.SET_IU.TotSharesTraded), oMsg.GetValue(Message.SET_IU.VTotValTraded))
+                    Next
                     For Each strLevel As String() In {New String() {"SET50", oMsg.GetValue(Message.SET_IU.IdxSET50)}, New String() {"SET100", oMsg.GetValue(Message.SET_IU.IdxSET100)}}
-                        Dim oLevel As clsIndexRow = FindIndex(strLevel(0), "")
-                        If oLevel IsNot Nothing AndAlso Val(strLevel(1)) <> 0 Then SetFigures(oLevel, strLevel(1), "", "")
+                        If Val(strLevel(1)) = 0 Then Continue For
+                        For Each o As clsIndexRow In FindIndex(strLevel(0), "")
+                            SetFigures(o, strLevel(1), "", "")
+                        Next
                     Next
                 Case "IS"
-                    o = FindIndex(oMsg.GetValue(Message.SET_IS.SectorNo), oMsg.GetValue(Message.SET_IS.MarketID))
-                    If o Is Nothing Then Exit Sub
-                    SetFigures(o, oMsg.GetValue(Message.SET_IS.Index), oMsg.GetValue(Message.SET_IS.TotSharesTraded), oMsg.GetValue(Message.SET_IS.VTotValTraded))
+                    For Each o As clsIndexRow In FindIndex(oMsg.GetValue(Message.SET_IS.SectorNo), oMsg.GetValue(Message.SET_IS.MarketID))
+                        SetFigures(o, oMsg.GetValue(Message.SET_IS.Index), oMsg.GetValue(Message.SET_IS.TotSharesTraded), oMsg.GetValue(Message.SET_IS.VTotValTraded))
+                    Next
             End Select
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub DataIn", ex.Message)

@@ -19,7 +19,8 @@ Public Class Cmd0163
     ''' "prev;index;volume;value;time" of an indexes.txt row today: the level is the previous close
     ''' moved as the members' summed price (last, or previous close before a trade) against their
     ''' summed previous closes; volume and value are summed over the members' trades of trades.txt,
-    ''' the time is the last of those trades.
+    ''' the time is the last of those trades. An index that indices.txt holds takes its previous
+    ''' close, level and time from there, as Cmd 0161 does.
     ''' </summary>
     Public Shared Function Day(ByVal arrIndex As String(), ByVal lstQuotes As List(Of Market.Quote)) As String
         Dim setMembers As New HashSet(Of String)(DailyHistory.Members(arrIndex))
@@ -27,6 +28,9 @@ Public Class Cmd0163
         Dim dblPrev As Double = Num(arrIndex(5)), dblSumPrev As Double = lstMembers.Sum(Function(q) q.Prev)
         Dim dblIndex As Double = If(dblSumPrev = 0, dblPrev, dblPrev * lstMembers.Sum(Function(q) q.Price) / dblSumPrev)
         Dim strTime As String = DataStore.Rows("trades.txt").Where(Function(t) setMembers.Contains(t(1))).Select(Function(t) t(0)).DefaultIfEmpty("").Max()
+        ' Symbol;Prev;Open;High;Low;Last;Time
+        Dim arrLevel As String() = DataStore.Rows("indices.txt").Find(Function(a) a(0) = Quotes.Key(arrIndex(0)))
+        If arrLevel IsNot Nothing Then dblPrev = Num(arrLevel(1)) : dblIndex = Num(arrLevel(5)) : strTime = arrLevel(6)
         Return String.Join(";", {Fmt(dblPrev), Fmt(dblIndex), Fmt(lstMembers.Sum(Function(q) q.Volume), "0"), Fmt(lstMembers.Sum(Function(q) q.Value), "0"), strTime})
     End Function
 
