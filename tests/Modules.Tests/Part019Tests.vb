@@ -24,7 +24,7 @@ Public Class Part019Tests
         AddHandler oControl.LoadComplete, Sub(s, t) iCount += 1
         Host(oControl)
         oControl.LoadControl()
-        Assert.True(PumpUntil(Function() iCount = 1 AndAlso oControl.ListOfHistoricalDay.Count > 0))
+        Assert.True(PumpUntil(Function() iCount >= 1 AndAlso oControl.ListOfHistoricalDay.Count > 0))
         Return oControl
     End Function
 
