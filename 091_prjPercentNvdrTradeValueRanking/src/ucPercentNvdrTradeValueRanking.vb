@@ -228,13 +228,15 @@ Public Class ucPercentNvdrTradeValueRanking
         Next
     End Sub
 
-    ''' <summary>Live trades (LE) of a ranked symbol move its last price and change.</summary>
+    ''' <summary>Live trades (LE) of a ranked symbol move its last price and its change from the previous close.</summary>
     Public Sub DataIn(ByVal strText As String)
         Try
             oMsg.DataInMsg(strText)
             If oMsg.MsgType <> "LE" Then Exit Sub
             Dim strSymbol As String = oMsg.GetValue(Message.SET_LE.Share)
             If Not dictPrev.ContainsKey(strSymbol) Then Exit Sub
+            ' Today's change counts from today's previous close (the ranked day's close).
+            If Val(oMsg.GetValue(Message.SET_LE.Prev)) > 0 Then dictPrev(strSymbol) = Val(oMsg.GetValue(Message.SET_LE.Prev))
             For Each oRow As DataGridViewRow In gridRanking.Rows
                 If CStr(oRow.Cells(1).Value) = strSymbol Then ShowPrice(oRow, Val(oMsg.GetValue(Message.SET_LE.ExcPrice)))
             Next
