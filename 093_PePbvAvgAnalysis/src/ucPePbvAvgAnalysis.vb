@@ -1,5 +1,3 @@
-Imports TorneRel.Libraries.WebService.wsRef
-
 ''' <summary>
 ''' Average P/E or P/BV bands of one symbol over three periods that the user picks (90, 120 and 180
 ''' days unless changed; the choices are the periods the user's permission gives): for each
