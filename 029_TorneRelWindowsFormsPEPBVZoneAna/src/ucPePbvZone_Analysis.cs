@@ -23,7 +23,7 @@ namespace TorneRel.Windows.Forms.PE_PBVZoneAnalysis
         public delegate void ErrorHandler(string SubName, string ErrorMsg);
         public delegate void ItemChangeHandler(string Symbol, string Type, string Peroid, string Trailing_EPS, string ContinueGrowth, string GroupSpread);
 
-        public new event Action Activated;
+        public event Action Activated;
         public event Action Disableloading;
         public event Action EnableLoading;
         public event SymbolHandler DoubleclickOpenGraph;
