@@ -80,6 +80,19 @@ Public Class Part063Tests
     End Sub
 
     <Fact>
+    Public Sub TechnicalConditionsOverWeeksShowAndHoldOnTheWeeklyFields()
+        Dim oControl As wcTotalScan = Scan("True;SMA(5) > SMA(25);;0;0;0;0;;|True;RSI(14) Between 20 to 80;;0;0;0;4;;:Week:Week", enumSymbolType.ALL_MARKET, Nothing)
+        Dim oGrid As StockGridList = oControl.oGridlist
+        Assert.Equal({"Symbol", "Last", "SMA(5) : Week", "SMA(25) : Week", "RSI(14) : Week"}, Row(oGrid, 1))
+        Assert.True(oGrid.Rows >= 2)
+        For r As Integer = 2 To oGrid.Rows
+            Dim arr As String() = Row(oGrid, r)
+            Assert.True(CDbl(arr(2)) > CDbl(arr(3)) AndAlso CDbl(arr(4)) >= 20 AndAlso CDbl(arr(4)) <= 80, String.Join(" ", arr))
+        Next
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub TheFieldTextsOfTheConditionDialogComeFromTheServer()
         Dim oControl As wcTotalScan = Scan("True;Price > 100;;2;2;2;4;;", enumSymbolType.SET50, Nothing)
         oControl.GetSmartWsInformation()
