@@ -73,6 +73,38 @@ Public Class Part076Tests
     End Sub
 
     <Fact>
+    Public Sub TheMarketsPermissionsLimitTheDaysBackAndTheGroupingOfPrices()
+        Dim oControl As New wcVolumeAtPrice With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .CurDate = Day(Date.Today)}
+        oControl.SymbolListSet = New List(Of String) From {"PTT"}
+        oControl.ActiveSET.HistoricalDay = 2
+        oControl.ActiveSET.GroupPricePermission = enumPermission.eHide
+        Host(oControl)
+        oControl.SymbolList = "PTT"
+        oControl.Interval = 5
+        oControl.TypeMode = "0"
+        oControl.LoadControl()
+        Assert.True(PumpUntil(Function() Rows(oControl).Count > 0))
+        ' Today's trades and the days of history.txt from two weekdays back.
+        Dim dtmOldest As Date = Date.Today
+        Dim intDays As Integer = 2
+        While intDays > 0
+            dtmOldest = dtmOldest.AddDays(-1)
+            If dtmOldest.DayOfWeek <> DayOfWeek.Saturday AndAlso dtmOldest.DayOfWeek <> DayOfWeek.Sunday Then intDays -= 1
+        End While
+        Dim dblExpected As Double = SmartWS.DataStore.Rows("trades.txt").Where(Function(r) r(1) = "PTT").Sum(Function(r) CDbl(r(3))) +
+            SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT" AndAlso Date.ParseExact(r(0), "yyyy-MM-dd", CultureInfo.InvariantCulture) >= dtmOldest AndAlso
+                                                            Date.ParseExact(r(0), "yyyy-MM-dd", CultureInfo.InvariantCulture) < Date.Today).Sum(Function(r) CDbl(r(6)))
+        Assert.Equal(dblExpected, Rows(oControl).Sum(Function(s) CDbl(s.Split(" "c)(1))))
+        Dim lstShown As List(Of String) = Rows(oControl)
+        oControl.PanelToolbar.Visible = True
+        Assert.False(oControl.tsComboxGroupPrice.Available)
+        oControl.tsTextBoxPeriod.Text = "5"
+        oControl.tsComboxGroupPrice.SelectedIndex = 1
+        Assert.Equal(lstShown, Rows(oControl))
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub AStartDateAfterTheEndDateAsksNothingAndKeepsTheView()
         Dim oControl As wcVolumeAtPrice = NewControl("0", Day(Date.Today), Day(Date.Today))
         Assert.True(PumpUntil(Function() Rows(oControl).Count > 0))
