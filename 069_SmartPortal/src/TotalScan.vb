@@ -181,7 +181,7 @@ Partial Public Class TotalScan
                     Case "ETF"
                         Me.wcTotalScan1.SymbolType = enumSymbolType.ETF
                     Case "L&I ETF"
-                        Me.wcTotalScan1.SymbolType = enumSymbolType.LIETF
+                        Me.wcTotalScan1.SymbolType = enumSymbolType.L_I_ETF
                 End Select
             End If
             ' InitialValue is cleared so it applies only once. Later LoadTemplate calls use the
@@ -664,9 +664,9 @@ Partial Public Class TotalScan
         ' This does nothing when the result is only semicolons or contains "no matched" in any
         ' case.
         If Not strRet.Replace(";", "") = "" AndAlso InStr(strRet.ToLower, "no matched", CompareMethod.Text) <= 0 Then
-            ' Only TFEXFuture opens the TFEX ranking. Every other symbol type opens the SET
+            ' Only TFEX opens the TFEX ranking. Every other symbol type opens the SET
             ' ranking.
-            If oSymbolType = enumSymbolType.TFEXFuture Then
+            If oSymbolType = enumSymbolType.TFEX Then
                 CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SmartRankingTFEX, 5, 5, 80, 50, False, strRet, False)
             Else
                 CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SmartRankingSET, 5, 5, 80, 50, False, strRet, False)
