@@ -833,7 +833,7 @@ Public Class ModuleController
                 Case FeatureType.AccumulateNVDRRanking
                     ElementWin = New AccNvdrRanking
                 Case FeatureType.NVDRCostAverage
-                    ElementWin = New Rule.NVDRCostAverageAnalysis
+                    ElementWin = New NVDRCostAverageAnalysis
                 Case FeatureType.FundamentalStatus
                     ElementWin = New FundamentalStatus
                 Case FeatureType.FundamentalRanking

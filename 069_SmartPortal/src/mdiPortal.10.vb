@@ -368,7 +368,7 @@ Partial Public Class mdiPortal
     ''' </summary>
     Function CheckNameTemplate(ByVal NameString As String) As String
         Dim FlagCheck As Boolean = True
-        Dim ofrm As New frmSaveTemplateF
+        Dim ofrm As New frmSaveTemplate
         Dim strComboBox As String = ""
         Dim strResult As String = ""
         Try

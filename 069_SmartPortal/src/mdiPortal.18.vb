@@ -279,6 +279,7 @@ Partial Public Class mdiPortal
             ' BCS reader even when a banner is set.
             If Decode(GetValuePermission(FeatureType.News, "TEXT_SHOW_NEWS_BANNER")) <> "N" AndAlso Decode(GetValuePermission(FeatureType.News, "TEXT_SHOW_NEWS_BANNER")) <> "" AndAlso strTypeBCS = "" Then
                 'Target Link
+                If frmReadNews Is Nothing OrElse frmReadNews.IsDisposed Then frmReadNews = New frmReadNewsDetailF
                 frmReadNews.LinkNewsBanner = Decode(GetValuePermission(FeatureType.News, "TEXT_SHOW_NEWS_BANNER"))
                 frmReadNews.Show()
                 frmReadNews.LoadNewsID(NewsID, bCanReadNews, strTempSymbol, strTempNewsefinColumnId, strTempNewsefinColumnTypeId, strTempNewsefinColumnFile)
@@ -297,6 +298,7 @@ Partial Public Class mdiPortal
             Else
                 ' Id and read flag are set before Show, whereas the other reader receives them
                 ' only through LoadNewsID after Show.
+                If frmReadNewsBCS Is Nothing OrElse frmReadNewsBCS.IsDisposed Then frmReadNewsBCS = New frmReadNewsDetailBCS
                 frmReadNewsBCS._strNewsId = NewsID
                 frmReadNewsBCS._bCanRead = bCanReadNews
                 frmReadNewsBCS.Show()

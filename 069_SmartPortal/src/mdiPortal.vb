@@ -593,7 +593,7 @@ Partial Public Class mdiPortal
     ''' using it again throws ObjectDisposedException, so check IsDisposed and create a new
     ''' instance.
     ''' </summary>
-    Public frmDetail As frmDetailNews
+    Public frmDetail As frmDetailNewsOLD
     Public frmReadNews As frmReadNewsDetailF
     Public frmReadNewsBCS As frmReadNewsDetailBCS
     Public frmSelectTemplateFolder As frmSelectTemplateFolder
