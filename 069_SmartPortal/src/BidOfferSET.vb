@@ -857,7 +857,7 @@ Public Class BidOfferSET
     Private Sub wcBidOfferSET1_SendBidOff(ByVal Symbol As String, ByVal Value As String, ByVal Type As String) Handles wcBidOfferSET1.SendBidOff
         Try
             If Symbol <> "" Then
-                mdiPortal.SetValueToZallaVan(Symbol, Value, Type)
+                mdiPortal.SetValueToKETrade(Symbol, Value, Type)
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

@@ -514,7 +514,7 @@ Public Class BidOfferVol
         Try
             ' A price click with no symbol is not forwarded to the order entry screen.
             If Symbol <> "" Then
-                mdiPortal.SetValueToZallaVan(Symbol, Value, Type)
+                mdiPortal.SetValueToKETrade(Symbol, Value, Type)
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

@@ -647,7 +647,7 @@ Public Class ModuleController
                     ElementWin = frmTradeLineOrderLogProSET
                 Case FeatureType.tordanoTradeBuySellWidget
                     Authorize = True
-                    Dim frmTradeLineOrderLogProSET As New tordanoTradeBuySellWidgetF
+                    Dim frmTradeLineOrderLogProSET As New efinTradeBuySellWidgetF
                     ElementWin = frmTradeLineOrderLogProSET
                 Case FeatureType.PriceFundNormal
                     ElementWin = New wcFundPriceNormal

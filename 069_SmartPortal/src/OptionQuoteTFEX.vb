@@ -506,7 +506,7 @@ Public Class OptionQuoteTFEX
             ' An empty symbol is ignored. Otherwise the price and its type are handed to the order
             ' entry screen unchanged.
             If Symbol <> "" Then
-                mdiPortal.SetValueToZallaVan(Symbol, Value, Type)
+                mdiPortal.SetValueToKETrade(Symbol, Value, Type)
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

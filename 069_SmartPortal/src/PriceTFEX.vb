@@ -1144,7 +1144,7 @@ Public Class PriceTFEX
         Try
             ' Empty symbols are not passed to order entry.
             If Symbol <> "" Then
-                mdiPortal.SetValueToZallaVan(Symbol, Value, Type)
+                mdiPortal.SetValueToKETrade(Symbol, Value, Type)
             End If
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

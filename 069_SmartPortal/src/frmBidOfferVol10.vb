@@ -432,7 +432,7 @@ Public Class frmBidOfferVol10
         Try
             ' An empty symbol is never sent to order entry.
             If Symbol <> "" Then
-                mdiPortal.SetValueToZallaVan(Symbol, Value, Type)
+                mdiPortal.SetValueToKETrade(Symbol, Value, Type)
             End If
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

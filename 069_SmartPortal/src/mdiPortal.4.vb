@@ -328,7 +328,7 @@ Partial Public Class mdiPortal
         End Try
 
     End Sub
-    Private Sub frmSetDetailProxy_RemoveProfileProxy(NameProfile As clsConnectionSetting)
+    Private Sub frmSetDetailProxy_RemoveProfileProxy(NameProfile As clsConnectionSetting) Handles frmSetDetailProxy.RemoveProfileProxy
         Try
             frmSetDetailProxy.ComboBox1.Items.Remove(NameProfile)
             My.Computer.FileSystem.DeleteFile(MainConfig.LocalRootPath & "\CacheProxy\" & NameProfile.Name & ".txt", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
@@ -339,7 +339,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub frmSetDetailProxy_SaveProfileProxy(NameProfile As String)
+    Private Sub frmSetDetailProxy_SaveProfileProxy(NameProfile As String) Handles frmSetDetailProxy.SaveProfileProxy
         Dim newConnectionSetting As New clsConnectionSetting
         Dim isExists As Boolean
         Try

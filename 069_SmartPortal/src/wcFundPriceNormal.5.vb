@@ -393,7 +393,7 @@ Partial Public Class wcFundPriceNormal
         Try
             ' Empty symbols are not sent to the order ticket.
             If Not Symbol = "" Then
-                mdiPortal.SetValueToZallaVan(Symbol, Value, Type)
+                mdiPortal.SetValueToKETrade(Symbol, Value, Type)
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString + _
