@@ -480,6 +480,7 @@ Public Enum FeatureType
     EfinanceThaiTV = SeldaraThaiTV
     ObviNexTV = SeldaraThaiTV
     LINK = SmartBrowser
+    BrokerByFund = PriceFundNormal
 End Enum
 
 ''' <summary>

@@ -4,7 +4,7 @@ Partial Public Class OffensiveStrength
     Friend WithEvents pnlControls As System.Windows.Forms.Panel
     Friend WithEvents lblWebSiteUrl As System.Windows.Forms.Label
     Friend WithEvents pnlForFocusFixBug As System.Windows.Forms.Panel
-    Friend WithEvents wcWebBrowserWebView2 As ucWebBrowserWebView2 = Nothing
+    Friend WithEvents wcWebBrowserWebView2 As efinTools.Utillities.WebBrowser.ucWebBrowserWebView2 = Nothing
     Friend WithEvents btnRefresh As System.Windows.Forms.Button
     Friend WithEvents pnlWidthHeight As System.Windows.Forms.Panel
     Friend WithEvents lblDisplayHeight As System.Windows.Forms.Label

@@ -62,7 +62,7 @@ Public Class WebBrowserWebView2
         MyBase.Active()
     End Sub
 
-    Private Sub webview2_ItemChanged(Url As String, Title As String) Handles webview2.ItemChanged
+    Private Sub webview2_ItemChanged(Url As String, Title As String, uc As UserControl) Handles webview2.ItemChanged
         Try
             If Not Controller Is Nothing Then
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_URL, webview2.cmbUrl.Text)
@@ -138,7 +138,7 @@ Public Class WebBrowserWebView2
         End Try
     End Sub
 
-    Private Sub webview2_NavigationCompleted(sender As Object, e As Microsoft.Web.WebView2.Core.CoreWebView2NavigationCompletedEventArgs) Handles webview2.NavigationCompleted
+    Private Sub webview2_NavigationCompleted(sender As Object, e As Microsoft.Web.WebView2.Core.CoreWebView2NavigationCompletedEventArgs, content As String) Handles webview2.NavigationCompleted
         Try
             Dim bSuccess As Boolean = e.IsSuccess
         Catch ex As Exception

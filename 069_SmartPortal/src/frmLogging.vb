@@ -3,14 +3,17 @@
 ''' AddErrorToLog records is added to its list, newest last.
 ''' </summary>
 Public Class frmLogging
-    Inherits Form
+    Inherits MasterForm
 
     Private lstLog As New ListBox With {.Dock = DockStyle.Fill, .IntegralHeight = False, .HorizontalScrollbar = True}
 
     Public Sub New()
         Text = "Error List"
         Size = New Size(600, 300)
-        Controls.Add(lstLog)
+        pnlClient = New System.Windows.Forms.Panel
+        Controls.Add(pnlClient)
+        pnlClient.Controls.Add(lstLog)
+        ResizepnlClient()
     End Sub
 
     Public Sub AddLog(ByVal str As String)

@@ -18,6 +18,11 @@ Public Class frmManageFavorite
     End Sub
 
     Private Sub frmManageFavorite_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+        InitializeSymbolBgWorker()
+    End Sub
+
+    ''' <summary>Reloads the saved favourites (also after the settings change).</summary>
+    Public Sub InitializeSymbolBgWorker()
         lstFavorite.Items.Clear()
         For Each oMyFavorite As MyFavorite In GetAllFavorite()
             lstFavorite.Items.Add(oMyFavorite.Name)

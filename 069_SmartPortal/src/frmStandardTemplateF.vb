@@ -459,7 +459,7 @@ Public Class frmStandardTemplateF
   Private Sub webview2_TitleDocChanged(Str As String) Handles webBrowserTemplate.TitleDocChanged
   End Sub
 
-  Private Sub webview2_NavigationCompleted(sender As Object, e As CoreWebView2NavigationCompletedEventArgs) Handles webBrowserTemplate.NavigationCompleted
+  Private Sub webview2_NavigationCompleted(sender As Object, e As CoreWebView2NavigationCompletedEventArgs, content As String) Handles webBrowserTemplate.NavigationCompleted
     Try
       If e.IsSuccess = True Then
       End If

@@ -414,7 +414,7 @@ CONTINUE_SAVE:
     ''' Can be called from any thread. Invoke shows the box on the UI thread and blocks the caller
     ''' until it is closed.
     ''' </summary>
-    Public Sub DisplayMsgBox(ByVal strMsg As String, ByVal oButton As MsgBoxStyle, ByVal oIcon As MsgBoxResult, ByVal strCaption As String)
+    Public Sub DisplayMsgBox(ByVal strMsg As String, ByVal oButton As MsgBoxStyle, Optional ByVal oIcon As MsgBoxResult = 0, Optional ByVal strCaption As String = "")
         Try
             If InvokeRequired Then
                 Invoke(New DisplayMsgBoxHandler(AddressOf DisplayMsgBoxProcess), strMsg, oButton, oIcon, strCaption)

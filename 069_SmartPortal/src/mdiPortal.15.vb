@@ -361,7 +361,7 @@ Partial Public Class mdiPortal
                                                 ' so a "#" inside the title arrives as a Bell
                                                 ' character and is turned back here. Splitting on
                                                 ' "#" must happen before this step.
-                                                objSymbol.Title = Replace(arrDataSETTemp(1), ControlChars.Bell, "#")
+                                                objSymbol.Title = Replace(arrDataSETTemp(1), Chr(7), "#")
 
                                                 objSymbol.Ceiling = CDbl(arrDataSETTemp(4))
                                                 objSymbol.Floor = CDbl(arrDataSETTemp(5))

@@ -1,6 +1,6 @@
 Imports System.ComponentModel
 Imports System.Threading
-Imports Interop.STOCKCHARTXLib
+Imports STOCKCHARTXLib
 Imports TorneRel.Libraries.WebService
 Imports TorneRel.Windows.Forms.StockChart
 

@@ -4,6 +4,8 @@
 
 Partial Public Class mdiPortal
 
+    Friend WithEvents SeldaraThaiTVToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+
 #Region "Hot keys"
 
     ''' <summary>Registers the program's hot keys (templates, Space, Esc) on the main window.</summary>

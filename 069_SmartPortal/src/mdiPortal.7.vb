@@ -362,7 +362,7 @@ Partial Public Class mdiPortal
                             frmAlert.wcAlertSetting._SaveConditionList = New ConditionCollection
                         End If
                         If frmAlert.wcAlertSetting._SaveConditionList.SaveConditions Is Nothing Then
-                            frmAlert.wcAlertSetting._SaveConditionList.SaveConditions = New List(Of Condition)
+                            frmAlert.wcAlertSetting._SaveConditionList.SaveConditions = New List(Of TorneRel.Windows.Forms.AlertSettings.Condition)
                         End If
                     End If
                 End If

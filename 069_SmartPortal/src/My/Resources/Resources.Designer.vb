@@ -858,6 +858,13 @@ Namespace My.Resources
         '''<summary>
         '''   Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
+        Friend ReadOnly Property efin_smartportal_bg() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("efin_smartportal_bg", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
         Friend ReadOnly Property graphhs() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("graphhs", resourceCulture)

@@ -179,6 +179,12 @@ Namespace My.Resources
             End Get
         End Property
 
+        Friend Shared ReadOnly Property TEXT_WND_MELBEVIO_INFO() As String
+            Get
+                Return ResourceManager.GetString("TEXT_WND_MELBEVIO_INFO", resourceCulture)
+            End Get
+        End Property
+        
         Friend Shared ReadOnly Property TEXT_WND_EFIN_BAR_TRADE() As String
             Get
                 Return ResourceManager.GetString("TEXT_WND_EFIN_BAR_TRADE", resourceCulture)
