@@ -31,4 +31,14 @@ Public Enum LineStudy
     WaveAB = 17
     Vertical = 18
     AnnoTationText = 19
+    ' Other names that 069 (StockChart, Template, mdiPortal) uses: no tool (the -1 of
+    ' CancelLineStudy), the speed lines, and the buy/sell horizontal trade lines.
+    lnNone = -1
+    NoLine = -1
+    SpeedLines = SpeedLine
+    TradeLine = BuyLine
+    line_Order = BuyLine
+    lnTradeLineBuyOrder = BuyLine
+    Support = SellLine
+    lnTradeLineSellOrder = SellLine
 End Enum
