@@ -49,4 +49,27 @@ Public Class frmTradeLineOrderTransectionF
     Public Sub SaveUserAcceptTermsAndConditions(ByVal ws As TorneRel.Libraries.WebService.wsRef.Service)
         ucTradeLineOrder1.SaveUserAcceptTermsAndConditions(ws)
     End Sub
+    Public Sub SendTradeLineOrders(ByVal oitem As TradeLineOrderItem)
+        ucTradeLineOrder1.SendTradeLineOrders(oitem)
+    End Sub
+
+    Public Sub CancelTradeLineOrders(ByVal oitem As TradeLineOrderItem)
+        ucTradeLineOrder1.CancelTradeLineOrders(oitem)
+    End Sub
+
+    Public Sub DeleteTradeLineOrders(ByVal oitem As TradeLineOrderItem, ByVal bSendEvent As Boolean)
+        ucTradeLineOrder1.DeleteTradeLineOrders(oitem, bSendEvent)
+    End Sub
+
+    Public Sub RemoveExpiredTradeLineOrder(ByVal oitem As TradeLineOrderItem)
+        ucTradeLineOrder1.RemoveExpiredTradeLineOrder(oitem)
+    End Sub
+
+    Public Sub SaveExpiredTradeLineOrder(ByVal oitem As TradeLineOrderItem, ByVal ws As TorneRel.Libraries.WebService.wsRef.Service)
+        ucTradeLineOrder1.SaveExpiredTradeLineOrder(oitem, ws)
+    End Sub
+
+    Public Sub CopyTradeLineOrderItem(ByVal oSourceItem As TradeLineOrderItem, ByRef oDestinationItem As Object)
+        ucTradeLineOrder1.CopyTradeLineOrderItem(oSourceItem, oDestinationItem)
+    End Sub
 End Class
