@@ -6,6 +6,10 @@ Imports TorneRel.Libraries.WebServiceAPI
 ''' </summary>
 Public Class TradeReportSummary
     Inherits frmMainModule
+    ''' <summary>Interval (ms) of the queue that hands real-time lines to the control, as UseQueue takes it.</summary>
+    Public Enum PrserviceType
+        GetRealtime = 1
+    End Enum
 
     Public Enum ParameterString
         TEXT_PERIODS
