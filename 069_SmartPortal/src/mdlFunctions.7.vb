@@ -169,4 +169,18 @@ Partial Module mdlFunctions
         oController.Form.FormLink = oController.Link1
     End Sub
 
+    ''' <summary>
+    ''' Any other window or quick-bar button used: the standard-template store, when shown, goes
+    ''' away ("Template" is the store's own button).
+    ''' </summary>
+    Public Sub CheckVisibleStandardTemplate(ByVal strCaption As String, ByRef hWnd As IntPtr)
+        If frmStandardTemplate Is Nothing OrElse strCaption = "Template" Then Exit Sub
+        If frmStandardTemplate.Visible Then frmStandardTemplate.HideForm()
+    End Sub
+
+    ''' <summary>A profile or favourite file (path under the user's server folder) is deleted on the server too (Cmd 0035).</summary>
+    Public Sub DeleteTemplateFormServer(ByVal strServerPath As String)
+        frmMainAppRef.DeleteTemplateServer(strServerPath)
+    End Sub
+
 End Module
