@@ -45,7 +45,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub Ipports_Connected()
+    Private Sub Ipports_Connected() Handles IpportsMain.Connected
         UpdateRealtimeColor(ColorTranslator.FromHtml(My.Resources.resConnection.COLOR_CONNECTED))
         ' Every connect clears all seven first-data flags, so after a reconnect the next packet of
         ' each kind is treated as the first one again.
@@ -66,7 +66,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub Ipports_DataIn(e As nsoftware.IPWorksSSL.IpportsDataInEventArgs)
+    Private Sub Ipports_DataIn(e As nsoftware.IPWorksSSL.IpportsDataInEventArgs) Handles IpportsMain.DataIn
         Try
             ' Exceptions are logged here so they never reach the socket component's event handler.
             IpportSend(e.Text, e.TextB)
@@ -76,7 +76,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub Ipports_DisConnected()
+    Private Sub Ipports_DisConnected() Handles IpportsMain.DisConnected
         UpdateRealtimeColor(Color.Red)
     End Sub
 
