@@ -647,7 +647,7 @@ Public Class ModuleController
                     ElementWin = frmTradeLineOrderLogProSET
                 Case FeatureType.tordanoTradeBuySellWidget
                     Authorize = True
-                    Dim frmTradeLineOrderLogProSET As New tordanoTradeBuySellWidgetF
+                    Dim frmTradeLineOrderLogProSET As New efinTradeBuySellWidgetF
                     ElementWin = frmTradeLineOrderLogProSET
                 Case FeatureType.PriceFundNormal
                     ElementWin = New wcFundPriceNormal
@@ -833,7 +833,7 @@ Public Class ModuleController
                 Case FeatureType.AccumulateNVDRRanking
                     ElementWin = New AccNvdrRanking
                 Case FeatureType.NVDRCostAverage
-                    ElementWin = New Rule.NVDRCostAverageAnalysis
+                    ElementWin = New NVDRCostAverageAnalysis
                 Case FeatureType.FundamentalStatus
                     ElementWin = New FundamentalStatus
                 Case FeatureType.FundamentalRanking
