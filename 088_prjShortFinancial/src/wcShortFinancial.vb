@@ -329,8 +329,7 @@ Public Class wcShortFinancial
         lstPeriods.Clear()
         For Each arrYear As String() In lstYears
             Dim strYear As String = YearText(CInt(arrYear(0)))
-            Dim dblRevenue, dblProfit As Double
-            Dim bAny As Boolean
+            Dim dblRevenue As Double = 0, dblProfit As Double = 0, bAny As Boolean = False
             For q As Integer = 1 To 4
                 Dim dblR As Double = Figure(arrYear(q + 1), 1), dblP As Double = Figure(arrYear(q + 1), 0)
                 If Double.IsNaN(dblR) OrElse Double.IsNaN(dblP) Then Continue For
