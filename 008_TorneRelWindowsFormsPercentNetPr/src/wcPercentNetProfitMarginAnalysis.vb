@@ -268,6 +268,16 @@ Public Class wcPercentNetProfitMarginAnalysis
         If m_SymbolList <> "" Then GetWebService()
     End Sub
 
+    ''' <summary>Space: the symbol box takes the keys.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc: text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBox_AutoComplete.Text = m_SymbolList
+    End Sub
+
     Private Function YearText(ByVal intYear As Integer) As String
         Return CStr(If(bIsBuddhistDate, intYear + 543, intYear))
     End Function

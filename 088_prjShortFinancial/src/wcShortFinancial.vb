@@ -254,6 +254,11 @@ Public Class wcShortFinancial
         If m_SymbolList <> "" Then GetWebService()
     End Sub
 
+    ''' <summary>Space: the symbol box takes the keys.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
     Private Function YearText(ByVal intYear As Integer) As String
         Return CStr(If(IsBuddhistDate, intYear + 543, intYear))
     End Function

@@ -284,6 +284,16 @@ Public Class wcReturnAnalysis
         tmRefresh.Enabled = Mode = enumMode.Refresh
     End Sub
 
+    ''' <summary>Space: the name box (or the group box) takes the keys.</summary>
+    Public Sub OnSpaceBar()
+        If ComboBox_AutoComplete.Enabled Then ComboBox_AutoComplete.Focus() Else cboGroup.Focus()
+    End Sub
+
+    ''' <summary>Esc: a name chosen in the list but not asked for goes back to the name shown.</summary>
+    Public Sub OnEsc()
+        If ComboBox_AutoComplete.Enabled Then ComboBox_AutoComplete.SelectedItem = Symbol
+    End Sub
+
     ''' <summary>The group's key: the sector or industry name, else the group's name.</summary>
     Private Function GroupKey() As String
         Return If(SymbolGroup = enumSymbolGroupType.Sector OrElse SymbolGroup = enumSymbolGroupType.Industry, Symbol, GroupName(SymbolGroup))
