@@ -27,7 +27,7 @@ Public Class Part008Tests
     End Function
 
     Private Shared Function Grid(ByVal oControl As wcPercentNetProfitMarginAnalysis) As DataGridView
-        Return CType(FieldOf(oControl, "gridData"), DataGridView)
+        Return oControl.Controls.OfType(Of DataGridView)().First()
     End Function
 
     ''' <summary>PTT's quarters of a year in quarters.txt: quarter to {net profit, revenue}.</summary>
@@ -82,7 +82,7 @@ Public Class Part008Tests
         oControl.ToYear = CStr(Date.Today.Year - 2)
         oControl.LoadControl()
         Assert.False(bAsked)
-        Assert.Equal("Invalid Selection Year", CType(FieldOf(oControl, "lblNote"), Label).Text)
+        Assert.Equal("Invalid Selection Year", oControl.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of Label)().First().Text)
         oControl.FindForm().Close()
     End Sub
 

@@ -40,7 +40,7 @@ Public Class Part087Tests
     <Fact>
     Public Sub EachYearShowsItsQuartersNetProfitAndItsGrowthOverTheYearBefore()
         Dim oControl As wcNetProfitAnalysis = NewControl("PTT")
-        Dim oGrid As DataGridView = CType(FieldOf(oControl, "gridData"), DataGridView)
+        Dim oGrid As DataGridView = oControl.Controls.OfType(Of DataGridView)().First()
         Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
         Dim intYear As Integer = Date.Today.Year - 1
         Dim dict As Dictionary(Of Integer, Dictionary(Of Integer, Double)) = Profits()
@@ -61,7 +61,7 @@ Public Class Part087Tests
     <Fact>
     Public Sub OnlyASymbolOfTheHostsListsIsAskedFor()
         Dim oControl As wcNetProfitAnalysis = NewControl("PTT")
-        Dim oGrid As DataGridView = CType(FieldOf(oControl, "gridData"), DataGridView)
+        Dim oGrid As DataGridView = oControl.Controls.OfType(Of DataGridView)().First()
         Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
         Dim lstAsked As New List(Of String)
         AddHandler oControl.StartGetWs, Sub(s, t) lstAsked.Add(s)
