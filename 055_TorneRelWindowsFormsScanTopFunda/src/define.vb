@@ -64,6 +64,25 @@ Public Enum enumSymbolType
     TypeDRx = 23
     TypeETF = 27
     Type_L_I_ETF = 28
+    ' The names that 069 ScanTopFundamental gives these groups, and the groups it names that this
+    ' part has no list of.
+    AllSymbols = TypeAll
+    [SET] = TypeSet
+    MainSetIndustry = TypeSector
+    MainSetCompanies = TypeIndustry
+    MAI = TypeMai
+    SETTHSI = TypeSETTHSI
+    SET50FF = TypeSET50FF
+    SET100FF = TypeSET100FF
+    DR = TypeDR
+    User = 29
+    BACKUP_USER = 30
+    MAI_USER = 31
+    NVDR = 32
+    SDR = 33
+    IPO = 34
+    IPO_User = 35
+    BIG_LOT = 36
 End Enum
 
 Public Enum idx
