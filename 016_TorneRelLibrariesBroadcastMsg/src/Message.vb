@@ -937,6 +937,8 @@ Public Class Message
         ' Other names used by 059
         ' Other names of 004 AlertSettings and 031 TradeLog
         SideOfTrade = Side
+        ' Name used by 026 prjPortfolioSet
+        YesterdayClsPrice = Prev
     End Enum
 
     ''' <summary>
@@ -1013,6 +1015,9 @@ Public Class Message
         Ceil_10 = Ceiling
         Ceil = Ceiling
         Floor_11 = Floor
+        ' Names used by 026 prjPortfolioSet
+        CeilingPrice = Ceiling
+        FloorPrice = Floor
     End Enum
 
     ''' <summary>

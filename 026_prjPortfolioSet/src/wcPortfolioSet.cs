@@ -162,7 +162,7 @@ namespace prjPortfolioSet
 					string LeSecnum = "";
 
 					LeSecnum = "";
-					LeSecnum = this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.SecNum);
+					LeSecnum = this.oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Share);
 					if (!this.oListOfSymbols.CheckSymbolInList(LeSecnum))
 						return;
 					// 036924;E;T1|1|3840.00|100|2|3850.00|200|3|39250|0|3|200
@@ -496,28 +496,28 @@ namespace prjPortfolioSet
 					// Row 1 is the header; data rows start at 2.
 					for (j = 2; j <= loopTo1; j++) {
 						//Symbol
-						this.oGridlist.set_TextAlignMatrix(j, 1, StockGridList.TextAlign.TEXTLEFT);
+						this.oGridlist.set_TextAlignMatrix(j, 1, StockGridList.TextAlign.TextLeft);
 						//Last
-						this.oGridlist.set_TextAlignMatrix(j, 2, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 2, StockGridList.TextAlign.TextCenter);
 						//Qty
-						this.oGridlist.set_TextAlignMatrix(j, 3, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 3, StockGridList.TextAlign.TextCenter);
 						//Cost
-						this.oGridlist.set_TextAlignMatrix(j, 4, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 4, StockGridList.TextAlign.TextCenter);
 						//PRICE
-						this.oGridlist.set_TextAlignMatrix(j, 5, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 5, StockGridList.TextAlign.TextCenter);
 						//SellPRICE
 
-						this.oGridlist.set_TextAlignMatrix(j, 6, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 6, StockGridList.TextAlign.TextCenter);
 						//Chg
-						this.oGridlist.set_TextAlignMatrix(j, 7, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 7, StockGridList.TextAlign.TextCenter);
 						//PL
-						this.oGridlist.set_TextAlignMatrix(j, 8, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 8, StockGridList.TextAlign.TextCenter);
 						//PerPL
-						this.oGridlist.set_TextAlignMatrix(j, 9, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 9, StockGridList.TextAlign.TextCenter);
 						//Last
-						this.oGridlist.set_TextAlignMatrix(j, 10, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 10, StockGridList.TextAlign.TextCenter);
 						//PerChg
-						this.oGridlist.set_TextAlignMatrix(j, 11, StockGridList.TextAlign.TEXTCENTER);
+						this.oGridlist.set_TextAlignMatrix(j, 11, StockGridList.TextAlign.TextCenter);
 
 						this.oGridlist.set_FormatStringMatrix(j, 1, "");
 						//Last
