@@ -59,7 +59,8 @@ namespace prjPortfolioSet
 		private bool bLoaded;
 		/// <summary>The symbol that SS names, to the symbol that the holdings and LE use.</summary>
 		private Dictionary<string, string> dictSymbolSecnum = new Dictionary<string, string>();
-		private List<string> arrListOfSymbolDRx = new List<string>();
+		/// <summary>DR symbols (the host's list): an SS of one of them resets its limits.</summary>
+		public List<string> arrListOfSymbolDRx = new List<string>();
 		private double dblVat = 7;
 		private double dblCM = 0.25;
 		private ColType eColumnType = ColType.Last;

@@ -44,6 +44,7 @@ Partial Class PortfolioSet
                 .SetMyTimeOut = MainConfig.TimeoutWS
                 .URL = MainConfig.WebService
                 .AutoComplete = ConvertFlagOption(MainGeneral.AutoComplete)
+                .arrListOfSymbolDRx = arrListOfSymbolDRx
                 .ContextMenuStrip = Me.ContextMenuStrip1
                 .Dock = Windows.Forms.DockStyle.Fill
             End With
