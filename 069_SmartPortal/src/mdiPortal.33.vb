@@ -69,6 +69,16 @@ Partial Public Class mdiPortal
 
 #Region "Restart and packages"
 
+    ''' <summary>Applies the general settings (bars, full screen ...) on the UI thread.</summary>
+    Public Sub SetGeneralConfig()
+        If Me.InvokeRequired Then
+            Me.Invoke(New SetGeneralConfigHandler(AddressOf SetGeneralConfigProcess))
+        Else
+            SetGeneralConfigProcess()
+        End If
+    End Sub
+
+
     ''' <summary>Work offline: real-time data is dropped while set (File > Work Offline, restarting).</summary>
     Public Sub SetWorkStatus(ByVal bOffline As Boolean)
         MainVar.WorkOfflineStatus = bOffline
