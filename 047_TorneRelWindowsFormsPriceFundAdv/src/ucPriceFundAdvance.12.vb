@@ -309,6 +309,8 @@ End Enum
 Public Enum enumSymbolType
     None
     Fund
+    ' Name the 069 PriceFundAdvance window uses (a board of funds)
+    Matrix = Fund
 End Enum
 
 Public Enum enumControlType
@@ -316,6 +318,7 @@ Public Enum enumControlType
     SmartRanking
     ' Name the 069 PriceFundAdvance window uses
     PriceFundAdvance = PriceAdvance
+    PriceFundAdvanceRanking = SmartRanking
 End Enum
 
 ''' <summary>

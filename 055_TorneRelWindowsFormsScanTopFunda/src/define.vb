@@ -64,6 +64,26 @@ Public Enum enumSymbolType
     TypeDRx = 23
     TypeETF = 27
     Type_L_I_ETF = 28
+    ' Other names that 069 ScanTopFundamental uses for the groups above (a sector and an industry
+    ' by name, all symbols, SET, mai, SETTHSI, SET50FF, SET100FF, DR) ...
+    AllSymbols = TypeAll
+    [SET] = TypeSet
+    MAI = TypeMai
+    MainSetIndustry = TypeSector
+    MainSetCompanies = TypeIndustry
+    SETTHSI = TypeSETTHSI
+    SET50FF = TypeSET50FF
+    SET100FF = TypeSET100FF
+    DR = TypeDR
+    ' ... and for groups that this control keeps no list of.
+    User = 30
+    BACKUP_USER = 31
+    MAI_USER = 32
+    NVDR = 33
+    SDR = 34
+    IPO = 35
+    IPO_User = 36
+    BIG_LOT = 37
 End Enum
 
 Public Enum idx

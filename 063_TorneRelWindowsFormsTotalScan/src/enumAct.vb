@@ -74,6 +74,9 @@ Public Enum enumSymbolType
     DRx = 23
     ETF = 27 'MutualFund
     L_I_ETF = 28 'MutualFund
+    ' Other names that 069 TotalScan uses: the L&I ETF list and the TFEX futures (TFEX).
+    LIETF = L_I_ETF
+    TFEXFuture = TFEX
 End Enum
 
 ''' <summary>
