@@ -11,5 +11,6 @@ Partial Public Class PriceSETAdvance
     Public Delegate Sub ClearBgWorkerCallBack()
     Public Delegate Sub InitialProfileHandler()
     Public Delegate Sub AddFavoritesColumnHandler(ByVal strName As String)
+    Public Delegate Sub RemoveFavoritesColumnHandler(ByVal strName As String)
 
 End Class

@@ -10,7 +10,7 @@ Partial Public Class Ranking
     ''' measure is read from the current enum name and carried over, so a window showing one board's
     ''' Gainer list switches to the new board's Gainer list.
     ''' </summary>
-    Public Overridable Sub SetRankingType(ByVal GroupName As String)
+    Public Overrides Sub SetRankingType(ByVal GroupName As String)
         ' Returns early only when a controller exists and is not built-in. A Nothing controller
         ' does not return here.
         If Not Controller Is Nothing AndAlso Controller.Builtin = False Then Exit Sub

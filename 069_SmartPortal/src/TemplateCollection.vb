@@ -1704,7 +1704,7 @@ Public Class TemplateCollection
         Try
             For Each _Detial As DetialTemplate In _DetialTemplates
                 If _Detial.NameTemplate.ToUpper = _name.ToUpper Then
-                    _Detial.ca = _detail
+                    _Detial.DetialTemplate1 = _detail
                     Exit Sub
                 End If
             Next

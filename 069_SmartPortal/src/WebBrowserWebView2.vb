@@ -102,7 +102,7 @@ Public Class WebBrowserWebView2
                 btn.BorderColor = Color.DimGray
                 btn.FontOfText = New System.Drawing.Font("Arial", 6)
                 btn.ForeColor = Color.White
-                Me.ListButton.Add(btn)
+                Me.ListButtons.Add(btn)
                 AddHandler btn.Click, AddressOf MinimunClick
 
                 ' Repaint so the newly added button is drawn.

@@ -72,3 +72,10 @@ Public Class clsFOREIGN
     End Function
 
 End Class
+
+''' <summary>The lists of GetNameSymbol's Type: 0 foreign exchange, 1 foreign indices, 2 commodities.</summary>
+Public Enum intForeignType
+    Exchange = 0
+    Index = 1
+    Comodities = 2
+End Enum

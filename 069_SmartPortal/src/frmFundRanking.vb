@@ -86,7 +86,7 @@ Public Class frmFundRanking
                             If strProfileName.Trim <> "" Then
                                 M = New TorneRel.Windows.Forms.FundRanking.clsCriteria
                                 FileController = New ModuleController
-                                FileController = SerializeProvider.Load(MainConfig.LocalTemplateUserFundRankingPath & "\" & strProfileName & ".xml", GetType(ModuleController))
+                                FileController = TorneRel.Libraries.Serialization.SerializeProvider.Load(MainConfig.LocalTemplateUserFundRankingPath & "\" & strProfileName & ".xml", GetType(ModuleController))
                                 M.CriteriaName = strProfileName
                                 M.Conditions = FileController.GetParameter(resModuleProperty.TEXT_CONDITION_LIST)
                                 M.FundTypeId = FileController.GetParameter(resModuleProperty.TEXT_INDICATOR_ID)

@@ -114,12 +114,21 @@ Partial Public Class frmMainModule
         pnlLoading.Visible = False
     End Sub
 
-    ''' <summary>The control has loaded data for a symbol: the loading panel goes and the title shows the caption and symbol.</summary>
-    Protected Sub LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String)
+    ''' <summary>
+    ''' The control has loaded data for a symbol: the loading panel goes and the title shows the
+    ''' caption and symbol. Returns the symbol's full name (SET symbols), for controls that show it.
+    ''' </summary>
+    Protected Function LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String) As String
         SetHideLoading()
         If Controller IsNot Nothing Then
             SetTextForm(Controller.Caption & If(String.IsNullOrEmpty(Symbol), "", " " & Symbol))
         End If
+        If Symbol IsNot Nothing AndAlso dicSET IsNot Nothing AndAlso dicSET.ContainsKey(Symbol.Trim.ToUpper) Then Return dicSET(Symbol.Trim.ToUpper).Title
+        Return ""
+    End Function
+
+    ''' <summary>A ranking group chosen for the template; windows without ranking groups keep theirs.</summary>
+    Public Overridable Sub SetRankingType(ByVal GroupName As String)
     End Sub
 
     ''' <summary>Gives the space bar back to the program's hot keys (a text box lost the focus).</summary>

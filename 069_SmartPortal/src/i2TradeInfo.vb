@@ -29,7 +29,7 @@ Public Class i2TradeInfo
             ' Has its own catch so that a failed data load still leaves the panel shown and the
             ' context menu added.
             Try
-                wci2Trade2.UpdateInfo(mdiPortal.ds_i2Trade)
+                wci2Trade2.UpdateInfo(ds_i2Trade)
             Catch ex As Exception
 
             End Try

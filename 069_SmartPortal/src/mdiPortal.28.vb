@@ -447,7 +447,7 @@ Partial Public Class mdiPortal
                 ' The form is created once and reused on later opens. ShowDialog blocks until it
                 ' closes.
                 If frmTradeLineOrderTransection Is Nothing Then
-                    frmTradeLineOrderTransection = New frmTradeLineOrderTransectionF
+                    frmTradeLineOrderTransection = New TorneRel.Windows.Forms.TradeLineOrder.frmTradeLineOrderTransectionF
                 End If
                 frmTradeLineOrderTransection.ShowDialog()
             End If

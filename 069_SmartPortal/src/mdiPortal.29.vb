@@ -25,7 +25,7 @@ Partial Public Class mdiPortal
                 ' One dialog instance is created and reused. A form shown with ShowDialog is not
                 ' disposed when closed, so its state carries over between openings.
                 If frmTradeLineOrderTransection Is Nothing Then
-                    frmTradeLineOrderTransection = New frmTradeLineOrderTransectionF
+                    frmTradeLineOrderTransection = New TorneRel.Windows.Forms.TradeLineOrder.frmTradeLineOrderTransectionF
                 End If
                 frmTradeLineOrderTransection.ShowDialog()
             End If
