@@ -538,6 +538,8 @@ Public Class Message
         AGRO = IDX_G6
         FOOD = IDX_G7
         TEXTILE = IDX_G8
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        IDX_IDUS_CLOSE = IDX_G1
     End Enum
 
     ''' <summary>
@@ -579,6 +581,20 @@ Public Class Message
         ' Names used by 037 BetaViewBySector
         [Symbol] = MarketID
         [LastPrice] = Index
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        VALUE = [Index]
+        ACCVAL = VTotValTraded
+        ACCVOL = TotSharesTraded
+        NUMTRADE = TotTrades
+        PCT_CHG = PercentChange
+        S50_INDEX_VALUE = IdxSET50
+        SECUP = Advances
+        SECDOWN = Declines
+        SECNOCHG = NoChg
+        VOLUP = UpVol
+        VOLDOWN = DownVol
+        VOLNOCHG = NoChgVol
+        TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -616,6 +632,20 @@ Public Class Message
         CHG = Change
         PERCENT_CHG = PercentChange
         MARKET_TIME = IdxTime
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        VALUE = [Index]
+        ACCVAL = VTotValTraded
+        ACCVOL = TotSharesTraded
+        NUMTRADE = TOtTrades
+        PCT_CHG = PercentChange
+        S50_INDEX_VALUE = IdxSET50
+        SECUP = Advances
+        SECDOWN = Declines
+        SECNOCHG = NoChg
+        VOLUP = UpVol
+        VOLDOWN = DownVol
+        VOLNOCHG = NoChgVol
+        TIME = IdxTime
     End Enum
 
     ''' <summary>
@@ -732,6 +762,16 @@ Public Class Message
         [Market] = MarketID
         [MarketDomain] = MarketID
         [MarketRefCd] = SectorNo
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        SECURITY_ID = Filler
+        INDEX_VAL = [Index]
+        CHG_VAL = Change
+        PCT_IDX_VAL = PercentChange
+        HIGH_VAL = High
+        LOW_VAL = Low
+        VOL_TOTAL = TotSharesTraded
+        AS_TOT_VAL = VTotValTraded
+        TIME_STAMP = idxTime
     End Enum
 
     ''' <summary>
@@ -746,6 +786,8 @@ Public Class Message
         FIELD_M = SectorValues
         FIELD_D = [Date]
         FIELD_E = [Time]
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        ALL_STOCK_VOL_VAL = SectorValues
     End Enum
 
     ''' <summary>
@@ -770,6 +812,9 @@ Public Class Message
         FIELD_msg = IndustryValues
         FIELD_date = [Date]
         FIELD_time = [Time]
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        ACCVAL = IndustryValues
+        CUMM_VALUE = IndustryValues
     End Enum
 
     ''' <summary>
@@ -937,6 +982,10 @@ Public Class Message
         ' Other names used by 059
         ' Other names of 004 AlertSettings and 031 TradeLog
         SideOfTrade = Side
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        BUY_VOL = AccBuyVol
+        SELL_VOL = AccSellVol
+        PCT_CHANGE = PChange
     End Enum
 
     ''' <summary>
@@ -1077,6 +1126,8 @@ Public Class Message
         [Average] = AVGPrice
         ' Names used by 048 PriceSETAdvance
         [StockVolumeWeightedAveragePrice] = AVGPrice
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        ACCVAL = AVGPrice
     End Enum
 
     ''' <summary>
@@ -1235,6 +1286,17 @@ Public Class Message
         FIELD_vol = LotVol1
         ' Names used by 049 PriceSetMultiPage
         Vol = LotVol1
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        P1 = Price1
+        V1 = LotVol1
+        P2 = Price2
+        V2 = LotVol2
+        P3 = Price3
+        V3 = LotVol3
+        P4 = Price4
+        V4 = LotVol4
+        P5 = Price5
+        V5 = LotVol5
     End Enum
 
     ''' <summary>
@@ -1342,6 +1404,17 @@ Public Class Message
         Vol = LotVol1
         NBPrice = Price1
         OFPrice = Price1
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        P1 = Price1
+        V1 = LotVol1
+        P2 = Price2
+        V2 = LotVol2
+        P3 = Price3
+        V3 = LotVol3
+        P4 = Price4
+        V4 = LotVol4
+        P5 = Price5
+        V5 = LotVol5
     End Enum
 
     Enum SET_PD
@@ -1410,6 +1483,14 @@ Public Class Message
         HIGH = HighPO
         LOW = LowPO
         Density = PChg
+
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+
+        POC_PRICE = Price
+
+        POC_TIME = LastUpdated
+
+        POC_VOL = POVol
     End Enum
 
 
@@ -1764,6 +1845,10 @@ Public Class Message
         [Timestamp]
         [TotalDeal]
         [TotalVolume]
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        SYMBOL = InstrumentClassID
+        CON_TIME = Timestamp
+        CON_VOLUME = TotalVolume
     End Enum
     Enum TFEX_3C
         [Symbol]
@@ -1810,11 +1895,15 @@ Public Class Message
         [IndicativePrice] = Price
         ' Names used by 050 PriceTfexMultiPages
         MaxPOTime = Timestamp
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        VP = Price
     End Enum
     Enum TFEX_3I
         [MarketCode]
         [MarketStatus]
         [Timestamp]
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        MARKETID = MarketCode
     End Enum
 
     Enum TFEX_3M
@@ -1899,6 +1988,11 @@ Public Class Message
         ' Other names of 031 TradeLog
         Chartist = Ceiling
         Chartose = Floor
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        TOTAL = TotalVolume
+        ASK = ClosePrice
+        BID = PriorClose
+        VOLUME = OpenInterest
     End Enum
     Enum TFEX_3P
         [Symbol]
@@ -1958,6 +2052,18 @@ Public Class Message
         ' Names used by 050 PriceTfexMultiPages
         BidOffVol = Volume1
         BestBidOffer = Price1
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        BASE_ASK_INDEX = Side
+        P1 = Price1
+        V1 = Volume1
+        P2 = Price2
+        V2 = Volume2
+        P3 = Price3
+        V3 = Volume3
+        P4 = Price4
+        V4 = Volume4
+        P5 = Price5
+        V5 = Volume5
     End Enum
     Enum TFEX_3Q
         [Symbol]
@@ -2048,6 +2154,14 @@ Public Class Message
         ' Other names of 004 AlertSettings and 031 TradeLog
         [DateTime] = Timestamp
         Price = Last
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        SESSION_OPEN = OpenPrice
+        SESSION_HIGH = High
+        SESSION_LOW = Low
+        BUY_VOL = BuyVol
+        SELL_VOL = SellVol
+        Open_Interest = AccumVolume
+        MULTIPLIER = Change
     End Enum
     Enum TFEX_3X
         [Symbol]
@@ -2172,6 +2286,20 @@ Public Class Message
         SYM = Symbol
         OPEN = OpenPrice
         LAST = Trade
+
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+
+        SECURITY_ID = Symbol
+
+        PREVIOUS = Prev
+
+        CLOSE = Trade
+
+        CHANGE = Chg
+
+        CHANGE_PERCENT = PChg
+
+        EVENING = DateTime
     End Enum
     Enum FOREIGN_FOREX
         [Symbol]
@@ -2192,6 +2320,13 @@ Public Class Message
         SYM = Symbol
         OPEN = OpenPrice
         LAST = Trade
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        SECURITY_ID = Symbol
+        PREVIOUS = Prev
+        CLOSE = Trade
+        CHANGE = Chg
+        CHANGE_PERCENT = PChg
+        EVENING = DateTime
     End Enum
     Enum FOREIGN_COMMOD
         [Symbol]
@@ -2219,6 +2354,13 @@ Public Class Message
         ' Names used by 067 prjPriceHL
         SYM = Symbol
         OPEN = OpenPrice
+        ' Names used by 069 clsIpdamons (the Excel RTD feed)
+        SECURITY_ID = Symbol
+        PREVIOUS = Prev
+        CLOSE = Trade
+        CHANGE = Chg
+        CHANGE_PERCENT = PChg
+        EVENING = DateTime
     End Enum
 
     ''' <summary>
