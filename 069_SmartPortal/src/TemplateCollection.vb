@@ -1711,7 +1711,7 @@ Public Class TemplateCollection
             If _detail <> "" Then
                 Dim _newdetial As New DetialTemplate
                 _newdetial.NameTemplate = _name
-                _newdetial.ca = _detail
+                _newdetial.DetialTemplate1 = _detail
                 _DetialTemplates.Add(_newdetial)
             End If
         Catch ex As Exception

@@ -374,7 +374,7 @@ Public Class WebBrowser
                 ' ImageList1 must hold at least two images, at indexes 0 and 1.
                 .Items.Add(My.Resources.resContextMenu.TEXT_MENU_BRING_TO_FRONT, ImageList1.Images.Item(0))
                 .Items.Add(My.Resources.resContextMenu.TEXT_MENU_SEND_TO_BACK, ImageList1.Images.Item(1))
-                CerateMenuKnowLedge()
+                CreateCommunity()
                 CreateMenuHelpOnline()
             End With
         Catch ex As Exception

@@ -4,14 +4,15 @@ Public Class efinTradeBuySellF
 
     Public Overrides Sub NewControl()
         Try
-            AddControl(BarTrade1)
-            BarTrade1.Dock = DockStyle.Fill
-            BarTrade1.SetParentForm(Me)
-            RefControl = BarTrade1
+            wcefinTradeBuySell = New eFinBarTrade.BarTrade_NewDesign
+            AddControl(wcefinTradeBuySell)
+            wcefinTradeBuySell.Dock = DockStyle.Fill
+            wcefinTradeBuySell.SetParentForm(Me)
+            RefControl = wcefinTradeBuySell
             ' Settings go in as one string of key=value pairs joined by semicolons, passed as the
             ' only element of an array. A new key needs its own ";name=" prefix, or it merges into
             ' the value before it.
-            BarTrade1.Init({"brokerid=" & "" & ";userid=" & "" & ";passefin=" & "PASSWORD_PLACEHOLDER" & ";key=APP_KEY_PLACEHOLDER;webserverurl=" & "https://trade.example/Service.asmx" & ";sessionid=" & ";thestrategist=" & "true" & ";i2info_url=" & "https://203.0.113.10/info/i2info.ashx" & ";ProxyUsername=" & "" & ";ProxyPassword=" & "" & ";ProxyHost=" & "" & ";ProxyPort=" & "" & ";showloginbox=" & "true"})
+            wcefinTradeBuySell.Init({"brokerid=" & "" & ";userid=" & "" & ";passefin=" & "PASSWORD_PLACEHOLDER" & ";key=APP_KEY_PLACEHOLDER;webserverurl=" & "https://trade.example/Service.asmx" & ";sessionid=" & ";thestrategist=" & "true" & ";i2info_url=" & "https://203.0.113.10/info/i2info.ashx" & ";ProxyUsername=" & "" & ";ProxyPassword=" & "" & ";ProxyHost=" & "" & ";ProxyPort=" & "" & ";showloginbox=" & "true"})
             AddContextMenu()
             Me.UseQueue(1, False)
         Catch ex As Exception

@@ -146,4 +146,9 @@ Partial Public Class frmMainModule
         AddErrorToLog(Me.GetType.ToString & ", " & SubName & " : " & ErrorMsg)
     End Sub
 
+    ''' <summary>Compare Graph With: a graph comparing the symbols of the chosen item ("SYMBOL,MARKET" or the two TFEX series).</summary>
+    Private Sub OpenCompareGraph_Click(ByVal sender As Object, ByVal e As EventArgs)
+        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Graph, 5, 5, 60, 60, False, CType(sender, ToolStripItem).Text, True)
+    End Sub
+
 End Class

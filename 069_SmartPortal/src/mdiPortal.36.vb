@@ -37,4 +37,20 @@ Partial Public Class mdiPortal
         If TypeOf sender Is ToolStripButton Then CType(sender, ToolStripButton).Checked = doPinQuickbar
     End Sub
 
+    ''' <summary>A saved or downloaded template gets its button ("[hot key]-name") on the template panel, at the top when bFirst.</summary>
+    Public Sub AddNewLink(ByVal strName As String, ByVal intHotkey As Integer, ByVal oPanel As Control, ByVal bFirst As Boolean)
+        Dim btn As New System.Windows.Forms.Button With {.Text = If(intHotkey > 0, "[" & GetHotKeysName(intHotkey) & "]-", "") & strName, .Dock = DockStyle.Top, .FlatStyle = FlatStyle.Flat, .AutoEllipsis = True, .TextAlign = ContentAlignment.MiddleLeft}
+        btn.FlatAppearance.BorderSize = 0
+        AddHandler btn.Click, AddressOf OnButtonTemplateClick
+        oPanel.Controls.Add(btn)
+        If bFirst Then oPanel.Controls.SetChildIndex(btn, oPanel.Controls.Count - 1)
+    End Sub
+
+    ''' <summary>View > Symbol: the tree of all symbols.</summary>
+    Private Sub ShowListSymbol()
+        If frmAllSymbol Is Nothing OrElse frmAllSymbol.IsDisposed Then frmAllSymbol = New frmAllSymbol
+        frmAllSymbol.Show()
+        frmAllSymbol.Activate()
+    End Sub
+
 End Class
