@@ -64,25 +64,26 @@ Public Enum enumSymbolType
     TypeDRx = 23
     TypeETF = 27
     Type_L_I_ETF = 28
-    ' The names that 069 ScanTopFundamental gives these groups, and the groups it names that this
-    ' part has no list of.
+    ' Other names that 069 ScanTopFundamental uses for the groups above (a sector and an industry
+    ' by name, all symbols, SET, mai, SETTHSI, SET50FF, SET100FF, DR) ...
     AllSymbols = TypeAll
     [SET] = TypeSet
+    MAI = TypeMai
     MainSetIndustry = TypeSector
     MainSetCompanies = TypeIndustry
-    MAI = TypeMai
     SETTHSI = TypeSETTHSI
     SET50FF = TypeSET50FF
     SET100FF = TypeSET100FF
     DR = TypeDR
-    User = 29
-    BACKUP_USER = 30
-    MAI_USER = 31
-    NVDR = 32
-    SDR = 33
-    IPO = 34
-    IPO_User = 35
-    BIG_LOT = 36
+    ' ... and for groups that this control keeps no list of.
+    User = 30
+    BACKUP_USER = 31
+    MAI_USER = 32
+    NVDR = 33
+    SDR = 34
+    IPO = 35
+    IPO_User = 36
+    BIG_LOT = 37
 End Enum
 
 Public Enum idx
