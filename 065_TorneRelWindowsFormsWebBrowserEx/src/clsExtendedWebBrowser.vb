@@ -13,8 +13,10 @@ Public Class clsExtendedWebBrowser
     Private oCookie As AxHost.ConnectionPointCookie
     Private oEvents As clsWebBrowserExtendEvents
 
-    Public Event NewWindowExtended(ByVal sender As Object, ByVal e As clsWebBrowserNewWindow)
-    Public Event NavigatingExtended(ByVal sender As Object, ByVal e As clsWebBrowserNavigator)
+    Public Delegate Sub WebBrowserNewWindowExtendedEventHandler(ByVal sender As Object, ByVal e As clsWebBrowserNewWindow)
+    Public Delegate Sub WebBrowserNavigatingExtendedEventHandler(ByVal sender As Object, ByVal e As clsWebBrowserNavigator)
+    Public Event NewWindowExtended As WebBrowserNewWindowExtendedEventHandler
+    Public Event NavigatingExtended As WebBrowserNavigatingExtendedEventHandler
     Public Event WBWantsToClose()
 
     Protected Overrides Sub CreateSink()
