@@ -22,6 +22,22 @@ Partial Public Class wcFundPriceNormal
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' The name of a group's countpage-th page, as LoadTemplate names the pages of a linked group:
+    ''' a broker by its first four characters, an asset heading by its name without dashes cut to
+    ''' four, any other group by its text before ":"; e.g. "ABCD(1)", "ABCD(2)".
+    ''' </summary>
+    Private Function GetDisplayText(ByVal selectedItem As Object, ByVal countpage As Integer, ByVal strCate As String, ByVal selectedItem_bro As Object) As String
+        Dim strName As String = selectedItem.ToString.Trim.ToUpper
+        If strCate = "BROKER" OrElse InStr(strName, "----") > 0 Then
+            If strCate <> "BROKER" Then strName = Trim(strName.Replace("-", ""))
+            If strName.Length > 3 Then strName = Trim(strName.Substring(0, 4))
+        Else
+            strName = strName.Split(":"c)(0).Trim
+        End If
+        Return strName & "(" & countpage & ")"
+    End Function
+
     Private Sub ReloadSymbol(ByVal arrSymbol As String(), ByVal cmb As System.Windows.Forms.ToolStripComboBox, ByVal strCate As String, Optional ByVal cmb_bro As System.Windows.Forms.ToolStripComboBox = Nothing)
         Dim PageNum As Integer = 0
         Dim FirstPage As Integer = 0

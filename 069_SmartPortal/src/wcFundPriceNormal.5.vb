@@ -441,6 +441,60 @@ Partial Public Class wcFundPriceNormal
         Catch ex As Exception
         End Try
     End Sub
+
+    Private Sub RemoveButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RemoveButton.Click
+        Try
+            ' The last page stays, and no page goes while a request is pending.
+            If Controller.Pages.Count <= 1 OrElse Not wcPriceFund1.FlagGetWs Then Exit Sub
+            If TextBoxName.Visible Then TxtKeyDown(Me, New KeyEventArgs(Keys.Enter))
+            Dim nPage As Integer = Controller.GetIndexOFPageCollectionByName(curPageName)
+            If MsgBox("Do you want to remove page '" & Controller.Pages(nPage).TextName & "' ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") <> MsgBoxResult.Yes Then Exit Sub
+            Dim nItem As Integer = ToolStripPrice.Items.IndexOf(ToolStripPrice.Items(curPageName))
+            Controller.RemovePageByName(curPageName)
+            wcPriceFund1.RemovePage(nPage)
+            ' The button goes with the separator that CreatePageButton put after it.
+            ToolStripPrice.Items.RemoveAt(nItem + 1)
+            ToolStripPrice.Items.RemoveAt(nItem)
+            ' The page that took its place, or the new last one, opens as a click on its button opens it.
+            curPageIndex = -1
+            ClickButton(GetButtonIndexByPageIndex(Math.Min(nPage, Controller.Pages.Count - 1)), EventArgs.Empty)
+            UpdateTemplate()
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + Reflection.MethodBase.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+    Private Sub ClearButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ClearButton.Click
+        If TextBoxName.Visible Then TxtKeyDown(Me, New KeyEventArgs(Keys.Enter))
+        If wcPriceFund1.FlagGetWs AndAlso MsgBox("Do you want to clear data of page '" & Controller.Pages(Controller.GetIndexOFPageCollectionByName(curPageName)).TextName & "' ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
+            Dim ClearBgWorker As New System.ComponentModel.BackgroundWorker
+            AddHandler ClearBgWorker.DoWork, AddressOf ClearBgWorker_DoWork
+            AddHandler ClearBgWorker.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
+            ClearBgWorker.RunWorkerAsync()
+        End If
+    End Sub
+
+    Private Sub ToolStrip2_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStrip2.Click, ToolStripPrice.Click
+        Active()
+    End Sub
+
+    ''' <summary>
+    ''' The fund type picked is searched, else the asset management company picked.
+    ''' </summary>
+    Private Sub TStripBtnSearch_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TStripBtnSearch.Click
+        OpenSetSymbol(If(ToolStripComboBox.SelectedIndex > 0, ToolStripComboBox.SelectedItem, ToolStripComboBox6.SelectedItem))
+    End Sub
+
+    Private Sub ToolStripComboBox_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ToolStripComboBox.KeyDown, ToolStripComboBox6.KeyDown
+        If e.KeyCode = Keys.Enter Then OpenSetSymbol(DirectCast(sender, ToolStripComboBox).SelectedItem)
+    End Sub
+
+    ''' <summary>
+    ''' The placeholder opens nothing: OpenSetSymbol finds no symbols in it.
+    ''' </summary>
+    Private Sub ToolStripComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripComboBox.SelectedIndexChanged, ToolStripComboBox6.SelectedIndexChanged
+        OpenSetSymbol(DirectCast(sender, ToolStripComboBox).SelectedItem)
+    End Sub
 #End Region
 
 End Class
