@@ -2470,6 +2470,38 @@ Public Class ucFundRanking
 
         End Try
     End Sub
+    ''' <summary>
+    ''' A trade (LE) of a fund on the list: its NAV column takes the traded price, and its change
+    ''' column the change from the previous NAV, coloured as AddDataToGrid colours them. Other
+    ''' messages and funds not listed change nothing.
+    ''' </summary>
+    Public Sub DataIn(ByVal strMessage As String)
+        Try
+            Dim oMsg As New Libraries.BroadcastMsg.Message
+            oMsg.DataInMsg(strMessage)
+            If oMsg.MsgType <> "LE" Then Exit Sub
+            Dim strSymbol As String = oMsg.GetValue(Libraries.BroadcastMsg.Message.SET_LE.Share).Trim.ToUpper
+            If Not dictSymbols.ContainsKey(strSymbol) Then Exit Sub
+            With dictSymbols(strSymbol)
+                .Nav = ConvertStringToDouble(oMsg.GetValue(Libraries.BroadcastMsg.Message.SET_LE.ExcPrice))
+                .chg = .Nav - .PreNav
+                Dim oColor As Color = If(.chg > 0, UpColor, If(.chg < 0, DownColor, NoChgColor))
+                ' Sorting moves the rows, so the fund's row is found by its symbol.
+                For i As Integer = 2 To oGridlist.Rows
+                    If oGridlist.TextMatrix(i, 1) = strSymbol Then
+                        oGridlist.TextMatrix(i, 2) = CStr(.Nav)
+                        oGridlist.TextMatrix(i, 3) = .chg.ToString("#,##0.0000")
+                        For j As Integer = 1 To 3
+                            oGridlist.ForeColorMatrix(i, j) = oColor
+                        Next
+                    End If
+                Next
+            End With
+            If bLoaded Then PictureBox1.Refresh()
+        Catch ex As Exception
+            DetectErrorMsg(Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodInfo.GetCurrentMethod().ToString, ex)
+        End Try
+    End Sub
     Public Sub SendErrorMsgToMainApp(ByVal strMethodName As String, ByVal strErrorMsg As String)
         Try
             RaiseEvent SendErrorMsg(strMethodName, strErrorMsg)

@@ -49,4 +49,16 @@ Public Class Part039Tests
         Assert.Empty(Shown(oRanking).Where(Function(s) s <> "No Matched."))
     End Sub
 
+    <Fact>
+    Public Sub ATradeOfAListedFundUpdatesItsNavAndChange()
+        Dim oRanking As ucFundRanking = Screen(Periods & "2;Return (%) YTD;4;5;;1;Y;1;1;Y;;;Return (%) YTD;Y|3;Return (%) 1Y;0;;;0;Y;1;1;Y;;;Return (%) 1Y;Y|")
+        ' KFSDIV (row 3): previous NAV 18.1105; KT-FIXED is not on the list.
+        oRanking.DataIn(LeLine("KFSDIV", 18.5, 10, 18.11))
+        oRanking.DataIn(LeLine("KT-FIXED", 12.5, 10, 12.01))
+        Assert.Equal({"KFSDIV", "18.5", "0.3895"}, Enumerable.Range(1, 3).Select(Function(c) oRanking.oGridlist.TextMatrix(3, c)))
+        Assert.Equal(oRanking.UpColor, oRanking.oGridlist.ForeColorMatrix(3, 3))
+        Assert.Equal({"TMBGOLD", "KFSDIV", "SCBSET"}, Shown(oRanking))
+        oRanking.FindForm().Close()
+    End Sub
+
 End Class
