@@ -67,4 +67,18 @@ Public Class Part073Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub AnIndexCardShowsTheIndexOfTheDay()
+        Dim oControl As New wcStockInfo With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl}
+        oControl.ComboBox.Items.AddRange({"SET", "SET50", "MAI"})
+        Host(oControl)
+        oControl.SymbolList = "SET50"
+        oControl.LoadControl()
+        ' data/indices.txt: SET50 prev 872.15, open 872.60, high 876.90, low 870.05, last 874.48
+        Assert.True(PumpUntil(Function() Shown(oControl, "Last") <> ""))
+        Assert.Equal({"SET50", "874.48", "2.33", "0.27", "872.15", "876.90", "870.05"},
+                     {"Symbol", "Last", "Chg", "%Chg", "Prev", "High", "Low"}.Select(Function(s) Shown(oControl, s)))
+        oControl.FindForm().Close()
+    End Sub
+
 End Class
