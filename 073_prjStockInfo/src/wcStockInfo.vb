@@ -2,7 +2,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports TorneRel.Libraries.WebService.wsRef
 
 ''' <summary>
-''' The "Price &amp; Fundamental" card of one SET or mai symbol: its quote of the day and its
+''' The "Price &amp; Fundamental" card of one SET or mai symbol or index: its quote of the day and its
 ''' per-share fundamentals (Cmd 0160), kept live from the broadcast (LE, AP, SS).
 ''' Row 1 is the header; the value of each item is in column 2.
 ''' </summary>
