@@ -30,6 +30,7 @@ Public Class frmStandardTemplateNewF
 
     Friend WithEvents webBrowserTemplate As efinTools.Utillities.WebBrowser.ucWebBrowserWebView2 = Nothing
     Private bLoaded As Boolean = False
+    Private IsDelateTemplate As Boolean
     Private bRefreshData As Boolean = False
     Public Event RequestBuyPackage(ByVal strUrl As String)
     Public Event RequestRestartApplication()

@@ -164,7 +164,7 @@ Partial Module mdlFunctions
                 If Deployment.Application.ApplicationDeployment.IsNetworkDeployed Then
                     ' A network-deployed build gives "1_2_3_4" from its deployment version. Other
                     ' builds use underscores in place of dots from the assembly version.
-                    strVersion = My.Application.Deployment.CurrentVersion.Major & "_" & My.Application.Deployment.CurrentVersion.Minor & "_" & My.Application.Deployment.CurrentVersion.Build & "_" & My.Application.Deployment.CurrentVersion.Revision
+                    strVersion = Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Major & "_" & Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Minor & "_" & Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Build & "_" & Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Revision
                 Else
                     strVersion = GetAssemblyVersion().Replace(".", "_")
                 End If
@@ -231,7 +231,7 @@ Partial Module mdlFunctions
                 If Deployment.Application.ApplicationDeployment.IsNetworkDeployed Then
                     ' Deployment versions keep only three parts here, for example "1.2.3", unlike
                     ' the four-part backup string.
-                    strVersion = My.Application.Deployment.CurrentVersion.Major & "." & My.Application.Deployment.CurrentVersion.Minor & "." & My.Application.Deployment.CurrentVersion.Build
+                    strVersion = Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Major & "." & Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Minor & "." & Deployment.Application.ApplicationDeployment.CurrentDeployment.CurrentVersion.Build
                 Else
                     strVersion = Application.ProductVersion
                 End If
