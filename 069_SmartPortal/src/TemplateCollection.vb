@@ -571,7 +571,7 @@ Public Class TemplateCollection
         Try
             For Each oDetial As DetialTemplate In _DetialTemplates
                 If oDetial.NameTemplate = _name Then
-                    Return oDetial.ca
+                    Return oDetial.DetialTemplate1
                 End If
             Next
         Catch ex As Exception

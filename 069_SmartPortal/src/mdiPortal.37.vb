@@ -1,0 +1,76 @@
+' Members of the main window that fill its menus and panels from the symbol data and the
+' templates, and that no part of mdiPortal declared.
+
+Partial Public Class mdiPortal
+
+    ''' <summary>The template panel's Standard or Customize tab: one button per template of that kind.</summary>
+    Private Sub LoadTemplateSetToPanel(ByVal strType As String)
+        Dim bStandard As Boolean = (strType = "standard")
+        Dim lstTemplate As New List(Of String)
+        If dictTemplateInfoDetail IsNot Nothing Then
+            For Each oItem As TemplateInfoDetailItem In dictTemplateInfoDetail.Values
+                If (oItem.type = enumTemplateTypeId.standard_template) = bStandard Then lstTemplate.Add(oItem.template_name)
+            Next
+        End If
+        lstTemplate.Sort()
+        InitializeTemplateButtons(lstTemplate, If(bStandard, PanelStandard, PanelCustomize), False)
+        If bStandard Then tpStandardTemplate.Tag = strType Else tpCustomizeTemplate.Tag = strType
+    End Sub
+
+    ''' <summary>The Price by Sector and Beta View by Sector menus list the SET sectors.</summary>
+    Private Sub CreateMenuPriceAndBetaViewBySector()
+        If dicSector Is Nothing Then Exit Sub
+        ToolStripSectorMenuItem.DropDownItems.Clear()
+        BetaViewBySectorlToolStripMenuItem.DropDownItems.Clear()
+        For Each strSector As String In dicSector.Keys
+            ToolStripSectorMenuItem.DropDownItems.Add(strSector, Nothing, AddressOf ClickMenuItemSector)
+            BetaViewBySectorlToolStripMenuItem.DropDownItems.Add(strSector, Nothing, AddressOf OpenBetaViewBySector)
+        Next
+    End Sub
+
+    ''' <summary>The Smart Ranking by Industry and by Sector menus list the SET industries and sectors.</summary>
+    Private Sub CreateMenuSmartRankingByIndustry()
+        IndustrySmartRankingToolStripMenuItem.DropDownItems.Clear()
+        SectorSmartRankingToolStripMenuItem.DropDownItems.Clear()
+        If dicIndustry IsNot Nothing Then
+            For Each strIndustry As String In dicIndustry.Keys
+                IndustrySmartRankingToolStripMenuItem.DropDownItems.Add(strIndustry, Nothing, AddressOf DRToolStripMenuItem1_Click)
+            Next
+        End If
+        If dicSector IsNot Nothing Then
+            For Each strSector As String In dicSector.Keys
+                SectorSmartRankingToolStripMenuItem.DropDownItems.Add(strSector, Nothing, AddressOf DRToolStripMenuItem1_Click)
+            Next
+        End If
+    End Sub
+
+    ''' <summary>The symbol boxes of the windows suggest the SET symbols, sectors and industries.</summary>
+    Private Sub CreateAutoCompleteCollection()
+        AutoCPCustomSourceSet.Clear()
+        AutoCPCustomSourceSector.Clear()
+        AutoCPCustomSourceIndustry.Clear()
+        If dicSET IsNot Nothing Then AutoCPCustomSourceSet.AddRange(dicSET.Keys.ToArray())
+        If dicSector IsNot Nothing Then AutoCPCustomSourceSector.AddRange(dicSector.Keys.ToArray())
+        If dicIndustry IsNot Nothing Then AutoCPCustomSourceIndustry.AddRange(dicIndustry.Keys.ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The program's web pages render in the engine's current mode (FEATURE_BROWSER_EMULATION for
+    ''' this executable, 11001 = IE11 edge); where there is no registry the call is only logged.
+    ''' </summary>
+    Private Sub SetWebBrowserProperties()
+        Try
+            Using oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey(BrowserEmulationKey)
+                oKey.SetValue(IO.Path.GetFileName(Application.ExecutablePath), 11001, Microsoft.Win32.RegistryValueKind.DWord)
+            End Using
+        Catch ex As Exception
+            AddErrorToLog("SetWebBrowserProperties : " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>A fund's fact sheet (a document of the fund web service) opens in the browser window.</summary>
+    Public Sub DownloadFundFactSheet(ByVal strSymbol As String, ByVal strUrl As String)
+        If strUrl <> "" Then DetectOpenLinkUrl(strUrl)
+    End Sub
+
+End Class
