@@ -1,0 +1,51 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The module lifecycle of the program (issue 25): a window is a ModuleController of a
+''' FeatureType; saved in a template and loaded back, it opens as its module with its control, the
+''' real-time message types of its feature and its saved parameters.
+''' </summary>
+Public Class Part069Tests
+
+    Private Shared Function SaveAndLoad(ByVal oTemplate As Template) As Template
+        Dim strFile As String = IO.Path.GetTempFileName()
+        Try
+            oTemplate.Save(strFile)
+            Return CType(TorneRel.Libraries.Serialization.SerializeProvider.Load(strFile, GetType(Template)), Template)
+        Finally
+            IO.File.Delete(strFile)
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub ModuleComesBackFromASavedTemplateWithItsControlMessagesAndParameters()
+        ' The user holds the feature (the licence check of CreateNewForm reads dictPermission).
+        dictPermission(FeatureType.LastOddLot) = New clsPermission With {.FeaturesType = FeatureType.LastOddLot}
+        Dim oTemplate As New Template With {.Name = "Shell test"}
+        Dim oModule As New ModuleController With {.FeatureTypeId = FeatureType.LastOddLot, .Left = 5, .Top = 5, .Width = 50, .Height = 50}
+        oModule.SetParameter("TEST_ROWS", "25")
+        oTemplate.Windows.Add(oModule)
+
+        Dim oLoaded As ModuleController = SaveAndLoad(oTemplate).Windows(0)
+        oLoaded.CreateNewForm()
+
+        Assert.IsType(Of LastOddLot)(oLoaded.Form)
+        Assert.IsType(Of prjLastOddLot.wcLastOddLot)(oLoaded.Form.RefControl)
+        Assert.Equal(GetWindowReceiveMsg(FeatureType.LastOddLot), oLoaded.Form.ReceiveMsg)
+        Assert.Contains("'LE'", oLoaded.Form.ReceiveMsg)
+        Assert.Equal("25", oLoaded.GetParameter("TEST_ROWS"))
+    End Sub
+
+    <Fact>
+    Public Sub AWindowOfAFeatureNotHeldOpensWithoutItsControl()
+        dictPermission.Remove(FeatureType.TopActive)
+        Dim oModule As New ModuleController With {.FeatureTypeId = FeatureType.TopActive, .Width = 50, .Height = 50}
+        oModule.CreateNewForm()
+
+        Assert.IsType(Of TopActive)(oModule.Form)
+        Assert.False(oModule.Form.Authorize)
+        Assert.Null(oModule.Form.RefControl)
+    End Sub
+
+End Class
