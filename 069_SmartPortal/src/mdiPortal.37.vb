@@ -73,4 +73,18 @@ Partial Public Class mdiPortal
         If strUrl <> "" Then DetectOpenLinkUrl(strUrl)
     End Sub
 
+    ''' <summary>An order of the trade-line log, double-clicked: the chart of its symbol, where its line is drawn.</summary>
+    Public Sub InitialDisplayTradeLineOrderLog(ByVal oitem As Object)
+        Dim oOrder As prjNews.NewsBarTradeLineItem = TryCast(oitem, prjNews.NewsBarTradeLineItem)
+        If oOrder IsNot Nothing AndAlso oOrder.symbol <> "" Then OpenGraph(oOrder.symbol)
+    End Sub
+
+    ''' <summary>The first load: the SET and TFEX index bars show their indices when the user holds them.</summary>
+    Private Sub LoadDataToIndexBar()
+        IndexBoardSET.Authorize = dictPermission.ContainsKey(FeatureType.IndexBarSET)
+        IndexBoardTFEX.Authorize = dictPermission.ContainsKey(FeatureType.IndexBarTFEX)
+        SetControlVisible(IndexBoardSET, IndexBoardSET.Authorize)
+        SetControlVisible(IndexBoardTFEX, IndexBoardTFEX.Authorize)
+    End Sub
+
 End Class
