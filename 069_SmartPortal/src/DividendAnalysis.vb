@@ -8,6 +8,10 @@ Imports System.Reflection
 ''' </summary>
 Public Class DividendAnalysis
     Inherits frmMainModule
+    ''' <summary>Interval (ms) of the queue that hands real-time lines to the control, as UseQueue takes it.</summary>
+    Public Enum QueueLevel
+        Low = 1
+    End Enum
 
     ''' <summary>
     ''' Builds the hosted control and passes it the connection settings. AddSetToolStripColor has to

@@ -108,7 +108,7 @@ Public Class SectorIndex
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Public Overrides Property Controller() As TorneRel.Libraries.Serialization.ModuleController
+    Public Overrides Property Controller() As ModuleController
         Get
             Return MyBase.Controller
         End Get

@@ -37,7 +37,7 @@ Public Class frmFScoreGScoreAnalysis
                 Me.AddSetColorControls()
             End With
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
     Private Sub AddSetColorControls()
@@ -49,7 +49,7 @@ Public Class frmFScoreGScoreAnalysis
                 Me.RefControlToolStripComboBoxs.Add(Me.wcFScoreGScoreAnalysis.ComboBox2)
             End If
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
     Public Overrides Sub BackGroundProcess()
@@ -70,7 +70,7 @@ Public Class frmFScoreGScoreAnalysis
 
 
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
     <Xml.Serialization.XmlIgnore()> _
@@ -149,7 +149,7 @@ Public Class frmFScoreGScoreAnalysis
             Me.AssignParameter()
             Me.wcFScoreGScoreAnalysis.LoadControls()
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
@@ -219,7 +219,7 @@ Public Class frmFScoreGScoreAnalysis
                 End Select
             Next
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
@@ -254,7 +254,7 @@ Public Class frmFScoreGScoreAnalysis
                 Next
             End If
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
@@ -277,7 +277,7 @@ Public Class frmFScoreGScoreAnalysis
                 .ComboBoxFontColor = MainColor.FontColorComboBox
             End With
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
         ' The base colours are applied outside the Try, so they still update when a control
         ' property above fails.
@@ -307,7 +307,7 @@ Public Class frmFScoreGScoreAnalysis
         Try
             LoadComplete(Symbol, TypeSymbol)
         Catch ex As Exception
-            AddErrorToLog([Module].GetCurrentMethod().DeclaringType.ToString & ", " & [Module].GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            AddErrorToLog(GetCurrentMethod().DeclaringType.ToString & ", " & GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 

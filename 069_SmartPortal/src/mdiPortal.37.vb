@@ -87,4 +87,14 @@ Partial Public Class mdiPortal
         SetControlVisible(IndexBoardTFEX, IndexBoardTFEX.Authorize)
     End Sub
 
+    ''' <summary>The analyst forecast of a symbol (from the Fundamental window).</summary>
+    Public Sub OpenForecast(ByVal Symbol As String)
+        OpenFeature(FeatureType.Forecast, Symbol)
+    End Sub
+
+    ''' <summary>The Form 246-2 filings of a symbol (from the Fundamental window).</summary>
+    Public Sub OpenForm246(ByVal Symbol As String)
+        OpenFeature(FeatureType.Form246_2, Symbol)
+    End Sub
+
 End Class
