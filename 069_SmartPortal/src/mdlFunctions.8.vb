@@ -203,4 +203,16 @@ Partial Module mdlFunctions
 
 #End Region
 
+    ''' <summary>Before a restart or exit: every changed open template and the general settings are written to their files.</summary>
+    Public Sub SaveDataBeforeClosingApplication()
+        Try
+            For Each oTemplate As Template In TemplateList.Templates.ToArray()
+                If oTemplate.IsCanUpdate Then TemplateList.UpdateTemplate(oTemplate.Name)
+            Next
+            If MainGeneral IsNot Nothing Then MainGeneral.Save(MainConfig.LocalConfigGeneralFile)
+        Catch ex As Exception
+            AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
 End Module
