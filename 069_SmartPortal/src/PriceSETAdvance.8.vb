@@ -13,4 +13,55 @@ Partial Public Class PriceSETAdvance
     Public Delegate Sub AddFavoritesColumnHandler(ByVal strName As String)
     Public Delegate Sub RemoveFavoritesColumnHandler(ByVal strName As String)
 
+    ''' <summary>
+    ''' The toolbars of the window (its designer part): the page bar and the price tools (combo,
+    ''' add, remove, clear, customize), and for Smart Ranking its group, favourite-column and sort
+    ''' tools; NewControl then adds the board below them.
+    ''' </summary>
+    Private Sub InitializeComponent()
+        components = New System.ComponentModel.Container()
+        Dim oFont As New Font("Tahoma", 8.25!, FontStyle.Bold)
+        ToolStripLabel1Page = New ToolStripLabel("Page :") With {.Font = oFont}
+        ToolStripSeparator11 = New ToolStripSeparator
+        ToolStripSeparator22 = New ToolStripSeparator
+        ToolStripPrice = New ToolStrip(ToolStripLabel1Page, ToolStripSeparator11) With {.Dock = DockStyle.Fill, .RenderMode = ToolStripRenderMode.System, .LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow}
+        ToolStripComboBox = New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Size = New Size(200, 25)}
+        ToolStripSeparator4AfterComboBox = New ToolStripSeparator
+        AddButton = New ToolStripButton("Add", My.Resources.Resources.Add) With {.Font = oFont}
+        ToolStripSeparator3AfterAddButton = New ToolStripSeparator
+        RemoveButton = New ToolStripButton("Remove", My.Resources.Resources.DeleteHS) With {.Font = oFont}
+        ToolStripButton3AfterRemoveButton = New ToolStripSeparator
+        ClearButton = New ToolStripButton("Clear") With {.Font = oFont, .DisplayStyle = ToolStripItemDisplayStyle.Text}
+        ToolStripSeparator1AfterClearButton = New ToolStripSeparator
+        ToolStripCustomize = New ToolStripButton("Customize Column", My.Resources.Resources.Toolbox) With {.Font = oFont}
+        ToolStripSeparatorLastPriceA = New ToolStripSeparator
+        ToolStrip2 = New ToolStrip(ToolStripComboBox, ToolStripSeparator4AfterComboBox, AddButton, ToolStripSeparator3AfterAddButton, RemoveButton, ToolStripButton3AfterRemoveButton, ClearButton, ToolStripSeparator1AfterClearButton, ToolStripCustomize, ToolStripSeparatorLastPriceA) With {.Dock = DockStyle.Right, .RenderMode = ToolStripRenderMode.System}
+        pnlMenuPriceAdvance = New System.Windows.Forms.Panel With {.Dock = DockStyle.Fill}
+        pnlMenuPriceAdvance.Controls.AddRange(New Control() {ToolStripPrice, ToolStrip2})
+
+        ToolStripComboBoxSelectGroupSmartRanking = New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Size = New Size(200, 25)}
+        ToolStripSeparator111 = New ToolStripSeparator
+        ToolStripButtonSetting = New ToolStripButton("Setting", My.Resources.Resources.Toolbox) With {.Font = oFont}
+        ToolStripSeparator2 = New ToolStripSeparator
+        ToolStripLabel1 = New ToolStripLabel("Sort :") With {.Font = oFont}
+        tslCurrentSortColumn = New ToolStripLabel("") With {.Font = oFont}
+        ToolStripButtonUnsorted = New ToolStripButton("Unsorted") With {.Font = oFont, .DisplayStyle = ToolStripItemDisplayStyle.Text}
+        ToolStripSeparator6 = New ToolStripSeparator
+        ToolStripComboBoxFavoritesColumn = New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Size = New Size(160, 25)}
+        ToolStripSmartRanking = New ToolStrip(ToolStripComboBoxSelectGroupSmartRanking, ToolStripSeparator111, ToolStripButtonSetting, ToolStripSeparator2, ToolStripLabel1, tslCurrentSortColumn, ToolStripButtonUnsorted, ToolStripSeparator6, ToolStripComboBoxFavoritesColumn) With {.Dock = DockStyle.Fill, .RenderMode = ToolStripRenderMode.System}
+        ToolStripButtonAddSmartRanking = New ToolStripButton("Add", My.Resources.Resources.Add) With {.Font = oFont}
+        ToolStripSeparator3 = New ToolStripSeparator
+        ToolStripButtonRemoveSmartRanking = New ToolStripButton("Remove", My.Resources.Resources.DeleteHS) With {.Font = oFont}
+        ToolStripSeparator4 = New ToolStripSeparator
+        ToolStripButtonClearSmartRanking = New ToolStripButton("Clear") With {.Font = oFont, .DisplayStyle = ToolStripItemDisplayStyle.Text}
+        ToolStripSeparator5 = New ToolStripSeparator
+        ToolStrip1 = New ToolStrip(ToolStripButtonAddSmartRanking, ToolStripSeparator3, ToolStripButtonRemoveSmartRanking, ToolStripSeparator4, ToolStripButtonClearSmartRanking, ToolStripSeparator5) With {.Dock = DockStyle.Right, .RenderMode = ToolStripRenderMode.System}
+        pnlMenuSmartRanking = New System.Windows.Forms.Panel With {.Dock = DockStyle.Fill, .Visible = False}
+        pnlMenuSmartRanking.Controls.AddRange(New Control() {ToolStripSmartRanking, ToolStrip1})
+
+        Panel1 = New System.Windows.Forms.Panel With {.Dock = DockStyle.Top, .Height = 25}
+        Panel1.Controls.AddRange(New Control() {pnlMenuPriceAdvance, pnlMenuSmartRanking})
+        AddControl(Panel1)
+    End Sub
+
 End Class
