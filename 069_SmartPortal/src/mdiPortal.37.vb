@@ -97,4 +97,17 @@ Partial Public Class mdiPortal
         OpenFeature(FeatureType.Form246_2, Symbol)
     End Sub
 
+    ''' <summary>A new Trademan token (Cmd #0153): the Stock Analysis pages load again and post it.</summary>
+    Private Sub RefreshTrademanToken()
+        If Me.InvokeRequired Then
+            Me.Invoke(New RefreshTrademanTokenHandler(AddressOf RefreshTrademanToken))
+            Exit Sub
+        End If
+        For Each oTemplate As Template In TemplateList.Templates
+            For Each oModule As ModuleController In oTemplate.Windows
+                If oModule.FeatureTypeId = FeatureType.StockAnalysisWeb AndAlso oModule.Form IsNot Nothing Then oModule.Form.LoadTemplate()
+            Next
+        Next
+    End Sub
+
 End Class
