@@ -46,16 +46,6 @@ Partial Public Class mdiPortal
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Graph, 20, 20, 50, 50, False, Symbol, False)
     End Sub
 
-    ''' <summary>Opens an analysts' forecast window of the symbol in the active template (the Fundamental window's Forecast button).</summary>
-    Public Sub OpenForecast(ByVal Symbol As String)
-        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Forecast, 20, 20, 50, 50, False, Symbol, False)
-    End Sub
-
-    ''' <summary>Opens a Form 246-2 window of the symbol in the active template (the Fundamental window's Form 246-2 button).</summary>
-    Public Sub OpenForm246(ByVal Symbol As String)
-        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Form246_2, 20, 20, 50, 50, False, Symbol, False)
-    End Sub
-
     ''' <summary>Shows the column under the mouse as a tool tip on the grid's picture box, when tool tips are on (Settings, General).</summary>
     Public Sub MouseOverColumn(ByVal oPictureBox As PictureBox, ByVal strColumn As String)
         If oPictureBox Is Nothing Then Exit Sub
