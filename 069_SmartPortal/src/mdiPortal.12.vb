@@ -74,7 +74,7 @@ Partial Public Class mdiPortal
     End Function
 #End Region
 
-    Private Sub bgWorkerLoadTemplate_DoWork(sender As Object, e As DoWorkEventArgs)
+    Private Sub bgWorkerLoadTemplate_DoWork(sender As Object, e As DoWorkEventArgs) Handles bgWorkerLoadTemplate.DoWork
         Dim strTemplateName As String = ""
         Try
             strTemplateName = CStr(e.Argument)
@@ -337,7 +337,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub bgWorkerLoadTemplate_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs)
+    Private Sub bgWorkerLoadTemplate_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgWorkerLoadTemplate.RunWorkerCompleted
         Try
             'save order tab
             Try

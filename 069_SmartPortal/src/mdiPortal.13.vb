@@ -307,7 +307,7 @@ Partial Public Class mdiPortal
 #End Region
 
 #Region "Private Method"
-    Private Sub wsTempValue_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs)
+    Private Sub wsTempValue_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles wsTempValue.ReturnValueCompleted
 
         Dim strResult As String = ""
 
@@ -337,7 +337,7 @@ Partial Public Class mdiPortal
 
 #Region "BackGroundWorker"
     Private WithEvents bgWorkerSetTempdata As BackgroundWorker
-    Private Sub bgWorkerSetTempdata_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub bgWorkerSetTempdata_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorkerSetTempdata.DoWork
 
         Try
             ' InitialTempData runs on the UI thread. The worker waits for it to finish, so
@@ -349,7 +349,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub bgWorkerSetTempdata_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub bgWorkerSetTempdata_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorkerSetTempdata.RunWorkerCompleted
         Try
 
             ' When False, startup is still in progress, and this first load builds the sector and

@@ -244,7 +244,7 @@ Partial Public Class mdiPortal
     ''' Exit Try on the retry path still runs the Finally block. booIsSuccess is still False there,
     ''' so CheckStartLoadingApplication is skipped until a reply is accepted.
     ''' </summary>
-    Private Sub wsGroupConfigAuthen_ReturnValueCompleted(ByVal sender As System.Object, ByVal e As wsRef.ReturnValueCompletedEventArgs)
+    Private Sub wsGroupConfigAuthen_ReturnValueCompleted(ByVal sender As System.Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) Handles wsGroupConfigAuthen.ReturnValueCompleted
         Dim booIsSuccess As Boolean = False
         Try
             Dim MaxRetry As Integer = 5
@@ -309,7 +309,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub wsTitleAuthen_ReturnValueCompleted(ByVal sender As System.Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) 'Set the title application (version, display name)
+    Private Sub wsTitleAuthen_ReturnValueCompleted(ByVal sender As System.Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) Handles wsTitleAuthen.ReturnValueCompleted 'Set the title application (version, display name)
         Dim strRecvText As String = ""
         Dim chuso() As String = Nothing
         Dim strDisplayName As String = ""

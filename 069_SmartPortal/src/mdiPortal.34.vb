@@ -25,7 +25,7 @@ Partial Public Class mdiPortal
     Private Sub ApplyConfigPage(ByVal strContent As String)
         Try
             If strContent Is Nothing OrElse Not strContent.Contains("=") Then
-                AddErrorToLog("ApplyConfigPage : no configuration")
+                ShowConfigHasProblem("no configuration")
                 Exit Sub
             End If
             Dim oConfig As Object = MainConfig
@@ -46,6 +46,12 @@ Partial Public Class mdiPortal
                 oField.SetValue(oConfig, oValue)
             Next
             MainConfig = CType(oConfig, MyConfig)
+            If MainConfig.UserID = "" Then
+                ' Started without a user: the launcher's sign-in is needed first.
+                If frmPleaseLogin Is Nothing OrElse frmPleaseLogin.IsDisposed Then frmPleaseLogin = New frmLogineFinSmartPortalF
+                frmPleaseLogin.Show(Me)
+                Exit Sub
+            End If
             CreateApplicationFolder()
             LoadUserSetting()
             InitialSetIpport()
@@ -66,6 +72,7 @@ Partial Public Class mdiPortal
             If Not IpportsMain.Ipports.Connected AndAlso MainConfig.BroadcastIP <> "" AndAlso IsNumeric(MainConfig.BroadcastPort) Then
                 IpportsMain.Ipports.Connect(MainConfig.BroadcastIP, CInt(MainConfig.BroadcastPort))
             End If
+            TimerIpport.Start()
         Catch ex As Exception
             AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

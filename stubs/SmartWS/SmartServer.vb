@@ -8,14 +8,17 @@ Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
     Public Const FundApiPath As String = "/FundAPI/"
+    Public Const ConfigPath As String = "/SmartPortal/Config.asp"
 
     Private ReadOnly oListener As New HttpListener()
     Private ReadOnly oFeed As RealtimeFeed
+    Private ReadOnly intRealtimePort As Integer
 
     Public Sub New(ByVal intPort As Integer, ByVal intRealtimePort As Integer)
         oListener.Prefixes.Add("http://127.0.0.1:" & intPort & "/")
         oListener.Prefixes.Add("http://localhost:" & intPort & "/")
         oFeed = New RealtimeFeed(intRealtimePort)
+        Me.intRealtimePort = intRealtimePort
     End Sub
 
     Public Sub Start()
@@ -46,6 +49,8 @@ Public Class SmartServer
             Dim strPath As String = oContext.Request.Url.AbsolutePath
             If String.Equals(strPath, ServicePath, StringComparison.OrdinalIgnoreCase) AndAlso oContext.Request.HttpMethod = "POST" Then
                 SoapService.Answer(oContext)
+            ElseIf String.Equals(strPath, ConfigPath, StringComparison.OrdinalIgnoreCase) Then
+                Reply(oContext, 200, "text/html", ConfigPage.Content(oContext.Request, intRealtimePort))
             ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
                 RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
             Else

@@ -1,0 +1,195 @@
+Imports Newtonsoft.Json
+Imports TorneRel.Libraries.WebService
+
+' The start of the main window that its parts call and that no part declared: Load, Shown and
+' FormClosing, the start timer, the authorization (#109) reply, the group settings, the initial
+' symbol data, the session stamp and its reply, the expiry reminder and the real-time timer.
+
+Partial Public Class mdiPortal
+
+#Region "Start and close"
+
+    Private Sub mdiPortal_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
+        PanelLoading.Visible = True
+    End Sub
+
+    ''' <summary>The start runs once the window is on the screen.</summary>
+    Private Sub mdiPortal_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+        TimerStartApplication.Start()
+    End Sub
+
+    Private Sub TimerStartApplication_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles TimerStartApplication.Tick
+        TimerStartApplication.Stop()
+        StartUpApplication()
+    End Sub
+
+    Private Sub mdiPortal_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        TimerStampCookies.Stop()
+        TimerIpport.Stop()
+        If IpportsMain IsNot Nothing AndAlso IpportsMain.Ipports.Connected Then IpportsMain.Ipports.Disconnect()
+    End Sub
+
+    ''' <summary>The configuration could not be had: its message instead of the portal.</summary>
+    Private Sub ShowConfigHasProblem(ByVal strMessage As String)
+        AddErrorToLog("Configuration : " & strMessage)
+        If frmConfigHasProblem Is Nothing OrElse frmConfigHasProblem.IsDisposed Then frmConfigHasProblem = New frmLoadConfigHasProblem
+        frmConfigHasProblem.Show(Me)
+    End Sub
+
+    Private Sub oWebBrowserMainConfigNew_SendErrorMsg(ByVal SubName As String, ByVal ErrorMsg As String) Handles oWebBrowserMainConfigNew.SendErrorMsg
+        ShowConfigHasProblem(ErrorMsg)
+    End Sub
+
+#End Region
+
+#Region "Authorization"
+
+    ''' <summary>
+    ''' The #109 reply: one record a feature the user holds, joined by "|": the FeatureType name
+    ''' and its parameters "NAME=value", joined by ";". Only these fill dictPermission.
+    ''' </summary>
+    Private Sub wsAuthorize_ReturnValueCompleted(ByVal sender As Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) Handles wsAuthorize.ReturnValueCompleted
+        Try
+            dictPermission.Clear()
+            Dim strRecvText As String = ""
+            If e.Error Is Nothing Then strRecvText = e.Result
+            If strRecvText.StartsWith("WS_ERROR") Then strRecvText = ""
+            For Each strRecord As String In strRecvText.Split(New Char() {"|"c}, StringSplitOptions.RemoveEmptyEntries)
+                Dim arrField As String() = strRecord.Split(";"c)
+                Dim oFeature As FeatureType
+                If Not [Enum].TryParse(arrField(0).Trim, True, oFeature) Then Continue For
+                Dim oPermission As New clsPermission With {.FeaturesType = oFeature}
+                For i As Integer = 1 To arrField.Length - 1
+                    Dim intPos As Integer = arrField(i).IndexOf("="c)
+                    If intPos > 0 Then oPermission.ParamList.Add(New clsParameters With {.Name = arrField(i).Substring(0, intPos), .Value = arrField(i).Substring(intPos + 1)})
+                Next
+                dictPermission(oFeature) = oPermission
+            Next
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+        GetWsGroupConfigAuthen()
+        GetWebServiceReCheckRemindUserExpired()
+    End Sub
+
+    Private Sub GetWsGroupConfigAuthen()
+        Try
+            If wsGroupConfigAuthen Is Nothing Then
+                wsGroupConfigAuthen = New wsRef.Service
+                wsGroupConfigAuthen.Url = MainConfig.WebService
+                wsGroupConfigAuthen.Proxy = MainConfig.Myproxy
+            End If
+            intGetWsGroupConfigAuthenNumber += 1
+            wsGroupConfigAuthen.ReturnValueAsync(MainConfig.KeyAuth, "0126", MainConfig.UserID)
+            AddLogsTaggingGetWS("0126", wsGroupConfigAuthen.Url)
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+    ''' <summary>The group's TEXT_INITIAL_DATA "FUND" starts the program on the fund data.</summary>
+    Private Function CheckIsParamGetFundData(ByVal strValue As String) As Boolean
+        Return strValue IsNot Nothing AndAlso strValue.Trim.ToUpper = "FUND"
+    End Function
+
+#End Region
+
+#Region "Initial symbol data"
+
+    ''' <summary>After the group settings: the symbol data (Cmd 0127), parsed by InitialTempData.</summary>
+    Private Sub CheckStartLoadingApplication()
+        Try
+            wsTempValue = New wsRef.Service
+            wsTempValue.Url = MainConfig.WebService
+            wsTempValue.Proxy = MainConfig.Myproxy
+            wsTempValue.Timeout = MainConfig.TimeoutWS
+            strGetInitialDataKeyAuth = MainConfig.UserID
+            wsTempValue.ReturnValueAsync(MainConfig.UserID, CheckCompressMode() & "0127", MainConfig.UserID)
+            AddLogsTaggingGetWS("0127", wsTempValue.Url)
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+    ''' <summary>Once the symbols are in (on the worker of the symbol data), the hot keys go to the main window.</summary>
+    Private Sub LoadSpeacilesHotkey()
+        Me.Invoke(New RegisterHotKeyAppHandler(AddressOf RegisterHotKey), New Object() {Me.Handle})
+    End Sub
+
+#End Region
+
+#Region "Session stamp"
+
+    ''' <summary>The stamp page gave this start its web session: stamp it at once.</summary>
+    Private Sub SmartStampSession()
+        CheckStampSession()
+    End Sub
+
+    Private Sub TimerStampCookies_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles TimerStampCookies.Tick
+        CheckStampSession()
+    End Sub
+
+    ''' <summary>A session that another sign-in has taken over asks the user to log in again.</summary>
+    Private Sub WsCheckStampSession_ReturnValueCompleted(ByVal sender As Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) Handles WsCheckStampSession.ReturnValueCompleted
+        Try
+            If e.Error IsNot Nothing OrElse e.Result.Trim.ToUpper = "OK" Then Exit Sub
+            AddErrorToLog("Check stamp session : " & e.Result)
+            TimerStampCookies.Stop()
+            If frmRelogin Is Nothing OrElse frmRelogin.IsDisposed Then frmRelogin = New frmPleaseLogin
+            frmRelogin.Show(Me)
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Expiry reminder"
+
+    ''' <summary>Asks (Cmd 0128) whether the user's package is about to expire, once a day.</summary>
+    Public Sub GetWebServiceReCheckRemindUserExpired()
+        Try
+            Dim strToday As String = Date.Today.ToString("yyyyMMdd")
+            If bGetWebServiceReCheckRemindUserExpired OrElse strLatestGetWebServiceReCheckRemindUserExpired = strToday Then Exit Sub
+            bGetWebServiceReCheckRemindUserExpired = True
+            strLatestGetWebServiceReCheckRemindUserExpired = strToday
+            wsReCheckRemindUserExpired = New wsRef.Service
+            wsReCheckRemindUserExpired.Url = MainConfig.WebService
+            wsReCheckRemindUserExpired.Proxy = MainConfig.Myproxy
+            wsReCheckRemindUserExpired.ReturnValueAsync(MainConfig.UserID, "0128", MainConfig.UserID & "|" & strPackageCode & "|" & Application.ProductVersion)
+            AddLogsTaggingGetWS("0128", wsReCheckRemindUserExpired.Url)
+        Catch ex As Exception
+            bGetWebServiceReCheckRemindUserExpired = False
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+    ''' <summary>The reply (RemindUserExpiredItem as JSON) shows the reminder when display_notify is set.</summary>
+    Private Sub wsReCheckRemindUserExpired_ReturnValueCompleted(ByVal sender As Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) Handles wsReCheckRemindUserExpired.ReturnValueCompleted
+        bGetWebServiceReCheckRemindUserExpired = False
+        Try
+            If e.Error IsNot Nothing OrElse Not e.Result.TrimStart.StartsWith("{") Then Exit Sub
+            oRemindUserExpired = JsonConvert.DeserializeObject(Of RemindUserExpiredItem)(e.Result)
+            If oRemindUserExpired Is Nothing OrElse Not oRemindUserExpired.display_notify Then Exit Sub
+            Dim frm As New frmRemindUserExpiredF
+            frm.frmMainRef = Me
+            frm.oParamRemineUserExpired = oRemindUserExpired
+            frm.InitialValue(oRemindUserExpired)
+            frm.Show(Me)
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Real-time"
+
+    ''' <summary>Every 10 s: a real-time connection that dropped is made again.</summary>
+    Private Sub TimerIpport_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles TimerIpport.Tick
+        If IpportsMain Is Nothing OrElse Not IpportsMain.Ipports.Connected Then SetValueToIpport()
+    End Sub
+
+#End Region
+
+End Class

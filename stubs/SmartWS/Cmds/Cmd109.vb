@@ -1,0 +1,17 @@
+' Stands in for: the server's Cmd #109, the features a user has bought (069 mdiPortal.GetAuthorization;
+' Param: user|version). Reply: one record a feature, joined by "|": the feature's name (069
+' FeatureType) and its parameters "NAME=value", joined by ";". A user who has bought nothing gets
+' an empty reply.
+<Cmd("#109")>
+Public Class Cmd109
+    Implements ICmd
+
+    Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
+        Return String.Join("|", Entitlements.OfUser(User(oRequest)).Features)
+    End Function
+
+    Public Shared Function User(ByVal oRequest As CmdRequest) As String
+        Return If(oRequest.Param, "").Split("|"c)(0).Trim()
+    End Function
+
+End Class

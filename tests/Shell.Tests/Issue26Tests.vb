@@ -1,0 +1,124 @@
+Imports System.Net
+Imports System.Reflection
+Imports System.Threading
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The start of the program (issue 26) against the stand-in server: the configuration page read
+''' into MainConfig, the authorization, the group settings, the initial symbol data, the real-time
+''' connection, and the messages of a start that can't go on.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue26Tests
+
+    Private ReadOnly oServer As ServerFixture
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        Me.oServer = oServer
+    End Sub
+
+    Private Function ConfigPage() As String
+        Using oClient As New WebClient
+            Return oClient.DownloadString("http://127.0.0.1:" & oServer.Port & "/SmartPortal/Config.asp?supportmod=true")
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The main window of a user named on the command line, from the moment its web view hands
+    ''' it the configuration page (the page the command line's server name points at).
+    ''' </summary>
+    Private Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
+        Dim frm As New mdiPortal
+        Dim hWnd As IntPtr = frm.Handle
+        MainConfig.UserID = strUser
+        GetType(mdiPortal).GetMethod("ApplyConfigPage", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, New Object() {strPage})
+        Return frm
+    End Function
+
+    Private Shared Sub Close(ByVal frm As mdiPortal)
+        If frm.IpportsMain IsNot Nothing AndAlso frm.IpportsMain.Ipports.Connected Then frm.IpportsMain.Ipports.Disconnect()
+        frm.Dispose()
+    End Sub
+
+    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal intTimeoutMs As Integer) As Boolean
+        Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
+        While Not condition()
+            If Date.Now > dtmEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return True
+    End Function
+
+    Private Shared Function IsOpen(ByVal oType As Type) As Boolean
+        Return Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType() Is oType)
+    End Function
+
+    <Fact>
+    Public Sub StartReachesTheSymbolDataAndTheRealtimeLinesOfTheStandIn()
+        Dim frm As mdiPortal = StartAtConfigPage("u26-start", ConfigPage())
+        Try
+            Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "LoadingComponentSuccess was not reached")
+            Assert.Equal(oServer.ServiceUrl, MainConfig.WebService)
+            Assert.Equal(CStr(oServer.RealtimePort), MainConfig.BroadcastPort)
+            Assert.NotEqual("", MainConfig.KeyAuth)
+            ' The symbols of the stand-in's symbols.txt, decoded, in their markets and indexes.
+            Assert.Equal(10, dicSET.Count)
+            Assert.Equal("ENERG", dicSET("PTT").SectorName)
+            Assert.Contains("SET50", strListMarket_Symbol)
+            ' The stand-in's user has bought nothing.
+            Assert.Empty(dictPermission)
+            ' A real-time line of the stand-in's feed reaches DataInLoopDict.
+            Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = CType(GetType(mdiPortal).GetField("oMsg3P", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm), TorneRel.Libraries.BroadcastMsg.Message)
+            Assert.True(PumpUntil(Function() oMsg.MsgType = "LE", 60000), "no real-time line reached DataInLoopDict")
+        Finally
+            Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AFeatureNotBoughtKeepsItsWindowNotAuthorized()
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.Add("LastOddLot")
+        SmartWS.Entitlements.SetFor("u26-bought", oBought)
+        Dim frm As mdiPortal = StartAtConfigPage("u26-bought", ConfigPage())
+        Try
+            Assert.True(PumpUntil(Function() dictPermission.ContainsKey(FeatureType.LastOddLot), 30000), "#109 gave no permission")
+            Dim oNotBought As New ModuleController With {.FeatureTypeId = FeatureType.TopActive, .Width = 50, .Height = 50}
+            oNotBought.CreateNewForm()
+            Assert.False(oNotBought.Form.Authorize)
+            Assert.Null(oNotBought.Form.RefControl)
+            Dim oHeld As New ModuleController With {.FeatureTypeId = FeatureType.LastOddLot, .Width = 50, .Height = 50}
+            oHeld.CreateNewForm()
+            Assert.True(oHeld.Form.Authorize)
+            Assert.NotNull(oHeld.Form.RefControl)
+        Finally
+            Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AStartWithoutAUserOrWithoutItsServerGivesItsMessage()
+        ' The command line named no user: the launcher's sign-in is asked for.
+        Dim frm As mdiPortal = StartAtConfigPage("", ConfigPage())
+        Try
+            Assert.True(IsOpen(GetType(frmLogineFinSmartPortalF)))
+            Assert.False(frm.FlagReadyLoadTemplate)
+            ' The server of the command line can't be reached: the configuration's message.
+            Dim oProbe As New Sockets.TcpListener(IPAddress.Loopback, 0)
+            oProbe.Start()
+            Dim intClosedPort As Integer = CType(oProbe.LocalEndpoint, IPEndPoint).Port
+            oProbe.Stop()
+            frm.oWebBrowserMainConfigNew = New draveVo.Utillities.WebBrowser.ucWebBrowserWebView2
+            frm.oWebBrowserMainConfigNew.Navigate("http://127.0.0.1:" & intClosedPort & "/SmartPortal/Config.asp")
+            Assert.True(PumpUntil(Function() IsOpen(GetType(frmLoadConfigHasProblem)), 20000))
+        Finally
+            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                If TypeOf f Is frmLogineFinSmartPortalF OrElse TypeOf f Is frmLoadConfigHasProblem Then f.Close()
+            Next
+            Close(frm)
+        End Try
+    End Sub
+
+End Class
