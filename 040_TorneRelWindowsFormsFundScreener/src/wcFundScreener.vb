@@ -49,12 +49,21 @@ Public Class wcFundScreener
     Public bLoaded As Boolean = False
     Public KeyAuth As String = ""
     Public UrlOld As String = ""
-    Public SetMyHttpVersion As String = ""
+    Public SetMyHttpVersion As Version
     Public SetMySoapVersion As String = ""
     Public FontName As String = "Tahoma"
     Public FontSize As Integer = 8
     Public BgColor As Color = Color.Black
     Public GridColor As Color = Color.DimGray
+    ' The colours 069's window sets from the program's colour settings (UpdateColor).
+    Public ValueColor As Color = Color.White
+    Public HeaderBgColor As Color = Color.DimGray
+    Public SortHeaderBgColor As Color = Color.Gray
+    Public FontHeaderColor As Color = Color.White
+    Public UpColor As Color = Color.Lime
+    Public DownColor As Color = Color.Red
+    Public NoChgColor As Color = Color.Yellow
+    Public NormalColor As Color = Color.White
     Private ofrmCondition As frmConditionSetting
     Private bGettingParams As Boolean = False
 
@@ -225,8 +234,17 @@ Public Class wcFundScreener
             If oRet Is Nothing OrElse Not oRet.status Then
                 RaiseEvent SendErrorMsg("GetFundScreener", If(oRet Is Nothing, "", oRet.msg))
             ElseIf oRet.data IsNot Nothing AndAlso oRet.data.symbols IsNot Nothing Then
+                dgvFunds.BackgroundColor = BgColor
+                dgvFunds.GridColor = GridColor
+                dgvFunds.DefaultCellStyle.BackColor = BgColor
+                dgvFunds.DefaultCellStyle.ForeColor = ValueColor
+                dgvFunds.EnableHeadersVisualStyles = False
+                dgvFunds.ColumnHeadersDefaultCellStyle.BackColor = HeaderBgColor
+                dgvFunds.ColumnHeadersDefaultCellStyle.ForeColor = FontHeaderColor
                 For Each oSymbol As Symbol In oRet.data.symbols.Values
-                    dgvFunds.Rows.Add(oSymbol.symbol, oSymbol.fund_type, oSymbol.nav, oSymbol.chg, oSymbol.return_percent)
+                    Dim intRow As Integer = dgvFunds.Rows.Add(oSymbol.symbol, oSymbol.fund_type, oSymbol.nav, oSymbol.chg, oSymbol.return_percent)
+                    Dim dblChg As Double = Val(oSymbol.chg)
+                    dgvFunds.Rows(intRow).Cells("chg").Style.ForeColor = If(dblChg > 0, UpColor, If(dblChg < 0, DownColor, NoChgColor))
                 Next
             End If
             RaiseEvent LoadComplete("", "FUND")

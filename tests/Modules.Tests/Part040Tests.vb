@@ -27,6 +27,9 @@ Public Class Part040Tests
         Dim dgv As DataGridView = CType(FieldOf(wc, "dgvFunds"), DataGridView)
         Assert.Equal("Return (%) 1Y", GetParamById("RETURN_1Y", enumParamTypes.performance).name)
         Assert.Equal({"KFSDIV", "SCBSET", "TMBGOLD"}, dgv.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)).OrderBy(Function(s) s))
+        ' The change takes the program's up and down colours (NAV 18.2520 from 18.1105; 22.4010 from 22.4895).
+        Dim ChgColor As Func(Of String, Color) = Function(f) dgv.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells(0).Value) = f).Cells("chg").Style.ForeColor
+        Assert.Equal({wc.UpColor, wc.DownColor}, {ChgColor("KFSDIV"), ChgColor("SCBSET")})
     End Sub
 
     <Fact>
