@@ -341,6 +341,10 @@ Partial Public Class StockChart
     ''' ("SYMBOL|period|interval|start|end"); without a service the cached records are shown.
     ''' </summary>
     Public Sub RefreshData()
+        If IsFundSymbol(ActiveChart.ActiveSymbol) AndAlso Not String.IsNullOrEmpty(FundUrl) Then
+            RefreshFundData()
+            Exit Sub
+        End If
         If String.IsNullOrEmpty(Url) Then
             LoadProxyData()
             Exit Sub
@@ -351,15 +355,58 @@ Partial Public Class StockChart
         m_Ws.ReturnValueAsync(KeyAuth, ChartHistoryCmd, String.Join("|", ActiveChart.ActiveSymbol, CInt(ActiveChart.PeriodType), ActiveChart.PeriodIntervals, ActiveProxy.StartDateRetrieve, ActiveProxy.EndDateRetrieve))
     End Sub
 
-    ''' <summary>
-    ''' The history reply, read as frmDownloadManagerOverlay reads it: the records merge into the
-    ''' cache and the chart shows the range asked for.
-    ''' </summary>
+    ''' <summary>The history reply of the web service.</summary>
     Private Sub m_Ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles m_Ws.ReturnValueCompleted
         IsWsLoading = False
         If e.Cancelled Then Exit Sub
-        Dim text As String = If(e.Error Is Nothing, e.Result, "")
-        If text <> "" AndAlso UsingCompressionTransfer Then
+        LoadHistoryReply(If(e.Error Is Nothing, e.Result, ""), UsingCompressionTransfer)
+    End Sub
+
+    ''' <summary>A symbol of the host's fund list (ListOfSymbolFund, dictFundSymbols).</summary>
+    Public Function IsFundSymbol(ByVal symbol As String) As Boolean
+        Return ListOfSymbolFund.Contains(symbol) OrElse (dictFundSymbols IsNot Nothing AndAlso dictFundSymbols.ContainsKey(symbol))
+    End Function
+
+    ''' <summary>The fund API's route of a fund's NAV history; the stand-in's own (the callers name none).</summary>
+    Public Const FundHistoryRoute As String = "/GetFundNavHistory"
+
+    ''' <summary>Asks the fund API (FundUrl) for the active fund's NAV bars of the range still to retrieve.</summary>
+    Private Sub RefreshFundData()
+        If m_WsFund Is Nothing Then m_WsFund = New TorneRel.Libraries.WebServiceAPI.RefAPI
+        m_WsFund.Url = FundUrl
+        m_WsFund.ClearParameters()
+        m_WsFund.AddParameter("symbol", ActiveChart.ActiveSymbol)
+        m_WsFund.AddParameter("period", CStr(CInt(ActiveChart.PeriodType)))
+        m_WsFund.AddParameter("start", ActiveProxy.StartDateRetrieve)
+        m_WsFund.AddParameter("end", ActiveProxy.EndDateRetrieve)
+        IsWsLoading = True
+        m_WsFund.GetDataValueAsync("", FundHistoryRoute)
+    End Sub
+
+    ''' <summary>
+    ''' The NAV bars {date, open, high, low, nav} become records "date,open,high,low,nav,0,0" of a
+    ''' fund symbol and load as the history reply does; the reply comes on a worker thread.
+    ''' </summary>
+    Private Sub m_WsFund_GetDataValueAsyncCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebServiceAPI.ApiCallEventArgs) Handles m_WsFund.GetDataValueAsyncCompleted
+        Dim records As New List(Of String)
+        If e.IsSuccess AndAlso Not String.IsNullOrEmpty(e.Data) Then
+            For Each bar As Newtonsoft.Json.Linq.JToken In Newtonsoft.Json.Linq.JArray.Parse(e.Data)
+                records.Add(String.Join(",", CStr(bar("date")), CStr(bar("open")), CStr(bar("high")), CStr(bar("low")), CStr(bar("nav")), "0", "0"))
+            Next
+        End If
+        Dim reply As String = String.Join("|", records) & "#" & ActiveChart.ActiveSymbol & "##" & CInt(Chart.SymbolTypes.SymbolFund)
+        BeginInvoke(New Action(Sub()
+                                   IsWsLoading = False
+                                   LoadHistoryReply(reply, False)
+                               End Sub))
+    End Sub
+
+    ''' <summary>
+    ''' A history reply read as frmDownloadManagerOverlay reads it (compressed with KeyAuth when
+    ''' asked): the records merge into the cache and the chart shows the range asked for.
+    ''' </summary>
+    Private Sub LoadHistoryReply(ByVal text As String, ByVal compressed As Boolean)
+        If text <> "" AndAlso compressed Then
             Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
             oCompressString.Passphrase = KeyAuth
             oCompressString.Compressed = text

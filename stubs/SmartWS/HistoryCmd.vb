@@ -22,6 +22,46 @@ Public MustInherit Class HistoryCmd
         Return dt.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
     End Function
 
+    ''' <summary>
+    ''' Daily bars {date, open, high, low, close, volume, value}, oldest first, grouped into one
+    ''' bar a week (period 4; weeks from Sunday, as the chart counts them), month (5), quarter (6)
+    ''' or year (7): the first open, the highest high, the lowest low, the last close and the sums.
+    ''' A month bar is dated on the month's first day, the others on their first trading day, as
+    ''' the chart dates the bars it opens from live trades. Other periods keep the days.
+    ''' </summary>
+    Public Shared Function GroupByPeriod(ByVal lstDays As List(Of String()), ByVal intPeriod As Integer) As List(Of String())
+        If intPeriod < 4 OrElse intPeriod > 7 Then Return lstDays
+        Dim lstBars As New List(Of String())
+        Dim strKey As String = Nothing
+        For Each arr As String() In lstDays
+            Dim dt As Date = ParseDate(arr(0))
+            Dim strDayKey As String = PeriodKey(intPeriod, dt)
+            If strDayKey <> strKey Then
+                strKey = strDayKey
+                lstBars.Add(CType(arr.Clone(), String()))
+                If intPeriod = 5 Then lstBars.Last()(0) = DayText(New Date(dt.Year, dt.Month, 1))
+                Continue For
+            End If
+            Dim bar As String() = lstBars.Last()
+            If Num(arr(2)) > Num(bar(2)) Then bar(2) = arr(2)
+            If Num(arr(3)) < Num(bar(3)) Then bar(3) = arr(3)
+            bar(4) = arr(4)
+            bar(5) = Fmt(Num(bar(5)) + Num(arr(5)), "0")
+            bar(6) = Fmt(Num(bar(6)) + Num(arr(6)), "0")
+        Next
+        Return lstBars
+    End Function
+
+    ''' <summary>The week (its Sunday), month, quarter or year a day falls in.</summary>
+    Private Shared Function PeriodKey(ByVal intPeriod As Integer, ByVal dt As Date) As String
+        Select Case intPeriod
+            Case 4 : Return DayText(dt.AddDays(-CInt(dt.DayOfWeek)))
+            Case 5 : Return dt.ToString("yyyy-MM", CultureInfo.InvariantCulture)
+            Case 6 : Return dt.Year & "Q" & ((dt.Month - 1) \ 3)
+            Case Else : Return CStr(dt.Year)
+        End Select
+    End Function
+
     ''' <summary>The symbols.txt row of each symbol.</summary>
     Protected Shared Function Symbols() As Dictionary(Of String, String())
         Dim dict As New Dictionary(Of String, String())(StringComparer.OrdinalIgnoreCase)

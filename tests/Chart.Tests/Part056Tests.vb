@@ -167,6 +167,9 @@ Public Class Part056Tests
         host.Show()
         control.KeyAuth = "USER"
         control.Url = oServer.ServiceUrl
+        control.FundUrl = "http://127.0.0.1:" & oServer.Port & "/FundAPI"
+        control.ListOfSymbolFund.Add("KFSDIV")
+        control.CommandString = ".W;SYS_WEEK"
         control.CachePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "cache", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(control.CachePath)
         control.Initial()
@@ -263,6 +266,37 @@ Public Class Part056Tests
             Assert.Equal(pttClose, Closes(Bars(control)).Last())
             Assert.True(File.Exists(control.CacheFilename & "_EFIN"))
             Assert.Equal(count, CInt(Bars(control).GetRecordCount))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpeningAFundLoadsItsNavBarsFromTheFundApi()
+        Using control As StockChart = ServerControl()
+            Open(control, "KFSDIV", Function() HasBars(control))
+            Dim navs = SmartWS.DataStore.Rows("fund_navs.txt").Where(Function(r) r(1) = "KFSDIV").ToList()
+            Assert.Equal(navs.Count, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(CDbl(navs.Last()(2)), Closes(Bars(control)).Last(), 4)
+            Assert.Equal(ChartModel.SymbolTypes.SymbolFund, control.ActiveChart.ActiveSymbolType)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub WeekPeriodGroupsTheDailyBarsByWeek()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() HasBars(control))
+            Open(control, ".W", Function() control.ActiveChart.PeriodType = ChartModel.Period.Week AndAlso HasBars(control) AndAlso
+                                           CInt(Bars(control).GetRecordCount) < SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").Count())
+            ' history.txt: Date;Symbol;Open;High;Low;Close; weeks from Sunday.
+            Dim weeks = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").OrderBy(Function(r) r(0)).
+                GroupBy(Function(r) Date.Parse(r(0)).AddDays(-CInt(Date.Parse(r(0)).DayOfWeek))).ToList()
+            Dim rs As Recordset = Bars(control).GetRecordSet
+            Dim last = weeks.Last().ToList()
+            Dim i As Integer = CInt(Bars(control).GetRecordCount) - 1
+            Assert.Equal(weeks.Count, i + 1)
+            Assert.Equal(CDbl(last.First()(2)), CDbl(rs.GetValue("Open", i)), 4)
+            Assert.Equal(last.Max(Function(r) CDbl(r(3))), CDbl(rs.GetValue("High", i)), 4)
+            Assert.Equal(last.Min(Function(r) CDbl(r(4))), CDbl(rs.GetValue("Low", i)), 4)
+            Assert.Equal(CDbl(last.Last()(5)), CDbl(rs.GetValue("Close", i)), 4)
         End Using
     End Sub
 End Class

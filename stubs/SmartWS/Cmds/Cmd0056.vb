@@ -6,7 +6,8 @@ Imports System.Globalization
 ' "records#title#broadcast index#symbol type#board lot#multiplier#conversion ratio#####trading
 ' date" (today, the day whose trades replay) with records
 ' "date,open,high,low,close,volume,value" joined by "|", oldest first. Daily and longer periods
-' take the days of data/history.txt in the range; intraday and minute periods build bars of
+' take the days of data/history.txt in the range, grouped into one bar a week (4), month (5),
+' quarter (6) or year (7) (HistoryCmd.GroupByPeriod); intraday and minute periods build bars of
 ' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An
 ' unknown symbol gives "######" (no history).
 <Cmd("0056")>
@@ -51,10 +52,9 @@ Public Class Cmd0056
             Dim lstRows As List(Of String()) = Nothing
             If Daily().TryGetValue(strSymbol, lstRows) Then
                 ' Date;Symbol;Open;High;Low;Close;Volume;Value
-                For Each arr As String() In lstRows
-                    Dim dt As Date = ParseDate(arr(0))
-                    If dt >= dtFrom AndAlso dt <= dtTo Then lstRecords.Add(arr(0) & "," & arr(2) & "," & arr(3) & "," & arr(4) & "," & arr(5) & "," & arr(6) & "," & arr(7))
-                Next
+                Dim lstDays = lstRows.Where(Function(arr) ParseDate(arr(0)) >= dtFrom AndAlso ParseDate(arr(0)) <= dtTo).
+                                      Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), arr(6), arr(7)}).ToList()
+                lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
             End If
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
