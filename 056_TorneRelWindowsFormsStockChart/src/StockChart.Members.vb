@@ -862,7 +862,50 @@ Partial Public Class StockChart
     ''' <summary>Asks for a symbol to compare and adds it.</summary>
     Public Sub ShowCompareDialog()
         Dim symbol As String = InputBox("Symbol to compare", "Compare")
-        If symbol.Trim <> "" Then AddSymbol(symbol.Trim.ToUpper)
+        If symbol.Trim <> "" Then AddSymbolOverlay(symbol)
+    End Sub
+
+    ''' <summary>
+    ''' Draws another symbol's bars over the active symbol's (the SYMBOL indicator on the price
+    ''' panel). The symbol gets a chart of its own in ActiveChartOverlay whose history, over the
+    ''' dates of the active symbol's bars, the overlay download manager asks for (WsOverlay, Cmd
+    ''' ChartHistoryCmd, cached under CacheFilenameOverlay); the indicator is refreshed when it comes.
+    ''' </summary>
+    Public Sub AddSymbolOverlay(ByVal symbol As String)
+        symbol = symbol.Trim.ToUpper
+        If symbol = "" OrElse ActiveChart.Data.Count = 0 OrElse ActiveChart.Data(0) Is Nothing OrElse ActiveChart.Data(0).GetRecordCount = 0 Then Exit Sub
+        Dim dates As List(Of String) = ActiveChart.Data(0).GetRecordSet.GetField("Date").Items
+        Dim overlay As New Chart(ChartPermission)
+        overlay.Symbols.Add(symbol)
+        overlay.ActiveSymbol = symbol
+        overlay.PeriodType = ActiveChart.PeriodType
+        overlay.PeriodIntervals = ActiveChart.PeriodIntervals
+        overlay.ServerDate = ActiveChart.ServerDate
+        overlay.AlwayDisplayDefaultRecord = False
+        overlay.StartDate = dates(0).Substring(0, 10)
+        overlay.EndDate = dates(dates.Count - 1).Substring(0, 10)
+        overlay.Data.Add(New Database)
+        overlay.DataPChg.Add(New Database)
+        overlay.DataPChgTic.Add(New Database)
+        If ActiveChartOverlay Is Nothing Then ActiveChartOverlay = New List(Of Chart)
+        ActiveChartOverlay.Add(overlay)
+
+        Dim technical As New TechnicalSymbol
+        technical.SymbolOverlay = symbol
+        technical.SymbolSourceIndex = 0
+        technical.CreateOnDefaultPanel = True
+        ActiveChart.TechnicalWaiting.Add(technical)
+        CacheCheckingData(technical)
+
+        frmDownloadDataOverlay = New frmDownloadManagerOverlay
+        frmDownloadDataOverlay.MainChart = Me
+        frmDownloadDataOverlay.ActiveChart = overlay
+        frmDownloadDataOverlay.ObjectPropRef = technical
+        frmDownloadDataOverlay.ActiveProxy = If(File.Exists(CacheFilenameOverlay(symbol)), CType(TorneRel.Libraries.Serialization.Graph.SerializeProvider.Load(CacheFilenameOverlay(symbol), GetType(Proxy)), Proxy), New Proxy)
+        WsOverlay = frmDownloadDataOverlay.Ws
+        WsOverlay.Url = Url
+        IsWsLoading = True
+        frmDownloadDataOverlay.ReturnValue(KeyAuth, ChartHistoryCmd, String.Join("|", symbol, CInt(overlay.PeriodType), overlay.PeriodIntervals, overlay.StartDate, overlay.EndDate))
     End Sub
 
     Public Sub ShowChartPropertiesDialog()

@@ -374,6 +374,13 @@ Public Class frmDownloadManagerOverlay
                     If ActiveChart.Data(ActiveChart.DataIndex) Is Nothing Then
                         ActiveChart.Data(ActiveChart.DataIndex) = New Database
                     End If
+                    ' An overlaid symbol's records of the range become its data, on the dates of the
+                    ' main chart's bars, with their percent-change copies.
+                    If ActiveChart IsNot MainChart.ActiveChart AndAlso ActiveChart.ProxyString <> "" Then
+                        ActiveChart.Data(ActiveChart.DataIndex).OpenDatabase(ActiveChart.ProxyString, ",", MainChart.ActiveChart.Data(0))
+                        ActiveChart.CalculateScalePChg(ActiveChart.DataIndex, True, False)
+                        ActiveChart.CalculateScalePChg(ActiveChart.DataIndex, False, True)
+                    End If
 
                     Dim GraphIndex As Integer
 

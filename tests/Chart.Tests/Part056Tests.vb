@@ -174,14 +174,20 @@ Public Class Part056Tests
         Directory.CreateDirectory(control.CachePath)
         control.Initial()
         AddHandler control.SymbolNotFound, Sub() bNotFound = True
+        AddHandler control.LoadSymbolCompleted, Sub() bLoaded = True
         Return control
     End Function
 
-    Private bNotFound As Boolean
+    Private bNotFound, bLoaded As Boolean
 
     Private Sub Open(control As StockChart, command As String, ready As Func(Of Boolean))
         bNotFound = False
+        bLoaded = False
         control.EnterCommand(command)
+        WaitFor(ready)
+    End Sub
+
+    Private Sub WaitFor(ready As Func(Of Boolean))
         Dim dtmUntil As Date = Now.AddSeconds(20)
         While Not (bNotFound OrElse ready()) AndAlso Now < dtmUntil
             Application.DoEvents()
@@ -297,6 +303,25 @@ Public Class Part056Tests
             Assert.Equal(last.Max(Function(r) CDbl(r(3))), CDbl(rs.GetValue("High", i)), 4)
             Assert.Equal(last.Min(Function(r) CDbl(r(4))), CDbl(rs.GetValue("Low", i)), 4)
             Assert.Equal(CDbl(last.Last()(5)), CDbl(rs.GetValue("Close", i)), 4)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OverlaidSymbolDrawsItsOwnBarsOverTheChart()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() bLoaded)
+            Dim aot = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "AOT").ToList()
+            Dim overlayClose As Func(Of Double) = Function()
+                                                      Dim ind = control.ActiveChart.Indicators.FirstOrDefault(Function(i) CType(i.ObjProperty, Technical).Symbol = "SYMBOL")
+                                                      Dim result As Recordset = If(ind Is Nothing, Nothing, CType(ind.ObjProperty, Technical).Result)
+                                                      If result Is Nothing OrElse result.GetField("close").Items.Count = 0 Then Return 0
+                                                      Return CDbl(result.GetField("close").Items.Last())
+                                                  End Function
+            control.AddSymbolOverlay("aot")
+            WaitFor(Function() overlayClose() = CDbl(aot.Last()(5)))
+            Assert.Equal(CDbl(aot.Last()(5)), overlayClose(), 4)
+            Dim serie As String = control.ActiveChart.Indicators.Single(Function(i) CType(i.ObjProperty, Technical).Symbol = "SYMBOL").Series(0).Name
+            Assert.Equal(0, control.AxStockChart.GetPanelBySeriesName(serie))
         End Using
     End Sub
 End Class
