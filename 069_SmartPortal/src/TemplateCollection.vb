@@ -1704,14 +1704,14 @@ Public Class TemplateCollection
         Try
             For Each _Detial As DetialTemplate In _DetialTemplates
                 If _Detial.NameTemplate.ToUpper = _name.ToUpper Then
-                    _Detial.ca = _detail
+                    _Detial.DetialTemplate1 = _detail
                     Exit Sub
                 End If
             Next
             If _detail <> "" Then
                 Dim _newdetial As New DetialTemplate
                 _newdetial.NameTemplate = _name
-                _newdetial.ca = _detail
+                _newdetial.DetialTemplate1 = _detail
                 _DetialTemplates.Add(_newdetial)
             End If
         Catch ex As Exception

@@ -114,12 +114,21 @@ Partial Public Class frmMainModule
         pnlLoading.Visible = False
     End Sub
 
-    ''' <summary>The control has loaded data for a symbol: the loading panel goes and the title shows the caption and symbol.</summary>
-    Protected Sub LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String)
+    ''' <summary>
+    ''' The control has loaded data for a symbol: the loading panel goes and the title shows the
+    ''' caption and symbol. Returns the symbol's full name (SET symbols), for controls that show it.
+    ''' </summary>
+    Protected Function LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String) As String
         SetHideLoading()
         If Controller IsNot Nothing Then
             SetTextForm(Controller.Caption & If(String.IsNullOrEmpty(Symbol), "", " " & Symbol))
         End If
+        If Symbol IsNot Nothing AndAlso dicSET IsNot Nothing AndAlso dicSET.ContainsKey(Symbol.Trim.ToUpper) Then Return dicSET(Symbol.Trim.ToUpper).Title
+        Return ""
+    End Function
+
+    ''' <summary>A ranking group chosen for the template; windows without ranking groups keep theirs.</summary>
+    Public Overridable Sub SetRankingType(ByVal GroupName As String)
     End Sub
 
     ''' <summary>Gives the space bar back to the program's hot keys (a text box lost the focus).</summary>
@@ -135,6 +144,11 @@ Partial Public Class frmMainModule
     ''' <summary>An error the hosted control reports goes to the program's error log.</summary>
     Protected Sub SendErrorMsg(ByVal SubName As String, ByVal ErrorMsg As String)
         AddErrorToLog(Me.GetType.ToString & ", " & SubName & " : " & ErrorMsg)
+    End Sub
+
+    ''' <summary>Compare Graph With: a graph comparing the symbols of the chosen item ("SYMBOL,MARKET" or the two TFEX series).</summary>
+    Private Sub OpenCompareGraph_Click(ByVal sender As Object, ByVal e As EventArgs)
+        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Graph, 5, 5, 60, 60, False, CType(sender, ToolStripItem).Text, True)
     End Sub
 
 End Class
