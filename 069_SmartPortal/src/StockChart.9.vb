@@ -396,6 +396,19 @@ Partial Public Class StockChart
     Private Sub wcStockChart1_RemoveLineStudyCompleted() Handles wcStockChart1.RemoveLineStudyCompleted
         userChanged = True
     End Sub
+    ''' <summary>
+    ''' Once the window shows, and again after a layout is loaded into it (mdiPortal), the chart
+    ''' lays its panels out for the window's size and the symbol box takes the keyboard.
+    ''' </summary>
+    Public Sub StockChart_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
+        Try
+            wcStockChart1.UpdatePanel(False)
+            wcStockChart1.ComboBox.Focus()
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
     Private Sub StockChart_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             ' The guard keeps the IR symbols and the ATO/ATC time from being added to the chart
