@@ -202,6 +202,7 @@ Partial Public Class StockChart
                 ActiveChart.FirstVisibleRecord = AxStockChartX1.FirstVisibleRecord
                 ActiveChart.LastVisibleRecord = AxStockChartX1.LastVisibleRecord
             End With
+            RaiseEvent DataScrollChanged()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
@@ -268,6 +269,7 @@ Partial Public Class StockChart
                 ActiveChart.FirstVisibleRecord = AxStockChartX1.FirstVisibleRecord
                 ActiveChart.LastVisibleRecord = AxStockChartX1.LastVisibleRecord
             End With
+            RaiseEvent DataScrollChanged()
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)

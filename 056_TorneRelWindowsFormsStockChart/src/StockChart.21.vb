@@ -384,7 +384,7 @@ Partial Public Class StockChart
 
     Private WithEvents BGWorkScroll As BackgroundWorker
 
-    Private Sub BackgroundDrawing_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BackgroundDrawing_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BGWorkScroll.DoWork
         Try
             If Me.InvokeRequired Then
                 UpdateAX()

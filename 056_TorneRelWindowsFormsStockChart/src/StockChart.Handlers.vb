@@ -42,6 +42,19 @@ Partial Public Class StockChart
         End Using
     End Sub
 
+    ''' <summary>The debug menu's trial of the function indicator dialog on this chart.</summary>
+    Private Sub TESTFunctionIndyToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TESTFunctionIndyToolStripMenuItem.Click
+        Using f As New frmFunctionIndicatorDialog
+            f.MainChart = Me
+            f.ShowDialog()
+        End Using
+    End Sub
+
+    ''' <summary>The host puts the chart's window behind the others.</summary>
+    Private Sub ContextChart_SendToBack_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ContextChart_SendToBack.Click
+        RaiseEvent ClickSendToBack()
+    End Sub
+
     Private Sub IndicatorBuilderToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IndicatorBuilderToolStripMenuItem.Click, ScriptOutputToolStripMenuItem.Click
         frmIndyBuilderList = New frmIndicatorCustom(TS_OUTPUT, Me)
         frmIndyBuilderList.ShowDialog()
@@ -123,8 +136,10 @@ Partial Public Class StockChart
         FeedRealtimeToolStripMenuItem.Checked = ActiveChart.AutoDisplayRealtimeRecord
     End Sub
 
-    ''' <summary>The list of the symbol's trade-line orders.</summary>
+    ''' <summary>The list of the symbol's trade-line orders, with the accounts and the volume on hand the host gives.</summary>
     Private Sub GraphTradeLineOrderMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GraphTradeLineOrderMenuItem.Click
+        RaiseEvent GetAccountTradeID()
+        RaiseEvent GetVolOnHand(ActiveChart.ActiveSymbol)
         If frmOrder Is Nothing OrElse frmOrder.IsDisposed Then
             frmOrder = New FormOredrList(CurrentAccountBarTrade, CStr(LastPrice), Me, strVolOnhand, LastPrice, "")
         End If
@@ -160,8 +175,13 @@ Partial Public Class StockChart
         RaiseEvent ResizePanelCompleted()
     End Sub
 
-    ''' <summary>Shows or hides the click-trading panel.</summary>
+    ''' <summary>Shows or hides the click-trading panel; shown, it takes the host's accounts, volume on hand and PIN.</summary>
     Private Sub TradeToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TradeToolStripMenuItem.Click
+        If Not PanelTrade.Visible Then
+            RaiseEvent GetAccountTradeID()
+            RaiseEvent GetVolOnHand(ActiveChart.ActiveSymbol)
+            RaiseEvent GetCurPinToChart()
+        End If
         PanelTrade.Visible = Not PanelTrade.Visible
         CanPanelTrade = PanelTrade.Visible
     End Sub

@@ -590,6 +590,7 @@ Partial Public Class StockChart
             End If
         Next
         AxStockChartX1.Update()
+        RaiseEvent UpdateIndicatorCompleted()
     End Sub
 
     ''' <summary>Takes an indicator and its series off the chart.</summary>
@@ -832,15 +833,32 @@ Partial Public Class StockChart
         btfull.Checked = AxStockChartX1.FirstVisibleRecord <= 0
     End Sub
 
-    ''' <summary>Keys of the chart: arrows scroll, + and - zoom, Delete removes the selected tool.</summary>
+    ''' <summary>
+    ''' Keys of the chart: arrows scroll (or, with the point line linked, move the point line and
+    ''' the linked charts' with it), + and - zoom, Delete removes the selected tool.
+    ''' </summary>
     Public Sub UserKeyDown(ByVal nChar As Integer, ByVal nFlags As Integer, ByVal nRepCnt As Integer)
         Select Case CType(nChar, Keys)
-            Case Keys.Left : AxStockChartX1.ScrollLeft(Math.Max(1, nRepCnt))
-            Case Keys.Right : AxStockChartX1.ScrollRight(Math.Max(1, nRepCnt))
+            Case Keys.Left, Keys.Right
+                Dim direction As Byte = If(CType(nChar, Keys) = Keys.Left, CByte(0), CByte(1))
+                If PointLineLinked Then
+                    MovePointLine(direction)
+                    RaiseEvent MovingPointLine(direction)
+                    Exit Sub
+                End If
+                If direction = 0 Then AxStockChartX1.ScrollLeft(Math.Max(1, nRepCnt)) Else AxStockChartX1.ScrollRight(Math.Max(1, nRepCnt))
+                RaiseEvent DataScrollChanged()
             Case Keys.Add, Keys.Oemplus : ZoomIn()
             Case Keys.Subtract, Keys.OemMinus : ZoomOut()
             Case Keys.Delete : RemoveTool()
         End Select
+    End Sub
+
+    ''' <summary>Moves the point line one record to the left (0) or the right (1), as a linked chart asks.</summary>
+    Public Sub MovePointLine(ByVal direction As Byte)
+        Dim record As Integer = If(ActiveChart.PointlineRecord > 0, ActiveChart.PointlineRecord, AxStockChartX1.GetCurrentRecord) + If(direction = 0, -1, 1)
+        ActiveChart.PointlineRecord = Math.Max(1, Math.Min(AxStockChartX1.RecordCount, record))
+        AxStockChartX1.SetVerticalRecord(ActiveChart.PointlineRecord)
     End Sub
 
     Public Sub ShowPeriodContext(ByVal x As Integer, ByVal y As Integer)
@@ -901,11 +919,28 @@ Partial Public Class StockChart
         frmDownloadDataOverlay.MainChart = Me
         frmDownloadDataOverlay.ActiveChart = overlay
         frmDownloadDataOverlay.ObjectPropRef = technical
-        frmDownloadDataOverlay.ActiveProxy = If(File.Exists(CacheFilenameOverlay(symbol)), CType(TorneRel.Libraries.Serialization.Graph.SerializeProvider.Load(CacheFilenameOverlay(symbol), GetType(Proxy)), Proxy), New Proxy)
+        IsWsLoading = True
+        CompareWorker.RunWorkerAsync(CacheFilenameOverlay(symbol))
+    End Sub
+
+    ''' <summary>The overlaid symbol's cache is read away from the UI thread (a new one when there is none).</summary>
+    Private Sub CompareWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles CompareWorker.DoWork
+        Dim filename As String = CStr(e.Argument)
+        e.Result = If(File.Exists(filename), CType(TorneRel.Libraries.Serialization.Graph.SerializeProvider.Load(filename, GetType(Proxy)), Proxy), New Proxy)
+    End Sub
+
+    ''' <summary>With its cache read, the overlaid symbol's history is asked for over the main chart's dates.</summary>
+    Private Sub CompareWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CompareWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            IsWsLoading = False
+            SendErrorMsgToMainApp("CompareWorker", e.Error)
+            Exit Sub
+        End If
+        Dim overlay As Chart = frmDownloadDataOverlay.ActiveChart
+        frmDownloadDataOverlay.ActiveProxy = CType(e.Result, Proxy)
         WsOverlay = frmDownloadDataOverlay.Ws
         WsOverlay.Url = Url
-        IsWsLoading = True
-        frmDownloadDataOverlay.ReturnValue(KeyAuth, ChartHistoryCmd, String.Join("|", symbol, CInt(overlay.PeriodType), overlay.PeriodIntervals, overlay.StartDate, overlay.EndDate))
+        frmDownloadDataOverlay.ReturnValue(KeyAuth, ChartHistoryCmd, String.Join("|", overlay.ActiveSymbol, CInt(overlay.PeriodType), overlay.PeriodIntervals, overlay.StartDate, overlay.EndDate))
     End Sub
 
     Public Sub ShowChartPropertiesDialog()
@@ -990,13 +1025,19 @@ Partial Public Class StockChart
         RaiseEvent RemoveLineStudyCompleted()
     End Sub
 
+    ''' <summary>Clears the drawings of the chart: the tools and the text notes.</summary>
     Public Sub RemoveAllTool()
+        Dim hadText As Boolean = False
         For Each p As Panel In ActiveChart.Panels
             p.Tools.Clear()
+            hadText = hadText OrElse p.AnotationsText.Count > 0
+            p.AnotationsText.Clear()
         Next
         AxStockChartX1.ClearDrawings()
         ActiveChart.ActiveTool = Nothing
+        ActiveChart.ActiveAnotation = Nothing
         RaiseEvent RemoveLineStudyCompleted()
+        If hadText Then RaiseEvent RemoveAnotationCompleted()
     End Sub
 
     ''' <summary>Puts a tool's colour, style and extensions back on the chart.</summary>

@@ -324,4 +324,18 @@ Public Class Part056Tests
             Assert.Equal(0, control.AxStockChart.GetPanelBySeriesName(serie))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub ArrowKeyMovesALinkedPointLineAndTellsTheLinkedCharts()
+        Using control As StockChart = ServerControl()
+            Open(control, "PTT", Function() bLoaded)
+            Dim moved As New List(Of Byte)
+            AddHandler control.MovingPointLine, Sub(direction) moved.Add(direction)
+            control.PointLineLinked = True
+            control.ActiveChart.PointlineRecord = 3
+            control.UserKeyDown(Keys.Right, 0, 1)
+            Assert.Equal(4, control.ActiveChart.PointlineRecord)
+            Assert.Equal(New Byte() {1}, moved.ToArray)
+        End Using
+    End Sub
 End Class
