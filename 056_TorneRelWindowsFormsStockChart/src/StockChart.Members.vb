@@ -891,7 +891,7 @@ Partial Public Class StockChart
     ''' </summary>
     Public Sub AddSymbolOverlay(ByVal symbol As String)
         symbol = symbol.Trim.ToUpper
-        If symbol = "" OrElse ActiveChart.Data.Count = 0 OrElse ActiveChart.Data(0) Is Nothing OrElse ActiveChart.Data(0).GetRecordCount = 0 Then Exit Sub
+        If symbol = "" OrElse CompareWorker.IsBusy OrElse ActiveChart.Data.Count = 0 OrElse ActiveChart.Data(0) Is Nothing OrElse ActiveChart.Data(0).GetRecordCount = 0 Then Exit Sub
         Dim dates As List(Of String) = ActiveChart.Data(0).GetRecordSet.GetField("Date").Items
         Dim overlay As New Chart(ChartPermission)
         overlay.Symbols.Add(symbol)
