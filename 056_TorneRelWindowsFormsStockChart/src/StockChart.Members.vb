@@ -1023,6 +1023,10 @@ Partial Public Class StockChart
         AxStockChartX1.SetObjectPosition(t.ToolType, t.ToolName, -1, 0, -1, 0)
         ActiveChart.ActiveTool = Nothing
         RaiseEvent RemoveLineStudyCompleted()
+        ' A buy or sell line stands for a trade-line order: the host drops the order with it.
+        If t.ToolType = LineStudy.BuyLine OrElse t.ToolType = LineStudy.SellLine Then
+            RaiseEvent RemoveTradeLineOrder(ActiveChart.ActiveSymbol, t.ToolName, t.StartValue, t.VolumeTrade, If(t.ToolType = LineStudy.BuyLine, "B", "S"))
+        End If
     End Sub
 
     ''' <summary>Clears the drawings of the chart: the tools and the text notes.</summary>
