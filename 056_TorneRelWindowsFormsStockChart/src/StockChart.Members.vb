@@ -341,6 +341,10 @@ Partial Public Class StockChart
     ''' ("SYMBOL|period|interval|start|end"); without a service the cached records are shown.
     ''' </summary>
     Public Sub RefreshData()
+        If IsFundSymbol(ActiveChart.ActiveSymbol) AndAlso Not String.IsNullOrEmpty(FundUrl) Then
+            RefreshFundData()
+            Exit Sub
+        End If
         If String.IsNullOrEmpty(Url) Then
             LoadProxyData()
             Exit Sub
@@ -351,15 +355,58 @@ Partial Public Class StockChart
         m_Ws.ReturnValueAsync(KeyAuth, ChartHistoryCmd, String.Join("|", ActiveChart.ActiveSymbol, CInt(ActiveChart.PeriodType), ActiveChart.PeriodIntervals, ActiveProxy.StartDateRetrieve, ActiveProxy.EndDateRetrieve))
     End Sub
 
-    ''' <summary>
-    ''' The history reply, read as frmDownloadManagerOverlay reads it: the records merge into the
-    ''' cache and the chart shows the range asked for.
-    ''' </summary>
+    ''' <summary>The history reply of the web service.</summary>
     Private Sub m_Ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles m_Ws.ReturnValueCompleted
         IsWsLoading = False
         If e.Cancelled Then Exit Sub
-        Dim text As String = If(e.Error Is Nothing, e.Result, "")
-        If text <> "" AndAlso UsingCompressionTransfer Then
+        LoadHistoryReply(If(e.Error Is Nothing, e.Result, ""), UsingCompressionTransfer)
+    End Sub
+
+    ''' <summary>A symbol of the host's fund list (ListOfSymbolFund, dictFundSymbols).</summary>
+    Public Function IsFundSymbol(ByVal symbol As String) As Boolean
+        Return ListOfSymbolFund.Contains(symbol) OrElse (dictFundSymbols IsNot Nothing AndAlso dictFundSymbols.ContainsKey(symbol))
+    End Function
+
+    ''' <summary>The fund API's route of a fund's NAV history; the stand-in's own (the callers name none).</summary>
+    Public Const FundHistoryRoute As String = "/GetFundNavHistory"
+
+    ''' <summary>Asks the fund API (FundUrl) for the active fund's NAV bars of the range still to retrieve.</summary>
+    Private Sub RefreshFundData()
+        If m_WsFund Is Nothing Then m_WsFund = New TorneRel.Libraries.WebServiceAPI.RefAPI
+        m_WsFund.Url = FundUrl
+        m_WsFund.ClearParameters()
+        m_WsFund.AddParameter("symbol", ActiveChart.ActiveSymbol)
+        m_WsFund.AddParameter("period", CStr(CInt(ActiveChart.PeriodType)))
+        m_WsFund.AddParameter("start", ActiveProxy.StartDateRetrieve)
+        m_WsFund.AddParameter("end", ActiveProxy.EndDateRetrieve)
+        IsWsLoading = True
+        m_WsFund.GetDataValueAsync("", FundHistoryRoute)
+    End Sub
+
+    ''' <summary>
+    ''' The NAV bars {date, open, high, low, nav} become records "date,open,high,low,nav,0,0" of a
+    ''' fund symbol and load as the history reply does; the reply comes on a worker thread.
+    ''' </summary>
+    Private Sub m_WsFund_GetDataValueAsyncCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebServiceAPI.ApiCallEventArgs) Handles m_WsFund.GetDataValueAsyncCompleted
+        Dim records As New List(Of String)
+        If e.IsSuccess AndAlso Not String.IsNullOrEmpty(e.Data) Then
+            For Each bar As Newtonsoft.Json.Linq.JToken In Newtonsoft.Json.Linq.JArray.Parse(e.Data)
+                records.Add(String.Join(",", CStr(bar("date")), CStr(bar("open")), CStr(bar("high")), CStr(bar("low")), CStr(bar("nav")), "0", "0"))
+            Next
+        End If
+        Dim reply As String = String.Join("|", records) & "#" & ActiveChart.ActiveSymbol & "##" & CInt(Chart.SymbolTypes.SymbolFund)
+        BeginInvoke(New Action(Sub()
+                                   IsWsLoading = False
+                                   LoadHistoryReply(reply, False)
+                               End Sub))
+    End Sub
+
+    ''' <summary>
+    ''' A history reply read as frmDownloadManagerOverlay reads it (compressed with KeyAuth when
+    ''' asked): the records merge into the cache and the chart shows the range asked for.
+    ''' </summary>
+    Private Sub LoadHistoryReply(ByVal text As String, ByVal compressed As Boolean)
+        If text <> "" AndAlso compressed Then
             Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
             oCompressString.Passphrase = KeyAuth
             oCompressString.Compressed = text
@@ -543,6 +590,7 @@ Partial Public Class StockChart
             End If
         Next
         AxStockChartX1.Update()
+        RaiseEvent UpdateIndicatorCompleted()
     End Sub
 
     ''' <summary>Takes an indicator and its series off the chart.</summary>
@@ -785,15 +833,32 @@ Partial Public Class StockChart
         btfull.Checked = AxStockChartX1.FirstVisibleRecord <= 0
     End Sub
 
-    ''' <summary>Keys of the chart: arrows scroll, + and - zoom, Delete removes the selected tool.</summary>
+    ''' <summary>
+    ''' Keys of the chart: arrows scroll (or, with the point line linked, move the point line and
+    ''' the linked charts' with it), + and - zoom, Delete removes the selected tool.
+    ''' </summary>
     Public Sub UserKeyDown(ByVal nChar As Integer, ByVal nFlags As Integer, ByVal nRepCnt As Integer)
         Select Case CType(nChar, Keys)
-            Case Keys.Left : AxStockChartX1.ScrollLeft(Math.Max(1, nRepCnt))
-            Case Keys.Right : AxStockChartX1.ScrollRight(Math.Max(1, nRepCnt))
+            Case Keys.Left, Keys.Right
+                Dim direction As Byte = If(CType(nChar, Keys) = Keys.Left, CByte(0), CByte(1))
+                If PointLineLinked Then
+                    MovePointLine(direction)
+                    RaiseEvent MovingPointLine(direction)
+                    Exit Sub
+                End If
+                If direction = 0 Then AxStockChartX1.ScrollLeft(Math.Max(1, nRepCnt)) Else AxStockChartX1.ScrollRight(Math.Max(1, nRepCnt))
+                RaiseEvent DataScrollChanged()
             Case Keys.Add, Keys.Oemplus : ZoomIn()
             Case Keys.Subtract, Keys.OemMinus : ZoomOut()
             Case Keys.Delete : RemoveTool()
         End Select
+    End Sub
+
+    ''' <summary>Moves the point line one record to the left (0) or the right (1), as a linked chart asks.</summary>
+    Public Sub MovePointLine(ByVal direction As Byte)
+        Dim record As Integer = If(ActiveChart.PointlineRecord > 0, ActiveChart.PointlineRecord, AxStockChartX1.GetCurrentRecord) + If(direction = 0, -1, 1)
+        ActiveChart.PointlineRecord = Math.Max(1, Math.Min(AxStockChartX1.RecordCount, record))
+        AxStockChartX1.SetVerticalRecord(ActiveChart.PointlineRecord)
     End Sub
 
     Public Sub ShowPeriodContext(ByVal x As Integer, ByVal y As Integer)
@@ -815,7 +880,67 @@ Partial Public Class StockChart
     ''' <summary>Asks for a symbol to compare and adds it.</summary>
     Public Sub ShowCompareDialog()
         Dim symbol As String = InputBox("Symbol to compare", "Compare")
-        If symbol.Trim <> "" Then AddSymbol(symbol.Trim.ToUpper)
+        If symbol.Trim <> "" Then AddSymbolOverlay(symbol)
+    End Sub
+
+    ''' <summary>
+    ''' Draws another symbol's bars over the active symbol's (the SYMBOL indicator on the price
+    ''' panel). The symbol gets a chart of its own in ActiveChartOverlay whose history, over the
+    ''' dates of the active symbol's bars, the overlay download manager asks for (WsOverlay, Cmd
+    ''' ChartHistoryCmd, cached under CacheFilenameOverlay); the indicator is refreshed when it comes.
+    ''' </summary>
+    Public Sub AddSymbolOverlay(ByVal symbol As String)
+        symbol = symbol.Trim.ToUpper
+        If symbol = "" OrElse CompareWorker.IsBusy OrElse ActiveChart.Data.Count = 0 OrElse ActiveChart.Data(0) Is Nothing OrElse ActiveChart.Data(0).GetRecordCount = 0 Then Exit Sub
+        Dim dates As List(Of String) = ActiveChart.Data(0).GetRecordSet.GetField("Date").Items
+        Dim overlay As New Chart(ChartPermission)
+        overlay.Symbols.Add(symbol)
+        overlay.ActiveSymbol = symbol
+        overlay.PeriodType = ActiveChart.PeriodType
+        overlay.PeriodIntervals = ActiveChart.PeriodIntervals
+        overlay.ServerDate = ActiveChart.ServerDate
+        overlay.AlwayDisplayDefaultRecord = False
+        overlay.StartDate = dates(0).Substring(0, 10)
+        overlay.EndDate = dates(dates.Count - 1).Substring(0, 10)
+        overlay.Data.Add(New Database)
+        overlay.DataPChg.Add(New Database)
+        overlay.DataPChgTic.Add(New Database)
+        If ActiveChartOverlay Is Nothing Then ActiveChartOverlay = New List(Of Chart)
+        ActiveChartOverlay.Add(overlay)
+
+        Dim technical As New TechnicalSymbol
+        technical.SymbolOverlay = symbol
+        technical.SymbolSourceIndex = 0
+        technical.CreateOnDefaultPanel = True
+        ActiveChart.TechnicalWaiting.Add(technical)
+        CacheCheckingData(technical)
+
+        frmDownloadDataOverlay = New frmDownloadManagerOverlay
+        frmDownloadDataOverlay.MainChart = Me
+        frmDownloadDataOverlay.ActiveChart = overlay
+        frmDownloadDataOverlay.ObjectPropRef = technical
+        IsWsLoading = True
+        CompareWorker.RunWorkerAsync(CacheFilenameOverlay(symbol))
+    End Sub
+
+    ''' <summary>The overlaid symbol's cache is read away from the UI thread (a new one when there is none).</summary>
+    Private Sub CompareWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles CompareWorker.DoWork
+        Dim filename As String = CStr(e.Argument)
+        e.Result = If(File.Exists(filename), CType(TorneRel.Libraries.Serialization.Graph.SerializeProvider.Load(filename, GetType(Proxy)), Proxy), New Proxy)
+    End Sub
+
+    ''' <summary>With its cache read, the overlaid symbol's history is asked for over the main chart's dates.</summary>
+    Private Sub CompareWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles CompareWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            IsWsLoading = False
+            SendErrorMsgToMainApp("CompareWorker", e.Error)
+            Exit Sub
+        End If
+        Dim overlay As Chart = frmDownloadDataOverlay.ActiveChart
+        frmDownloadDataOverlay.ActiveProxy = CType(e.Result, Proxy)
+        WsOverlay = frmDownloadDataOverlay.Ws
+        WsOverlay.Url = Url
+        frmDownloadDataOverlay.ReturnValue(KeyAuth, ChartHistoryCmd, String.Join("|", overlay.ActiveSymbol, CInt(overlay.PeriodType), overlay.PeriodIntervals, overlay.StartDate, overlay.EndDate))
     End Sub
 
     Public Sub ShowChartPropertiesDialog()
@@ -898,15 +1023,25 @@ Partial Public Class StockChart
         AxStockChartX1.SetObjectPosition(t.ToolType, t.ToolName, -1, 0, -1, 0)
         ActiveChart.ActiveTool = Nothing
         RaiseEvent RemoveLineStudyCompleted()
+        ' A buy or sell line stands for a trade-line order: the host drops the order with it.
+        If t.ToolType = LineStudy.BuyLine OrElse t.ToolType = LineStudy.SellLine Then
+            RaiseEvent RemoveTradeLineOrder(ActiveChart.ActiveSymbol, t.ToolName, t.StartValue, t.VolumeTrade, If(t.ToolType = LineStudy.BuyLine, "B", "S"))
+        End If
     End Sub
 
+    ''' <summary>Clears the drawings of the chart: the tools and the text notes.</summary>
     Public Sub RemoveAllTool()
+        Dim hadText As Boolean = False
         For Each p As Panel In ActiveChart.Panels
             p.Tools.Clear()
+            hadText = hadText OrElse p.AnotationsText.Count > 0
+            p.AnotationsText.Clear()
         Next
         AxStockChartX1.ClearDrawings()
         ActiveChart.ActiveTool = Nothing
+        ActiveChart.ActiveAnotation = Nothing
         RaiseEvent RemoveLineStudyCompleted()
+        If hadText Then RaiseEvent RemoveAnotationCompleted()
     End Sub
 
     ''' <summary>Puts a tool's colour, style and extensions back on the chart.</summary>
