@@ -49,6 +49,7 @@ Partial Public Class mdiPortal
     End Function
 
     Private Sub NavigateWebBrowserMainConfigNew(ByVal strUrl As String, ByVal bIsConfig As Boolean)
+        bIsNavigateWebBrowserMainConfigNew = True
         oWebBrowserMainConfigNew.Navigate(strUrl)
     End Sub
 

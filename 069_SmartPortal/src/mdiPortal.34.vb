@@ -11,6 +11,9 @@ Partial Public Class mdiPortal
     End Sub
 
     Private Sub oWebBrowserMainConfigNew_NavigationCompleted(ByVal sender As Object, ByVal e As Microsoft.Web.WebView2.Core.CoreWebView2NavigationCompletedEventArgs, ByVal content As String)
+        ' Only the navigation to the configuration page, once (the start joins this handler twice).
+        If Not bIsNavigateWebBrowserMainConfigNew Then Exit Sub
+        bIsNavigateWebBrowserMainConfigNew = False
         RemoveHandler oWebBrowserMainConfigNew.NavigationCompleted, AddressOf oWebBrowserMainConfigNew_NavigationCompleted
         ApplyConfigPage(content)
     End Sub
@@ -28,7 +31,7 @@ Partial Public Class mdiPortal
                 ShowConfigHasProblem("no configuration")
                 Exit Sub
             End If
-            Dim oConfig As Object = MainConfig
+            Dim oConfig As ValueType = MainConfig ' not Object: VB would copy the boxed structure on each call
             For Each strPair As String In strContent.Split(New Char() {";"c, ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
                 Dim intPos As Integer = strPair.IndexOf("="c)
                 If intPos <= 0 Then Continue For
