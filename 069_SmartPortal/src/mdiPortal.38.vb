@@ -11,6 +11,7 @@ Partial Public Class mdiPortal
 
     Private Sub mdiPortal_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
         PanelLoading.Visible = True
+        InitialTimerFlashRealtimeDataIn()
     End Sub
 
     ''' <summary>The start runs once the window is on the screen.</summary>
