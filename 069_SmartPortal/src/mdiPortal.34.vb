@@ -52,7 +52,7 @@ Partial Public Class mdiPortal
             If MainConfig.UserID = "" Then
                 ' Started without a user: the launcher's sign-in is needed first.
                 If frmPleaseLogin Is Nothing OrElse frmPleaseLogin.IsDisposed Then frmPleaseLogin = New frmLogineFinSmartPortalF
-                frmPleaseLogin.Show(Me)
+                frmPleaseLogin.Show()
                 Exit Sub
             End If
             CreateApplicationFolder()

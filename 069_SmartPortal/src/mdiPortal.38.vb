@@ -34,7 +34,7 @@ Partial Public Class mdiPortal
     Private Sub ShowConfigHasProblem(ByVal strMessage As String)
         AddErrorToLog("Configuration : " & strMessage)
         If frmConfigHasProblem Is Nothing OrElse frmConfigHasProblem.IsDisposed Then frmConfigHasProblem = New frmLoadConfigHasProblem
-        frmConfigHasProblem.Show(Me)
+        frmConfigHasProblem.Show()
     End Sub
 
     Private Sub oWebBrowserMainConfigNew_SendErrorMsg(ByVal SubName As String, ByVal ErrorMsg As String) Handles oWebBrowserMainConfigNew.SendErrorMsg

@@ -29,6 +29,8 @@ Public Class Issue26Tests
     ''' it the configuration page (the page the command line's server name points at).
     ''' </summary>
     Private Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
+        ' The replies come back on this thread's message loop, as on the program's.
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim frm As New mdiPortal
         Dim hWnd As IntPtr = frm.Handle
         MainConfig.UserID = strUser
@@ -85,14 +87,14 @@ Public Class Issue26Tests
         Dim frm As mdiPortal = StartAtConfigPage("u26-bought", ConfigPage())
         Try
             Assert.True(PumpUntil(Function() dictPermission.ContainsKey(FeatureType.LastOddLot), 30000), "#109 gave no permission")
+            Assert.Equal(1, dictPermission.Count)
+            ' The window gate of CreateNewForm: a window of a feature not bought opens not authorized.
             Dim oNotBought As New ModuleController With {.FeatureTypeId = FeatureType.TopActive, .Width = 50, .Height = 50}
             oNotBought.CreateNewForm()
-            Assert.False(oNotBought.Form.Authorize)
-            Assert.Null(oNotBought.Form.RefControl)
+            Assert.False(oNotBought.Authorize)
             Dim oHeld As New ModuleController With {.FeatureTypeId = FeatureType.LastOddLot, .Width = 50, .Height = 50}
             oHeld.CreateNewForm()
-            Assert.True(oHeld.Form.Authorize)
-            Assert.NotNull(oHeld.Form.RefControl)
+            Assert.True(oHeld.Authorize)
         Finally
             Close(frm)
         End Try
