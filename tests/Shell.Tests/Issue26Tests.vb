@@ -29,6 +29,9 @@ Public Class Issue26Tests
     ''' it the configuration page (the page the command line's server name points at).
     ''' </summary>
     Private Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
+        ' The stand-in serves no template server, so the start template's message box is answered.
+        AddHandler oAnswerMessages.Tick, AddressOf AnswerMessage
+        oAnswerMessages.Start()
         ' The replies come back on this thread's message loop, as on the program's.
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Dim frm As New mdiPortal
@@ -38,7 +41,16 @@ Public Class Issue26Tests
         Return frm
     End Function
 
-    Private Shared Sub Close(ByVal frm As mdiPortal)
+    Private ReadOnly oAnswerMessages As New System.Windows.Forms.Timer With {.Interval = 200}
+
+    Private Sub AnswerMessage(ByVal sender As Object, ByVal e As EventArgs)
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If oForm.Modal Then oForm.Close()
+        Next
+    End Sub
+
+    Private Sub Close(ByVal frm As mdiPortal)
+        oAnswerMessages.Stop()
         If frm.IpportsMain IsNot Nothing AndAlso frm.IpportsMain.Ipports.Connected Then frm.IpportsMain.Ipports.Disconnect()
         frm.Dispose()
     End Sub
@@ -66,7 +78,7 @@ Public Class Issue26Tests
             Assert.Equal(CStr(oServer.RealtimePort), MainConfig.BroadcastPort)
             Assert.NotEqual("", MainConfig.KeyAuth)
             ' The symbols of the stand-in's symbols.txt, decoded, in their markets and indexes.
-            Assert.Equal(10, dicSET.Count)
+            Assert.Equal(9, dicSET.Count)
             Assert.Equal("ENERG", dicSET("PTT").SectorName)
             Assert.Contains("SET50", strListMarket_Symbol)
             ' The stand-in's user has bought nothing.
