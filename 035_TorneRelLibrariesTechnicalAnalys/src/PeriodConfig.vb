@@ -8,6 +8,7 @@ Public Class PeriodConfig
         MonthUnit
         YearUnit
         Records
+        Min ' minutes (069 StockChart SetValueToPeriod)
     End Enum
     Public Property DisplayHistoricalUnit As PeriodUnits
     Public Property LoadHistoricalUnit As PeriodUnits

@@ -762,4 +762,5 @@ End Class
 ''' <summary>Decimal places shown for a symbol type.</summary>
 Public Class SymbolTypeFormat
     Public DecimalPlace As Integer = 2
+    Public FixPriceStyle As Integer
 End Class

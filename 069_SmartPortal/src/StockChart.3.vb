@@ -80,7 +80,7 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
@@ -95,13 +95,13 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
                             wcStockChart1.PeriodConfiguration(Chart.Period.INTRADAY) = period
 
-                        ' DEFAULT_MINUTE maps to INTRADAY2, not to a minute period of its own.
+                        ' DEFAULT_MINUTE (intraday history) maps to the Minute period.
                         ' SetPeriodFromAdmin uses the same mapping, so keep the two in step.
                         Case Chart.TypePeriod.DEFAULT_MINUTE 'IntradayHistorical
                             Dim period As New TorneRel.Windows.Forms.StockChart.PeriodConfig() With {
@@ -109,11 +109,11 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
-                            wcStockChart1.PeriodConfiguration(Chart.Period.INTRADAY2) = period
+                            wcStockChart1.PeriodConfiguration(Chart.Period.Minute) = period
 
                         Case Chart.TypePeriod.DEFAULT_MONTH  'MONTH  
                             Dim period As New TorneRel.Windows.Forms.StockChart.PeriodConfig() With {
@@ -121,7 +121,7 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
@@ -133,7 +133,7 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
@@ -146,7 +146,7 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
@@ -158,7 +158,7 @@ Partial Public Class StockChart
                                 .DisplayHistoricalUnit = CType(MainChartSetting.ListOfPeriodConfigs(i).DisplayHistoricalUnit, PeriodConfig.PeriodUnits),
                                 .LimitLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadHistorical,
                                 .MaxLoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).MaxLoadHistorical,
-                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, PriceStyle.PriceStyles),
+                                .PeriodPriceStyle = CType(MainChartSetting.ListOfPeriodConfigs(i).PeriodPriceStyle, TorneRel.Windows.Forms.StockChart.PriceStyle.PriceStyles),
                                 .LoadHistorical = MainChartSetting.ListOfPeriodConfigs(i).LoadHistorical, .LoadHistoricalUnit = MainChartSetting.ListOfPeriodConfigs(i).LoadHistoricalUnit,
                                 .LimitLoadCompressHistorical = MainChartSetting.ListOfPeriodConfigs(i).LimitLoadCompressHistorical
                             }
@@ -234,7 +234,7 @@ Partial Public Class StockChart
                         .DownColor = System.Drawing.ColorTranslator.FromHtml(MainChartSetting.ListPriceStyles(i).DownColor)
                         .DownOutlineColor = System.Drawing.ColorTranslator.FromHtml(MainChartSetting.ListPriceStyles(i).DownOutlineColor)
                         .NoChgColor = System.Drawing.ColorTranslator.FromHtml(MainChartSetting.ListPriceStyles(i).NoChgColor)
-                        .Params = MainChartSetting.ListPriceStyles(i).Params
+                        .Params = MainChartSetting.ListPriceStyles(i).Params.ToArray
                         .PriceStyleName = MainChartSetting.ListPriceStyles(i).PriceStyleName
                         .Style = MainChartSetting.ListPriceStyles(i).Style
                         .UpBgOutlineColor = System.Drawing.ColorTranslator.FromHtml(MainChartSetting.ListPriceStyles(i).UpBgOutlineColor)
@@ -281,7 +281,7 @@ Partial Public Class StockChart
                     Case TypePeriod.DEFAULT_MINUTE.ToString
                         Period = New TorneRel.Windows.Forms.StockChart.PeriodConfig
                         SetValueToPeriod(param.Value, Period)
-                        StockChartControl.PeriodConfiguration(Chart.Period.INTRADAY2) = Period
+                        StockChartControl.PeriodConfiguration(Chart.Period.Minute) = Period
                     Case TypePeriod.DEFAULT_MONTH.ToString
                         Period = New TorneRel.Windows.Forms.StockChart.PeriodConfig
                         SetValueToPeriod(param.Value, Period)

@@ -1035,7 +1035,7 @@ Partial Public Class StockChart
                         .DownBgOutlineColor = ColorTranslator.FromHtml(pStyle.DownBgOutlineColor)
 
                         .Style = pStyle.Style
-                        .Params = pStyle.Params
+                        .Params = pStyle.Params.ToArray
                         .Weight = pStyle.Weight
                         .UseCandleOutline = pStyle.UseCandleOutline
                         .AutoParameter = pStyle.AutoParam

@@ -315,7 +315,7 @@ Partial Public Class StockChart
                         .Style = ps.Style
                         .Weight = ps.Weight
                         ' Params is assigned as is, without conversion.
-                        .Params = ps.Params
+                        .Params = ps.Params.ToList
                         .AutoParam = ps.AutoParameter
                     End With
                     Controller.Chart.PriceStyles.Add(priceStyle2)

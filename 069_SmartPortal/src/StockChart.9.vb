@@ -587,7 +587,7 @@ Partial Public Class StockChart
                 mdiPortal.defaultView.Image = My.Resources.recordview
             End If
             mdiPortal.doingSelectChangeView = True
-            mdiPortal.CrossHairBT.Checked = wcStockChart1.UseCrosshair()
+            mdiPortal.CrossHairBT.Checked = wcStockChart1.UseCrosshair
             mdiPortal.PointLineButton.Checked = wcStockChart1.AxStockChart.DisplayVerticalLine
 
             If mdiPortal.frmToolsGraph Is Nothing = False Then
@@ -596,7 +596,7 @@ Partial Public Class StockChart
                 Else
                     mdiPortal.frmToolsGraph.defaultView.Image = My.Resources.recordview
                 End If
-                mdiPortal.frmToolsGraph.CrossHairBT.Checked = wcStockChart1.UseCrosshair()
+                mdiPortal.frmToolsGraph.CrossHairBT.Checked = wcStockChart1.UseCrosshair
             End If
         Catch ex As Exception
 
