@@ -20,7 +20,7 @@ Partial Public Class mdiPortal
                 oChart = TemplateList.ActiveTemplate.CurrentForm
                 oChart.Form.UpdateController()
             End If
-            SaveChartToServerNewLists(New List(Of SaveChartDataItem) From {New SaveChartDataItem With {.name = strName, .data = oChart}}, True)
+            SaveChartToServerNewLists(New List(Of SaveChartDataItem) From {New SaveChartDataItem With {.name = strName, .data = oChart}}, False)
             SetChartTemplateToCombo()
         Catch ex As Exception
             AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
