@@ -10,7 +10,7 @@ Partial Public Class frmChartSettings
     ''' through it.
     ''' </summary>
     Property MainChart() As TorneRel.Windows.Forms.StockChart.StockChart
-    Private Sub frmChartSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmChartSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             userResizable = False
             pnlClient = Panel1
