@@ -10,7 +10,7 @@ Partial Public Class frmChartSettings
     ''' through it.
     ''' </summary>
     Property MainChart() As TorneRel.Windows.Forms.StockChart.StockChart
-    Private Sub frmChartSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmChartSettings_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             userResizable = False
             pnlClient = Panel1
@@ -257,7 +257,7 @@ Partial Public Class frmChartSettings
                     ' 90% width. For example, a width of 200 gives a step of 36 and lines at 36,
                     ' 72, 108 and 144. The fifth line, at 180, is skipped.
                     If xpos < CInt(pbPreview.Width * 0.9) Then
-                        g.DrawLine(pngrid, xpos, pbPreview.Height * 0.05, xpos, pbPreview.Height * 0.95)
+                        g.DrawLine(pngrid, xpos, CSng(pbPreview.Height * 0.05), xpos, CSng(pbPreview.Height * 0.95))
                     End If
                 Next
             End If
@@ -270,7 +270,7 @@ Partial Public Class frmChartSettings
                     ' step of 19 and lines at 19, 38, 57 and 76. The line at 95 is left to the
                     ' bottom border.
                     If ypos < CInt(pbPreview.Height * 0.95) Then
-                        g.DrawLine(pngrid, 0, ypos, pbPreview.Width * 0.9, ypos)
+                        g.DrawLine(pngrid, 0, ypos, CSng(pbPreview.Width * 0.9), ypos)
                     End If
                 Next
             End If
@@ -278,10 +278,10 @@ Partial Public Class frmChartSettings
             Dim pen As New Pen(btnFontColor.BackColor)
             ' These are horizontal lines at 85% and 95% height. The volume ticks below are drawn
             ' between 90% and 95%.
-            g.DrawLine(pen, 0, pbPreview.Height * 0.85, pbPreview.Width * 0.9, pbPreview.Height * 0.85)
-            g.DrawLine(pen, 0, pbPreview.Height * 0.95, pbPreview.Width * 0.9, pbPreview.Height * 0.95)
+            g.DrawLine(pen, 0, CSng(pbPreview.Height * 0.85), CSng(pbPreview.Width * 0.9), CSng(pbPreview.Height * 0.85))
+            g.DrawLine(pen, 0, CSng(pbPreview.Height * 0.95), CSng(pbPreview.Width * 0.9), CSng(pbPreview.Height * 0.95))
             ' This is the right edge of the plot area, with the Y scale labels to its right.
-            g.DrawLine(pen, pbPreview.Width * 0.9, pbPreview.Height * 0.05, pbPreview.Width * 0.9, pbPreview.Height * 0.95)
+            g.DrawLine(pen, CSng(pbPreview.Width * 0.9), CSng(pbPreview.Height * 0.05), CSng(pbPreview.Width * 0.9), CSng(pbPreview.Height * 0.95))
             '-------------------------------------
             Dim countx As Int16 = 0
             Dim fontsize As Single = 0
@@ -312,7 +312,7 @@ Partial Public Class frmChartSettings
             For i As Int16 = 1 To 20
                 xposmo += stepmo
                 If xposmo < CInt(pbPreview.Width * 0.9) Then
-                    g.DrawLine(pen, xposmo, pbPreview.Height * 0.9, xposmo, pbPreview.Height * 0.95)
+                    g.DrawLine(pen, xposmo, CSng(pbPreview.Height * 0.9), xposmo, CSng(pbPreview.Height * 0.95))
                 End If
             Next
 
