@@ -499,7 +499,7 @@ Partial Public Class mdiPortal
     ''' Each menu handler opens one feature window on the active template. The handlers differ only
     ''' in the feature and the four numeric arguments.
     ''' </summary>
-    Private Sub BetaViewBySymbolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub BetaViewBySymbolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BetaViewBySymbolToolStripMenuItem.Click
 
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BetaViewBySymbol, 5, 5, 50, 50, False, "", False)
 
@@ -509,43 +509,43 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub NetProfitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NetProfitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NetProfitToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.NetProfileAnalysis, 5, 5, 70, 65, False, "", False)
     End Sub
 
-    Private Sub DividendAnalysisToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DividendAnalysisToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DividendAnalysisToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.DividendAnalysis, 5, 5, 45, 40, False, "", False)
     End Sub
 
-    Private Sub ValueToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ValueToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ValueToolStripMenuItem9.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveValueTFEXOption, 5, 5, 90, 50, False, "", False)
     End Sub
 
-    Private Sub VolumeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub VolumeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VolumeToolStripMenuItem10.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveVolumeTFEXOption, 5, 5, 90, 50, False, "", False)
     End Sub
 
-    Private Sub GainerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GainerToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GainerToolStripMenuItem10.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveGainerTFEXOption, 5, 5, 90, 50, False, "", False)
     End Sub
 
-    Private Sub LoserToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LoserToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoserToolStripMenuItem10.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveLoserTFEXOption, 5, 5, 90, 50, False, "", False)
     End Sub
 
-    Private Sub OpenInterestToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub OpenInterestToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenInterestToolStripMenuItem3.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveOpenIntTFEXOption, 5, 5, 90, 50, False, "", False)
     End Sub
 
-    Private Sub CompareAVGVertical_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CompareAVGVertical_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VerticalToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.CompareAvgVol5Vertical, 5, 5, 90, 90, False, "", False)
     End Sub
 
-    Private Sub ToolStripMenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VolToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BidOfferVolume, 5, 5, 50, 50, False, "", False)
     End Sub
 
-    Private Sub ToolStripMenuItem31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem31_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LatOddLotSummaryToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.LastOddLot, 5, 5, 90, 90, False, "", False)
     End Sub
 
@@ -553,7 +553,7 @@ Partial Public Class mdiPortal
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.DealSummary, 5, 5, 90, 90, False, "", False)
     End Sub
 
-    Private Sub ToolStripMenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExpandToolStripMenuItem1.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TickerExpand, 5, 5, 90, 30, False, "", False)
     End Sub
 
@@ -562,15 +562,15 @@ Partial Public Class mdiPortal
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Warrant, 5, 5, 70, 90, False, "", False)
     End Sub
 
-    Private Sub ToolStripMenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem8.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PortfolioSET, 5, 5, 80, 50, False, "", False)
     End Sub
 
-    Private Sub ToolStripMenuItem27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles StockInfoMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceANDFundamental, 5, 5, 30, 70, False, "", False)
     End Sub
 
-    Private Sub SpreadPriceMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SpreadPriceMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpreadPriceAnalysisToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SpreadPriceAnalysis, 5, 5, 80, 50, False, "", False)
     End Sub
 
@@ -578,7 +578,7 @@ Partial Public Class mdiPortal
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PutThroughSummary, 5, 5, 60, 90, False, "", False)
     End Sub
 
-    Private Sub ToolStripMenuItem81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Top30ActiveToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TopActive, 5, 5, 80, 90, False, "", False)
     End Sub
     Private Sub ToolStripMenuItem26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -494,7 +494,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub ToolStripButton7_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton7_Click(sender As Object, e As EventArgs) Handles ReturnAnalysisToolStripMenuItem1.Click, ToolStripButton7.Click
         Try
             Call CreateClientForm(TemplateList.ActiveTemplate, FeatureType.ReturnAnalysis, 5, 5, 75, 75, False, "", False)
         Catch ex As Exception

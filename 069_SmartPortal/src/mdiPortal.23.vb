@@ -198,19 +198,19 @@ Partial Public Class mdiPortal
     End Sub
 
 
-    Private Sub MainToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub MainToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles MainToolStripMenuItem1.Click
 
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostSwingMainboard, 5, 5, 80, 45, False, "", False)
 
     End Sub
 
-    Private Sub MAIToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub MAIToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles MaiToolStripMenuItem1.Click
 
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostSwingMAI, 5, 5, 80, 45, False, "", False)
 
     End Sub
 
-    Private Sub ForeignToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub ForeignToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ForeignToolStripMenuItem1.Click
 
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostSwingForeign, 5, 5, 80, 45, False, "", False)
 
@@ -275,10 +275,10 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub ScanTopFundamentalToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub ScanTopFundamentalToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ScanTopFundamentalToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.ScanTopFundamental, 5, 5, 80, 80, False, "", False)
     End Sub
-    Private Sub AdvanceTechnicalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub AdvanceTechnicalToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles AdvanceTechnicalToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TechnicalAnalysis, 5, 5, 90, 60, False, "", False)
     End Sub
     Private Sub menunameset_MouseDown(ByVal sender As System.Object, ByVal e As MouseEventArgs) Handles menuchgset.MouseDown, _

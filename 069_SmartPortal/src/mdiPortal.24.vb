@@ -331,7 +331,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub ToolStripMenu_BlockTrade_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripMenu_BlockTrade_Click(sender As Object, e As EventArgs) Handles BlockTradeSummaryToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BlockTradeSummary, 5, 5, 45, 70, False, "", False)
     End Sub
 

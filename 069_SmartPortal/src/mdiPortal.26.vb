@@ -305,7 +305,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub XDRankingToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub XDRankingToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles XDRankingToolStripMenuItem1.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.XDRanking, 5, 5, 45, 70, False, "", False)
     End Sub
 

@@ -400,19 +400,19 @@ Partial Public Class mdiPortal
 	Private Sub MarketInfoTFEXToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TFEXToolStripMenuItem6.Click
 		CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MarketInfoTFEX, 5, 5, 60, 90, False, "", False)
 	End Sub
-	Private Sub VolumeToolStripMenuItem2_Click(sender As Object, e As EventArgs)
+	Private Sub VolumeToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles VolumeToolStripMenuItem11.Click
 		CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveVolumeTfexSingleStk, 5, 5, 90, 50, False, "", False)
 	End Sub
-	Private Sub ValueToolStripMenuItem2_Click(sender As Object, e As EventArgs)
+	Private Sub ValueToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles ValueToolStripMenuItem10.Click
 		CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveValueTfexSingleStk, 5, 5, 90, 50, False, "", False)
 	End Sub
-	Private Sub GainerToolStripMenuItem2_Click(sender As Object, e As EventArgs)
+	Private Sub GainerToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles GainerToolStripMenuItem11.Click
 		CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveGainerTfexSingleStk, 5, 5, 90, 50, False, "", False)
 	End Sub
-	Private Sub LoserToolStripMenuItem2_Click(sender As Object, e As EventArgs)
+	Private Sub LoserToolStripMenuItem2_Click(sender As Object, e As EventArgs) Handles LoserToolStripMenuItem11.Click
 		CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveLoserTfexSingleStk, 5, 5, 90, 50, False, "", False)
 	End Sub
-	Private Sub OpenInterestToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+	Private Sub OpenInterestToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles OpenInterestToolStripMenuItem4.Click
 		CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveOpenIntTfexSingleStk, 5, 5, 90, 50, False, "", False)
 	End Sub
 #End Region

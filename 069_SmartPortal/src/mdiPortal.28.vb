@@ -217,11 +217,11 @@ Partial Public Class mdiPortal
         End If
     End Sub
 
-    Public Sub SET50FFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Public Sub SET50FFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SET50FFToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSET50FF, 5, 5, 80, 70, False, strSET50FFUseName & "#" & String.Join(";", strListSET50FF.ToArray()), False)
     End Sub
 
-    Public Sub SET100FFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Public Sub SET100FFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SET100FFToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSET100FF, 5, 5, 80, 70, False, strSET100FFUseName & "#" & String.Join(";", strListSET100FF.ToArray()), False)
     End Sub
 
@@ -357,11 +357,11 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub NormalToolStripMenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub NormalToolStripMenuItem3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NormalToolStripMenuItem3.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceFundNormal, 5, 5, 80, 50, False, "", False)
     End Sub
 
-    Private Sub AdvanceToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub AdvanceToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AdvanceToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceFundAdvance, 5, 5, 80, 70, False, "", False)
     End Sub
 
@@ -398,7 +398,7 @@ Partial Public Class mdiPortal
     ''' <remarks></remarks>
 
 
-    Private Sub TickerBiglotBSSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TickerBiglotBSSet_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TickerBiglotBSSet.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TickerBigLotBSSet, 5, 5, 40, 90, False, "", False)
         Catch ex As Exception
@@ -414,7 +414,7 @@ Partial Public Class mdiPortal
     ''' <remarks></remarks>
 
 
-    Private Sub TickerBigLotBSTfex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TickerBigLotBSTfex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TickerBigLotBSTfex.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TickerBigLotBSTfex, 5, 5, 40, 90, False, "", False)
         Catch ex As Exception
@@ -424,7 +424,7 @@ Partial Public Class mdiPortal
 
 #End Region
 
-    Private Sub Best10BidOfferToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Best10BidOfferToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Best10BidOfferToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BidOffer10Spread, 5, 5, 50, 70, False, "", False)
         Catch ex As Exception
@@ -432,7 +432,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub Vol10SpreadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Vol10SpreadToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Vol10SpreadToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BidOfferVol10Spread, 5, 5, 50, 50, False, "", False)
         Catch ex As Exception

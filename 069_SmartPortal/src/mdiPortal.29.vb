@@ -347,7 +347,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub OffensiveStrengthToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub OffensiveStrengthToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OffensiveStrengthToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.OffensiveStrength, 5, 0, 55, 55, False, "", False)
         Catch ex As Exception
@@ -355,7 +355,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub ForeignInvestmentToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub ForeignInvestmentToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ForeignInvestmentToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.ForeignInvestment, 5, 0, 55, 55, False, "", False)
         Catch ex As Exception
@@ -363,7 +363,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub CPIVsInterestRateToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub CPIVsInterestRateToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CPIVsInterestRateToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.CPIVsInterestRate, 5, 0, 55, 55, False, "", False)
         Catch ex As Exception
@@ -371,7 +371,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub DefensiveStrengthToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DefensiveStrengthToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DefensiveStrengthToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.DefensiveStrength, 5, 0, 55, 55, False, "", False)
         Catch ex As Exception
@@ -379,7 +379,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub StockAnalysisToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub StockAnalysisToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles StockAnalysisToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.StockAnalysisWeb, 0, 0, 93, 95, False, "", False)
         Catch ex As Exception
@@ -396,7 +396,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Public Sub DRToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Public Sub DRToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DRToolStripMenuItem.Click
         Try
             ' The extra argument is "DR#" followed by the symbols joined with ";". For example,
             ' {A, B} gives "DR#A;B", and an empty list gives "DR#".
@@ -405,7 +405,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Public Sub ETFToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Public Sub ETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ETFToolStripMenuItem.Click
         Try
             ' Same format as the DR list, with str1L_ETFName before the "#".
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str1L_ETFName & "#" & String.Join(";", arrListOfSymbolETF.ToArray), False)
@@ -413,7 +413,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Private Sub DRToolStripMenuItem1_Click(sender As Object, e As EventArgs)
+    Private Sub DRToolStripMenuItem1_Click(sender As Object, e As EventArgs) Handles MAISmartRankingToolStripMenuItem1.Click, SET50SmartRankingToolStripMenuItem.Click, SET100SmartRankingToolStripMenuItem.Click, sSETSmartRankingToolStripMenuItem1.Click, SETWSSmartRankingToolStripMenuItem1.Click, SETCLMVSmartRankingToolStripMenuItem1.Click, SETHDSmartRankingToolStripMenuItem1.Click, SETTHSISmartRankingToolStripMenuItem1.Click, WarrantSmartRankingToolStripMenuItem1.Click, DerivativeSmartRankingWarrantCallToolStripMenuItem.Click, DerivativeSmartRankingWarrantPutToolStripMenuItem.Click, SET50FFSmartRankingToolStripMenuItem1.Click, SET100FFSmartRankingToolStripMenuItem1.Click, DRToolStripMenuItem1.Click, ETFToolStripMenuItem1.Click
         ' The clicked item's caption is passed through, so each menu entry's text selects what is
         ' ranked.
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SmartRankingSET, 5, 5, 80, 50, False, CType(sender, ToolStripItem).Text, False)
@@ -421,7 +421,7 @@ Partial Public Class mdiPortal
     Private Sub DRxToolStripMenuItem1_Click(sender As Object, e As EventArgs)
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.SmartRankingSET, 5, 5, 80, 50, False, CType(sender, ToolStripItem).Text, False)
     End Sub
-    Private Sub VolumeToolStripMenuItem_Click_1(sender As Object, e As EventArgs)
+    Private Sub VolumeToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles VolumeToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveDRBoardVolume, 5, 5, 80, 50, False, "", False)
     End Sub
 End Class

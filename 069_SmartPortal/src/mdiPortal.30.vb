@@ -7,17 +7,17 @@ Partial Public Class mdiPortal
     ''' Opens the DR board by value. The board handlers share the same numeric layout arguments (5,
     ''' 5, 80, 50) and an empty extra string, so the boards open alike.
     ''' </summary>
-    Private Sub ValueToolStripMenuItem_Click_1(sender As Object, e As EventArgs)
+    Private Sub ValueToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles ValueToolStripMenuItem.Click
         'Create Client Form
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveDRBoardValue, 5, 5, 80, 50, False, "", False)
     End Sub
 
-    Private Sub GainerToolStripMenuItem_Click_1(sender As Object, e As EventArgs)
+    Private Sub GainerToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles GainerToolStripMenuItem.Click
         'Create Client Form
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveDRBoardGainer, 5, 5, 80, 50, False, "", False)
     End Sub
 
-    Private Sub LoserToolStripMenuItem_Click_1(sender As Object, e As EventArgs)
+    Private Sub LoserToolStripMenuItem_Click_1(sender As Object, e As EventArgs) Handles LoserToolStripMenuItem.Click
         'Create Client Form
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveDRBoardLoser, 5, 5, 80, 50, False, "", False)
     End Sub
@@ -64,7 +64,7 @@ Partial Public Class mdiPortal
     ''' a name "2L" with symbols A and B gives "2L#A;B". An empty symbol list gives "2L#". A name
     ''' holding "#" or a symbol holding ";" makes the two parts impossible to tell apart.
     ''' </summary>
-    Public Sub LeverageETFToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Public Sub LeverageETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LeverageETFToolStripMenuItem.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str2L_ETFName & "#" & String.Join(";", arrListOfSymbol2L_LeveragedETFs.ToArray), False)
@@ -76,7 +76,7 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' Uses the same "name#sym1;sym2" format as the leveraged list, built from the inverse list.
     ''' </summary>
-    Public Sub InverseETFToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Public Sub InverseETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InverseETFToolStripMenuItem.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str1R_ETFName & "#" & String.Join(";", arrListOfSymbol1R_InverseETFs.ToArray), False)
@@ -88,7 +88,7 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' Uses the same "name#sym1;sym2" format, built from the leveraged inverse list.
     ''' </summary>
-    Public Sub LeveragedInverseETFToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Public Sub LeveragedInverseETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LeveragedInverseETFToolStripMenuItem.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str2R_ETFName & "#" & String.Join(";", arrListOfSymbol2R_LeveragedInverseETFs.ToArray), False)
@@ -101,7 +101,7 @@ Partial Public Class mdiPortal
     ''' The ETF boards use the same layout arguments as the DR boards and differ only in
     ''' FeatureType.
     ''' </summary>
-    Private Sub VolumeToolStripMenuItem1_Click_1(sender As Object, e As EventArgs)
+    Private Sub VolumeToolStripMenuItem1_Click_1(sender As Object, e As EventArgs) Handles VolumeToolStripMenuItem1.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveETFBoardVolume, 5, 5, 80, 50, False, "", False)
@@ -110,7 +110,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub ValueToolStripMenuItem1_Click_1(sender As Object, e As EventArgs)
+    Private Sub ValueToolStripMenuItem1_Click_1(sender As Object, e As EventArgs) Handles ValueToolStripMenuItem1.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveETFBoardValue, 5, 5, 80, 50, False, "", False)
@@ -119,7 +119,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub GainerToolStripMenuItem1_Click_1(sender As Object, e As EventArgs)
+    Private Sub GainerToolStripMenuItem1_Click_1(sender As Object, e As EventArgs) Handles GainerToolStripMenuItem1.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveETFBoardGainer, 5, 5, 80, 50, False, "", False)
@@ -128,7 +128,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub LoserToolStripMenuItem1_Click_1(sender As Object, e As EventArgs)
+    Private Sub LoserToolStripMenuItem1_Click_1(sender As Object, e As EventArgs) Handles LoserToolStripMenuItem1.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MostActiveETFBoardLoser, 5, 5, 80, 50, False, "", False)
@@ -140,7 +140,7 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' The fund info form uses its own size arguments (70, 80) rather than those of the boards.
     ''' </summary>
-    Private Sub FundInfoToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub FundInfoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FundInfoToolStripMenuItem.Click
         Try
             'Create Client Form
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.FundInfo, 5, 5, 70, 80, False, "", False)

@@ -74,43 +74,43 @@ Partial Public Class mdiPortal
         OpenGraph("SET")
     End Sub
 
-    Private Sub OpenNewsWith(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OpenNewsWith(ByVal sender As Object, ByVal e As EventArgs) Handles NewsMenu.Click
         OpenFeature(FeatureType.News, "SET")
     End Sub
 
-    Private Sub MarketMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub MarketMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SETToolStripMenuItem.Click
         OpenFeature(FeatureType.MarketInfo)
     End Sub
 
-    Private Sub IndustryMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub IndustryMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IndustryIndexToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.IndustryIndex, 0, 0, 30, 80, False, "", False)
     End Sub
 
-    Private Sub SectorMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SectorMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SectorIndexToolStripMenuItem.Click
         OpenFeature(FeatureType.SectorIndex)
     End Sub
 
-    Private Sub PriceMai_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub PriceMai_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PriceMai.Click
         OpenFeature(FeatureType.PriceMAI, "MAI#" & m_MAI.GetAllSymbol)
     End Sub
 
-    Private Sub PriceSET50_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub PriceSET50_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PriceSET50.Click
         OpenFeature(FeatureType.PriceSET50, "SET50#" & m_SET.SET50.GetAllSymbol)
     End Sub
 
-    Private Sub PriceSET100_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub PriceSET100_Click(ByVal sender As Object, ByVal e As EventArgs) Handles PriceSET100.Click
         OpenFeature(FeatureType.PriceSET100, "SET100#" & m_SET.SET100.GetAllSymbol)
     End Sub
 
-    Private Sub sSETToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub sSETToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SSETToolStripMenuItem.Click
         OpenFeature(FeatureType.PricesSET, "SSET#" & String.Join(";", strListsSET.ToArray))
     End Sub
 
-    Private Sub SETHDToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SETHDToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SETHDToolStripMenuItem.Click
         OpenFeature(FeatureType.PriceSETHD, "SETHD#" & String.Join(";", strListSETHD.ToArray))
     End Sub
 
-    Private Sub SETWBToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub SETWBToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SETWBToolStripMenuItem.Click
         OpenFeature(FeatureType.PriceSETWB, "SETWB#" & String.Join(";", strListSETWB.ToArray))
     End Sub
 
@@ -130,19 +130,19 @@ Partial Public Class mdiPortal
         OpenFeature(FeatureType.SectorIndex, strSectors)
     End Sub
 
-    Private Sub OpenBetaViewBySector(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OpenBetaViewBySector(ByVal sender As Object, ByVal e As EventArgs) Handles BetaViewBySectorlToolStripMenuItem.Click
         OpenFeature(FeatureType.BetaViewBySector, CType(sender, ToolStripItem).Text)
     End Sub
 
-    Private Sub ImpactSectorMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ImpactSectorMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SectorToolStripMenuItem.Click
         OpenFeature(FeatureType.ImpactSector)
     End Sub
 
-    Private Sub ImpactGainerMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ImpactGainerMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GainerToolStripMenuItem3.Click
         OpenFeature(FeatureType.ImpactGainer)
     End Sub
 
-    Private Sub ImpactLoserMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ImpactLoserMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LoserToolStripMenuItem3.Click
         OpenFeature(FeatureType.ImpactLoser)
     End Sub
 
@@ -150,19 +150,19 @@ Partial Public Class mdiPortal
         OpenFeature(FeatureType.TopActive)
     End Sub
 
-    Private Sub ProjectOpenGainer_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ProjectOpenGainer_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GainerToolStripMenuItem8.Click
         OpenFeature(FeatureType.ProjectOpenGainer)
     End Sub
 
-    Private Sub ProjectOpenLoser_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ProjectOpenLoser_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LoserToolStripMenuItem8.Click
         OpenFeature(FeatureType.ProjectOpenLoser)
     End Sub
 
-    Private Sub CompareAVGHorizontal_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CompareAVGHorizontal_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HorizontalToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.CompareAvgVol5Horizontal, 5, 5, 90, 90, False, "", False)
     End Sub
 
-    Private Sub ProbabilityAnalysisToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ProbabilityAnalysisToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ProbabilityAnalysisToolStripMenuItem.Click
         OpenFeature(FeatureType.ProbabilityAnalysis)
     End Sub
 
@@ -170,7 +170,7 @@ Partial Public Class mdiPortal
         OpenFeature(FeatureType.ReturnAnalysis)
     End Sub
 
-    Private Sub OpenScanBuySellWith(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OpenScanBuySellWith(ByVal sender As Object, ByVal e As EventArgs) Handles ScanBuySellTrendToolStripMenuItem.Click
         OpenFeature(FeatureType.ScanBuySellTrend)
     End Sub
 
@@ -182,7 +182,7 @@ Partial Public Class mdiPortal
         OpenFeature(FeatureType.TechnicalAnalysis)
     End Sub
 
-    Private Sub OpenTotalScanWith(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OpenTotalScanWith(ByVal sender As Object, ByVal e As EventArgs) Handles TotalScanToolStripMenuItem.Click
         OpenFeature(FeatureType.TotalScan)
     End Sub
 

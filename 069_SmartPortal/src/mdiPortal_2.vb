@@ -286,7 +286,7 @@ Partial Public Class mdiPortal
 
 #Region "ReSizeScrean"
 
-    Private Sub FullScreenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub FullScreenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles FullScreenToolStripMenuItem.Click
         Try
             ' FullScreen is changed and applied here but not saved to LocalConfigGeneralFile,
             ' unlike the bar toggles below.
@@ -300,7 +300,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub NormalScreenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub NormalScreenToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles NormalScreenToolStripMenuItem.Click
         Try
             ' This runs the same flag conversion as the full screen item, so either menu item
             ' changes FullScreen from its current value. This handler then applies it through
