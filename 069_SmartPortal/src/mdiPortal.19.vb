@@ -245,7 +245,7 @@ Partial Public Class mdiPortal
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub QuickButtonDelete_Click(sender As Object, e As EventArgs)
+    Private Sub QuickButtonDelete_Click(sender As Object, e As EventArgs) Handles QuickButtonDelete.Click
         Try
             ' The disabled check also covers calls made from code, so they follow the same rule as
             ' the button.
@@ -368,7 +368,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub QuickSave_Click(sender As Object, e As EventArgs)
+    Private Sub QuickSave_Click(sender As Object, e As EventArgs) Handles QuickSave.Click
         Try
             If TemplateList.ActiveTemplate IsNot Nothing Then
                 SaveTemplate(TemplateList.ActiveTemplate.Name)
@@ -379,7 +379,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub QuickSaveAs_Click(sender As Object, e As EventArgs)
+    Private Sub QuickSaveAs_Click(sender As Object, e As EventArgs) Handles QuickSaveAs.Click
         Try
             ' The "_Blank" template cannot be saved under a new name. It falls back to a plain
             ' save under its current name.
@@ -396,7 +396,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub QuickButtonNewTemplate_Click(sender As Object, e As EventArgs)
+    Private Sub QuickButtonNewTemplate_Click(sender As Object, e As EventArgs) Handles QuickButtonNewTemplate.Click
         CreateBlankTemplate()
     End Sub
 

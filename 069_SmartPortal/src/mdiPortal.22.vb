@@ -85,7 +85,7 @@ Partial Public Class mdiPortal
     End Sub
 
 
-    Private Sub LockToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LockToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LockToolStripMenuItem1.Click
         Try
             If TemplateList.ActiveTemplate IsNot Nothing Then
                 ' The menu text is the lock state, so the "Lock" literal must match the text set

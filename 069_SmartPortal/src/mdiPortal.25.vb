@@ -219,7 +219,7 @@ Partial Public Class mdiPortal
         End Try
         Return False
     End Function
-    Private Function GetStrUpdateByName(ByVal _templateName As String)
+    Friend Function GetStrUpdateByName(ByVal _templateName As String)
         Dim returnstr As String = ""
         Dim ValueDetail As String = ""
         Dim ValueHotkey As String = ""

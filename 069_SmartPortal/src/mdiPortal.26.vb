@@ -119,7 +119,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub SetTemplateByUpdateType(ByVal _updateType As UpdateTemplateType, Optional ByVal _currentTemplate As String = "", Optional ByVal _listTemplateClose As List(Of String) = Nothing)
+    Friend Sub SetTemplateByUpdateType(ByVal _updateType As UpdateTemplateType, Optional ByVal _currentTemplate As String = "", Optional ByVal _listTemplateClose As List(Of String) = Nothing)
         Try
             ' Permissions are loaded lazily: the request is remembered in the fields and replayed
             ' from the completion handler once the server data arrives.

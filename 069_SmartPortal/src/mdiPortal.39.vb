@@ -1,0 +1,85 @@
+' The File menu of the main window (template dialog, import, export, work offline, clear screen,
+' exit) and the members that keep the user's templates on the server (Cmds 0032, 0034, 0035 of
+' mdiPortal.25/26.vb) that the template code calls and that no part of mdiPortal declared.
+
+Partial Public Class mdiPortal
+
+#Region "File menu"
+
+    Private Sub TemplateToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TemplateToolStripMenuItem.Click
+        If frmTemplate Is Nothing OrElse frmTemplate.IsDisposed Then frmTemplate = New frmDialogTemplate
+        frmTemplate.ShowDialog(Me)
+    End Sub
+
+    Private Sub ImportToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportToolStripMenuItem.Click
+        DisplayFormImportTemplateDialog(False)
+    End Sub
+
+    Private Sub ImportChartToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ImportChartToolStripMenuItem.Click
+        DisplayFormImportChartDialog(False)
+    End Sub
+
+    Private Sub ExportToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExportToolStripMenuItem.Click
+        Dim strFolder As String = SelectImportExportFolder()
+        If strFolder = "" Then Exit Sub
+        Using frm As New frmExportFileF(MainConfig.LocalTemplatePath, strFolder)
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
+    Private Sub WorkOfflineToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles WorkOfflineToolStripMenuItem.Click
+        SetWorkStatus(WorkOfflineToolStripMenuItem.Checked)
+    End Sub
+
+    Private Sub CloseAllToolStripMenuItem1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CloseAllToolStripMenuItem1.Click
+        If TemplateList IsNot Nothing Then TemplateList.CloseAllForms()
+    End Sub
+
+    Private Sub ExitToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExitToolStripMenuItem.Click
+        Me.Close()
+    End Sub
+
+    ''' <summary>The folder templates are imported from or exported to; "" when the user cancels.</summary>
+    Private Function SelectImportExportFolder() As String
+        Using dlg As New FolderBrowserDialog
+            If dlg.ShowDialog(Me) <> DialogResult.OK Then Return ""
+            Return dlg.SelectedPath
+        End Using
+    End Function
+
+    ''' <summary>Imports the templates of a folder (frmImportFile); at start (SUPPORT_AUTO_IMPORT_TEMPLATE) those of the template folder.</summary>
+    Public Sub DisplayFormImportTemplateDialog(ByVal bIsAuto As Boolean)
+        Dim strFolder As String = If(bIsAuto, MainConfig.LocalTemplatePath, SelectImportExportFolder())
+        If strFolder = "" Then Exit Sub
+        Using frm As New frmImportFile(MainConfig.LocalTemplatePath, strFolder)
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
+    ''' <summary>Imports the saved charts of a folder (frmImportChart).</summary>
+    Public Sub DisplayFormImportChartDialog(ByVal bIsAuto As Boolean)
+        Dim strFolder As String = If(bIsAuto, MainConfig.LocalTemplatePath, SelectImportExportFolder())
+        If strFolder = "" Then Exit Sub
+        Using frm As New frmImportChart(MainConfig.LocalTemplatePath, strFolder)
+            frm.ShowDialog(Me)
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Templates on the server"
+
+    ''' <summary>Imported charts go into the active template, which is sent as a save.</summary>
+    Public Sub SaveChartToServerNewLists(ByVal Charts As List(Of SaveChartDataItem), ByVal bIsClose As Boolean)
+        If Charts Is Nothing Then Exit Sub
+        If Charts.Count > 0 Then SaveTemplateToServerNew(TemplateList.ActiveTemplate, 0, False, bIsClose, True, 1)
+    End Sub
+
+    ''' <summary>A deleted template is deleted on the server too (0035).</summary>
+    Public Sub DeleteTemplateFormServerNew(ByVal TemplateName As String, ByVal bIsDelete As Boolean)
+        SetTemplateByUpdateType(UpdateTemplateType.UpdateOfDelete, TemplateName)
+    End Sub
+
+#End Region
+
+End Class
