@@ -12,7 +12,7 @@ Partial Public Class mdiPortal
     Inherits System.Windows.Forms.Form
 
 #Region " Quick bar setting "
-    Private Sub QuickBarMenu_Hit(ByVal strCaption As String)
+    Private Sub QuickBarMenu_Hit(ByVal strCaption As String) Handles QuickBarMenu.Hit
         Dim temp As System.Windows.Forms.Panel
         Dim strCode As String
         Dim arrTemp() As String
