@@ -4,7 +4,7 @@ Imports System.Text
 ''' Controls of the side quick bar. SetDataTopanel fills TabControl with one tab of link rows per
 ''' section.
 ''' </summary>
-Public Class clsQuickBarMenu
+Partial Public Class clsQuickBarMenu
     Public Panel As New System.Windows.Forms.Panel
 
     Friend ToolStrip As New ToolStrip

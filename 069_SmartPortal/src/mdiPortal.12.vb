@@ -389,7 +389,7 @@ Partial Public Class mdiPortal
     End Sub
 
 #Region "for resize quickbar"
-    Public Sub SplitterQuickBar_MouseDown(sender As Object, e As MouseEventArgs)
+    Public Sub SplitterQuickBar_MouseDown(sender As Object, e As MouseEventArgs) Handles SplitterQuickBar.MouseDown
         Try
             intPositionX = Control.MousePosition.X
             LineResizeBar.Height = ObjectPanel.Height
@@ -462,7 +462,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Public Sub SplitterQuickBar_MouseUp(sender As Object, e As MouseEventArgs)
+    Public Sub SplitterQuickBar_MouseUp(sender As Object, e As MouseEventArgs) Handles SplitterQuickBar.MouseUp
         Try
 
             Dim p As Point = Control.MousePosition
@@ -492,7 +492,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TimerResizeQuickBar_Tick(sender As Object, e As EventArgs)
+    Private Sub TimerResizeQuickBar_Tick(sender As Object, e As EventArgs) Handles TimerResizeQuickBar.Tick
         LineResizeBar.Left = MousePosition.X - Me.Left - 3
     End Sub
 #End Region

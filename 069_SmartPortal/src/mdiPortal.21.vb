@@ -217,7 +217,7 @@ Partial Public Class mdiPortal
 
 #Region " Intra Quickbar Close Function "
     'Basically the Panel lile that stuck at the end of the Tabcontrol that looks like a standard template QuickBar
-    Private Sub TimerPanelTemplate_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TimerPanelTemplate_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerPanelTemplate.Tick
         Try
             TimerPanelTemplate.Interval = 100
             ' A pinned quick bar stays shown whatever StatePanel says.
@@ -277,7 +277,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub TimerClosePanelTemplate_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TimerClosePanelTemplate_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TimerClosePanelTemplate.Tick
         ' This is a one-shot timer that stops on every tick. It closes the panel only if no hover
         ' cleared doCloseQuickBar and the bar is not pinned.
         If doCloseQuickBar AndAlso doPinQuickbar = False Then

@@ -333,7 +333,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Private Sub txtSearchTemplate_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txtSearchTemplate_TextChanged(sender As Object, e As EventArgs) Handles txtSearchTemplate.TextChanged
 		Try
 			PanelCustomize.Controls.Clear()
 			PanelCustomize.AutoScrollPosition = New Point(0, 0)

@@ -275,7 +275,7 @@ Partial Public Class mdiPortal
     ''' Loads each tab's template set lazily, only while that tab's Tag is Nothing or empty. Index 0
     ''' is the standard set, and any other index is the customize set.
     ''' </summary>
-    Private Sub TabControlQBTemplate_SelectedIndexChanged(sender As Object, e As EventArgs)
+    Private Sub TabControlQBTemplate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControlQBTemplate.SelectedIndexChanged
         Try
             Dim dblTempSelectedIndex As Integer = TabControlQBTemplate.SelectedIndex
             If dblTempSelectedIndex = 0 Then
