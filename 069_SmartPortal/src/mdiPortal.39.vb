@@ -80,6 +80,18 @@ Partial Public Class mdiPortal
         SetTemplateByUpdateType(UpdateTemplateType.UpdateOfDelete, TemplateName)
     End Sub
 
+    ''' <summary>
+    ''' Custom templates that the user deleted on the standard-template page (frmStandardTemplateF,
+    ''' frmStandardTemplateNewF): the page has asked already, so each goes like a confirmed delete.
+    ''' </summary>
+    Public Sub DeleteTemplateFromWebSite(ByVal TemplateNames As List(Of String))
+        For Each strName As String In TemplateNames.ToArray
+            Dim strFileName As String = MainConfig.LocalTemplatePath & "\" & strName & ".xml"
+            If IO.File.Exists(strFileName) Then IO.File.Delete(strFileName)
+            DeleteTemplateProcess(strName)
+        Next
+    End Sub
+
 #End Region
 
 End Class
