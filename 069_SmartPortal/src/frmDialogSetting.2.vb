@@ -18,10 +18,10 @@ Partial Public Class frmDialogSetting
     ''' <summary>
     ''' The theme list is saved on every close, whichever button ends the dialog.
     ''' </summary>
-    Private Sub frmDialogSetting_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub frmDialogSetting_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         SaveListThemes()
     End Sub
-    Private Sub frmDialogSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub frmDialogSetting_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
             If (Not bLoaded) Then
                 'Create Root Notes

@@ -279,7 +279,7 @@ Partial Public Class frmDialogSetting
         End Try
     End Sub
 
-    Private Sub RadioButton_NotUsingFirewall_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub RadioButton_NotUsingFirewall_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton_NotUsingFirewall.CheckedChanged, RadioButton_UsingFirewall.CheckedChanged
         Try
             ' Changes raised while the form is still filling its controls are ignored. Only later
             ' edits flag the connection as changed and enable Apply.
@@ -319,7 +319,7 @@ Partial Public Class frmDialogSetting
         End Try
     End Sub
 
-    Private Sub CheckBox_Authentication_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CheckBox_Authentication_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox_Authentication.CheckedChanged
         Try
             If bLoaded Then
                 bConnectionChanged = True
@@ -407,35 +407,35 @@ Partial Public Class frmDialogSetting
         End Try
     End Sub
 
-    Private Sub ComboBox_ProxyType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ComboBox_ProxyType_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox_ProxyType.TextChanged
         If bLoaded Then
             bConnectionChanged = True
             Button2.Enabled = True
         End If
     End Sub
 
-    Private Sub TextBox_ProxyAddress_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox_ProxyAddress_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_ProxyAddress.TextChanged
         If bLoaded Then
             bConnectionChanged = True
             Button2.Enabled = True
         End If
     End Sub
 
-    Private Sub TextBox_ProxyPort_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox_ProxyPort_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_ProxyPort.TextChanged
         If bLoaded Then
             bConnectionChanged = True
             Button2.Enabled = True
         End If
     End Sub
 
-    Private Sub TextBox_ProxyUsername_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox_ProxyUsername_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_ProxyUsername.TextChanged
         If bLoaded Then
             bConnectionChanged = True
             Button2.Enabled = True
         End If
     End Sub
 
-    Private Sub TextBox_ProxyPassword_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TextBox_ProxyPassword_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_ProxyPassword.TextChanged
         If bLoaded Then
             bConnectionChanged = True
             Button2.Enabled = True

@@ -34,6 +34,7 @@ Partial Public Class frmDialogSetting
     ''' </summary>
     Private Sub DoApply()
         Try
+            ReadConnectionControls()
             If ObjGeneral IsNot Nothing Then MainGeneral = ObjGeneral.Clone
             If ObjFont IsNot Nothing Then MainFont = ObjFont.Clone
             If ObjConnection IsNot Nothing Then MainConnection = ObjConnection.Clone

@@ -476,7 +476,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub SendFeedbackToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SendFeedbackToolStripMenuItem.Click
+    Private Sub SendFeedbackToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SendFeedbackToolStripMenuItem.Click, FeedbackMenuItem.Click
         Try
             ' The application version is appended to the feedback URL as the "version" query
             ' parameter.

@@ -316,7 +316,7 @@ Partial Public Class mdiPortal
 
 #Region " Description Visible "
 
-    Private Sub UpdateDescriptionToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub UpdateDescriptionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UpdateDescriptionToolStripMenuItem.Click
         ShowDescription(False)
     End Sub
 

@@ -238,7 +238,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub ServicesMenuiTem_DropDownOpening(sender As Object, e As System.EventArgs)
+    Private Sub ServicesMenuiTem_DropDownOpening(sender As Object, e As System.EventArgs) Handles ServicesMenuiTem.DropDownOpening
         Try
 
             ' The request is sent on every opening until a result arrives, so several can be

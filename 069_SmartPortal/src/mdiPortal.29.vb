@@ -36,7 +36,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TermsAndConditionToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub TermsAndConditionToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TermsAndConditionToolStripMenuItem.Click
         Try
             SendTrueHitsStat("Click View Terms And Conditions", False)
             ' The terms view opens on every click, whether or not the user has already accepted.

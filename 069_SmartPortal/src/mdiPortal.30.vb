@@ -149,7 +149,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub DisclaimerToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub DisclaimerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DisclaimerToolStripMenuItem.Click
         Try
             Dim oFrmDisclaimer As New frmDisclaimerF
 

@@ -58,9 +58,23 @@ Partial Module mdlFunctions
                 If GetHotKeyModifierAndKey(id, fsModifier, vk) Then RegisterHotKeyWin(hWnd, id, fsModifier, vk)
             Next
         Catch ex As Exception
+            bHotKeyNotRegistered = True
             AddErrorToLog("RegisterHotKey : " & ex.Message)
         End Try
     End Sub
+
+    ''' <summary>Set when the system has no RegisterHotKey (no user32): the portal's key handling then reaches PressHotKey.</summary>
+    Public bHotKeyNotRegistered As Boolean = False
+
+    ''' <summary>The registered hot-key code of a key with its modifiers (Alt, Ctrl, Shift); 0 when none.</summary>
+    Public Function GetHotKeyCodeOfKeys(ByVal keyData As Keys) As Integer
+        Dim intModifier As Integer = If((keyData And Keys.Alt) = Keys.Alt, 1, 0) Or If((keyData And Keys.Control) = Keys.Control, 2, 0) Or If((keyData And Keys.Shift) = Keys.Shift, 4, 0)
+        Dim fsModifier, vk As Integer
+        For Each id As Integer In GetHotKeyCodes()
+            If GetHotKeyModifierAndKey(id, fsModifier, vk) AndAlso fsModifier = intModifier AndAlso vk = (keyData And Keys.KeyCode) Then Return id
+        Next
+        Return 0
+    End Function
 
     ''' <summary>Releases the program's hot keys from the window (a top-level or hidden window gives them back).</summary>
     Public Sub UnregisterHotKey(ByVal hWnd As IntPtr)
