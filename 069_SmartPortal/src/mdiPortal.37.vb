@@ -73,4 +73,41 @@ Partial Public Class mdiPortal
         If strUrl <> "" Then DetectOpenLinkUrl(strUrl)
     End Sub
 
+    ''' <summary>An order of the trade-line log, double-clicked: the chart of its symbol, where its line is drawn.</summary>
+    Public Sub InitialDisplayTradeLineOrderLog(ByVal oitem As Object)
+        Dim oOrder As prjNews.NewsBarTradeLineItem = TryCast(oitem, prjNews.NewsBarTradeLineItem)
+        If oOrder IsNot Nothing AndAlso oOrder.symbol <> "" Then OpenGraph(oOrder.symbol)
+    End Sub
+
+    ''' <summary>The first load: the SET and TFEX index bars show their indices when the user holds them.</summary>
+    Private Sub LoadDataToIndexBar()
+        IndexBoardSET.Authorize = dictPermission.ContainsKey(FeatureType.IndexBarSET)
+        IndexBoardTFEX.Authorize = dictPermission.ContainsKey(FeatureType.IndexBarTFEX)
+        SetControlVisible(IndexBoardSET, IndexBoardSET.Authorize)
+        SetControlVisible(IndexBoardTFEX, IndexBoardTFEX.Authorize)
+    End Sub
+
+    ''' <summary>The analyst forecast of a symbol (from the Fundamental window).</summary>
+    Public Sub OpenForecast(ByVal Symbol As String)
+        OpenFeature(FeatureType.Forecast, Symbol)
+    End Sub
+
+    ''' <summary>The Form 246-2 filings of a symbol (from the Fundamental window).</summary>
+    Public Sub OpenForm246(ByVal Symbol As String)
+        OpenFeature(FeatureType.Form246_2, Symbol)
+    End Sub
+
+    ''' <summary>A new Trademan token (Cmd #0153): the Stock Analysis pages load again and post it.</summary>
+    Private Sub RefreshTrademanToken()
+        If Me.InvokeRequired Then
+            Me.Invoke(New RefreshTrademanTokenHandler(AddressOf RefreshTrademanToken))
+            Exit Sub
+        End If
+        For Each oTemplate As Template In TemplateList.Templates
+            For Each oModule As ModuleController In oTemplate.Windows
+                If oModule.FeatureTypeId = FeatureType.StockAnalysisWeb AndAlso oModule.Form IsNot Nothing Then oModule.Form.LoadTemplate()
+            Next
+        Next
+    End Sub
+
 End Class
