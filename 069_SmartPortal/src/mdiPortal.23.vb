@@ -8,7 +8,7 @@ Partial Public Class mdiPortal
 
     Public WithEvents CMIndexBoardTFEX As System.Windows.Forms.ContextMenuStrip
 
-    Private Sub TreeViewNewBars_NodeMouseClick(ByVal sender As Object, ByVal e As TreeNodeMouseClickEventArgs)
+    Private Sub TreeViewNewBars_NodeMouseClick(ByVal sender As Object, ByVal e As TreeNodeMouseClickEventArgs) Handles TreeViewNewBars.NodeMouseClick
 
         Try
             e.Node.SelectedImageIndex = 1    'เพื่อไม่ให้สีฟ้าของ Node

@@ -77,4 +77,10 @@ Partial Public Class mdiPortal
         Return MyBase.ProcessCmdKey(msg, keyData)
     End Function
 
+    ''' <summary>A trade-system page (web view) that has loaded: as its IE page's DocumentCompleted, it gives the host and query of the trade site.</summary>
+    Private Sub oWebBrowserSystemTradeNew_ItemChanged(ByVal strUrl As String, ByVal strTitle As String, ByVal uc As UserControl)
+        Dim oUri As Uri = Nothing
+        If Uri.TryCreate(strUrl, UriKind.Absolute, oUri) Then webBrowserSystemTrade_DocumentCompleted(uc, New WebBrowserDocumentCompletedEventArgs(oUri))
+    End Sub
+
 End Class
