@@ -1,4 +1,4 @@
-Imports System
+﻿Imports System
 Imports TorneRel.Libraries.Serialization
 Imports System.Xml.Serialization
 Imports SmartPortal.Commission
@@ -817,10 +817,12 @@ Public Class ModuleController
 
                     End Try
 
-                Case FeatureType.TradeReportSummary
+                Case FeatureType.TradeReportSummary, FeatureType.PutThroughSummary, FeatureType.DealSummary
                     ElementWin = New TradeReportSummary
                 Case FeatureType.EfinanceThaiTV
                     ElementWin = New eInvestorChannel
+                Case FeatureType.i2TradeWindowInfo
+                    ElementWin = New i2TradeInfo
                 Case FeatureType.valsaTecWindowInfo
                     ElementWin = New valsaTecF
                     Authorize = True

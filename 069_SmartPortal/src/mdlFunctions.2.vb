@@ -168,7 +168,7 @@ Partial Module mdlFunctions
                 strReceiveMsg = "'LE'"
             Case FeatureType.FuturesAnalysis
                 strReceiveMsg = "'IS','3S','LE'"
-            Case FeatureType.PutThroughSummary
+            Case FeatureType.PutThroughSummary, FeatureType.DealSummary
                 strReceiveMsg = "'PD','DC'"
             Case FeatureType.MarketInfoTFEX
                 strReceiveMsg = "'38','3I'"
