@@ -1,0 +1,163 @@
+Imports System.Threading
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The module windows (issue 28): each opened as the program opens it, through CreateClientForm and
+''' ModuleController for its FeatureType, with its control pointed at the stand-in server as
+''' NewControl points it (MainConfig's user id and web-service URLs), loaded by LoadTemplate, and fed
+''' real-time lines through DataInText.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue28Tests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        MainConfig.UserID = "USER"
+        MainConfig.WebService = oFixture.ServiceUrl
+        MainConfig.WebServiceFundUrl = "http://127.0.0.1:" & oFixture.Port & "/FundAPI"
+        MainConfig.DateTimeServer = Date.Today.ToString("yyyy-MM-dd HH:mm:ss")
+        If oEncryptDecrypt Is Nothing Then oEncryptDecrypt = New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
+        If arrSymbolListTfex Is Nothing Then arrSymbolListTfex = New List(Of String)
+        If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
+    End Sub
+
+    ''' <summary>The feature held (the test's own grant), then its window opened as the menus open it.</summary>
+    Private Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
+        dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
+        Dim oController As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, oFeature, 5, 5, 60, 60, False, strInitialValue, False)
+        Assert.NotNull(oController.Form)
+        Assert.True(oController.Form.Authorize)
+        Return oController
+    End Function
+
+    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
+        Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
+        While Not condition()
+            If Date.Now > dtmEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return True
+    End Function
+
+    Private Shared Function Cell(ByVal oController As ModuleController, ByVal intRow As Integer, ByVal intCol As Integer) As String
+        Return CStr(oController.Form.RefControl.oGridList.TextMatrix(intRow, intCol))
+    End Function
+
+    <Fact>
+    Public Sub PriceBoardShowsItsSymbolsAndFollowsTheFeed()
+        Dim oWindow As ModuleController = Open(FeatureType.PriceNormal, "KBANK;TNP")
+        Assert.IsType(Of PriceSET)(oWindow.Form)
+        ' data: KBANK last 149.00 on 148.00 (trades.txt).
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) = "KBANK" AndAlso Cell(oWindow, 2, 2) <> ""))
+        Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 2)))
+        Assert.Equal("TNP", Cell(oWindow, 3, 1))
+        ' A new best bid on the feed reaches the board through the window's queue.
+        oWindow.Form.DataInText("TPB,KBANK;149.00;1500;148.50;900;148.00;700;1103;10:40:00", "TPB", "KBANK")
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) <> "" AndAlso CDbl(Cell(oWindow, 2, 5)) = 1500))
+        Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 6)))
+    End Sub
+
+    <Fact>
+    Public Sub RankingShowsTheDaysGainers()
+        Dim oWindow As ModuleController = Open(FeatureType.MostActiveMainBoardGainer, "")
+        Assert.IsType(Of Ranking)(oWindow.Form)
+        ' history.txt, 2026-12-11: SCC +1.01 %, DELTA +0.59 %, ADVANC +0.31 %.
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) <> ""))
+        Assert.Equal({"SCC", "DELTA", "ADVANC"}, {2, 3, 4}.Select(Function(r) Cell(oWindow, r, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub DividendAnalysisOpenedWithASymbolShowsItsDividends()
+        Dim oWindow As ModuleController = Open(FeatureType.DividendAnalysis, CStr(oEncryptDecrypt.Encode("PTT")) & "#5")
+        Assert.IsType(Of DividendAnalysis)(oWindow.Form)
+        Dim oGrid = CType(FieldOf(oWindow.Form.RefControl, "gridDividend"), DataGridView)
+        ' data/dividends.txt: PTT paid twice a year.
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
+        Assert.Equal("PTT", CStr(oWindow.Form.RefControl.SymbolList))
+    End Sub
+
+    <Fact>
+    Public Sub FundBoardShowsTheNavOfItsFunds()
+        Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "KFSDIV;SCBSET")
+        Assert.IsType(Of wcFundPriceNormal)(oWindow.Form)
+        ' data/funds.txt: KFSDIV NAV 18.2520.
+        Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"))
+        Assert.Equal("KFSDIV", Cell(oWindow, 2, 1))
+        Assert.Equal(18.252, CDbl(Cell(oWindow, 2, 2)))
+    End Sub
+
+    <Fact>
+    Public Sub NewsWindowListsTheHeadlinesOfItsSymbol()
+        Dim oWindow As ModuleController = Open(FeatureType.News, "PTT")
+        Assert.IsType(Of News)(oWindow.Form)
+        Dim lv = CType(FieldOf(oWindow.Form.RefControl, "ListViewNews"), ListView)
+        ' data/news.txt: N1007 and N1001 name PTT.
+        Assert.True(PumpUntil(Function() lv.Items.Count > 0))
+        Assert.Contains("N1007", lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Name))
+    End Sub
+
+    <Fact>
+    Public Sub GraphWindowLoadsTheSymbolsHistory()
+        Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
+        Assert.IsType(Of StockChart)(oWindow.Form)
+        Assert.True(PumpUntil(Function() CStr(oWindow.Form.RefControl.SymbolList) = "KBANK"))
+    End Sub
+
+    ''' <summary>
+    ''' Every FeatureType: one with a case in CreateElementClient gets its window, built without an
+    ''' exception reaching ModuleController; the ids joined to another feature's window open it.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryFeatureWithACaseCreatesItsWindow()
+        frmLoggingWindow = New frmLogging
+        Dim lstLog = CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox)
+        Dim dictWindows As New Dictionary(Of FeatureType, Type)
+        For Each oFeature As FeatureType In [Enum].GetValues(GetType(FeatureType)).Cast(Of FeatureType).Distinct()
+            dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
+            Dim oController As New ModuleController With {.FeatureTypeId = oFeature, .Width = 40, .Height = 40, .Builtin = True}
+            oController.CreateNewForm()
+            If oController.Form IsNot Nothing Then
+                dictWindows(oFeature) = oController.Form.GetType()
+                oController.Form.Dispose()
+            End If
+        Next
+        Assert.Empty(lstLog.Items.Cast(Of String).Where(Function(s) s.Contains("ModuleController")))
+        Assert.Equal(GetType(TradeReportSummary), dictWindows(FeatureType.PutThroughSummary))
+        Assert.Equal(GetType(TradeReportSummary), dictWindows(FeatureType.DealSummary))
+        Assert.Equal(GetType(wcFundPriceNormal), dictWindows(FeatureType.BrokerByFund))
+        Assert.Equal(GetType(PriceFundAdvance), dictWindows(FeatureType.PriceFundAdvance))
+        Assert.Equal(GetType(NVDRCostAverageAnalysis), dictWindows(FeatureType.NVDRCostAverage))
+        Assert.Equal(GetType(efinTradeBuySellWidgetF), dictWindows(FeatureType.efinTradeBuySellWidget))
+        Assert.Equal(GetType(eInvestorChannel), dictWindows(FeatureType.SeldaraThaiTV))
+        Assert.Equal(GetType(i2TradeInfo), dictWindows(FeatureType.i2TradeWindowInfo))
+        Assert.False(dictWindows.ContainsKey(FeatureType.None))
+    End Sub
+
+    ''' <summary>Open With on a window's menu opens the chosen window for the symbol its control reported.</summary>
+    <Fact>
+    Public Sub OpenWithOpensTheChosenWindowForTheSymbol()
+        Dim oWindow As ModuleController = Open(FeatureType.MostActiveMainBoardGainer, "")
+        dictPermission(FeatureType.TradeLog) = New clsPermission With {.FeaturesType = FeatureType.TradeLog}
+        oWindow.Form.OpenWithSymbol = "PTT"
+        Dim intBefore As Integer = TemplateList.ActiveTemplate.Windows.Count
+        oWindow.Form.TradeLogAnalysisToolStripMenuItem.PerformClick()
+        Assert.Equal(intBefore + 1, TemplateList.ActiveTemplate.Windows.Count)
+        Dim oOpened As ModuleController = TemplateList.ActiveTemplate.Windows.Last()
+        Assert.Equal(FeatureType.TradeLog, oOpened.FeatureTypeId)
+        Assert.Equal("PTT", oOpened.InitialValue)
+        Assert.IsType(Of TradeLog)(oOpened.Form)
+    End Sub
+
+    Private Shared Function FieldOf(ByVal obj As Object, ByVal strName As String) As Object
+        Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.IgnoreCase
+        Dim oField As Reflection.FieldInfo = obj.GetType().GetField(strName, Flags)
+        If oField Is Nothing Then oField = obj.GetType().GetField("_" & strName, Flags)
+        Return oField.GetValue(obj)
+    End Function
+
+End Class
