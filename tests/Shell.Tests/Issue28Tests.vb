@@ -20,6 +20,10 @@ Public Class Issue28Tests
         MainConfig.WebService = oFixture.ServiceUrl
         MainConfig.WebServiceFundUrl = "http://127.0.0.1:" & oFixture.Port & "/FundAPI"
         MainConfig.DateTimeServer = Date.Today.ToString("yyyy-MM-dd HH:mm:ss")
+        ' The settings of a user with no saved settings (as LoadUserSetting makes them).
+        If MainColor Is Nothing Then MainColor = New clsColorSetting
+        If MainFont Is Nothing Then MainFont = New clsFontSetting
+        If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
         If oEncryptDecrypt Is Nothing Then oEncryptDecrypt = New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
         If arrSymbolListTfex Is Nothing Then arrSymbolListTfex = New List(Of String)
         If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
@@ -28,8 +32,9 @@ Public Class Issue28Tests
     ''' <summary>The feature held (the test's own grant), then its window opened as the menus open it.</summary>
     Private Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
         dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
+        frmLoggingWindow = New frmLogging
         Dim oController As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, oFeature, 5, 5, 60, 60, False, strInitialValue, False)
-        Assert.NotNull(oController.Form)
+        Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String)))
         Assert.True(oController.Form.Authorize)
         Return oController
     End Function
