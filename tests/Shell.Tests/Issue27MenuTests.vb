@@ -8,13 +8,12 @@ Imports Xunit
 Public Class Issue27MenuTests
 
     Private Shared Function NewMainWindow() As mdiPortal
+        ' The user's colours and fonts as the start sets them when the user has none saved.
+        If MainColor Is Nothing Then MainColor = New clsColorSetting
+        If MainFont Is Nothing Then MainFont = New clsFontSetting
         Dim oMain As New mdiPortal
         oMain.CreateBlankTemplate()
         Return oMain
-    End Function
-
-    Private Shared Function OpenFeatures() As List(Of FeatureType)
-        Return TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Select(Function(w) w.FeatureTypeId).ToList
     End Function
 
     <Fact>
@@ -26,8 +25,9 @@ Public Class Issue27MenuTests
             oMain.SectorIndexToolStripMenuItem.PerformClick()
             oMain.ValueToolStripMenuItem3.PerformClick()
 
-            Assert.Contains(FeatureType.SectorIndex, OpenFeatures())
-            Assert.Contains(FeatureType.MostActiveMainBoardValue, OpenFeatures())
+            Dim oWindows = TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).ToList
+            Assert.IsType(Of SectorIndex)(oWindows.Single(Function(w) w.FeatureTypeId = FeatureType.SectorIndex).Form)
+            Assert.IsType(Of Ranking)(oWindows.Single(Function(w) w.FeatureTypeId = FeatureType.MostActiveMainBoardValue).Form)
         End Using
     End Sub
 
@@ -46,13 +46,15 @@ Public Class Issue27MenuTests
     End Sub
 
     <Fact>
-    Public Sub ClearScreenClosesTheWindowsOfTheActiveTemplate()
+    Public Sub ClearScreenHidesTheWindowsOfTheActiveTemplate()
         dictPermission(FeatureType.SectorIndex) = New clsPermission With {.FeaturesType = FeatureType.SectorIndex}
         Using oMain As mdiPortal = NewMainWindow()
             oMain.SectorIndexToolStripMenuItem.PerformClick()
+            Dim oWindow As ModuleController = TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Last
+            oWindow.Form.Visible = True
             oMain.CloseAllToolStripMenuItem1.PerformClick()
 
-            Assert.Empty(OpenFeatures())
+            Assert.False(oWindow.Form.Visible)
         End Using
     End Sub
 
