@@ -19,6 +19,14 @@ Public Class frmAlertPopup
         ResizepnlClient()
     End Sub
 
+    ''' <summary>The list is built (columns, colours, font) when the window first loads.</summary>
+    Protected Overrides Sub MasterForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        SetFontValue()
+        SetColorValue()
+        wcPopup.LoadControls()
+        MyBase.MasterForm_Load(sender, e)
+    End Sub
+
     ''' <summary>True once the window has been shown (it is placed in the panel once before its first show).</summary>
     Public ReadOnly Property oVisibled() As Boolean
         Get
