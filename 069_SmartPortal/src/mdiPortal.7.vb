@@ -281,6 +281,7 @@ Partial Public Class mdiPortal
 
             frmAlertPopupWindow = New frmAlertPopup
             LoadAlertPopup()
+            frmSetFontDialog = New frmFontSettingDialog
             LoadHotkeys()
 
         Catch ex As Exception
