@@ -16,7 +16,7 @@ Partial Public Class frmMainModule
     Implements IFormModule
 #Region "Variable"
 
-    <Xml.Serialization.XmlIgnore()> Public dictReceiveMsg As Dictionary(Of String, String)
+    <Xml.Serialization.XmlIgnore()> Public dictReceiveMsg As New Dictionary(Of String, String)
 
     Private WithEvents bgClone As ComponentModel.BackgroundWorker
 

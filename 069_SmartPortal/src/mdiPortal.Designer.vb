@@ -519,7 +519,7 @@ Partial Class mdiPortal
         Me.NewsMediaMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.NewsMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator40 = New System.Windows.Forms.ToolStripSeparator()
-        Me.SeldaraThaiTVToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ObviNexTVToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FundDataMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FundGraphToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator60 = New System.Windows.Forms.ToolStripSeparator()

@@ -34,9 +34,14 @@ Public Class Issue28Tests
         dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
         frmLoggingWindow = New frmLogging
         Dim oController As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, oFeature, 5, 5, 60, 60, False, strInitialValue, False)
-        Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String)))
+        Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, Logs())
         Assert.True(oController.Form.Authorize)
         Return oController
+    End Function
+
+    ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
+    Private Shared Function Logs() As String
+        Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String))
     End Function
 
     Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
@@ -58,12 +63,12 @@ Public Class Issue28Tests
         Dim oWindow As ModuleController = Open(FeatureType.PriceNormal, "KBANK;TNP")
         Assert.IsType(Of PriceSET)(oWindow.Form)
         ' data: KBANK last 149.00 on 148.00 (trades.txt).
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) = "KBANK" AndAlso Cell(oWindow, 2, 2) <> ""))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) = "KBANK" AndAlso Cell(oWindow, 2, 2) <> ""), Logs())
         Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 2)))
         Assert.Equal("TNP", Cell(oWindow, 3, 1))
         ' A new best bid on the feed reaches the board through the window's queue.
         oWindow.Form.DataInText("TPB,KBANK;149.00;1500;148.50;900;148.00;700;1103;10:40:00", "TPB", "KBANK")
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) <> "" AndAlso CDbl(Cell(oWindow, 2, 5)) = 1500))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) <> "" AndAlso CDbl(Cell(oWindow, 2, 5)) = 1500), Logs())
         Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 6)))
     End Sub
 
@@ -72,7 +77,7 @@ Public Class Issue28Tests
         Dim oWindow As ModuleController = Open(FeatureType.MostActiveMainBoardGainer, "")
         Assert.IsType(Of Ranking)(oWindow.Form)
         ' history.txt, 2026-12-11: SCC +1.01 %, DELTA +0.59 %, ADVANC +0.31 %.
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) <> ""))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) <> ""), Logs())
         Assert.Equal({"SCC", "DELTA", "ADVANC"}, {2, 3, 4}.Select(Function(r) Cell(oWindow, r, 1)))
     End Sub
 
@@ -82,7 +87,7 @@ Public Class Issue28Tests
         Assert.IsType(Of DividendAnalysis)(oWindow.Form)
         Dim oGrid = CType(FieldOf(oWindow.Form.RefControl, "gridDividend"), DataGridView)
         ' data/dividends.txt: PTT paid twice a year.
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0), Logs())
         Assert.Equal("PTT", CStr(oWindow.Form.RefControl.SymbolList))
     End Sub
 
@@ -91,7 +96,7 @@ Public Class Issue28Tests
         Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "KFSDIV;SCBSET")
         Assert.IsType(Of wcFundPriceNormal)(oWindow.Form)
         ' data/funds.txt: KFSDIV NAV 18.2520.
-        Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"), Logs())
         Assert.Equal("KFSDIV", Cell(oWindow, 2, 1))
         Assert.Equal(18.252, CDbl(Cell(oWindow, 2, 2)))
     End Sub
@@ -102,7 +107,7 @@ Public Class Issue28Tests
         Assert.IsType(Of News)(oWindow.Form)
         Dim lv = CType(FieldOf(oWindow.Form.RefControl, "ListViewNews"), ListView)
         ' data/news.txt: N1007 and N1001 name PTT.
-        Assert.True(PumpUntil(Function() lv.Items.Count > 0))
+        Assert.True(PumpUntil(Function() lv.Items.Count > 0), Logs())
         Assert.Contains("N1007", lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Name))
     End Sub
 
@@ -110,7 +115,7 @@ Public Class Issue28Tests
     Public Sub GraphWindowLoadsTheSymbolsHistory()
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Assert.IsType(Of StockChart)(oWindow.Form)
-        Assert.True(PumpUntil(Function() CStr(oWindow.Form.RefControl.SymbolList) = "KBANK"))
+        Assert.True(PumpUntil(Function() CStr(oWindow.Form.RefControl.SymbolList) = "KBANK"), Logs())
     End Sub
 
     ''' <summary>
@@ -131,7 +136,7 @@ Public Class Issue28Tests
                 oController.Form.Dispose()
             End If
         Next
-        Assert.Empty(lstLog.Items.Cast(Of String).Where(Function(s) s.Contains("ModuleController")))
+        Assert.True(Not Logs().Contains("ModuleController"), Logs())
         Assert.Equal(GetType(TradeReportSummary), dictWindows(FeatureType.PutThroughSummary))
         Assert.Equal(GetType(TradeReportSummary), dictWindows(FeatureType.DealSummary))
         Assert.Equal(GetType(wcFundPriceNormal), dictWindows(FeatureType.BrokerByFund))
