@@ -26,6 +26,10 @@ Public Class Issue28Tests
         If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
         If oEncryptDecrypt Is Nothing Then oEncryptDecrypt = New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
         If arrSymbolListTfex Is Nothing Then arrSymbolListTfex = New List(Of String)
+        ' The symbol lists and groups the start loads from the server, empty (this start has none).
+        For Each oField As Reflection.FieldInfo In GetType(ModuleController).Assembly.GetType("SmartPortal.mdlMain").GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            If oField.GetValue(Nothing) Is Nothing AndAlso oField.FieldType.IsGenericType AndAlso oField.FieldType.GetConstructor(Type.EmptyTypes) IsNot Nothing Then oField.SetValue(Nothing, Activator.CreateInstance(oField.FieldType))
+        Next
         If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
     End Sub
 
@@ -39,12 +43,17 @@ Public Class Issue28Tests
         Return oController
     End Function
 
+    ''' <summary>A symbol as the program's menus hand it to a window.</summary>
+    Private Shared Function Encoded(ByVal Symbol As String) As String
+        Return CStr(oEncryptDecrypt.Encode(Symbol))
+    End Function
+
     ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
     Private Shared Function Logs() As String
         Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String))
     End Function
 
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
+    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 10000) As Boolean
         Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
         While Not condition()
             If Date.Now > dtmEnd Then Return False
@@ -60,7 +69,7 @@ Public Class Issue28Tests
 
     <Fact>
     Public Sub PriceBoardShowsItsSymbolsAndFollowsTheFeed()
-        Dim oWindow As ModuleController = Open(FeatureType.PriceNormal, "KBANK;TNP")
+        Dim oWindow As ModuleController = Open(FeatureType.PriceNormal, "TEST#" & Encoded("KBANK") & ";" & Encoded("TNP"))
         Assert.IsType(Of PriceSET)(oWindow.Form)
         ' data: KBANK last 149.00 on 148.00 (trades.txt).
         Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) = "KBANK" AndAlso Cell(oWindow, 2, 2) <> ""), Logs())
@@ -83,7 +92,7 @@ Public Class Issue28Tests
 
     <Fact>
     Public Sub DividendAnalysisOpenedWithASymbolShowsItsDividends()
-        Dim oWindow As ModuleController = Open(FeatureType.DividendAnalysis, CStr(oEncryptDecrypt.Encode("PTT")) & "#5")
+        Dim oWindow As ModuleController = Open(FeatureType.DividendAnalysis, Encoded("PTT") & "#5")
         Assert.IsType(Of DividendAnalysis)(oWindow.Form)
         Dim oGrid = CType(FieldOf(oWindow.Form.RefControl, "gridDividend"), DataGridView)
         ' data/dividends.txt: PTT paid twice a year.
