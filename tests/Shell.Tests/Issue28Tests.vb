@@ -19,6 +19,12 @@ Public Class Issue28Tests
         MainConfig.UserID = "USER"
         MainConfig.WebService = oFixture.ServiceUrl
         MainConfig.WebServiceFundUrl = "http://127.0.0.1:" & oFixture.Port & "/FundAPI"
+        MainConfig.TimeoutWS = 10000
+        MainConfig.KeepAlive = True
+        MainConfig.ProtocalVersion = Net.HttpVersion.Version11
+        MainConfig.SoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap11
+        If m_SET Is Nothing Then m_SET = New clsSET
+        If m_MAI Is Nothing Then m_MAI = New clsMAI
         MainConfig.DateTimeServer = Date.Today.ToString("yyyy-MM-dd HH:mm:ss")
         ' The settings of a user with no saved settings (as LoadUserSetting makes them).
         If MainColor Is Nothing Then MainColor = New clsColorSetting
@@ -114,6 +120,7 @@ Public Class Issue28Tests
     Public Sub NewsWindowListsTheHeadlinesOfItsSymbol()
         Dim oWindow As ModuleController = Open(FeatureType.News, "PTT")
         Assert.IsType(Of News)(oWindow.Form)
+        Assert.True(oWindow.Form.RefControl IsNot Nothing, Logs())
         Dim lv = CType(FieldOf(oWindow.Form.RefControl, "ListViewNews"), ListView)
         ' data/news.txt: N1007 and N1001 name PTT.
         Assert.True(PumpUntil(Function() lv.Items.Count > 0), Logs())
