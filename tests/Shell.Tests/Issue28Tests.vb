@@ -43,6 +43,8 @@ Public Class Issue28Tests
     Private Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
         dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
         frmLoggingWindow = New frmLogging
+        ' The main window is on the screen, as when the user opens a window from it.
+        If Not SmartPortal.My.MyProject.Forms.mdiPortal.Visible Then SmartPortal.My.MyProject.Forms.mdiPortal.Show()
         Dim oController As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, oFeature, 5, 5, 60, 60, False, strInitialValue, False)
         Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, Logs())
         Assert.True(oController.Form.Authorize)
