@@ -25,6 +25,8 @@ Public Class Issue28Tests
         MainConfig.SoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap11
         If m_SET Is Nothing Then m_SET = New clsSET
         If m_MAI Is Nothing Then m_MAI = New clsMAI
+        If m_TFEX Is Nothing Then m_TFEX = New clsTFEX
+        If m_FOREIGN Is Nothing Then m_FOREIGN = New clsFOREIGN
         MainConfig.DateTimeServer = Date.Today.ToString("yyyy-MM-dd HH:mm:ss")
         ' The settings of a user with no saved settings (as LoadUserSetting makes them).
         If MainColor Is Nothing Then MainColor = New clsColorSetting
@@ -85,7 +87,8 @@ Public Class Issue28Tests
         Assert.Equal("TNP", Cell(oWindow, 3, 1))
         ' A new best bid on the feed reaches the board through the window's queue.
         oWindow.Form.DataInText("TPB,KBANK;149.00;1500;148.50;900;148.00;700;1103;10:40:00", "TPB", "KBANK")
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) <> "" AndAlso CDbl(Cell(oWindow, 2, 5)) = 1500), Logs())
+        ' The window shows volumes in shares (the default setting): 1,500 lots of 100.
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) = "150,000"), Logs())
         Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 6)))
     End Sub
 
