@@ -113,12 +113,12 @@ Public Class Issue28Tests
 
     <Fact>
     Public Sub FundBoardShowsTheNavOfItsFunds()
-        Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "KFSDIV;SCBSET")
+        Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "FUND;TEST;10#" & Encoded("KFSDIV") & ";" & Encoded("SCBSET"))
         Assert.IsType(Of wcFundPriceNormal)(oWindow.Form)
         ' data/funds.txt: KFSDIV NAV 18.2520.
         Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"), Logs())
-        Assert.Equal("KFSDIV", Cell(oWindow, 2, 1))
-        Assert.Equal(18.252, CDbl(Cell(oWindow, 2, 2)))
+        Assert.Equal("KFSDIV", Cell(oWindow, 2, TorneRel.Windows.Forms.PriceFundMultiPage.idx.Symbol))
+        Assert.Equal(18.252, CDbl(Cell(oWindow, 2, TorneRel.Windows.Forms.PriceFundMultiPage.idx.NAV)))
     End Sub
 
     <Fact>
