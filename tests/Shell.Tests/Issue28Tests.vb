@@ -19,6 +19,14 @@ Public Class Issue28Tests
         MainConfig.UserID = "USER"
         MainConfig.WebService = oFixture.ServiceUrl
         MainConfig.WebServiceFundUrl = "http://127.0.0.1:" & oFixture.Port & "/FundAPI"
+        MainConfig.TimeoutWS = 10000
+        MainConfig.KeepAlive = True
+        MainConfig.ProtocalVersion = Net.HttpVersion.Version11
+        MainConfig.SoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap11
+        If m_SET Is Nothing Then m_SET = New clsSET
+        If m_MAI Is Nothing Then m_MAI = New clsMAI
+        If m_TFEX Is Nothing Then m_TFEX = New clsTFEX
+        If m_FOREIGN Is Nothing Then m_FOREIGN = New clsFOREIGN
         MainConfig.DateTimeServer = Date.Today.ToString("yyyy-MM-dd HH:mm:ss")
         ' The settings of a user with no saved settings (as LoadUserSetting makes them).
         If MainColor Is Nothing Then MainColor = New clsColorSetting
@@ -26,6 +34,10 @@ Public Class Issue28Tests
         If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
         If oEncryptDecrypt Is Nothing Then oEncryptDecrypt = New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
         If arrSymbolListTfex Is Nothing Then arrSymbolListTfex = New List(Of String)
+        ' The symbol lists and groups the start loads from the server, empty (this start has none).
+        For Each oField As Reflection.FieldInfo In GetType(ModuleController).Assembly.GetType("SmartPortal.mdlMain").GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
+            If oField.GetValue(Nothing) Is Nothing AndAlso oField.FieldType.IsGenericType AndAlso oField.FieldType.GetConstructor(Type.EmptyTypes) IsNot Nothing Then oField.SetValue(Nothing, Activator.CreateInstance(oField.FieldType))
+        Next
         If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
     End Sub
 
@@ -33,13 +45,25 @@ Public Class Issue28Tests
     Private Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
         dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
         frmLoggingWindow = New frmLogging
+        ' The main window is on the screen, as when the user opens a window from it.
+        If Not SmartPortal.My.MyProject.Forms.mdiPortal.Visible Then SmartPortal.My.MyProject.Forms.mdiPortal.Show()
         Dim oController As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, oFeature, 5, 5, 60, 60, False, strInitialValue, False)
-        Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String)))
+        Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, Logs())
         Assert.True(oController.Form.Authorize)
         Return oController
     End Function
 
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
+    ''' <summary>A symbol as the program's menus hand it to a window.</summary>
+    Private Shared Function Encoded(ByVal Symbol As String) As String
+        Return CStr(oEncryptDecrypt.Encode(Symbol))
+    End Function
+
+    ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
+    Private Shared Function Logs() As String
+        Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String))
+    End Function
+
+    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 10000) As Boolean
         Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
         While Not condition()
             If Date.Now > dtmEnd Then Return False
@@ -55,15 +79,16 @@ Public Class Issue28Tests
 
     <Fact>
     Public Sub PriceBoardShowsItsSymbolsAndFollowsTheFeed()
-        Dim oWindow As ModuleController = Open(FeatureType.PriceNormal, "KBANK;TNP")
+        Dim oWindow As ModuleController = Open(FeatureType.PriceNormal, "TEST#" & Encoded("KBANK") & ";" & Encoded("TNP"))
         Assert.IsType(Of PriceSET)(oWindow.Form)
         ' data: KBANK last 149.00 on 148.00 (trades.txt).
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) = "KBANK" AndAlso Cell(oWindow, 2, 2) <> ""))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) = "KBANK" AndAlso Cell(oWindow, 2, 2) <> ""), Logs())
         Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 2)))
         Assert.Equal("TNP", Cell(oWindow, 3, 1))
         ' A new best bid on the feed reaches the board through the window's queue.
         oWindow.Form.DataInText("TPB,KBANK;149.00;1500;148.50;900;148.00;700;1103;10:40:00", "TPB", "KBANK")
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) <> "" AndAlso CDbl(Cell(oWindow, 2, 5)) = 1500))
+        ' The window shows volumes in shares (the default setting): 1,500 lots of 100.
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 5) = "150,000"), Logs())
         Assert.Equal(149.0, CDbl(Cell(oWindow, 2, 6)))
     End Sub
 
@@ -72,37 +97,38 @@ Public Class Issue28Tests
         Dim oWindow As ModuleController = Open(FeatureType.MostActiveMainBoardGainer, "")
         Assert.IsType(Of Ranking)(oWindow.Form)
         ' history.txt, 2026-12-11: SCC +1.01 %, DELTA +0.59 %, ADVANC +0.31 %.
-        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) <> ""))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) <> ""), Logs())
         Assert.Equal({"SCC", "DELTA", "ADVANC"}, {2, 3, 4}.Select(Function(r) Cell(oWindow, r, 1)))
     End Sub
 
     <Fact>
     Public Sub DividendAnalysisOpenedWithASymbolShowsItsDividends()
-        Dim oWindow As ModuleController = Open(FeatureType.DividendAnalysis, CStr(oEncryptDecrypt.Encode("PTT")) & "#5")
+        Dim oWindow As ModuleController = Open(FeatureType.DividendAnalysis, Encoded("PTT") & "#5")
         Assert.IsType(Of DividendAnalysis)(oWindow.Form)
         Dim oGrid = CType(FieldOf(oWindow.Form.RefControl, "gridDividend"), DataGridView)
         ' data/dividends.txt: PTT paid twice a year.
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0), Logs())
         Assert.Equal("PTT", CStr(oWindow.Form.RefControl.SymbolList))
     End Sub
 
     <Fact>
     Public Sub FundBoardShowsTheNavOfItsFunds()
-        Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "KFSDIV;SCBSET")
+        Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "FUND;TEST;10#" & Encoded("KFSDIV") & ";" & Encoded("SCBSET"))
         Assert.IsType(Of wcFundPriceNormal)(oWindow.Form)
         ' data/funds.txt: KFSDIV NAV 18.2520.
-        Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"))
-        Assert.Equal("KFSDIV", Cell(oWindow, 2, 1))
-        Assert.Equal(18.252, CDbl(Cell(oWindow, 2, 2)))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"), Logs())
+        Assert.Equal("KFSDIV", Cell(oWindow, 2, TorneRel.Windows.Forms.PriceFundMultiPage.idx.Symbol))
+        Assert.Equal(18.252, CDbl(Cell(oWindow, 2, TorneRel.Windows.Forms.PriceFundMultiPage.idx.NAV)))
     End Sub
 
     <Fact>
     Public Sub NewsWindowListsTheHeadlinesOfItsSymbol()
         Dim oWindow As ModuleController = Open(FeatureType.News, "PTT")
         Assert.IsType(Of News)(oWindow.Form)
+        Assert.True(oWindow.Form.RefControl IsNot Nothing, Logs())
         Dim lv = CType(FieldOf(oWindow.Form.RefControl, "ListViewNews"), ListView)
         ' data/news.txt: N1007 and N1001 name PTT.
-        Assert.True(PumpUntil(Function() lv.Items.Count > 0))
+        Assert.True(PumpUntil(Function() lv.Items.Count > 0), Logs())
         Assert.Contains("N1007", lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Name))
     End Sub
 
@@ -110,7 +136,7 @@ Public Class Issue28Tests
     Public Sub GraphWindowLoadsTheSymbolsHistory()
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Assert.IsType(Of StockChart)(oWindow.Form)
-        Assert.True(PumpUntil(Function() CStr(oWindow.Form.RefControl.SymbolList) = "KBANK"))
+        Assert.True(PumpUntil(Function() CStr(oWindow.Form.RefControl.SymbolList) = "KBANK"), Logs())
     End Sub
 
     ''' <summary>
@@ -131,7 +157,7 @@ Public Class Issue28Tests
                 oController.Form.Dispose()
             End If
         Next
-        Assert.Empty(lstLog.Items.Cast(Of String).Where(Function(s) s.Contains("ModuleController")))
+        Assert.True(Not Logs().Contains("ModuleController"), Logs())
         Assert.Equal(GetType(TradeReportSummary), dictWindows(FeatureType.PutThroughSummary))
         Assert.Equal(GetType(TradeReportSummary), dictWindows(FeatureType.DealSummary))
         Assert.Equal(GetType(wcFundPriceNormal), dictWindows(FeatureType.BrokerByFund))
