@@ -238,7 +238,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub ServicesMenuiTem_DropDownOpening(sender As Object, e As System.EventArgs)
+    Private Sub ServicesMenuiTem_DropDownOpening(sender As Object, e As System.EventArgs) Handles ServicesMenuiTem.DropDownOpening
         Try
 
             ' The request is sent on every opening until a result arrives, so several can be
@@ -331,7 +331,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub ToolStripMenu_BlockTrade_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripMenu_BlockTrade_Click(sender As Object, e As EventArgs) Handles BlockTradeSummaryToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BlockTradeSummary, 5, 5, 45, 70, False, "", False)
     End Sub
 

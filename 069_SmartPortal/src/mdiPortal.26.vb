@@ -119,7 +119,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub SetTemplateByUpdateType(ByVal _updateType As UpdateTemplateType, Optional ByVal _currentTemplate As String = "", Optional ByVal _listTemplateClose As List(Of String) = Nothing)
+    Friend Sub SetTemplateByUpdateType(ByVal _updateType As UpdateTemplateType, Optional ByVal _currentTemplate As String = "", Optional ByVal _listTemplateClose As List(Of String) = Nothing)
         Try
             ' Permissions are loaded lazily: the request is remembered in the fields and replayed
             ' from the completion handler once the server data arrives.
@@ -305,7 +305,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub XDRankingToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub XDRankingToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles XDRankingToolStripMenuItem1.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.XDRanking, 5, 5, 45, 70, False, "", False)
     End Sub
 
