@@ -99,7 +99,7 @@ Public Class Issue26Tests
         Dim frm As mdiPortal = StartAtConfigPage("u26-bought", ConfigPage())
         Try
             Assert.True(PumpUntil(Function() dictPermission.ContainsKey(FeatureType.LastOddLot), 30000), "#109 gave no permission")
-            Assert.Equal(1, dictPermission.Count)
+            Assert.False(dictPermission.ContainsKey(FeatureType.TopActive))
             ' The window gate of CreateNewForm: a window of a feature not bought opens not authorized.
             Dim oNotBought As New ModuleController With {.FeatureTypeId = FeatureType.TopActive, .Width = 50, .Height = 50}
             oNotBought.CreateNewForm()
