@@ -86,6 +86,7 @@ Public Class Issue27ToolsTests
     <Fact>
     Public Sub AHotKeyPressedInThePortalOpensItsTemplate()
         Dim oMain As mdiPortal = MainWindow()
+        Dim oPrevious As Template = TemplateList.ActiveTemplate
         Dim oTemplate As New Template With {.Name = "Issue27 F7 layout"}
         TemplateList.Templates.Add(oTemplate)
         dictTemplateInfoDetail = New SortedDictionary(Of String, TemplateInfoDetailItem) From {
@@ -102,6 +103,8 @@ Public Class Issue27ToolsTests
         Dim oOther As System.Windows.Forms.Message = System.Windows.Forms.Message.Create(oMain.Handle, &H100, New IntPtr(Keys.F8), IntPtr.Zero)
         Assert.False(oMain.PreProcessMessage(oOther))
         Assert.Same(oTemplate, TemplateList.ActiveTemplate)
+        TemplateList.Templates.Remove(oTemplate)
+        TemplateList.ActiveTemplate = oPrevious
     End Sub
 
     <Fact>
@@ -153,7 +156,7 @@ Public Class Issue27ToolsTests
         Dim oService = oFixture.NewService()
         PumpUntil(Function() False, 2000)
         Assert.Equal("2", oService.ReturnValue("98-tools", "0119", "N1002|98-tools|0200|1"))
-        oMain.frmReadNewsBCS.Close()
+        oMain.frmReadNewsBCS.Dispose()
     End Sub
 
 End Class
