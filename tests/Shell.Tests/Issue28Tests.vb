@@ -45,8 +45,14 @@ Public Class Issue28Tests
     Private Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
         dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
         frmLoggingWindow = New frmLogging
-        ' The main window is on the screen, as when the user opens a window from it.
-        If Not SmartPortal.My.MyProject.Forms.mdiPortal.Visible Then SmartPortal.My.MyProject.Forms.mdiPortal.Show()
+        ' The main window is on the screen, as when the user opens a window from it; its start
+        ' (the config page and sign-in, issue 26) is not what these tests run, so its timer stops.
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        If Not frmMain.Visible Then
+            frmMain.Show()
+            PumpUntil(Function() frmMain.TimerStartApplication.Enabled, 3000)
+            frmMain.TimerStartApplication.Stop()
+        End If
         Dim oController As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, oFeature, 5, 5, 60, 60, False, strInitialValue, False)
         Assert.True(oController IsNot Nothing AndAlso oController.Form IsNot Nothing, Logs())
         Assert.True(oController.Form.Authorize)
