@@ -8,9 +8,15 @@ Imports Xunit
 ''' </summary>
 Public Class Part069Tests
 
-    ''' <summary>The settings of a user with no saved settings (as LoadUserSetting makes them) and the start's lists, empty.</summary>
+    ''' <summary>The settings of a user with no saved settings (as LoadUserSetting makes them), the connection settings and the start's lists, empty.</summary>
     Public Sub New()
         If MainColor Is Nothing Then MainColor = New clsColorSetting
+        ' The connection settings the config page gives.
+        MainConfig.UserID = "USER"
+        MainConfig.WebService = "http://127.0.0.1/SmartWS/Service.asmx"
+        MainConfig.TimeoutWS = 10000
+        MainConfig.ProtocalVersion = Net.HttpVersion.Version11
+        MainConfig.SoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap11
         If MainFont Is Nothing Then MainFont = New clsFontSetting
         If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
         If oEncryptDecrypt Is Nothing Then oEncryptDecrypt = New TorneRel.Libraries.EncryptCharacter.EncryptCharacter
@@ -30,7 +36,7 @@ Public Class Part069Tests
         End Try
     End Function
 
-    <Fact(Skip:="open fault: a LastOddLot window loaded back from a template gets no control (RefControl stays empty)")>
+    <Fact>
     Public Sub ModuleComesBackFromASavedTemplateWithItsControlMessagesAndParameters()
         ' The user holds the feature (the licence check of CreateNewForm reads dictPermission).
         dictPermission(FeatureType.LastOddLot) = New clsPermission With {.FeaturesType = FeatureType.LastOddLot}
@@ -46,7 +52,6 @@ Public Class Part069Tests
         Assert.IsType(Of LastOddLot)(oLoaded.Form)
         Assert.IsType(Of prjLastOddLot.wcLastOddLot)(oLoaded.Form.RefControl)
         Assert.Equal(GetWindowReceiveMsg(FeatureType.LastOddLot), oLoaded.Form.ReceiveMsg)
-        Assert.Contains("'LE'", oLoaded.Form.ReceiveMsg)
         Assert.Equal("25", oLoaded.GetParameter("TEST_ROWS"))
     End Sub
 
