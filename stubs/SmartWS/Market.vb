@@ -1,6 +1,6 @@
 ' The market figures that the ranking Cmds compute from the data files: each SET and mai symbol's
-' day from trades.txt (the whole day that the real-time port replays), its five-day averages
-' from daily.txt and its per-share figures from financials.txt.
+' day (Quotes.SetDay: trades.txt, the whole day that the real-time port replays), its five-day
+' averages from daily.txt and its per-share figures from financials.txt.
 Public Module Market
 
     Public Class Quote
@@ -53,17 +53,11 @@ Public Module Market
             lst.Add(q)
             dict.Add(q.Symbol, q)
         Next
-        For Each arr As String() In DataStore.Rows("trades.txt").OrderBy(Function(t) DataStore.Minutes(t(0)))
-            ' Time;Symbol;Price;Volume;Side
-            Dim q As Quote = dict(arr(1))
-            Dim dblPrice As Double = Num(arr(2)), dblVolume As Double = Num(arr(3))
-            If q.Volume = 0 Then q.Open = dblPrice : q.High = dblPrice : q.Low = dblPrice
-            q.High = Math.Max(q.High, dblPrice)
-            q.Low = Math.Min(q.Low, dblPrice)
-            q.Last = dblPrice
-            q.Volume += dblVolume
-            q.Value += dblPrice * dblVolume
-            If arr(4) = "B" Then q.BuyVolume += dblVolume Else q.SellVolume += dblVolume
+        For Each d As DayQuote In SetDay().Values
+            With dict(d.Symbol)
+                .Open = d.Open : .High = d.High : .Low = d.Low : .Last = d.Last : .Volume = d.Volume : .Value = d.Value
+                .BuyVolume = d.BuyVolume : .SellVolume = d.SellVolume
+            End With
         Next
         For Each arr As String() In DataStore.Rows("daily.txt")
             ' DaysBack;Symbol;Close;Volume;Value

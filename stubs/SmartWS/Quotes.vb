@@ -1,14 +1,17 @@
 Imports System.Globalization
 
 ' Stands in for: the vendor's quote store, the day so far of each SET and mai symbol and each TFEX
-' series, from which Cmds 004, 014, 019 and 038 answer. A day is summed from all of its trades in
-' data/trades.txt (TFEX: data/tfex_trades.txt) on the previous close or settlement in
-' symbols.txt (tfex_series.txt); volumes are in shares or contracts, values in baht of price.
+' series, from which Cmds 004, 014, 019 and 038 and Market.Quotes answer. A day is summed from
+' all of its trades in data/trades.txt (TFEX: data/tfex_trades.txt) on the previous close or
+' settlement in symbols.txt (tfex_series.txt); volumes are in shares or contracts, values in baht
+' of price.
 Public Class DayQuote
     Public Symbol As String
     ''' <summary>The symbol's row in symbols.txt or tfex_series.txt.</summary>
     Public Fields As String()
     Public Prev, Open, High, Low, Last, Volume, Value As Double
+    ''' <summary>Volume of the buyer-initiated (B) and seller-initiated trades.</summary>
+    Public BuyVolume, SellVolume As Double
     ''' <summary>Time of the last trade, "" before the first.</summary>
     Public Time As String = ""
 
@@ -60,6 +63,7 @@ Public Module Quotes
             q.Last = dblPrice
             q.Volume += dblVolume
             q.Value += dblVolume * dblPrice
+            If arrTrade(4) = "B" Then q.BuyVolume += dblVolume Else q.SellVolume += dblVolume
             q.Time = arrTrade(0)
         Next
         Return dict
