@@ -810,6 +810,8 @@ Public Class clsIpdamons
             TimerGetWS.Interval = 1000
             TimerGetWS.Start()
             ListOfConnection = New List(Of Integer)
+            ' The daemon listens on this machine for the Excel RTD link.
+            Ipdaemons1.Listening = True
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

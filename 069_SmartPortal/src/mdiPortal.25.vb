@@ -95,12 +95,12 @@ Partial Public Class mdiPortal
     Private Sub ShowToolstripExcel(ByVal doShow As Boolean)
         ToolStripExcel.Visible = doShow
     End Sub
-    Private Sub IpDamons_SetShowToolstrip(ByVal doBoo As Boolean)
+    Private Sub IpDamons_SetShowToolstrip(ByVal doBoo As Boolean) Handles IpDamons.SetShowToolstrip
         ' Invoke moves the toolbar change onto the UI thread, so callers on other threads can use
         ' this.
         Invoke(New Ipdaemons1CallBack(AddressOf ShowToolstripExcel), New Object() {doBoo})
     End Sub
-    Private Sub IpDamons_SetTextToolstrip(ByVal Text As String)
+    Private Sub IpDamons_SetTextToolstrip(ByVal Text As String) Handles IpDamons.SetTextToolstrip
         If formSmartRTO IsNot Nothing Then
             formSmartRTO.SetTextToListBox(Text)
         End If

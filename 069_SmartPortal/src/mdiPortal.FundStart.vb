@@ -23,7 +23,11 @@ Partial Public Class mdiPortal
         CheckStartLoadingApplication()
     End Sub
 
-    ''' <summary>The fact-sheet address of each fund (GET FundFactSheetUrl), asked once; a failure is asked once more.</summary>
+    ''' <summary>
+    ''' The fact-sheet address of each fund (GET FundFactSheetUrl) goes to its entry of
+    ''' dictSymbolFund (FactSheetUrl, which the fund menu downloads), asked once; a failure is asked
+    ''' once more.
+    ''' </summary>
     Private Sub GetWebServiceFundFactSheetUrl()
         Dim ws As New TorneRel.Libraries.WebServiceAPI.RefAPI With {.Proxy = MainConfig.Myproxy, .KeepAlive = MainConfig.KeepAlive, .Timeout = MainConfig.TimeoutWS,
             .Url = CheckMergeDomainBackslash(MainConfig.WebServiceFundUrl & "/FundFactSheetUrl")}
@@ -33,7 +37,7 @@ Partial Public Class mdiPortal
                     Dim oUrls As FundFactSheetUrl = Newtonsoft.Json.JsonConvert.DeserializeObject(Of FundFactSheetUrl)(If(String.IsNullOrEmpty(e.Data), e.Content, e.Data))
                     If oUrls IsNot Nothing AndAlso oUrls.symbols IsNot Nothing Then
                         For Each oItem As FundFactSheetUrlItem In oUrls.symbols
-                            dictFundFactSheetUrl(oItem.symbol.ToUpper) = oItem.url
+                            If dictSymbolFund.ContainsKey(oItem.symbol.ToUpper) Then dictSymbolFund(oItem.symbol.ToUpper).FactSheetUrl = oItem.url
                         Next
                     End If
                     bInitialFactSheetUrl = True
@@ -45,9 +49,6 @@ Partial Public Class mdiPortal
         ws.GetDataValueAsync("", "", RestSharp.Method.GET)
         AddLogsTaggingGetWS("", ws.Url)
     End Sub
-
-    ''' <summary>The fact-sheet address of each fund symbol, from GetWebServiceFundFactSheetUrl.</summary>
-    Public dictFundFactSheetUrl As New Dictionary(Of String, String)
 
     ''' <summary>
     ''' The symbols that have an investor-relations page for the customer (Cmd 0186, "|"-separated

@@ -18,7 +18,7 @@ Public Class Issue26Tests
         Me.oServer = oServer
     End Sub
 
-    Private Function ConfigPage() As String
+    Friend Function ConfigPage() As String
         Using oClient As New WebClient
             Return oClient.DownloadString("http://127.0.0.1:" & oServer.Port & "/SmartPortal/Config.asp?supportmod=true")
         End Using
@@ -28,7 +28,7 @@ Public Class Issue26Tests
     ''' The main window of a user named on the command line, from the moment its web view hands
     ''' it the configuration page (the page the command line's server name points at).
     ''' </summary>
-    Private Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
+    Friend Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
         ' The stand-in serves no template server, so the start template's message box is answered.
         AddHandler oAnswerMessages.Tick, AddressOf AnswerMessage
         oAnswerMessages.Start()
@@ -49,13 +49,13 @@ Public Class Issue26Tests
         Next
     End Sub
 
-    Private Sub Close(ByVal frm As mdiPortal)
+    Friend Sub Close(ByVal frm As mdiPortal)
         oAnswerMessages.Stop()
         If frm.IpportsMain IsNot Nothing AndAlso frm.IpportsMain.Ipports.Connected Then frm.IpportsMain.Ipports.Disconnect()
         frm.Dispose()
     End Sub
 
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal intTimeoutMs As Integer) As Boolean
+    Friend Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal intTimeoutMs As Integer) As Boolean
         Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
         While Not condition()
             If Date.Now > dtmEnd Then Return False

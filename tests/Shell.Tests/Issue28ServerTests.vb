@@ -1,0 +1,80 @@
+Imports System.Net.Sockets
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' What the start asks of the stand-in beside the symbols (issues 27/28): the listed companies
+''' with an IR page (Cmd 0186), the fund list and fact sheets (FundSymbols, FundFactSheetUrl) and
+''' the Excel RTD daemon with its snapshot (Cmd 0029), each through a start of the program as
+''' Issue26Tests starts it.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue28ServerTests
+
+    Private ReadOnly oStart As Issue26Tests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        oStart = New Issue26Tests(oServer)
+    End Sub
+
+    ''' <summary>The main window of a user who bought the features, started and loaded.</summary>
+    Private Function Start(ByVal strUser As String, ByVal ParamArray arrFeatures As String()) As mdiPortal
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.AddRange(arrFeatures)
+        SmartWS.Entitlements.SetFor(strUser, oBought)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
+        Assert.True(Issue26Tests.PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+        Return frm
+    End Function
+
+    <Fact>
+    Public Sub TheIRPanelShowsAListedCompanyOfTheCustomer()
+        Dim frm As mdiPortal = Start("u28-ir", "IRLink")
+        Try
+            ' data/ir_companies.txt, customer 0.
+            Assert.True(Issue26Tests.PumpUntil(Function() dicListedIR.Count = 3, 20000))
+            Assert.Equal({"PTT", "KBANK", "ADVANC"}, dicListedIR.Keys)
+            frm.SetLinkIR("kbank")
+            frm.SetLinkIR("AOT")
+            Assert.Equal("KBANK", frm.lbIRSymbol.Text)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AFundPortalStartLoadsTheFundsAndTheirFactSheets()
+        ' data/group_settings.txt: this user's group loads fund data at start.
+        Dim frm As mdiPortal = Start("fund-user")
+        Try
+            Assert.True(Issue26Tests.PumpUntil(Function() dictSymbolFund.ContainsKey("KFSDIV") AndAlso dictSymbolFund("KFSDIV").FactSheetUrl <> "", 20000))
+            Assert.Equal({"KFSDIV", "KT-FIXED", "SCBSET", "TMBGOLD"}, arrSymbolListFund)
+            Assert.Equal("KSAM", dictFundBroker("C0001").sPCNameEn)
+            ' data/funds.txt: KT-FIXED has no fact sheet.
+            Assert.Equal("http://127.0.0.1/factsheet/KFSDIV.pdf", dictSymbolFund("KFSDIV").FactSheetUrl)
+            Assert.Equal("", dictSymbolFund("KT-FIXED").FactSheetUrl)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheRTDDaemonAnswersALocalClientWithTheSnapshot()
+        Dim frm As mdiPortal = Start("u28-rtd", "RTDExcel")
+        Try
+            Using oClient As New TcpClient("127.0.0.1", frm.IpDamons.Ipdaemons1.LocalPort)
+                Dim oStream As NetworkStream = oClient.GetStream()
+                Dim arrAsk As Byte() = Text.Encoding.ASCII.GetBytes("PTT;SET" & vbCrLf)
+                oStream.Write(arrAsk, 0, arrAsk.Length)
+                Dim tLine As Threading.Tasks.Task(Of String) = New IO.StreamReader(oStream).ReadLineAsync()
+                Assert.True(Issue26Tests.PumpUntil(Function() tLine.IsCompleted, 20000), "no snapshot")
+                ' trades.txt: PTT last 34.75; indices.txt: SET 1,389.27.
+                Assert.StartsWith("PTT#LAST=34.75;", tLine.Result)
+                Assert.Contains("|SET#INDEX=1,389.27;", tLine.Result)
+            End Using
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
