@@ -85,7 +85,7 @@ Partial Public Class mdiPortal
 
 #Region "DAEMONS"
 
-    Private Sub SmartRTD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub SmartRTD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SmartRTD.Click
         If formSmartRTO IsNot Nothing Then
             formSmartRTO.Show()
             formSmartRTO.BringToFront()
@@ -105,7 +105,7 @@ Partial Public Class mdiPortal
             formSmartRTO.SetTextToListBox(Text)
         End If
     End Sub
-    Private Sub ToolStripExcel_DoubleClick(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripExcel_DoubleClick(sender As System.Object, e As System.EventArgs) Handles ToolStripExcel.DoubleClick
         If formSmartRTO IsNot Nothing Then
             formSmartRTO.Show()
             formSmartRTO.BringToFront()
