@@ -45,7 +45,7 @@ Public Class Issue28ServerTests
     <Fact>
     Public Sub AFundPortalStartLoadsTheFundsAndTheirFactSheets()
         ' data/group_settings.txt: this user's group loads fund data at start.
-        Dim frm As mdiPortal = Start("fund-user")
+        Dim frm As mdiPortal = Start("fund-user", "PriceFundNormal")
         Try
             Assert.True(Issue26Tests.PumpUntil(Function() dictSymbolFund.ContainsKey("KFSDIV") AndAlso dictSymbolFund("KFSDIV").FactSheetUrl <> "", 20000))
             Assert.Equal({"KFSDIV", "KT-FIXED", "SCBSET", "TMBGOLD"}, arrSymbolListFund)
@@ -53,6 +53,15 @@ Public Class Issue28ServerTests
             ' data/funds.txt: KT-FIXED has no fact sheet.
             Assert.Equal("http://127.0.0.1/factsheet/KFSDIV.pdf", dictSymbolFund("KFSDIV").FactSheetUrl)
             Assert.Equal("", dictSymbolFund("KT-FIXED").FactSheetUrl)
+            ' A fund window's Fact Sheet (Fund) item opens the fund's fact sheet in the Smart Browser
+            ' (in a template of the user's: the stand-in serves no start template).
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
+            Dim oWindow As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceFundNormal, 5, 5, 60, 60, False, "", False)
+            oWindow.Form.OpenWithSymbol = "KFSDIV"
+            oWindow.Form.ContextMenuStrip1.Show(oWindow.Form, Drawing.Point.Empty)
+            oWindow.Form.FactSheetFundToolStripMenuItem.PerformClick()
+            Assert.Equal(FeatureType.SmartBrowser, TemplateList.ActiveTemplate.Windows.Last().FeatureTypeId)
+            Assert.Equal("http://127.0.0.1/factsheet/KFSDIV.pdf", TemplateList.ActiveTemplate.Windows.Last().InitialValue)
         Finally
             oStart.Close(frm)
         End Try
