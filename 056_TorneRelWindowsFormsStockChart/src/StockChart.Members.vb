@@ -150,8 +150,10 @@ Partial Public Class StockChart
         End Set
     End Property
 
+    ''' <summary>The chart's symbols (the compared ones after the first), comma-separated.</summary>
     Public Property SymbolList() As String
         Get
+            If ActiveChart IsNot Nothing Then Return String.Join(",", ActiveChart.Symbols)
             Return m_strSymbolList
         End Get
         Set(ByVal value As String)
@@ -230,6 +232,7 @@ Partial Public Class StockChart
         If Not Charts.Contains(ActiveChart) Then Charts.Add(ActiveChart)
         ChartActiveIndex = Charts.IndexOf(ActiveChart)
         If ActiveStatus Is Nothing Then ActiveStatus = New Status
+        If ActiveNavigator Is Nothing Then ActiveNavigator = New Navigator(Me) With {.AxStockChart = AxStockChartX1}
         If ChartPermission.PeriodConfigs.Count = 0 Then InitialPeriodConfig()
         If CommandList Is Nothing Then CommandList = New SysCommand
         If Not CommandList.Imported AndAlso Not String.IsNullOrEmpty(globalCommandList) Then
@@ -238,6 +241,17 @@ Partial Public Class StockChart
         End If
         If TAGlobal Is Nothing Then TAGlobal = New GlobalTechnical
         ControlState = mdlGlobal.ControlStates.Idle
+        ' The chart's loads call back through Invoke, which needs the window: a chart initialised
+        ' before its host is shown completes once its handle is created.
+        bInitialWaitsForHandle = Not IsHandleCreated
+        If Not bInitialWaitsForHandle Then RaiseEvent InitialCompleted()
+    End Sub
+
+    Private bInitialWaitsForHandle As Boolean
+
+    Private Sub StockChart_HandleCreated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.HandleCreated
+        If Not bInitialWaitsForHandle Then Exit Sub
+        bInitialWaitsForHandle = False
         RaiseEvent InitialCompleted()
     End Sub
 

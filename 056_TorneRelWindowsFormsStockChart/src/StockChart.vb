@@ -879,9 +879,9 @@ Partial Public Class StockChart
     ''' stored under an inner key. With the default comparer both levels are case-sensitive, so
     ''' "abc" and "ABC" are separate keys. Dictionary.Add with an existing key throws
     ''' ArgumentException, and reading a missing key through the indexer throws
-    ''' KeyNotFoundException. The field is Nothing until a dictionary is assigned.
+    ''' KeyNotFoundException.
     ''' </summary>
-    Public dictToolsSymbol As Dictionary(Of String, Dictionary(Of String, Tool))
+    Public dictToolsSymbol As New Dictionary(Of String, Dictionary(Of String, Tool))
 
     Public Event GetAccountTradeID As GetAccountTradeIDEventHandler
     Public Event GetVolOnHand As GetVolOnHandEventHandler

@@ -138,11 +138,15 @@ Public Class Issue28Tests
         Assert.Contains("N1007", lv.Items.Cast(Of ListViewItem).Select(Function(i) i.Name))
     End Sub
 
-    <Fact(Skip:="open fault: the Graph window loads its chart in LoadTemplate before it has a handle (056 LoadSymbol Invoke fails)")>
+    <Fact>
     Public Sub GraphWindowLoadsTheSymbolsHistory()
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Assert.IsType(Of StockChart)(oWindow.Form)
-        Assert.True(PumpUntil(Function() CStr(oWindow.Form.RefControl.SymbolList) = "KBANK"), Logs())
+        Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        ' data/history.txt: KBANK's daily bars, all of them in the chart.
+        Assert.True(PumpUntil(Function() oChart.ActiveChart.Data.Count > 0 AndAlso oChart.ActiveChart.Data(0).GetRecordCount > 0), Logs())
+        Assert.Equal(SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "KBANK").Count(), CInt(oChart.ActiveChart.Data(0).GetRecordCount))
+        Assert.Equal("KBANK", oChart.SymbolList)
     End Sub
 
     ''' <summary>
