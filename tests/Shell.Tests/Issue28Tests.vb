@@ -140,6 +140,7 @@ Public Class Issue28Tests
 
     <Fact>
     Public Sub GraphWindowLoadsTheSymbolsHistory()
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue28")
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Assert.IsType(Of StockChart)(oWindow.Form)
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
