@@ -1,0 +1,37 @@
+Imports SmartPortal
+Imports Xunit
+
+' The chart settings (issue 27's frmChartSettings) of the Graph window that Issue28Tests opens.
+Partial Public Class Issue28Tests
+
+    ''' <summary>The window's Chart Properties item opens the settings with their controls; a colour chosen there and applied is the chart's.</summary>
+    <Fact>
+    Public Sub ChartSettingAppliedReachesTheChart()
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue28")
+        Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
+        Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(PumpUntil(Function() oChart.ActiveChart.Data.Count > 0), Logs())
+        Dim frmSettings As frmChartSettings = Nothing
+        Dim oTimer As New Timer With {.Interval = 200}
+        AddHandler oTimer.Tick, Sub()
+                                    frmSettings = Application.OpenForms.OfType(Of frmChartSettings)().FirstOrDefault()
+                                    If frmSettings Is Nothing Then Exit Sub
+                                    oTimer.Stop()
+                                    Try
+                                        frmSettings.btnBgColor.BackColor = Color.Navy
+                                        frmSettings.btnApply.PerformClick()
+                                    Catch ex As NullReferenceException
+                                        ' A form without its controls: the chart keeps its colour.
+                                    End Try
+                                    frmSettings.Close()
+                                End Sub
+        oTimer.Start()
+        ' The item clicked on the window's menu (Mono's PerformClick raises no ItemClicked).
+        Dim oMenu As ContextMenuStrip = oWindow.Form.ContextMenuStrip1
+        Dim oItem As ToolStripItem = oMenu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Chart Properties")
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oMenu, {New ToolStripItemClickedEventArgs(oItem)})
+        Assert.True(frmSettings IsNot Nothing, Logs())
+        Assert.Equal(Color.Navy.ToArgb(), oChart.ChartBgColor.ToArgb())
+    End Sub
+
+End Class
