@@ -740,7 +740,7 @@ Partial Public Class StockChart
     ''' WithEvents: handlers bound to Queue follow whatever instance is assigned here. Setting it to
     ''' Nothing stops delivery to this class.
     ''' </summary>
-    Friend WithEvents Queue As MessageQueue
+    Friend WithEvents Queue As New MessageQueue
     Private doDataIn As Boolean
     Private userYSizeChange As Integer
     Private userRemovingIndicator As Boolean
