@@ -2,9 +2,8 @@
 
 Partial Public Class frmChartSettings
 
-    ''' <summary>Joins the Scale page's controls (the panel list, the tick buttons, auto, scale type, panel size).</summary>
+    ''' <summary>Joins the Scale page's controls (the tick buttons, auto, scale type, panel title and size).</summary>
     Private Sub frmAdjustScale_Load()
-        AddHandler ListBoxPanel.SelectedIndexChanged, Sub(s, e) RefreshPanelValue()
         AddHandler btnIncInc.Click, Sub(s, e) ChangeTextValueTick(txtInc, btnIncInc.Text, True)
         AddHandler btnDecInc.Click, Sub(s, e) ChangeTextValueTick(txtInc, btnDecInc.Text, True)
         AddHandler btnIncMajor.Click, Sub(s, e) ChangeTextValueTick(txtIncMajor, btnIncMajor.Text, True)

@@ -277,7 +277,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub ToolStripButton29_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripButton29_Click(sender As System.Object, e As System.EventArgs) Handles ShowChartPropertiesDialogButton.Click
         Try
             TemplateList.ActiveTemplate.CurrentForm.Form.ShowChartPropertiesDialog()
         Catch ex As Exception
