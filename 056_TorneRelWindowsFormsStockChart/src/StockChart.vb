@@ -740,7 +740,7 @@ Partial Public Class StockChart
     ''' WithEvents: handlers bound to Queue follow whatever instance is assigned here. Setting it to
     ''' Nothing stops delivery to this class.
     ''' </summary>
-    Friend WithEvents Queue As MessageQueue
+    Friend WithEvents Queue As New MessageQueue
     Private doDataIn As Boolean
     Private userYSizeChange As Integer
     Private userRemovingIndicator As Boolean
@@ -879,9 +879,9 @@ Partial Public Class StockChart
     ''' stored under an inner key. With the default comparer both levels are case-sensitive, so
     ''' "abc" and "ABC" are separate keys. Dictionary.Add with an existing key throws
     ''' ArgumentException, and reading a missing key through the indexer throws
-    ''' KeyNotFoundException. The field is Nothing until a dictionary is assigned.
+    ''' KeyNotFoundException.
     ''' </summary>
-    Public dictToolsSymbol As Dictionary(Of String, Dictionary(Of String, Tool))
+    Public dictToolsSymbol As New Dictionary(Of String, Dictionary(Of String, Tool))
 
     Public Event GetAccountTradeID As GetAccountTradeIDEventHandler
     Public Event GetVolOnHand As GetVolOnHandEventHandler
