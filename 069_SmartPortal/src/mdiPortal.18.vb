@@ -499,7 +499,7 @@ Partial Public Class mdiPortal
     ''' Each menu handler opens one feature window on the active template. The handlers differ only
     ''' in the feature and the four numeric arguments.
     ''' </summary>
-    Private Sub BetaViewBySymbolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BetaViewBySymbolToolStripMenuItem.Click
+    Private Sub BetaViewBySymbolToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BetaViewBySymbolToolStripMenuItem.Click, ToolStripButton6.Click
 
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.BetaViewBySymbol, 5, 5, 50, 50, False, "", False)
 

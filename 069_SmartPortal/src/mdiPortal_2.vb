@@ -248,14 +248,14 @@ Partial Public Class mdiPortal
         ShowListSymbol()
     End Sub
 
-    Private Sub btZoomIn_Click(sender As System.Object, e As System.EventArgs) Handles btZoomIn.Click
+    Private Sub btZoomIn_Click(sender As System.Object, e As System.EventArgs) Handles btZoomIn.Click, ExpandChart.Click
         Try
             TemplateList.ActiveTemplate.CurrentForm.Form.ZoomIn()
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub btZoomOut_Click(sender As System.Object, e As System.EventArgs) Handles btZoomOut.Click
+    Private Sub btZoomOut_Click(sender As System.Object, e As System.EventArgs) Handles btZoomOut.Click, CompressChart.Click
         Try
             TemplateList.ActiveTemplate.CurrentForm.Form.ZoomOut()
         Catch ex As Exception
