@@ -83,7 +83,7 @@ Public Class Issue27ToolsTests
         Assert.Equal("127.0.0.1", oConnection.ProxyAddress)
     End Sub
 
-    <Fact(Skip:="Blocks on current main while the template loads (passed before the last merges); see the issue 27 report")>
+    <Fact>
     Public Sub AHotKeyPressedInThePortalOpensItsTemplate()
         Dim oMain As mdiPortal = MainWindow()
         Dim oPrevious As Template = TemplateList.ActiveTemplate
@@ -95,9 +95,17 @@ Public Class Issue27ToolsTests
         RegisterHotKeyCodes(oMain.Handle)
 
         ' F7 reaches the portal as a key (Mono has no RegisterHotKey, so no WM_HOTKEY comes).
+        Dim oReminder = oMain.wsReCheckRemindUserExpired
         Dim oKey As System.Windows.Forms.Message = System.Windows.Forms.Message.Create(oMain.Handle, &H100, New IntPtr(Keys.F7), IntPtr.Zero)
         Assert.True(oMain.PreProcessMessage(oKey))
         Assert.Same(oTemplate, TemplateList.ActiveTemplate)
+        ' A template loaded asks for the expiry reminder (Cmd 0128, once a day); its reply comes on
+        ' the window's message loop, which the test runs until it is in.
+        If oMain.wsReCheckRemindUserExpired IsNot oReminder Then
+            Dim bReplied As Boolean = False
+            AddHandler oMain.wsReCheckRemindUserExpired.ReturnValueCompleted, Sub(s, e) bReplied = True
+            Assert.True(PumpUntil(Function() bReplied))
+        End If
 
         ' A key that no template holds is left to the window.
         Dim oOther As System.Windows.Forms.Message = System.Windows.Forms.Message.Create(oMain.Handle, &H100, New IntPtr(Keys.F8), IntPtr.Zero)
