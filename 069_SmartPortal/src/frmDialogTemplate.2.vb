@@ -45,13 +45,15 @@ Partial Public Class frmDialogTemplate
     End Sub
 
     ''' <summary>
-    ''' This runs when the asynchronous call ends, whether or not it succeeded. It only reopens the
-    ''' gate and restores the button states.
+    ''' This runs when the asynchronous call ends, whether or not it succeeded. It reopens the
+    ''' gate, restores the button states and shows the uploads (the reply names those that were
+    ''' on the server already).
     ''' </summary>
-    Private Sub wsEditTemplateServer_ReturnValueCompleted(sender As Object, e As wsRef.ReturnValueCompletedEventArgs)
+    Private Sub wsEditTemplateServer_ReturnValueCompleted(sender As Object, e As wsRef.ReturnValueCompletedEventArgs) Handles wsEditTemplateServer.ReturnValueCompleted
         Try
             mdiPortal.bGetWsUploadDownloadTemplate = True
             StartProgressBar(False)
+            If e.Error Is Nothing Then ConfirmOverwriteTemplate(e.Result)
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
@@ -469,6 +471,10 @@ Partial Public Class frmDialogTemplate
     Private Sub ucTemplate_ClickMouseUp(ByVal oitem As ucTemplateUpload)
         Dim listOther As New List(Of ucTemplateUpload)
         Try
+            ' A click chooses the tile or, when chosen, leaves it.
+            If Not dictListSelect.ContainsKey(GetTemplateType) Then dictListSelect.Add(GetTemplateType, listOther)
+            If dictListSelect(GetTemplateType).Contains(oitem) Then dictListSelect(GetTemplateType).Remove(oitem) Else dictListSelect(GetTemplateType).Add(oitem)
+            SetColorControls(PanelActive)
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

@@ -31,7 +31,7 @@ Partial Public Class frmDialogTemplate
 
     ''' <summary>One tile of a template on the server, below the others of the panel.</summary>
     Private Sub InsertTemplate(ByVal oItem As clsUploadDownloadTemplate, ByVal oPanel As System.Windows.Forms.Panel)
-        Dim oTile As New ucTemplateUpload
+        Dim oTile As New ucTemplateUpload With {.Tag = oItem}
         oTile.SetTextTemplate(oItem.TemplateName, oItem.TemplateUpdateTimeStamp, oItem.UserID, oItem.TemplateHotkey, oItem.TemplateDesc)
         AddHandler oTile.ClickMouseUp, AddressOf ucTemplate_ClickMouseUp
         AddHandler oTile.ClickMouseMove, AddressOf ucTemplate_ClickMouseMove

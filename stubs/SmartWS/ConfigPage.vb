@@ -3,8 +3,8 @@ Imports System.Net
 
 ' Stands in for: the portal's configuration page (SmartPortal/Config.asp) that the program loads
 ' at start. Body: "Name=value;" pairs, each a field of the program's MainConfig, pointing the web
-' service, the fund API and the real-time port at this server (the host and port the request came
-' to). With "userid=" (the session stamp page) it also gives the user's web session id.
+' service, the template web service, the fund API and the real-time port at this server (the host
+' and port the request came to). With "userid=" (the session stamp page) it also gives the user's web session id.
 Public Module ConfigPage
 
     Public Function Content(ByVal oRequest As HttpListenerRequest, ByVal intRealtimePort As Integer) As String
@@ -12,6 +12,7 @@ Public Module ConfigPage
         Dim strRoot As String = "http://" & strHost & ":" & oRequest.Url.Port
         Dim lst As New List(Of String) From {
             "WebService=" & strRoot & SmartServer.ServicePath,
+            "WebServiceTemplate=" & strRoot & SmartServer.TemplateServicePath,
             "WebServiceFundUrl=" & strRoot & SmartServer.FundApiPath.TrimEnd("/"c),
             "KeyAuth=" & Guid.NewGuid().ToString("N"),
             "DateTimeServer=" & Date.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture),

@@ -2,11 +2,12 @@ Imports System.Net
 Imports System.Threading
 
 ' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
-' the SOAP service (/SmartWS/Service.asmx) and the REST fund API (/FundAPI/<route>); a
+' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
 ' RealtimeFeed serves the broadcast port.
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
+    Public Const TemplateServicePath As String = "/SmartWSTemplate/Service.asmx"
     Public Const FundApiPath As String = "/FundAPI/"
     Public Const ConfigPath As String = "/SmartPortal/Config.asp"
 
@@ -47,7 +48,7 @@ Public Class SmartServer
     Private Sub Answer(ByVal oContext As HttpListenerContext)
         Try
             Dim strPath As String = oContext.Request.Url.AbsolutePath
-            If String.Equals(strPath, ServicePath, StringComparison.OrdinalIgnoreCase) AndAlso oContext.Request.HttpMethod = "POST" Then
+            If (String.Equals(strPath, ServicePath, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(strPath, TemplateServicePath, StringComparison.OrdinalIgnoreCase)) AndAlso oContext.Request.HttpMethod = "POST" Then
                 SoapService.Answer(oContext)
             ElseIf String.Equals(strPath, ConfigPath, StringComparison.OrdinalIgnoreCase) Then
                 Reply(oContext, 200, "text/html", ConfigPage.Content(oContext.Request, intRealtimePort))
