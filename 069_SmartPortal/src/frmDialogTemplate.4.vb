@@ -1,7 +1,7 @@
 ' The template dialog's server lists (User, Broker, Special, System tabs) that its other parts and
 ' the main window call and that no part of frmDialogTemplate declared: the list of the chosen tab,
 ' one tile (ucTemplateUpload) per template on the server, and the upload of the chosen local
-' templates (Cmd 0034, through EditTemplateToServer).
+' templates' files (Cmd 0034, through EditTemplateToServer).
 
 Imports System.Reflection
 
@@ -47,16 +47,19 @@ Partial Public Class frmDialogTemplate
         Next
     End Sub
 
-    ''' <summary>The chosen local templates go to the server list of the chosen tab (0034).</summary>
+    ''' <summary>The chosen local templates (their files) go to the server list of the chosen tab (0034).</summary>
     Private Sub UploadTemplate()
         Try
             Dim oList As New List(Of String)
             dictTemplateUploading = New Dictionary(Of String, clsUploadDownloadTemplate)
             For Each oListItem As ListViewItem In ListViewTemplate.SelectedItems
-                Dim strUpdate As String = CStr(frmMainAppRef.GetStrUpdateByName(oListItem.Text))
-                If strUpdate = "" OrElse dictTemplateUploading.ContainsKey(oListItem.Text) Then Continue For
-                oList.Add(strUpdate)
-                dictTemplateUploading.Add(oListItem.Text, New clsUploadDownloadTemplate With {.TemplateName = oListItem.Text, .UserID = MainConfig.UserID, .CustomerID = MainConfig.Customer_UserID, .TemplateTypeID = GetTemplateType, .TemplateUpdateTimeStamp = Now.ToString("dd/MM/yyyy HH:mm")})
+                Dim strFile As String = MainConfig.LocalTemplatePath & "\" & oListItem.Text & ".xml"
+                If Not IO.File.Exists(strFile) OrElse dictTemplateUploading.ContainsKey(oListItem.Text) Then Continue For
+                Dim oItem As New clsUploadDownloadTemplate With {.TemplateName = oListItem.Text, .UserID = MainConfig.UserID, .CustomerID = MainConfig.Customer_UserID, .TemplateTypeID = GetTemplateType,
+                    .TemplateValue = IO.File.ReadAllText(strFile), .TemplateHotkey = CStr(TemplateList.GetHotkeyByNameTemplate(oListItem.Text)), .TemplateDesc = TemplateList.GetDetialByNameTemplate(oListItem.Text),
+                    .TemplateUpdateTimeStamp = Now.ToString("yyyy-MM-dd HH:mm:ss")}
+                oList.Add(CStr(frmMainAppRef.GetStrUpdateByClass(oItem)))
+                dictTemplateUploading.Add(oListItem.Text, oItem)
             Next
             If oList.Count = 0 Then Exit Sub
             StartProgressBar(True)

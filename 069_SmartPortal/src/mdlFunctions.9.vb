@@ -4,11 +4,13 @@
 Partial Module mdlFunctions
 
     ''' <summary>
-    ''' A saved template goes to the server (0034) when the user keeps templates there
-    ''' (SetTemplateByUpdateType checks the synchronize setting and the upload permission).
+    ''' A saved template is written to its file (LocalTemplatePath\Name.xml, as the save names it)
+    ''' and goes to the server (0034) when the user keeps templates there (SetTemplateByUpdateType
+    ''' checks the synchronize setting, the upload permission and the server's list).
     ''' </summary>
     Public Sub SaveTemplateToServerNew(ByVal oTemplate As Template, ByVal HotKeyId As Integer, ByVal bIsReset As Boolean, ByVal bIsClose As Boolean, ByVal bIsSave As Boolean, ByVal nCount As Integer)
         If oTemplate Is Nothing Then Exit Sub
+        oTemplate.Save(MainConfig.LocalTemplatePath & "\" & oTemplate.Name & ".xml")
         frmMainAppRef.SetTemplateByUpdateType(UpdateTemplateType.UpdateOfClose, oTemplate.Name)
     End Sub
 

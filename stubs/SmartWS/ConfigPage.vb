@@ -4,8 +4,12 @@ Imports System.Net
 ' Stands in for: the portal's configuration page (SmartPortal/Config.asp) that the program loads
 ' at start. Body: "Name=value;" pairs, each a field of the program's MainConfig, pointing the web
 ' service, the template web service, the fund API and the real-time port at this server (the host
-' and port the request came to). With "userid=" (the session stamp page) it also gives the user's web session id.
+' and port the request came to). With "userid=" (the session stamp page) it also gives the user's
+' web session id.
 Public Module ConfigPage
+
+    ''' <summary>The key given to every client of this server run (the passphrase of what they pack for it, as Cmd 0034's templates).</summary>
+    Public ReadOnly KeyAuth As String = Guid.NewGuid().ToString("N")
 
     Public Function Content(ByVal oRequest As HttpListenerRequest, ByVal intRealtimePort As Integer) As String
         Dim strHost As String = oRequest.Url.Host
@@ -14,7 +18,7 @@ Public Module ConfigPage
             "WebService=" & strRoot & SmartServer.ServicePath,
             "WebServiceTemplate=" & strRoot & SmartServer.TemplateServicePath,
             "WebServiceFundUrl=" & strRoot & SmartServer.FundApiPath.TrimEnd("/"c),
-            "KeyAuth=" & Guid.NewGuid().ToString("N"),
+            "KeyAuth=" & KeyAuth,
             "DateTimeServer=" & Date.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture),
             "TimeoutWS=30000",
             "KeepAlive=False",

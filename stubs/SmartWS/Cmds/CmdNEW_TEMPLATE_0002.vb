@@ -1,0 +1,54 @@
+Imports Newtonsoft.Json.Linq
+Imports TorneRel.Libraries.Compression
+
+' Stands in for: the template server's Cmd NEW_TEMPLATE_0002 (the template web service), the data
+' of a template that 069 opens (mdiPortal.GetTemplateDataInfoByName). Param: JSON {template_name,
+' type, user_id, package, version}. The template is the user's own kept with Cmd 0034 (its value
+' unpacked with the key of the config page and decoded as the program encodes it), else the file
+' data/Templates/<name>.xml. Reply: JSON {msg, data: {bCustomizable, dTemplate, Type}, status,
+' timestamp}, dTemplate packed as the program's UnCompressDataTemplateServer reads it; status false
+' with "Template data is not found !" when there is neither.
+<Cmd("NEW_TEMPLATE_0002")>
+Public Class CmdNEW_TEMPLATE_0002
+    Implements ICmd
+
+    Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
+        Dim oParam As JObject = JObject.Parse(oRequest.Param)
+        Dim strName As String = CStr(oParam("template_name")), strUser As String = CStr(oParam("user_id"))
+        Dim strTemplate As String = Nothing
+        Dim arrKept() As String
+        SyncLock Cmd0034.Templates
+            arrKept = Cmd0034.Find({"", "4", strUser, Encode(strName)})
+        End SyncLock
+        If arrKept IsNot Nothing Then
+            strTemplate = Decode(New CompressString(Text.Encoding.UTF8) With {.Passphrase = ConfigPage.KeyAuth, .Compressed = arrKept(4)}.UnCompressed)
+        ElseIf IO.File.Exists(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml")) Then
+            strTemplate = IO.File.ReadAllText(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml"))
+        End If
+        Dim oReply As New JObject From {{"msg", If(strTemplate Is Nothing, "Template data is not found !", "")}, {"status", strTemplate IsNot Nothing}, {"timestamp", Date.Now.ToString("yyyy-MM-dd HH:mm:ss")}}
+        If strTemplate IsNot Nothing Then
+            oReply("data") = New JObject From {{"bCustomizable", arrKept IsNot Nothing}, {"Type", oParam("type")},
+                {"dTemplate", New CompressString(Text.Encoding.UTF8) With {.Passphrase = "TEMPLATE_SERVER_PASSPHRASE", .UnCompressed = strTemplate}.Compressed}}
+        End If
+        Return oReply.ToString(Newtonsoft.Json.Formatting.None)
+    End Function
+
+    ''' <summary>The program's encoding of the fields of a template entry (mdlFunctions.Encode/Decode).</summary>
+    Private Shared ReadOnly arrPlain As String() = {"|", ";", ",", """", "'", ":", "#"}
+    Private Shared ReadOnly arrCoded As String() = {"&166", "&59", "&44", "&34", "&39", "&58", "&35"}
+
+    Private Shared Function Encode(ByVal strValue As String) As String
+        For i As Integer = 0 To arrPlain.Length - 1
+            strValue = strValue.Replace(arrPlain(i), arrCoded(i))
+        Next
+        Return strValue
+    End Function
+
+    Private Shared Function Decode(ByVal strValue As String) As String
+        For i As Integer = 0 To arrPlain.Length - 1
+            strValue = strValue.Replace(arrCoded(i), arrPlain(i))
+        Next
+        Return strValue.Replace("&nbsp;", " ")
+    End Function
+
+End Class
