@@ -4,7 +4,7 @@
 ' Param "UserID|folder|#Template.xml:1" (folder "yyyy_MM_dd_HHmm" style, from the export folder's
 ' name). The copy is the file data/TemplateBackups/<UserID>/<folder>/Template.xml when there is one.
 ' Reply "UserID#folder#Template.xml:1:<data>" with the data compressed as the program reads it
-' (passphrase of its UnCompressDataTemplateServer); "" when the server keeps no copy.
+' (passphrase of 069 mdlFunctions.UnCompressDataTemplateServer); "" when the server keeps no copy.
 <Cmd("0096")>
 Public Class Cmd0096
     Implements ICmd

@@ -6,7 +6,7 @@ Imports TorneRel.Libraries.Compression
 ' type, user_id, package, version}. The template is the user's own kept with Cmd 0034 (its value
 ' unpacked with the key of the config page and decoded as the program encodes it), else the file
 ' data/Templates/<name>.xml. Reply: JSON {msg, data: {bCustomizable, dTemplate, Type}, status,
-' timestamp}, dTemplate packed as the program's UnCompressDataTemplateServer reads it; status false
+' timestamp}, dTemplate packed as 056 mdlGlobal.UnCompressDataTemplateServer reads it; status false
 ' with "Template data is not found !" when there is neither.
 <Cmd("NEW_TEMPLATE_0002")>
 Public Class CmdNEW_TEMPLATE_0002
@@ -28,7 +28,7 @@ Public Class CmdNEW_TEMPLATE_0002
         Dim oReply As New JObject From {{"msg", If(strTemplate Is Nothing, "Template data is not found !", "")}, {"status", strTemplate IsNot Nothing}, {"timestamp", Date.Now.ToString("yyyy-MM-dd HH:mm:ss")}}
         If strTemplate IsNot Nothing Then
             oReply("data") = New JObject From {{"bCustomizable", arrKept IsNot Nothing}, {"Type", oParam("type")},
-                {"dTemplate", New CompressString(Text.Encoding.UTF8) With {.Passphrase = "TEMPLATE_SERVER_PASSPHRASE", .UnCompressed = strTemplate}.Compressed}}
+                {"dTemplate", New CompressString(Text.Encoding.UTF8) With {.Passphrase = "<TEMPLATE_PASSPHRASE>", .UnCompressed = strTemplate}.Compressed}}
         End If
         Return oReply.ToString(Newtonsoft.Json.Formatting.None)
     End Function

@@ -1,0 +1,145 @@
+Imports System.Reflection
+Imports System.Threading
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The main window's templates (issue 27) against the stand-in: a template saved, kept on the
+''' server from the template dialog (Cmd 0034), listed there (0032) and opened again
+''' (NEW_TEMPLATE_0002) with its windows; a template name the program refuses.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue27TemplateTests
+
+    Private ReadOnly oServer As ServerFixture
+    Private ReadOnly oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly lstMessages As New List(Of String)
+    Private intNameDialogs As Integer
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        Me.oServer = oServer
+        ' The connection settings the config page gives, and the user's folders.
+        MainConfig.UserID = "u27-tpl"
+        MainConfig.Customer_UserID = "c27"
+        MainConfig.WebService = oServer.ServiceUrl
+        MainConfig.WebServiceTemplate = oServer.ServiceUrl.Replace("/SmartWS/", "/SmartWSTemplate/")
+        MainConfig.KeyAuth = SmartWS.ConfigPage.KeyAuth
+        MainConfig.TimeoutWS = 10000
+        MainConfig.ProtocalVersion = Net.HttpVersion.Version11
+        MainConfig.SoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap11
+        MainConfig.LocalTemplatePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "u27-tpl-" & Guid.NewGuid().ToString("N"))).FullName
+        MainConfig.LocalConfigTemplateFile = MainConfig.LocalTemplatePath & "/Template.xml"
+        If MainColor Is Nothing Then MainColor = New clsColorSetting
+        If MainFont Is Nothing Then MainFont = New clsFontSetting
+        If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
+        If dictTemplateInfoDetail Is Nothing Then dictTemplateInfoDetail = New SortedDictionary(Of String, TemplateInfoDetailItem)
+        MainVar.MaxWidth = 1000
+        MainVar.MaxHeight = 800
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        AddHandler oAnswer.Tick, AddressOf AnswerDialogs
+    End Sub
+
+    ''' <summary>The main window as the program has it (its default instance, which its parts name).</summary>
+    Private Shared Function NewMainWindow() As mdiPortal
+        Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        Dim hWnd As IntPtr = oMain.Handle
+        oMain.CreateBlankTemplate()
+        Return oMain
+    End Function
+
+    ''' <summary>The name dialog gets "a-b", then is cancelled; a message box is read and answered.</summary>
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If TypeOf oForm Is frmSaveTemplate Then
+                intNameDialogs += 1
+                CType(oForm, frmSaveTemplate).tbTemplateName.Text = "a-b"
+                If intNameDialogs = 1 Then CType(oForm, frmSaveTemplate).btnOK.PerformClick() Else CType(oForm, frmSaveTemplate).btnCancel.PerformClick()
+            ElseIf oForm.Modal Then
+                Dim oText As FieldInfo = oForm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                lstMessages.Add(If(oText Is Nothing, oForm.Text, CStr(oText.GetValue(oForm))))
+                oForm.Close()
+            End If
+        Next
+    End Sub
+
+    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean)) As Boolean
+        Dim dtmEnd As Date = Date.Now.AddSeconds(30)
+        While Not condition()
+            If Date.Now > dtmEnd Then Return False
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return True
+    End Function
+
+    ''' <summary>The template dialog as the File menu opens it (shown here without blocking), once the server's list is in.</summary>
+    Private Function ShowTemplateDialog(ByVal oMain As mdiPortal) As frmDialogTemplate
+        If oMain.frmTemplate IsNot Nothing AndAlso Not oMain.frmTemplate.IsDisposed Then oMain.frmTemplate.Close()
+        oMain.frmTemplate = New frmDialogTemplate
+        oMain.frmTemplate.Show()
+        Assert.True(PumpUntil(Function() oMain.bGetWsUploadDownloadTemplate), "the server's list did not come")
+        Return oMain.frmTemplate
+    End Function
+
+    <Fact>
+    Public Sub ATemplateSavedAndKeptOnTheServerIsListedThereAndReopensWithItsWindows()
+        dictPermission(FeatureType.SectorIndex) = New clsPermission With {.FeaturesType = FeatureType.SectorIndex}
+        ' The user may keep templates on the server (the licence's parameter: up to 5).
+        Dim oUpload As New clsPermission With {.FeaturesType = FeatureType.UploadDownloadTemplate}
+        oUpload.ParamList.Add(New clsParameters With {.Name = "TEXT_LIMIT_TEMPLATE", .Value = "5"})
+        dictPermission(FeatureType.UploadDownloadTemplate) = oUpload
+        dictPermissionUpTemplate = Nothing
+        Dim oMain As mdiPortal = NewMainWindow()
+        Try
+            oAnswer.Start()
+            ' On the screen, so that its windows are (the start that follows showing it is not this test's).
+            oMain.TimerStartApplication.Interval = Integer.MaxValue
+            oMain.Show()
+            oMain.SectorIndexToolStripMenuItem.PerformClick()
+            ' Saved under a new name from the template dialog. The save runs on a worker that hands
+            ' it back to this thread; it opens the new template from the server, which hasn't got
+            ' it yet (its message is answered).
+            Dim strName As String = "T27"
+            ShowTemplateDialog(oMain).TextBoxTemplateName.Text = strName
+            oMain.frmTemplate.buttonSave.PerformClick()
+            Assert.True(PumpUntil(Function() IO.File.Exists(MainConfig.LocalTemplatePath & "\" & strName & ".xml")), "the save wrote no file")
+
+            ' The dialog lists it; uploaded to the server's User list, it is kept there (0034).
+            ShowTemplateDialog(oMain).ListViewTemplate.Items(strName).Selected = True
+            oMain.frmTemplate.btnUpload.PerformClick()
+            Assert.True(PumpUntil(Function() oMain.frmTemplate.pnlUser.Controls.OfType(Of ucTemplateUpload).Count = 1), "the upload shows no tile")
+            ' A new dialog shows the server's list (0032).
+            ShowTemplateDialog(oMain)
+            Assert.Equal(strName, oMain.frmTemplate.pnlUser.Controls.OfType(Of ucTemplateUpload).Single.NameControl)
+            oMain.frmTemplate.Close()
+            oMain.frmTemplate = Nothing
+
+            ' Opened from the server (NEW_TEMPLATE_0002) with its window.
+            oMain.LoadTemplateByClick(strName)
+
+            Assert.Equal(strName, TemplateList.ActiveTemplate.Name)
+            Assert.IsType(Of SectorIndex)(TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Single.Form)
+        Finally
+            oAnswer.Stop()
+            SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATemplateNameWithAReservedCharacterGivesTheProgramsMessage()
+        Dim oMain As mdiPortal = NewMainWindow()
+        Try
+            oAnswer.Start()
+            ' Save As asks the name; "a-b" is refused and the name asked again (then cancelled).
+            oMain.QuickSaveAs.PerformClick()
+            oAnswer.Stop()
+
+            Assert.Equal(2, intNameDialogs)
+            Assert.Equal({"Do not enter the '-' character in the name of Template."}, lstMessages)
+        Finally
+            oAnswer.Stop()
+            SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        End Try
+    End Sub
+
+End Class
