@@ -15,6 +15,7 @@ Public Class Issue27TemplateTests
     Private ReadOnly oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
     Private ReadOnly lstMessages As New List(Of String)
     Private intNameDialogs As Integer
+    Private ReadOnly oConfigBefore As MyConfig = MainConfig
 
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
@@ -33,14 +34,13 @@ Public Class Issue27TemplateTests
         If MainFont Is Nothing Then MainFont = New clsFontSetting
         If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
         If dictTemplateInfoDetail Is Nothing Then dictTemplateInfoDetail = New SortedDictionary(Of String, TemplateInfoDetailItem)
-        MainVar.MaxWidth = 1000
-        MainVar.MaxHeight = 800
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         AddHandler oAnswer.Tick, AddressOf AnswerDialogs
     End Sub
 
-    ''' <summary>The main window as the program has it (its default instance, which its parts name).</summary>
+    ''' <summary>A new main window as the program has it (its default instance, which its parts name).</summary>
     Private Shared Function NewMainWindow() As mdiPortal
+        SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
         Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         Dim hWnd As IntPtr = oMain.Handle
         oMain.CreateBlankTemplate()
@@ -60,6 +60,14 @@ Public Class Issue27TemplateTests
                 oForm.Close()
             End If
         Next
+    End Sub
+
+    ''' <summary>The main window goes with its templates, so that the next test starts on none.</summary>
+    Private Sub CloseMainWindow()
+        SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        MainConfig = oConfigBefore
+        TemplateList.Templates.Clear()
+        TemplateList.ActiveTemplate = Nothing
     End Sub
 
     Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean)) As Boolean
@@ -121,7 +129,7 @@ Public Class Issue27TemplateTests
             Assert.IsType(Of SectorIndex)(TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Single.Form)
         Finally
             oAnswer.Stop()
-            SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+            CloseMainWindow()
         End Try
     End Sub
 
@@ -138,7 +146,7 @@ Public Class Issue27TemplateTests
             Assert.Equal({"Do not enter the '-' character in the name of Template."}, lstMessages)
         Finally
             oAnswer.Stop()
-            SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+            CloseMainWindow()
         End Try
     End Sub
 
