@@ -65,6 +65,11 @@ Public Class Issue27TemplateTests
     ''' <summary>The main window goes with its templates, so that the next test starts on none.</summary>
     Private Sub CloseMainWindow()
         SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        ' The template folder, and the files the program named "folder\name.xml" (one name on Mono).
+        For Each strFile As String In IO.Directory.GetFiles(IO.Path.GetTempPath(), IO.Path.GetFileName(MainConfig.LocalTemplatePath) & "*")
+            IO.File.Delete(strFile)
+        Next
+        IO.Directory.Delete(MainConfig.LocalTemplatePath, True)
         MainConfig = oConfigBefore
         TemplateList.Templates.Clear()
         TemplateList.ActiveTemplate = Nothing
