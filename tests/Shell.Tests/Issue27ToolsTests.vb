@@ -95,15 +95,15 @@ Public Class Issue27ToolsTests
         RegisterHotKeyCodes(oMain.Handle)
 
         ' F7 reaches the portal as a key (Mono has no RegisterHotKey, so no WM_HOTKEY comes).
-        Dim oReminder = oMain.wsReCheckRemindUserExpired
+        Dim oReminder = frmMainAppRef.wsReCheckRemindUserExpired
         Dim oKey As System.Windows.Forms.Message = System.Windows.Forms.Message.Create(oMain.Handle, &H100, New IntPtr(Keys.F7), IntPtr.Zero)
         Assert.True(oMain.PreProcessMessage(oKey))
         Assert.Same(oTemplate, TemplateList.ActiveTemplate)
         ' A template loaded asks for the expiry reminder (Cmd 0128, once a day); its reply comes on
         ' the window's message loop, which the test runs until it is in.
-        If oMain.wsReCheckRemindUserExpired IsNot oReminder Then
+        If frmMainAppRef.wsReCheckRemindUserExpired IsNot oReminder Then
             Dim bReplied As Boolean = False
-            AddHandler oMain.wsReCheckRemindUserExpired.ReturnValueCompleted, Sub(s, e) bReplied = True
+            AddHandler frmMainAppRef.wsReCheckRemindUserExpired.ReturnValueCompleted, Sub(s, e) bReplied = True
             Assert.True(PumpUntil(Function() bReplied))
         End If
 
