@@ -48,6 +48,7 @@ Public Class Issue27HandlerTests
     Public Sub TheChartToolbarActsOnTheActiveChart()
         dictPermission(FeatureType.Graph) = New clsPermission With {.FeaturesType = FeatureType.Graph}
         Dim oMain As mdiPortal = MainWindow()
+        MainConfig.LocalCachePath = IO.Path.GetTempPath()
         Dim oWindow As New ModuleController With {.FeatureTypeId = FeatureType.Graph, .Width = 60, .Height = 60}
         oWindow.CreateNewForm()
         TemplateList.ActiveTemplate.Windows.Add(oWindow)
@@ -114,7 +115,7 @@ Public Class Issue27HandlerTests
                                         If frmAlert Is Nothing OrElse Not frmAlert.Visible Then Exit Sub
                                         oTimer.Stop()
                                         strShown = frmAlert.wcAlertSetting.ComboBox.Text
-                                        frmAlert.Close()
+                                        frmAlert.DialogResult = DialogResult.Cancel
                                     End Sub
             oTimer.Start()
             oForm.AlertToolStripMenuItem.PerformClick()
@@ -124,9 +125,9 @@ Public Class Issue27HandlerTests
         ' A ranking group's items follow the group; a click on the not-authorized panel activates the window.
         oForm.ImpactToolStripMenuItem.Enabled = False
         Assert.False(oForm.ImpactGainerToolStripMenuItem.Enabled)
-        TemplateList.ActiveTemplate.ActiveWindow = Nothing
+        oForm.FormColor = MainColor.DeActiveFormColor
         Raise(oForm.pnlAuthorize, "OnClick", EventArgs.Empty)
-        Assert.Same(oForm.Controller, TemplateList.ActiveTemplate.ActiveWindow)
+        Assert.Equal(MainColor.ActiveFormColor, oForm.FormColor)
     End Sub
 
 End Class
