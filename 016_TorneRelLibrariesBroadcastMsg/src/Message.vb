@@ -965,7 +965,6 @@ Public Class Message
         IMPACT = PointChgSET
         SET_LE = ExcPrice
         ' Other names used by 054, 061, 066 (with CHG, PCHG, AccVol, AccVal above and Symbol, Last below)
-        ' Other names used by 054, 061, 066 (with CHG, PCHG above and Symbol, Last below)
         TradeVol = AccVolume
         Prior = Prev
         TVOLMA1M = AvgVal5
@@ -979,7 +978,6 @@ Public Class Message
         Previous = Prev
         ' Names used by 009 BetaView, 037 BetaViewBySector and 041 FuturesAnalysis
         [IndexValue] = ExcPrice
-        ' Other names used by 059
         ' Other names of 004 AlertSettings and 031 TradeLog
         SideOfTrade = Side
         ' Name used by 026 prjPortfolioSet
@@ -2048,7 +2046,6 @@ Public Class Message
         [Vol3] = Volume3
         [Vol4] = Volume4
         [Vol5] = Volume5
-        ' Names used by 048 PriceSETAdvance
         ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
         FIELD_ID = [Symbol]
         FIELD_SB = [Side]
@@ -2131,7 +2128,6 @@ Public Class Message
         [HI] = High
         [VALUE] = AccumValue
         [VOLUME] = AccumVolume
-        ' Names used by 048 PriceSETAdvance
         ' Names that 056 (TorneRel.Windows.Forms.StockChart) uses
         FIELD_ID = [Symbol]
         FIELD_S = [Last]
@@ -2206,8 +2202,6 @@ Public Class Message
         [Floor] = LowerpriceLimit
         ' Other names used by 059
         [MARKETSTATUS] = Status
-        ' Names used by 048 PriceSETAdvance
-        ' Names used by 050 PriceTfexMultiPages
         ' Names used by 019 prjRanking
         CeilingPrice = UpperpriceLimit
         FloorPrice = LowerpriceLimit

@@ -1,10 +1,11 @@
 ''' <summary>
-''' The column dialog of the price board (the form the control names; written for this part from its
-''' callers): available and shown columns, Add/Remove/Up/Down, OK, Cancel and Use default
-''' (DialogResult.Retry), the sort column and order; a profile name with Save and Remove keeps the current layout and sort.
-''' The control reads the result through ClickOK / ClickCancel / ClickUseDefault.
+''' The column dialog of the price boards (the form the controls name; written for 047 and 048 from
+''' their callers; 047 links this file): available and shown columns, Add/Remove/Up/Down, OK, Cancel
+''' and Use default (DialogResult.Retry); a profile name with Save and Remove keeps the current layout
+''' and sort. The control reads the result through ClickOK / ClickCancel / ClickUseDefault. Each part
+''' declares RefMain, its control; 048 adds the sort column and order (frmCustomizeColumn.2.vb).
 ''' </summary>
-Public Class frmCustomizeColumn
+Partial Public Class frmCustomizeColumn
     Inherits Form
 
     Public Event AddProfileEvent(ByVal oProfile As clsProfile)
@@ -18,20 +19,14 @@ Public Class frmCustomizeColumn
     Public arrUseCurrent As New List(Of String)
     Public bResizeForm As Boolean = False
     Public bActionLoadSymbolGroup As Boolean = False
-    Public RefMain As wcPriceSETAdvance
     Public CurrentSortColumn As String = ""
     Public txtProfile As New TextBox
-    Public cmbSortColumn As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
-    Public cmbOrderBy As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
-    Public cmbSymbolType As New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
-    Public strSymbolGroup As String = ""
     Public pnlFavoritesColumn As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 30}
-    Public pnlSortColumn As New FlowLayoutPanel With {.Dock = DockStyle.Top, .Height = 30}
 
     Public Sub New()
         Text = "Customize Column"
         StartPosition = FormStartPosition.CenterParent
-        Size = New Size(460, 460)
+        Size = New Size(460, 400)
         Dim pnlBottom As New FlowLayoutPanel With {.Dock = DockStyle.Bottom, .Height = 62}
         Dim pnlMiddle As New FlowLayoutPanel With {.Dock = DockStyle.Left, .Width = 80, .FlowDirection = FlowDirection.TopDown}
         lBoxAvailable.Dock = DockStyle.Left
@@ -42,34 +37,18 @@ Public Class frmCustomizeColumn
         txtProfile.Width = 150
         pnlBottom.Controls.AddRange(New Control() {NewButton("OK", Sub() DialogResult = DialogResult.OK), NewButton("Cancel", Sub() DialogResult = DialogResult.Cancel),
                                                    NewButton("Use default", Sub() DialogResult = DialogResult.Retry)})
-        cmbOrderBy.Items.AddRange(New Object() {"Ascending", "Descending"})
-        cmbOrderBy.SelectedIndex = 0
-        pnlSortColumn.Controls.AddRange(New Control() {New Label With {.Text = "Sort by", .AutoSize = True}, cmbSortColumn, cmbOrderBy})
         pnlFavoritesColumn.Controls.AddRange(New Control() {New Label With {.Text = "Profile", .AutoSize = True}, txtProfile,
                                                            NewButton("Save profile", AddressOf SaveProfile), NewButton("Remove profile", AddressOf RemoveProfile)})
         Controls.Add(lBoxSelect)
         Controls.Add(pnlMiddle)
         Controls.Add(lBoxAvailable)
         Controls.Add(pnlBottom)
-        Controls.Add(pnlSortColumn)
+        AddSortColumn()
         Controls.Add(pnlFavoritesColumn)
     End Sub
 
-    ''' <summary>
-    ''' The sort choice opens on the current sort column.
-    ''' </summary>
-    Protected Overrides Sub OnShown(e As EventArgs)
-        MyBase.OnShown(e)
-        cmbSortColumn.SelectedItem = If(CurrentSortColumn = "", "Unsorted", RefMain.GetNameColumnByEnum(CurrentSortColumn))
-        If cmbSortColumn.SelectedIndex < 0 AndAlso cmbSortColumn.Items.Count > 0 Then cmbSortColumn.SelectedIndex = 0
+    Partial Private Sub AddSortColumn()
     End Sub
-
-    ''' <summary>
-    ''' Levels 4 to 10 of the bids and offers are offered only where the system shows ten levels.
-    ''' </summary>
-    Public Function CheckIsSupportDisplay10BidOfferSET(ByVal strName As String) As Boolean
-        Return Not System.Text.RegularExpressions.Regex.IsMatch(strName, "^(Bid|Off|BidVol|OffVol)([4-9]|10)$")
-    End Function
 
     Private Function NewButton(ByVal strText As String, ByVal oClick As Action) As Button
         Dim btn As New Button With {.Text = strText, .AutoSize = True}
