@@ -1203,7 +1203,10 @@ Public Class AlertSettingsControl
                 End If
 
                 If _ConditionList.DefaultHotNews = False OrElse _ConditionList.DefaultHotNews = False Then
+                    ' AddCondition clears the fields: those the opener set (SendToAlertSetting) come back after.
+                    Dim strSymbol As String = cmbSymbol.Text, strAlert As String = cmbAlert.Text
                     AddCondition("ALL SYMBOL", Condition.ConditionModes.Normal, Condition.AlertTypes.HotNews, "", "", "Default HotNews", "HOTNEWS", "NH", "", HotNewsID, enumFrequency.Continues)
+                    cmbSymbol.Text = strSymbol : cmbAlert.Text = strAlert
                     _ConditionList.DefaultHotNews = True
                     _ConditionList.Save()
 

@@ -6,7 +6,13 @@ Imports Xunit
 ''' The handlers of the main window and the module windows that nothing joined (issue 27,
 ''' shared/UNJOINED.md), reached as the user reaches them, on the program's main window.
 ''' </summary>
+<Collection("SmartWS")>
 Public Class Issue27HandlerTests
+
+    ''' <summary>The module windows' controls reach the stand-in server, as the program's reach its web service.</summary>
+    Public Sub New(ByVal oServer As ServerFixture)
+        MainConfig.WebService = oServer.ServiceUrl
+    End Sub
 
     ''' <summary>The main window as the program creates it (its default instance), with a new empty template active.</summary>
     Private Shared Function MainWindow() As mdiPortal
@@ -102,11 +108,7 @@ Public Class Issue27HandlerTests
         oMain.SectorIndexToolStripMenuItem.PerformClick()
         Dim oForm As frmMainModule = TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Last.Form
         oForm.OpenWithSymbol = "PTT"
-        ' The alert rules were opened before (their first load adds the default hot-news rule and clears the form).
-        frmAlert = New frmAlertSetting
-        frmAlert.Show()
-        Application.DoEvents()
-        frmAlert.Hide()
+        frmAlert = New frmAlertSetting  ' opened for the first time
 
         ' The alert rules are a dialog: closed once they are up.
         Dim strShown As String = Nothing
@@ -125,9 +127,9 @@ Public Class Issue27HandlerTests
         ' A ranking group's items follow the group; a click on the not-authorized panel activates the window.
         oForm.ImpactToolStripMenuItem.Enabled = False
         Assert.False(oForm.ImpactGainerToolStripMenuItem.Enabled)
-        oForm.FormColor = MainColor.DeActiveFormColor
+        TemplateList.ActiveTemplate.ActiveWindow = Nothing
         Raise(oForm.pnlAuthorize, "OnClick", EventArgs.Empty)
-        Assert.Equal(MainColor.ActiveFormColor, oForm.FormColor)
+        Assert.Same(oForm.Controller, TemplateList.ActiveTemplate.ActiveWindow)
     End Sub
 
 End Class
