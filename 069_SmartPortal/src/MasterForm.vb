@@ -1,7 +1,7 @@
 Public Class MasterForm
 #Region "Declare"
     Protected DrawingItems As List(Of DrawingItem)
-    Protected ListButtons As List(Of ButtonItem)
+    Protected ListButtons As New List(Of ButtonItem)
     Public RectangleLimit As Rectangle
     Private ClipRectangle As Rectangle
     Private doMousedown As Boolean
@@ -9,7 +9,7 @@ Public Class MasterForm
     Public Locked As Boolean
     Public doMaximunSize As Boolean
     Protected doMouseDoubleClick As Boolean
-    Public titleFont As Font
+    Public titleFont As Font = New Font(objFontName, objFontSize, FontStyle.Bold)
     Public GripSize As Integer
 
     Protected Friend minWidth As Single

@@ -23,7 +23,7 @@ Partial Public Class StockChart
     Private bInitializingAddTradeLineOrder As Boolean = False
     Public intevelTOCOM As Integer = 60000
 
-    Private Sub wcStockChart1_RequestImportTemplate() Handles wcStockChart1.RequestImportTemplate
+    Friend Sub wcStockChart1_RequestImportTemplate() Handles wcStockChart1.RequestImportTemplate
         Dim ofdlog As New OpenFileDialog()
         Try
             With ofdlog

@@ -66,7 +66,7 @@ Partial Public Class mdiPortal
     ''' Applies the current MainColor theme to panels, forms and toolbars, then reloads each trading
     ''' web page with the theme in its address.
     ''' </summary>
-    Private Sub BgSetThemeControl_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub BgSetThemeControl_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BgSetThemeControl.RunWorkerCompleted
         Try
             ' This inner Try lets a failure with the panel, the image or SetColorForms still leave
             ' the index board, client forms, toolbars and pages to be themed.

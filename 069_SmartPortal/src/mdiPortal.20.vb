@@ -44,7 +44,7 @@ Partial Public Class mdiPortal
     ''' The TypeOf test guards the cast. Any other active form ignores the command, and a missing
     ''' template throws into the empty Catch.
     ''' </summary>
-    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs)
+    Private Sub ToolStripButton1_Click(sender As Object, e As EventArgs) Handles ToolStripButton1.Click
         Try
 
             If TypeOf TemplateList.ActiveTemplate.CurrentForm.Form Is StockChart Then
@@ -64,7 +64,7 @@ Partial Public Class mdiPortal
     ''' Point line mode is a toggle. The chart form's Tag is 99 while the study is pending. After it
     ''' is created, the Tag is replaced with the button's checked state.
     ''' </summary>
-    Private Sub PointLineButton_Click(sender As Object, e As EventArgs)
+    Private Sub PointLineButton_Click(sender As Object, e As EventArgs) Handles PointLineButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 If Not PointLineButton.Tag Is Nothing Then
@@ -100,7 +100,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TrendLineButton_Click(sender As Object, e As EventArgs)
+    Private Sub TrendLineButton_Click(sender As Object, e As EventArgs) Handles TrendLineButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 TemplateList.ActiveTemplate.CreateLineStudy(sender, 2)
@@ -114,7 +114,7 @@ Partial Public Class mdiPortal
     ''' A parallel line needs a line already chosen on the chart (SelectedTool). Without one, the
     ''' button is unchecked again so it does not stay pressed with no study running.
     ''' </summary>
-    Private Sub ParellelButton_Click(sender As Object, e As EventArgs)
+    Private Sub ParellelButton_Click(sender As Object, e As EventArgs) Handles ParellelButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 If TemplateList.ActiveTemplate.CurrentForm.Form.SelectedTool = True Then
@@ -139,7 +139,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub HorizontalButton_Click(sender As Object, e As EventArgs)
+    Private Sub HorizontalButton_Click(sender As Object, e As EventArgs) Handles HorizontalButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 TemplateList.ActiveTemplate.CreateLineStudy(sender, 97)
@@ -149,7 +149,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub EllipseButton_Click(sender As Object, e As EventArgs)
+    Private Sub EllipseButton_Click(sender As Object, e As EventArgs) Handles EllipseButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 TemplateList.ActiveTemplate.CreateLineStudy(sender, 0)
@@ -159,7 +159,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub RectangleButton_Click(sender As Object, e As EventArgs)
+    Private Sub RectangleButton_Click(sender As Object, e As EventArgs) Handles RectangleButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 TemplateList.ActiveTemplate.CreateLineStudy(sender, 1)
@@ -169,7 +169,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TextButton_Click(sender As Object, e As EventArgs)
+    Private Sub TextButton_Click(sender As Object, e As EventArgs) Handles TextButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 TemplateList.ActiveTemplate.CreateLineStudy(sender, 95)
@@ -241,7 +241,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub FiboTimeRetButton_Click(sender As Object, e As EventArgs)
+    Private Sub FiboTimeRetButton_Click(sender As Object, e As EventArgs) Handles FiboTimeRetButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 ToolStripSplitButton1.Image = FiboTimeRetButton.Image
@@ -258,7 +258,7 @@ Partial Public Class mdiPortal
     ''' Unlike the handlers above, failures here and in the handlers below are dropped without any
     ''' log entry.
     ''' </summary>
-    Private Sub FibonacciTimeProjectionsToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub FibonacciTimeProjectionsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FiboTimeProButton.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 ToolStripSplitButton1.Image = FiboTimeProButton.Image
@@ -360,7 +360,7 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' Same pattern as MagentBT_Click: switch the crosshair, then call Active() on the chart.
     ''' </summary>
-    Private Sub CrossHairBT_Click(sender As Object, e As EventArgs)
+    Private Sub CrossHairBT_Click(sender As Object, e As EventArgs) Handles CrossHairBT.Click
         Try
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 If TemplateList.ActiveTemplate.CurrentForm.Form.FeatureTypeID = FeatureType.Graph Then

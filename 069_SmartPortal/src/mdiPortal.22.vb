@@ -40,7 +40,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TimerDragDrop_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TimerDragDrop_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerDragDrop.Tick
         ' The label trails the cursor relative to the form's outer bounds. Mouse (500,300) on a
         ' form at (100,50) puts it at (410,190).
         Dim p As New System.Drawing.Point(MousePosition.X - Me.Left + 10, MousePosition.Y - Me.Top - 60)

@@ -250,7 +250,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Private Sub MenuBarPanel_VisibleChanged(sender As Object, e As System.EventArgs)
+    Private Sub MenuBarPanel_VisibleChanged(sender As Object, e As System.EventArgs) Handles MenuBarPanel.VisibleChanged
         Try
             ' The banner follows the menu bar's visibility only after templates are ready, and
             ' only when the banner is permitted and its splitter is shown.
@@ -264,7 +264,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub BankRateMenu_EnabledChanged(sender As System.Object, e As System.EventArgs)
+    Private Sub BankRateMenu_EnabledChanged(sender As System.Object, e As System.EventArgs) Handles BankRateMenu.EnabledChanged
         Try
             ' Child items always take the parent's enabled state.
             For Each mnuChild As ToolStripItem In BankRateMenu.DropDownItems

@@ -297,7 +297,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub SmartAlertToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub SmartAlertToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles SmartAlertToolStripMenuItem.Click
         ' Nothing happens until the alert form exists. When it does, it opens modally.
         If frmSAlert IsNot Nothing Then
             frmSAlert.ShowDialog()

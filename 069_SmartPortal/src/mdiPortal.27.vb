@@ -362,7 +362,7 @@ Partial Public Class mdiPortal
 			AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
 		End Try
 	End Sub
-	Private Sub LabelHideDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+	Private Sub LabelHideDate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LabelHideDate.Click
 		If PaneldtGraph.Visible = True Then
 			LabelHideDate.Image = My.Resources.arrowRight
 			PaneldtGraph.Visible = False
@@ -371,7 +371,7 @@ Partial Public Class mdiPortal
 			PaneldtGraph.Visible = True
 		End If
 	End Sub
-	Private Sub tsGraphFormular_Click(sender As Object, e As EventArgs)
+	Private Sub tsGraphFormular_Click(sender As Object, e As EventArgs) Handles tsGraphFormular.Click
 		Dim objfrmChartFormular As New frmChartFormular
 		objfrmChartFormular.ShowDialog()
 	End Sub
@@ -382,7 +382,7 @@ Partial Public Class mdiPortal
 	End Sub
 	Public WithEvents frmDebugTimeGraph As frmDebugTimming
 
-	Private Sub DataInTimmingGraphToolStripMenuItem_Click(sender As Object, e As EventArgs)
+	Private Sub DataInTimmingGraphToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DataInTimmingGraphToolStripMenuItem.Click
 		' One instance is created on first use and then shown and brought to front on later
 		' clicks.
 		If (frmDebugTimeGraph Is Nothing) Then frmDebugTimeGraph = New frmDebugTimming
@@ -421,7 +421,7 @@ Partial Public Class mdiPortal
 	''' Switches the active chart from calendar view to record view and keeps the default records
 	''' shown.
 	''' </summary>
-	Private Sub RecordViewToolStripMenuItem_Click(sender As Object, e As EventArgs)
+	Private Sub RecordViewToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RecordViewToolStripMenuItem.Click
 		Try
 			If (TemplateList.ActiveTemplate.CurrentForm.Form IsNot Nothing) Then
 				' Is compares exact types, so a form derived from StockChart is left unchanged.

@@ -71,7 +71,7 @@ Partial Public Class mdiPortal
 
     Private Sub Button4_Click(sender As Object, e As EventArgs)
     End Sub
-    Private Sub BarTradeToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub BarTradeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles BarTradeToolStripMenuItem.Click
         Try
             If Not bBarTradeIsLogin Then
                 dblTempYBarTradeMain = -1
@@ -106,7 +106,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
-    Private Sub AutoTradeToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub AutoTradeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AutoTradeToolStripMenuItem.Click
         Try
             If Not bBarTradeIsLogin Then
                 frmMainAppRef.DisplayefinBarTradeLogin("", True)
@@ -124,7 +124,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TradeLineOrderToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub TradeLineOrderToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TradeLineOrderToolStripMenuItem.Click
         Try
             If Not bBarTradeIsLogin Then
                 frmMainAppRef.DisplayefinBarTradeLogin("", True)
@@ -138,7 +138,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub TradeLineOrderLogToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub TradeLineOrderLogToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TradeLineOrderLogToolStripMenuItem.Click
         Try
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TradeLineOrderLog, 5, 5, 50, 50, False, "", False)
         Catch ex As Exception
@@ -147,7 +147,7 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub tsbtnTradeLine_Click(sender As Object, e As EventArgs)
+    Private Sub tsbtnTradeLine_Click(sender As Object, e As EventArgs) Handles tsbtnTradeLine.Click
         Try
             ' Clears the countdown text and hides the drawing hint panel before a new trade line
             ' is started.

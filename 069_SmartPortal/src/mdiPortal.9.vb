@@ -364,21 +364,21 @@ Partial Public Class mdiPortal
 
     End Sub
 
-    Private Sub BgSetThemeControl_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BgSetThemeControl_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BgSetThemeControl.DoWork
         ' DoWork runs on a thread-pool thread, so Invoke carries the call onto the form's thread
         ' and blocks the worker until it finishes. The form handle must already exist.
         Me.Invoke(New SetThemeControlCallBack(AddressOf SetSizeMainControl))
     End Sub
 
-    Private Sub BgSetThemeControl2_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BgSetThemeControl2_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BgSetThemeControl2.DoWork
         Me.Invoke(New SetThemeControlCallBack2(AddressOf SetColorQuickBar))
     End Sub
 
-    Private Sub BgSetThemeControl3_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BgSetThemeControl3_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BgSetThemeControl3.DoWork
         Me.Invoke(New SetThemeControlCallBack3(AddressOf SetColorMenuStripAndTaskBar))
     End Sub
 
-    Private Sub BgSetThemeControl4_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub BgSetThemeControl4_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BgSetThemeControl4.DoWork
         Me.Invoke(New SetThemeControlCallBack4(AddressOf SetFormClientSize))
     End Sub
 

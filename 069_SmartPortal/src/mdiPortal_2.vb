@@ -101,7 +101,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub HeikinashiToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub HeikinashiToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles HeikinashiToolStripMenuItem.Click
         Try
             If TypeOf (TemplateList.ActiveTemplate.CurrentForm.Form) Is StockChart Then
                 Dim chart As StockChart = CType(TemplateList.ActiveTemplate.CurrentForm.Form, StockChart)
@@ -111,7 +111,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub CandlePsMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub CandlePsMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles CandlePsMenuItem.Click
         Try
             If TypeOf (TemplateList.ActiveTemplate.CurrentForm.Form) Is StockChart Then
                 Dim chart As StockChart = CType(TemplateList.ActiveTemplate.CurrentForm.Form, StockChart)
@@ -121,7 +121,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub LinePSMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub LinePSMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles LinePSMenuItem.Click
         Try
             If TypeOf (TemplateList.ActiveTemplate.CurrentForm.Form) Is StockChart Then
                 Dim chart As StockChart = CType(TemplateList.ActiveTemplate.CurrentForm.Form, StockChart)
@@ -131,7 +131,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub BarPSMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub BarPSMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles BarPSMenuItem.Click
         Try
             If TypeOf (TemplateList.ActiveTemplate.CurrentForm.Form) Is StockChart Then
                 Dim chart As StockChart = CType(TemplateList.ActiveTemplate.CurrentForm.Form, StockChart)
@@ -141,7 +141,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub OpenClosePSMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub OpenClosePSMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles OpenClosePSMenuItem.Click
         Try
             If TypeOf (TemplateList.ActiveTemplate.CurrentForm.Form) Is StockChart Then
                 Dim chart As StockChart = CType(TemplateList.ActiveTemplate.CurrentForm.Form, StockChart)
@@ -151,7 +151,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub RenkoMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub RenkoMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles RenkoMenuItem.Click
         Try
             If TypeOf (TemplateList.ActiveTemplate.CurrentForm.Form) Is StockChart Then
                 Dim chart As StockChart = CType(TemplateList.ActiveTemplate.CurrentForm.Form, StockChart)
@@ -221,7 +221,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub btAddIndicator_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs)
+    Private Sub btAddIndicator_MouseDown(sender As System.Object, e As System.Windows.Forms.MouseEventArgs) Handles btAddIndicator.MouseDown
         Try
             ' Coordinates are taken from the form's outer edges, so the menu opens 210 pixels left
             ' of the right panel and 200 below the form top. For example, Right 1600,
@@ -263,14 +263,14 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub ResetZoomButton_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ResetZoomButton_Click(sender As System.Object, e As System.EventArgs) Handles ResetZoomButton.Click
         Try
             TemplateList.ActiveTemplate.CurrentForm.Form.ResetZoom()
         Catch ex As Exception
         End Try
     End Sub
 
-    Private Sub ToolStripButton28_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripButton28_Click(sender As System.Object, e As System.EventArgs) Handles ShowIndicatorDialogButton.Click
         Try
             TemplateList.ActiveTemplate.CurrentForm.Form.ShowIndicatorDialog()
         Catch ex As Exception
@@ -314,7 +314,7 @@ Partial Public Class mdiPortal
     End Sub
 #End Region
 
-    Private Sub ToolStripButtonNews_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ToolStripButtonNews_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButtonNews.Click
         Try
             ' While bgWorkerSetGeneralConfig is busy, the click is dropped and NewsBar keeps its
             ' current value. Unlike NewsBarToolStripMenuItem_Click, this button has no FullScreen
@@ -342,7 +342,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub BannerBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub BannerBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles BannerBarToolStripMenuItem.Click
         Try
             ' The bar toggles act only when FullScreen is exactly "N". With any other value,
             ' including "n" or empty, the click leaves the flag and the file unchanged.
@@ -358,7 +358,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub NewsBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub NewsBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles NewsBarToolStripMenuItem.Click
         Try
             If MainGeneral.FullScreen = "N" Then
                 MainGeneral.NewsBar = ConvertFlagOptionToSrting(MainGeneral.NewsBar)
@@ -372,7 +372,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub StatusBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub StatusBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles StatusBarToolStripMenuItem.Click
         Try
             If MainGeneral.FullScreen = "N" Then
                 MainGeneral.StatusBar = ConvertFlagOptionToSrting(MainGeneral.StatusBar)
@@ -385,7 +385,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub QuickBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub QuickBarToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles QuickBarToolStripMenuItem.Click
         Try
             If MainGeneral.FullScreen = "N" Then
                 MainGeneral.QuickBar = ConvertFlagOptionToSrting(MainGeneral.QuickBar)

@@ -42,7 +42,7 @@ Public Class Issue28Tests
     End Sub
 
     ''' <summary>The feature held (the test's own grant), then its window opened as the menus open it.</summary>
-    Private Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
+    Friend Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
         dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
         frmLoggingWindow = New frmLogging
         ' The main window is on the screen, as when the user opens a window from it; its start
@@ -65,11 +65,11 @@ Public Class Issue28Tests
     End Function
 
     ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
-    Private Shared Function Logs() As String
+    Friend Shared Function Logs() As String
         Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String))
     End Function
 
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 10000) As Boolean
+    Friend Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 10000) As Boolean
         Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
         While Not condition()
             If Date.Now > dtmEnd Then Return False

@@ -1,0 +1,69 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The main window's graph toolbars (issue 27) on a Graph window opened as the program opens it,
+''' with the stand-in's history of its symbol.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue27GraphToolbarTests
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        ' The settings of the started program, pointed at the stand-in (as the module windows' tests set them).
+        Dim oSetup As New Issue28Tests(fixture)
+    End Sub
+
+    Private Shared Function OpenChart() As TorneRel.Windows.Forms.StockChart.StockChart
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27GraphToolbar")
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "KBANK")
+        Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(Issue28Tests.PumpUntil(Function() oChart.ActiveChart.Data.Count > 0 AndAlso oChart.ActiveChart.Data(0).GetRecordCount > 0), Issue28Tests.Logs())
+        ' The window's title bar has its close button.
+        Assert.NotNull(oWindow.Form.CloseButton)
+        Return oChart
+    End Function
+
+    <Fact>
+    Public Sub MoveAndResetZoomShiftAndRestoreTheVisibleRecords()
+        Dim oChart = OpenChart()
+        Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        Dim intCount As Integer = CInt(oChart.ActiveChart.Data(0).GetRecordCount)
+        oMain.ExpandChart.PerformClick()
+        Dim intFirst As Integer = oChart.ActiveChart.FirstVisibleRecord
+        Assert.True(intFirst > 1)
+
+        oMain.MoveLeftChart.PerformClick()
+        Assert.True(oChart.ActiveChart.FirstVisibleRecord < intFirst)
+        Assert.True(oChart.ActiveChart.LastVisibleRecord < intCount)
+        Dim intLeft As Integer = oChart.ActiveChart.FirstVisibleRecord
+        oMain.MoveRightChart.PerformClick()
+        Assert.True(oChart.ActiveChart.FirstVisibleRecord > intLeft)
+
+        oMain.ResetZoomButton.PerformClick()
+        Assert.Equal(1, oChart.ActiveChart.FirstVisibleRecord)
+        Assert.Equal(intCount, oChart.ActiveChart.LastVisibleRecord)
+    End Sub
+
+    ''' <summary>The template folder opens the chart's file dialog; the chosen file's name becomes the template's name.</summary>
+    <Fact>
+    Public Sub TheTemplateFolderNamesTheTemplateAfterTheChosenFile()
+        OpenChart()
+        Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Using oTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler oTimer.Tick, Sub()
+                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Text = "Open File Template Graph")
+                                        If oDialog Is Nothing Then Exit Sub
+                                        oTimer.Stop()
+                                        ' Mono's file dialog: a file name typed, then Open.
+                                        Dim oFileDialog As Object = oDialog.GetType().GetField("owner", Flags).GetValue(oDialog)
+                                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(oFileDialog), ComboBox).Text = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27Chart.xml")
+                                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(oFileDialog), Button).PerformClick()
+                                    End Sub
+            oTimer.Start()
+            GetType(Control).GetMethod("OnClick", Flags).Invoke(oMain.btFolderTemplateGraph, New Object() {EventArgs.Empty})
+        End Using
+        Assert.EndsWith("Issue27Chart", oMain.ComboBoxChart.Text)
+    End Sub
+
+End Class
