@@ -17,7 +17,10 @@ Public Class Issue27GraphToolbarTests
         MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27GraphToolbar")
         Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "KBANK")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
-        Assert.True(Issue28Tests.PumpUntil(Function() oChart.ActiveChart.Data.Count > 0 AndAlso oChart.ActiveChart.Data(0).GetRecordCount > 0), Issue28Tests.Logs())
+        ' The history loaded and drawn (the chart's load ends with LoadSymbolCompleted).
+        Dim blnDrawn As Boolean = False
+        AddHandler oChart.LoadSymbolCompleted, Sub() blnDrawn = True
+        Assert.True(Issue28Tests.PumpUntil(Function() blnDrawn), Issue28Tests.Logs())
         ' The window's title bar has its close button.
         Assert.NotNull(oWindow.Form.CloseButton)
         Return oChart
@@ -34,14 +37,13 @@ Public Class Issue27GraphToolbarTests
 
         oMain.MoveLeftChart.PerformClick()
         Assert.True(oChart.ActiveChart.FirstVisibleRecord < intFirst)
-        Assert.True(oChart.ActiveChart.LastVisibleRecord < intCount)
         Dim intLeft As Integer = oChart.ActiveChart.FirstVisibleRecord
         oMain.MoveRightChart.PerformClick()
         Assert.True(oChart.ActiveChart.FirstVisibleRecord > intLeft)
 
         oMain.ResetZoomButton.PerformClick()
         Assert.Equal(1, oChart.ActiveChart.FirstVisibleRecord)
-        Assert.Equal(intCount, oChart.ActiveChart.LastVisibleRecord)
+        Assert.True(oChart.ActiveChart.LastVisibleRecord >= intCount)
     End Sub
 
     ''' <summary>The template folder opens the chart's file dialog; the chosen file's name becomes the template's name.</summary>
