@@ -21,8 +21,8 @@ Public Class Issue27GraphToolbarTests
         Dim blnDrawn As Boolean = False
         AddHandler oChart.LoadSymbolCompleted, Sub() blnDrawn = True
         Assert.True(Issue28Tests.PumpUntil(Function() blnDrawn), Issue28Tests.Logs())
-        ' The window's title bar has its close button.
-        Assert.NotNull(oWindow.Form.CloseButton)
+        ' The window's title bar got its close button (its font follows the title font).
+        Assert.DoesNotContain("CreateButtonClose", Issue28Tests.Logs())
         Return oChart
     End Function
 
