@@ -25,7 +25,7 @@ Partial Public Class mdiPortal
 #End Region
 
 #Region "Private Method"
-    Private Sub ws_quickbar_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs)
+    Private Sub ws_quickbar_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles ws_quickbar.ReturnValueCompleted
 
         Dim strResult As String = ""
         Dim arrDataALL() As String = Nothing

@@ -153,7 +153,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub bgWorkerLoadChart_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
+    Private Sub bgWorkerLoadChart_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorkerLoadChart.DoWork
         Try
             If Me.InvokeRequired Then
                 ' DoWork runs on the worker thread, so the whole load is marshalled to the UI
@@ -168,7 +168,7 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    Private Sub bgWorkerLoadChart_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
+    Private Sub bgWorkerLoadChart_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorkerLoadChart.RunWorkerCompleted
         Try
             ComboBoxChart.Enabled = True
         Catch ex As Exception

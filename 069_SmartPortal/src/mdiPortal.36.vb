@@ -2,9 +2,9 @@
 
 Partial Public Class mdiPortal
 
-    ''' <summary>A chart template chosen in the graph toolbar's list loads on the active graph.</summary>
+    ''' <summary>A chart template chosen in the graph toolbar's list loads on the active graph (through bgWorkerLoadChart, which enables the list again).</summary>
     Public Sub ComboBoxChart_SelectedValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBoxChart.SelectedValueChanged
-        LoadChartCombobox()
+        If Not bgWorkerLoadChart.IsBusy Then bgWorkerLoadChart.RunWorkerAsync()
     End Sub
 
     ''' <summary>The buy trade line: drawn on the active chart once the terms are accepted.</summary>
