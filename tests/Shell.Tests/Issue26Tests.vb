@@ -53,6 +53,13 @@ Public Class Issue26Tests
         oAnswerMessages.Stop()
         If frm.IpportsMain IsNot Nothing AndAlso frm.IpportsMain.Ipports.Connected Then frm.IpportsMain.Ipports.Disconnect()
         frm.Dispose()
+        ' The start's windows and its config page's settings go with it, so that the next test's
+        ' main window starts from none (under Mono the settings left its web views unable to
+        ' refresh, and a modal dialog disables, so refreshes, them).
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            oForm.Dispose()
+        Next
+        MainConfig = New MyConfig
     End Sub
 
     Friend Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal intTimeoutMs As Integer) As Boolean
