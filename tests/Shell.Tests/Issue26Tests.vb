@@ -54,8 +54,11 @@ Public Class Issue26Tests
         If frm.IpportsMain IsNot Nothing AndAlso frm.IpportsMain.Ipports.Connected Then frm.IpportsMain.Ipports.Disconnect()
         frm.Dispose()
         ' The start's windows and its config page's settings go with it, so that the next test's
-        ' main window starts from none (under Mono the settings left its web views unable to
-        ' refresh, and a modal dialog disables, so refreshes, them).
+        ' main window starts from none. The start's lines that name mdiPortal made its default
+        ' instance too; it goes as well: under Mono one web view disposed switches the engine off
+        ' for all, so a web view not yet used can't refresh when a modal dialog disables it, and
+        ' only a new web view (the next default instance's) switches it on again.
+        SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
             oForm.Dispose()
         Next
