@@ -14,30 +14,40 @@ Public Class CmdNEW_TEMPLATE_0002
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim oParam As JObject = JObject.Parse(oRequest.Param)
-        Dim strName As String = CStr(oParam("template_name")), strUser As String = CStr(oParam("user_id"))
+        Dim bKept As Boolean
+        Dim strTemplate As String = TemplateData(CStr(oParam("user_id")), CStr(oParam("template_name")), bKept)
+        Dim oReply As New JObject From {{"msg", If(strTemplate Is Nothing, "Template data is not found !", "")}, {"status", strTemplate IsNot Nothing}, {"timestamp", Date.Now.ToString("yyyy-MM-dd HH:mm:ss")}}
+        If strTemplate IsNot Nothing Then
+            oReply("data") = New JObject From {{"bCustomizable", bKept}, {"Type", oParam("type")}, {"dTemplate", strTemplate}}
+        End If
+        Return oReply.ToString(Newtonsoft.Json.Formatting.None)
+    End Function
+
+    ''' <summary>
+    ''' The template of the user (kept with Cmd 0034, bKept True) or the file of the data, packed as
+    ''' the program unpacks dTemplate; Nothing when there is neither.
+    ''' </summary>
+    Public Shared Function TemplateData(ByVal strUser As String, ByVal strName As String, ByRef bKept As Boolean) As String
         Dim strTemplate As String = Nothing
         Dim arrKept() As String
         SyncLock Cmd0034.Templates
             arrKept = Cmd0034.Find({"", "4", strUser, Encode(strName)})
         End SyncLock
-        If arrKept IsNot Nothing Then
+        bKept = arrKept IsNot Nothing
+        If bKept Then
             strTemplate = Decode(New CompressString(Text.Encoding.UTF8) With {.Passphrase = ConfigPage.KeyAuth, .Compressed = arrKept(4)}.UnCompressed)
         ElseIf IO.File.Exists(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml")) Then
             strTemplate = IO.File.ReadAllText(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml"))
         End If
-        Dim oReply As New JObject From {{"msg", If(strTemplate Is Nothing, "Template data is not found !", "")}, {"status", strTemplate IsNot Nothing}, {"timestamp", Date.Now.ToString("yyyy-MM-dd HH:mm:ss")}}
-        If strTemplate IsNot Nothing Then
-            oReply("data") = New JObject From {{"bCustomizable", arrKept IsNot Nothing}, {"Type", oParam("type")},
-                {"dTemplate", New CompressString(Text.Encoding.UTF8) With {.Passphrase = "<TEMPLATE_PASSPHRASE>", .UnCompressed = strTemplate}.Compressed}}
-        End If
-        Return oReply.ToString(Newtonsoft.Json.Formatting.None)
+        If strTemplate Is Nothing Then Return Nothing
+        Return New CompressString(Text.Encoding.UTF8) With {.Passphrase = "<TEMPLATE_PASSPHRASE>", .UnCompressed = strTemplate}.Compressed
     End Function
 
     ''' <summary>The program's encoding of the fields of a template entry (mdlFunctions.Encode/Decode).</summary>
     Private Shared ReadOnly arrPlain As String() = {"|", ";", ",", """", "'", ":", "#"}
     Private Shared ReadOnly arrCoded As String() = {"&166", "&59", "&44", "&34", "&39", "&58", "&35"}
 
-    Private Shared Function Encode(ByVal strValue As String) As String
+    Public Shared Function Encode(ByVal strValue As String) As String
         For i As Integer = 0 To arrPlain.Length - 1
             strValue = strValue.Replace(arrPlain(i), arrCoded(i))
         Next
