@@ -22,7 +22,7 @@ Partial Public Class mdiPortal
     Private Sub ExportToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ExportToolStripMenuItem.Click
         Dim strFolder As String = SelectImportExportFolder()
         If strFolder = "" Then Exit Sub
-        Using frm As New frmExportFileF(MainConfig.LocalTemplatePath, strFolder)
+        Using frm As New frmExportFileF(strFolder, strFolder)
             frm.ShowDialog(Me)
         End Using
     End Sub

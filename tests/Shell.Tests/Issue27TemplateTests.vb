@@ -155,4 +155,45 @@ Public Class Issue27TemplateTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheExportDialogListsTheUsersTemplatesFromTheServerAndExportsTheChecked()
+        ' A template of the user's kept on the server as the program uploads it (Cmd 0034).
+        Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "E27.xml")
+        Call New Template With {.Name = "E27", .Filename = strFile}.Save()
+        Dim oMain As mdiPortal = NewMainWindow()
+        oServer.NewService().ReturnValue(MainConfig.UserID, "0034", oMain.GetStrUpdateByClass(New clsUploadDownloadTemplate With {.CustomerID = MainConfig.Customer_UserID,
+            .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "E27", .TemplateValue = IO.File.ReadAllText(strFile)}))
+        dictTemplateInfoDetail("E27") = New TemplateInfoDetailItem With {.template_name = "E27", .type = enumTemplateTypeId.customize_template}
+        Dim strFolder As String = MainConfig.LocalTemplatePath & "-out"
+        Dim lstRows As New List(Of String)
+        Dim oExport As New System.Windows.Forms.Timer With {.Interval = 100}
+        Try
+            ' Opened as File > Export opens it; once the server's templates are listed (all checked),
+            ' Export; the message boxes are answered.
+            Using frm As New frmExportFileF(strFolder, strFolder)
+                AddHandler oExport.Tick,
+                    Sub()
+                        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                            If oForm Is frm AndAlso lstRows.Count = 0 AndAlso frm.ButtonExport.Enabled AndAlso frm.ListView1.CheckedItems.Count > 0 Then
+                                lstRows.AddRange(frm.ListView1.Items.Cast(Of ListViewItem).Select(Function(r) r.SubItems(1).Text & ":" & r.SubItems(2).Text))
+                                frm.ButtonExport.PerformClick()
+                            ElseIf oForm IsNot frm AndAlso oForm.Modal Then
+                                lstMessages.Add(CStr(oForm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oForm)))
+                                oForm.DialogResult = DialogResult.OK
+                            End If
+                        Next
+                    End Sub
+                oExport.Start()
+                frm.ShowDialog()
+            End Using
+        Finally
+            oExport.Stop()
+            dictTemplateInfoDetail.Remove("E27")
+            If IO.Directory.Exists(strFolder) Then IO.Directory.Delete(strFolder, True)
+            CloseMainWindow()
+        End Try
+        Assert.Equal({"E27:File complete"}, lstRows)
+        Assert.Equal({"Template export process has completed"}, lstMessages)
+    End Sub
+
 End Class
