@@ -167,12 +167,14 @@ Public Class Issue27TemplateTests
         Dim strFolder As String = MainConfig.LocalTemplatePath & "-out"
         Dim lstRows As New List(Of String)
         Dim oExport As New System.Windows.Forms.Timer With {.Interval = 100}
+        Dim dtmEnd As Date = Date.Now.AddSeconds(30)
         Try
             ' Opened as File > Export opens it; once the server's templates are listed (all checked),
-            ' Export; the message boxes are answered.
+            ' Export; the message boxes are answered (the dialog is given up after 30 s).
             Using frm As New frmExportFileF(strFolder, strFolder)
                 AddHandler oExport.Tick,
                     Sub()
+                        If Date.Now > dtmEnd Then frm.DialogResult = DialogResult.Cancel
                         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
                             If oForm Is frm AndAlso lstRows.Count = 0 AndAlso frm.ButtonExport.Enabled AndAlso frm.ListView1.CheckedItems.Count > 0 Then
                                 lstRows.AddRange(frm.ListView1.Items.Cast(Of ListViewItem).Select(Function(r) r.SubItems(1).Text & ":" & r.SubItems(2).Text))
