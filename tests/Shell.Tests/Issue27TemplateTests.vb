@@ -158,6 +158,7 @@ Public Class Issue27TemplateTests
     <Fact>
     Public Sub TheExportDialogListsTheUsersTemplatesFromTheServerAndExportsTheChecked()
         ' A template of the user's kept on the server as the program uploads it (Cmd 0034).
+        MainConfig.UserID = "u27-exp"
         Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "E27.xml")
         Call New Template With {.Name = "E27", .Filename = strFile}.Save()
         Dim oMain As mdiPortal = NewMainWindow()
