@@ -54,7 +54,7 @@ Public Class CmdNEW_TEMPLATE_0002
         Return strValue
     End Function
 
-    Private Shared Function Decode(ByVal strValue As String) As String
+    Public Shared Function Decode(ByVal strValue As String) As String
         For i As Integer = 0 To arrPlain.Length - 1
             strValue = strValue.Replace(arrCoded(i), arrPlain(i))
         Next
