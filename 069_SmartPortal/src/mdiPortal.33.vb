@@ -26,14 +26,18 @@ Partial Public Class mdiPortal
         If ContextMenutemplateBar.Items.ContainsKey("Reset") Then ContextMenutemplateBar.Items("Reset").Enabled = IsStandardTemplate(strTemplateName)
     End Sub
 
-    ''' <summary>A new, empty template in its own tab (the quick bar's New, or the last tab closed).</summary>
+    ''' <summary>
+    ''' A new, empty template in its own tab (the quick bar's New, or the last tab closed): "_Blank",
+    ''' the name whose save asks for a real one (SaveTemplateProcess, QuickSaveAs_Click); one more
+    ''' while it is open is numbered.
+    ''' </summary>
     Public Sub CreateBlankTemplate()
         Dim intNumber As Integer = 1
-        While TemplateList.ContainName("Template" & intNumber)
+        While TemplateList.ContainName(If(intNumber = 1, "_Blank", "Template" & intNumber))
             intNumber += 1
         End While
         Dim oTemplate As New Template
-        oTemplate.Name = "Template" & intNumber
+        oTemplate.Name = If(intNumber = 1, "_Blank", "Template" & intNumber)
         TemplateList.Templates.Add(oTemplate)
         TemplateList.ActiveTemplate = oTemplate
         CreateTabControl(oTemplate.Name, oTemplate)

@@ -15,6 +15,7 @@ Public Class Issue27TemplateTests
     Private ReadOnly oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
     Private ReadOnly lstMessages As New List(Of String)
     Private intNameDialogs As Integer
+    Private ReadOnly queNames As New Queue(Of String)
     Private ReadOnly oConfigBefore As MyConfig = MainConfig
 
     Public Sub New(ByVal oServer As ServerFixture)
@@ -41,6 +42,7 @@ Public Class Issue27TemplateTests
     ''' <summary>A new main window as the program has it (its default instance, which its parts name).</summary>
     Private Shared Function NewMainWindow() As mdiPortal
         SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        TemplateList.Templates.Clear()
         Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         Dim hWnd As IntPtr = oMain.Handle
         oMain.CreateBlankTemplate()
@@ -52,12 +54,12 @@ Public Class Issue27TemplateTests
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
             If TypeOf oForm Is frmSaveTemplate Then
                 intNameDialogs += 1
-                CType(oForm, frmSaveTemplate).tbTemplateName.Text = "a-b"
-                If intNameDialogs = 1 Then CType(oForm, frmSaveTemplate).btnOK.PerformClick() Else CType(oForm, frmSaveTemplate).btnCancel.PerformClick()
+                CType(oForm, frmSaveTemplate).tbTemplateName.Text = If(queNames.Count > 0, queNames.Dequeue(), "a-b")
+                If intNameDialogs = 1 OrElse CType(oForm, frmSaveTemplate).tbTemplateName.Text <> "a-b" Then CType(oForm, frmSaveTemplate).btnOK.PerformClick() Else CType(oForm, frmSaveTemplate).btnCancel.PerformClick()
             ElseIf oForm.Modal Then
                 Dim oText As FieldInfo = oForm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
                 lstMessages.Add(If(oText Is Nothing, oForm.Text, CStr(oText.GetValue(oForm))))
-                oForm.Close()
+                oForm.DialogResult = DialogResult.OK
             End If
         Next
     End Sub
@@ -139,12 +141,38 @@ Public Class Issue27TemplateTests
     End Sub
 
     <Fact>
+    Public Sub SaveAsOfANewTemplateGivesItTheNameAskedWithItsTabButtonAndWindows()
+        dictPermission(FeatureType.SectorIndex) = New clsPermission With {.FeaturesType = FeatureType.SectorIndex}
+        Dim oMain As mdiPortal = NewMainWindow()
+        Try
+            oMain.TimerStartApplication.Interval = Integer.MaxValue
+            oMain.Show()
+            oMain.SectorIndexToolStripMenuItem.PerformClick()
+            queNames.Enqueue("T27")
+            oAnswer.Start()
+            ' The new (blank) template is saved under the name asked, in its place with its window.
+            oMain.QuickSaveAs.PerformClick()
+            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "T27" OrElse lstMessages.Count > 0)
+
+            Assert.Empty(lstMessages)
+            Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("T27"))
+            Assert.Contains("T27", oMain.PanelCustomize.Controls.OfType(Of Button).Select(Function(b) GetSplitTemplateName(b.Text)))
+            Assert.IsType(Of SectorIndex)(TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Single.Form)
+        Finally
+            oAnswer.Stop()
+            CloseMainWindow()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ATemplateNameWithAReservedCharacterGivesTheProgramsMessage()
         Dim oMain As mdiPortal = NewMainWindow()
         Try
             oAnswer.Start()
-            ' Save As asks the name; "a-b" is refused and the name asked again (then cancelled).
+            ' Save As of the blank template asks the name (on the save's worker); "a-b" is refused
+            ' and the name asked again (then cancelled).
             oMain.QuickSaveAs.PerformClick()
+            PumpUntil(Function() intNameDialogs = 2)
             oAnswer.Stop()
 
             Assert.Equal(2, intNameDialogs)
