@@ -148,15 +148,15 @@ Public Class Issue27TemplateTests
             oMain.TimerStartApplication.Interval = Integer.MaxValue
             oMain.Show()
             oMain.SectorIndexToolStripMenuItem.PerformClick()
-            queNames.Enqueue("T27")
+            queNames.Enqueue("T27s")
             oAnswer.Start()
             ' The new (blank) template is saved under the name asked, in its place with its window.
             oMain.QuickSaveAs.PerformClick()
-            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "T27" OrElse lstMessages.Count > 0)
+            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "T27s" OrElse lstMessages.Count > 0)
 
             Assert.Empty(lstMessages)
-            Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("T27"))
-            Assert.Contains("T27", oMain.PanelCustomize.Controls.OfType(Of Button).Select(Function(b) GetSplitTemplateName(b.Text)))
+            Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("T27s"))
+            Assert.Contains("T27s", oMain.PanelCustomize.Controls.OfType(Of Button).Select(Function(b) GetSplitTemplateName(b.Text)))
             Assert.IsType(Of SectorIndex)(TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Single.Form)
         Finally
             oAnswer.Stop()
