@@ -565,7 +565,7 @@ Partial Public Class StockChart
             ChangeSerieTypeToChart(ActiveChart.DataIndex)
             .ResetAppendPosition()
             For i As Integer = 0 To CInt(db.GetRecordCount) - 1
-                Dim julian As Double = i + 1
+                Dim julian As Double = mdlGlobal.GetDateValue(rs.GetField("Date").Items(i))
                 .AppendValue(prefix & "Open", julian, CDbl(rs.GetValue("Open", i)))
                 .AppendValue(prefix & "High", julian, CDbl(rs.GetValue("High", i)))
                 .AppendValue(prefix & "Low", julian, CDbl(rs.GetValue("Low", i)))

@@ -31,6 +31,8 @@ Public Class Issue27GraphToolbarTests
         Dim oChart = OpenChart()
         Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         Dim intCount As Integer = CInt(oChart.ActiveChart.Data(0).GetRecordCount)
+        ' The history is drawn once: the control holds one record a history row.
+        Assert.Equal(intCount, oChart.AxStockChart.RecordCount)
         oMain.ExpandChart.PerformClick()
         Dim intFirst As Integer = oChart.ActiveChart.FirstVisibleRecord
         Assert.True(intFirst > 1)
