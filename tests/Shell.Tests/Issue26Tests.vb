@@ -29,7 +29,7 @@ Public Class Issue26Tests
     ''' it the configuration page (the page the command line's server name points at).
     ''' </summary>
     Friend Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
-        ' The stand-in serves no template server, so the start template's message box is answered.
+        ' A message box of the start (none is expected) is answered.
         AddHandler oAnswerMessages.Tick, AddressOf AnswerMessage
         oAnswerMessages.Start()
         ' The replies come back on this thread's message loop, as on the program's.
@@ -96,6 +96,8 @@ Public Class Issue26Tests
             ' A real-time line of the stand-in's feed reaches DataInLoopDict.
             Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = CType(GetType(mdiPortal).GetField("oMsg3P", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm), TorneRel.Libraries.BroadcastMsg.Message)
             Assert.True(PumpUntil(Function() oMsg.MsgType = "LE", 60000), "no real-time line reached DataInLoopDict")
+            ' The start template (the stand-in's data/Templates/Stockquote.xml) opens with its windows.
+            Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote" AndAlso TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Count(Function(w) w.Form IsNot Nothing AndAlso Not w.Form.IsDisposed) = 3, 60000), "the start template did not open with its windows")
         Finally
             Close(frm)
         End Try
