@@ -19,6 +19,8 @@ Public Class Issue27HandlerTests
         If MainColor Is Nothing Then MainColor = New clsColorSetting
         If MainFont Is Nothing Then MainFont = New clsFontSetting
         If MainGeneral Is Nothing Then MainGeneral = New clsGeneralSetting
+        ' A main window of its own: the one an earlier test used keeps that test's state.
+        SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
         Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         oMain.CreateControl()
         oMain.CreateBlankTemplate()
