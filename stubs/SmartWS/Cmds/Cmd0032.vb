@@ -10,8 +10,6 @@
 Public Class Cmd0032
     Implements ICmd
 
-    Private Const UserTemplateType As String = "4"
-
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim arrParam() As String = oRequest.Param.Split("|"c)
         Dim strUser As String = If(arrParam.Length > 1, arrParam(1), oRequest.Key)
@@ -22,7 +20,7 @@ Public Class Cmd0032
         Dim lstTemplates As New List(Of String)
         SyncLock Cmd0034.Templates
             For Each t As String() In Cmd0034.Templates
-                If t(1) = UserTemplateType AndAlso t(2).ToLower <> strUser.ToLower Then Continue For
+                If t(1) = Cmd0034.UserTemplateType AndAlso t(2).ToLower <> strUser.ToLower Then Continue For
                 lstTemplates.Add(String.Join(";", t(1), Cmd0034.Templates.IndexOf(t) + 1, t(3), t(4), t(5), t(6), t(7), t(2), t(0)))
             Next
         End SyncLock

@@ -9,6 +9,9 @@
 Public Class Cmd0034
     Implements ICmd
 
+    ''' <summary>The TypeID of a user's own template (the others are broker, special and system ones).</summary>
+    Public Const UserTemplateType As String = "4"
+
     ''' <summary>The kept templates, each as its fields of the 0034 entry.</summary>
     Public Shared ReadOnly Templates As New List(Of String())
 

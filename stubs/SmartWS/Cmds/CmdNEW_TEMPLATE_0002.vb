@@ -31,23 +31,43 @@ Public Class CmdNEW_TEMPLATE_0002
         Dim strTemplate As String = Nothing
         Dim arrKept() As String
         SyncLock Cmd0034.Templates
-            arrKept = Cmd0034.Find({"", "4", strUser, Encode(strName)})
+            arrKept = UserTemplate(strUser, strName)
         End SyncLock
         bKept = arrKept IsNot Nothing
         If bKept Then
-            strTemplate = Decode(New CompressString(Text.Encoding.UTF8) With {.Passphrase = ConfigPage.KeyAuth, .Compressed = arrKept(4)}.UnCompressed)
-        ElseIf IO.File.Exists(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml")) Then
-            strTemplate = IO.File.ReadAllText(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml"))
+            strTemplate = Unpacked(arrKept)
+        ElseIf IO.File.Exists(StandardFile(strName)) Then
+            strTemplate = IO.File.ReadAllText(StandardFile(strName))
         End If
         If strTemplate Is Nothing Then Return Nothing
-        Return New CompressString(Text.Encoding.UTF8) With {.Passphrase = "<TEMPLATE_PASSPHRASE>", .UnCompressed = strTemplate}.Compressed
+        Return Packed(strTemplate)
+    End Function
+
+    ''' <summary>The user's own template of that name kept with Cmd 0034, or Nothing (the caller holds Cmd0034.Templates).</summary>
+    Public Shared Function UserTemplate(ByVal strUser As String, ByVal strName As String) As String()
+        Return Cmd0034.Find({"", Cmd0034.UserTemplateType, strUser, Encode(strName)})
+    End Function
+
+    ''' <summary>The file of the standard template of that name, data/Templates/<name>.xml.</summary>
+    Public Shared Function StandardFile(ByVal strName As String) As String
+        Return IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml")
+    End Function
+
+    ''' <summary>A kept template's XML: its value unpacked with the key of the config page and decoded as the program encodes it.</summary>
+    Public Shared Function Unpacked(ByVal arrKept As String()) As String
+        Return Decode(New CompressString(Text.Encoding.UTF8) With {.Passphrase = ConfigPage.KeyAuth, .Compressed = arrKept(4)}.UnCompressed)
+    End Function
+
+    ''' <summary>Template XML packed as 056 mdlGlobal.UnCompressDataTemplateServer unpacks it.</summary>
+    Public Shared Function Packed(ByVal strXml As String) As String
+        Return New CompressString(Text.Encoding.UTF8) With {.Passphrase = "<TEMPLATE_PASSPHRASE>", .UnCompressed = strXml}.Compressed
     End Function
 
     ''' <summary>The program's encoding of the fields of a template entry (mdlFunctions.Encode/Decode).</summary>
     Private Shared ReadOnly arrPlain As String() = {"|", ";", ",", """", "'", ":", "#"}
     Private Shared ReadOnly arrCoded As String() = {"&166", "&59", "&44", "&34", "&39", "&58", "&35"}
 
-    Public Shared Function Encode(ByVal strValue As String) As String
+    Private Shared Function Encode(ByVal strValue As String) As String
         For i As Integer = 0 To arrPlain.Length - 1
             strValue = strValue.Replace(arrPlain(i), arrCoded(i))
         Next

@@ -15,9 +15,9 @@ Public Class CmdNEW_TEMPLATE_0005
         Dim oParam As JObject = JObject.Parse(oRequest.Param)
         Dim strName As String = CStr(oParam("template_name"))
         SyncLock Cmd0034.Templates
-            Cmd0034.Templates.Remove(Cmd0034.Find({"", "4", CStr(oParam("user_id")), CmdNEW_TEMPLATE_0002.Encode(strName)}))
+            Cmd0034.Templates.Remove(CmdNEW_TEMPLATE_0002.UserTemplate(CStr(oParam("user_id")), strName))
         End SyncLock
-        Dim bStandard As Boolean = IO.File.Exists(IO.Path.Combine(DataStore.Folder, "Templates", IO.Path.GetFileName(strName) & ".xml"))
+        Dim bStandard As Boolean = IO.File.Exists(CmdNEW_TEMPLATE_0002.StandardFile(strName))
         Return New JObject From {{"msg", If(bStandard, "", "Template data is not found !")}, {"status", bStandard},
             {"timestamp", Date.Now.ToString("yyyy-MM-dd HH:mm:ss")}}.ToString(Newtonsoft.Json.Formatting.None)
     End Function

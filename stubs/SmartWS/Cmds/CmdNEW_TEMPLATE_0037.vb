@@ -1,5 +1,4 @@
 Imports Newtonsoft.Json.Linq
-Imports TorneRel.Libraries.Compression
 
 ' Stands in for: the template server's Cmd NEW_TEMPLATE_0037 (the template web service), the
 ' user's chart templates of the graph toolbar (069 mdiPortal.SetChartTemplateToCombo; the toolbar's
@@ -17,15 +16,15 @@ Public Class CmdNEW_TEMPLATE_0037
         Dim strUser As String = CStr(JObject.Parse(Text.Encoding.UTF8.GetString(Convert.FromBase64String(oRequest.Param)))("user_id"))
         Dim arrKept As String()()
         SyncLock Cmd0034.Templates
-            arrKept = Cmd0034.Templates.Where(Function(t) t(1) = "4" AndAlso t(2).ToLower = strUser.ToLower).ToArray()
+            arrKept = Cmd0034.Templates.Where(Function(t) t(1) = Cmd0034.UserTemplateType AndAlso t(2).ToLower = strUser.ToLower).ToArray()
         End SyncLock
         Dim oData As New JArray
         For Each arrTemplate As String() In arrKept
-            Dim strXml As String = CmdNEW_TEMPLATE_0002.Decode(New CompressString(Text.Encoding.UTF8) With {.Passphrase = ConfigPage.KeyAuth, .Compressed = arrTemplate(4)}.UnCompressed)
+            Dim strXml As String = CmdNEW_TEMPLATE_0002.Unpacked(arrTemplate)
             Dim lstGraphs = XDocument.Parse(strXml).Descendants("ModuleController").Where(Function(w) CStr(w.Element("FeatureTypeId")) = "Graph").ToList()
             For i As Integer = 0 To lstGraphs.Count - 1
                 oData.Add(New JObject From {{"name", CmdNEW_TEMPLATE_0002.Decode(arrTemplate(3)) & If(i = 0, "", " " & (i + 1))},
-                    {"value", New CompressString(Text.Encoding.UTF8) With {.Passphrase = "<TEMPLATE_PASSPHRASE>", .UnCompressed = lstGraphs(i).ToString()}.Compressed}})
+                    {"value", CmdNEW_TEMPLATE_0002.Packed(lstGraphs(i).ToString())}})
             Next
         Next
         Return New JObject From {{"data", oData}, {"status", True}, {"start_timestamp", strStart}, {"end_timestamp", Date.Now.ToString("yyyy-MM-dd HH:mm:ss")}, {"msg", ""}}.ToString(Newtonsoft.Json.Formatting.None)
