@@ -1,4 +1,4 @@
-﻿Imports System
+Imports System
 Imports TorneRel.Libraries.Serialization
 Imports System.Xml.Serialization
 Imports SmartPortal.Commission

@@ -32,12 +32,14 @@ Partial Public Class mdiPortal
     ''' while it is open is numbered.
     ''' </summary>
     Public Sub CreateBlankTemplate()
+        Dim strName As String = "_Blank"
         Dim intNumber As Integer = 1
-        While TemplateList.ContainName(If(intNumber = 1, "_Blank", "Template" & intNumber))
+        While TemplateList.ContainName(strName)
             intNumber += 1
+            strName = "Template" & intNumber
         End While
         Dim oTemplate As New Template
-        oTemplate.Name = If(intNumber = 1, "_Blank", "Template" & intNumber)
+        oTemplate.Name = strName
         TemplateList.Templates.Add(oTemplate)
         TemplateList.ActiveTemplate = oTemplate
         CreateTabControl(oTemplate.Name, oTemplate)

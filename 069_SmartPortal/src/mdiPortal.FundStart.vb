@@ -73,18 +73,11 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' The templates of the user's earlier layout are converted once at start: each template in
     ''' the list is saved again in the current form (and to the server where the user keeps them
-    ''' there); the conversion is not asked again in this session.
+    ''' there), as SaveUpdateToServer sends them; the conversion is not asked again in this session.
     ''' </summary>
     Private Sub ConvertTemplate(ByVal strUserID As String)
-        Try
-            doConvertTemplate = False
-            For Each oTemplate As Template In TemplateList.Templates.ToArray()
-                If oTemplate.IsCanUpdate Then TemplateList.UpdateTemplate(oTemplate.Name)
-            Next
-            TemplateList.Save(MainConfig.LocalConfigTemplateFile)
-        Catch ex As Exception
-            AddErrorToLog("ConvertTemplate " & strUserID & " : " & ex.Message)
-        End Try
+        doConvertTemplate = False
+        SaveUpdateToServer(True)
     End Sub
 
     ''' <summary>
