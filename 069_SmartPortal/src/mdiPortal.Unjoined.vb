@@ -44,8 +44,9 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' A click on a template tab opens its template (the tab's key is the template name); a right
     ''' click first picks the tab under the pointer, so that the tab menu acts on its template.
+    ''' MouseUp alone: the MouseClick that follows it would run the same once more.
     ''' </summary>
-    Private Sub TabControlTemplate_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles TabControlTemplate.MouseUp, TabControlTemplate.MouseClick
+    Private Sub TabControlTemplate_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles TabControlTemplate.MouseUp
         For i As Integer = 0 To TabControlTemplate.TabCount - 1
             If TabControlTemplate.GetTabRect(i).Contains(e.Location) Then TabControlTemplate.SelectedIndex = i
         Next

@@ -96,7 +96,7 @@ Public Class Issue27HandlerTests
 
         ' A click on the first template's tab (the tab control selects it as the button goes down).
         oTabs.SelectedIndex = oTabs.TabPages.IndexOfKey(oFirst.Name)
-        Raise(oTabs, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        Raise(oTabs, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
         Assert.Same(oFirst, TemplateList.ActiveTemplate)
     End Sub
 
