@@ -65,16 +65,6 @@ Public Class Issue26Tests
         MainConfig = New MyConfig
     End Sub
 
-    Friend Shared Function PumpUntil(ByVal condition As Func(Of Boolean), ByVal intTimeoutMs As Integer) As Boolean
-        Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
-        While Not condition()
-            If Date.Now > dtmEnd Then Return False
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-        Return True
-    End Function
-
     Private Shared Function IsOpen(ByVal oType As Type) As Boolean
         Return Application.OpenForms.Cast(Of Form).Any(Function(f) f.GetType() Is oType)
     End Function

@@ -20,7 +20,7 @@ Public Class Issue27GraphToolbarTests
         ' The history loaded and drawn (the chart's load ends with LoadSymbolCompleted).
         Dim blnDrawn As Boolean = False
         AddHandler oChart.LoadSymbolCompleted, Sub() blnDrawn = True
-        Assert.True(Issue28Tests.PumpUntil(Function() blnDrawn), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() blnDrawn), Issue28Tests.Logs())
         ' The window's title bar got its close button (its font follows the title font).
         Assert.DoesNotContain("CreateButtonClose", Issue28Tests.Logs())
         Return oChart

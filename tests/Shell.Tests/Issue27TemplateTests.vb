@@ -77,22 +77,12 @@ Public Class Issue27TemplateTests
         TemplateList.ActiveTemplate = Nothing
     End Sub
 
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean)) As Boolean
-        Dim dtmEnd As Date = Date.Now.AddSeconds(30)
-        While Not condition()
-            If Date.Now > dtmEnd Then Return False
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-        Return True
-    End Function
-
     ''' <summary>The template dialog as the File menu opens it (shown here without blocking), once the server's list is in.</summary>
     Private Function ShowTemplateDialog(ByVal oMain As mdiPortal) As frmDialogTemplate
         If oMain.frmTemplate IsNot Nothing AndAlso Not oMain.frmTemplate.IsDisposed Then oMain.frmTemplate.Close()
         oMain.frmTemplate = New frmDialogTemplate
         oMain.frmTemplate.Show()
-        Assert.True(PumpUntil(Function() oMain.bGetWsUploadDownloadTemplate), "the server's list did not come")
+        Assert.True(PumpUntil(Function() oMain.bGetWsUploadDownloadTemplate, 30000), "the server's list did not come")
         Return oMain.frmTemplate
     End Function
 
@@ -117,12 +107,12 @@ Public Class Issue27TemplateTests
             Dim strName As String = "T27"
             ShowTemplateDialog(oMain).TextBoxTemplateName.Text = strName
             oMain.frmTemplate.buttonSave.PerformClick()
-            Assert.True(PumpUntil(Function() IO.File.Exists(MainConfig.LocalTemplatePath & "\" & strName & ".xml")), "the save wrote no file")
+            Assert.True(PumpUntil(Function() IO.File.Exists(MainConfig.LocalTemplatePath & "\" & strName & ".xml"), 30000), "the save wrote no file")
 
             ' The dialog lists it; uploaded to the server's User list, it is kept there (0034).
             ShowTemplateDialog(oMain).ListViewTemplate.Items(strName).Selected = True
             oMain.frmTemplate.btnUpload.PerformClick()
-            Assert.True(PumpUntil(Function() oMain.frmTemplate.pnlUser.Controls.OfType(Of ucTemplateUpload).Count = 1), "the upload shows no tile")
+            Assert.True(PumpUntil(Function() oMain.frmTemplate.pnlUser.Controls.OfType(Of ucTemplateUpload).Count = 1, 30000), "the upload shows no tile")
             ' A new dialog shows the server's list (0032).
             ShowTemplateDialog(oMain)
             Assert.Equal(strName, oMain.frmTemplate.pnlUser.Controls.OfType(Of ucTemplateUpload).Single.NameControl)
@@ -152,7 +142,7 @@ Public Class Issue27TemplateTests
             oAnswer.Start()
             ' The new (blank) template is saved under the name asked, in its place with its window.
             oMain.QuickSaveAs.PerformClick()
-            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "T27s" OrElse lstMessages.Count > 0)
+            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "T27s" OrElse lstMessages.Count > 0, 30000)
 
             Assert.Empty(lstMessages)
             Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("T27s"))
@@ -172,7 +162,7 @@ Public Class Issue27TemplateTests
             ' Save As of the blank template asks the name (on the save's worker); "a-b" is refused
             ' and the name asked again (then cancelled).
             oMain.QuickSaveAs.PerformClick()
-            PumpUntil(Function() intNameDialogs = 2)
+            PumpUntil(Function() intNameDialogs = 2, 30000)
             oAnswer.Stop()
 
             Assert.Equal(2, intNameDialogs)

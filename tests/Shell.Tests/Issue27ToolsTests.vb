@@ -28,16 +28,6 @@ Public Class Issue27ToolsTests
         Return oMain
     End Function
 
-    Private Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 15000) As Boolean
-        Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
-        While Not condition()
-            If Date.Now > dtmEnd Then Return False
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-        Return True
-    End Function
-
     ''' <summary>An LE line: the 38 SET_LE fields, then IPO, industry, board lot, type, ceiling, floor, sector.</summary>
     Private Shared Function LeLine(ByVal strSymbol As String, ByVal strLast As String) As String
         Dim arr(44) As String
@@ -104,7 +94,7 @@ Public Class Issue27ToolsTests
         If frmMainAppRef.wsReCheckRemindUserExpired IsNot oReminder Then
             Dim bReplied As Boolean = False
             AddHandler frmMainAppRef.wsReCheckRemindUserExpired.ReturnValueCompleted, Sub(s, e) bReplied = True
-            Assert.True(PumpUntil(Function() bReplied))
+            Assert.True(PumpUntil(Function() bReplied, 15000))
         End If
 
         ' A key that no template holds is left to the window.
@@ -143,7 +133,7 @@ Public Class Issue27ToolsTests
             Assert.Equal("", Row(2))
 
             oAlert.DataIn(LeLine("PTT", "35.25"), "LE")
-            Assert.True(PumpUntil(Function() Row(2) = "PTT"))
+            Assert.True(PumpUntil(Function() Row(2) = "PTT", 15000))
             Assert.Equal("", Row(3))
         End Using
     End Sub

@@ -23,7 +23,7 @@ Public Class Issue28ServerTests
         oBought.Features.AddRange(arrFeatures)
         SmartWS.Entitlements.SetFor(strUser, oBought)
         Dim frm As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
-        Assert.True(Issue26Tests.PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+        Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
         Return frm
     End Function
 
@@ -32,7 +32,7 @@ Public Class Issue28ServerTests
         Dim frm As mdiPortal = Start("u28-ir", "IRLink")
         Try
             ' data/ir_companies.txt, customer 0.
-            Assert.True(Issue26Tests.PumpUntil(Function() dicListedIR.Count = 3, 20000))
+            Assert.True(PumpUntil(Function() dicListedIR.Count = 3, 20000))
             Assert.Equal({"PTT", "KBANK", "ADVANC"}, dicListedIR.Keys)
             frm.SetLinkIR("kbank")
             frm.SetLinkIR("AOT")
@@ -47,7 +47,7 @@ Public Class Issue28ServerTests
         ' data/group_settings.txt: this user's group loads fund data at start.
         Dim frm As mdiPortal = Start("fund-user", "PriceFundNormal")
         Try
-            Assert.True(Issue26Tests.PumpUntil(Function() dictSymbolFund.ContainsKey("KFSDIV") AndAlso dictSymbolFund("KFSDIV").FactSheetUrl <> "", 20000))
+            Assert.True(PumpUntil(Function() dictSymbolFund.ContainsKey("KFSDIV") AndAlso dictSymbolFund("KFSDIV").FactSheetUrl <> "", 20000))
             Assert.Equal({"KFSDIV", "KT-FIXED", "SCBSET", "TMBGOLD"}, arrSymbolListFund)
             Assert.Equal("KSAM", dictFundBroker("C0001").sPCNameEn)
             ' data/funds.txt: KT-FIXED has no fact sheet.
@@ -76,7 +76,7 @@ Public Class Issue28ServerTests
                 Dim arrAsk As Byte() = Text.Encoding.ASCII.GetBytes("PTT;SET" & vbCrLf)
                 oStream.Write(arrAsk, 0, arrAsk.Length)
                 Dim tLine As Threading.Tasks.Task(Of String) = New IO.StreamReader(oStream).ReadLineAsync()
-                Assert.True(Issue26Tests.PumpUntil(Function() tLine.IsCompleted, 20000), "no snapshot")
+                Assert.True(PumpUntil(Function() tLine.IsCompleted, 20000), "no snapshot")
                 ' trades.txt: PTT last 34.75; indices.txt: SET 1,389.27.
                 Assert.StartsWith("PTT#LAST=34.75;", tLine.Result)
                 Assert.Contains("|SET#INDEX=1,389.27;", tLine.Result)

@@ -69,16 +69,6 @@ Public Class Issue28Tests
         Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String))
     End Function
 
-    Friend Shared Function PumpUntil(ByVal condition As Func(Of Boolean), Optional ByVal intTimeoutMs As Integer = 10000) As Boolean
-        Dim dtmEnd As Date = Date.Now.AddMilliseconds(intTimeoutMs)
-        While Not condition()
-            If Date.Now > dtmEnd Then Return False
-            Application.DoEvents()
-            Thread.Sleep(20)
-        End While
-        Return True
-    End Function
-
     Private Shared Function Cell(ByVal oController As ModuleController, ByVal intRow As Integer, ByVal intCol As Integer) As String
         Return CStr(oController.Form.RefControl.oGridList.TextMatrix(intRow, intCol))
     End Function
