@@ -15,6 +15,9 @@ Public Class frmSmartAlert
         Text = "Smart Alert"
         Size = New Size(420, 300)
         ResizepnlClient()
+        ' The socket's lines arrive on its own thread and are handed over with BeginInvoke, which
+        ' needs the window's handle before the window is first shown.
+        CreateHandle()
     End Sub
 
     ''' <summary>Connects the Smart Alert socket to the broadcast server of the configuration.</summary>

@@ -102,6 +102,9 @@ Partial Public Class mdiPortal
                 frmSAlert.TitleHeight = SizeTitleBar
                 frmSAlert.GripSize = SizeGripBorder
                 frmSAlert.ResizepnlClient()
+                If TimerSmartAlert Is Nothing Then
+                    TimerSmartAlert = New System.Windows.Forms.Timer
+                End If
                 TimerSmartAlert.Enabled = True
                 TimerSmartAlert.Interval = 2000 ' 2s check 1 times.
                 TimerSmartAlert.Start()
