@@ -1,9 +1,11 @@
+Imports System.IO
 Imports System.Net
+Imports System.Text.RegularExpressions
 Imports System.Threading
 
 ' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
-' RealtimeFeed serves the broadcast port.
+' RealtimeFeed serves the broadcast port. Any other GET is a portal page, answered from data/pages.
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
@@ -54,6 +56,9 @@ Public Class SmartServer
                 Reply(oContext, 200, "text/html", ConfigPage.Content(oContext.Request, intRealtimePort))
             ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
                 RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
+            ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
+                ' A portal page: data/pages/<path>, each {name} the request's query parameter name.
+                Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) If(oContext.Request.QueryString(m.Groups(1).Value), "")))
             Else
                 Reply(oContext, 404, "text/plain", "WS_ERROR: no page " & strPath)
             End If
@@ -64,6 +69,10 @@ Public Class SmartServer
             End Try
         End Try
     End Sub
+
+    Private Shared Function PagePath(ByVal strPath As String) As String
+        Return Path.Combine(DataStore.Folder, "pages", Uri.UnescapeDataString(strPath).TrimStart("/"c))
+    End Function
 
     Public Shared Sub Reply(ByVal oContext As HttpListenerContext, ByVal intStatus As Integer, ByVal strContentType As String, ByVal strBody As String)
         Reply(oContext, intStatus, strContentType, New Text.UTF8Encoding(False).GetBytes(strBody))
