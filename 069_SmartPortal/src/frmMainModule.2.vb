@@ -374,7 +374,7 @@ Partial Public Class frmMainModule
         If FormColor <> MainColor.DeActiveFormColor Then
             FormColor = MainColor.DeActiveFormColor
             FontColor = MainColor.TitleFontColor
-            Me.Invalidate(Me.Region)
+            Me.Invalidate() ' the whole window: Mono throws on Invalidate(Region) with no Region set
 
             Dim tMarket As String = ""
             Try
@@ -468,7 +468,7 @@ Partial Public Class frmMainModule
                 Else
                     Me.Text = " " & tGraphName & text.Trim
                 End If
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
 
             End If
 

@@ -65,7 +65,7 @@ Partial Public Class frmMainModule
                     TemplateList.ActiveTemplate.ActiveWindow = Controller
                     oActiveBarTrade1 = Nothing
                 End If
-                Invalidate(Region)
+                Invalidate()
             End If
 
             If Not TemplateList.ActiveTemplate Is Nothing Then

@@ -332,9 +332,8 @@ Partial Public Class mdiPortal
             End If
 
             ' Falls back only when the saved current template no longer exists and the fallback
-            ' does. Otherwise a missing current template stays as it is. This line also runs when
-            ' dictTemplateInfoDetail is Nothing, and then it throws.
-            If Not TemplateList.currentTemplate Is Nothing AndAlso Not dictTemplateInfoDetail.ContainsKey(TemplateList.currentTemplate) AndAlso dictTemplateInfoDetail.ContainsKey(sCurrentTemplate) Then
+            ' does. Otherwise a missing current template stays as it is.
+            If Not TemplateList.currentTemplate Is Nothing AndAlso Not dictTemplateInfoDetail Is Nothing AndAlso Not dictTemplateInfoDetail.ContainsKey(TemplateList.currentTemplate) AndAlso dictTemplateInfoDetail.ContainsKey(sCurrentTemplate) Then
                 TemplateList.currentTemplate = sCurrentTemplate
             End If
         Catch ex As Exception

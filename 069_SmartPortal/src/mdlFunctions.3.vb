@@ -366,8 +366,8 @@ Partial Module mdlFunctions
 
         Try
             ' Returns "" when the NotAutoProxyDetect permission is present, when the proxy is
-            ' disabled, or on error.
-            If Not dictPermission.ContainsKey(FeatureType.NotAutoProxyDetect) Then
+            ' disabled or not set, or on error.
+            If my_key IsNot Nothing AndAlso Not dictPermission.ContainsKey(FeatureType.NotAutoProxyDetect) Then
                 Dim currValue As String = "ProxyServer"
                 Dim ProxyEnable As String = "ProxyEnable"
                 Dim value As String = ""
@@ -381,7 +381,8 @@ Partial Module mdlFunctions
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString() & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         Finally
-            my_key.Close()
+            ' Where the user has no Internet Settings key (no proxy set, as under Mono) there is none to close.
+            If my_key IsNot Nothing Then my_key.Close()
             my_key = Nothing
         End Try
 
