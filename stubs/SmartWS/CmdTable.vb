@@ -22,6 +22,8 @@ Public Class CmdRequest
     Public Key As String
     Public Cmd As String
     Public Param As String
+    ''' <summary>The address the caller reached this server by, "http://host:port".</summary>
+    Public Root As String = ""
 
     ''' <summary>What the calling user (Key) has bought.</summary>
     Public ReadOnly Property UserEntitlements As Entitlements
@@ -35,11 +37,11 @@ Public Module CmdTable
 
     Private ReadOnly dictHandlers As Dictionary(Of String, ICmd) = FindHandlers()
 
-    Public Function Run(ByVal strKey As String, ByVal strCmd As String, ByVal strParam As String) As String
+    Public Function Run(ByVal strKey As String, ByVal strCmd As String, ByVal strParam As String, Optional ByVal strRoot As String = "") As String
         Dim oHandler As ICmd = Nothing
         If Not dictHandlers.TryGetValue(strCmd, oHandler) Then Return "WS_ERROR: unknown Cmd " & strCmd
         Try
-            Return oHandler.Reply(New CmdRequest With {.Key = strKey, .Cmd = strCmd, .Param = strParam})
+            Return oHandler.Reply(New CmdRequest With {.Key = strKey, .Cmd = strCmd, .Param = strParam, .Root = strRoot})
         Catch ex As Exception
             Return "WS_ERROR: Cmd " & strCmd & ": " & ex.Message
         End Try

@@ -22,7 +22,7 @@ Public Module SoapService
         Try
             Select Case strOp
                 Case "ReturnValue"
-                    strResult = CmdTable.Run(Arg(oOp, "Key"), Arg(oOp, "Cmd"), Arg(oOp, "Param"))
+                    strResult = CmdTable.Run(Arg(oOp, "Key"), Arg(oOp, "Cmd"), Arg(oOp, "Param"), "http://" & oContext.Request.Url.Authority)
                 Case "Html5ReturnValue"
                     strResult = CmdTable.Run(Arg(oOp, "strKeyAuth"), Arg(oOp, "strCmd"), Arg(oOp, "strParam"))
                 Case "GetThemeBinaryFile"
