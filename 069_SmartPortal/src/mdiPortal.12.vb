@@ -370,6 +370,7 @@ Partial Public Class mdiPortal
             ' Startup steps run on the first completed load only. doEndProcessStartUp keeps them
             ' from repeating.
             If Not doEndProcessStartUp Then
+                EnableMenuBar()
                 Call LoadDataToIndexBar()
                 Call ShowDescription(True)
                 doEndProcessStartUp = True

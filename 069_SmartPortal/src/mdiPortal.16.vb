@@ -207,6 +207,9 @@ Partial Public Class mdiPortal
             End If ' If Not MainConfig.UserID = "" AndAlso Not MainConfig.Session_takeover = "" Then 
             doTekeOver = True
 
+            ' The work area (MainVar) is measured with the bars as the start left them; the
+            ' template's windows take their sizes from it.
+            SetSizeClient()
             bgWorkerLoadTemplate = New BackgroundWorker
             If bIsAutoImportTemplate Then
                 ' call form import template

@@ -1,6 +1,6 @@
 ' Handlers of the main window that nothing joined (shared/UNJOINED.md): the most-active board
-' buttons, the chart toolbar's remove, refresh and period buttons, the template tabs and the
-' "(n) Browsers" button.
+' buttons, the chart toolbar's remove, refresh and period buttons, the template tabs, the
+' "(n) Browsers" button, the window's own resize and show, and the menu bar once the start is done.
 
 Partial Public Class mdiPortal
 
@@ -57,6 +57,44 @@ Partial Public Class mdiPortal
     ''' <summary>The "(n) Browsers" button lists the open browsers (an item brings its browser forward).</summary>
     Private Sub ToolStripBrowser_ShowList(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripBrowser.Click, ToolStripBrowser.MouseHover
         If ToolStripBrowser.DropDownItems.Count > 0 Then ToolStripBrowser.ShowDropDown()
+    End Sub
+
+    ''' <summary>
+    ''' The start is done: the menu bar's top menus, disabled by the designer until then, open.
+    ''' The items that stand for a feature of the shell follow the user's permissions, as the
+    ''' Smart RTD and Smart Alert items do; a module window shows its own not-authorized panel.
+    ''' </summary>
+    Private Sub EnableMenuBar()
+        For Each oMenu As ToolStripItem In New ToolStripItem() {FileMenu, MarketMenu, PriceMenu, RankingMenu, ScanMenu, FundamentalMenu, MenuefinTradeBar, PortfolioTradeMenu, GraphMenuNew, NewsMediaMenu, FundDataMenuItem, ViewMenu, NormalScreenToolStripMenuItem}
+            oMenu.Enabled = True
+        Next
+        ImportToolStripMenuItem.Enabled = dictPermission.ContainsKey(FeatureType.ImportTemplate)
+        ImportChartToolStripMenuItem.Enabled = dictPermission.ContainsKey(FeatureType.ImportTemplate)
+        ExportToolStripMenuItem.Enabled = dictPermission.ContainsKey(FeatureType.ExportTemplate)
+        SendFeedbackToolStripMenuItem.Enabled = dictPermission.ContainsKey(FeatureType.SendFeesBack)
+        FeedbackMenuItem.Enabled = dictPermission.ContainsKey(FeatureType.SendFeesBack)
+        BuyPackageItem.Enabled = dictPermission.ContainsKey(FeatureType.BuyPackage)
+        ServicesMenuiTem.Enabled = dictPermission.ContainsKey(FeatureType.Services)
+    End Sub
+
+    Private szLaidOut As Size = Size.Empty
+
+    ''' <summary>
+    ''' The work area (MainVar) and the active template's windows follow the main window's size
+    ''' once the start has measured it (FlagReadyLoadTemplate, as SetGeneralConfigProcess asks): a
+    ''' maximize, restore or set size raises Resize; a user's drag raises Resize at each step and
+    ''' ResizeEnd at its end, which finds that size already laid out and does not lay it out again.
+    ''' </summary>
+    Private Sub mdiPortal_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize, Me.ResizeEnd
+        If Not FlagReadyLoadTemplate OrElse WindowState = FormWindowState.Minimized OrElse ClientSize = szLaidOut Then Exit Sub
+        szLaidOut = ClientSize
+        SetSizeClient()
+    End Sub
+
+    ''' <summary>Shown again: the bars' Visible read False while it was hidden; it is measured anew.</summary>
+    Private Sub mdiPortal_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
+        szLaidOut = Size.Empty
+        If Visible Then mdiPortal_Resize(sender, e)
     End Sub
 
 End Class
