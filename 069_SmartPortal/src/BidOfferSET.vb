@@ -989,7 +989,7 @@ Public Class BidOfferSET
                 If RefControl IsNot Nothing Then
                     RefControl.focus()
                 End If
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
             If TemplateList.ActiveTemplate Is Nothing = False Then
                 ' If this form is already current, leave here, which skips the title and hot-key
@@ -1076,7 +1076,7 @@ Public Class BidOfferSET
 
             Me.FormColor = MainColor.DeActiveFormColor
             Me.FontColor = MainColor.TitleFontColor
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
             Dim strStatusMsg As String = ""
             Try
                 If InStr(Me.Text, "Loading") > 0 OrElse InStr(Me.Text, "Wait") > 0 Then
