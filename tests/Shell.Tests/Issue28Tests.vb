@@ -48,6 +48,9 @@ Public Class Issue28Tests
         ' The main window is on the screen, as when the user opens a window from it; its start
         ' (the config page and sign-in, issue 26) is not what these tests run, so its timer stops.
         Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        ' The windows report to this main window, not to one that another test's start made (on
+        ' its own thread, no longer pumped).
+        frmMainAppRef = frmMain
         If Not frmMain.Visible Then
             frmMain.Show()
             PumpUntil(Function() frmMain.TimerStartApplication.Enabled, 3000)
