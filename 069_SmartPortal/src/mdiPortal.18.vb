@@ -581,7 +581,7 @@ Partial Public Class mdiPortal
     Private Sub ToolStripMenuItem81_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Top30ActiveToolStripMenuItem.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TopActive, 5, 5, 80, 90, False, "", False)
     End Sub
-    Private Sub ToolStripMenuItem26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ToolStripMenuItem26_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem26.Click
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Fundamental, 5, 5, 50, 50, False, "", False)
     End Sub
 

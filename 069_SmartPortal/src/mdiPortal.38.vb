@@ -204,12 +204,10 @@ Partial Public Class mdiPortal
             AdvanceTFEXToolStripMenuItem.Click, _
             AdvanceToolStripMenuItem1.Click, _
             BestBidOfferToolStripMenuItem.Click, _
-            BestBidOfferToolStripMenuItem1.Click, _
             ComoditiesToolStripMenuItem.Click, _
             ComparativeRelativeStrengthToolStripMenuItem.Click, _
             ExpandToolStripMenuItem.Click, _
             FScoreGScoreAnalysisToolStripMenuItem.Click, _
-            FeatureAnalysisToolStripMenuItem.Click, _
             ForeignExchangeToolStripMenuItem.Click, _
             ForeignIndexToolStripMenuItem.Click, _
             Form246ToolStripMenuItem.Click, _
@@ -230,6 +228,7 @@ Partial Public Class mdiPortal
             NetProfitMarginAnalysisToolStripMenuItem.Click, _
             NormalToolStripMenuItem.Click, _
             NormalToolStripMenuItem2.Click, _
+            ObviNexTVToolStripMenuItem.Click, _
             OpenInterestToolStripMenuItem2.Click, _
             OptionToolStripMenuItem.Click, _
             PEPBVAVGAnalysisToolStripMenuItem.Click, _
@@ -274,6 +273,21 @@ Partial Public Class mdiPortal
     ''' <summary>Its Tag names another board; the item is the %NVDR trade value ranking.</summary>
     Private Sub NvdrRankingToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles NvdrRankingToolStripMenuItem.Click
         OpenFeature(FeatureType.PercentNVDRTradeRanking)
+    End Sub
+
+    ''' <summary>Price > Bid Offer > TFEX > Best Bid Offer: its Tag names the TFEX price board; the item is the TFEX bid/offer.</summary>
+    Private Sub BestBidOfferTFEXToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BestBidOfferToolStripMenuItem1.Click
+        OpenFeature(FeatureType.ThreeBestBidOfferTFEX)
+    End Sub
+
+    ''' <summary>Analysis > TFEX > Futures Analysis: its Tag names the TFEX consensus, which no window stands for.</summary>
+    Private Sub FuturesAnalysisToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles FeatureAnalysisToolStripMenuItem.Click
+        OpenFeature(FeatureType.FuturesAnalysis)
+    End Sub
+
+    ''' <summary>The Graph menu has no items: a click opens a graph window.</summary>
+    Private Sub GraphMenuNew_Click(ByVal sender As Object, ByVal e As EventArgs) Handles GraphMenuNew.Click
+        OpenGraph("")
     End Sub
 
 End Class

@@ -782,12 +782,19 @@ Partial Class mdiPortal
         '
         'FundamentalMenu
         '
-        Me.FundamentalMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.Form246ToolStripMenuItem, Me.StockInfoMenuItem, Me.ShortFinanceialToolStripMenuItem, Me.ToolStripSeparator19, Me.FundamentalStatusToolStripMenuItem, Me.FundamentalRankingToolStripMenuItem, Me.ToolStripSeparator20, Me.ComparativeRelativeStrengthToolStripMenuItem, Me.ToolStripSeparator21, Me.AnalysisToolStripMenuItem3, Me.ToolStripSeparator63, Me.ThailandFincialHealthToolStripMenuItem})
+        Me.FundamentalMenu.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ToolStripMenuItem26, Me.Form246ToolStripMenuItem, Me.StockInfoMenuItem, Me.ShortFinanceialToolStripMenuItem, Me.ToolStripSeparator19, Me.FundamentalStatusToolStripMenuItem, Me.FundamentalRankingToolStripMenuItem, Me.ToolStripSeparator20, Me.ComparativeRelativeStrengthToolStripMenuItem, Me.ToolStripSeparator21, Me.AnalysisToolStripMenuItem3, Me.ToolStripSeparator63, Me.ThailandFincialHealthToolStripMenuItem})
         Me.FundamentalMenu.Enabled = False
         Me.FundamentalMenu.Image = CType(resources.GetObject("FundamentalMenu.Image"), System.Drawing.Image)
         Me.FundamentalMenu.Name = "FundamentalMenu"
         Me.FundamentalMenu.Size = New System.Drawing.Size(109, 24)
         Me.FundamentalMenu.Text = "&Fundamental"
+        '
+        'ToolStripMenuItem26
+        '
+        Me.ToolStripMenuItem26.Name = "ToolStripMenuItem26"
+        Me.ToolStripMenuItem26.Size = New System.Drawing.Size(234, 22)
+        Me.ToolStripMenuItem26.Tag = "232"
+        Me.ToolStripMenuItem26.Text = "Fundamental"
         '
         'Form246ToolStripMenuItem
         '

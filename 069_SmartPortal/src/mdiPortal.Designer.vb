@@ -485,6 +485,7 @@ Partial Class mdiPortal
         Me.TotalScanToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.FundamentalMenu = New System.Windows.Forms.ToolStripMenuItem()
         Me.Form246ToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.ToolStripMenuItem26 = New System.Windows.Forms.ToolStripMenuItem()
         Me.StockInfoMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ShortFinanceialToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator19 = New System.Windows.Forms.ToolStripSeparator()

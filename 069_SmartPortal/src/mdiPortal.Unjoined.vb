@@ -1,6 +1,7 @@
 ' Handlers of the main window that nothing joined (shared/UNJOINED.md): the most-active board
-' buttons, the chart toolbar's remove, refresh and period buttons, the template tabs, the
-' "(n) Browsers" button, the window's own resize and show, and the menu bar once the start is done.
+' buttons, the chart toolbar's remove, refresh and period buttons, the template tabs and their
+' menu, the "(n) Browsers" and Smart Browser buttons, the work area's menu, the window's own
+' resize, show, activation and clicks, and the menu bar once the start is done.
 
 Partial Public Class mdiPortal
 
@@ -95,6 +96,88 @@ Partial Public Class mdiPortal
     Private Sub mdiPortal_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
         szLaidOut = Size.Empty
         If Visible Then mdiPortal_Resize(sender, e)
+    End Sub
+
+    ''' <summary>
+    ''' The main window has the user: the program's hot keys (templates, Space, Esc) are its again.
+    ''' Where the system has no RegisterHotKey the keys reach PressHotKey through ProcessCmdKey.
+    ''' </summary>
+    Private Sub mdiPortal_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
+        If Not bHotKeyNotRegistered Then RegisterHotKey(Me.Handle)
+    End Sub
+
+    ''' <summary>Another program or a dialog has the user: the hot keys go back, so that its keys are its own.</summary>
+    Private Sub mdiPortal_Deactivate(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Deactivate
+        If Not bHotKeyNotRegistered Then UnregisterHotKey(Me.Handle)
+    End Sub
+
+    ''' <summary>A click beside the bars: the template panel that slid out (not pinned) slides back, as its Close button does.</summary>
+    Private Sub mdiPortal_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Click
+        If Not doPinQuickbar AndAlso ObjectPanel IsNot Nothing Then StatePanel = StatePanelEnumeration.Hide
+    End Sub
+
+    ''' <summary>
+    ''' A right click beside the bars opens the work area's menu there. The same click raises Click,
+    ''' which hides the template panel; this handler does no more than the right button's menu.
+    ''' </summary>
+    Private Sub mdiPortal_MouseClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseClick
+        If e.Button = MouseButtons.Right Then ContextMenuMdl.Show(Me, e.Location)
+    End Sub
+
+    ''' <summary>
+    ''' The work area's menu (a right click beside the windows): each window of the active template,
+    ''' brought forward by its item, and Clear Screen. Without a template it has nothing to act on.
+    ''' </summary>
+    Private Sub ContextMenuMdl_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuMdl.Opening
+        ContextMenuMdl.Items.Clear()
+        If TemplateList Is Nothing OrElse TemplateList.ActiveTemplate Is Nothing Then
+            e.Cancel = True
+            Exit Sub
+        End If
+        For Each oWindow As ModuleController In TemplateList.ActiveTemplate.Windows
+            Dim oTarget As ModuleController = oWindow
+            If oTarget.Form IsNot Nothing Then ContextMenuMdl.Items.Add(oTarget.Form.Text.Trim, Nothing, Sub() oTarget.Form.Active())
+        Next
+        If ContextMenuMdl.Items.Count > 0 Then ContextMenuMdl.Items.Add(New ToolStripSeparator)
+        ContextMenuMdl.Items.Add(My.Resources.resContextMenu.TEXT_MENU_CLEAR_SCREEN, Nothing, AddressOf CloseAllToolStripMenuItem1_Click)
+    End Sub
+
+    ''' <summary>While a menu is open, Space and Esc are the menu's (as for a web page), and the portal's again when it closes.</summary>
+    Private Sub ContextMenuMdl_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ContextMenuMdl.VisibleChanged
+        If bHotKeyNotRegistered Then Exit Sub
+        If ContextMenuMdl.Visible Then
+            UnRegisterHotKeyForWebBrowser()
+        Else
+            RegisterHotKeyForWebBrowser()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The template tabs' menu acts on the tab under the pointer (TabControlTemplate_MouseUp has
+    ''' selected it): Reset only for a standard template; no menu without a tab.
+    ''' </summary>
+    Private Sub ContextMenutemplateBar_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenutemplateBar.Opening
+        If TabControlTemplate.SelectedTab Is Nothing OrElse TemplateList Is Nothing OrElse TemplateList.ActiveTemplate Is Nothing Then
+            e.Cancel = True
+        Else
+            CheckForDisableContextMenuDelete(TabControlTemplate.SelectedTab.Name)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The Smart Browser button's list: Favorites holds the user's Internet shortcuts (*.url of the
+    ''' Favorites folder), each opening its page in a browser window, for a user who has FavoriteLinkIE.
+    ''' </summary>
+    Private Sub ButtonWebBrowser_DropDownOpening(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonWebBrowser.DropDownOpening
+        ToolStripFavorites.DropDownItems.Clear()
+        Dim strFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.Favorites)
+        If dictPermission.ContainsKey(FeatureType.FavoriteLinkIE) AndAlso strFolder <> "" AndAlso IO.Directory.Exists(strFolder) Then
+            For Each strFile As String In IO.Directory.GetFiles(strFolder, "*.url", IO.SearchOption.AllDirectories)
+                Dim strUrl As String = IO.File.ReadAllLines(strFile).FirstOrDefault(Function(s) s.StartsWith("URL=", StringComparison.OrdinalIgnoreCase))
+                If strUrl IsNot Nothing Then ToolStripFavorites.DropDownItems.Add(IO.Path.GetFileNameWithoutExtension(strFile), Nothing, Sub() DetectOpenLinkUrl(strUrl.Substring(4)))
+            Next
+        End If
+        ToolStripFavorites.Enabled = ToolStripFavorites.DropDownItems.Count > 0
     End Sub
 
 End Class

@@ -334,6 +334,7 @@ Partial Public Class mdiPortal
     Friend WithEvents AdvanceTechnicalToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents TotalScanToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Form246ToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem26 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents StockInfoMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ShortFinanceialToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents FundamentalStatusToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
