@@ -101,9 +101,11 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' The main window has the user: the program's hot keys (templates, Space, Esc) are its again.
     ''' Where the system has no RegisterHotKey the keys reach PressHotKey through ProcessCmdKey.
+    ''' On this window's own handle: frmMainAppRef can be another main window made on another
+    ''' thread (a default instance), and RegisterHotKeyApp would wait on that thread.
     ''' </summary>
     Private Sub mdiPortal_Activated(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Activated
-        If Not bHotKeyNotRegistered Then RegisterHotKey(Me.Handle)
+        If Not bHotKeyNotRegistered Then RegisterHotKeyCodes(Me.Handle)
     End Sub
 
     ''' <summary>Another program or a dialog has the user: the hot keys go back, so that its keys are its own.</summary>
@@ -148,7 +150,7 @@ Partial Public Class mdiPortal
         If ContextMenuMdl.Visible Then
             UnRegisterHotKeyForWebBrowser()
         Else
-            RegisterHotKeyForWebBrowser()
+            RegisterHotKeyCodes(Me.Handle)
         End If
     End Sub
 
