@@ -358,6 +358,7 @@ Partial Public Class mdiPortal
             If doEndProcessStartUp = False Then
                 CreateMenuPriceAndBetaViewBySector()
                 CreateMenuSmartRankingByIndustry()
+                CreateMenuIndexBoardTFEX()
                 LoadingComponentSuccess()
             Else
                 With Me

@@ -46,9 +46,32 @@ Partial Public Class mdiPortal
         If bFirst Then oPanel.Controls.SetChildIndex(btn, oPanel.Controls.Count - 1)
     End Sub
 
-    ''' <summary>View > Symbol: the tree of all symbols.</summary>
+    ''' <summary>
+    ''' View > Symbol: the tree of all symbols, built from the start's symbol data when the window is
+    ''' first made (closing it only hides it): SET by industry, sector and share type, mai, the
+    ''' index lists, TFEX by instrument type, foreign symbols and funds.
+    ''' </summary>
     Private Sub ShowListSymbol()
-        If frmAllSymbol Is Nothing OrElse frmAllSymbol.IsDisposed Then frmAllSymbol = New frmAllSymbol
+        If frmAllSymbol Is Nothing OrElse frmAllSymbol.IsDisposed Then
+            frmAllSymbol = New frmAllSymbol
+            Try
+                CreateTSet()
+                CreateTMai()
+                CreateSET50SET100()
+                CreateSET50FF()
+                CreateSET100FF()
+                CreateSSET()
+                CreateSETWB()
+                CreateSETCLMV()
+                CreateSETHD()
+                CreateSETTHSI()
+            Catch ex As Exception
+                AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            End Try
+            CreateTTfex()
+            CreateTForeign()
+            CreateTFundSymbol()
+        End If
         frmAllSymbol.Show()
         frmAllSymbol.Activate()
     End Sub

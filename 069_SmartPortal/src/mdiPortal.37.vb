@@ -44,7 +44,13 @@ Partial Public Class mdiPortal
         End If
     End Sub
 
-    ''' <summary>The symbol boxes of the windows suggest the SET symbols, sectors and industries.</summary>
+    ''' <summary>
+    ''' The symbol boxes of the windows suggest and accept the symbols of the start's symbol data:
+    ''' SET (all SET and mai symbols), sectors, industries, the TFEX series (futures alone for the
+    ''' TFEX portfolio), SET and TFEX together, the Price and Fundamental and Beta View lists (the
+    ''' symbols, sectors, industries and markets their windows list), warrants, the TFEX option
+    ''' series, combinations, the futures analysis series and the underlyings.
+    ''' </summary>
     Private Sub CreateAutoCompleteCollection()
         AutoCPCustomSourceSet.Clear()
         AutoCPCustomSourceSector.Clear()
@@ -52,6 +58,44 @@ Partial Public Class mdiPortal
         If dicSET IsNot Nothing Then AutoCPCustomSourceSet.AddRange(dicSET.Keys.ToArray())
         If dicSector IsNot Nothing Then AutoCPCustomSourceSector.AddRange(dicSector.Keys.ToArray())
         If dicIndustry IsNot Nothing Then AutoCPCustomSourceIndustry.AddRange(dicIndustry.Keys.ToArray())
+        FillAutoComplete(AutoCPCustomSourceTFEX, arrSymbolListTfex)
+        FillAutoComplete(AutoCPCustomSourceTFEXFuture, arrListTfexFutureSymbol)
+        FillAutoComplete(AutoCPCustomSourceSetAndTFEX, arrSymbolListSet, arrSymbolListTfex)
+        FillAutoComplete(AutoCPCustomSourceStockInfo, arrSymbolListSet, arrSymbolListSector, arrSymbolListIndustry, arrSymbolListIndustryMAI, strListMarket_Symbol)
+        FillAutoComplete(AutoCPCustomSourceWarrant, arrListWarrantSymbol)
+        FillAutoComplete(AutoCPCustomSourceTFEXOptionQuote, arrListTfexOptionQuoteSymbol)
+        FillAutoComplete(AutoCPCustomSourceCombinationSeries, arrListTFEXCombinationSeries)
+        FillAutoComplete(AutoCPCustomSourceFutureAnalysis, arrListTfexSingle, arrListTfexOptionQuoteSymbol)
+        FillAutoComplete(AutoCPCustomSourceSetUnderlying, arrSymbolListSetUnderlying)
+    End Sub
+
+    Private Shared Sub FillAutoComplete(ByVal oSource As AutoCompleteStringCollection, ByVal ParamArray arrLists As List(Of String)())
+        oSource.Clear()
+        For Each lst As List(Of String) In arrLists
+            If lst IsNot Nothing Then oSource.AddRange(lst.Where(Function(s) s <> "").ToArray())
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The TFEX groups of the price boards' Select Group lists (PriceTFEX, PriceSETAdvance): under
+    ''' one item, a header for futures and one for options, each holding the instrument ids of its
+    ''' series (the keys of dicGroupTFEX).
+    ''' </summary>
+    Private Sub CreateMenuIndexBoardTFEX()
+        CMIndexBoardMainTFEX.Items.Clear()
+        If m_TFEX Is Nothing OrElse dicGroupTFEX Is Nothing OrElse dicGroupTFEX.Count = 0 Then Exit Sub
+        Dim oPrice As ToolStripMenuItem = CType(CMIndexBoardMainTFEX.Items.Add("Price TFEX"), ToolStripMenuItem)
+        AddMenuGroupsTFEX(oPrice, "Futures", m_TFEX.SymbolFuture)
+        AddMenuGroupsTFEX(oPrice, "Options", m_TFEX.SymbolOption)
+    End Sub
+
+    Private Shared Sub AddMenuGroupsTFEX(ByVal oParent As ToolStripMenuItem, ByVal strHeader As String, ByVal lstSeries As List(Of clsSymbolTFEX))
+        Dim lstGroups As List(Of String) = lstSeries.Select(Function(o) o.InstrumentID).Distinct().ToList()
+        If lstGroups.Count = 0 Then Exit Sub
+        Dim oHeader As ToolStripMenuItem = CType(oParent.DropDownItems.Add(strHeader), ToolStripMenuItem)
+        For Each strGroup As String In lstGroups
+            oHeader.DropDownItems.Add(strGroup)
+        Next
     End Sub
 
     ''' <summary>

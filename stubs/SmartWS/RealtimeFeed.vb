@@ -5,8 +5,11 @@ Imports System.Threading
 
 ' Stands in for: the vendor's real-time broadcast server. Every client connected to
 ' 127.0.0.1:REALTIMEPORT gets the same lines "TYPE,f1;f2;..." ending in a line feed, as 016
-' Message parses them. The day's trades (data/trades.txt) are replayed in time order, one market
-' minute a second, and then again as a new day; each trade gives an LE line for its symbol.
+' Message parses them. The day's trades (data/trades.txt, TFEX data/tfex_trades.txt) are replayed in
+' time order, one market minute a second, and then again as a new day; each trade gives an LE line
+' (a TFEX series: 3S) and, where data/orderbook.txt has the symbol's book, takes its volume from the
+' side it hit (a buy from the offers, a sell from the bids, best price first): a TPS or TPB line
+' (TFEX: 3P) gives that side's new best levels.
 Public Class RealtimeFeed
 
     Private ReadOnly oListener As TcpListener
@@ -68,10 +71,12 @@ Public Class RealtimeFeed
         For Each arr As String() In DataStore.Rows("symbols.txt")
             dictSymbols(arr(0)) = arr
         Next
-        Dim lstTrades As List(Of String()) = DataStore.Rows("trades.txt").OrderBy(Function(t) DataStore.Minutes(t(0))).ToList()
+        Dim dictSeries As Dictionary(Of String, String()) = Quotes.ByFirstField("tfex_series.txt")
+        Dim lstTrades As List(Of String()) = DataStore.Rows("trades.txt").Concat(DataStore.Rows("tfex_trades.txt")).OrderBy(Function(t) DataStore.Minutes(t(0))).ToList()
 
         While bRunning
             Dim dictDay As New Dictionary(Of String, SymbolDay)
+            Dim dictBook As New Dictionary(Of String, List(Of OrderBook.Level))
             Dim dblLast As Double = -1
             For Each arrTrade As String() In lstTrades
                 If Not bRunning Then Exit While
@@ -79,16 +84,84 @@ Public Class RealtimeFeed
                 If dblLast >= 0 Then Thread.Sleep(CInt(Math.Max(100, Math.Min(1000, (dblMinutes - dblLast) * 1000))))
                 dblLast = dblMinutes
                 If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New SymbolDay()
-                Broadcast(LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade))
+                Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))
+                Broadcast(If(bSet, LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade), TfexLine(dictSeries(arrTrade(1)), dictDay(arrTrade(1)), arrTrade)))
+                ' The side the trade hit, and its book as the day's trades have left it.
+                Dim strSide As String = If(arrTrade(4) = "B", "S", "B")
+                Dim strKey As String = arrTrade(1) & ";" & strSide
+                If Not dictBook.ContainsKey(strKey) Then dictBook(strKey) = OrderBook.Levels(arrTrade(1), strSide, 10).Where(Function(l) l.Price > 0).ToList()
+                If dictBook(strKey).Count = 0 Then Continue For
+                Take(dictBook(strKey), strSide, Num(arrTrade(2)), Num(arrTrade(3)))
+                Broadcast(If(bSet, SetBookLine(dictSymbols(arrTrade(1)), strSide, dictBook(strKey), arrTrade(0)), TfexBookLine(arrTrade(1), strSide, dictBook(strKey), arrTrade(0))))
             Next
             Thread.Sleep(1000)
         End While
     End Sub
 
+    ''' <summary>A trade's volume taken from the levels it reached (offers at or below its price, bids at or above), best first.</summary>
+    Private Shared Sub Take(ByVal lstLevels As List(Of OrderBook.Level), ByVal strSide As String, ByVal dblPrice As Double, ByVal dblVolume As Double)
+        While dblVolume > 0 AndAlso lstLevels.Count > 0 AndAlso If(strSide = "S", lstLevels(0).Price <= dblPrice, lstLevels(0).Price >= dblPrice)
+            Dim dblTaken As Double = Math.Min(dblVolume, lstLevels(0).Volume)
+            lstLevels(0).Volume -= dblTaken
+            dblVolume -= dblTaken
+            If lstLevels(0).Volume <= 0 Then lstLevels.RemoveAt(0)
+        End While
+    End Sub
+
+    ''' <summary>Level i of a side as "price;volume" (the volume in units of dblLot), "0;0" past the last level.</summary>
+    Private Shared Function Level(ByVal lstLevels As List(Of OrderBook.Level), ByVal i As Integer, ByVal dblLot As Double) As String
+        If i >= lstLevels.Count Then Return "0;0"
+        Return Fmt(lstLevels(i).Price) & ";" & Fmt(lstLevels(i).Volume / dblLot, "0")
+    End Function
+
+    ''' <summary>016 SET_TPS (offers) or SET_TPB (bids): symbol, levels 1-3, secnum, time, levels 4-10; volumes in board lots.</summary>
+    Private Shared Function SetBookLine(ByVal arrSymbol As String(), ByVal strSide As String, ByVal lstLevels As List(Of OrderBook.Level), ByVal strTime As String) As String
+        Dim dblLot As Double = Num(arrSymbol(4))
+        Dim lst As New List(Of String) From {arrSymbol(0), Level(lstLevels, 0, dblLot), Level(lstLevels, 1, dblLot), Level(lstLevels, 2, dblLot), arrSymbol(1), strTime}
+        For i As Integer = 3 To 9
+            lst.Add(Level(lstLevels, i, dblLot))
+        Next
+        Return If(strSide = "S", "TPS,", "TPB,") & String.Join(";", lst)
+    End Function
+
+    ''' <summary>016 TFEX_3P: series, side (S offers, B bids), levels 1-3, time, levels 4-5; volumes in contracts.</summary>
+    Private Shared Function TfexBookLine(ByVal strSeries As String, ByVal strSide As String, ByVal lstLevels As List(Of OrderBook.Level), ByVal strTime As String) As String
+        Return "3P," & String.Join(";", {strSeries, strSide, Level(lstLevels, 0, 1), Level(lstLevels, 1, 1), Level(lstLevels, 2, 1), strTime, Level(lstLevels, 3, 1), Level(lstLevels, 4, 1)})
+    End Function
+
+    ''' <summary>
+    ''' The 17 fields of 016 TFEX_3S (values = price x contracts x multiplier, as Cmd 038), then the
+    ''' fields that the tickers count back from the end: prior settlement (count-3), ceiling (-2) and
+    ''' floor (-1), 30% off the prior settlement.
+    ''' </summary>
+    Private Shared Function TfexLine(ByVal arrSeries As String(), ByVal d As SymbolDay, ByVal arrTrade As String()) As String
+        Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
+        Dim dblMultiplier As Double = Num(arrSeries(4)), dblPrev As Double = Num(arrSeries(5))
+        d.Add(dblPrice, dblVolume, dblVolume * dblPrice * dblMultiplier, arrTrade(4))
+        Return "3S," & String.Join(";", {arrSeries(0), arrTrade(0), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(dblPrice), Fmt(dblVolume, "0"),
+            Fmt(dblVolume * dblPrice * dblMultiplier), Fmt(d.Volume, "0"), Fmt(d.Value), Fmt(dblPrice - dblPrev), arrTrade(4),
+            Fmt(d.BuyVolume, "0"), Fmt(d.SellVolume, "0"), Fmt(d.BuyValue), Fmt(d.SellValue), Fmt(d.Value / d.Volume / dblMultiplier, "0.0000"),
+            Fmt(dblPrev), Fmt(Math.Round(dblPrev * 1.3, 2)), Fmt(Math.Round(dblPrev * 0.7, 2))})
+    End Function
+
     Private Shared ReadOnly dictAverages As Dictionary(Of String, Market.Quote) = Market.Quotes().ToDictionary(Function(q) q.Symbol)
 
     Private Class SymbolDay
         Public Open, High, Low, Volume, Value, BuyVolume, SellVolume, BuyValue, SellValue As Double
+
+        ''' <summary>A trade of the day: the volume at the price, worth dblValue, B buyer- or S seller-initiated.</summary>
+        Public Sub Add(ByVal dblPrice As Double, ByVal dblVolume As Double, ByVal dblValue As Double, ByVal strSide As String)
+            If Volume = 0 Then Open = dblPrice : High = dblPrice : Low = dblPrice
+            High = Math.Max(High, dblPrice)
+            Low = Math.Min(Low, dblPrice)
+            Volume += dblVolume
+            Value += dblValue
+            If strSide = "B" Then
+                BuyVolume += dblVolume : BuyValue += dblValue
+            Else
+                SellVolume += dblVolume : SellValue += dblValue
+            End If
+        End Sub
     End Class
 
     ''' <summary>
@@ -100,16 +173,7 @@ Public Class RealtimeFeed
     Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As SymbolDay, ByVal arrTrade As String()) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
         Dim dblLot As Double = Num(arrSymbol(4)), dblPrev As Double = Num(arrSymbol(5))
-        If d.Volume = 0 Then d.Open = dblPrice : d.High = dblPrice : d.Low = dblPrice
-        d.High = Math.Max(d.High, dblPrice)
-        d.Low = Math.Min(d.Low, dblPrice)
-        d.Volume += dblVolume
-        d.Value += dblVolume * dblPrice
-        If arrTrade(4) = "B" Then
-            d.BuyVolume += dblVolume : d.BuyValue += dblVolume * dblPrice
-        Else
-            d.SellVolume += dblVolume : d.SellValue += dblVolume * dblPrice
-        End If
+        d.Add(dblPrice, dblVolume, dblVolume * dblPrice, arrTrade(4))
 
         Dim f(44) As String
         For i As Integer = 0 To 44

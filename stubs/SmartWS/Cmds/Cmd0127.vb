@@ -2,13 +2,20 @@
 ' mdiPortal.CheckStartLoadingApplication; its parser is mdiPortal.InitialTempData). Reply: sections
 ' "NAME=value" joined by "|", in the order the parser needs them:
 ' MARKET_SYMBOL=the market indexes (kind M or X in indexes.txt) joined by ";"
-' SET_SHARETYPE=type;name;warrant(Y/N), joined by ","
+' SET_SHARETYPE=type;name;warrant(Y/N), joined by "," (S stock, W warrant, V derivative warrant)
 ' INDUSTRY_DATA / INDUSTRY_MAI_DATA=id,,name,name,prev close, joined by ";" (indexes.txt kind I)
 ' SECTOR_DATA=id::name::industry id:name:prev close, joined by ";" (kind S of SET; the industry
 '   is the one its symbols belong to in symbols.txt)
 ' SYMBOL_SET=the symbols of symbols.txt joined by ";", each encoded symbol#name#industry id#sector
 '   id#ceiling#floor#type#market (A = SET, S = mai)#SET50 (Y/N)#SET100 (Y/N)#board lot#secnum#
-'   last#chg#%chg#prev close#IPO price
+'   last#chg#%chg#prev close#IPO price; then the warrants of warrants.txt (type W, or V for DW) on
+'   their underlying's market
+' SYMBOL_TFEX=the series of tfex_series.txt joined by ";", each series#series#instrument id (its
+'   class)#ceiling#floor (30% off the prior settlement, as Cmd 038)#F or O (the class's last
+'   letter)#underlying#prior settlement#open interest (tfex_book.txt)#instrument type id (the class
+'   less "TX", e.g. SF single stock futures)#multiplier
+' SYMBOL_TFEX_OPTION=the six-character series that options are listed on (Cmd 089), joined by ","
+' SYMBOL_TFEX_COMBINATION_SERIES=combination#series1#series2 of tfex_combinations.txt, joined by ";"
 ' As #0127 (a user holding CompressionMode) the reply is packed with CompressString under the key.
 <Cmd("0127"), Cmd("#0127")>
 Public Class Cmd0127
@@ -40,13 +47,35 @@ Public Class Cmd0127
                                          "S", s(3), fnMember("SET50", s(0)), fnMember("SET100", s(0)), s(4), s(1),
                                          Market.Fmt(q.Price), Market.Fmt(q.Chg), Market.Fmt(q.PChg), Market.Fmt(q.Prev), Market.Fmt(q.IPO)}))
         Next
+        Dim dictUnderlyingMarket As Dictionary(Of String, String) = lstSymbols.ToDictionary(Function(s) s(0), Function(s) s(3))
+        ' Symbol;Underlying;ShareType;Exercise;Ratio;ExpirationDays;Prev;Last;Volume;Value;BoardLot;AvgVal5;Secnum
+        For Each w As String() In DataStore.Rows("warrants.txt")
+            Dim dblPrev As Double = Market.Num(w(6)), dblLast As Double = Market.Num(w(7))
+            Dim dblChg As Double = If(dblLast = 0, 0, dblLast - dblPrev)
+            lstSet.Add(String.Join("#", {Encode(w(0)), w(0), "", "", Market.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)), Market.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)),
+                                         If(w(2) = "DW", "V", w(2)), dictUnderlyingMarket(w(1)), "N", "N", w(10), w(12),
+                                         Market.Fmt(If(dblLast = 0, dblPrev, dblLast)), Market.Fmt(dblChg), Market.Fmt(If(dblPrev = 0, 0, dblChg * 100 / dblPrev)), Market.Fmt(dblPrev), "0"}))
+        Next
+        Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("tfex_book.txt")
+        Dim lstSeries As List(Of String()) = DataStore.Rows("tfex_series.txt")
+        Dim lstTfex As New List(Of String)
+        ' Series;ClassId;MarketId;Underlying;Multiplier;Prev settlement
+        For Each t As String() In lstSeries
+            Dim dblPrev As Double = Market.Num(t(5))
+            lstTfex.Add(String.Join("#", {t(0), t(0), t(1), Market.Fmt(Math.Round(dblPrev * 1.3, 2)), Market.Fmt(Math.Round(dblPrev * 0.7, 2)), t(1).Substring(t(1).Length - 1),
+                                          t(3), t(5), If(dictBook.ContainsKey(t(0)), dictBook(t(0))(5), "0"), t(1).Substring(2), t(4)}))
+        Next
+        Dim strOptionSeries As String = String.Join(",", lstSeries.Where(Function(t) t(1).EndsWith("O")).Select(Function(t) t(0).Substring(0, 6)).Distinct())
         Dim strReply As String = String.Join("|", {
             "MARKET_SYMBOL=" & String.Join(";", lstIndexes.Where(Function(x) x(1) = "M" OrElse x(1) = "X").Select(Function(x) x(0))),
-            "SET_SHARETYPE=S;Common stock;N",
+            "SET_SHARETYPE=S;Common stock;N,W;Warrant;Y,V;Derivative warrant;Y",
             "INDUSTRY_DATA=" & fnIndustries("SET"),
             "INDUSTRY_MAI_DATA=" & fnIndustries("mai"),
             "SECTOR_DATA=" & String.Join(";", lstSectors),
-            "SYMBOL_SET=" & String.Join(";", lstSet)})
+            "SYMBOL_SET=" & String.Join(";", lstSet),
+            "SYMBOL_TFEX=" & String.Join(";", lstTfex),
+            "SYMBOL_TFEX_OPTION=" & strOptionSeries,
+            "SYMBOL_TFEX_COMBINATION_SERIES=" & String.Join(";", DataStore.Rows("tfex_combinations.txt").Select(Function(c) String.Join("#", c)))})
         If Not oRequest.Cmd.StartsWith("#") Then Return strReply
         Dim oCompress As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.UTF8) With {.Passphrase = oRequest.Key}
         oCompress.UnCompressed = strReply
