@@ -203,6 +203,7 @@ Public Class wcMarketInfoTfex
             If bLoaded Then Exit Sub
             For i As Integer = 1 To arrColName.Length - 1
                 oGridList.AddColumn(arrColName(i), ColumnWidth(i))
+                oGridList.InitialEditColumn(arrColName(i), ColumnWidth(i))
             Next
             oGridList.CanSortByColumn = False
             oGridList.CanSwapColumn = False

@@ -233,6 +233,7 @@ Public Class wcMarketInfo
             If bLoaded Then Exit Sub
             For Each strColumn As String In {"Symbol", "Index", "Chg", "%Chg", "Time"}
                 oGridList.AddColumn(strColumn, Math.Max(PictureBox1.Width, 300) \ 5)
+                oGridList.InitialEditColumn(strColumn, Math.Max(PictureBox1.Width, 300) \ 5)
             Next
             oGridList.CanSortByColumn = False
             oGridList.CanSwapColumn = False

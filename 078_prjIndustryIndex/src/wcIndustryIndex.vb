@@ -285,6 +285,7 @@ Public Class wcIndustryIndex
             If Not bLoaded Then
                 For Each strColumn As String In arrColumn
                     oGridList.AddColumn(strColumn, Math.Max(PictureBox1.Width, 420) \ arrColumn.Length)
+                    oGridList.InitialEditColumn(strColumn, Math.Max(PictureBox1.Width, 420) \ arrColumn.Length)
                 Next
                 oGridList.CanSwapColumn = False
                 oGridList.CanSortByColumn = False

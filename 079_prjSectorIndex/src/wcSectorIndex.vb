@@ -328,6 +328,7 @@ Public Class wcSectorIndex
             If Not bLoaded Then
                 For Each strColumn As String In arrColumn
                     oGridList.AddColumn(strColumn, Math.Max(PictureBox1.Width, 450) \ arrColumn.Length)
+                    oGridList.InitialEditColumn(strColumn, Math.Max(PictureBox1.Width, 450) \ arrColumn.Length)
                 Next
                 oGridList.CanSwapColumn = False
                 oGridList.CanSortByColumn = False

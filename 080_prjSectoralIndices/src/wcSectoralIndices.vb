@@ -253,6 +253,7 @@ Public Class wcSectoralIndices
             If Not bLoaded Then
                 For c As Integer = 1 To Cols
                     oGridList.AddColumn(CStr(c), Math.Max(PictureBox1.Width, 600) \ Cols)
+                    oGridList.InitialEditColumn(CStr(c), Math.Max(PictureBox1.Width, 600) \ Cols)
                 Next
                 oGridList.ColumnHeaderVisible = False
                 oGridList.CanSwapColumn = False

@@ -284,6 +284,7 @@ Public Class wcForeign
                     Dim oGrid As StockGridList = arrGrids(i)
                     For Each strColumn As String In arrColumns
                         oGrid.AddColumn(strColumn, ColumnWidthFor(arrPictures(i)))
+                        oGrid.InitialEditColumn(strColumn, ColumnWidthFor(arrPictures(i)))
                     Next
                     oGrid.CanSortByColumn = False
                     oGrid.CanSwapColumn = False

@@ -268,6 +268,7 @@ Public Class wcImpactBySector
             If Not bLoaded Then
                 For Each strColumn As String In arrColumns
                     oGridList.AddColumn(strColumn, Math.Max(PictureBox1.Width, 400) \ arrColumns.Length)
+                    oGridList.InitialEditColumn(strColumn, Math.Max(PictureBox1.Width, 400) \ arrColumns.Length)
                 Next
                 oGridList.CanSortByColumn = False
                 oGridList.CanSwapColumn = False
