@@ -419,6 +419,19 @@ Setvalue:
     Private Sub wcCompareAVGVol_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     End Sub
 
+    ''' <summary>
+    ''' The grids of the current layout are drawn on each paint, so the Refresh that follows each
+    ''' change shows them.
+    ''' </summary>
+    Private Sub PictureBox1_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox1.Paint
+        For Each oGrid As clsGridList.clsGridList In {oGridVertical, oGridHorizonLeft, oGridHorizonRight}
+            If oGrid IsNot Nothing Then
+                oGrid.DrawColumns(e.Graphics)
+                oGrid.DrawRows(e.Graphics)
+            End If
+        Next
+    End Sub
+
     Private Sub PictureBox1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDoubleClick
         ' Mouse input is ignored until FlagGetWs is set.
         If FlagGetWs = False Then Exit Sub

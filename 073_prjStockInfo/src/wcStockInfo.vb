@@ -287,6 +287,7 @@ Public Class wcStockInfo
     End Sub
 
     Private Sub ClearCard()
+        ColorCard()
         For i As Integer = 0 To gridInfo.Rows.Count - 1
             gridInfo.Rows(i).Cells(1).Value = ""
         Next
@@ -312,9 +313,27 @@ Public Class wcStockInfo
         For i As Integer = 0 To arrValues.Length - 1
             gridInfo.Rows(i).Cells(1).Value = arrValues(i)
         Next
+        ColorCard()
         Dim oColor As Color = If(dblChg > 0, UpColor, If(dblChg < 0, DownColor, NoChgColor))
         For i As Integer = 1 To 3
             gridInfo.Rows(i).Cells(1).Style.ForeColor = oColor
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The host's colours: the header row (Symbol) on HeaderBgColor, the labels and plain values in
+    ''' NormalColor, Prev, Avg, Volume, Value, Ceiling and Floor in their own.
+    ''' </summary>
+    Private Sub ColorCard()
+        gridInfo.DefaultCellStyle.ForeColor = NormalColor
+        For i As Integer = 0 To 1
+            gridInfo.Rows(0).Cells(i).Style.BackColor = HeaderBgColor
+            gridInfo.Rows(0).Cells(i).Style.ForeColor = FontHeaderColor
+        Next
+        Dim arrColors As Color() = {PrevColor, AvgColor, VolumeColor, ValueColor, CeilingColor, FloorColor}
+        Dim arrRows As Integer() = {4, 8, 9, 10, 11, 12}
+        For i As Integer = 0 To arrRows.Length - 1
+            gridInfo.Rows(arrRows(i)).Cells(1).Style.ForeColor = arrColors(i)
         Next
     End Sub
 
