@@ -356,6 +356,7 @@ Public Class wcSpreadPriceAnalysis
         Next
         oGrid.Rows.Insert(0, dtNow.ToString("HH:mm:ss"), strSymbol, ChkVal(CStr(dblPrice)), intSpreads.ToString("+0;-0"), intCount)
         Dim oColor As Color = If(intSpreads > 0, UpColor, DownColor)
+        oGrid.Rows(0).DefaultCellStyle.ForeColor = NoChgColor
         oGrid.Rows(0).Cells(2).Style.ForeColor = oColor
         oGrid.Rows(0).Cells(3).Style.ForeColor = oColor
         While oGrid.Rows.Count > m_Row

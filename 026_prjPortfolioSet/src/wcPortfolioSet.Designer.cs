@@ -52,6 +52,8 @@ namespace prjPortfolioSet
 			foreach (ToolStripTextBox oBox in new ToolStripTextBox[] { this.tstxtVat, this.tstxtCM, this.tstxtTotalCost, this.tstxtTotalPL, this.tstxtTotalPPL }) {
 				oBox.ReadOnly = true;
 				oBox.Size = new Size(80, 21);
+				// Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+				oBox.TextBox.MinimumSize = oBox.Size;
 				oBox.TextBoxTextAlign = HorizontalAlignment.Right;
 			}
 			this.ToolStripTotal.Dock = DockStyle.Bottom;

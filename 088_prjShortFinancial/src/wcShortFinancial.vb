@@ -369,6 +369,7 @@ Public Class wcShortFinancial
         End While
         intFirst = Math.Max(intFirst, lstPeriods.Count - MaxColumn)
         gridData.Columns.Clear()
+        gridData.DefaultCellStyle.ForeColor = NormalColor
         gridData.Columns.Add("Item", "Item")
         For i As Integer = intFirst To lstPeriods.Count - 1
             gridData.Columns.Add(lstPeriods(i).Item1, lstPeriods(i).Item1)

@@ -353,6 +353,7 @@ Public Class wcReturnAnalysis
     Private Sub ShowData()
         lstRows = lstRows.OrderByDescending(Function(r) Shown(r)).ToList
         gridData.Columns.Clear()
+        gridData.DefaultCellStyle.ForeColor = NormalColor
         Dim lstNames As New List(Of String) From {"Symbol", If(GraphType = enumGraphType.NVDR, "NVDR Net (MB)", "% Return"), "Last", "Base"}
         If DisplayVolume Then lstNames.AddRange({"Volume", "Value"})
         For Each strName As String In lstNames
