@@ -159,7 +159,7 @@ Partial Public Class StockChart
     ''' Elapsed. The repaint goes through RefreshGraphCandleProcess because Elapsed can arrive off
     ''' the UI thread.
     ''' </summary>
-    Private Sub tmRefreshGraphCandle_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
+    Private Sub tmRefreshGraphCandle_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles tmUpdateGraph.Elapsed
         Try
             intRefreshGraphCandleNumber += 1
             If intRefreshGraphCandleNumber >= 1 Then

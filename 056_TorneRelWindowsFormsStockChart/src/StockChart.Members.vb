@@ -222,6 +222,8 @@ Partial Public Class StockChart
         ' Errors raised while the designer builds the control are sent through this chart.
         frmMainApp = Me
         InitializeComponent()
+        ' The graph's repaint after live data (DataInMessage and UpdateTOCOM start it).
+        tmUpdateGraph = New System.Timers.Timer(1000)
     End Sub
 
     ''' <summary>Prepares the control for its first command: the chart, the status strip, the periods and the commands.</summary>

@@ -1,0 +1,38 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The main window's own jobs (issue 36, from Graph on): each window opened as the program opens it
+''' (its menu's CreateClientForm for its FeatureType) against the stand-in server.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue36bTests
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        ' The settings of the started program, pointed at the stand-in (as the module windows' tests set them).
+        Dim oSetup As New Issue28Tests(fixture)
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue36b")
+    End Sub
+
+    Private Shared Function OpenChart(ByVal strSymbol As String) As TorneRel.Windows.Forms.StockChart.StockChart
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, strSymbol)
+        Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Dim blnDrawn As Boolean = False
+        AddHandler oChart.LoadSymbolCompleted, Sub() blnDrawn = True
+        Assert.True(PumpUntil(Function() blnDrawn), Issue28Tests.Logs())
+        Return oChart
+    End Function
+
+    ''' <summary>A trade of the chart's symbol on the feed becomes its last bar and its info box's last price.</summary>
+    <Fact>
+    Public Sub GraphTakesTheTradesOfItsSymbol()
+        Dim oChart = OpenChart("PTT")
+        Dim oWindow As frmMainModule = CType(oChart.Parent.FindForm(), frmMainModule)
+        Dim intCount As Integer = oChart.AxStockChart.RecordCount
+        oWindow.DataInText("LE,PTT;34.75;3800;34.75;34.25;2000;10:05:30;13145000.00;34.50;34.25;0.50;1.46;;1101;13.48;28186;;97752.80;B;3200;600;11090000.00;2055000.00;34.5921;;;;;;;;;;SET;;;;;35.00;RESOURC;100;A;44.50;24.00;ENERG", "LE", "PTT")
+        PumpUntil(Function() False, 1500)
+        Assert.True(Not Issue28Tests.Logs().Contains("DataInMessage"), Issue28Tests.Logs())
+        Assert.Equal(34.75, CDbl(oChart.AxStockChart.GetValue("PTT.close", oChart.AxStockChart.RecordCount)), 3)
+    End Sub
+
+End Class
