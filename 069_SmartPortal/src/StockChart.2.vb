@@ -33,6 +33,8 @@ Partial Public Class StockChart
 
                 .wcStockChart1.AutoComplete = ConvertFlagOption(MainGeneral.AutoComplete)
                 .wcStockChart1.Dock = DockStyle.Fill
+                ' The chart's commands (".WEEK;SYS_WEEK|...") are the Graph feature's command list.
+                CommandString = Decode(GetValuePermission(FeatureType.Graph, mdiPortal.PermissionString.TEXT_GRAPH_COMMAND_LIST.ToString()))
                 .wcStockChart1.CommandString = CommandString
                 .wcStockChart1.SETTHSIUseName = strSETTHSIUseName
                 .wcStockChart1.IsSupportSETTHSIChangeName = bSupportSETTHSIChangeNewName

@@ -11,7 +11,7 @@ Public Class Issue36bTests
     Public Sub New(ByVal fixture As ServerFixture)
         ' The settings of the started program, pointed at the stand-in (as the module windows' tests set them).
         Dim oSetup As New Issue28Tests(fixture)
-        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue36b")
+        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "Issue36b")).FullName
     End Sub
 
     Private Shared Function OpenChart(ByVal strSymbol As String) As TorneRel.Windows.Forms.StockChart.StockChart
@@ -33,6 +33,41 @@ Public Class Issue36bTests
         PumpUntil(Function() False, 1500)
         Assert.True(Not Issue28Tests.Logs().Contains("DataInMessage"), Issue28Tests.Logs())
         Assert.Equal(34.75, CDbl(oChart.AxStockChart.GetValue("PTT.close", oChart.AxStockChart.RecordCount)), 3)
+    End Sub
+
+    ''' <summary>
+    ''' Open With > Graph with the Graph feature's command list (as #109 gives it): the chart's
+    ''' Period > Week draws a bar a week, fewer bars than the days of the history.
+    ''' </summary>
+    <Fact>
+    Public Sub GraphPeriodWeekDrawsABarAWeek()
+        Dim intDays As Integer = OpenChart("KBANK").AxStockChart.RecordCount
+        dictPermission(FeatureType.Graph).ParamList.Add(New clsParameters With {.Name = "TEXT_GRAPH_COMMAND_LIST", .Value = ".DAY&59SYS_DAY&166.WEEK&59SYS_WEEK"})
+        SmartPortal.My.MyProject.Forms.mdiPortal.OpenGraph("KBANK")
+        Dim oChart = CType(TemplateList.ActiveTemplate.Windows.Last().Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(PumpUntil(Function() oChart.AxStockChart.RecordCount = intDays), Issue28Tests.Logs())
+        Dim oWeek = CType(GetType(TorneRel.Windows.Forms.StockChart.StockChart).GetField("_WeekToolStripMenuItem", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oChart), ToolStripMenuItem)
+        oWeek.PerformClick()
+        Assert.True(PumpUntil(Function() oChart.AxStockChart.RecordCount > 0 AndAlso oChart.AxStockChart.RecordCount < intDays), Issue28Tests.Logs())
+    End Sub
+
+    ''' <summary>The main window's indicator button opens the active chart's indicator dialog.</summary>
+    <Fact>
+    Public Sub IndicatorButtonOpensTheIndicatorDialog()
+        OpenChart("KBANK")
+        Dim strShown As String = Nothing
+        Using oTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler oTimer.Tick, Sub()
+                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
+                                        If oDialog Is Nothing Then Exit Sub
+                                        oTimer.Stop()
+                                        strShown = oDialog.GetType().Name
+                                        oDialog.Close()
+                                    End Sub
+            oTimer.Start()
+            SmartPortal.My.MyProject.Forms.mdiPortal.ShowIndicatorDialogButton.PerformClick()
+        End Using
+        Assert.Equal("frmIndicatorDialog", strShown)
     End Sub
 
 End Class
