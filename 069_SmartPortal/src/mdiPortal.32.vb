@@ -75,7 +75,7 @@ Partial Public Class mdiPortal
     End Sub
 
     Private Sub OpenNewsWith(ByVal sender As Object, ByVal e As EventArgs) Handles NewsMenu.Click
-        OpenFeature(FeatureType.News, "SET")
+        OpenFeature(FeatureType.News)
     End Sub
 
     Private Sub MarketMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SETToolStripMenuItem.Click

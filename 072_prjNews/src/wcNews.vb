@@ -235,8 +235,15 @@ Public Class wcNews
         Return String.Join("|", dictTempTabPages.Values.Select(Function(t) String.Join(";", t.TabName, t.MultimediaType, t.Prevnum, t.WhereDate, t.PrevDateType, t.StartDate, t.EndDate)))
     End Function
 
-    ''' <summary>Starts the trade-line order log: the order notices of UserId's accounts.</summary>
+    ''' <summary>
+    ''' Starts the control: the first page of headlines, or with IsSupportTradLineOrderLog the
+    ''' trade-line order log (the order notices of UserId's accounts).
+    ''' </summary>
     Public Sub LoadControl()
+        If Not IsSupportTradLineOrderLog Then
+            GetNews()
+            Exit Sub
+        End If
         If wcTradeLine Is Nothing Then
             wcTradeLine = New wcNewsBCS With {.Dock = DockStyle.Fill, .IsSupportTradeLineOrder = True}
             ListViewNews.Visible = False

@@ -70,4 +70,22 @@ Public Class Issue36bTests
         Assert.Equal("frmIndicatorDialog", strShown)
     End Sub
 
+    ''' <summary>News > obviNex News: today's headlines show; a double-click on one opens it in the news reader.</summary>
+    <Fact>
+    Public Sub NewsShowsTheHeadlinesAndOpensOne()
+        Issue28Tests.Open(FeatureType.News, "PTT")
+        SmartPortal.My.MyProject.Forms.mdiPortal.NewsMenu.PerformClick()
+        Dim oWindow As ModuleController = TemplateList.ActiveTemplate.Windows.Last()
+        Dim lv As ListView = CType(oWindow.Form.RefControl, prjNews.wcNews).Controls.OfType(Of ListView).Single()
+        ' data/news.txt: N1003 is today's.
+        Assert.True(PumpUntil(Function() lv.Items.ContainsKey("N1003")), Issue28Tests.Logs())
+        Assert.True(lv.Visible)
+        lv.Items("N1003").Selected = True
+        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lv, New Object() {EventArgs.Empty})
+        Dim oReader As frmReadNewsDetailBCS = Application.OpenForms.OfType(Of frmReadNewsDetailBCS).SingleOrDefault()
+        Assert.True(oReader IsNot Nothing, Issue28Tests.Logs())
+        Assert.Equal("N1003", oReader._strNewsId)
+        oReader.Close()
+    End Sub
+
 End Class
