@@ -8,7 +8,10 @@ Imports Xunit
 <Collection("SmartWS")>
 Public Class Issue36bTests
 
+    Private ReadOnly oServer As ServerFixture
+
     Public Sub New(ByVal fixture As ServerFixture)
+        oServer = fixture
         ' The settings of the started program, pointed at the stand-in (as the module windows' tests set them).
         Dim oSetup As New Issue28Tests(fixture)
         MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "Issue36b")).FullName
@@ -86,6 +89,44 @@ Public Class Issue36bTests
         Assert.True(oReader IsNot Nothing, Issue28Tests.Logs())
         Assert.Equal("N1003", oReader._strNewsId)
         oReader.Close()
+    End Sub
+
+    ''' <summary>
+    ''' A user whose group loads the fund data at start (data/group_settings.txt: USER) and whose
+    ''' Graph carries SUPPORT_FUND_DATA: Fund > Graph opens on the default fund with its NAVs, and
+    ''' Fund > Price List > Advance lists the management companies and fund types.
+    ''' </summary>
+    <Fact>
+    Public Sub FundGraphAndPriceListsOfAFundUser()
+        Dim oStart As New Issue26Tests(oServer)
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.AddRange({"Graph;SUPPORT_FUND_DATA=Y", "PriceFundAdvance"})
+        SmartWS.Entitlements.SetFor("USER", oBought)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("USER", oStart.ConfigPage())
+        Try
+            Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+            ' The windows open in the program's main window, on the screen as the user sees it.
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 36"}
+            Dim oWindow As PriceFundAdvance = CType(Issue28Tests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
+            Assert.Contains("KSAM", oWindow.ToolStripComboBox1.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+            Assert.Contains("Equity General", oWindow.ToolStripComboBox.Items.Cast(Of Object).Select(Function(o) o.ToString()))
+            SmartPortal.My.MyProject.Forms.mdiPortal.FundGraphToolStripMenuItem.PerformClick()
+            Dim oChart = CType(TemplateList.ActiveTemplate.Windows.Last().Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+            ' data/fund_navs.txt: KFSDIV, the first fund, has fifteen NAVs.
+            Assert.True(PumpUntil(Function() oChart.SymbolList = "KFSDIV" AndAlso oChart.AxStockChart.RecordCount = 15), oChart.SymbolList & " " & oChart.AxStockChart.RecordCount)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Fund > Fund Info shows its page (html5/STP/FundInfo under the portal site), served by the stand-in.</summary>
+    <Fact>
+    Public Sub FundInfoShowsItsPage()
+        MainConfig.MainWeb = "http://127.0.0.1:" & oServer.Port & "/"
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.FundInfo, "")
+        Dim fnTexts As Func(Of Control, IEnumerable(Of String)) = Nothing
+        fnTexts = Function(c) {c.Text}.Concat(c.Controls.Cast(Of Control).SelectMany(fnTexts))
+        Assert.True(PumpUntil(Function() fnTexts(oWindow.Form).Any(Function(t) t.Contains("Krungsri Dividend Stock Fund"))), Issue28Tests.Logs())
     End Sub
 
 End Class
