@@ -129,4 +129,24 @@ Public Class Issue36bTests
         Assert.True(PumpUntil(Function() fnTexts(oWindow.Form).Any(Function(t) t.Contains("Krungsri Dividend Stock Fund"))), Issue28Tests.Logs())
     End Sub
 
+    ''' <summary>Scan > Top Fundamental Scan: its Condition button opens the condition dialog.</summary>
+    <Fact>
+    Public Sub TopFundamentalScanOpensItsConditionDialog()
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.ScanTopFundamental, "")
+        Dim oScan = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.ScanTopFundamental.wcScanTopFundamental)
+        Dim strShown As String = Nothing
+        Using oTimer As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler oTimer.Tick, Sub()
+                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
+                                        If oDialog Is Nothing Then Exit Sub
+                                        oTimer.Stop()
+                                        strShown = oDialog.GetType().Name
+                                        oDialog.Close()
+                                    End Sub
+            oTimer.Start()
+            CType(oScan.GetType().GetField("_tsbtnCondition", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oScan), ToolStripButton).PerformClick()
+        End Using
+        Assert.True(strShown = "frmConditionScan", Issue28Tests.Logs())
+    End Sub
+
 End Class
