@@ -30,8 +30,8 @@ Public Class wcTechnicalAnalysis
     ''' <summary>The indicator columns: display name, 035 code and the line of its result.</summary>
     Public Shared ReadOnly Indicators As New clsConfigCollection With {.ConfigList = New List(Of clsConfig) From {
         New clsConfig With {.Name = "RSI", .TextDisplay = "RSI(14)", .TextSql = "RSI"},
-        New clsConfig With {.Name = "%K", .TextDisplay = "SSTOK(9)", .TextSql = "SSTO"},
-        New clsConfig With {.Name = "%D", .TextDisplay = "SSTOD(9)", .TextSql = "SSTO"},
+        New clsConfig With {.Name = "SSTO%K", .TextDisplay = "SSTOK(9)", .TextSql = "SSTO"},
+        New clsConfig With {.Name = "SSTO%D", .TextDisplay = "SSTOD(9)", .TextSql = "SSTO"},
         New clsConfig With {.Name = "VAL", .TextDisplay = "Prev AccVal(K฿)", .IndicatorType = clsConfig.enumIndicatorType.Value}}}
     Public Const Columns As String = "No;Symbol;Last;%Chg;RSI(14);SSTOK(9);SSTOD(9);Prev AccVal(K฿)"
 

@@ -149,4 +149,14 @@ Public Class Issue36bTests
         Assert.True(strShown = "frmConditionScan", Issue28Tests.Logs())
     End Sub
 
+    ''' <summary>Scan > Advance Technical Scan: the SET's symbols that meet its default criteria are listed.</summary>
+    <Fact>
+    Public Sub AdvanceTechnicalScanListsTheSymbolsOfTheSET()
+        Issue28Tests.Open(FeatureType.TechnicalAnalysis, "PTT")
+        SmartPortal.My.MyProject.Forms.mdiPortal.AdvanceTechnicalToolStripMenuItem.PerformClick()
+        Dim oScan As Control = TemplateList.ActiveTemplate.Windows.Last().Form.RefControl
+        Dim oGrid As DataGridView = oScan.Controls.OfType(Of DataGridView).Single()
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0, 15000), Issue28Tests.Logs())
+    End Sub
+
 End Class
