@@ -53,6 +53,9 @@ Public Class Part060Tests
             Dim oReader As New StreamReader(oClient.GetStream())
             For i As Integer = 1 To 2
                 Dim strLine As String = oReader.ReadLine()
+                While Not strLine.StartsWith("LE,") ' the feed's TFEX and bid/offer lines are not this ticker's
+                    strLine = oReader.ReadLine()
+                End While
                 oControl.DataIn(strLine)
                 Dim oMsg As New Message
                 oMsg.DataInMsg(strLine)
