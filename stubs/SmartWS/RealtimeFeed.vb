@@ -90,23 +90,28 @@ Public Class RealtimeFeed
                 Dim strSide As String = If(arrTrade(4) = "B", "S", "B")
                 Dim strKey As String = arrTrade(1) & ";" & strSide
                 If Not dictBook.ContainsKey(strKey) Then dictBook(strKey) = OrderBook.Levels(arrTrade(1), strSide, 10).Where(Function(l) l.Price > 0).ToList()
-                If dictBook(strKey).Count = 0 Then Continue For
-                Take(dictBook(strKey), strSide, Num(arrTrade(2)), Num(arrTrade(3)))
+                If Not Take(dictBook(strKey), strSide, Num(arrTrade(2)), Num(arrTrade(3))) Then Continue For
                 Broadcast(If(bSet, SetBookLine(dictSymbols(arrTrade(1)), strSide, dictBook(strKey), arrTrade(0)), TfexBookLine(arrTrade(1), strSide, dictBook(strKey), arrTrade(0))))
             Next
             Thread.Sleep(1000)
         End While
     End Sub
 
-    ''' <summary>A trade's volume taken from the levels it reached (offers at or below its price, bids at or above), best first.</summary>
-    Private Shared Sub Take(ByVal lstLevels As List(Of OrderBook.Level), ByVal strSide As String, ByVal dblPrice As Double, ByVal dblVolume As Double)
+    ''' <summary>
+    ''' A trade's volume taken from the levels it reached (offers at or below its price, bids at or
+    ''' above), best first; False when it reached none.
+    ''' </summary>
+    Private Shared Function Take(ByVal lstLevels As List(Of OrderBook.Level), ByVal strSide As String, ByVal dblPrice As Double, ByVal dblVolume As Double) As Boolean
+        Dim bTaken As Boolean = False
         While dblVolume > 0 AndAlso lstLevels.Count > 0 AndAlso If(strSide = "S", lstLevels(0).Price <= dblPrice, lstLevels(0).Price >= dblPrice)
             Dim dblTaken As Double = Math.Min(dblVolume, lstLevels(0).Volume)
             lstLevels(0).Volume -= dblTaken
             dblVolume -= dblTaken
+            bTaken = True
             If lstLevels(0).Volume <= 0 Then lstLevels.RemoveAt(0)
         End While
-    End Sub
+        Return bTaken
+    End Function
 
     ''' <summary>Level i of a side as "price;volume" (the volume in units of dblLot), "0;0" past the last level.</summary>
     Private Shared Function Level(ByVal lstLevels As List(Of OrderBook.Level), ByVal i As Integer, ByVal dblLot As Double) As String

@@ -1,0 +1,83 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The symbol data of the start (issue 34): the lists that the windows check a typed symbol
+''' against, the TFEX series of the stand-in's Cmd 0127 and the real-time feed's bid/offer lines,
+''' each through a start of the program as Issue26Tests starts it.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue34Tests
+
+    Private ReadOnly oStart As Issue26Tests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        oStart = New Issue26Tests(oServer)
+    End Sub
+
+    Private Function Start(ByVal strUser As String, ByVal ParamArray arrFeatures As String()) As mdiPortal
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.AddRange(arrFeatures)
+        SmartWS.Entitlements.SetFor(strUser, oBought)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
+        Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+        Return frm
+    End Function
+
+    Private Shared Function Label(ByVal oControl As Control, ByVal strName As String) As String
+        Return oControl.Controls.Find(strName, True).First().Text
+    End Function
+
+    <Fact>
+    Public Sub BidOfferVolTakesASetAndATfexSymbolAndItsLadderMovesWithTheFeed()
+        Dim frm As mdiPortal = Start("u34-bov", "BidOfferVolume", "BidOfferVolumeTFEX")
+        Try
+            ' Price > Bid Offer > SET > %Vol, the window shown in the main window (the windows'
+            ' parent is the program's default instance, which its start made).
+            Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+            frmParent.Show()
+            PumpUntil(Function() frmParent.TimerStartApplication.Enabled, 3000)
+            frmParent.TimerStartApplication.Stop()
+            Assert.True(TemplateList.ActiveTemplate IsNot Nothing, "no template")
+            frm.VolToolStripMenuItem.PerformClick()
+            Assert.True(TemplateList.ActiveTemplate.Windows.Count > 0, "no window")
+            Dim oWindow As BidOfferVol = CType(TemplateList.ActiveTemplate.Windows.Last().Form, BidOfferVol)
+            Dim oCombo As ComboBox = oWindow.wcBidOfferVol1.ComBoBox
+            Assert.True(PumpUntil(Function() oCombo.AutoCompleteCustomSource.Count > 0), "the window was not loaded")
+            For Each strSymbol As String In {"PTT", "S50Z26"}
+                oCombo.Text = strSymbol
+                GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyEventArgs(Keys.Enter)})
+                Assert.Equal(strSymbol, oWindow.wcBidOfferVol1.SymbolList)
+            Next
+            ' orderbook.txt: S50Z26 best bid 863.7, best ask 863.9 (52 contracts); the feed's trade
+            ' of 85 contracts bought at 864.2 (tfex_trades.txt, 09:50:40) takes them, its 3P line
+            ' moves the ask to 864.0.
+            Assert.True(PumpUntil(Function() Label(oWindow, "lblBid1") = "863.70", 20000), "no S50Z26 book")
+            Assert.True(PumpUntil(Function() Label(oWindow, "lblOff1") = "864.00", 60000), "the ask did not move: " & Label(oWindow, "lblOff1"))
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheSymbolTreeListsTheTfexSeriesByTypeAndTheWarrants()
+        Dim frm As mdiPortal = Start("u34-tree")
+        Try
+            ' File > View > Symbol.
+            frm.SymbolToolStripMenuItem.PerformClick()
+            Dim oTree As TreeView = Application.OpenForms.OfType(Of frmAllSymbol).Single().TreeViewCustom
+            Dim oTfex As TreeNode = oTree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Thailand Future Exchange(TFEX)")
+            ' tfex_classes.txt and tfex_series.txt: the SET50 futures and single stock futures.
+            Dim fnSeries = Function(strType As String) oTfex.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = strType).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+            Assert.Equal({"S50Z26", "S50H27"}, fnSeries("SET50 Index Futures"))
+            Assert.Equal({"PTTZ26"}, fnSeries("Single Stock Futures"))
+            ' warrants.txt: W and DW under their share types of the SET part.
+            Dim oSet As TreeNode = oTree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Stock Exchange of Thailand (SET)")
+            Assert.Equal({"PTT-W1", "AOT-W2", "BE8-W1"}, oSet.Nodes("W").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+            Assert.Contains("KBANK13C2409A", oSet.Nodes("V").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
