@@ -98,6 +98,11 @@ Partial Public Class mdiPortal
         Next
     End Sub
 
+    ''' <summary>Price > Price List > SET > Warrant: the board of the SET and mai warrants, as the other Price List groups open.</summary>
+    Private Sub PriceWarrant_Click(ByVal sender As Object, ByVal e As EventArgs) Handles WarrantToolStripMenuItem.Click
+        OpenFeature(FeatureType.PriceWarrant, "WARRANT#" & m_SET.Warrant.GetAllSymbol)
+    End Sub
+
     ''' <summary>
     ''' The program's web pages render in the engine's current mode (FEATURE_BROWSER_EMULATION for
     ''' this executable, 11001 = IE11 edge); where there is no registry the call is only logged.

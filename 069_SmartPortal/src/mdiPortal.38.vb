@@ -265,7 +265,6 @@ Partial Public Class mdiPortal
             VolumeToolStripMenuItem7.Click, _
             VolumeToolStripMenuItem8.Click, _
             VolumeToolStripMenuItem9.Click, _
-            WarrantToolStripMenuItem.Click, _
             NormalToolStripMenuItem1.Click
         OpenFeature(CType(CInt(CType(sender, ToolStripItem).Tag), FeatureType))
     End Sub

@@ -38,6 +38,27 @@ Public Module Quotes
         Return Summed("tfex_series.txt", 5, "tfex_trades.txt")
     End Function
 
+    ''' <summary>
+    ''' The day of the SET instruments beside the shares, with no trades in the data: the DRs and
+    ''' ETFs of listed_others.txt and the warrants of warrants.txt, each with its row laid out as
+    ''' symbols.txt's (Symbol;Secnum;Market;InstrumentType;BoardLot;Prev close).
+    ''' </summary>
+    Public Function OtherSetDay() As Dictionary(Of String, DayQuote)
+        Dim dict As New Dictionary(Of String, DayQuote)
+        Dim dictMarket As Dictionary(Of String, String()) = ByFirstField("symbols.txt")
+        ' Symbol;Secnum;Market;InstrumentType;BoardLot;Prev;Last;Volume;Value;ShareType;Name
+        For Each arr As String() In DataStore.Rows("listed_others.txt")
+            dict(arr(0)) = New DayQuote With {.Symbol = arr(0), .Fields = arr, .Prev = Num(arr(5)), .Last = Num(arr(6)), .Volume = Num(arr(7)), .Value = Num(arr(8))}
+        Next
+        ' Symbol;Underlying;ShareType;Exercise;Ratio;ExpirationDays;Prev;Last;Volume;Value;BoardLot;AvgVal5;Secnum
+        For Each arr As String() In DataStore.Rows("warrants.txt")
+            Dim arrUnderlying As String() = dictMarket(arr(1))
+            dict(arr(0)) = New DayQuote With {.Symbol = arr(0), .Fields = {arr(0), arr(12), arrUnderlying(2), arrUnderlying(3), arr(10), arr(6)},
+                                              .Prev = Num(arr(6)), .Last = Num(arr(7)), .Volume = Num(arr(8)), .Value = Num(arr(9))}
+        Next
+        Return dict
+    End Function
+
     ''' <summary>The rows of a data file by their first field.</summary>
     Public Function ByFirstField(ByVal strFileName As String) As Dictionary(Of String, String())
         Return DataStore.Rows(strFileName).ToDictionary(Function(arr) arr(0))

@@ -60,7 +60,7 @@ Public Class Issue34Tests
     End Sub
 
     <Fact>
-    Public Sub TheSymbolTreeListsTheTfexSeriesByTypeAndTheWarrants()
+    Public Sub TheSymbolTreeListsTheTfexSeriesByTypeTheWarrantsAndTheDRs()
         Dim frm As mdiPortal = Start("u34-tree")
         Try
             ' File > View > Symbol.
@@ -71,10 +71,11 @@ Public Class Issue34Tests
             Dim fnSeries = Function(strType As String) oTfex.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = strType).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
             Assert.Equal({"S50Z26", "S50H27"}, fnSeries("SET50 Index Futures"))
             Assert.Equal({"PTTZ26"}, fnSeries("Single Stock Futures"))
-            ' warrants.txt: W and DW under their share types of the SET part.
+            ' warrants.txt and listed_others.txt: W, DW and DR under their share types of the SET part.
             Dim oSet As TreeNode = oTree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Stock Exchange of Thailand (SET)")
             Assert.Equal({"PTT-W1", "AOT-W2", "BE8-W1"}, oSet.Nodes("W").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
             Assert.Contains("KBANK13C2409A", oSet.Nodes("V").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+            Assert.Equal({"AAPL80", "TENCENT80"}, oSet.Nodes("DR").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
         Finally
             oStart.Close(frm)
         End Try

@@ -4,14 +4,18 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' wcPriceMultiPage reads (a page: Param "A;B;C", rows in that order; one row: Param "A").
 ' Reply: "|"-separated rows of ";" fields: encoded symbol; prev; last; chg; %chg; PO; avg; bid
 ' volume; bid; offer; offer volume; volume; value; time; ceiling; floor; secnum; board lot;
-' MaxPOTime; POTime; PO volume; base price. Volumes are in board lots, as in the LE lines. A blank
-' or unknown symbol gets an empty row (one alone, an empty reply), which the board leaves blank.
+' MaxPOTime; POTime; PO volume; base price. Volumes are in board lots, as in the LE lines. The DRs,
+' ETFs and warrants (Quotes.OtherSetDay) have no book: their bid and offer are 0. A blank or
+' unknown symbol gets an empty row (one alone, an empty reply), which the board leaves blank.
 <Cmd("004")>
 Public Class Cmd004
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.SetDay()
+        For Each q As DayQuote In Quotes.OtherSetDay().Values
+            dictDay(q.Symbol) = q
+        Next
         Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("set_book.txt")
         Dim oEncrypt As New EncryptCharacter
         Dim lstRows As New List(Of String)
@@ -23,7 +27,7 @@ Public Class Cmd004
             End If
             ' Symbol;Secnum;Market;InstrumentType;BoardLot;...  and  Symbol;Listed;BidVol;Bid;Offer;OfferVol
             Dim dblLot As Double = Market.Num(q.Fields(4))
-            Dim arrBook As String() = dictBook(q.Symbol)
+            Dim arrBook As String() = If(dictBook.ContainsKey(q.Symbol), dictBook(q.Symbol), {q.Symbol, "", "0", "0", "0", "0"})
             lstRows.Add(String.Join(";", {
                 oEncrypt.Encode(q.Symbol), Fmt(q.Prev), Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg),
                 "0", Fmt(If(q.Volume = 0, 0, q.Value / q.Volume)),

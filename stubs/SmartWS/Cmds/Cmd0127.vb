@@ -2,20 +2,22 @@
 ' mdiPortal.CheckStartLoadingApplication; its parser is mdiPortal.InitialTempData). Reply: sections
 ' "NAME=value" joined by "|", in the order the parser needs them:
 ' MARKET_SYMBOL=the market indexes (kind M or X in indexes.txt) joined by ";"
-' SET_SHARETYPE=type;name;warrant(Y/N), joined by "," (S stock, W warrant, V derivative warrant)
+' SET_SHARETYPE=type;name;warrant(Y/N), joined by "," (S stock, W warrant, V derivative warrant, DR depositary
+'   receipt, L ETF)
 ' INDUSTRY_DATA / INDUSTRY_MAI_DATA=id,,name,name,prev close, joined by ";" (indexes.txt kind I)
 ' SECTOR_DATA=id::name::industry id:name:prev close, joined by ";" (kind S of SET; the industry
 '   is the one its symbols belong to in symbols.txt)
 ' SYMBOL_SET=the symbols of symbols.txt joined by ";", each encoded symbol#name#industry id#sector
 '   id#ceiling#floor#type#market (A = SET, S = mai)#SET50 (Y/N)#SET100 (Y/N)#board lot#secnum#
 '   last#chg#%chg#prev close#IPO price; then the warrants of warrants.txt (type W, or V for DW) on
-'   their underlying's market
+'   their underlying's market, and the DRs (type DR) and ETFs (L) of listed_others.txt
 ' SYMBOL_TFEX=the series of tfex_series.txt joined by ";", each series#series#instrument id (its
 '   class)#ceiling#floor (30% off the prior settlement, as Cmd 038)#F or O (the class's last
 '   letter)#underlying#prior settlement#open interest (tfex_book.txt)#instrument type id (the class
 '   less "TX", e.g. SF single stock futures)#multiplier
 ' SYMBOL_TFEX_OPTION=the six-character series that options are listed on (Cmd 089), joined by ","
 ' SYMBOL_TFEX_COMBINATION_SERIES=combination#series1#series2 of tfex_combinations.txt, joined by ";"
+' SYMBOL_FOREIGN_INDEX / _EXCHANGE / _COMMODITIES=symbol#name of foreign.txt's groups, joined by ";"
 ' As #0127 (a user holding CompressionMode) the reply is packed with CompressString under the key.
 <Cmd("0127"), Cmd("#0127")>
 Public Class Cmd0127
@@ -56,6 +58,12 @@ Public Class Cmd0127
                                          If(w(2) = "DW", "V", w(2)), dictUnderlyingMarket(w(1)), "N", "N", w(10), w(12),
                                          Market.Fmt(If(dblLast = 0, dblPrev, dblLast)), Market.Fmt(dblChg), Market.Fmt(If(dblPrev = 0, 0, dblChg * 100 / dblPrev)), Market.Fmt(dblPrev), "0"}))
         Next
+        ' Symbol;Secnum;Market;InstrumentType;BoardLot;Prev;Last;Volume;Value;ShareType;Name
+        For Each o As String() In DataStore.Rows("listed_others.txt")
+            Dim dblPrev As Double = Market.Num(o(5)), dblLast As Double = Market.Num(o(6))
+            lstSet.Add(String.Join("#", {Encode(o(0)), o(10).Replace("#", Chr(7)), "", "", Market.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)), Market.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)),
+                                         o(9), o(3), "N", "N", o(4), o(1), Market.Fmt(dblLast), Market.Fmt(dblLast - dblPrev), Market.Fmt((dblLast - dblPrev) * 100 / dblPrev), Market.Fmt(dblPrev), "0"}))
+        Next
         Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("tfex_book.txt")
         Dim lstSeries As List(Of String()) = DataStore.Rows("tfex_series.txt")
         Dim lstTfex As New List(Of String)
@@ -66,15 +74,19 @@ Public Class Cmd0127
                                           t(3), t(5), If(dictBook.ContainsKey(t(0)), dictBook(t(0))(5), "0"), t(1).Substring(2), t(4)}))
         Next
         Dim strOptionSeries As String = String.Join(",", lstSeries.Where(Function(t) t(1).EndsWith("O")).Select(Function(t) t(0).Substring(0, 6)).Distinct())
+        Dim fnForeign = Function(strGroup As String) String.Join(";", DataStore.Rows("foreign.txt").Where(Function(f) f(0) = strGroup).Select(Function(f) f(1) & "#" & f(2)))
         Dim strReply As String = String.Join("|", {
             "MARKET_SYMBOL=" & String.Join(";", lstIndexes.Where(Function(x) x(1) = "M" OrElse x(1) = "X").Select(Function(x) x(0))),
-            "SET_SHARETYPE=S;Common stock;N,W;Warrant;Y,V;Derivative warrant;Y",
+            "SET_SHARETYPE=S;Common stock;N,W;Warrant;Y,V;Derivative warrant;Y,DR;Depositary receipt;N,L;ETF;N",
             "INDUSTRY_DATA=" & fnIndustries("SET"),
             "INDUSTRY_MAI_DATA=" & fnIndustries("mai"),
             "SECTOR_DATA=" & String.Join(";", lstSectors),
             "SYMBOL_SET=" & String.Join(";", lstSet),
             "SYMBOL_TFEX=" & String.Join(";", lstTfex),
             "SYMBOL_TFEX_OPTION=" & strOptionSeries,
+            "SYMBOL_FOREIGN_INDEX=" & fnForeign("INDEX"),
+            "SYMBOL_FOREIGN_EXCHANGE=" & fnForeign("EXCHANGE"),
+            "SYMBOL_FOREIGN_COMMODITIES=" & fnForeign("COMMOD"),
             "SYMBOL_TFEX_COMBINATION_SERIES=" & String.Join(";", DataStore.Rows("tfex_combinations.txt").Select(Function(c) String.Join("#", c)))})
         If Not oRequest.Cmd.StartsWith("#") Then Return strReply
         Dim oCompress As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.UTF8) With {.Passphrase = oRequest.Key}
