@@ -89,9 +89,13 @@ Partial Public Class frmMainModule
         ContextMenuStrip1.Items.Add(My.Resources.resContextMenu.TEXT_EFIN_KNOWLEDGE)
     End Sub
 
-    ''' <summary>Puts a control on the window, under the loading panel.</summary>
+    ''' <summary>
+    ''' Puts a control in pnlControl, the panel that fills the window under the loading panel (and
+    ''' holds the under-construction label that MasterForm_Load centres on the window).
+    ''' </summary>
     Protected Sub AddControl(ByVal ctrl As Control)
-        Me.Controls.Add(ctrl)
+        pnlControl.Dock = DockStyle.Fill
+        pnlControl.Controls.Add(ctrl)
         pnlLoading.BringToFront()
     End Sub
 

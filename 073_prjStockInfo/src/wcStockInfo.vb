@@ -198,6 +198,7 @@ Public Class wcStockInfo
 
     Public Sub LoadControl()
         bLoaded = True
+        ColorCard()
         If m_SymbolList <> "" Then GetWebService()
     End Sub
 
