@@ -537,6 +537,15 @@ Public Class wcSectorIndex
         RaiseEvent MouseLeaveColumn(False)
     End Sub
 
+    ''' <summary>The columns share the width the box has now (it is small while the window is built).</summary>
+    Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
+        If Not bLoaded Then Exit Sub
+        For c As Integer = 1 To arrColumn.Length
+            oGridList.ColumnWidth(c) = Math.Max(PictureBox1.Width, 450) \ arrColumn.Length
+        Next
+        PictureBox1.Invalidate()
+    End Sub
+
     Private Sub wcSectorIndex_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseWheel
         oGridList.OnMouseWheel(sender, e)
     End Sub
