@@ -1369,6 +1369,9 @@ Partial Public Class StockGridList
         For Each cTempSort In TempItemsForSort
             ItemsSort.Add(col.Items.IndexOf(cTempSort))
         Next
+        ' Every row is drawn again in the new order (a cell repainted alone, as a flash does, would
+        ' show another row's value).
+        PictureBox.Invalidate()
 
     End Sub
     Private Sub bgSortCurrentColumn_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)

@@ -68,4 +68,26 @@ Public Class Issue35bTests
         Assert.True(oTotal.TextBox.Width >= 80, oTotal.TextBox.Width.ToString())
     End Sub
 
+    <Fact>
+    Public Sub SmartRankingRepaintsEveryColumnWhenItsRowsAreSortedAgain()
+        Dim arrSymbols As String() = {"PTT", "KBANK", "ADVANC"}
+        arrSymbolListSet = arrSymbols.ToList()
+        MainConfig.LocalTemplateUserSmartRankingPath = IO.Path.GetTempPath()
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.SmartRankingSET, String.Join(";", arrSymbols.Select(Function(x) CStr(oEncryptDecrypt.Encode(x)))))
+        Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = oWindow.Form.RefControl.oGridList
+        Assert.Equal("%Chg", oGrid.CurrentColumnSort.Name)
+        PumpUntil(Function() False, 1000)
+        Dim lstPainted As New List(Of Rectangle)
+        AddHandler oGrid.PictureBox.Paint, Sub(sender, e) lstPainted.Add(e.ClipRectangle)
+        ' A trade changes a row's % change; the window sorts its rows again (048's LE path) and
+        ' every column is drawn in the new order, not only the cell it flashes.
+        For i As Integer = 0 To 2
+            oGrid.CurrentColumnSort.Items(i).Text = {"1.00", "0.50", "3.90"}(i)
+        Next
+        oGrid.SortCurrentColumn()
+        Assert.True(PumpUntil(Function() oGrid.ItemsSort(1) = 0), String.Join(",", oGrid.ItemsSort) & " " & oGrid.CurrentColumnSort.TypeColumn.ToString() & " " & oGrid.TypeSorting.ToString() & " " & String.Join(",", oGrid.CurrentColumnSort.Items.Select(Function(x) x.Text)))
+        PumpUntil(Function() False, 500)
+        Assert.True(lstPainted.Any(Function(r) r.Height >= oGrid.PictureBox.Height), String.Join(" ", lstPainted))
+    End Sub
+
 End Class
