@@ -921,7 +921,7 @@ Public Class Message
         Last_1 = ExcPrice
         Volume_2 = AccVolume
         AccVol = AccVolume
-        Acc_Vol = AccVolume
+        Acc_Vol = ExcVolume  ' 060's ticker: the trade's volume, each row a trade
         High_3 = Highest
         Low_4 = Lowest
         Trade_Time = Timestamp

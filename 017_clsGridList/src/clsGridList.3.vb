@@ -107,16 +107,22 @@ Partial Public Class clsGridList
             End If
 
             Dim TextLeft As Single = X + 2
-            If Cells(vCell).SymbolType <> SymbolTypes.None Then
+            ' A cell whose text is the marker "&arrowup;" or "&arrowdown;" (060 Tickers) shows that
+            ' arrow in its fore colour and no text; SetSymbolMatrix arrows take their own colour.
+            Dim strText As String = Cells(vCell).Text
+            Dim oSymbol As SymbolTypes = If(strText = "&arrowup;", SymbolTypes.ArrowUp, If(strText = "&arrowdown;", SymbolTypes.ArrowDown, Cells(vCell).SymbolType))
+            Dim oSymbolColor As Color = If(oSymbol = Cells(vCell).SymbolType, Cells(vCell).SymbolColor, Cells(vCell).ForeColor)
+            If oSymbol <> Cells(vCell).SymbolType Then strText = ""
+            If oSymbol <> SymbolTypes.None Then
                 Dim Size As Single = RowHeight / 3
                 Dim Mid As Single = Y + Height / 2
                 Dim Points() As PointF
-                If Cells(vCell).SymbolType = SymbolTypes.ArrowUp Then
+                If oSymbol = SymbolTypes.ArrowUp Then
                     Points = New PointF() {New PointF(X + 2, Mid + Size / 2), New PointF(X + 2 + Size, Mid + Size / 2), New PointF(X + 2 + Size / 2, Mid - Size / 2)}
                 Else
                     Points = New PointF() {New PointF(X + 2, Mid - Size / 2), New PointF(X + 2 + Size, Mid - Size / 2), New PointF(X + 2 + Size / 2, Mid + Size / 2)}
                 End If
-                Using gBrush As New SolidBrush(Cells(vCell).SymbolColor)
+                Using gBrush As New SolidBrush(oSymbolColor)
                     gDraw.FillPolygon(gBrush, Points)
                 End Using
                 TextLeft += Size + 2
@@ -128,12 +134,12 @@ Partial Public Class clsGridList
                 Dim TextTop As Single = Y + (Height - RowHeight) / 2 + 1
                 If Cells(vCell).TextAlign = TextAlign.Center Then
                     oFormat.Alignment = StringAlignment.Center
-                    gDraw.DrawString(Cells(vCell).Text, gFont, gBrush, X + (Width - 1) / 2, TextTop, oFormat)
+                    gDraw.DrawString(strText, gFont, gBrush, X + (Width - 1) / 2, TextTop, oFormat)
                 ElseIf Cells(vCell).TextAlign = TextAlign.Left Then
-                    gDraw.DrawString(Cells(vCell).Text, gFont, gBrush, TextLeft, TextTop)
+                    gDraw.DrawString(strText, gFont, gBrush, TextLeft, TextTop)
                 Else
                     oFormat.Alignment = StringAlignment.Far
-                    gDraw.DrawString(Cells(vCell).Text, gFont, gBrush, X + Width - 2, TextTop, oFormat)
+                    gDraw.DrawString(strText, gFont, gBrush, X + Width - 2, TextTop, oFormat)
                 End If
             End Using
             gFont.Dispose()

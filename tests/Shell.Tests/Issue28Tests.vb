@@ -42,8 +42,8 @@ Public Class Issue28Tests
     End Sub
 
     ''' <summary>The feature held (the test's own grant), then its window opened as the menus open it.</summary>
-    Friend Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String) As ModuleController
-        dictPermission(oFeature) = New clsPermission With {.FeaturesType = oFeature}
+    Friend Shared Function Open(ByVal oFeature As FeatureType, ByVal strInitialValue As String, Optional ByVal oPermission As clsPermission = Nothing) As ModuleController
+        dictPermission(oFeature) = If(oPermission, New clsPermission With {.FeaturesType = oFeature})
         frmLoggingWindow = New frmLogging
         ' The main window is on the screen, as when the user opens a window from it; its start
         ' (the config page and sign-in, issue 26) is not what these tests run, so its timer stops.

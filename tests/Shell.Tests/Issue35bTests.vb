@@ -90,4 +90,53 @@ Public Class Issue35bTests
         Assert.True(lstPainted.Any(Function(r) r.Height >= oGrid.PictureBox.Height), String.Join(" ", lstPainted))
     End Sub
 
+    ''' <summary>An LE line as the stand-in sends a trade: volumes in board lots (the day's at 2, the trade's at 5), the side at 18, the board lot at count-5.</summary>
+    Private Shared Function TradeLine(ByVal strSymbol As String, ByVal strPrice As String, ByVal intDayLots As Integer, ByVal intLots As Integer, ByVal strSide As String, ByVal strTime As String) As String
+        Dim f As String() = Enumerable.Repeat("", 45).ToArray()
+        f(0) = strSymbol : f(1) = strPrice : f(2) = intDayLots.ToString() : f(5) = intLots.ToString() : f(6) = strTime
+        f(9) = "34.25" : f(10) = (CDbl(strPrice) - 34.25).ToString("0.00") : f(18) = strSide
+        f(38) = "0" : f(39) = "1" : f(40) = "100" : f(41) = "A" : f(42) = "44.50" : f(43) = "24.00" : f(44) = "ENERG"
+        Return "LE," & String.Join(";", f)
+    End Function
+
+    ''' <summary>
+    ''' The SET ticker, bought with the parameters the stand-in's #109 gives it (its line of
+    ''' data/features.txt shows the side): each trade's row shows the trade's volume, its side, and
+    ''' an arrow drawn for a price up on the symbol's last trade.
+    ''' </summary>
+    <Fact>
+    Public Sub TickerShowsEachTradesVolumeSideAndArrow()
+        Dim oBought As New clsPermission With {.FeaturesType = FeatureType.TickerNormal}
+        For Each strParam As String In SmartWS.DataStore.Rows("features.txt").First(Function(r) r(0) = "TickerNormal").Skip(1)
+            oBought.ParamList.Add(New clsParameters With {.Name = strParam.Split("="c)(0), .Value = strParam.Split("="c)(1)})
+        Next
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.TickerNormal, "", oBought)
+        ' At a module window's size, as a user leaves it.
+        oWindow.Form.Size = New Size(900, 500)
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(CType(oWindow.Form, Ticker).wcTickerSET1, "oGridlist"), clsGridList.clsGridList)
+        oWindow.Form.DataInText(TradeLine("PTT", "34.75", 4000, 50, "S", "10:01:01"), "LE", "PTT")
+        oWindow.Form.DataInText(TradeLine("PTT", "35.00", 4120, 120, "B", "10:01:02"), "LE", "PTT")
+        Dim intRow As Integer = 0
+        Assert.True(PumpUntil(Function()
+                                  intRow = Enumerable.Range(2, Math.Max(0, oGrid.Rows - 1)).FirstOrDefault(Function(r) oGrid.TextMatrix(r, 9) = "10:01:02")
+                                  Return intRow > 0
+                              End Function), Issue28Tests.Logs())
+        ' 120 board lots of 100 shares.
+        Assert.Equal("12,000", oGrid.TextMatrix(intRow, 4))
+        Assert.Equal("B", oGrid.TextMatrix(intRow, 3))
+        ' The arrow cell shows an arrow and not its marker text: no pixel of its colour right of the arrow.
+        Dim oCell As Rectangle = Rectangle.Empty
+        AddHandler oGrid.OnPaintCell, Sub(g, r, intR, intC)
+                                          If intR = intRow AndAlso intC = 1 Then oCell = r
+                                      End Sub
+        Using oBitmap As New Bitmap(1000, 1000), g As Graphics = Graphics.FromImage(oBitmap)
+            oGrid.DrawCell(intRow, 1, g)
+            Dim intArgb As Integer = oGrid.ForeColorMatrix(intRow, 1).ToArgb()
+            ' 017 draws the arrow from 2 pixels in, a third of the row high and wide.
+            Dim intArrowRight As Integer = oCell.Left + 4 + oCell.Height \ 3
+            Assert.True(Enumerable.Range(oCell.Left, oCell.Width).Any(Function(x) oBitmap.GetPixel(x, oCell.Top + oCell.Height \ 2).ToArgb() = intArgb), "no arrow")
+            Assert.False(Enumerable.Range(intArrowRight, oCell.Right - intArrowRight).Any(Function(x) Enumerable.Range(oCell.Top, oCell.Height).Any(Function(y) oBitmap.GetPixel(x, y).ToArgb() = intArgb)), "text beside the arrow")
+        End Using
+    End Sub
+
 End Class
