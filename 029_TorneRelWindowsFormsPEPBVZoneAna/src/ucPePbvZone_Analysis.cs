@@ -4,6 +4,7 @@ using System.Drawing;
 using System.Globalization;
 using System.Linq;
 using System.Windows.Forms;
+using Message = TorneRel.Libraries.BroadcastMsg.Message;
 using TorneRel.Libraries.WebService.wsRef;
 
 namespace TorneRel.Windows.Forms.PE_PBVZoneAnalysis
@@ -49,6 +50,7 @@ namespace TorneRel.Windows.Forms.PE_PBVZoneAnalysis
         private readonly DataGridView gridZone = new DataGridView { Dock = DockStyle.Fill, ReadOnly = true, RowHeadersVisible = false, AllowUserToAddRows = false,
             ColumnCount = 4, AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill, EnableHeadersVisualStyles = false, SelectionMode = DataGridViewSelectionMode.FullRowSelect };
         private readonly Service WebServices = new Service();
+        private readonly Message oMsg = new Message();
         private readonly List<clsAnalysis> lstAnalysis = new List<clsAnalysis>();
         private List<double> lstRatio = new List<double>();
         private double dblPerShare, dblLastClose;
@@ -240,6 +242,22 @@ namespace TorneRel.Windows.Forms.PE_PBVZoneAnalysis
                 }
             }
             ShowInfo();
+        }
+
+        /// <summary>Live trades (LE) of the symbol: its last price, against which the zones' prices are coloured.</summary>
+        public void DataIn(string strText)
+        {
+            try
+            {
+                oMsg.DataInMsg(strText);
+                if (oMsg.MsgType != "LE" || oMsg.GetValue(Message.SET_LE.Share).Trim() != m_SymbolList || lstRatio.Count == 0) return;
+                dblLastClose = Val(oMsg.GetValue(Message.SET_LE.ExcPrice));
+                ShowZones();
+            }
+            catch (Exception ex)
+            {
+                SendErrorMsg?.Invoke("DataIn", ex.Message);
+            }
         }
 
         private void ShowInfo()

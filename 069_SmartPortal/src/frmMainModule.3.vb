@@ -242,7 +242,7 @@ Partial Public Class frmMainModule
     ''' Built-in windows are hidden. Other windows are removed from their template, their feature
     ''' control and queue are released, and they are disposed. Another window is then activated.
     ''' </summary>
-    Protected Overridable Sub frmMainModule_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Protected Overridable Sub frmMainModule_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim controller2 As ModuleController
 
         Try

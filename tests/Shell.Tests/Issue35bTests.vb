@@ -139,4 +139,25 @@ Public Class Issue35bTests
         End Using
     End Sub
 
+    ''' <summary>P/E &amp; P/BV Zone takes the symbol's trades: the live price is the one its zones are read against.</summary>
+    <Fact>
+    Public Sub PePbvZoneTakesTheSymbolsTrades()
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.PePbvZoneAnalysis, CStr(oEncryptDecrypt.Encode("PTT")))
+        Dim lblInfo = CType(FieldOf(oWindow.Form.RefControl, "lblInfo"), Label)
+        Assert.True(PumpUntil(Function() lblInfo.Text.Contains(" Close ")), Issue28Tests.Logs())
+        oWindow.Form.DataInText(TradeLine("PTT", "40.25", 4000, 50, "B", "10:01:01"), "LE", "PTT")
+        Assert.True(PumpUntil(Function() lblInfo.Text.Contains(" Close 40.25 ")), lblInfo.Text & vbLf & Issue28Tests.Logs())
+    End Sub
+
+    ''' <summary>A closed window leaves its template: the trades that follow reach no window that is gone.</summary>
+    <Fact>
+    Public Sub AClosedWindowTakesNoMoreTrades()
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.SpreadPriceAnalysis, "")
+        oWindow.Form.Close()
+        Assert.DoesNotContain(oWindow, TemplateList.ActiveTemplate.Windows)
+        SmartPortal.My.MyProject.Forms.mdiPortal.DataInWindows(TradeLine("PTT", "34.75", 4000, 50, "B", "10:01:01"), "LE", "PTT")
+        PumpUntil(Function() False, 500)
+        Assert.DoesNotContain("DataInProcess", Issue28Tests.Logs())
+    End Sub
+
 End Class
