@@ -75,8 +75,12 @@ Partial Public Class frmMainModule
         End If
     End Sub
 
-    ''' <summary>The window's menu is about to open; modules with symbol-dependent items override it.</summary>
+    ''' <summary>
+    ''' The window's menu is about to open: Open With shows when the window has a symbol to open
+    ''' (OpenWithSymbol); modules with symbol-dependent items override it.
+    ''' </summary>
     Protected Overridable Sub ContextMenuStrip1_Opening(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ContextMenuStrip1.Opening
+        OpenWtthToolStripMenuItem.Visible = Not String.IsNullOrEmpty(OpenWithSymbol)
     End Sub
 
     ''' <summary>The help item (ContextMenuStrip1_ItemClicked opens the help page for it).</summary>

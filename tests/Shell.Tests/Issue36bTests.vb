@@ -26,12 +26,22 @@ Public Class Issue36bTests
         Return oChart
     End Function
 
-    ''' <summary>A trade of the chart's symbol on the feed becomes its last bar and its info box's last price.</summary>
+    ''' <summary>
+    ''' A window's Open With > Graph opens its symbol's chart; a trade of the symbol on the feed
+    ''' becomes the chart's last bar.
+    ''' </summary>
     <Fact>
-    Public Sub GraphTakesTheTradesOfItsSymbol()
-        Dim oChart = OpenChart("PTT")
-        Dim oWindow As frmMainModule = CType(oChart.Parent.FindForm(), frmMainModule)
-        Dim intCount As Integer = oChart.AxStockChart.RecordCount
+    Public Sub GraphOpenedWithASymbolTakesItsTrades()
+        Dim oBoard As ModuleController = Issue28Tests.Open(FeatureType.MostActiveMainBoardGainer, "")
+        dictPermission(FeatureType.Graph) = New clsPermission With {.FeaturesType = FeatureType.Graph}
+        oBoard.Form.OpenWithSymbol = "PTT"
+        oBoard.Form.ContextMenuStrip1.Show(oBoard.Form, Drawing.Point.Empty)
+        Assert.True(oBoard.Form.OpenWtthToolStripMenuItem.Available)
+        oBoard.Form.GraphToolStripMenuItem.PerformClick()
+        oBoard.Form.ContextMenuStrip1.Close()
+        Dim oWindow As frmMainModule = TemplateList.ActiveTemplate.Windows.Last().Form
+        Dim oChart = CType(oWindow.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
         oWindow.DataInText("LE,PTT;34.75;3800;34.75;34.25;2000;10:05:30;13145000.00;34.50;34.25;0.50;1.46;;1101;13.48;28186;;97752.80;B;3200;600;11090000.00;2055000.00;34.5921;;;;;;;;;;SET;;;;;35.00;RESOURC;100;A;44.50;24.00;ENERG", "LE", "PTT")
         PumpUntil(Function() False, 1500)
         Assert.True(Not Issue28Tests.Logs().Contains("DataInMessage"), Issue28Tests.Logs())
