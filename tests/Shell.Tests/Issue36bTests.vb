@@ -102,17 +102,18 @@ Public Class Issue36bTests
     End Sub
 
     ''' <summary>
-    ''' A user whose group loads the fund data at start (data/group_settings.txt: USER) and whose
-    ''' Graph carries SUPPORT_FUND_DATA: Fund > Graph opens on the default fund with its NAVs, and
-    ''' Fund > Price List > Advance lists the management companies and fund types.
+    ''' A user whose group loads the fund data at start (data/group_settings.txt: user, the
+    ''' command line's user as the program sends it) and whose Graph carries SUPPORT_FUND_DATA:
+    ''' Fund > Graph opens on the default fund with its NAVs, and Fund > Price List > Advance lists
+    ''' the management companies and fund types.
     ''' </summary>
     <Fact>
     Public Sub FundGraphAndPriceListsOfAFundUser()
         Dim oStart As New Issue26Tests(oServer)
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.AddRange({"Graph;SUPPORT_FUND_DATA=Y", "PriceFundAdvance"})
-        SmartWS.Entitlements.SetFor("USER", oBought)
-        Dim frm As mdiPortal = oStart.StartAtConfigPage("USER", oStart.ConfigPage())
+        SmartWS.Entitlements.SetFor("user", oBought)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("user", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
             ' The windows open in the program's main window, on the screen as the user sees it.
