@@ -6,7 +6,7 @@ Imports TorneRel.Libraries.Serialization
 Partial Public Class StockChart
     Inherits System.Windows.Forms.UserControl
 
-    Private WithEvents m_Ws As TorneRel.Libraries.WebService.wsRef.Service
+    Private WithEvents m_Ws As New TorneRel.Libraries.WebService.wsRef.Service
 
     Public Sub ChangeRefreshView()
         Try
@@ -65,7 +65,7 @@ Partial Public Class StockChart
 
 #Region "TextBox Events"
 
-    Private Sub cmbSymbol_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbSymbol_DropDownClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSymbol.DropDownClosed
         Try
             m_MouseWheel = False
         Catch ex As Exception
@@ -77,7 +77,7 @@ Partial Public Class StockChart
     ''' Paired with LostFocus, each focus cycle raises UnRegisSpacebar on entry and RegisSpacebar on
     ''' exit.
     ''' </summary>
-    Private Sub cmbSymbol_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbSymbol_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSymbol.GotFocus
         Try
             RaiseEvent UnRegisSpacebar()
         Catch ex As Exception
@@ -85,7 +85,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub cmbSymbol_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbSymbol_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSymbol.LostFocus
         Try
             RaiseEvent RegisSpacebar()
         Catch ex As Exception
@@ -117,7 +117,7 @@ Partial Public Class StockChart
         Return ret
     End Function
 
-    Private Sub cmbSymbol_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub cmbSymbol_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles cmbSymbol.KeyDown
 
         Try
 
@@ -212,7 +212,7 @@ Partial Public Class StockChart
     End Sub
 
 
-    Private Sub cmbSymbol_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub cmbSymbol_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cmbSymbol.MouseDown
         Try
             m_MouseWheel = False
         Catch ex As Exception
@@ -220,12 +220,12 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub cmbSymbol_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub cmbSymbol_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cmbSymbol.MouseWheel
         m_MouseWheel = True
 
     End Sub
 
-    Private Sub cmbSymbol_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub cmbSymbol_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbSymbol.SelectedIndexChanged
 
         Try
             ' Load only on a deliberate pick: not while scrolling, not empty, not the symbol

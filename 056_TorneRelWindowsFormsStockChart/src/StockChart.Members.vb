@@ -365,7 +365,6 @@ Partial Public Class StockChart
             LoadProxyData()
             Exit Sub
         End If
-        If m_Ws Is Nothing Then m_Ws = New TorneRel.Libraries.WebService.wsRef.Service
         m_Ws.Url = Url
         IsWsLoading = True
         m_Ws.ReturnValueAsync(KeyAuth, ChartHistoryCmd, String.Join("|", ActiveChart.ActiveSymbol, CInt(ActiveChart.PeriodType), ActiveChart.PeriodIntervals, ActiveProxy.StartDateRetrieve, ActiveProxy.EndDateRetrieve))

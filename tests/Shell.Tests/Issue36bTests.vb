@@ -104,8 +104,8 @@ Public Class Issue36bTests
     ''' <summary>
     ''' A user whose group loads the fund data at start (data/group_settings.txt: user, the
     ''' command line's user as the program sends it) and whose Graph carries SUPPORT_FUND_DATA:
-    ''' Fund > Graph opens on the default fund with its NAVs, and Fund > Price List > Advance lists
-    ''' the management companies and fund types.
+    ''' Fund > Graph opens on the default fund with its NAVs, a fund typed in gets its NAVs, and
+    ''' Fund > Price List > Advance lists the management companies and fund types.
     ''' </summary>
     <Fact>
     Public Sub FundGraphAndPriceListsOfAFundUser()
@@ -125,6 +125,11 @@ Public Class Issue36bTests
             Dim oChart = CType(TemplateList.ActiveTemplate.Windows.Last().Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
             ' data/fund_navs.txt: KFSDIV, the first fund, has fifteen NAVs.
             Assert.True(PumpUntil(Function() oChart.SymbolList = "KFSDIV" AndAlso oChart.AxStockChart.RecordCount = 15), oChart.SymbolList & " " & oChart.AxStockChart.RecordCount)
+            ' Another fund typed in the chart's symbol box (and Enter) gets its NAV line.
+            Dim cmbSymbol As ComboBox = CType(GetType(TorneRel.Windows.Forms.StockChart.StockChart).GetField("_cmbSymbol", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oChart), ComboBox)
+            cmbSymbol.Text = "SCBSET"
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(cmbSymbol, New Object() {New KeyEventArgs(Keys.Enter)})
+            Assert.True(PumpUntil(Function() oChart.SymbolList = "SCBSET" AndAlso oChart.AxStockChart.RecordCount = 15), oChart.SymbolList & " " & oChart.AxStockChart.RecordCount & Issue28Tests.Logs())
         Finally
             oStart.Close(frm)
         End Try
