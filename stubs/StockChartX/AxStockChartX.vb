@@ -2,7 +2,8 @@
 ' a plain control that keeps the series, values, panels and drawn objects as its callers set them,
 ' answers their reads (RecordCount, GetValue, SeriesCount, panels, visible records, object
 ' positions ...) and draws simply: each visible series but the open, high and low ones as a line in
-' its panel, the line studies, the texts and the vertical record line. Records are numbered from 1
+' its panel (a candle series as candles in UpColor and DownColor), the line studies, the texts and
+' the vertical record line. Records are numbered from 1
 ' and made by AppendValue, one per date; a value never set reads as -987654321. The string-keyed
 ' Set*Prop settings and the look properties are kept, the COLOR of a series is used. It raises
 ' OnClick, OnRButtonDown, OnKeyDown and OnKeyUp from the mouse and keys, and OnError for a series
@@ -609,6 +610,10 @@ Namespace AxSTOCKCHARTXLib
                 For Each s As Series In m_Series
                     If Not s.Visible OrElse s.Name.EndsWith("Open", StringComparison.OrdinalIgnoreCase) OrElse
                        s.Name.EndsWith("High", StringComparison.OrdinalIgnoreCase) OrElse s.Name.EndsWith("Low", StringComparison.OrdinalIgnoreCase) Then Continue For
+                    If (s.Type = SeriesType.SERIES_TYPE_BW_CANDLEGRAPH OrElse s.Type = SeriesType.SERIES_TYPE_CANDLEGRAPH_WITH_WICK) AndAlso s.Name.EndsWith(".Close", StringComparison.OrdinalIgnoreCase) Then
+                        DrawCandles(g, s, toY)
+                        Continue For
+                    End If
                     Dim points As New List(Of PointF)
                     For r As Integer = FirstVisibleRecord To LastVisibleRecord
                         If s.Values(r - 1) <> NullValue Then points.Add(New PointF(RecordX(r), toY(s.Panel, s.Values(r - 1))))
@@ -631,6 +636,25 @@ Namespace AxSTOCKCHARTXLib
                     g.DrawLine(fore, RecordX(m_VerticalRecord), 0, RecordX(m_VerticalRecord), Height)
                 End If
             End Using
+        End Sub
+
+        ''' <summary>A candle series (its Close with the same symbol's Open, High and Low): a wick and a body a record, in UpColor or DownColor.</summary>
+        Private Sub DrawCandles(g As Graphics, close As Series, toY As Func(Of Integer, Double, Single))
+            Dim strSymbol As String = close.Name.Substring(0, close.Name.Length - "Close".Length)
+            Dim open As Series = Find(strSymbol & "Open"), high As Series = Find(strSymbol & "High"), low As Series = Find(strSymbol & "Low")
+            Dim sngWidth As Single = Math.Max(1, RecordX(FirstVisibleRecord + 1) - RecordX(FirstVisibleRecord)) * 0.6F
+            For r As Integer = FirstVisibleRecord To LastVisibleRecord
+                Dim c As Double = close.Values(r - 1), o As Double = If(r <= open.Values.Count, open.Values(r - 1), c)
+                If c = NullValue Then Continue For
+                If o = NullValue Then o = c
+                Using brush As New SolidBrush(If(c >= o, UpColor, DownColor)), pen As New Pen(If(c >= o, UpColor, DownColor))
+                    If r <= high.Values.Count AndAlso r <= low.Values.Count AndAlso high.Values(r - 1) <> NullValue AndAlso low.Values(r - 1) <> NullValue Then
+                        g.DrawLine(pen, RecordX(r), toY(close.Panel, high.Values(r - 1)), RecordX(r), toY(close.Panel, low.Values(r - 1)))
+                    End If
+                    Dim sngTop As Single = toY(close.Panel, Math.Max(o, c)), sngBottom As Single = toY(close.Panel, Math.Min(o, c))
+                    g.FillRectangle(brush, RecordX(r) - sngWidth / 2, sngTop, sngWidth, Math.Max(1, sngBottom - sngTop))
+                End Using
+            Next
         End Sub
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)

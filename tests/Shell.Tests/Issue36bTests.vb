@@ -27,8 +27,8 @@ Public Class Issue36bTests
     End Function
 
     ''' <summary>
-    ''' A window's Open With > Graph opens its symbol's chart; a trade of the symbol on the feed
-    ''' becomes the chart's last bar.
+    ''' A window's Open With > Graph opens its symbol's chart, its bars drawn; a trade of the symbol
+    ''' on the feed becomes the chart's last bar.
     ''' </summary>
     <Fact>
     Public Sub GraphOpenedWithASymbolTakesItsTrades()
@@ -42,6 +42,21 @@ Public Class Issue36bTests
         Dim oWindow As frmMainModule = TemplateList.ActiveTemplate.Windows.Last().Form
         Dim oChart = CType(oWindow.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
+        ' Its bars are drawn: candles in the chart's up and down colours.
+        oWindow.Size = New Drawing.Size(800, 600)
+        PumpUntil(Function() False, 500)
+        Dim ax = oChart.AxStockChart
+        Using bmp As New Drawing.Bitmap(ax.Width, ax.Height)
+            ax.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Dim lstColours As New HashSet(Of Integer)
+            For x As Integer = 0 To bmp.Width - 1 Step 2
+                For y As Integer = 0 To bmp.Height - 1 Step 2
+                    lstColours.Add(bmp.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            Assert.Contains(ax.UpColor.ToArgb(), lstColours)
+            Assert.Contains(ax.DownColor.ToArgb(), lstColours)
+        End Using
         oWindow.DataInText("LE,PTT;34.75;3800;34.75;34.25;2000;10:05:30;13145000.00;34.50;34.25;0.50;1.46;;1101;13.48;28186;;97752.80;B;3200;600;11090000.00;2055000.00;34.5921;;;;;;;;;;SET;;;;;35.00;RESOURC;100;A;44.50;24.00;ENERG", "LE", "PTT")
         PumpUntil(Function() False, 1500)
         Assert.True(Not Issue28Tests.Logs().Contains("DataInMessage"), Issue28Tests.Logs())
