@@ -188,7 +188,10 @@ Partial Public Class mdiPortal
 
 #End Region
 
-    ''' <summary>The IR panel shows the symbol when it is a listed company with an IR page (IRLink permission).</summary>
+    ''' <summary>
+    ''' The IR panel shows the symbol, with its last price and change (dicSET), when it is a listed
+    ''' company with an IR page (IRLink permission).
+    ''' </summary>
     Public Sub SetLinkIR(ByVal Symbol As String)
         If Symbol Is Nothing Then Exit Sub
         Symbol = Symbol.Trim.ToUpper
@@ -196,6 +199,11 @@ Partial Public Class mdiPortal
         If bIsIR Then
             MainConfig.LinkIR = Symbol
             SetControlText(lbIRSymbol, Symbol)
+            If dicSET IsNot Nothing AndAlso dicSET.ContainsKey(Symbol) Then
+                SetControlText(lbIRLast, dicSET(Symbol).Last.ToString("#,##0.00"))
+                SetControlText(lbIRChg, dicSET(Symbol).Chg.ToString("#,##0.00"))
+                SetControlText(lbIRPerChg, dicSET(Symbol).PerChg.ToString("#,##0.00"))
+            End If
         End If
         SetControlVisible(PanelMainIR, bIsIR)
     End Sub

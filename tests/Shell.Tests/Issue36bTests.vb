@@ -27,13 +27,17 @@ Public Class Issue36bTests
     End Function
 
     ''' <summary>
-    ''' A window's Open With > Graph opens its symbol's chart, its bars drawn; a trade of the symbol
-    ''' on the feed becomes the chart's last bar.
+    ''' A window's Open With > Graph opens its symbol's chart, its bars drawn and its last price in
+    ''' the IR box; a trade of the symbol on the feed becomes the chart's last bar.
     ''' </summary>
     <Fact>
     Public Sub GraphOpenedWithASymbolTakesItsTrades()
         Dim oBoard As ModuleController = Issue28Tests.Open(FeatureType.MostActiveMainBoardGainer, "")
         dictPermission(FeatureType.Graph) = New clsPermission With {.FeaturesType = FeatureType.Graph}
+        ' PTT as the start gives it: a listed company with an IR page, its last price in dicSET.
+        dictPermission(FeatureType.IRLink) = New clsPermission With {.FeaturesType = FeatureType.IRLink}
+        dicListedIR("PTT") = New clsSymbol With {.Name = "PTT"}
+        dicSET("PTT") = New clsSymbol With {.Name = "PTT", .Last = 34.25, .Chg = 0.25, .PerChg = 0.73}
         oBoard.Form.OpenWithSymbol = "PTT"
         oBoard.Form.ContextMenuStrip1.Show(oBoard.Form, Drawing.Point.Empty)
         Assert.True(oBoard.Form.OpenWtthToolStripMenuItem.Available)
@@ -42,6 +46,9 @@ Public Class Issue36bTests
         Dim oWindow As frmMainModule = TemplateList.ActiveTemplate.Windows.Last().Form
         Dim oChart = CType(oWindow.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
+        ' The main window's IR box shows its last price and change.
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        Assert.Equal({"PTT", "34.25", "0.25", "0.73"}, {frmMain.lbIRSymbol.Text, frmMain.lbIRLast.Text, frmMain.lbIRChg.Text, frmMain.lbIRPerChg.Text})
         ' Its bars are drawn: candles in the chart's up and down colours.
         oWindow.Size = New Drawing.Size(800, 600)
         PumpUntil(Function() False, 500)
