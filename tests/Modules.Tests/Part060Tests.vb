@@ -52,7 +52,11 @@ Public Class Part060Tests
             oClient.ReceiveTimeout = 10000
             Dim oReader As New StreamReader(oClient.GetStream())
             For i As Integer = 1 To 2
+                ' The feed's SET trades (its TFEX trades and bid/offer changes come between them).
                 Dim strLine As String = oReader.ReadLine()
+                While Not strLine.StartsWith("LE,")
+                    strLine = oReader.ReadLine()
+                End While
                 oControl.DataIn(strLine)
                 Dim oMsg As New Message
                 oMsg.DataInMsg(strLine)

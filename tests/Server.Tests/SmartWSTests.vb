@@ -58,7 +58,12 @@ Public Class SmartWSTests
     Public Sub RealtimePortSendsLeLinesWithTheTrailingFields()
         Using oClient As New TcpClient("127.0.0.1", oFixture.RealtimePort)
             oClient.ReceiveTimeout = 10000
-            Dim strLine As String = New StreamReader(oClient.GetStream()).ReadLine()
+            ' The first LE line (TFEX trades and bid/offer changes come between them).
+            Dim oReader As New StreamReader(oClient.GetStream())
+            Dim strLine As String = oReader.ReadLine()
+            While Not strLine.StartsWith("LE,")
+                strLine = oReader.ReadLine()
+            End While
             Dim oMsg As New Message
             oMsg.DataInMsg(strLine)
             Assert.Equal("LE", oMsg.MsgType)

@@ -77,8 +77,9 @@ Public Class Issue26Tests
             Assert.Equal(oServer.ServiceUrl, MainConfig.WebService)
             Assert.Equal(CStr(oServer.RealtimePort), MainConfig.BroadcastPort)
             Assert.NotEqual("", MainConfig.KeyAuth)
-            ' The symbols of the stand-in's symbols.txt, decoded, in their markets and indexes.
-            Assert.Equal(9, dicSET.Count)
+            ' The symbols of the stand-in's symbols.txt, warrants.txt and listed_others.txt, decoded,
+            ' in their markets and indexes.
+            Assert.Equal(19, dicSET.Count)
             Assert.Equal("ENERG", dicSET("PTT").SectorName)
             Assert.Contains("SET50", strListMarket_Symbol)
             ' The stand-in's user has bought nothing.
