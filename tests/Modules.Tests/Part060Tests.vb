@@ -52,8 +52,9 @@ Public Class Part060Tests
             oClient.ReceiveTimeout = 10000
             Dim oReader As New StreamReader(oClient.GetStream())
             For i As Integer = 1 To 2
+                ' The feed's SET trades (its TFEX trades and bid/offer changes come between them).
                 Dim strLine As String = oReader.ReadLine()
-                While Not strLine.StartsWith("LE,") ' the feed's TFEX and bid/offer lines are not this ticker's
+                While Not strLine.StartsWith("LE,")
                     strLine = oReader.ReadLine()
                 End While
                 oControl.DataIn(strLine)

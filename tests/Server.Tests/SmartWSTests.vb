@@ -58,7 +58,7 @@ Public Class SmartWSTests
     Public Sub RealtimePortSendsLeLinesWithTheTrailingFields()
         Using oClient As New TcpClient("127.0.0.1", oFixture.RealtimePort)
             oClient.ReceiveTimeout = 10000
-            ' The feed also sends TFEX and bid/offer lines: the first SET trade is the line read.
+            ' The first LE line (TFEX trades and bid/offer changes come between them).
             Dim oReader As New StreamReader(oClient.GetStream())
             Dim strLine As String = oReader.ReadLine()
             While Not strLine.StartsWith("LE,")
