@@ -99,6 +99,7 @@ Partial Public Class frmMainModule
     ''' </summary>
     Protected Sub AddControl(ByVal ctrl As Control)
         pnlControl.Dock = DockStyle.Fill
+        pnlControl.BorderStyle = BorderStyle.None
         pnlControl.Controls.Add(ctrl)
         pnlLoading.BringToFront()
     End Sub

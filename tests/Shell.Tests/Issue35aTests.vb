@@ -95,7 +95,7 @@ Public Class Issue35aTests
         Assert.True(PumpUntil(Function() oGrid.Columns.Count > 0 AndAlso oGrid.Rows > 0))
         ' The grid paints the columns of its display list only: none, and the box stays background.
         Assert.NotEqual(0, Painted(oGrid.PictureBox, oGrid.BackColor))
-        oForm.Dispose()
+        oForm.Close()
     End Sub
 
     <Fact>
@@ -106,7 +106,7 @@ Public Class Issue35aTests
         Dim oBox As PictureBox = FieldOf(oForm.RefControl, "PictureBox1")
         ' Refreshed after the data came: what is not painted in the box's Paint is gone.
         Assert.NotEqual(0, Painted(oBox, oBox.BackColor))
-        oForm.Dispose()
+        oForm.Close()
     End Sub
 
     <Fact>
@@ -125,7 +125,7 @@ Public Class Issue35aTests
         Next
         ' Nothing of the window lies over the card once it is loaded.
         Assert.True(PumpUntil(Function() CoveredBy(oCard) Is Nothing), "covered by " & CoveredBy(oCard)?.Name)
-        oForm.Dispose()
+        oForm.Close()
     End Sub
 
 End Class
