@@ -557,13 +557,15 @@ Public Class ModuleController
         End Try
     End Sub
     ''' <summary>
-    ''' An unauthorised window only gets its caption. It builds no controls and subscribes to no
+    ''' Every window starts titled with its feature's caption (its control may title it further);
+    ''' an unauthorised one gets nothing more. It builds no controls and subscribes to no
     ''' messages. Controller is set last in both branches, so an earlier exception, such as having
     ''' no active template, leaves it unset.
     ''' </summary>
     Public Sub LoadElementContent()
 
         Try
+            Form.Text = GetWindowCaption(FeatureTypeId)
             If Authorize Then
                 Form.NewControl()
                 Form.UpdateAutoComplete()
@@ -602,8 +604,6 @@ Public Class ModuleController
                     Form.isF11 = True
                 End If
 
-            Else
-                Form.Text = GetWindowCaption(FeatureTypeId)
             End If
             Form.Controller = Me
         Catch ex As Exception

@@ -160,4 +160,11 @@ Public Class Issue35bTests
         Assert.DoesNotContain("DataInProcess", Issue28Tests.Logs())
     End Sub
 
+    ''' <summary>A window opened for a feature is titled with the feature's name, not the module form's placeholder.</summary>
+    <Fact>
+    Public Sub AWindowIsTitledWithItsFeaturesName()
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.MarketInfo, "")
+        Assert.Contains(GetWindowCaption(FeatureType.MarketInfo), oWindow.Form.Text)
+    End Sub
+
 End Class
