@@ -26,12 +26,44 @@ Public Class Issue36bTests
         Return oChart
     End Function
 
-    ''' <summary>A trade of the chart's symbol on the feed becomes its last bar and its info box's last price.</summary>
+    ''' <summary>
+    ''' A window's Open With > Graph opens its symbol's chart, its bars drawn and its last price in
+    ''' the IR box; a trade of the symbol on the feed becomes the chart's last bar.
+    ''' </summary>
     <Fact>
-    Public Sub GraphTakesTheTradesOfItsSymbol()
-        Dim oChart = OpenChart("PTT")
-        Dim oWindow As frmMainModule = CType(oChart.Parent.FindForm(), frmMainModule)
-        Dim intCount As Integer = oChart.AxStockChart.RecordCount
+    Public Sub GraphOpenedWithASymbolTakesItsTrades()
+        Dim oBoard As ModuleController = Issue28Tests.Open(FeatureType.MostActiveMainBoardGainer, "")
+        dictPermission(FeatureType.Graph) = New clsPermission With {.FeaturesType = FeatureType.Graph}
+        ' PTT as the start gives it: a listed company with an IR page, its last price in dicSET.
+        dictPermission(FeatureType.IRLink) = New clsPermission With {.FeaturesType = FeatureType.IRLink}
+        dicListedIR("PTT") = New clsSymbol With {.Name = "PTT"}
+        dicSET("PTT") = New clsSymbol With {.Name = "PTT", .Last = 34.25, .Chg = 0.25, .PerChg = 0.73}
+        oBoard.Form.OpenWithSymbol = "PTT"
+        oBoard.Form.ContextMenuStrip1.Show(oBoard.Form, Drawing.Point.Empty)
+        Assert.True(oBoard.Form.OpenWtthToolStripMenuItem.Available)
+        oBoard.Form.GraphToolStripMenuItem.PerformClick()
+        oBoard.Form.ContextMenuStrip1.Close()
+        Dim oWindow As frmMainModule = TemplateList.ActiveTemplate.Windows.Last().Form
+        Dim oChart = CType(oWindow.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
+        ' The main window's IR box shows its last price and change.
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        Assert.Equal({"PTT", "34.25", "0.25", "0.73"}, {frmMain.lbIRSymbol.Text, frmMain.lbIRLast.Text, frmMain.lbIRChg.Text, frmMain.lbIRPerChg.Text})
+        ' Its bars are drawn: candles in the chart's up and down colours.
+        oWindow.Size = New Drawing.Size(800, 600)
+        PumpUntil(Function() False, 500)
+        Dim ax = oChart.AxStockChart
+        Using bmp As New Drawing.Bitmap(ax.Width, ax.Height)
+            ax.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, bmp.Width, bmp.Height))
+            Dim lstColours As New HashSet(Of Integer)
+            For x As Integer = 0 To bmp.Width - 1 Step 2
+                For y As Integer = 0 To bmp.Height - 1 Step 2
+                    lstColours.Add(bmp.GetPixel(x, y).ToArgb())
+                Next
+            Next
+            Assert.Contains(ax.UpColor.ToArgb(), lstColours)
+            Assert.Contains(ax.DownColor.ToArgb(), lstColours)
+        End Using
         oWindow.DataInText("LE,PTT;34.75;3800;34.75;34.25;2000;10:05:30;13145000.00;34.50;34.25;0.50;1.46;;1101;13.48;28186;;97752.80;B;3200;600;11090000.00;2055000.00;34.5921;;;;;;;;;;SET;;;;;35.00;RESOURC;100;A;44.50;24.00;ENERG", "LE", "PTT")
         PumpUntil(Function() False, 1500)
         Assert.True(Not Issue28Tests.Logs().Contains("DataInMessage"), Issue28Tests.Logs())
@@ -92,8 +124,9 @@ Public Class Issue36bTests
     End Sub
 
     ''' <summary>
-    ''' A user whose group loads the fund data at start (data/group_settings.txt: USER) and whose
-    ''' Graph carries SUPPORT_FUND_DATA: Fund > Graph opens on the default fund with its NAVs, and
+    ''' A user whose group loads the fund data at start (data/group_settings.txt: user, the
+    ''' command line's user as the program sends it) and whose Graph carries SUPPORT_FUND_DATA:
+    ''' Fund > Graph opens on the default fund with its NAVs, a fund typed in gets its NAVs, and
     ''' Fund > Price List > Advance lists the management companies and fund types.
     ''' </summary>
     <Fact>
@@ -101,8 +134,8 @@ Public Class Issue36bTests
         Dim oStart As New Issue26Tests(oServer)
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.AddRange({"Graph;SUPPORT_FUND_DATA=Y", "PriceFundAdvance"})
-        SmartWS.Entitlements.SetFor("USER", oBought)
-        Dim frm As mdiPortal = oStart.StartAtConfigPage("USER", oStart.ConfigPage())
+        SmartWS.Entitlements.SetFor("user", oBought)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("user", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
             ' The windows open in the program's main window, on the screen as the user sees it.
@@ -114,6 +147,11 @@ Public Class Issue36bTests
             Dim oChart = CType(TemplateList.ActiveTemplate.Windows.Last().Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
             ' data/fund_navs.txt: KFSDIV, the first fund, has fifteen NAVs.
             Assert.True(PumpUntil(Function() oChart.SymbolList = "KFSDIV" AndAlso oChart.AxStockChart.RecordCount = 15), oChart.SymbolList & " " & oChart.AxStockChart.RecordCount)
+            ' Another fund typed in the chart's symbol box (and Enter) gets its NAV line.
+            Dim cmbSymbol As ComboBox = CType(GetType(TorneRel.Windows.Forms.StockChart.StockChart).GetField("_cmbSymbol", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oChart), ComboBox)
+            cmbSymbol.Text = "SCBSET"
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(cmbSymbol, New Object() {New KeyEventArgs(Keys.Enter)})
+            Assert.True(PumpUntil(Function() oChart.SymbolList = "SCBSET" AndAlso oChart.AxStockChart.RecordCount = 15), oChart.SymbolList & " " & oChart.AxStockChart.RecordCount & Issue28Tests.Logs())
         Finally
             oStart.Close(frm)
         End Try
