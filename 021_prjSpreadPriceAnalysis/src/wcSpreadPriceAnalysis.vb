@@ -78,6 +78,10 @@ Public Class wcSpreadPriceAnalysis
             AddHandler arrGrids(i).MouseLeave, AddressOf Grid_MouseLeave
             AddHandler arrGrids(i).Enter, AddressOf Grid_Enter
         Next
+        ' Mono sizes a hosted text box to its text when the strip is laid out, so the width is kept as its minimum.
+        For Each oBox As ToolStripTextBox In {txtTime, txtSpread1, txtSpread2, txtSpread3}
+            oBox.TextBox.MinimumSize = oBox.Size
+        Next
         cboDisplay.Items.AddRange([Enum].GetNames(GetType(enumDisplayMode)))
         oToolStrip.Items.AddRange({New ToolStripLabel("Time"), txtTime, New ToolStripLabel("Spread"), txtSpread1, txtSpread2, txtSpread3,
                                    btnContinueCount, cboDisplay, btnHelp})

@@ -57,6 +57,9 @@ Public Class Issue35bTests
         oGrid.ClearSelection()
         Assert.Equal("PTT", CStr(oGrid.Rows(0).Cells(1).Value))
         Assert.Equal("", BlankCells(oGrid))
+        ' Its settings show in the tool strip's boxes, as wide as they were made.
+        Dim txtTime = CType(FieldOf(oWindow.Form.RefControl, "txtTime"), ToolStripTextBox)
+        Assert.True(txtTime.TextBox.Width >= 40, txtTime.TextBox.Width.ToString())
     End Sub
 
     <Fact>
