@@ -57,6 +57,9 @@ Public Class Issue35bTests
         oGrid.ClearSelection()
         Assert.Equal("PTT", CStr(oGrid.Rows(0).Cells(1).Value))
         Assert.Equal("", BlankCells(oGrid))
+        ' Its settings show in the tool strip's boxes, as wide as they were made.
+        Dim txtTime = CType(FieldOf(oWindow.Form.RefControl, "txtTime"), ToolStripTextBox)
+        Assert.True(txtTime.TextBox.Width >= 40, txtTime.TextBox.Width.ToString())
     End Sub
 
     <Fact>
@@ -158,6 +161,13 @@ Public Class Issue35bTests
         SmartPortal.My.MyProject.Forms.mdiPortal.DataInWindows(TradeLine("PTT", "34.75", 4000, 50, "B", "10:01:01"), "LE", "PTT")
         PumpUntil(Function() False, 500)
         Assert.DoesNotContain("DataInProcess", Issue28Tests.Logs())
+    End Sub
+
+    ''' <summary>A window opened for a feature is titled with the feature's name, not the module form's placeholder.</summary>
+    <Fact>
+    Public Sub AWindowIsTitledWithItsFeaturesName()
+        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.MarketInfo, "")
+        Assert.Contains(GetWindowCaption(FeatureType.MarketInfo), oWindow.Form.Text)
     End Sub
 
 End Class
