@@ -814,6 +814,8 @@ Public Class TemplateCollection
                 End If
 
                 _template = mdiPortal.GetTemplateDataInfoByName(TemplateDataItem)
+                ' A template of the user's own that the server does not keep opens from the file its save wrote.
+                If _template Is Nothing AndAlso IO.File.Exists(MainConfig.LocalTemplatePath & "\" & TemplateName & ".xml") Then _template = CType(SerializeProvider.Load(MainConfig.LocalTemplatePath & "\" & TemplateName & ".xml", GetType(Template)), Template)
                 If Not _template Is Nothing Then
                     '
                     ' Set Template Info Flag == New

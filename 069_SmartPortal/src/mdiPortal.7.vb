@@ -271,6 +271,7 @@ Partial Public Class mdiPortal
             If Not SerializeProvider.Load(MainConfig.LocalConfigTemplateFile, GetType(TemplateCollection)) Is Nothing Then
                 TemplateList = SerializeProvider.Load(MainConfig.LocalConfigTemplateFile, GetType(TemplateCollection))
             End If
+            LoadTemplateInfoDetail()
             LoadTemplateSetToPanel("")
             CheckTabTemplateIsExistTemplateAndRemove()
 

@@ -72,17 +72,18 @@ Namespace tordanoTools.Utillities.WebBrowser
             m_View.BackColor = color
         End Sub
 
-        ''' <summary>Fetches the page on a worker thread; the events follow on the control's thread.</summary>
+        ''' <summary>Fetches the page on a worker thread; the events follow on the control's thread (the navigating thread's while it has no handle).</summary>
         Public Sub Navigate(strUrl As String)
             _Url = strUrl
             cmbUrl.Text = strUrl
             Dim headers As New Dictionary(Of String, String)(CustomHeaders)
-            Dim worker As New Threading.Thread(Sub() Fetch(strUrl, headers))
+            Dim oCaller As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+            Dim worker As New Threading.Thread(Sub() Fetch(strUrl, headers, oCaller))
             worker.IsBackground = True
             worker.Start()
         End Sub
 
-        Private Sub Fetch(strUrl As String, headers As Dictionary(Of String, String))
+        Private Sub Fetch(strUrl As String, headers As Dictionary(Of String, String), oCaller As Threading.SynchronizationContext)
             Dim content As String = Nothing, failure As String = Nothing
             Try
                 Dim request As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
@@ -112,7 +113,9 @@ Namespace tordanoTools.Utillities.WebBrowser
                                              ShowDocument(content)
                                          End If
                                      End Sub
-            If Not IsHandleCreated Then
+            If Not IsHandleCreated AndAlso oCaller IsNot Nothing Then
+                oCaller.Post(Sub(state) complete(), Nothing)
+            ElseIf Not IsHandleCreated Then
                 complete()
             Else
                 Try

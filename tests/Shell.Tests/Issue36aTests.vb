@@ -1,0 +1,128 @@
+Imports System.Reflection
+Imports System.Threading
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The main window's own jobs (issue 36: templates, themes, alerts, work offline), from the
+''' program's start against the stand-in, through its menus and dialogs.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue36aTests
+
+    Private ReadOnly oServer As ServerFixture
+    Private ReadOnly oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
+    Private ReadOnly lstMessages As New List(Of String)
+    ''' <summary>What the user does in the next dialog of each type that opens.</summary>
+    Private ReadOnly dictInDialog As New Dictionary(Of Type, Action(Of Form))
+    Private oInJob As Form
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        Me.oServer = oServer
+        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        AddHandler oAnswer.Tick, AddressOf AnswerDialogs
+    End Sub
+
+    ''' <summary>A dialog the test is given a job for gets it once; a message box is read and answered; another dialog is closed.</summary>
+    Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            Dim oText As FieldInfo = oForm.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+            If oText IsNot Nothing Then
+                lstMessages.Add(CStr(oText.GetValue(oForm)))
+                oForm.DialogResult = DialogResult.OK
+            ElseIf dictInDialog.ContainsKey(oForm.GetType()) AndAlso oForm.Visible Then
+                Dim oDo As Action(Of Form) = dictInDialog(oForm.GetType())
+                dictInDialog.Remove(oForm.GetType())
+                oInJob = oForm
+                ' After this tick, so that the message boxes the job opens are answered by the next ones.
+                oForm.BeginInvoke(New Action(Sub() oDo(oForm)))
+            ElseIf oForm.Modal AndAlso oForm IsNot oInJob AndAlso Not dictInDialog.ContainsKey(oForm.GetType()) Then
+                ' Another dialog of the start (What's New) is closed.
+                oForm.Close()
+            End If
+        Next
+    End Sub
+
+    ''' <summary>A menu item that shows a dialog, and what the user does in it.</summary>
+    Private Sub ClickWithDialog(Of T As Form)(ByVal oItem As ToolStripItem, ByVal oDo As Action(Of T))
+        dictInDialog(GetType(T)) = Sub(f) oDo(CType(f, T))
+        oItem.PerformClick()
+    End Sub
+
+    ''' <summary>
+    ''' The program's start for a user of the command line: its main window (the default instance)
+    ''' on the screen, its config web view loading the stand-in's configuration page.
+    ''' </summary>
+    Private Function Start(ByVal strUser As String) As mdiPortal
+        SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        dictTemplateInfoDetail = Nothing
+        TemplateList.Templates.Clear()
+        TemplateList.ActiveTemplate = Nothing
+        MainConfig = New MyConfig
+        MainConfig.UserID = strUser
+        Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        oMain.TimerStartApplication.Interval = Integer.MaxValue
+        oMain.Show()
+        oAnswer.Start()
+        oMain.oWebBrowserMainConfigNew = New draveVo.Utillities.WebBrowser.ucWebBrowserWebView2
+        Dim oEvent As EventInfo = GetType(tordanoTools.Utillities.WebBrowser.ucWebBrowserWebView2).GetEvent("NavigationCompleted")
+        oEvent.AddEventHandler(oMain.oWebBrowserMainConfigNew, [Delegate].CreateDelegate(oEvent.EventHandlerType, oMain, "oWebBrowserMainConfigNew_NavigationCompleted"))
+        GetType(mdiPortal).GetMethod("NavigateWebBrowserMainConfigNew", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMain, New Object() {"http://127.0.0.1:" & oServer.Port & "/SmartPortal/Config.asp?supportmod=true", True})
+        Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote", 60000), "the start template did not open")
+        Return oMain
+    End Function
+
+    Private Sub Close(ByVal oMain As mdiPortal)
+        oAnswer.Stop()
+        If oMain.IpportsMain IsNot Nothing AndAlso oMain.IpportsMain.Ipports.Connected Then oMain.IpportsMain.Ipports.Disconnect()
+        SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
+        For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            oForm.Dispose()
+        Next
+        MainConfig = New MyConfig
+        TemplateList.Templates.Clear()
+        TemplateList.ActiveTemplate = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub AUserSavesATemplateSeesItsTabOpensItAgainAndByTheHotKeyGivenIt()
+        Dim oMain As mdiPortal = Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Try
+            ' The start template's tab is on the main window the user sees.
+            Assert.Same(oMain, frmMainAppRef)
+            Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("Stockquote"))
+
+            ' File > Template...: the layout saved under a new name gets its tab and its button.
+            ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
+                                                                                      d.TextBoxTemplateName.Text = "T36"
+                                                                                      d.buttonSave.PerformClick()
+                                                                                  End Sub)
+            Assert.True(PumpUntil(Function() oMain.TabControlTemplate.TabPages.ContainsKey("T36"), 30000), "the saved template has no tab")
+            Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+            Assert.Empty(lstMessages)
+
+            ' Back on the start template, File > Template... lists it and opens it again.
+            oMain.LoadTemplateByClick("Stockquote")
+            ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
+                                                                                      d.ListViewTemplate.Items("T36").Selected = True
+                                                                                      d.buttonLoad.PerformClick()
+                                                                                  End Sub)
+            Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+
+            ' Settings > Hotkeys...: F2 (code 2) given to it; back on the start template, F2 opens it.
+            ClickWithDialog(Of frmHotkeySetting)(oMain.HotKeySettingsMenu, Sub(d)
+                                                                               CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView).Items.Cast(Of ListViewItem).First(Function(i) i.Text = "T36").Selected = True
+                                                                               d.FrmDialogHotkey1.PressHotKey(2)
+                                                                               CType(d.FrmDialogHotkey1.Controls.Find("Assing_Button", True)(0), Button).PerformClick()
+                                                                               d.Close()
+                                                                           End Sub)
+            Assert.Equal({"Assign Hotkey [F2] to T36 is successfully."}, lstMessages)
+            oMain.LoadTemplateByClick("Stockquote")
+            GetType(mdiPortal).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMain, New Object() {New Message, Keys.F2})
+            Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
+End Class
