@@ -7,22 +7,17 @@ Imports System.Reflection
 
 Partial Public Class frmDialogTemplate
 
-    ''' <summary>The local list is built each time the dialog shows (the File menu shows the same dialog again).</summary>
-    Private Sub frmDialogTemplate_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.VisibleChanged
-        If Not Visible Then Exit Sub
-        ListViewTemplate.Items.Clear()
-        For Each oButton As Button In frmMainAppRef.PanelCustomize.Controls.OfType(Of Button)()
-            Dim strName As String = GetSplitTemplateName(oButton.Text)
-            Dim intHotkey As Integer = TemplateList.GetHotkeyByNameTemplate(strName)
-            With ListViewTemplate.Items.Add(strName, strName, 0)
-                .SubItems.Add(If(intHotkey > 0, GetHotKeysName(intHotkey), ""))
-                .SubItems.Add(TemplateList.GetDetialByNameTemplate(strName))
-            End With
-        Next
-    End Sub
-
     Private Sub frmDialogTemplate_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Try
+            ListViewTemplate.Items.Clear()
+            For Each oButton As Button In frmMainAppRef.PanelCustomize.Controls.OfType(Of Button)()
+                Dim strName As String = GetSplitTemplateName(oButton.Text)
+                Dim intHotkey As Integer = TemplateList.GetHotkeyByNameTemplate(strName)
+                With ListViewTemplate.Items.Add(strName, strName, 0)
+                    .SubItems.Add(If(intHotkey > 0, GetHotKeysName(intHotkey), ""))
+                    .SubItems.Add(TemplateList.GetDetialByNameTemplate(strName))
+                End With
+            Next
             LabelStartUpTemplate.Text = TemplateList.StartTemplate.NameTemplate
             lblAlwaysUseDefault.Text = If(MainConfig.StartUpTemplate <> "", MainConfig.StartUpTemplate, My.Resources.resStartup.TEMPLATE)
             chkAlwayUseDefault.Checked = TemplateList.StartTemplate.AlwaysUseDefault

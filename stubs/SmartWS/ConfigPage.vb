@@ -4,7 +4,8 @@ Imports System.Net
 ' Stands in for: the portal's configuration page (SmartPortal/Config.asp) that the program loads
 ' at start. Body: "Name=value;" pairs, each a field of the program's MainConfig, pointing the web
 ' service, the template web service, the fund API and the real-time port at this server (the host
-' and port the request came to). With "userid=" (the session stamp page) it also gives the user's
+' and port the request came to), and the standard themes (mdlFunctions.CheckStandardTheme's names,
+' served from data/Themes by GetThemeBinaryFile and GetPictureThemeBinaryFile). With "userid=" (the session stamp page) it also gives the user's
 ' web session id.
 Public Module ConfigPage
 
@@ -25,6 +26,7 @@ Public Module ConfigPage
             "SoapVersion=Soap11",
             "ProtocalVersion=1.1",
             "ForceTemplate=N",
+            "ThemeStandard=Blue|Pink|Dark|Green|Yellow",
             "BroadcastIP=" & strHost,
             "BroadcastPort=" & intRealtimePort}
         Dim strUser As String = oRequest.QueryString("userid")

@@ -35,7 +35,14 @@ Public Class Issue36aTests
                 dictInDialog.Remove(oForm.GetType())
                 oInJob = oForm
                 ' After this tick, so that the message boxes the job opens are answered by the next ones.
-                oForm.BeginInvoke(New Action(Sub() oDo(oForm)))
+                oForm.BeginInvoke(New Action(Sub()
+                                                 Try
+                                                     oDo(oForm)
+                                                 Catch ex As Exception
+                                                     lstMessages.Add(oForm.Text & ": " & ex.Message)
+                                                     oForm.Close()
+                                                 End Try
+                                             End Sub))
             ElseIf oForm.Modal AndAlso oForm IsNot oInJob AndAlso Not dictInDialog.ContainsKey(oForm.GetType()) Then
                 ' Another dialog of the start (What's New) is closed.
                 oForm.Close()
@@ -120,6 +127,30 @@ Public Class Issue36aTests
             oMain.LoadTemplateByClick("Stockquote")
             GetType(mdiPortal).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMain, New Object() {New Message, Keys.F2})
             Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OptionsListTheStandardThemesAndAColourChangedInOneIsUsed()
+        Dim oMain As mdiPortal = Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim lstThemes As New List(Of String)
+        Try
+            ' File > Settings > Options...: the Theme node lists the standard themes; Blue, clicked,
+            ' comes from the server into the colour grid; its MDI background set to gold, Use Theme.
+            ClickWithDialog(Of frmDialogSetting)(oMain.OptionsSettingsMenu, Sub(d)
+                                                                                Dim oNode As TreeNode = d.TreeView1.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = SmartPortal.My.Resources.resSettingMenu.TEXT_SETTING_THEME)
+                                                                                lstThemes.AddRange(oNode.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+                                                                                GetType(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(d.TreeView1, New Object() {New TreeNodeMouseClickEventArgs(oNode.Nodes("Blue"), MouseButtons.Left, 1, 0, 0)})
+                                                                                CType(d.PropertyGridColor.SelectedObject, clsColorSetting).MdiBackgroundColor = Color.Gold
+                                                                                d.BtUseTheme2.PerformClick()
+                                                                                d.Close()
+                                                                            End Sub)
+            Assert.Equal({"Blue", "Pink", "Dark", "Green", "Yellow"}, lstThemes)
+            Assert.Empty(lstMessages)
+            Assert.Equal("Blue", MainColor.NameOfTheme)
+            Assert.True(PumpUntil(Function() oMain.PanelMdi.BackColor.ToArgb = Color.Gold.ToArgb, 10000), "the colour was not used")
         Finally
             Close(oMain)
         End Try
