@@ -86,9 +86,10 @@ Partial Public Class mdiPortal
     End Sub
 
 
-    ''' <summary>Work offline: real-time data is dropped while set (File > Work Offline, restarting).</summary>
+    ''' <summary>Work offline: real-time data is dropped while set (File > Work Offline, restarting), and the status button says so.</summary>
     Public Sub SetWorkStatus(ByVal bOffline As Boolean)
         MainVar.WorkOfflineStatus = bOffline
+        UpdateRealtimeColor(If(bOffline OrElse IpportsMain Is Nothing OrElse Not IpportsMain.Ipports.Connected, Color.Red, ColorTranslator.FromHtml(My.Resources.resConnection.COLOR_CONNECTED)))
     End Sub
 
     ''' <summary>The countdown of frmRestartApplicationF asks to restart the program.</summary>

@@ -156,4 +156,50 @@ Public Class Issue36aTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ARuleTheFeedMeetsShowsInTheAlertPopup()
+        ' The user holds the alerts and has kept the rule PTT Price >= 34 (their Alert.xml).
+        Dim strUser As String = "u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.Add("AlertNormal")
+        SmartWS.Entitlements.SetFor(strUser, oBought)
+        Dim strConfig As String = IO.Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "tordanoStockPickUp", "Templates", "User", strUser, "Config")).FullName
+        Dim oRules As New TorneRel.Windows.Forms.AlertSettings.ConditionCollection With {.AlertPopup = True}
+        Dim oRule As New TorneRel.Windows.Forms.AlertSettings.Condition With {.Symbol = "PTT", .AlertType = TorneRel.Windows.Forms.AlertSettings.Condition.AlertTypes.Price, .UserOperator = ">=", .UserValue = "34", .MsgType = "LE", .Active = True}
+        oRule.BuildExpression()
+        oRules.Conditions.Add(oRule)
+        oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
+        Dim oMain As mdiPortal = Start(strUser)
+        Try
+            ' PTT trades at 34.50: View > Alert Popup lists it.
+            oMain.ViewMenu_AlertPopup.PerformClick()
+            Assert.True(PumpUntil(Function() frmAlertPopupWindow.wcPopup.oGridList.TextMatrix(2, 1).Trim = "PTT", 60000), "no alert")
+            Assert.Contains("PRICE >= 34", frmAlertPopupWindow.wcPopup.oGridList.TextMatrix(2, 2))
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WorkOfflineShowsOfflineAndStopsTheRealtimeDataUntilClearedAgain()
+        Dim oMain As mdiPortal = Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = CType(GetType(mdiPortal).GetField("oMsg3P", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oMain), TorneRel.Libraries.BroadcastMsg.Message)
+        Try
+            Assert.True(PumpUntil(Function() oMain.ButtonShowStatus.Text = "ONLINE", 30000))
+            ' File > Work Offline: the status says OFFLINE and no real-time line reaches the windows.
+            oMain.WorkOfflineToolStripMenuItem.PerformClick()
+            Assert.Equal("OFFLINE", oMain.ButtonShowStatus.Text)
+            PumpUntil(Function() False, 1000)
+            oMsg.DataInMsg("NONE,-")
+            PumpUntil(Function() False, 8000)
+            Assert.Equal("NONE", oMsg.MsgType)
+            ' Cleared: ONLINE, and the lines come again.
+            oMain.WorkOfflineToolStripMenuItem.PerformClick()
+            Assert.Equal("ONLINE", oMain.ButtonShowStatus.Text)
+            Assert.True(PumpUntil(Function() oMsg.MsgType <> "NONE", 60000), "no real-time line after going online")
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
 End Class
