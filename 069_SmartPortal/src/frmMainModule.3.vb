@@ -65,7 +65,7 @@ Partial Public Class frmMainModule
                     TemplateList.ActiveTemplate.ActiveWindow = Controller
                     oActiveBarTrade1 = Nothing
                 End If
-                Invalidate(Region)
+                Invalidate()
             End If
 
             If Not TemplateList.ActiveTemplate Is Nothing Then
@@ -242,7 +242,7 @@ Partial Public Class frmMainModule
     ''' Built-in windows are hidden. Other windows are removed from their template, their feature
     ''' control and queue are released, and they are disposed. Another window is then activated.
     ''' </summary>
-    Protected Overridable Sub frmMainModule_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Protected Overridable Sub frmMainModule_FormClosing(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Dim controller2 As ModuleController
 
         Try

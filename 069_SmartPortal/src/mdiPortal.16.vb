@@ -102,6 +102,9 @@ Partial Public Class mdiPortal
                 frmSAlert.TitleHeight = SizeTitleBar
                 frmSAlert.GripSize = SizeGripBorder
                 frmSAlert.ResizepnlClient()
+                If TimerSmartAlert Is Nothing Then
+                    TimerSmartAlert = New System.Windows.Forms.Timer
+                End If
                 TimerSmartAlert.Enabled = True
                 TimerSmartAlert.Interval = 2000 ' 2s check 1 times.
                 TimerSmartAlert.Start()
@@ -207,6 +210,9 @@ Partial Public Class mdiPortal
             End If ' If Not MainConfig.UserID = "" AndAlso Not MainConfig.Session_takeover = "" Then 
             doTekeOver = True
 
+            ' The work area (MainVar) is measured with the bars as the start left them; the
+            ' template's windows take their sizes from it.
+            SetSizeClient()
             bgWorkerLoadTemplate = New BackgroundWorker
             If bIsAutoImportTemplate Then
                 ' call form import template

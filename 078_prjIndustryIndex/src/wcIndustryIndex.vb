@@ -285,6 +285,7 @@ Public Class wcIndustryIndex
             If Not bLoaded Then
                 For Each strColumn As String In arrColumn
                     oGridList.AddColumn(strColumn, Math.Max(PictureBox1.Width, 420) \ arrColumn.Length)
+                    oGridList.InitialEditColumn(strColumn, Math.Max(PictureBox1.Width, 420) \ arrColumn.Length)
                 Next
                 oGridList.CanSwapColumn = False
                 oGridList.CanSortByColumn = False
@@ -468,6 +469,15 @@ Public Class wcIndustryIndex
 
     Private Sub PictureBox1_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.MouseLeave
         RaiseEvent MouseLeaveColumn(False)
+    End Sub
+
+    ''' <summary>The columns share the width the box has now (it is small while the window is built).</summary>
+    Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
+        If Not bLoaded Then Exit Sub
+        For c As Integer = 1 To arrColumn.Length
+            oGridList.ColumnWidth(c) = Math.Max(PictureBox1.Width, 420) \ arrColumn.Length
+        Next
+        PictureBox1.Invalidate()
     End Sub
 
     Private Sub wcIndustryIndex_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseWheel
