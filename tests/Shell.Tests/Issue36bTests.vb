@@ -167,7 +167,7 @@ Public Class Issue36bTests
         Assert.True(PumpUntil(Function() fnTexts(oWindow.Form).Any(Function(t) t.Contains("Krungsri Dividend Stock Fund"))), Issue28Tests.Logs())
     End Sub
 
-    ''' <summary>Scan > Top Fundamental Scan: its Condition button opens the condition dialog.</summary>
+    ''' <summary>Scan > Top Fundamental Scan: its Condition button opens the condition dialog with its conditions.</summary>
     <Fact>
     Public Sub TopFundamentalScanOpensItsConditionDialog()
         Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.ScanTopFundamental, "")
@@ -184,7 +184,7 @@ Public Class Issue36bTests
             oTimer.Start()
             CType(oScan.GetType().GetField("_tsbtnCondition", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oScan), ToolStripButton).PerformClick()
         End Using
-        Assert.True(strShown = "frmConditionScan", Issue28Tests.Logs())
+        Assert.True(strShown = "frmConditionScan" AndAlso Not Issue28Tests.Logs().Contains("NewControlCondition"), Issue28Tests.Logs())
     End Sub
 
     ''' <summary>Scan > Advance Technical Scan: the SET's symbols that meet its default criteria are listed.</summary>
