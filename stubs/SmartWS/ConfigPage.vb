@@ -5,8 +5,8 @@ Imports System.Net
 ' at start. Body: "Name=value;" pairs, each a field of the program's MainConfig, pointing the web
 ' service, the template web service, the fund API and the real-time port at this server (the host
 ' and port the request came to), and the standard themes (mdlFunctions.CheckStandardTheme's names,
-' served from data/Themes by GetThemeBinaryFile and GetPictureThemeBinaryFile). With "userid=" (the session stamp page) it also gives the user's
-' web session id.
+' served from data/Themes by GetThemeBinaryFile and GetPictureThemeBinaryFile). With "userid=" (the
+' session stamp page) it also gives the user's web session id.
 Public Module ConfigPage
 
     ''' <summary>The key given to every client of this server run (the passphrase of what they pack for it, as Cmd 0034's templates).</summary>
