@@ -172,19 +172,26 @@ Public Class Issue36bTests
     Public Sub TopFundamentalScanOpensItsConditionDialog()
         Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.ScanTopFundamental, "")
         Dim oScan = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.ScanTopFundamental.wcScanTopFundamental)
-        Dim strShown As String = Nothing
+        ' The window's load builds the dialog with the stand-in's conditions (data/scan_criteria.txt).
+        Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim oDialogField As Reflection.FieldInfo = oScan.GetType().Assembly.GetType("TorneRel.Windows.Forms.ScanTopFundamental.mdlMain").GetField("frmConditionSetting")
+        Assert.True(PumpUntil(Function() oDialogField.GetValue(Nothing) IsNot Nothing), Issue28Tests.Logs())
+        PumpUntil(Function() False, 500)
+        Dim intRows As Integer = -1
         Using oTimer As New System.Windows.Forms.Timer With {.Interval = 200}
             AddHandler oTimer.Tick, Sub()
-                                        Dim oDialog As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Modal)
+                                        Dim oDialog As Form = Application.OpenForms.OfType(Of TorneRel.Windows.Forms.ScanTopFundamental.frmConditionScan).FirstOrDefault()
                                         If oDialog Is Nothing Then Exit Sub
                                         oTimer.Stop()
-                                        strShown = oDialog.GetType().Name
+                                        Dim fnRows As Func(Of Control, Integer) = Nothing
+                                        fnRows = Function(c) If(TypeOf c Is TorneRel.Windows.Forms.ScanTopFundamental.ConditionControl, 1, 0) + c.Controls.Cast(Of Control).Sum(fnRows)
+                                        intRows = fnRows(oDialog)
                                         oDialog.Close()
                                     End Sub
             oTimer.Start()
-            CType(oScan.GetType().GetField("_tsbtnCondition", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oScan), ToolStripButton).PerformClick()
+            CType(oScan.GetType().GetField("_tsbtnCondition", Flags).GetValue(oScan), ToolStripButton).PerformClick()
         End Using
-        Assert.True(strShown = "frmConditionScan" AndAlso Not Issue28Tests.Logs().Contains("NewControlCondition"), Issue28Tests.Logs())
+        Assert.True(intRows > 0, intRows & Issue28Tests.Logs())
     End Sub
 
     ''' <summary>Scan > Advance Technical Scan: the SET's symbols that meet its default criteria are listed.</summary>
