@@ -370,11 +370,13 @@ Partial Public Class StockChart
         m_Ws.ReturnValueAsync(KeyAuth, ChartHistoryCmd, String.Join("|", ActiveChart.ActiveSymbol, CInt(ActiveChart.PeriodType), ActiveChart.PeriodIntervals, ActiveProxy.StartDateRetrieve, ActiveProxy.EndDateRetrieve))
     End Sub
 
-    ''' <summary>The history reply of the web service.</summary>
+    ''' <summary>The history reply of the web service; asked from the load's worker, it comes on a worker thread and loads on the control's.</summary>
     Private Sub m_Ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles m_Ws.ReturnValueCompleted
-        IsWsLoading = False
-        If e.Cancelled Then Exit Sub
-        LoadHistoryReply(If(e.Error Is Nothing, e.Result, ""), UsingCompressionTransfer)
+        If e.Cancelled Then IsWsLoading = False : Exit Sub
+        BeginInvoke(New Action(Sub()
+                                   IsWsLoading = False
+                                   LoadHistoryReply(If(e.Error Is Nothing, e.Result, ""), UsingCompressionTransfer)
+                               End Sub))
     End Sub
 
     ''' <summary>A symbol of the host's fund list (ListOfSymbolFund, dictFundSymbols).</summary>

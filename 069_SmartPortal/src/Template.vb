@@ -105,7 +105,7 @@ Public Class Template
                                             ' Boolean.Parse throw. The catch below then ends the
                                             ' loop, so the remaining windows are not deactivated.
                                             If Not IsNumeric(wTemp.Form.Tag) Then
-                                                mdiPortal.PointLineButton.Checked = Boolean.Parse(wTemp.Form.Tag)
+                                                frmMainAppRef.PointLineButton.Checked = Boolean.Parse(wTemp.Form.Tag)
 
                                             Else
                                                 wTemp.Form.CancelLineStudy(wTemp.Form.Tag)
@@ -113,7 +113,7 @@ Public Class Template
                                                 wTemp.Form.SelectedTool = False
                                                 wTemp.Form.ToolButtonClicked = False
 
-                                                mdiPortal.ResetToolButton(Nothing)
+                                                frmMainAppRef.ResetToolButton(Nothing)
                                             End If
                                         End If
                                     End If
@@ -123,7 +123,7 @@ Public Class Template
 
                         ' Popped-out browser windows are also deactivated when they are visible
                         ' and not current. Each item's Tag must be a ModuleController.
-                        For Each tStrip As ToolStripDropDownItem In mdiPortal.ToolStripBrowser.DropDownItems
+                        For Each tStrip As ToolStripDropDownItem In frmMainAppRef.ToolStripBrowser.DropDownItems
                             If tStrip.Tag.form.visible = True Then
                                 If Not tStrip.Tag Is _CurrentForm Then
                                     CType(tStrip.Tag, ModuleController).Form.Deactive()

@@ -120,13 +120,13 @@ Partial Public Class frmMainModule
                     End If
                     ' Hot keys are registered against the portal handle and unregistered when a
                     ' top-level window deactivates.
-                    RegisterHotKey(mdiPortal.Handle)
+                    RegisterHotKey(frmMainAppRef.Handle)
                 Case FeatureType.SmartBrowser, FeatureType.eFinTrade, FeatureType.Bond, _
                      FeatureType.RPRates, FeatureType.LoanRates, FeatureType.DepositRates, FeatureType.InterBankRates, _
                      FeatureType.OffensiveStrength, FeatureType.DefensiveStrength, FeatureType.ForeignInvestment, FeatureType.CPIVsInterestRate
 
                     Try
-                        mdiPortal.SelectTabControlBrowser(Controller)
+                        frmMainAppRef.SelectTabControlBrowser(Controller)
 
                         Select Case FeatureTypeID
                             Case FeatureType.OffensiveStrength, FeatureType.DefensiveStrength, FeatureType.ForeignInvestment, FeatureType.CPIVsInterestRate
@@ -181,7 +181,7 @@ Partial Public Class frmMainModule
                             Me.SetTextForm(" " & Trim(Controller.Caption) & Trim(Controller.FullName))
                         End If
                         Try
-                            RegisterHotKey(mdiPortal.Handle)
+                            RegisterHotKey(frmMainAppRef.Handle)
                         Catch ex As Exception
                             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                         End Try
