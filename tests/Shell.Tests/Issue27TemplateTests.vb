@@ -182,6 +182,8 @@ Public Class Issue27TemplateTests
         Dim oMain As mdiPortal = NewMainWindow()
         oServer.NewService().ReturnValue(MainConfig.UserID, "0034", oMain.GetStrUpdateByClass(New clsUploadDownloadTemplate With {.CustomerID = MainConfig.Customer_UserID,
             .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "E27", .TemplateValue = IO.File.ReadAllText(strFile)}))
+        ' The user's templates (an earlier start of the program left its own in the list): E27 only.
+        dictTemplateInfoDetail.Clear()
         dictTemplateInfoDetail("E27") = New TemplateInfoDetailItem With {.template_name = "E27", .type = enumTemplateTypeId.customize_template}
         Dim strFolder As String = MainConfig.LocalTemplatePath & "-out"
         Dim lstRows As New List(Of String)

@@ -38,7 +38,8 @@ Public Class Issue34Tests
             frmParent.Show()
             PumpUntil(Function() frmParent.TimerStartApplication.Enabled, 3000)
             frmParent.TimerStartApplication.Stop()
-            Assert.True(TemplateList.ActiveTemplate IsNot Nothing, "no template")
+            ' The start's template (the stand-in's Stockquote) opens after the start is loaded.
+            Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote", 60000), "no template")
             frm.VolToolStripMenuItem.PerformClick()
             Assert.True(TemplateList.ActiveTemplate.Windows.Count > 0, "no window")
             Dim oWindow As BidOfferVol = CType(TemplateList.ActiveTemplate.Windows.Last().Form, BidOfferVol)

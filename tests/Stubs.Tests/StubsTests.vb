@@ -77,7 +77,12 @@ Public Class StubsTests
                                                         done.Set()
                                                     End Sub
             browser.Navigate(prefix & "Config.asp")
-            Assert.True(done.WaitOne(Wait))
+            ' The events come on the navigating thread's message loop, pumped while the test waits.
+            Dim dtmEnd As Date = Date.Now + Wait
+            While Not done.WaitOne(20) AndAlso Date.Now < dtmEnd
+                System.Windows.Forms.Application.DoEvents()
+            End While
+            Assert.True(done.WaitOne(0))
             Assert.Equal(page, content)
             Assert.Equal(prefix & "Config.asp", browser.Url)
         End Using
