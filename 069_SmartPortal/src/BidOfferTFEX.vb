@@ -976,7 +976,7 @@ Public Class BidOfferTFEX
                 FormColor = MainColor.ActiveFormColor
                 FontColor = MainColor.TitleFontColor
                 If RefControl IsNot Nothing Then RefControl.focus()
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
             If TemplateList.ActiveTemplate IsNot Nothing Then
                 ' If this form is already current, the method returns here, so the title and hot
@@ -1053,7 +1053,7 @@ Public Class BidOfferTFEX
         If Me.FormColor <> MainColor.DeActiveFormColor Then
             Me.FormColor = MainColor.DeActiveFormColor
             Me.FontColor = MainColor.TitleFontColor
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
 
             StatusMarket = ""
             Try

@@ -1198,7 +1198,7 @@ Public Class News
                 LabelButtonDate.Visible = doDisplay
             End If
             ' The form is repainted so that the title-bar buttons appear or disappear at once.
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
 
@@ -1261,7 +1261,7 @@ Public Class News
             ListButtons.Add(LabelButtonDate)
 
             Me.wcNews1.ResizeNews()
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

@@ -66,7 +66,7 @@ Partial Public Class Ranking
                 ToolButton.Enable = False
                 ToolButton.Visible = False
             End If
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString + " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

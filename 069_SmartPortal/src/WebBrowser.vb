@@ -651,7 +651,7 @@ Public Class WebBrowser
             If FormColor <> MainColor.DeActiveFormColor Then
                 FormColor = MainColor.DeActiveFormColor
                 FontColor = MainColor.TitleFontColor
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
 
         Catch ex As Exception
@@ -670,7 +670,7 @@ Public Class WebBrowser
                 If RefControl IsNot Nothing Then
                     RefControl.focus()
                 End If
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
@@ -768,7 +768,7 @@ Public Class WebBrowser
                 End With
                 ListButtons.Add(objBtn)
                 AddHandler objBtn.Click, AddressOf MinimunClick
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

@@ -106,7 +106,7 @@ Public Class WebBrowserWebView2
                 AddHandler btn.Click, AddressOf MinimunClick
 
                 ' Repaint so the newly added button is drawn.
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
 
             End If
         Catch ex As Exception

@@ -916,7 +916,7 @@ Public Class frmBidOfferSet10
                 If Not RefControl Is Nothing Then
                     RefControl.focus()
                 End If
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
             If Not TemplateList.ActiveTemplate Is Nothing Then
                 ' If this form is already the template's current form, the method exits here, so
@@ -1004,7 +1004,7 @@ Public Class frmBidOfferSet10
         If FormColor <> MainColor.DeActiveFormColor Then
             FormColor = MainColor.DeActiveFormColor
             FontColor = MainColor.TitleFontColor
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
             Dim strStatus As String = ""
             Try
 

@@ -469,7 +469,7 @@ Partial Public Class frmTradeLineOrderLog
 
     Private Sub News_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Shown
         Try
-            Me.Invalidate(Me.Region)
+            Me.Invalidate()
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex))

@@ -470,7 +470,7 @@ Partial Public Class wcFundInfoF
                 Me.FormColor = MainColor.DeActiveFormColor
                 Me.FontColor = MainColor.TitleFontColor
 
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
 
         Catch ex As Exception
@@ -509,7 +509,7 @@ Partial Public Class wcFundInfoF
                 If Not RefControl Is Nothing Then
                     RefControl.focus()
                 End If
-                Me.Invalidate(Me.Region)
+                Me.Invalidate()
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
