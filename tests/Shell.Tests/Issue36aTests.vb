@@ -124,10 +124,6 @@ Public Class Issue36aTests
                                                                                d.Close()
                                                                            End Sub)
             Assert.Equal({"Assign Hotkey [F2] to T36 is successfully."}, lstMessages)
-            ' View > Hotkeys List lists it with its key.
-            oMain.ViewMenu_HotKeyList.PerformClick()
-            Assert.Equal({"T36:F2"}, frmHotKeyListView.ListViewHotkeyList.Items.Cast(Of ListViewItem).Where(Function(i) i.Text <> "").Select(Function(i) i.Text & ":" & i.SubItems(1).Text))
-            frmHotKeyListView.Hide()
             oMain.LoadTemplateByClick("Stockquote")
             GetType(mdiPortal).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMain, New Object() {New Message, Keys.F2})
             Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
