@@ -66,7 +66,13 @@ Public Class Issue28Tests
 
     ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
     Friend Shared Function Logs() As String
-        Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String))
+        ' A line logged on another thread is added there (the window is not shown): read again when one came in between.
+        Do
+            Try
+                Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String).ToArray())
+            Catch ex As InvalidOperationException
+            End Try
+        Loop
     End Function
 
     Private Shared Function Cell(ByVal oController As ModuleController, ByVal intRow As Integer, ByVal intCol As Integer) As String

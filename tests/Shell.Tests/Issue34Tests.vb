@@ -47,7 +47,10 @@ Public Class Issue34Tests
             Assert.True(PumpUntil(Function() oCombo.AutoCompleteCustomSource.Count > 0), "the window was not loaded")
             For Each strSymbol As String In {"PTT", "S50Z26"}
                 oCombo.Text = strSymbol
+                ' Enter as a key gives it: KeyDown, then KeyPress (the box takes it on the one its
+                ' auto-complete setting names; an earlier test may have switched that off).
                 GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyEventArgs(Keys.Enter)})
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyPressEventArgs(ChrW(13))})
                 Assert.Equal(strSymbol, oWindow.wcBidOfferVol1.SymbolList)
             Next
             ' orderbook.txt: S50Z26 best bid 863.7, best ask 863.9 (52 contracts); the feed's trade
