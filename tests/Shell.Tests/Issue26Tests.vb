@@ -79,7 +79,7 @@ Public Class Issue26Tests
             Assert.NotEqual("", MainConfig.KeyAuth)
             ' The symbols of the stand-in's symbols.txt, warrants.txt and listed_others.txt, decoded,
             ' in their markets and indexes.
-            Assert.Equal(19, dicSET.Count)
+            Assert.Equal({"symbols.txt", "warrants.txt", "listed_others.txt"}.Sum(Function(f) SmartWS.DataStore.Rows(f).Count), dicSET.Count)
             Assert.Equal("ENERG", dicSET("PTT").SectorName)
             Assert.Contains("SET50", strListMarket_Symbol)
             ' The stand-in's user has bought nothing.
