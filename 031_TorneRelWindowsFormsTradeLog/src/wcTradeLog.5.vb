@@ -262,9 +262,10 @@ Partial Public Class wcTradeLog
                 End If
             End If
             ' CDate throws if a time cannot be parsed. The Finally still sends the raw strings
-            ' through SendStartEndTime.
-            dtpStart.Text = Strings.Format(CDate(m_StartTime), "HH:mm:ss")
-            dtpEnd.Text = Strings.Format(CDate(m_EndTime), "HH:mm:ss")
+            ' through SendStartEndTime. The text is in the pickers' own format (Mono's picker
+            ' parses its text with exactly that format).
+            dtpStart.Text = Strings.Format(CDate(m_StartTime), dtpStart.CustomFormat)
+            dtpEnd.Text = Strings.Format(CDate(m_EndTime), dtpEnd.CustomFormat)
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().ToString, ex.Message & ", " & GetErrorLineNumber(ex))
