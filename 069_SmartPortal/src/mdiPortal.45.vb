@@ -64,12 +64,13 @@ Partial Public Class mdiPortal
 
     ''' <summary>
     ''' A key pressed in the portal that is one of its registered hot-key codes: where
-    ''' RegisterHotKey failed (no user32), the key goes to PressHotKey as WM_HOTKEY would.
+    ''' RegisterHotKey failed (no user32), the key goes to PressHotKey as WM_HOTKEY would, Space
+    ''' and Esc too (Space opens the active window's symbol box, as the 3 best bids/offers asks).
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As Keys) As Boolean
         If bHotKeyNotRegistered Then
             Dim id As Integer = GetHotKeyCodeOfKeys(keyData)
-            If id > 0 AndAlso id <> HOTKEY_SPACEBAR AndAlso id <> HOTKEY_ESC Then
+            If id > 0 Then
                 PressHotKey(New IntPtr(id))
                 Return True
             End If
