@@ -1,0 +1,91 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' Issue 34, the windows that take a typed symbol under Mono: Trade Log Analysis (its time
+''' pickers and its totals) and the 3 best bids/offers (its symbol box opens on Space), each opened
+''' from its menu after a start of the program as Issue34Tests starts it.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue34bTests
+
+    Private ReadOnly oStart As Issue26Tests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        oStart = New Issue26Tests(oServer)
+    End Sub
+
+    ''' <summary>Starts the program for a user who bought the features; the main window the windows open in.</summary>
+    Private Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.AddRange(arrFeatures)
+        SmartWS.Entitlements.SetFor(strUser, oBought)
+        Dim frmStarted As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
+        frm = frmStarted
+        Assert.True(PumpUntil(Function() frmStarted.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+        Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        frmParent.Show()
+        PumpUntil(Function() frmParent.TimerStartApplication.Enabled, 3000)
+        frmParent.TimerStartApplication.Stop()
+        Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote", 60000), "no template")
+        Return frmParent
+    End Function
+
+    Private Shared Function Find(Of T As Control)(ByVal oControl As Control, ByVal strName As String) As T
+        Return CType(oControl.Controls.Find(strName, True).First(), T)
+    End Function
+
+    Private Shared Sub Enter(ByVal oCombo As ComboBox, ByVal strText As String)
+        oCombo.Text = strText
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyEventArgs(Keys.Enter)})
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyPressEventArgs(ChrW(13))})
+    End Sub
+
+    <Fact>
+    Public Sub TradeLogAnalysisShowsTheTradesOfTheSymbolInItsDefaultPeriod()
+        Dim frm As mdiPortal = Nothing
+        Start("u34b-log", frm, "TradeLog")
+        Try
+            ' Price > Analysis > SET > Trade Log Analysis, PTT typed.
+            frm.TradeLogAnalysisToolStripMenuItem1.PerformClick()
+            Dim oWindow As TradeLog = CType(TemplateList.ActiveTemplate.Windows.Last().Form, TradeLog)
+            Dim oCombo As ComboBox = oWindow.TradeLog1.ComboBox
+            Assert.True(PumpUntil(Function() oCombo.AutoCompleteCustomSource.Count > 0), "the window was not loaded")
+            Enter(oCombo, "PTT")
+            ' trades.txt: PTT's three trades of the day, on one page; the period is the SET default.
+            Assert.True(PumpUntil(Function() Find(Of Label)(oWindow, "lbPage").Text = "1/1", 20000), "no trades shown")
+            Assert.Equal("09:40", Find(Of DateTimePicker)(oWindow, "dtpStart").Text)
+            Assert.Equal("17:00", Find(Of DateTimePicker)(oWindow, "dtpEnd").Text)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BestBidOfferTakesTheSymbolTypedAfterSpaceAndShowsItsLadder()
+        Dim frm As mdiPortal = Nothing
+        Dim frmParent As mdiPortal = Start("u34b-bbo", frm, "ThreeBestBidOffer")
+        Try
+            ' Price > Bid Offer > SET > Best Bid Offer; Space opens its symbol box (Mono has no
+            ' RegisterHotKey: the key reaches the main window), PTT typed.
+            frm.BestBidOfferToolStripMenuItem.PerformClick()
+            Dim oWindow As BidOfferSET = CType(TemplateList.ActiveTemplate.Windows.Last().Form, BidOfferSET)
+            Dim oCombo As ComboBox = oWindow.wcBidOfferSET1.ComboBox
+            ' The window takes a symbol once its start reply (LoadComplete) is in.
+            Dim bLoaded As Boolean = False
+            AddHandler oWindow.wcBidOfferSET1.LoadComplete, Sub(s, t) bLoaded = True
+            Assert.True(PumpUntil(Function() bLoaded AndAlso oCombo.AutoCompleteCustomSource.Count > 0, 20000), "the window was not loaded")
+            RegisterHotKeyCodes(frmParent.Handle)
+            frmParent.PreProcessMessage(Message.Create(frmParent.Handle, &H100, New IntPtr(Keys.Space), IntPtr.Zero))
+            Assert.True(oCombo.Visible, "Space did not open the symbol box")
+            Enter(oCombo, "PTT")
+            Assert.Equal("PTT", oWindow.wcBidOfferSET1.SymbolList)
+            ' orderbook.txt: PTT's best bid 34.50 and offer 34.75.
+            Assert.True(PumpUntil(Function() oWindow.wcBidOfferSET1.oGridList.TextMatrix(2, 6) = "34.50", 20000), "no PTT ladder")
+            Assert.Equal("34.75", oWindow.wcBidOfferSET1.oGridList.TextMatrix(2, 7))
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
