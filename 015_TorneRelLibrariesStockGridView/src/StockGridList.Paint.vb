@@ -140,6 +140,9 @@ Partial Public Class StockGridList
 
         If Item.CustomDraw Then
             RaiseEvent CustomDraw(intRow, Columns.IndexOf(Column), Rect, G)
+        ElseIf Item.Text = "&arrowup;" OrElse Item.Text = "&arrowdown;" Then
+            ' The markers "&arrowup;" and "&arrowdown;" (031 Trade Log) show that arrow, no text.
+            DrawPolygonRow(If(Item.Text = "&arrowup;", TypeSort.ASC, TypeSort.DESC), G, Item, Rect.X + Rect.Width \ 2 + 10, (Rect.Height - 15) \ 2, If(Item.ForeColorMatrix.IsEmpty, FontColor, Item.ForeColorMatrix))
         Else
             DrawText(G, Item.SetFormat(Column.TypeColumn), Item.FontStyle, Item.ForeColorMatrix, Item.FontAlign, Rect)
         End If

@@ -4,7 +4,8 @@ Imports System.Globalization
 ' of one symbol that 031 wcTradeLog lists. Param: "symbol|HH:mm:ss start|HH:mm:ss end".
 ' Reply: "symbol|trades|ceiling|floor|prev|boardLot|yyyy-MM-dd|yyyy-MM-dd", the trades being the
 ' symbol's rows of data/trades.txt (0019) or data/tfex_trades.txt (0020) inside the window, oldest
-' first, joined by "#", each "price;symbol;side;;volume;;HH:mm:ss"; then the ceiling and floor
+' first, joined by "#", each "price;symbol;side;;volume;;HH:mm:ss" (SET: the volume in board lots,
+' as the feed's LE gives it; the client multiplies it by the board lot); then the ceiling and floor
 ' (SET: 30 % from the previous close on the price ticks; TFEX: 30 % of the previous settlement),
 ' the previous close or settlement, the board lot (TFEX: the previous settlement again, which is
 ' what the client reads there), and today's date as the data's first and last day.
@@ -38,7 +39,8 @@ Public Class Cmd0019
             ' Time;Symbol;Price;Volume;Side
             Dim dblTime As Double = DataStore.Minutes(arr(0))
             If arr(1) <> strSymbol OrElse dblTime < dblFrom OrElse dblTime > dblTo Then Continue For
-            lstTrades.Add(String.Join(";", arr(2), arr(1), arr(4), "", arr(3), "", arr(0)))
+            Dim strVolume As String = If(bTfex, arr(3), (Double.Parse(arr(3), oInv) / Double.Parse(strLot, oInv)).ToString(oInv))
+            lstTrades.Add(String.Join(";", arr(2), arr(1), arr(4), "", strVolume, "", arr(0)))
         Next
         Dim strToday As String = Date.Today.ToString("yyyy-MM-dd", oInv)
         Return String.Join("|", strSymbol, String.Join("#", lstTrades), dblCeiling.ToString(oInv), dblFloor.ToString(oInv),
