@@ -56,6 +56,21 @@ Public Class Issue34bTests
             Assert.True(PumpUntil(Function() Find(Of Label)(oWindow, "lbPage").Text = "1/1", 20000), "no trades shown")
             Assert.Equal("09:40", Find(Of DateTimePicker)(oWindow, "dtpStart").Text)
             Assert.Equal("17:00", Find(Of DateTimePicker)(oWindow, "dtpEnd").Text)
+            ' Each row's volume in shares (the reply's board lots times 100), and the newest trade
+            ' (34.75 after 34.25) marked by an up arrow, drawn centred in its cell, not as text.
+            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = oWindow.TradeLog1.oGridlist
+            For i As Integer = 1 To oGrid.Rows
+                If oGrid.TextMatrix(i, 1) <> "" Then Assert.Contains(oGrid.TextMatrix(i, 2), {"200,000", "60,000", "120,000"})
+            Next
+            Assert.Equal("&arrowup;", oGrid.TextMatrix(1, 4))
+            Dim intLeft As Integer = oGrid.ColumnWidth(1) + oGrid.ColumnWidth(2) + oGrid.ColumnWidth(3), intWidth As Integer = oGrid.ColumnWidth(4)
+            Dim intArrow As Integer = oGrid.ForeColorMatrix(1, 4).ToArgb()
+            Using oBitmap As New Bitmap(oGrid.PictureBox.Width, oGrid.PictureBox.Height)
+                oGrid.PictureBox.DrawToBitmap(oBitmap, New Rectangle(0, 0, oBitmap.Width, oBitmap.Height))
+                Dim fnArrowPixels = Function(x0 As Integer, x1 As Integer) Enumerable.Range(x0, x1 - x0).Sum(Function(x) Enumerable.Range(oGrid.RowItemHeight, oGrid.RowItemHeight).Count(Function(y) oBitmap.GetPixel(x, y).ToArgb() = intArrow))
+                Assert.True(fnArrowPixels(intLeft + intWidth \ 3, intLeft + intWidth * 2 \ 3) > 0, "no arrow")
+                Assert.Equal(0, fnArrowPixels(intLeft, intLeft + intWidth \ 4))
+            End Using
         Finally
             oStart.Close(frm)
         End Try
