@@ -90,6 +90,8 @@ Public Class Issue34bTests
             Dim bLoaded As Boolean = False
             AddHandler oWindow.wcBidOfferSET1.LoadComplete, Sub(s, t) bLoaded = True
             Assert.True(PumpUntil(Function() bLoaded AndAlso oCombo.AutoCompleteCustomSource.Count > 0, 20000), "the window was not loaded")
+            ' The user's default auto-complete (an earlier test's user may have switched it off).
+            oWindow.wcBidOfferSET1.AutoComplete = True
             RegisterHotKeyCodes(frmParent.Handle)
             frmParent.PreProcessMessage(Message.Create(frmParent.Handle, &H100, New IntPtr(Keys.Space), IntPtr.Zero))
             Assert.True(oCombo.Visible, "Space did not open the symbol box")
