@@ -222,15 +222,17 @@ Partial Public Class mdiPortal
                 IO.Directory.CreateDirectory(MainConfig.LocalSecurityProtocolPath)
             End If
 
+            ' DeleteFile(file) deletes permanently with error dialogs only, as the three-argument form
+            ' does; under Mono that form deletes a directory ("Could not find directory ...").
             If System.IO.File.Exists(oitem.path) Then
-                My.Computer.FileSystem.DeleteFile(oitem.path, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(oitem.path)
             End If
             My.Computer.FileSystem.WriteAllText(oitem.path, oitem.data, True)
 
             Dim strPathFileStatus As String = System.IO.Path.Combine(MainConfig.LocalCacheUserListProxyAuthen, oitem.name)
             If strPathFileStatus <> "" Then
                 If System.IO.File.Exists(strPathFileStatus) Then
-                    My.Computer.FileSystem.DeleteFile(strPathFileStatus, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                    My.Computer.FileSystem.DeleteFile(strPathFileStatus)
                 End If
             End If
         Catch ex As Exception

@@ -5,7 +5,8 @@ Imports System.Threading
 
 ' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
-' RealtimeFeed serves the broadcast port. Any other GET is a portal page, answered from data/pages.
+' RealtimeFeed serves the broadcast port. Any other GET is a portal page, answered from data/pages
+' (a folder's address from its index.html).
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
@@ -70,7 +71,9 @@ Public Class SmartServer
         End Try
     End Sub
 
+    ''' <summary>data/pages/<path>; a folder's address (ending in "/", as the portal's own MainWeb) is its index.html.</summary>
     Private Shared Function PagePath(ByVal strPath As String) As String
+        If strPath.EndsWith("/") Then strPath &= "index.html"
         Return Path.Combine(DataStore.Folder, "pages", Uri.UnescapeDataString(strPath).TrimStart("/"c))
     End Function
 
