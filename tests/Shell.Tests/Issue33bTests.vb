@@ -1,0 +1,65 @@
+Imports System.Reflection
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' The rest of issue 33: the portal's web windows opened from the menus of a started program, and
+''' the start's security-protocol report on a user's second start.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue33bTests
+
+    Private ReadOnly oServer As ServerFixture
+    Private ReadOnly oStart As Issue26Tests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        Me.oServer = oServer
+        oStart = New Issue26Tests(oServer)
+    End Sub
+
+    <Fact>
+    Public Sub SmartBrowserAndBankRatesOpenThePortalsHomePage()
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.AddRange({"SmartBrowser", "InterBankRates"})
+        SmartWS.Entitlements.SetFor("u33b-web", oBought)
+        ' The portal's address, as the command line's server name gives it (GetPathApplicationUri).
+        MainConfig.MainWeb = "http://127.0.0.1:" & oServer.Port & "/"
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("u33b-web", oStart.ConfigPage())
+        Try
+            Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate AndAlso TemplateList.ActiveTemplate IsNot Nothing, 60000), "the start never opened its template")
+            For Each oItem As ToolStripMenuItem In {frm.SmartBrownserToolStripMenuItem, frm.ToolStripMenuItem73}
+                oItem.PerformClick()
+                Dim oWindow As ModuleController = TemplateList.ActiveTemplate.CurrentForm
+                Assert.IsType(Of SmartPortal.WebBrowser)(oWindow.Form)
+                ' The page's title (data/pages/index.html) once it has come; a 404 leaves "Loading...".
+                Assert.True(PumpUntil(Function() oWindow.WebTitle = "SmartPortal", 20000), oItem.Text & ": " & oWindow.WebTitle)
+            Next
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TheSecurityProtocolReportIsRewrittenOnASecondStart()
+        ' The folders as the start sets them (GetPathApplicationUri), with the first start's report in them.
+        MainConfig.LocalSecurityProtocolPath = strAppDataLocalRootPath & "\Temp"
+        MainConfig.LocalCacheUserListProxyAuthen = strAppDataLocalRootPath & "\CacheProxy"
+        IO.Directory.CreateDirectory(MainConfig.LocalSecurityProtocolPath)
+        Dim strReport As String = IO.Path.Combine(MainConfig.LocalSecurityProtocolPath, "Connection.ini")
+        IO.File.WriteAllText(strReport, "the first start's report")
+        frmLoggingWindow = New frmLogging
+        Dim frm As New mdiPortal
+        Dim hWnd As IntPtr = frm.Handle
+        Try
+            ' The start's first steps (StartUpApplication): its web service, then the protocols tried.
+            frm.wsAuthen = New TorneRel.Libraries.WebService.wsRef.Service With {.Url = oServer.ServiceUrl}
+            GetType(mdiPortal).GetMethod("DetectSecurityProtocol", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
+            Assert.True(PumpUntil(Function() IO.File.ReadAllText(strReport).Contains("REPORT SECURITY PROTOCOL"), 10000), Issue28Tests.Logs())
+            Assert.DoesNotContain("the first start's report", IO.File.ReadAllText(strReport))
+        Finally
+            frm.Dispose()
+            MainConfig = New MyConfig
+        End Try
+    End Sub
+
+End Class
