@@ -210,8 +210,10 @@ Partial Public Class mdiPortal
             End If ' If Not MainConfig.UserID = "" AndAlso Not MainConfig.Session_takeover = "" Then 
             doTekeOver = True
 
-            ' The work area (MainVar) is measured with the bars as the start left them; the
+            ' The bars (the status bar with the template tabs, the quick bar ...) as the user's
+            ' settings set them; the work area (MainVar) is measured with them, and the
             ' template's windows take their sizes from it.
+            SetGeneralConfig()
             SetSizeClient()
             bgWorkerLoadTemplate = New BackgroundWorker
             If bIsAutoImportTemplate Then
