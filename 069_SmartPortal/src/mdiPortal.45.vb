@@ -28,6 +28,7 @@ Partial Public Class mdiPortal
     Private Sub ViewMenu_HotKeyList_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ViewMenu_HotKeyList.Click
         If frmHotKeyListView Is Nothing OrElse frmHotKeyListView.IsDisposed Then frmHotKeyListView = New frmHotkeyList
         frmHotKeyListView.Show()
+        frmHotKeyListView.RefreshListView()
         frmHotKeyListView.Activate()
     End Sub
 

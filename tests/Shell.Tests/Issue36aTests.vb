@@ -98,6 +98,7 @@ Public Class Issue36aTests
             ' The start template's tab is on the main window the user sees.
             Assert.Same(oMain, frmMainAppRef)
             Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("Stockquote"))
+            Assert.True(oMain.TabControlTemplate.Visible, "the template tab bar is hidden")
 
             ' File > Template...: the layout saved under a new name gets its tab and its button.
             ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)

@@ -1,0 +1,36 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>Issue 36, the main window's template bar and hot keys as a user sees them (with Issue36aTests' start).</summary>
+Partial Public Class Issue36aTests
+
+    <Fact>
+    Public Sub TheHotkeysListShowsTheKeyAUserGaveATemplate()
+        Dim oMain As mdiPortal = Start("u36c-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Try
+            ' A template saved (File > Template...) and given F2 (Settings > Hotkeys...).
+            ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
+                                                                                      d.TextBoxTemplateName.Text = "T36c"
+                                                                                      d.buttonSave.PerformClick()
+                                                                                  End Sub)
+            Assert.True(PumpUntil(Function() oMain.TabControlTemplate.TabPages.ContainsKey("T36c"), 30000), "the saved template has no tab")
+            ClickWithDialog(Of frmHotkeySetting)(oMain.HotKeySettingsMenu, Sub(d)
+                                                                               CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView).Items.Cast(Of ListViewItem).First(Function(i) i.Text = "T36c").Selected = True
+                                                                               d.FrmDialogHotkey1.PressHotKey(2)
+                                                                               CType(d.FrmDialogHotkey1.Controls.Find("Assing_Button", True)(0), Button).PerformClick()
+                                                                               d.Close()
+                                                                           End Sub)
+            Assert.Equal({"Assign Hotkey [F2] to T36c is successfully."}, lstMessages)
+
+            ' View > Hotkeys List: the template with its key.
+            oMain.ViewMenu_HotKeyList.PerformClick()
+            Dim oList As ListView = frmHotKeyListView.ListViewHotkeyList
+            Dim oRow As Func(Of ListViewItem) = Function() oList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = "T36c")
+            Assert.True(PumpUntil(Function() oRow() IsNot Nothing, 10000), "the template is not listed")
+            Assert.Equal("F2", oRow().SubItems(1).Text)
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
+End Class
