@@ -41,6 +41,16 @@ Public Class Issue26Tests
         Return frm
     End Function
 
+    ''' <summary>The main window of a user who bought the features, started and loaded.</summary>
+    Friend Function StartBought(ByVal strUser As String, ByVal ParamArray arrFeatures As String()) As mdiPortal
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.AddRange(arrFeatures)
+        SmartWS.Entitlements.SetFor(strUser, oBought)
+        Dim frm As mdiPortal = StartAtConfigPage(strUser, ConfigPage())
+        Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+        Return frm
+    End Function
+
     Private ReadOnly oAnswerMessages As New System.Windows.Forms.Timer With {.Interval = 200}
 
     Private Sub AnswerMessage(ByVal sender As Object, ByVal e As EventArgs)

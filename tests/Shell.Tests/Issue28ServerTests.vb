@@ -19,12 +19,7 @@ Public Class Issue28ServerTests
 
     ''' <summary>The main window of a user who bought the features, started and loaded.</summary>
     Private Function Start(ByVal strUser As String, ByVal ParamArray arrFeatures As String()) As mdiPortal
-        Dim oBought As New SmartWS.Entitlements
-        oBought.Features.AddRange(arrFeatures)
-        SmartWS.Entitlements.SetFor(strUser, oBought)
-        Dim frm As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
-        Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
-        Return frm
+        Return oStart.StartBought(strUser, arrFeatures)
     End Function
 
     <Fact>

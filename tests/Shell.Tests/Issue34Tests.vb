@@ -16,12 +16,7 @@ Public Class Issue34Tests
     End Sub
 
     Private Function Start(ByVal strUser As String, ByVal ParamArray arrFeatures As String()) As mdiPortal
-        Dim oBought As New SmartWS.Entitlements
-        oBought.Features.AddRange(arrFeatures)
-        SmartWS.Entitlements.SetFor(strUser, oBought)
-        Dim frm As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
-        Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
-        Return frm
+        Return oStart.StartBought(strUser, arrFeatures)
     End Function
 
     Private Shared Function Label(ByVal oControl As Control, ByVal strName As String) As String

@@ -17,12 +17,7 @@ Public Class Issue34bTests
 
     ''' <summary>Starts the program for a user who bought the features; the main window the windows open in.</summary>
     Private Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
-        Dim oBought As New SmartWS.Entitlements
-        oBought.Features.AddRange(arrFeatures)
-        SmartWS.Entitlements.SetFor(strUser, oBought)
-        Dim frmStarted As mdiPortal = oStart.StartAtConfigPage(strUser, oStart.ConfigPage())
-        frm = frmStarted
-        Assert.True(PumpUntil(Function() frmStarted.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+        frm = oStart.StartBought(strUser, arrFeatures)
         Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         frmParent.Show()
         PumpUntil(Function() frmParent.TimerStartApplication.Enabled, 3000)
