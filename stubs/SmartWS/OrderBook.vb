@@ -9,9 +9,26 @@ Public Module OrderBook
     End Class
 
     Public Class DayStats
-        Public Open, High, Low, Last, Volume, Value, BuyVolume, SellVolume As Double
+        Public Open, High, Low, Last, Volume, Value, BuyVolume, SellVolume, BuyValue, SellValue As Double
         Public Deals As Integer
         Public Time As String = ""
+
+        ''' <summary>A trade of the day at strTime: the volume at the price, worth dblValue, B buyer- or S seller-initiated.</summary>
+        Public Sub Add(ByVal dblPrice As Double, ByVal dblVolume As Double, ByVal dblValue As Double, ByVal strSide As String, ByVal strTime As String)
+            If Deals = 0 Then Open = dblPrice : High = dblPrice : Low = dblPrice
+            High = Math.Max(High, dblPrice)
+            Low = Math.Min(Low, dblPrice)
+            Last = dblPrice
+            Volume += dblVolume
+            Value += dblValue
+            If strSide = "B" Then
+                BuyVolume += dblVolume : BuyValue += dblValue
+            Else
+                SellVolume += dblVolume : SellValue += dblValue
+            End If
+            Deals += 1
+            Time = strTime
+        End Sub
     End Class
 
     ''' <summary>
@@ -35,15 +52,7 @@ Public Module OrderBook
         Dim d As New DayStats
         For Each t As String() In DataStore.Rows(strTradesFile).Where(Function(r) r(1) = strSymbol).OrderBy(Function(r) DataStore.Minutes(r(0)))
             Dim dblPrice As Double = RealtimeFeed.Num(t(2)), dblVolume As Double = RealtimeFeed.Num(t(3))
-            If d.Deals = 0 Then d.Open = dblPrice : d.High = dblPrice : d.Low = dblPrice
-            d.High = Math.Max(d.High, dblPrice)
-            d.Low = Math.Min(d.Low, dblPrice)
-            d.Last = dblPrice
-            d.Volume += dblVolume
-            d.Value += dblPrice * dblVolume
-            If t(4) = "B" Then d.BuyVolume += dblVolume Else d.SellVolume += dblVolume
-            d.Deals += 1
-            d.Time = t(0)
+            d.Add(dblPrice, dblVolume, dblPrice * dblVolume, t(4), t(0))
         Next
         Return d
     End Function

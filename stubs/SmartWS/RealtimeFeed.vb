@@ -75,7 +75,7 @@ Public Class RealtimeFeed
         Dim lstTrades As List(Of String()) = DataStore.Rows("trades.txt").Concat(DataStore.Rows("tfex_trades.txt")).OrderBy(Function(t) DataStore.Minutes(t(0))).ToList()
 
         While bRunning
-            Dim dictDay As New Dictionary(Of String, SymbolDay)
+            Dim dictDay As New Dictionary(Of String, OrderBook.DayStats)
             Dim dictBook As New Dictionary(Of String, List(Of OrderBook.Level))
             Dim dblLast As Double = -1
             For Each arrTrade As String() In lstTrades
@@ -83,7 +83,7 @@ Public Class RealtimeFeed
                 Dim dblMinutes As Double = DataStore.Minutes(arrTrade(0))
                 If dblLast >= 0 Then Thread.Sleep(CInt(Math.Max(100, Math.Min(1000, (dblMinutes - dblLast) * 1000))))
                 dblLast = dblMinutes
-                If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New SymbolDay()
+                If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New OrderBook.DayStats()
                 Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))
                 Broadcast(If(bSet, LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade), TfexLine(dictSeries(arrTrade(1)), dictDay(arrTrade(1)), arrTrade)))
                 ' The side the trade hit, and its book as the day's trades have left it.
@@ -139,10 +139,10 @@ Public Class RealtimeFeed
     ''' fields that the tickers count back from the end: prior settlement (count-3), ceiling (-2) and
     ''' floor (-1), 30% off the prior settlement.
     ''' </summary>
-    Private Shared Function TfexLine(ByVal arrSeries As String(), ByVal d As SymbolDay, ByVal arrTrade As String()) As String
+    Private Shared Function TfexLine(ByVal arrSeries As String(), ByVal d As OrderBook.DayStats, ByVal arrTrade As String()) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
         Dim dblMultiplier As Double = Num(arrSeries(4)), dblPrev As Double = Num(arrSeries(5))
-        d.Add(dblPrice, dblVolume, dblVolume * dblPrice * dblMultiplier, arrTrade(4))
+        d.Add(dblPrice, dblVolume, dblVolume * dblPrice * dblMultiplier, arrTrade(4), arrTrade(0))
         Return "3S," & String.Join(";", {arrSeries(0), arrTrade(0), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(dblPrice), Fmt(dblVolume, "0"),
             Fmt(dblVolume * dblPrice * dblMultiplier), Fmt(d.Volume, "0"), Fmt(d.Value), Fmt(dblPrice - dblPrev), arrTrade(4),
             Fmt(d.BuyVolume, "0"), Fmt(d.SellVolume, "0"), Fmt(d.BuyValue), Fmt(d.SellValue), Fmt(d.Value / d.Volume / dblMultiplier, "0.0000"),
@@ -151,34 +151,16 @@ Public Class RealtimeFeed
 
     Private Shared ReadOnly dictAverages As Dictionary(Of String, Market.Quote) = Market.Quotes().ToDictionary(Function(q) q.Symbol)
 
-    Private Class SymbolDay
-        Public Open, High, Low, Volume, Value, BuyVolume, SellVolume, BuyValue, SellValue As Double
-
-        ''' <summary>A trade of the day: the volume at the price, worth dblValue, B buyer- or S seller-initiated.</summary>
-        Public Sub Add(ByVal dblPrice As Double, ByVal dblVolume As Double, ByVal dblValue As Double, ByVal strSide As String)
-            If Volume = 0 Then Open = dblPrice : High = dblPrice : Low = dblPrice
-            High = Math.Max(High, dblPrice)
-            Low = Math.Min(Low, dblPrice)
-            Volume += dblVolume
-            Value += dblValue
-            If strSide = "B" Then
-                BuyVolume += dblVolume : BuyValue += dblValue
-            Else
-                SellVolume += dblVolume : SellValue += dblValue
-            End If
-        End Sub
-    End Class
-
     ''' <summary>
     ''' The 38 fields of 016 SET_LE (CompVol, AvgVol5 and AvgVal5 from the five-day averages), then
     ''' the fields that the clients count back from the end: IPO price (count-7), industry (-6),
     ''' board lot (-5), instrument type A/S (-4), ceiling (-3), floor (-2), sector (-1). Volumes are
     ''' in board lots, as Message.GetValue scales them.
     ''' </summary>
-    Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As SymbolDay, ByVal arrTrade As String()) As String
+    Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As OrderBook.DayStats, ByVal arrTrade As String()) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
         Dim dblLot As Double = Num(arrSymbol(4)), dblPrev As Double = Num(arrSymbol(5))
-        d.Add(dblPrice, dblVolume, dblVolume * dblPrice, arrTrade(4))
+        d.Add(dblPrice, dblVolume, dblVolume * dblPrice, arrTrade(4), arrTrade(0))
 
         Dim f(44) As String
         For i As Integer = 0 To 44
