@@ -76,8 +76,8 @@ Partial Public Class mdiPortal
                 ' With no theme image, or when its file is missing, the built-in color_02 resource
                 ' is used.
                 If Not MainColor.ImageName = "" AndAlso My.Computer.FileSystem.FileExists(MainConfig.LocalConfigPicTheme & "\" & MainColor.ImageName) = True Then
-                    Dim myFile1 As String = MainConfig.LocalConfigPicTheme & "\" & MainColor.ImageName
-                    Me.MenuBarPanel.BackgroundImage = Image.FromFile(MainConfig.LocalConfigPicTheme & "\" & MainColor.ImageName)
+                    Dim myFile1 As String = IO.Path.Combine(MainConfig.LocalConfigPicTheme, MainColor.ImageName)
+                    Me.MenuBarPanel.BackgroundImage = Image.FromFile(myFile1)
                     Me.MenuBarPanel.BackgroundImageLayout = ImageLayout.Stretch
                 Else
                     Me.MenuBarPanel.BackgroundImage = My.Resources.color_02

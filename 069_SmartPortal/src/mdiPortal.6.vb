@@ -225,7 +225,8 @@ Partial Class mdiPortal
             MainConfig.LocalConfigBCSFile = MainConfig.LocalConfigPath + "\BCS.xml" ' --- BCS Config
             '------------------< Create Theme Folder >------------------
             MainConfig.LocalConfigTheme = MainConfig.LocalUserPath + "\Theme"                 'Save All Theme Folder 
-            MainConfig.LocalConfigPicTheme = MainConfig.LocalConfigTheme + "\Img"       'Save All Pic in Theme Folder 
+            ' A real path of this system: the theme pictures in it are opened by GDI+ (Image.FromFile), which takes no "\" for a separator under Mono.
+            MainConfig.LocalConfigPicTheme = (MainConfig.LocalConfigTheme + "\Img").Replace("\"c, IO.Path.DirectorySeparatorChar)       'Save All Pic in Theme Folder 
 
             MainConfig.LocalTemplateUserPortfolioPath = MainConfig.LocalTemplatePath + "\Portfolio"
 

@@ -204,7 +204,7 @@ Partial Public Class mdiPortal
                         mc.Form.FormColor = MainColor.DeActiveFormColor
                     End If
                     mc.Form.BorderColor = MainColor.BorderFormColor
-                    mc.Form.Invalidate(mc.Form.Region)
+                    mc.Form.Invalidate() ' the whole window: Mono throws on Invalidate(Region) with no Region set
                 Next
                 For Each itm As ToolStripDropDownItem In ToolStripBrowser.DropDownItems
                     ' Each browser entry's Tag must hold a ModuleController.
@@ -220,7 +220,7 @@ Partial Public Class mdiPortal
                         mc.Form.FormColor = MainColor.DeActiveFormColor
                     End If
                     mc.Form.BorderColor = MainColor.BorderFormColor
-                    mc.Form.Invalidate(mc.Form.Region)
+                    mc.Form.Invalidate() ' the whole window: Mono throws on Invalidate(Region) with no Region set
                 Next
             End If
         Catch ex As Exception
