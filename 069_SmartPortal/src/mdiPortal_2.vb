@@ -21,7 +21,22 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' The news button reads IsBusy on this worker to ignore clicks while it runs.
     ''' </summary>
-    Public WithEvents bgWorkerSetGeneralConfig As System.ComponentModel.BackgroundWorker
+    Public WithEvents bgWorkerSetGeneralConfig As New System.ComponentModel.BackgroundWorker
+
+    ''' <summary>Reads the general settings as last saved (Options' Restore saves them first).</summary>
+    Private Sub bgWorkerSetGeneralConfig_DoWork(sender As Object, e As DoWorkEventArgs) Handles bgWorkerSetGeneralConfig.DoWork
+        e.Result = SerializeProvider.Load(MainConfig.LocalConfigGeneralFile, GetType(clsGeneralSetting))
+    End Sub
+
+    ''' <summary>The settings read become the program's and are applied to the window.</summary>
+    Private Sub bgWorkerSetGeneralConfig_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles bgWorkerSetGeneralConfig.RunWorkerCompleted
+        Try
+            If e.Result IsNot Nothing Then MainGeneral = CType(e.Result, clsGeneralSetting)
+            SetGeneralConfig()
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
 
     Private Sub ErrorChannelButton_Click(sender As System.Object, e As System.EventArgs) Handles ErrorChannelButton.Click
         Try
