@@ -203,6 +203,7 @@ Partial Public Class mdiPortal
             End Try
 
             Try
+                MainGeneral = SerializeProvider.Load(MainConfig.LocalConfigGeneralFile, GetType(clsGeneralSetting))
                 If MainGeneral Is Nothing Then
                     MainGeneral = New clsGeneralSetting
                 Else
