@@ -81,13 +81,20 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    ''' <summary>The socket's text: each line "TYPE,f1;f2;..." goes to the windows, keyed by its first field.</summary>
+    ''' <summary>
+    ''' The socket's text: each line "TYPE,f1;f2;..." goes to the windows, keyed by its first field;
+    ''' the index lines (SET and mai: IU, MIU; TFEX: 38) also to their index bar.
+    ''' </summary>
     Private Sub DataIn(ByRef etext As String)
         If etext Is Nothing Then Exit Sub
         For Each strLine As String In etext.Split(New Char() {ControlChars.Cr, ControlChars.Lf}, StringSplitOptions.RemoveEmptyEntries)
             Dim intComma As Integer = strLine.IndexOf(","c)
             If intComma < 0 Then Continue For
             DataInLoopDict(strLine.Substring(intComma + 1).Split(";"c)(0), strLine)
+            Select Case strLine.Substring(0, intComma)
+                Case "IU", "MIU" : DataInIndexBoardSET(strLine)
+                Case "38" : DataInIndexBoardTFEX(strLine)
+            End Select
         Next
     End Sub
 

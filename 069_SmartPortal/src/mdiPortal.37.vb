@@ -128,12 +128,47 @@ Partial Public Class mdiPortal
         If oOrder IsNot Nothing AndAlso oOrder.symbol <> "" Then OpenGraph(oOrder.symbol)
     End Sub
 
-    ''' <summary>The first load: the SET and TFEX index bars show their indices when the user holds them.</summary>
+    ''' <summary>
+    ''' The first load: the SET and TFEX index bars show their indices in the theme's colours when
+    ''' the user holds them, from the server's summaries (SET and mai: Cmd 0161, TFEX classes: Cmd
+    ''' 0162, as the Market Info windows load them) given to them as the real-time IU, MIU and 38
+    ''' lines that follow.
+    ''' </summary>
     Private Sub LoadDataToIndexBar()
         IndexBoardSET.Authorize = dictPermission.ContainsKey(FeatureType.IndexBarSET)
         IndexBoardTFEX.Authorize = dictPermission.ContainsKey(FeatureType.IndexBarTFEX)
         SetControlVisible(IndexBoardSET, IndexBoardSET.Authorize)
         SetControlVisible(IndexBoardTFEX, IndexBoardTFEX.Authorize)
+        SetIndexBoardColor()
+        If IndexBoardSET.Authorize Then RequestIndexBar("0161", "SET;MAI")
+        If IndexBoardTFEX.Authorize Then RequestIndexBar("0162", "")
+    End Sub
+
+    Private Sub RequestIndexBar(ByVal strCmd As String, ByVal strParam As String)
+        Dim ws As New TorneRel.Libraries.WebService.wsRef.Service With {.Url = MainConfig.WebService, .Proxy = MainConfig.Myproxy, .Timeout = MainConfig.TimeoutWS}
+        AddHandler ws.ReturnValueCompleted, AddressOf IndexBar_ReturnValueCompleted
+        ws.ReturnValueAsync(MainConfig.KeyAuth, strCmd, strParam, strCmd)
+        AddLogsTaggingGetWS(strCmd, ws.Url)
+    End Sub
+
+    ''' <summary>
+    ''' Rows "|"-separated: 0161 "name;index;chg;%chg;high;low;volume;value;trades;advances;
+    ''' declines;unchanged;time", 0162 "market;class;status;deals;volume;open interest;time".
+    ''' </summary>
+    Private Sub IndexBar_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs)
+        Try
+            For Each strRow As String In e.Result.Split("|"c)
+                Dim r() As String = strRow.Split(";"c)
+                If CStr(e.UserState) = "0162" Then
+                    If r.Length >= 7 Then DataInIndexBoardTFEX("38," & String.Join(";", r(1), r(6), r(3), r(4)))
+                ElseIf r.Length >= 13 Then
+                    ' SET_IU / SET_MIU: index, change, %change, value, trades, volume, up/down/unchanged volume, advances, declines, unchanged, SET50, market, filler, time.
+                    DataInIndexBoardSET(If(r(0) = "SET", "IU,", "MIU,") & String.Join(";", r(1), r(2), r(3), r(7), r(8), r(6), "", "", "", r(9), r(10), r(11), "", "", "", r(12)))
+                End If
+            Next
+        Catch ex As Exception
+            AddErrorToLog("IndexBar_ReturnValueCompleted : " & ex.Message)
+        End Try
     End Sub
 
     ''' <summary>The analyst forecast of a symbol (from the Fundamental window).</summary>
