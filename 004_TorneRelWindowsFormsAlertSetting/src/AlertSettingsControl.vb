@@ -680,7 +680,8 @@ Public Class AlertSettingsControl
             End Try
 
 
-            ConditionTestNew(strPrice, strPChang, strChang, strValue, strVolume, strTime, strTimestamp, strTitleNews, strNewsId, decBoardLot, strMsgType)
+            ' B/S is the trade's side (LE and 3S carry it), not its time.
+            ConditionTestNew(strPrice, strPChang, strChang, strValue, strVolume, strTime, If(strMsgType = "LE", oMsg.GetValue(Message.SET_LE.Side), If(strMsgType = "3S", oMsg.GetValue(Message.TFEX_3S.Side), "")), strTitleNews, strNewsId, decBoardLot, strMsgType)
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString, ex)
         End Try

@@ -16,6 +16,9 @@ Public Class frmAlertPopup
         wcPopup = New wcAlertPopup With {.Dock = DockStyle.Fill}
         pnlClient.Controls.Add(wcPopup)
         Text = "Alert Popup"
+        ' The width the list's default column widths (percentages of it) were laid out for, so the
+        ' prices and changes fit their columns (a narrower list cuts off their first characters).
+        Width = 967
         ResizepnlClient()
     End Sub
 
