@@ -51,7 +51,7 @@ Public Class Issue36aTests
     End Sub
 
     ''' <summary>A menu item that shows a dialog, and what the user does in it.</summary>
-    Private Sub ClickWithDialog(Of T As Form)(ByVal oItem As ToolStripItem, ByVal oDo As Action(Of T))
+    Friend Sub ClickWithDialog(Of T As Form)(ByVal oItem As ToolStripItem, ByVal oDo As Action(Of T))
         dictInDialog(GetType(T)) = Sub(f) oDo(CType(f, T))
         oItem.PerformClick()
     End Sub
@@ -60,7 +60,7 @@ Public Class Issue36aTests
     ''' The program's start for a user of the command line: its main window (the default instance)
     ''' on the screen, its config web view loading the stand-in's configuration page.
     ''' </summary>
-    Private Function Start(ByVal strUser As String) As mdiPortal
+    Friend Function Start(ByVal strUser As String) As mdiPortal
         SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
         dictTemplateInfoDetail = Nothing
         TemplateList.Templates.Clear()
@@ -79,7 +79,7 @@ Public Class Issue36aTests
         Return oMain
     End Function
 
-    Private Sub Close(ByVal oMain As mdiPortal)
+    Friend Sub Close(ByVal oMain As mdiPortal)
         oAnswer.Stop()
         If oMain.IpportsMain IsNot Nothing AndAlso oMain.IpportsMain.Ipports.Connected Then oMain.IpportsMain.Ipports.Disconnect()
         SmartPortal.My.MyProject.Forms.mdiPortal = Nothing
