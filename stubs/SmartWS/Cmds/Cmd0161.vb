@@ -1,6 +1,6 @@
-' Stands in for: the server's SET market summary, which 074 prjMarketInfo.wcMarketInfo loads before
-' the real-time IU, MIU and IS messages update it. No request code for it is in the tree; 0161 is
-' this stand-in's. Param: index names separated by ";". Reply: "|"-separated rows, one per name in
+' Stands in for: the server's SET market summary, which 074 prjMarketInfo.wcMarketInfo (and 069's SET
+' index bar, "SET;MAI") loads before the real-time IU, MIU and IS messages update it. The first
+' commit held no request code for it; 0161 is this stand-in's. Param: index names separated by ";". Reply: "|"-separated rows, one per name in
 ' that order: name;index;chg;%chg;high;low;volume;value;trades;advances;declines;unchanged;time.
 ' The level comes from indices.txt (0 where it holds none); the day's figures are summed over the
 ' index's members from trades.txt: the market's symbols in symbols.txt for SET and MAI, the listed

@@ -1,6 +1,6 @@
-' Stands in for: the server's TFEX market information, which 044 wcMarketInfoTfex loads before the
-' real-time 38 (class totals) and 3I (market status) messages update it. No request code for it is
-' in the tree; 0162 is this stand-in's.
+' Stands in for: the server's TFEX market information, which 044 wcMarketInfoTfex (and 069's TFEX
+' index bar) loads before the real-time 38 (class totals) and 3I (market status) messages update
+' it. The first commit held no request code for it; 0162 is this stand-in's.
 ' Reply: "|"-separated rows, one per instrument class of data/tfex_classes.txt in its order:
 ' marketId;classId;status;deals;volume;openInterest;time. The market is that of the class's series
 ' in tfex_series.txt; deals, volume (contracts) and the last trade time are summed from the day's
