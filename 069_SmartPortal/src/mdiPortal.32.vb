@@ -49,12 +49,17 @@ Partial Public Class mdiPortal
 
 #Region "Templates"
 
-    ''' <summary>Opens a template by name (template buttons, tabs, hot keys, the standard-template store).</summary>
+    ''' <summary>
+    ''' Opens a template by name (template buttons, tabs, hot keys, the standard-template store) and
+    ''' shows the windows of the template then active, as the end of the load worker does
+    ''' (bgWorkerLoadTemplate_RunWorkerCompleted): the load hid those of the template before.
+    ''' </summary>
     Public Sub LoadTemplateByClick(ByVal TemplateName As String)
         If Me.InvokeRequired Then
             Me.Invoke(New LoadTemplateHandler(AddressOf LoadTemplateByClick), TemplateName)
         Else
             LoadTemplate(TemplateName)
+            If TemplateList.ActiveTemplate IsNot Nothing Then TemplateList.ActiveTemplate.Show()
         End If
     End Sub
 
