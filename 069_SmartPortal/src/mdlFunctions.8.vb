@@ -87,10 +87,15 @@ Partial Module mdlFunctions
         Return TorneRel.Windows.Forms.StockChart.mdlGlobal.ConvertTemplateDataTypeToObject(strRet, oType)
     End Function
 
-    ''' <summary>A template's data is usable: a name, when given, is a valid file name, and the data is there.</summary>
+    ''' <summary>
+    ''' A template is usable: a name, when given, is a valid file name, and (bCheckData) the data,
+    ''' or with no data the file that the name gives (the import dialog's), reads as a template.
+    ''' </summary>
     Public Function CheckTemplateFileNameIsOk(ByVal strName As String, ByVal bCheckData As Boolean, ByVal strData As String) As Boolean
-        If strName IsNot Nothing AndAlso strName.IndexOfAny(IO.Path.GetInvalidFileNameChars) >= 0 Then Return False
-        Return Not bCheckData OrElse Not String.IsNullOrEmpty(strData)
+        If strName IsNot Nothing AndAlso IO.Path.GetFileName(strName).IndexOfAny(IO.Path.GetInvalidFileNameChars) >= 0 Then Return False
+        If Not bCheckData Then Return True
+        If String.IsNullOrEmpty(strData) Then Return strName <> "" AndAlso IO.File.Exists(strName) AndAlso TypeOf TorneRel.Libraries.Serialization.SerializeProvider.Load(strName, GetType(Template)) Is Template
+        Return TypeOf ConvertTemplateDataTypeToObject(strData, GetType(Template), "") Is Template
     End Function
 
     ''' <summary>The number of template tabs open now (against LIMIT_OPEN_TAB_TEMPLATE_NUMBER).</summary>
