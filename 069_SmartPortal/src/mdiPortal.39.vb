@@ -69,10 +69,30 @@ Partial Public Class mdiPortal
 
 #Region "Templates on the server"
 
-    ''' <summary>Imported charts go into the active template, which is sent as a save.</summary>
+    ''' <summary>
+    ''' Charts (File > Import Chart, the graph toolbar's Add) are kept on the server as its chart
+    ''' list gives them back (SetChartTemplateToCombo, NEW_TEMPLATE_0037: the graph windows of the
+    ''' user's kept templates, under their template's name): each a user template of the chart's
+    ''' name holding the chart, sent as the template dialog's upload sends one (0034). The chart
+    ''' list and the graph toolbar's box are then read again.
+    ''' </summary>
     Public Sub SaveChartToServerNewLists(ByVal Charts As List(Of SaveChartDataItem), ByVal bIsClose As Boolean)
-        If Charts Is Nothing Then Exit Sub
-        If Charts.Count > 0 Then SaveTemplateToServerNew(TemplateList.ActiveTemplate, 0, False, bIsClose, True, 1)
+        If Charts Is Nothing OrElse Charts.Count = 0 Then Exit Sub
+        Dim lstEntries As New List(Of String)
+        For Each oChart As SaveChartDataItem In Charts
+            Dim oTemplate As New Template With {.Name = oChart.name}
+            oTemplate.Windows.Add(oChart.data)
+            Using oWriter As New IO.StringWriter
+                Call New Xml.Serialization.XmlSerializer(GetType(Template)).Serialize(oWriter, oTemplate)
+                lstEntries.Add(CStr(GetStrUpdateByClass(New clsUploadDownloadTemplate With {.CustomerID = MainConfig.Customer_UserID, .TemplateTypeID = UploadDownloadTemplateType.User,
+                    .UserID = MainConfig.UserID, .TemplateName = oChart.name, .TemplateValue = oWriter.ToString, .TemplateUpdateTimeStamp = Now.ToString("yyyy-MM-dd HH:mm:ss")})))
+            End Using
+        Next
+        Dim oService As New TorneRel.Libraries.WebService.wsRef.Service With {.Url = MainConfig.WebService, .Proxy = MainConfig.Myproxy, .MyKeepAlive = MainConfig.KeepAlive,
+            .SoapVersion = MainConfig.SoapVersion, .Timeout = MainConfig.TimeoutWS, .MyHttpVersion = MainConfig.ProtocalVersion}
+        AddLogsTaggingGetWS("0034", oService.Url)
+        oService.ReturnValue(MainConfig.UserID, "0034", String.Join("$", lstEntries))
+        If InvokeRequired Then Invoke(New MethodInvoker(AddressOf SetChartTemplateToCombo)) Else SetChartTemplateToCombo()
     End Sub
 
     ''' <summary>A deleted template is deleted on the server too (0035).</summary>

@@ -21,7 +21,6 @@ Partial Public Class mdiPortal
                 oChart.Form.UpdateController()
             End If
             SaveChartToServerNewLists(New List(Of SaveChartDataItem) From {New SaveChartDataItem With {.name = strName, .data = oChart}}, False)
-            SetChartTemplateToCombo()
         Catch ex As Exception
             AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
