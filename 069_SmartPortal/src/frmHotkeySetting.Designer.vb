@@ -38,6 +38,7 @@ Partial Class frmHotkeySetting
         Me.ClientSize = New System.Drawing.Size(877, 233)
         Me.Controls.Add(Me.FrmDialogHotkey1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "frmHotkeySetting"

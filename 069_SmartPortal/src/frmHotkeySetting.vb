@@ -53,6 +53,17 @@ Public Class frmHotkeySetting
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A key pressed in the dialog (KeyPreview: before the list or a button takes it) that the key
+    ''' map names is the hot key shown, which Assign gives the chosen template.
+    ''' </summary>
+    Private Sub frmHotkeySetting_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
+        Dim intHotkey As Integer = GetHotKeyCodeOfKeys(e.KeyData, Enumerable.Range(1, 348))
+        If intHotkey = 0 OrElse String.IsNullOrEmpty(GetHotKeysName(intHotkey)) Then Exit Sub
+        FrmDialogHotkey1.PressHotKey(intHotkey)
+        e.Handled = True
+    End Sub
+
     Private Sub FrmDialogHotkey1_ClearHotkey(ByVal NameTemplate As String) Handles FrmDialogHotkey1.ClearHotkey
 
         Try

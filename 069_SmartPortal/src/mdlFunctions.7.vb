@@ -66,11 +66,11 @@ Partial Module mdlFunctions
     ''' <summary>Set when the system has no RegisterHotKey (no user32): the portal's key handling then reaches PressHotKey.</summary>
     Public bHotKeyNotRegistered As Boolean = False
 
-    ''' <summary>The registered hot-key code of a key with its modifiers (Alt, Ctrl, Shift); 0 when none.</summary>
-    Public Function GetHotKeyCodeOfKeys(ByVal keyData As Keys) As Integer
+    ''' <summary>The registered hot-key code (or, given codes, the one of those) of a key with its modifiers (Alt, Ctrl, Shift); 0 when none.</summary>
+    Public Function GetHotKeyCodeOfKeys(ByVal keyData As Keys, Optional ByVal codes As IEnumerable(Of Integer) = Nothing) As Integer
         Dim intModifier As Integer = If((keyData And Keys.Alt) = Keys.Alt, 1, 0) Or If((keyData And Keys.Control) = Keys.Control, 2, 0) Or If((keyData And Keys.Shift) = Keys.Shift, 4, 0)
         Dim fsModifier, vk As Integer
-        For Each id As Integer In GetHotKeyCodes()
+        For Each id As Integer In If(codes, GetHotKeyCodes())
             If GetHotKeyModifierAndKey(id, fsModifier, vk) AndAlso fsModifier = intModifier AndAlso vk = (keyData And Keys.KeyCode) Then Return id
         Next
         Return 0
