@@ -455,6 +455,9 @@ Partial Public Class mdiPortal
                     TemplateList.StartTemplate.NameTemplate = resStartup.TEMPLATE
                 End If
             End If
+            ' The report hot keys, when the template file kept none: the Hotkeys List's own key
+            ' (1, F1), which the templates' keys never take (CheckingHotkey, InitialHotKeyList).
+            If TemplateList.HotKeysReport Is Nothing Then TemplateList.HotKeysReport = New List(Of HotKey) From {New HotKey With {.NameTemplate = CStr(CInt(FeatureType.FormHotkeyList)), .cb = 1}}
 
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
