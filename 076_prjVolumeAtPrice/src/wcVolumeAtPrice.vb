@@ -517,6 +517,7 @@ Public Class wcVolumeAtPrice
             Dim oRow As DataGridViewRow = gridVolume.Rows(intRow)
             oRow.Cells(0).Style.ForeColor = PriceColor(kv.Key)
             oRow.Cells(1).Style.ForeColor = VolumeColor
+            oRow.Cells(2).Style.ForeColor = VolumeColor
             oRow.Cells(3).Style.ForeColor = BuyColor
             oRow.Cells(4).Style.ForeColor = SellColor
         Next
