@@ -40,8 +40,8 @@ Public Class ucNVDRCostAvgAnalysis
     Public WithEvents ComboBoxAutoComplete As New ComboBox With {.Width = 90}
     Public WithEvents ComboBoxModeType As New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList}
     Public WithEvents TextBoxDay As New ToolStripTextBox With {.Width = 40}
-    Public WithEvents TextBoxDateStart As New ToolStripTextBox With {.Width = 80}
-    Public WithEvents TextBoxDateEnd As New ToolStripTextBox With {.Width = 80}
+    Public WithEvents TextBoxDateStart As New ToolStripTextBox With {.Width = 90}
+    Public WithEvents TextBoxDateEnd As New ToolStripTextBox With {.Width = 90}
     Private WithEvents gridCost As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .RowHeadersVisible = False,
         .AllowUserToAddRows = False, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill, .SelectionMode = DataGridViewSelectionMode.FullRowSelect}
     Private WithEvents WebServices As New Service()
@@ -63,6 +63,10 @@ Public Class ucNVDRCostAvgAnalysis
             gridCost.Columns.Add(strName.Replace(" ", ""), strName)
         Next
         ComboBoxModeType.Items.AddRange({"Date", "Previous Day"})
+        ' Mono sizes a hosted text box to its text when the strip is laid out (1 pixel wide), so the width is kept as its minimum.
+        For Each oBox As ToolStripTextBox In {TextBoxDateStart, TextBoxDateEnd, TextBoxDay}
+            oBox.TextBox.MinimumSize = oBox.Size
+        Next
         ToolStrip_1.Items.AddRange({New ToolStripControlHost(ComboBoxAutoComplete), ComboBoxModeType, TextBoxDateStart, TextBoxDateEnd, TextBoxDay})
         Controls.Add(gridCost)
         Controls.Add(ToolStrip_1)
@@ -240,6 +244,9 @@ Public Class ucNVDRCostAvgAnalysis
             Dim arrData As String() = e.Result.Split("#"c)
             gridCost.Rows.Clear()
             dictCost.Clear()
+            gridCost.DefaultCellStyle.ForeColor = NoChgColor
+            gridCost.Columns(7).DefaultCellStyle.ForeColor = VolumeColor
+            gridCost.Columns(8).DefaultCellStyle.ForeColor = ValueColor
             If arrData.Length < 3 Then Exit Sub
             For Each strRow As String In arrData(2).Split("|"c)
                 Dim f As String() = strRow.Split(";"c)

@@ -37,4 +37,23 @@ Public Class Issue42Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub NvdrCostAverageDrawsEveryCellAndItsDateBoxes()
+        Dim oControl As New NVDRCostAvgAnalysis.ucNVDRCostAvgAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .VolumeColor = Color.White, .ValueColor = Color.White}
+        oControl.ComboBoxAutoComplete.Items.AddRange({"PTT", "KBANK"})
+        Host(oControl)
+        oControl.BgColor = Color.Black
+        oControl.StartDate = "2026/12/07"
+        oControl.EndDate = "2026/12/11"
+        oControl.SymbolData = "PTT,KBANK"
+        oControl.LoadControl()
+        Dim oGrid As DataGridView = CType(FieldOf(oControl, "gridCost"), DataGridView)
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 2))
+        oGrid.ClearSelection()
+        Assert.Equal("", BlankCells(oGrid))
+        ' Wide enough for the dates they hold, as the strip lays them out.
+        Assert.True(oControl.TextBoxDateStart.TextBox.Width >= 90, oControl.TextBoxDateStart.TextBox.Width.ToString())
+        oControl.FindForm().Close()
+    End Sub
+
 End Class
