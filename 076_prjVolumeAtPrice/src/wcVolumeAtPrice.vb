@@ -562,6 +562,16 @@ Public Class wcVolumeAtPrice
         ChangeSymbol(CStr(ComboBox_AutoComplete.SelectedItem))
     End Sub
 
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBox_AutoComplete.Text = m_Symbol
+    End Sub
+
     Private Sub tsComboMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tsComboMode.SelectedIndexChanged
         If bUpdating OrElse Not bLoaded Then Exit Sub
         m_TypeMode = tsComboMode.SelectedIndex.ToString()

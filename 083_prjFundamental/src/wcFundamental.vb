@@ -45,11 +45,11 @@ Public Class wcFundamental
     Private WithEvents ComboBox_AutoComplete As New ComboBox With {.Dock = DockStyle.Left, .Width = 120}
     Private WithEvents ButtonForecast As New Button With {.Dock = DockStyle.Left, .Width = 90, .Text = "Forecast"}
     Private WithEvents ButtonForm246 As New Button With {.Dock = DockStyle.Left, .Width = 90, .Text = "Form 246-2"}
-    Private WithEvents gridInfo As New DataGridView With {.Dock = DockStyle.Top, .Height = 180, .ReadOnly = True, .RowHeadersVisible = False,
+    Private WithEvents gridInfo As New DataGridView With {.Dock = DockStyle.Left, .Width = 240, .ReadOnly = True, .RowHeadersVisible = False,
         .ColumnHeadersVisible = False, .AllowUserToAddRows = False, .ColumnCount = 2, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill}
     Private WithEvents gridQuarter As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .RowHeadersVisible = False,
         .AllowUserToAddRows = False, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill, .EnableHeadersVisualStyles = False}
-    Private WithEvents ListViewNews As New ListView With {.Dock = DockStyle.Bottom, .Height = 160, .View = View.Details, .FullRowSelect = True}
+    Private WithEvents ListViewNews As New ListView With {.Dock = DockStyle.Bottom, .Height = 100, .View = View.Details, .FullRowSelect = True}
     Private ReadOnly oPicture As New PictureBox With {.Visible = False}
     Private WithEvents WebServices As New Service()
     Private ReadOnly oMsg As New Message
@@ -67,7 +67,7 @@ Public Class wcFundamental
         gridQuarter.Columns.Add("Revenue", "Revenue (MB)")
         gridQuarter.Columns.Add("NetProfit", "Net profit (MB)")
         gridQuarter.Columns.Add("NetMargin", "Net margin %")
-        ListViewNews.Columns.Add("Date", 130)
+        ListViewNews.Columns.Add("Date", 160)
         ListViewNews.Columns.Add("Headline", 400)
         panelTop.Controls.Add(ButtonForm246)
         panelTop.Controls.Add(ButtonForecast)
@@ -225,6 +225,10 @@ Public Class wcFundamental
 
     Public Sub LoadControl()
         bLoaded = True
+        For Each oButton As Button In {ButtonForecast, ButtonForm246}
+            oButton.BackColor = HeaderBgColor
+            oButton.ForeColor = FontHeaderColor
+        Next
         If m_SymbolList <> "" Then GetWebService()
     End Sub
 
@@ -309,6 +313,8 @@ Public Class wcFundamental
             gridInfo.Rows(i).Cells(1).Style.ForeColor = ValueColor
         Next
         If dblEPS < 0 Then gridInfo.Rows(2).Cells(1).Style.ForeColor = SellColor
+        ' Mono redraws no cell for a change of its style alone (the labels kept their first black).
+        gridInfo.Invalidate()
     End Sub
 
     ''' <summary>Reply (compressed with KeyAuth): records joined by ",,", "#"-separated (1 headline, 2 date, 3 news id), then "|" and the count.</summary>
@@ -324,8 +330,9 @@ Public Class wcFundamental
     End Sub
 
     Private Function NewsItem(ByVal strID As String, ByVal strDate As String, ByVal strHeadline As String) As ListViewItem
-        Dim oItem As New ListViewItem(New String() {strDate, strHeadline}) With {.Name = strID, .ForeColor = FontColor, .UseItemStyleForSubItems = False}
+        Dim oItem As New ListViewItem(New String() {strDate, strHeadline}) With {.Name = strID, .UseItemStyleForSubItems = False}
         oItem.SubItems(0).ForeColor = DateTimeColor
+        oItem.SubItems(1).ForeColor = FontColor
         Return oItem
     End Function
 
@@ -375,6 +382,16 @@ Public Class wcFundamental
 
     Private Sub ComboBox_AutoComplete_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox_AutoComplete.SelectionChangeCommitted
         ChangeSymbol(CStr(ComboBox_AutoComplete.SelectedItem))
+    End Sub
+
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBox_AutoComplete.Text = m_SymbolList
     End Sub
 
     ''' <summary>A right click names the symbol for the host's Open-With menu; dragging with the left button drags the symbol.</summary>

@@ -309,6 +309,16 @@ Public Class wcForecast
         ChangeSymbol(CStr(ComboBox_AutoComplete.SelectedItem))
     End Sub
 
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBox_AutoComplete.Text = m_SymbolList
+    End Sub
+
     ''' <summary>A right click names the symbol for the host's Open-With menu; dragging with the left button drags the symbol.</summary>
     Private Sub gridForecast_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles gridForecast.MouseDown
         RaiseEvent Active()

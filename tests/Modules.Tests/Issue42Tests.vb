@@ -56,4 +56,50 @@ Public Class Issue42Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub FundamentalDrawsItsLabelsQuartersHeadlinesAndButtonsAtTheWindowsSize()
+        Dim oControl As New prjFundamental.wcFundamental With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl, .NorMalColor = Color.Yellow}
+        oControl.ComboBox.Items.AddRange({"PTT", "KBANK"})
+        Dim oForm As Form = Host(oControl)
+        oForm.ClientSize = New Size(908, 315)
+        oForm.BackColor = Color.Black
+        oControl.BgColor = Color.Black
+        Dim oInfo = CType(FieldOf(oControl, "gridInfo"), DataGridView), oQuarters = CType(FieldOf(oControl, "gridQuarter"), DataGridView)
+        Dim oNews = CType(FieldOf(oControl, "ListViewNews"), ListView)
+        Dim oPainted As Color
+        AddHandler oInfo.CellPainting, Sub(s, e) If e.RowIndex = 1 AndAlso e.ColumnIndex = 0 AndAlso e.ClipBounds.IntersectsWith(e.CellBounds) Then oPainted = e.CellStyle.ForeColor
+        PumpUntil(Function() oPainted <> Color.Empty)
+        oControl.SymbolList = "PTT"
+        oControl.LoadControl()
+        Assert.True(PumpUntil(Function() oQuarters.Rows.Count > 0 AndAlso oNews.Items.Count > 0))
+        ' The label Price as painted, not only as styled.
+        Assert.True(PumpUntil(Function() oPainted = Color.Yellow, 2000), oPainted.ToString())
+        Assert.True(oQuarters.DisplayedRowCount(False) > 0)
+        Assert.True(oNews.Top >= oInfo.Bottom, oNews.Top & " " & oInfo.Bottom)
+        Assert.NotEqual(oNews.BackColor.ToArgb(), oNews.Items(0).SubItems(1).ForeColor.ToArgb())
+        Dim oButton = CType(FieldOf(oControl, "ButtonForecast"), Button)
+        Assert.NotEqual(oButton.BackColor.ToArgb(), oButton.ForeColor.ToArgb())
+        oControl.FindForm().Close()
+    End Sub
+
+    ''' <summary>
+    ''' The host calls OnEsc (also on each deactivation) and OnspaceBar late-bound on the symbol
+    ''' windows; Esc drops the text typed in the symbol box.
+    ''' </summary>
+    <Fact>
+    Public Sub SymbolWindowsAnswerTheHostsEscAndSpace()
+        Dim oFundamental As New prjFundamental.wcFundamental With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl}
+        oFundamental.ComboBox.Items.AddRange({"PTT", "KBANK"})
+        Host(oFundamental)
+        oFundamental.SymbolList = "PTT"
+        oFundamental.LoadControl()
+        oFundamental.ComboBox.Text = "KBA"
+        For Each oControl As Object In {oFundamental, New prjForm246.wcForm246(), New prjForecast.wcForecast(), New prjVolumeAtPrice.wcVolumeAtPrice()}
+            oControl.OnspaceBar()
+            oControl.OnEsc()
+        Next
+        Assert.Equal("PTT", oFundamental.ComboBox.Text)
+        oFundamental.FindForm().Close()
+    End Sub
+
 End Class
