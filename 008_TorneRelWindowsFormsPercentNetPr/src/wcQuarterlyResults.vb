@@ -236,6 +236,9 @@ Public MustInherit Class wcQuarterlyResults
         If Val(m_ToYear) < intFirst OrElse Val(m_ToYear) > intLast Then m_ToYear = CStr(intLast)
         cboFromYear.SelectedItem = YearText(CInt(m_FromYear))
         cboToYear.SelectedItem = YearText(CInt(m_ToYear))
+        gridData.DefaultCellStyle.ForeColor = NormalColor
+        pnlTop.BackColor = BgToolStripColor
+        pnlTop.ForeColor = FontToolStripColor
         bLoaded = True
         If m_SymbolList <> "" Then GetWebService()
     End Sub

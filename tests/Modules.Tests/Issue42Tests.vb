@@ -82,6 +82,24 @@ Public Class Issue42Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub NetProfitAnalysisDrawsItsYearsAndChoices()
+        Dim oControl As New prjNetProfitAnalysis.wcNetProfitAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl,
+            .BgToolStripColor = SystemColors.Control, .FontToolStripColor = SystemColors.ControlText}
+        oControl.oListOfSymbolSetMai.Add("PTT")
+        Host(oControl).BackColor = Color.Black
+        oControl.BgColor = Color.Black
+        oControl.SymbolList = "PTT"
+        oControl.LoadControl()
+        Dim oGrid As DataGridView = oControl.Controls.OfType(Of DataGridView)().First()
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
+        oGrid.ClearSelection()
+        Assert.Equal("", BlankCells(oGrid))
+        Dim oShowAsOf As CheckBox = oControl.Controls.OfType(Of FlowLayoutPanel)().First().Controls.OfType(Of CheckBox)().First()
+        Assert.NotEqual(oShowAsOf.BackColor.ToArgb(), oShowAsOf.ForeColor.ToArgb())
+        oControl.FindForm().Close()
+    End Sub
+
     ''' <summary>
     ''' The host calls OnEsc (also on each deactivation) and OnspaceBar late-bound on the symbol
     ''' windows; Esc drops the text typed in the symbol box.
