@@ -1,3 +1,5 @@
+Imports TorneRel.Libraries.BroadcastMsg
+
 ''' <summary>
 ''' Average P/E or P/BV bands of one symbol over three periods that the user picks (90, 120 and 180
 ''' days unless changed; the choices are the periods the user's permission gives): for each
@@ -39,6 +41,7 @@ Public Class ucPePbvAvgAnalysis
         .AllowUserToAddRows = False, .ColumnCount = 7, .AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.Fill, .EnableHeadersVisualStyles = False}
     Private WithEvents picGraph As New PictureBox With {.Dock = DockStyle.Fill, .BackColor = Color.Black}
     Private WithEvents WebServices As New Service()
+    Private ReadOnly oMsg As New Message
     Private m_KeyAuth As String = ""
     Private m_SymbolList As String = ""
     Private m_Feature As String = "PE"
@@ -163,6 +166,7 @@ Public Class ucPePbvAvgAnalysis
         Set(ByVal value As Color)
             gridAvg.ColumnHeadersDefaultCellStyle.ForeColor = value
             lblInfo.ForeColor = value
+            chkGraph.ForeColor = value
         End Set
     End Property
 
@@ -405,6 +409,7 @@ Public Class ucPePbvAvgAnalysis
 
     Private Sub ShowBands()
         gridAvg.Rows.Clear()
+        gridAvg.DefaultCellStyle.ForeColor = FontNormalColor
         If lstRatio.Count > 0 Then
             For Each strPeriod As String In {StrCmb90Day, StrCmb120Day, StrCmb180Day}
                 Dim lst As List(Of Double) = RatiosOf(strPeriod)
@@ -419,6 +424,18 @@ Public Class ucPePbvAvgAnalysis
         End If
         ShowInfo()
         picGraph.Invalidate()
+    End Sub
+
+    ''' <summary>Live trades (LE) of the symbol: its last price, against which the prices at the averages are coloured.</summary>
+    Public Sub DataIn(ByVal strText As String)
+        Try
+            oMsg.DataInMsg(strText)
+            If oMsg.MsgType <> "LE" OrElse oMsg.GetValue(Message.SET_LE.Share).Trim <> m_SymbolList OrElse lstRatio.Count = 0 Then Exit Sub
+            dblLastClose = Val(oMsg.GetValue(Message.SET_LE.ExcPrice))
+            ShowBands()
+        Catch ex As Exception
+            RaiseEvent SendErrorMsg("DataIn", ex.Message)
+        End Try
     End Sub
 
     Private Sub ShowInfo()

@@ -100,6 +100,28 @@ Public Class Issue42Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub PePbvAvgAnalysisDrawsItsBandsAndTakesTheLivePrice()
+        Dim oControl As New TorneRel.Windows.Forms.PePbvAvgAnalysis.ucPePbvAvgAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .FontHeaderColor = Color.White}
+        oControl.ComboBoxAutoComplete.Items.Add("PTT")
+        Host(oControl).BackColor = Color.Black
+        oControl.BgColor = Color.Black
+        oControl.PermissionDay = "90,120,180"
+        oControl.SymbolList = "PTT"
+        oControl.LoadControl()
+        Dim oGrid As DataGridView = CType(FieldOf(oControl, "gridAvg"), DataGridView)
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 3))
+        oGrid.ClearSelection()
+        Assert.Equal("", BlankCells(oGrid))
+        Dim oGraph = CType(FieldOf(oControl, "chkGraph"), CheckBox)
+        Assert.NotEqual(oGraph.BackColor.ToArgb(), oGraph.ForeColor.ToArgb())
+        ' The host hands each live line to DataIn, late-bound: a trade above every price at an average.
+        Dim oHosted As Object = oControl
+        oHosted.DataIn(LeLines.LeLine("PTT", 100, 10, 34.25))
+        Assert.Equal(oControl.DownColor, oGrid.Rows(0).Cells(6).Style.ForeColor)
+        oControl.FindForm().Close()
+    End Sub
+
     ''' <summary>
     ''' The host calls OnEsc (also on each deactivation) and OnspaceBar late-bound on the symbol
     ''' windows; Esc drops the text typed in the symbol box.
