@@ -226,6 +226,7 @@ Public Class ucFScoreGScoreAnalysis
             Dim lstQuarters As List(Of String()) = e.Result.Split("|"c).Select(Function(s) s.Split(";"c)).Where(Function(f) f.Length >= 18).ToList()
             gridScore.Rows.Clear()
             gridScore.Columns.Clear()
+            gridScore.DefaultCellStyle.ForeColor = NormalColor
             gridScore.Columns.Add("Test", m_SymbolList)
             For Each f As String() In lstQuarters
                 gridScore.Columns.Add(f(0), "Q" & f(0).Split("/"c)(1) & "/" & f(0).Split("/"c)(0))
