@@ -218,6 +218,7 @@ namespace TorneRel.Windows.Forms.PE_PBVZoneAnalysis
         {
             lstAnalysis.Clear();
             gridZone.Rows.Clear();
+            gridZone.DefaultCellStyle.ForeColor = FontNormalColor;
             gridZone.Columns[1].HeaderText = m_PType == "PBV" ? "P/BV" : "P/E";
             if (lstRatio.Count > 0)
             {

@@ -122,6 +122,29 @@ Public Class Issue42Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub ScoreAndZoneAnalysesDrawTheirNamesAndShares()
+        Dim oScore As New F_Score_G_Score_Analysis.ucFScoreGScoreAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
+        Host(oScore)
+        oScore.BgColor = Color.Black
+        oScore.oListSymbols.Add("PTT")
+        oScore.SymbolList = "PTT"
+        oScore.LoadControls()
+        Dim oZone As New TorneRel.Windows.Forms.PE_PBVZoneAnalysis.ucPePbvZone_Analysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
+        oZone.ComboBoxAutoComplete.Items.Add("PTT")
+        Host(oZone)
+        oZone.BgColor = Color.Black
+        oZone.SymbolList = "PTT"
+        oZone.LoadControl()
+        For Each oGrid As DataGridView In {CType(FieldOf(oScore, "gridScore"), DataGridView), CType(FieldOf(oZone, "gridZone"), DataGridView)}
+            Assert.True(PumpUntil(Function() oGrid.Rows.Count > 0))
+            oGrid.ClearSelection()
+            Assert.Equal("", BlankCells(oGrid))
+        Next
+        oScore.FindForm().Close()
+        oZone.FindForm().Close()
+    End Sub
+
     ''' <summary>
     ''' The host calls OnEsc (also on each deactivation) and OnspaceBar late-bound on the symbol
     ''' windows; Esc drops the text typed in the symbol box.
