@@ -412,6 +412,8 @@ Public Class ConditionControl
             ' not cut to 20 characters.
             txtValue.MaxLength = 20
             txtValue.Size = New Size(width, height)
+            ' Mono sizes a hosted text box to its text when the strip is laid out (1 pixel wide), so the width is kept as its minimum.
+            txtValue.TextBox.MinimumSize = txtValue.Size
             txtValue.Text = text
 
         Catch ex As Exception

@@ -145,6 +145,18 @@ Public Class Issue42Tests
         oZone.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub ScanConditionShowsItsValueBox()
+        Dim oCondition As New TorneRel.Windows.Forms.ScanTopFundamental.ConditionControl()
+        Host(oCondition)
+        oCondition.ValueCondition1 = "40.00"
+        PumpUntil(Function() False, 200)
+        Dim oValue = CType(FieldOf(oCondition, "tstxtConditionValue1"), ToolStripTextBox)
+        ' Wide enough for the value it holds, as the strip lays it out.
+        Assert.True(oValue.TextBox.Width >= 75, oValue.TextBox.Width.ToString())
+        oCondition.FindForm().Close()
+    End Sub
+
     ''' <summary>
     ''' The host calls OnEsc (also on each deactivation) and OnspaceBar late-bound on the symbol
     ''' windows; Esc drops the text typed in the symbol box.
