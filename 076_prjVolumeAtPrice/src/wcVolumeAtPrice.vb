@@ -517,6 +517,7 @@ Public Class wcVolumeAtPrice
             Dim oRow As DataGridViewRow = gridVolume.Rows(intRow)
             oRow.Cells(0).Style.ForeColor = PriceColor(kv.Key)
             oRow.Cells(1).Style.ForeColor = VolumeColor
+            oRow.Cells(2).Style.ForeColor = VolumeColor
             oRow.Cells(3).Style.ForeColor = BuyColor
             oRow.Cells(4).Style.ForeColor = SellColor
         Next
@@ -559,6 +560,16 @@ Public Class wcVolumeAtPrice
 
     Private Sub ComboBox_AutoComplete_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox_AutoComplete.SelectionChangeCommitted
         ChangeSymbol(CStr(ComboBox_AutoComplete.SelectedItem))
+    End Sub
+
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBox_AutoComplete.Text = m_Symbol
     End Sub
 
     Private Sub tsComboMode_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles tsComboMode.SelectedIndexChanged
