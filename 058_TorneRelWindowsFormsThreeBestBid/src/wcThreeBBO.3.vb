@@ -87,12 +87,12 @@ Partial Public Class wcThreeBBO
             oGridListOpenPrice.TextAlignMatrix(2, 2) = TextAlign.Right
 
             ' Row 1 is the column header, so these nine items become rows 2 to 10. Merge and
-            ' custom-draw flags are set only once their rows exist.
+            ' custom-draw flags are set only once their rows exist. The best bid and offer
+            ' volumes (2,5) and (2,8) are drawn by the grid as the other levels' volumes (the
+            ' CustomDraw handler draws the %BidOffVol bar alone).
             For i = 1 To 9
                 oGridList.AddItem("")
                 If i = 2 Then
-                    oGridList.CustomDrawMatrix(2, 5) = True
-                    oGridList.CustomDrawMatrix(2, 8) = True
                 ElseIf i = 3 Then
                 ElseIf i = 4 Then
                 ElseIf i = 5 Then

@@ -202,7 +202,8 @@ Partial Public Class wcThreeBBO
 
 #End Region
 
-    Private timeFlashActive As Integer
+    ' The time (ms) a changed bid or offer volume keeps its flash colour, as 015's FlashActive.
+    Private timeFlashActive As Integer = 500
 
 #Region "Property"
     Public oGraphList As StockGridList

@@ -187,7 +187,8 @@ Partial Public Class wcThreeBBO
     Private dictMarketId As Dictionary(Of String, String)
     Private strCurMarketStatus As String
     Private dictDisplayPOPCTfex As New Dictionary(Of String, String)
-    Private timeFlashActive As Integer
+    ' The time (ms) a changed bid or offer volume keeps its flash colour, as 015's FlashActive.
+    Private timeFlashActive As Integer = 500
 
     ''Event that will be passed to 3BBO Manager
     Public Event Activated As ActivatedEventHandler
