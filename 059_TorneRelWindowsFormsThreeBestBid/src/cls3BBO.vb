@@ -690,7 +690,7 @@ Public Class cls3BBO
                         End If
 
                         'PO Volume
-                        If Me.BigLot <> "" AndAlso IsNumeric(Me.BigLot) AndAlso Me.BigLot > 0 Then
+                        If Me.BigLot > 0 Then
                             .oGridList.TextUnderlineMatrix(14, 4) = True
                             If .DisplayVolume = False Then
                                 Dim nBigLot As Int64 = Me.BigLot * Me.BoardLot
@@ -1597,7 +1597,7 @@ Public Class cls3BBO
                         End If
 
                         'PO Volume
-                        If Me.BigLot <> "" AndAlso IsNumeric(Me.BigLot) AndAlso Me.BigLot > 0 Then
+                        If Me.BigLot > 0 Then
                             .oGridList.TextUnderlineMatrix(14, 4) = True
                             If .DisplayVolume = False Then
 
