@@ -1223,7 +1223,9 @@ Public Class wcTop30Active
                     strSort = GetNameColumnByEnum(QuoteField.AccVal.ToString)
                     sortType = StockGridList.TypeSort.Descending
             End Select
-            oGridlist.CurrentColumnSort = oGridlist.GetColumnByName(strSort)
+            ' SortProcess turns the order of the column already current round (a second click on its
+            ' header): the ranking's own order goes to a grid with no current column.
+            oGridlist.CurrentColumnSort = Nothing
             oGridlist.TypeSorting = sortType
             oGridlist.SortProcess(oGridlist.GetColumnByName(strSort))
         Catch ex As Exception
