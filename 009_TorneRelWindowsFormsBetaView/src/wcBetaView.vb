@@ -732,7 +732,8 @@ Public Class wcBetaView
     End Sub
 
     ''' <summary>
-    ''' An empty date is taken from its picker, a parseable one is pushed into the picker, and other
+    ''' An empty date is taken from its picker, a parseable one is pushed into the picker (in the
+    ''' picker's own format: Mono's picker parses its text with exactly that format), and other
     ''' text goes in as is. The baseline is then set from these strings, and a non-date throws at
     ''' CType and is reported.
     ''' </summary>
@@ -741,7 +742,7 @@ Public Class wcBetaView
             If m_StartDate = "" Then
                 m_StartDate = DateTimePicker1.Value.ToString("yyyy-MM-dd")
             ElseIf IsDate(m_StartDate) Then
-                DateTimePicker1.Text = CDate(m_StartDate).ToString("yyyy-MM-dd")
+                DateTimePicker1.Text = CDate(m_StartDate).ToString(DateTimePicker1.CustomFormat)
             Else
                 DateTimePicker1.Text = m_StartDate
             End If
@@ -749,7 +750,7 @@ Public Class wcBetaView
             If m_EndDate = "" Then
                 m_EndDate = DateTimePicker2.Value.ToString("yyyy-MM-dd")
             ElseIf IsDate(m_EndDate) Then
-                DateTimePicker2.Text = CDate(m_EndDate).ToString("yyyy-MM-dd")
+                DateTimePicker2.Text = CDate(m_EndDate).ToString(DateTimePicker2.CustomFormat)
             Else
                 DateTimePicker2.Text = m_EndDate
             End If

@@ -130,7 +130,8 @@ Partial Public Class mdiPortal
         OpenFeature(FeatureType.SectorIndex, strSectors)
     End Sub
 
-    Private Sub OpenBetaViewBySector(ByVal sender As Object, ByVal e As EventArgs) Handles BetaViewBySectorlToolStripMenuItem.Click
+    ''' <summary>A sector item of the Beta View by Sector menu (the menu item above them opens their list only).</summary>
+    Private Sub OpenBetaViewBySector(ByVal sender As Object, ByVal e As EventArgs)
         OpenFeature(FeatureType.BetaViewBySector, CType(sender, ToolStripItem).Text)
     End Sub
 
