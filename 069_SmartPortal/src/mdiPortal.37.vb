@@ -48,7 +48,8 @@ Partial Public Class mdiPortal
     ''' The symbol boxes of the windows suggest and accept the symbols of the start's symbol data:
     ''' SET (all SET and mai symbols), sectors, industries, the TFEX series (futures alone for the
     ''' TFEX portfolio), SET and TFEX together, the Price and Fundamental and Beta View lists (the
-    ''' symbols, sectors, industries and markets their windows list), warrants, the TFEX option
+    ''' symbols, sectors, industries and markets their windows list), warrants, the High-Low board's
+    ''' symbols (SET, foreign and markets, as its list), the TFEX option
     ''' series, combinations, the futures analysis series and the underlyings.
     ''' </summary>
     Private Sub CreateAutoCompleteCollection()
@@ -63,6 +64,7 @@ Partial Public Class mdiPortal
         FillAutoComplete(AutoCPCustomSourceSetAndTFEX, arrSymbolListSet, arrSymbolListTfex)
         FillAutoComplete(AutoCPCustomSourceStockInfo, arrSymbolListSet, arrSymbolListSector, arrSymbolListIndustry, arrSymbolListIndustryMAI, strListMarket_Symbol)
         FillAutoComplete(AutoCPCustomSourceWarrant, arrListWarrantSymbol)
+        FillAutoComplete(AutoCPCustomSourcePriceHL, arrSymbolListSet, arrSymbolListForeign, strListMarket_Symbol)
         FillAutoComplete(AutoCPCustomSourceTFEXOptionQuote, arrListTfexOptionQuoteSymbol)
         FillAutoComplete(AutoCPCustomSourceCombinationSeries, arrListTFEXCombinationSeries)
         FillAutoComplete(AutoCPCustomSourceFutureAnalysis, arrListTfexSingle, arrListTfexOptionQuoteSymbol)
