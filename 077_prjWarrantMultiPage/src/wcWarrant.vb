@@ -494,6 +494,7 @@ Public Class wcWarrant
             oGridList = oNew
             For c As Integer = 0 To CurrentPage.Count
                 oGridList.AddColumn(CStr(c), ColumnWidth(c))
+                oGridList.InitialEditColumn(CStr(c), ColumnWidth(c))
             Next
             oGridList.CanSortByColumn = False
             oGridList.CanSwapColumn = False
