@@ -175,9 +175,10 @@ Partial Public Class wcPriceSETAdvance
                 oPages.ActiveSymbol = oPages.ActivePage.FindIndexOf(iRow)
                 oPages.ActiveSymbol.Row = iRow
 
-                ' The autocomplete combo is laid exactly over cell (iRow, 1). It is prefilled in
-                ' upper case with all text selected, so typing replaces the symbol.
-                If iCol = ParamPriceSETAdvance.SYMBOL AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
+                ' The autocomplete combo is laid exactly over cell (iRow, 1), the symbol column
+                ' (grid column 1, eColumnHeader.Symbol). It is prefilled in upper case with all text
+                ' selected, so typing replaces the symbol.
+                If iCol = eColumnHeader.Symbol AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
                     If oGridList.TextMatrix(iRow, 1) IsNot Nothing Then
                         ComboBox_Autocomplete.Text = oGridList.TextMatrix(iRow, 1).ToUpper
                     End If
