@@ -8,9 +8,14 @@ Partial Public Class wcCompareAVGVol
     'Khai bao cot len text header
     Private arrMinWidthCol(8) As String
     ''' <summary>
-    ''' Header texts by column, read from index 1 to 8.
+    ''' The widest text of each column (index 1 to 8), measured for its minimum width.
     ''' </summary>
     Private arrTextCol(8) As String
+    ''' <summary>
+    ''' The header row's captions by column (index 1 to 8, as idx names the columns); column 7's
+    ''' switches between %Chg and Chg.
+    ''' </summary>
+    Private ReadOnly arrHeaderCol() As String = {"", "No.", "Symbol", "AvgVol5", "TradeVol", "%CMPR", "Last", "%Chg", "CurVol"}
     Private arrMinHead(3) As Double
     ''' <summary>
     ''' Day labels indexed by bytPage. Page 0 is the only page whose request uses the filter boxes.
@@ -79,14 +84,14 @@ Partial Public Class wcCompareAVGVol
                         ogrd.ColumnHeaderVisible = False
                         ogrd.AddItem("")
 
-                        ogrd.TextMatrix(1, 1) = arrTextCol(1)
-                        ogrd.TextMatrix(1, 2) = arrTextCol(2)
-                        ogrd.TextMatrix(1, 3) = arrTextCol(3)
-                        ogrd.TextMatrix(1, 4) = arrTextCol(4)
-                        ogrd.TextMatrix(1, 5) = arrTextCol(5)
-                        ogrd.TextMatrix(1, 6) = arrTextCol(6)
-                        ogrd.TextMatrix(1, 7) = arrTextCol(7)
-                        ogrd.TextMatrix(1, 8) = arrTextCol(8)
+                        ogrd.TextMatrix(1, 1) = arrHeaderCol(1)
+                        ogrd.TextMatrix(1, 2) = arrHeaderCol(2)
+                        ogrd.TextMatrix(1, 3) = arrHeaderCol(3)
+                        ogrd.TextMatrix(1, 4) = arrHeaderCol(4)
+                        ogrd.TextMatrix(1, 5) = arrHeaderCol(5)
+                        ogrd.TextMatrix(1, 6) = arrHeaderCol(6)
+                        ogrd.TextMatrix(1, 7) = arrHeaderCol(7)
+                        ogrd.TextMatrix(1, 8) = arrHeaderCol(8)
                         ogrd.TextUnderlineMatrix(1, 7) = True
                         For J = 1 To ColWidth.Length - 1
                             ogrd.ForeColorMatrix(1, J) = m_FontHeaderColor
@@ -121,14 +126,14 @@ Partial Public Class wcCompareAVGVol
                     oGridVertical.ColumnHeaderVisible = False
                     oGridVertical.AddItem("")
 
-                    oGridVertical.TextMatrix(1, 1) = arrTextCol(1)
-                    oGridVertical.TextMatrix(1, 2) = arrTextCol(2)
-                    oGridVertical.TextMatrix(1, 3) = arrTextCol(3)
-                    oGridVertical.TextMatrix(1, 4) = arrTextCol(4)
-                    oGridVertical.TextMatrix(1, 5) = arrTextCol(5)
-                    oGridVertical.TextMatrix(1, 6) = arrTextCol(6)
-                    oGridVertical.TextMatrix(1, 7) = arrTextCol(7)
-                    oGridVertical.TextMatrix(1, 8) = arrTextCol(8)
+                    oGridVertical.TextMatrix(1, 1) = arrHeaderCol(1)
+                    oGridVertical.TextMatrix(1, 2) = arrHeaderCol(2)
+                    oGridVertical.TextMatrix(1, 3) = arrHeaderCol(3)
+                    oGridVertical.TextMatrix(1, 4) = arrHeaderCol(4)
+                    oGridVertical.TextMatrix(1, 5) = arrHeaderCol(5)
+                    oGridVertical.TextMatrix(1, 6) = arrHeaderCol(6)
+                    oGridVertical.TextMatrix(1, 7) = arrHeaderCol(7)
+                    oGridVertical.TextMatrix(1, 8) = arrHeaderCol(8)
                     oGridVertical.TextUnderlineMatrix(1, 7) = True
                     For J = 1 To ColWidth.Length - 1
                         oGridVertical.ForeColorMatrix(1, J) = m_FontHeaderColor
