@@ -67,6 +67,8 @@ Partial Class wcXDRanking
         Me.tstxtAvgVal5.MaxLength = 8
         Me.tstxtAvgVal5.Name = "tstxtAvgVal5"
         Me.tstxtAvgVal5.Size = New System.Drawing.Size(100, 25)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtAvgVal5.TextBox.MinimumSize = Me.tstxtAvgVal5.Size
         Me.tstxtAvgVal5.ToolTipText = "AvgVal5(M฿) is integer only and must more than 0 or Blank."
         '
         'tssAftertstxtAvgVal5

@@ -154,6 +154,8 @@ Partial Class wcTop30Active
         Me.tbAVGVAl5.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
         Me.tbAVGVAl5.Name = "tbAVGVAl5"
         Me.tbAVGVAl5.Size = New System.Drawing.Size(100, 25)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tbAVGVAl5.TextBox.MinimumSize = Me.tbAVGVAl5.Size
         '
         'ToolStripSeparator3
         '
