@@ -1619,7 +1619,6 @@ Public Class wcTop30PE
                 InitialSector()
                 InitialSortType()
 
-                SetBgColor()
                 SetGridColor()
                 SetFont()
                 SetFlashColor()
@@ -1628,6 +1627,8 @@ Public Class wcTop30PE
                 DrawHeadTable()
 
                 DrawRow()
+                ' Once the grid has its columns and rows: it also recolours the rows' column 2.
+                SetBgColor()
                 ' The sample strings must be set before SetMinColWidth measures them.
                 SetTextColWidth()
                 SetMinColWidth()
