@@ -26,6 +26,8 @@ Public Class wcIndustryIndex
     Public Property Flash As Boolean
 
     Private ReadOnly arrColumn() As String = {"Industry", "Index", "Chg", "%Chg", "Volume", "Value", "Time"}
+    ''' <summary>Each column's share of the box (%): Volume and Value hold the longest figures.</summary>
+    Private ReadOnly arrColWidth() As Integer = {14, 13, 11, 10, 17, 21, 14}
     Private WithEvents TabControl1 As New TabControl With {.Dock = DockStyle.Top, .Height = 22}
     Private WithEvents PictureBox1 As New PictureBox With {.Dock = DockStyle.Fill}
     Private WithEvents oGridList As New StockGridList
@@ -283,9 +285,9 @@ Public Class wcIndustryIndex
     Public Sub LoadControl()
         Try
             If Not bLoaded Then
-                For Each strColumn As String In arrColumn
-                    oGridList.AddColumn(strColumn, Math.Max(PictureBox1.Width, 420) \ arrColumn.Length)
-                    oGridList.InitialEditColumn(strColumn, Math.Max(PictureBox1.Width, 420) \ arrColumn.Length)
+                For i As Integer = 0 To arrColumn.Length - 1
+                    oGridList.AddColumn(arrColumn(i), ColumnWidth(i))
+                    oGridList.InitialEditColumn(arrColumn(i), ColumnWidth(i))
                 Next
                 oGridList.CanSwapColumn = False
                 oGridList.CanSortByColumn = False
@@ -475,10 +477,14 @@ Public Class wcIndustryIndex
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
         If Not bLoaded Then Exit Sub
         For c As Integer = 1 To arrColumn.Length
-            oGridList.ColumnWidth(c) = Math.Max(PictureBox1.Width, 420) \ arrColumn.Length
+            oGridList.ColumnWidth(c) = ColumnWidth(c - 1)
         Next
         PictureBox1.Invalidate()
     End Sub
+
+    Private Function ColumnWidth(ByVal intIndex As Integer) As Integer
+        Return Math.Max(PictureBox1.Width, 420) * arrColWidth(intIndex) \ 100
+    End Function
 
     Private Sub wcIndustryIndex_MouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseWheel
         oGridList.OnMouseWheel(sender, e)

@@ -3,9 +3,9 @@ Imports TorneRel.Libraries.BroadcastMsg
 
 ''' <summary>
 ''' Sector summary: the market and listed indices two to a row ("i" rows: name, index, change,
-''' %change, volume and value from columns 1 and 7), then each industry ("n" row: name, previous
-''' close, index, change, %change, volume, value) followed by its sectors ("s" rows: name, index,
-''' change, %change, volume, value), each part under a caption row. It loads with Cmd 0165 and
+''' %change, volume and value from columns 1 and 7), then each industry ("n" row, on the title
+''' colour) followed by its sectors ("s" rows), both: name, index, change, %change, volume, value
+''' under the part's caption row. It loads with Cmd 0165 and
 ''' follows IU (SET with the SET50 and SET100 levels) and IS (any index by its code and market),
 ''' which the host passes to DataIn.
 ''' </summary>
@@ -401,7 +401,7 @@ Public Class wcSectoralIndices
         End Try
     End Sub
 
-    ''' <summary>Writes an index on its row: an "n" row has the previous close after the name, on the title colour.</summary>
+    ''' <summary>Writes an index on its row, under its part's captions: an "n" row on the title colour.</summary>
     Private Sub ShowIndex(ByVal o As clsIndexRow)
         Dim dblChg As Double = If(o.Index = 0, 0, o.Index - o.Prev)
         Dim clrChg As Color = ChgColor(dblChg)
@@ -409,8 +409,6 @@ Public Class wcSectoralIndices
             If(o.Prev = 0, 0, dblChg * 100 / o.Prev).ToString("+0.00;-0.00;0.00"), o.Volume.ToString("#,##0"), o.Value.ToString("#,##0")}
         Dim lstColor As New List(Of Color) From {clrChg, clrChg, clrChg, clrChg, m_VolumeColor, m_ValueColor}
         If o.Type = "n" Then
-            lstText.Insert(1, o.Prev.ToString("#,##0.00"))
-            lstColor.Insert(1, m_PrevColor)
             For c As Integer = 1 To Cols
                 oGridList.BackColorMatrix(o.Row, c) = m_TitleBgColor
             Next

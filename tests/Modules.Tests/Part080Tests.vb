@@ -47,7 +47,7 @@ Public Class Part080Tests
             Assert.Equal({"SET", "1,389.27", "+3.85", "+0.28", "539,500", "25,674,750", "mai", "342.56", "+1.28", "+0.38", "66,000", "343,100"}, Cells(oGrid, 2, 1, 12))
             Assert.Equal({"SET50", "874.48", ""}, {oGrid.TextMatrix(3, 1), oGrid.TextMatrix(3, 2), oGrid.TextMatrix(3, 7)})
             Assert.Equal("Industry / Sector", oGrid.TextMatrix(4, 1))
-            Assert.Equal({"RESOURC", "210.35", "213.42", "+3.07", "+1.46", "380,000", "13,145,000"}, Cells(oGrid, 5, 1, 7))
+            Assert.Equal({"RESOURC", "213.42", "+3.07", "+1.46", "380,000", "13,145,000"}, Cells(oGrid, 5, 1, 6))
             Assert.Equal({"ENERG", "20,811.75", "+299.45", "+1.46", "380,000", "13,145,000"}, Cells(oGrid, 6, 1, 6))
             Assert.Equal({"SERVICE", "TRANS", "COMM"}, Cells(oGrid, 7, 1, 1).Concat(Cells(oGrid, 8, 1, 1)).Concat(Cells(oGrid, 9, 1, 1)).ToArray())
             Assert.Equal(20, oGrid.Rows)
@@ -64,9 +64,9 @@ Public Class Part080Tests
             Assert.Equal({"880.15", "+8.00"}, Cells(oGrid, 3, 2, 2))
             ' mai's TECH is both an industry and its only sector; the SET's TECH industry stays.
             wc.DataIn("IS,mai;13:00:00;;TECH;;220.00;4.70;2.18;10;20000;250000;0;0;0;1;0;0;221.00;218.00")
-            Assert.Equal({"TECH", "215.30", "220.00", "+4.70"}, Cells(oGrid, 17, 1, 4))
+            Assert.Equal({"TECH", "220.00", "+4.70", "+2.18"}, Cells(oGrid, 17, 1, 4))
             Assert.Equal({"TECH", "220.00", "+4.70", "+2.18", "20,000", "250,000"}, Cells(oGrid, 18, 1, 6))
-            Assert.Equal("179.74", oGrid.TextMatrix(12, 3))
+            Assert.Equal("179.74", oGrid.TextMatrix(12, 2))
             wc.FindForm().Close()
         End Using
     End Sub
