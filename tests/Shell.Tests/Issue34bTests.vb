@@ -30,7 +30,7 @@ Public Class Issue34bTests
         Return CType(oControl.Controls.Find(strName, True).First(), T)
     End Function
 
-    Private Shared Sub Enter(ByVal oCombo As ComboBox, ByVal strText As String)
+    Friend Shared Sub Enter(ByVal oCombo As ComboBox, ByVal strText As String)
         oCombo.Text = strText
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyEventArgs(Keys.Enter)})
         GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oCombo, {New KeyPressEventArgs(ChrW(13))})
