@@ -69,11 +69,12 @@ Public Class Issue28Tests
 
     ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
     Friend Shared Function Logs() As String
-        ' A line logged on another thread is added there (the window is not shown): read again when one came in between.
+        ' A line logged on another thread is added there (the window is not shown): read again when one came in between
+        ' (the list's enumerator then throws either exception).
         Do
             Try
                 Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String).ToArray())
-            Catch ex As InvalidOperationException
+            Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is IndexOutOfRangeException
             End Try
         Loop
     End Function
