@@ -1168,6 +1168,39 @@ Partial Public Class frmIndicatorDialog
         TreeViewExpert.EndUpdate()
     End Sub
 
+    ''' <summary>
+    ''' The ALL tree (each group's indicators) and the Signal tree (those whose technical signals),
+    ''' as frmIndicatorDialog2 fills them: one with no command in the chart's list is greyed.
+    ''' </summary>
+    Private Sub LoadIndicatorGroup()
+        TreeViewIndicator.BeginUpdate()
+        TreeViewOverlays.BeginUpdate()
+        For Each indyGroup As IndicatorGroupProperty In MainChart.TAGlobal.TechnicalGroups
+            Dim groupNode As TreeNode = TreeViewIndicator.Nodes.Add(CStr(indyGroup.IndicatorGroupID), indyGroup.IndicatorGroupName)
+            For Each indy As IndicatorProperty In indyGroup.Indicators
+                Dim nodes As New List(Of TreeNode) From {groupNode.Nodes.Add(indy.IndicatorSymbol, indy.IndicatorName)}
+                Try
+                    Dim t As Technical = GlobalTechnical.GetTechnical("." & indy.IndicatorSymbol)
+                    If t IsNot Nothing AndAlso t.isSignal Then nodes.Add(TreeViewOverlays.Nodes.Add(indy.IndicatorSymbol, indy.IndicatorName))
+                Catch ex As Exception
+                End Try
+                If MainChart.CommandList.GetCommand("." & indy.IndicatorSymbol) = "" Then
+                    For Each node As TreeNode In nodes
+                        node.Text &= " (Optional)"
+                        node.ForeColor = Color.Gray
+                        node.Tag = "Disabled"
+                    Next
+                End If
+            Next
+            If groupNode.Nodes.Count = 0 Then groupNode.Remove()
+        Next
+        TreeViewIndicator.Sort()
+        TreeViewOverlays.Sort()
+        TreeViewIndicator.EndUpdate()
+        TreeViewOverlays.EndUpdate()
+        TreeViewIndicator.ExpandAll()
+    End Sub
+
     ' An unconfirmed close leaves no indicator; the chart gets the focus back (as in frmIndicatorDialog2).
     Private Sub frmIndicatorDialog_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not Submitted Then objProp = Nothing

@@ -298,6 +298,7 @@ Partial Public Class frmIndicatorDialog
 
 
         RefreshIndicatorList()
+        LoadIndicatorGroup()
         Try
             'Create More Tab For Panel
             Dim i As Int32

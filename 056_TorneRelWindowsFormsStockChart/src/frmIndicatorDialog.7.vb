@@ -153,7 +153,7 @@ Partial Public Class frmIndicatorDialog
         Timer1.Start()
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
 
         Button1_Click(sender, New EventArgs())
         ' The timer is stopped after the search so it does not fire again on every interval.
