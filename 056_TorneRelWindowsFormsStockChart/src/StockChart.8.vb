@@ -20,9 +20,11 @@ Partial Public Class StockChart
         Dim Cmd As String = ""
         Dim o As Technical = Nothing
         Try
-            Cmd = CommandList.GetCommand("." & ObjProp.IndicatorSymbol)
+            ' Commands are named in capitals (the command box upper-cases what is typed), while some
+            ' technicals' symbols are not (TechnicalVolume's "Vol").
+            Cmd = CommandList.GetCommand("." & ObjProp.IndicatorSymbol.ToUpper)
             If ObjProp Is Nothing Then Exit Sub
-            CmdIsOptional = CommandList.GetIsOptional("." & ObjProp.IndicatorSymbol)
+            CmdIsOptional = CommandList.GetIsOptional("." & ObjProp.IndicatorSymbol.ToUpper)
 
             ControlState = mdlGlobal.ControlStates.CreatingIndicator
             Dim I As Integer
