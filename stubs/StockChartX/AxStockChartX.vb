@@ -4,7 +4,8 @@
 ' positions ...) and draws simply: each visible series but the open, high and low ones as a line in
 ' its panel (a candle series as candles in UpColor and DownColor), the line studies, the texts and
 ' the vertical record line. Records are numbered from 1
-' and made by AppendValue, one per date; a value never set reads as -987654321. The string-keyed
+' and made by AppendValue, one per date; a value never set reads as -987654321. That value and
+' 035's no-value marker (-9E+08) are not drawn. The string-keyed
 ' Set*Prop settings and the look properties are kept, the COLOR of a series is used. It raises
 ' OnClick, OnRButtonDown, OnKeyDown and OnKeyUp from the mouse and keys, and OnError for a series
 ' that isn't there.
@@ -64,6 +65,13 @@ Namespace AxSTOCKCHARTXLib
         Implements ISupportInitialize
 
         Private Const NullValue As Double = -987654321
+        ' The no-value marker of the callers' technical library (035 Technical.NULL_VALUE), which
+        ' they append for a record without a value (an indicator's first records, a disabled one).
+        Private Const TechnicalNullValue As Double = -900000000
+        ' The dates are yyyyMMddHHmmss numbers (the callers' GetDateValue); anything less is a record number.
+        Private Const MinDate As Double = 10000000000000.0
+        ' GetObjectProp's type that asks for a series' length (RefreshIndicator).
+        Private Const SeriesLength As Integer = 9999
         Private Const ScaleWidth As Integer = 60
 
         Public Event SelectSeries(sender As Object, e As _DStockChartXEvents_SelectSeriesEvent)
@@ -81,6 +89,8 @@ Namespace AxSTOCKCHARTXLib
             Public Type As SeriesType
             Public Panel As Integer
             Public Values As New List(Of Double)
+            ' The records the series' values reach (its length, GetObjectProp SeriesLength).
+            Public Length As Integer
             Public Visible As Boolean = True
             Public Weight As Integer = 1
             Public Style As Integer
@@ -214,12 +224,12 @@ Namespace AxSTOCKCHARTXLib
             Invalidate()
         End Sub
 
-        ''' <summary>Removes the series, their records and all panels but the first.</summary>
+        ''' <summary>Removes the series, their records and the panels (a reload adds each again, the price panel too).</summary>
         Public Sub RemoveAllSeries()
             m_Series.Clear()
             m_Dates.Clear()
             m_DateIndex.Clear()
-            m_Panels.RemoveRange(1, m_Panels.Count - 1)
+            m_Panels.Clear()
             m_First = 0
             m_Last = 0
             m_VerticalRecord = 0
@@ -244,16 +254,28 @@ Namespace AxSTOCKCHARTXLib
             End Get
         End Property
 
-        ''' <summary>Sets the value of the record of that date; a new date makes a new last record.</summary>
+        ''' <summary>
+        ''' Sets the value of the record of that date; a new date makes a new last record. Given a
+        ''' record number in place of a date (an indicator's refresh, which reads where its series
+        ''' ends by GetObjectProp SeriesLength), the value goes after the series' last: on the record
+        ''' that the next new date makes, where the series reaches the last record.
+        ''' </summary>
         Public Sub AppendValue(name As String, julianDate As Double, value As Double)
             If Not Exists(name) Then Return
             Dim index As Integer
+            If julianDate < MinDate Then
+                Dim serie As Series = Find(name)
+                If serie.Length < serie.Values.Count Then serie.Values(serie.Length) = value Else serie.Values.Add(value)
+                serie.Length += 1
+                If Not ChartLoading Then Invalidate()
+                Return
+            End If
             If Not m_DateIndex.TryGetValue(julianDate, index) Then
                 index = m_Dates.Count
                 m_Dates.Add(julianDate)
                 m_DateIndex(julianDate) = index
                 For Each s As Series In m_Series
-                    s.Values.Add(NullValue)
+                    If s.Values.Count <= index Then s.Values.Add(NullValue)
                 Next
                 If m_Last = index Then
                     m_Last = index + 1
@@ -262,12 +284,14 @@ Namespace AxSTOCKCHARTXLib
                 End If
             End If
             Find(name).Values(index) = value
+            Find(name).Length = Math.Max(Find(name).Length, index + 1)
             If Not ChartLoading Then Invalidate()
         End Sub
 
         Public Sub EditValueByRecord(name As String, record As Integer, value As Double)
             If Not Exists(name) OrElse record < 1 OrElse record > m_Dates.Count Then Return
             Find(name).Values(record - 1) = value
+            Find(name).Length = Math.Max(Find(name).Length, record)
             If Not ChartLoading Then Invalidate()
         End Sub
 
@@ -340,9 +364,20 @@ Namespace AxSTOCKCHARTXLib
 #End Region
 
 #Region "Panels and scale"
+        ''' <summary>
+        ''' The first panel is the price panel; a new one goes under it (index 1) and the others move
+        ''' down with their series and objects, as the callers place it in their own list
+        ''' (CreateIndicatorToOCX).
+        ''' </summary>
         Public Function AddChartPanel() As Integer
-            m_Panels.Add(New ChartPanel)
-            Return m_Panels.Count - 1
+            m_Panels.Insert(Math.Min(1, m_Panels.Count), New ChartPanel)
+            For Each s As Series In m_Series.Where(Function(x) x.Panel >= 1)
+                s.Panel += 1
+            Next
+            For Each o As DrawnObject In m_Objects.Where(Function(x) x.Panel >= 1)
+                o.Panel += 1
+            Next
+            Return Math.Min(1, m_Panels.Count - 1)
         End Function
 
         ReadOnly Property PanelCount As Integer
@@ -397,9 +432,13 @@ Namespace AxSTOCKCHARTXLib
         Private Function PanelRange(panel As Integer) As Double()
             Dim values = From s In m_Series Where s.Panel = panel AndAlso s.Visible
                          From r In Enumerable.Range(FirstVisibleRecord, Math.Max(0, LastVisibleRecord - FirstVisibleRecord + 1))
-                         Let v = s.Values(r - 1) Where v <> NullValue Select v
+                         Let v = s.Values(r - 1) Where Not IsNull(v) Select v
             If Not values.Any() Then Return New Double() {0, 0}
             Return New Double() {values.Min(), values.Max()}
+        End Function
+
+        Private Shared Function IsNull(v As Double) As Boolean
+            Return v = NullValue OrElse v = TechnicalNullValue
         End Function
 
         Public Function GetMinY(panel As Integer) As Double
@@ -531,8 +570,9 @@ Namespace AxSTOCKCHARTXLib
             FindObject(name).Props(key) = New Object() {boolValue, doubleValue, longValue, stringValue}
         End Sub
 
-        ''' <summary>A value kept for the object under that key by SetObjectProp (its number), else 0.</summary>
+        ''' <summary>A value kept for the object under that key by SetObjectProp (its number), else 0; of a series, its length.</summary>
         Public Function GetObjectProp(type As Integer, name As String, Optional key As String = "") As Double
+            If type = SeriesLength Then Return Find(name).Length
             Dim value As Object = Nothing
             If Not FindObject(name).Props.TryGetValue(key, value) Then Return 0
             Return CDbl(CType(value, Object())(1))
@@ -593,7 +633,7 @@ Namespace AxSTOCKCHARTXLib
         Protected Overrides Sub OnPaint(e As PaintEventArgs)
             Dim g As Graphics = e.Graphics
             g.Clear(ChartBackColor)
-            If ChartLoading OrElse RecordCount = 0 Then Return
+            If ChartLoading OrElse RecordCount = 0 OrElse m_Panels.Count = 0 Then Return
             Using fore As New Pen(ChartForeColor), separator As New Pen(HorizontalSeparatorColor), text As New SolidBrush(ChartForeColor)
                 Dim bounds(m_Panels.Count - 1) As Rectangle, ranges(m_Panels.Count - 1)() As Double
                 For p As Integer = 0 To m_Panels.Count - 1
@@ -616,7 +656,7 @@ Namespace AxSTOCKCHARTXLib
                     End If
                     Dim points As New List(Of PointF)
                     For r As Integer = FirstVisibleRecord To LastVisibleRecord
-                        If s.Values(r - 1) <> NullValue Then points.Add(New PointF(RecordX(r), toY(s.Panel, s.Values(r - 1))))
+                        If Not IsNull(s.Values(r - 1)) Then points.Add(New PointF(RecordX(r), toY(s.Panel, s.Values(r - 1))))
                     Next
                     Dim color As Object() = Nothing
                     Using pen As New Pen(If(s.Props.TryGetValue("COLOR", color), ColorTranslator.FromOle(CInt(color(2))), ChartForeColor), Math.Max(1, s.Weight))
@@ -645,10 +685,10 @@ Namespace AxSTOCKCHARTXLib
             Dim sngWidth As Single = Math.Max(1, RecordX(FirstVisibleRecord + 1) - RecordX(FirstVisibleRecord)) * 0.6F
             For r As Integer = FirstVisibleRecord To LastVisibleRecord
                 Dim c As Double = close.Values(r - 1), o As Double = If(r <= open.Values.Count, open.Values(r - 1), c)
-                If c = NullValue Then Continue For
-                If o = NullValue Then o = c
+                If IsNull(c) Then Continue For
+                If IsNull(o) Then o = c
                 Using brush As New SolidBrush(If(c >= o, UpColor, DownColor)), pen As New Pen(If(c >= o, UpColor, DownColor))
-                    If r <= high.Values.Count AndAlso r <= low.Values.Count AndAlso high.Values(r - 1) <> NullValue AndAlso low.Values(r - 1) <> NullValue Then
+                    If r <= high.Values.Count AndAlso r <= low.Values.Count AndAlso Not IsNull(high.Values(r - 1)) AndAlso Not IsNull(low.Values(r - 1)) Then
                         g.DrawLine(pen, RecordX(r), toY(close.Panel, high.Values(r - 1)), RecordX(r), toY(close.Panel, low.Values(r - 1)))
                     End If
                     Dim sngTop As Single = toY(close.Panel, Math.Max(o, c)), sngBottom As Single = toY(close.Panel, Math.Min(o, c))
