@@ -8,8 +8,9 @@ Imports System.Globalization
 ' "date,open,high,low,close,volume,value" joined by "|", oldest first. Daily and longer periods
 ' take the days of data/history.txt in the range, grouped into one bar a week (4), month (5),
 ' quarter (6) or year (7) (HistoryCmd.GroupByPeriod); intraday and minute periods build bars of
-' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An
-' unknown symbol gives "######" (no history).
+' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An index
+' of data/indexes.txt gives its daily values (IndexReply). An unknown symbol gives "######" (no
+' history).
 <Cmd("0056")>
 Public Class Cmd0056
     Inherits HistoryCmd
@@ -19,8 +20,8 @@ Public Class Cmd0056
         Dim arrParam As String() = oRequest.Param.Split("|"c)
         Dim strSymbol As String = arrParam(0).Trim()
         Dim arrSymbol As String() = Nothing
-        If Not Symbols().TryGetValue(strSymbol, arrSymbol) Then Return "######"
         Dim intPeriod As Integer = CInt(arrParam(1))
+        If Not Symbols().TryGetValue(strSymbol, arrSymbol) Then Return IndexReply(strSymbol, intPeriod, arrParam)
         Dim lstRecords As New List(Of String)
         If intPeriod <= 2 Then
             Dim intInterval As Integer = Math.Max(1, CInt(Val(arrParam(2))))
@@ -47,18 +48,48 @@ Public Class Cmd0056
                 lstRecords.Add(strTime & "," & String.Join(",", kv.Value.Take(4).Select(Function(d) Fmt(d))) & "," & Fmt(kv.Value(4), "0") & "," & Fmt(kv.Value(5), "0"))
             Next
         Else
-            Dim dtFrom As Date = If(arrParam.Length > 3 AndAlso arrParam(3) <> "", ParseDate(arrParam(3)), Date.MinValue)
-            Dim dtTo As Date = If(arrParam.Length > 4 AndAlso arrParam(4) <> "", ParseDate(arrParam(4)), Date.MaxValue)
             Dim lstRows As List(Of String()) = Nothing
             If Daily().TryGetValue(strSymbol, lstRows) Then
                 ' Date;Symbol;Open;High;Low;Close;Volume;Value
-                Dim lstDays = lstRows.Where(Function(arr) ParseDate(arr(0)) >= dtFrom AndAlso ParseDate(arr(0)) <= dtTo).
+                Dim lstDays = lstRows.Where(Function(arr) InRange(ParseDate(arr(0)), arrParam)).
                                       Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), arr(6), arr(7)}).ToList()
                 lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
             End If
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
         Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#1#" & arrSymbol(4) & "#1#1#####" & DayText(Date.Today)
+    End Function
+
+    ''' <summary>The day is within the request's start and end (either may be empty).</summary>
+    Private Shared Function InRange(ByVal dt As Date, ByVal arrParam As String()) As Boolean
+        Return (arrParam.Length <= 3 OrElse arrParam(3) = "" OrElse dt >= ParseDate(arrParam(3))) AndAlso (arrParam.Length <= 4 OrElse arrParam(4) = "" OrElse dt <= ParseDate(arrParam(4)))
+    End Function
+
+    ''' <summary>
+    ''' An index of data/indexes.txt (the first row of its name): its daily values on the weekdays
+    ''' before today (DailyHistory.IndexValues), a bar of one value and no volume a day, of a daily or
+    ''' longer period. Its symbol type is the chart's (Chart.SymbolTypes: 9 the SET index, 10 SET50,
+    ''' 12 mai, 7 an industry, 6 a sector) and its broadcast index the row's No.
+    ''' </summary>
+    Private Shared Function IndexReply(ByVal strSymbol As String, ByVal intPeriod As Integer, ByVal arrParam As String()) As String
+        Dim arrIndex As String() = DataStore.Rows("indexes.txt").Find(Function(a) String.Equals(a(0), strSymbol, StringComparison.OrdinalIgnoreCase))
+        If arrIndex Is Nothing Then Return "######"
+        Dim lstDays As New List(Of String())
+        If intPeriod > 2 Then
+            Dim arrValues As Double() = DailyHistory.IndexValues(arrIndex)
+            Dim lstDates As List(Of Date) = DailyHistory.TradingDates(arrValues.Length)
+            For i As Integer = 0 To arrValues.Length - 1
+                If InRange(lstDates(i), arrParam) Then lstDays.Add({DayText(lstDates(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), "0", "0"})
+            Next
+        End If
+        Dim intType As Integer
+        Select Case arrIndex(1) & arrIndex(0).ToUpper()
+            Case "MSET" : intType = 9
+            Case "XSET50" : intType = 10
+            Case "MMAI" : intType = 12
+            Case Else : intType = If(arrIndex(1) = "I", 7, 6)
+        End Select
+        Return String.Join("|", GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr))) & "#" & arrIndex(0) & "#" & arrIndex(3) & "#" & intType & "#1#1#1#####" & DayText(Date.Today)
     End Function
 
 End Class
