@@ -168,10 +168,42 @@ Public Class wcNews
     Public Property HighLightColor As Color = Color.Yellow
     Public Property HotNewsColor As Color = Color.Red
     Public Property FlashColor As Color = Color.Orange
-    Public Property BgTextBoxColor As Color = Color.White
-    Public Property FontTextBoxColor As Color = Color.Black
-    Public Property BgToolStripColor As Color = SystemColors.Control
-    Public Property FontToolStripColor As Color = SystemColors.ControlText
+    ''' <summary>The search boxes' colours.</summary>
+    Public Property BgTextBoxColor As Color
+        Get
+            Return Combobox.BackColor
+        End Get
+        Set(value As Color)
+            Combobox.BackColor = value
+            ComboboxHL.BackColor = value
+        End Set
+    End Property
+    Public Property FontTextBoxColor As Color
+        Get
+            Return Combobox.ForeColor
+        End Get
+        Set(value As Color)
+            Combobox.ForeColor = value
+            ComboboxHL.ForeColor = value
+        End Set
+    End Property
+    ''' <summary>The bar's colours, which its buttons and labels take.</summary>
+    Public Property BgToolStripColor As Color
+        Get
+            Return ToolStrip1.BackColor
+        End Get
+        Set(value As Color)
+            ToolStrip1.BackColor = value
+        End Set
+    End Property
+    Public Property FontToolStripColor As Color
+        Get
+            Return ToolStrip1.ForeColor
+        End Get
+        Set(value As Color)
+            ToolStrip1.ForeColor = value
+        End Set
+    End Property
     Public Property Flash As Boolean
     Public Property AutoComplete As Boolean
     Public Property FontName As String = "Tahoma"
@@ -326,8 +358,8 @@ Public Class wcNews
             ListViewNews.Items.Clear()
             For Each strRecord As String In arrReply(0).Split(New String() {",,"}, StringSplitOptions.RemoveEmptyEntries)
                 Dim arr As String() = strRecord.Split("#"c)
-                ' 0 sector, 1 headline, 2 date, 3 news id, 4 source, 5 categories, 6 symbol
-                ListViewNews.Items.Add(NewsItem(arr(3), arr(2), arr(6), arr(1), arr(4), arr(5)))
+                ' 0 sector, 1 headline, 2 date, 3 news id, 4 source, 5 categories, 6 symbol, 7 the story's folder
+                ListViewNews.Items.Add(NewsItem(arr(3), arr(2), arr(6), arr(1), arr(4), arr(5), arr(7)))
             Next
             ListViewNews.EndUpdate()
             LabelPage.Text = intPage & "/" & Math.Max(1, CInt(Math.Ceiling(intRecords / Math.Max(1, oPage))))
@@ -339,8 +371,10 @@ Public Class wcNews
         End Try
     End Sub
 
-    Private Function NewsItem(ByVal strID As String, ByVal strDate As String, ByVal strSymbol As String, ByVal strHeadline As String, ByVal strSource As String, ByVal strCategories As String) As ListViewItem
+    ''' <summary>A headline's row, named by its id; its date cell keeps the folder of the story (strFolder) for the reader.</summary>
+    Private Function NewsItem(ByVal strID As String, ByVal strDate As String, ByVal strSymbol As String, ByVal strHeadline As String, ByVal strSource As String, ByVal strCategories As String, ByVal strFolder As String) As ListViewItem
         Dim oItem As New ListViewItem(New String() {strDate, strSymbol, strHeadline, strSource}) With {.Name = strID}
+        oItem.SubItems(0).Tag = strFolder
         ' A story of a category the user may not read opens without its text.
         oItem.Tag = Not strCategories.Split(","c).Any(Function(c) CanNotReadCategoryNews.Contains(c))
         If CheckBoxHighlight AndAlso strSymbol <> "" AndAlso HighlightStock.Split(","c).Contains(strSymbol) Then oItem.BackColor = HighLightColor
@@ -360,7 +394,7 @@ Public Class wcNews
             Dim strID As String = oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.NewsID)
             If ListViewNews.Items.ContainsKey(strID) Then Return
             Dim oItem = NewsItem(strID, oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.PostDate), strSymbol, oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.Title),
-                                 oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.SourceID), oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.CategoryID))
+                                 oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.SourceID), oMessage.GetValue(TorneRel.Libraries.BroadcastMsg.Message.NEWS_NH.CategoryID), strLang)
             If Flash Then oItem.BackColor = FlashColor
             ListViewNews.Items.Insert(0, oItem)
             intRecords += 1
@@ -372,7 +406,9 @@ Public Class wcNews
     Private Sub ListViewNews_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles ListViewNews.DoubleClick
         If ListViewNews.SelectedItems.Count = 0 Then Return
         Dim oItem As ListViewItem = ListViewNews.SelectedItems(0)
-        RaiseEvent ItemDoubleClick(oItem.Name, oItem.SubItems(3).Text, CBool(oItem.Tag), oItem.SubItems(1).Text, "", "", "")
+        ' The reader takes the story as "id;yyyy/MM/dd;folder" (as 045 wcNewsBar and 011 wcNewsBCS hand it on).
+        Dim strStory As String = String.Join(";", oItem.Name, CDate(oItem.Text).ToString("yyyy/MM/dd"), oItem.SubItems(0).Tag)
+        RaiseEvent ItemDoubleClick(strStory, oItem.SubItems(3).Text, CBool(oItem.Tag), oItem.SubItems(1).Text, "", "", "")
     End Sub
 
     Private Sub ListViewNews_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ListViewNews.MouseUp

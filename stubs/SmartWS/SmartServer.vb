@@ -5,8 +5,8 @@ Imports System.Threading
 
 ' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
-' RealtimeFeed serves the broadcast port. Any other GET is a portal page, answered from data/pages
-' (a folder's address from its index.html).
+' RealtimeFeed serves the broadcast port. A GET of /news/... is a news story (NewsPage); any other
+' GET is a portal page, answered from data/pages (a folder's address from its index.html).
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
@@ -57,6 +57,8 @@ Public Class SmartServer
                 Reply(oContext, 200, "text/html", ConfigPage.Content(oContext.Request, intRealtimePort))
             ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
                 RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
+            ElseIf oContext.Request.HttpMethod = "GET" AndAlso strPath.StartsWith(NewsPage.StoryPath, StringComparison.OrdinalIgnoreCase) AndAlso NewsPage.Content(strPath) IsNot Nothing Then
+                Reply(oContext, 200, "text/html", NewsPage.Content(strPath))
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
                 ' A portal page: data/pages/<path>, each {name} the request's query parameter name.
                 Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) If(oContext.Request.QueryString(m.Groups(1).Value), "")))

@@ -86,15 +86,16 @@ Namespace tordanoTools.Utillities.WebBrowser
         Private Sub Fetch(strUrl As String, headers As Dictionary(Of String, String), oCaller As Threading.SynchronizationContext)
             Dim content As String = Nothing, failure As String = Nothing
             Try
-                Dim request As HttpWebRequest = CType(WebRequest.Create(strUrl), HttpWebRequest)
+                ' A page of the web or a file (a page that the caller wrote, as the news reader's new.html).
+                Dim request As WebRequest = WebRequest.Create(strUrl)
                 For Each header As KeyValuePair(Of String, String) In headers
                     request.Headers(header.Key) = header.Value
                 Next
-                Using response As HttpWebResponse = CType(request.GetResponse(), HttpWebResponse)
+                Using response As WebResponse = request.GetResponse()
                     Dim encoding As System.Text.Encoding = System.Text.Encoding.UTF8
-                    If response.CharacterSet <> "" Then
+                    If TypeOf response Is HttpWebResponse AndAlso CType(response, HttpWebResponse).CharacterSet <> "" Then
                         Try
-                            encoding = System.Text.Encoding.GetEncoding(response.CharacterSet)
+                            encoding = System.Text.Encoding.GetEncoding(CType(response, HttpWebResponse).CharacterSet)
                         Catch ex As ArgumentException
                         End Try
                     End If

@@ -119,7 +119,7 @@ Public Class Issue36bTests
         GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lv, New Object() {EventArgs.Empty})
         Dim oReader As frmReadNewsDetailBCS = Application.OpenForms.OfType(Of frmReadNewsDetailBCS).SingleOrDefault()
         Assert.True(oReader IsNot Nothing, Issue28Tests.Logs())
-        Assert.Equal("N1003", oReader._strNewsId)
+        Assert.StartsWith("N1003;", oReader._strNewsId)
         oReader.Close()
     End Sub
 
