@@ -533,7 +533,7 @@ Public Class PriceFundAdvance
                         For Each key As String In sortdict.Keys
                             ' "#" is swapped for "[sharp;]" while the list is built and swapped
                             ' back after the split, so symbols come out unchanged.
-                            result.Append(key.Replace("#", "[sharp;]"))
+                            result.Append(oEncryptDecrypt.Encode(key).Replace("#", "[sharp;]"))
                             result.Append(";")
                         Next
                     End If
@@ -543,7 +543,7 @@ Public Class PriceFundAdvance
                     strCate = "BROKER"
                     strTemp = strCate & ";" & oitems.ToString
                     For Each objSymbol As SymbolFundItem In DirectCast(oitems, clsFundBrokerItem).Symbols.Values
-                        result.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                        result.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                         result.Append(";")
                     Next
                 ElseIf TypeOf oitems Is clsFundTaxAllowanceItem Then
@@ -553,7 +553,7 @@ Public Class PriceFundAdvance
                     If dictFundTaxAllowance IsNot Nothing AndAlso dictFundTaxAllowance.ContainsKey(DirectCast(oitems, clsFundTaxAllowanceItem).tax_allowance_desc) Then
                         If dictFundTaxAllowance(DirectCast(oitems, clsFundTaxAllowanceItem).tax_allowance_desc).symbols IsNot Nothing AndAlso dictFundTaxAllowance(DirectCast(oitems, clsFundTaxAllowanceItem).tax_allowance_desc).symbols.Count > 0 Then
                             For Each strkey As String In dictFundTaxAllowance(DirectCast(oitems, clsFundTaxAllowanceItem).tax_allowance_desc).symbols.Keys
-                                result.Append(strkey.Replace("#", "[sharp;]"))
+                                result.Append(oEncryptDecrypt.Encode(strkey).Replace("#", "[sharp;]"))
                                 result.Append(";")
                             Next
                         End If
@@ -563,7 +563,7 @@ Public Class PriceFundAdvance
                     strCate = "CATEGORY"
                     strTemp = strCate & ";" & oitems.ToString
                     For Each objSymbol As SymbolFundItem In DirectCast(oitems, clsFundCategoryItem).Symbols.Values
-                        result.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                        result.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                         result.Append(";")
                     Next
                 End If
@@ -640,6 +640,7 @@ Public Class PriceFundAdvance
                         Exit For
                     End If
                 End If
+                ' The symbols come encoded: the fund list's plain symbols are encoded as they are gathered.
                 Controller.SetPageMatrixParameter(curPageIndex, i, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, mdlMain.oEncryptDecrypt.Decode(arrSymbol(count)))
                 count += 1
             Next
@@ -1620,7 +1621,7 @@ Public Class PriceFundAdvance
                 strCate = "BROKER"
                 strTemp = strCate & ";" & oAsset.ToString
                 For Each objSymbol As SymbolFundItem In oBroker.Symbols.Values
-                    result.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                    result.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                     result.Append(";")
                 Next
                 strSymbol = result.ToString.Trim
@@ -1674,7 +1675,7 @@ Public Class PriceFundAdvance
 
                     If sortdict IsNot Nothing AndAlso sortdict.Count > 0 Then
                         For Each key As String In sortdict.Keys
-                            result.Append(key.Replace("#", "[sharp;]"))
+                            result.Append(oEncryptDecrypt.Encode(key).Replace("#", "[sharp;]"))
                             result.Append(";")
                         Next
                     End If
@@ -1687,7 +1688,7 @@ Public Class PriceFundAdvance
                         If dictFundTaxAllowance(DirectCast(oCategory, clsFundTaxAllowanceItem).tax_allowance_desc).symbols IsNot Nothing AndAlso dictFundTaxAllowance(DirectCast(oCategory, clsFundTaxAllowanceItem).tax_allowance_desc).symbols.Count > 0 Then
                             For Each objSymbol As SymbolFundItem In dictFundTaxAllowance(DirectCast(oCategory, clsFundTaxAllowanceItem).tax_allowance_desc).symbols.Values
                                 If strBroker = "" OrElse objSymbol.sPCID = strBroker Then
-                                    result.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                                    result.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                                     result.Append(";")
                                 End If
                             Next
@@ -1699,7 +1700,7 @@ Public Class PriceFundAdvance
                     strTemp = strCate & ";" & oCategory.ToString
                     For Each objSymbol As SymbolFundItem In DirectCast(oCategory, clsFundCategoryItem).Symbols.Values
                         If strBroker = "" OrElse objSymbol.sPCID = strBroker Then
-                            result.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                            result.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                             result.Append(";")
                         End If
                     Next

@@ -409,7 +409,7 @@ Partial Public Class wcFundPriceNormal
 
                     If dictSelectCategory IsNot Nothing AndAlso dictSelectCategory.Count > 0 Then
                         For Each strSymbol As String In dictSelectCategory.Keys
-                            sbSymbols.Append(strSymbol.Replace("#", "[sharp;]"))
+                            sbSymbols.Append(oEncryptDecrypt.Encode(strSymbol).Replace("#", "[sharp;]"))
                             sbSymbols.Append(";")
                         Next
                     End If
@@ -420,7 +420,7 @@ Partial Public Class wcFundPriceNormal
                         switch = "BROKER"
                         strParVal = switch & ";" & oitems.ToString
                         For Each objSymbol As TorneRel.Windows.Forms.StockChart.SymbolFundItem In CType(oitems, clsFundBrokerItem).Symbols.Values
-                            sbSymbols.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                            sbSymbols.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                             sbSymbols.Append(";")
                         Next
 
@@ -436,7 +436,7 @@ Partial Public Class wcFundPriceNormal
                         If dictFundTaxAllowance IsNot Nothing AndAlso dictFundTaxAllowance.ContainsKey(CType(oitems, clsFundTaxAllowanceItem).tax_allowance_desc) Then
                             If dictFundTaxAllowance.Item(CType(oitems, clsFundTaxAllowanceItem).tax_allowance_desc).symbols IsNot Nothing AndAlso dictFundTaxAllowance.Item(CType(oitems, clsFundTaxAllowanceItem).tax_allowance_desc).symbols.Count > 0 Then
                                 For Each strSymbol As String In dictFundTaxAllowance.Item(CType(oitems, clsFundTaxAllowanceItem).tax_allowance_desc).symbols.Keys
-                                    sbSymbols.Append(strSymbol.Replace("#", "[sharp;]"))
+                                    sbSymbols.Append(oEncryptDecrypt.Encode(strSymbol).Replace("#", "[sharp;]"))
                                     sbSymbols.Append(";")
                                 Next
                             End If
@@ -449,12 +449,14 @@ Partial Public Class wcFundPriceNormal
                         strParVal = switch & ";" & oitems.ToString
 
                         For Each objSymbol As TorneRel.Windows.Forms.StockChart.SymbolFundItem In CType(oitems, clsFundCategoryItem).Symbols.Values
-                            sbSymbols.Append(objSymbol.Symbol.Replace("#", "[sharp;]"))
+                            sbSymbols.Append(oEncryptDecrypt.Encode(objSymbol.Symbol).Replace("#", "[sharp;]"))
                             sbSymbols.Append(";")
                         Next
                     End If
                 End If
 
+                ' The fund list's symbols are plain; they are gathered encoded, as ReloadSymbol and a new
+                ' window's LoadTemplate decode them.
                 strSymbols = sbSymbols.ToString.Trim
                 ' An empty group ends here without any prompt.
                 If strSymbols = "" Then Exit Sub
