@@ -168,6 +168,29 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A docked window's symbol for its linked windows, "TYPE;SYMBOL" (FUND, SET or TFEX), its link
+    ''' group in LinkModuleNumber: the active template's windows of that group take it, on the UI
+    ''' thread.
+    ''' </summary>
+    Private Sub bgWorkerSendSymbolLink_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bgWorkerSendSymbolLink.DoWork
+        Try
+            Me.Invoke(New SendSymbolLinkHandler(AddressOf SendSymbolLink), CStr(e.Argument))
+        Catch ex As Exception
+            AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & MethodBase.GetCurrentMethod().ToString() & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
+    Private Sub SendSymbolLink(ByVal symbol As String)
+        Dim arr As String() = symbol.Split(New Char() {";"c}, 2)
+        If TemplateList.ActiveTemplate Is Nothing OrElse arr.Length < 2 Then Exit Sub
+        Select Case arr(0)
+            Case "FUND" : TemplateList.ActiveTemplate.SendSymbolFundLink(arr(1))
+            Case "TFEX" : TemplateList.ActiveTemplate.SendSymbolTFEXLink(arr(1))
+            Case Else : TemplateList.ActiveTemplate.SendSymbolSETLink(arr(1))
+        End Select
+    End Sub
+
     Private Sub bgWorkerLoadChart_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bgWorkerLoadChart.RunWorkerCompleted
         Try
             ComboBoxChart.Enabled = True
