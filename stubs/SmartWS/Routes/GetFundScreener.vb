@@ -3,9 +3,9 @@ Imports Newtonsoft.Json.Linq
 
 ' Stands in for: POST /GetFundScreener of the fund API (040 FundScreener). Body (040 WebServiceParam)
 ' {"broker_id","fund_type_id","conditions":[{"id","value01","value02","active","operator":{"sign"}}],
-' "special_conditions":[...]}. A condition id names a figure of funds.txt: NAV, PREV_NAV or
-' RETURN_<period> (1D ... MAXY); operator sign is 040 enumOperators (>, >=, <, <=, =, <>, Between,
-' Not Between). Funds of the broker (company id) and fund type (AIMC category id) that meet every
+' "special_conditions":[...]}. A condition id names a figure of funds.txt: NAV, PREV_NAV, DIVIDEND,
+' RISK_LEVEL, RETURN_<period> (1D ... MAXY), FEE_<fee> or ACTUAL_FEE_<fee> (Fees); operator sign
+' is 040 enumOperators (>, >=, <, <=, =, <>, Between, Not Between). Funds of the broker (company id) and fund type (AIMC category id) that meet every
 ' active condition come back as {"msg","status":true,"data":{"symbols":{sym:{040 Symbol}}}}.
 <Route("GetFundScreener")>
 Public Class GetFundScreener
@@ -31,21 +31,35 @@ Public Class GetFundScreener
         Return JsonConvert.SerializeObject(New With {.msg = "", .status = True, .data = New With {.symbols = dictSymbols}})
     End Function
 
+    ''' <summary>The fees of funds.txt, in its order (the fact sheet's, then the charged).</summary>
+    Public Shared ReadOnly Fees As String() = {"FRONT_END", "BACK_END", "SWITCH_IN", "SWITCH_OUT", "MANAGEMENT", "TOTAL"}
+    Public Shared ReadOnly FeeNames As String() = {"Front-end", "Back-end", "Switching in", "Switching out", "Management", "Total"}
+
     ''' <summary>The fund's figure that a condition id names, "" for an unknown id.</summary>
     Private Function Figure(ByVal f As String(), ByVal strId As String) As String
         strId = If(strId, "").Trim().ToUpper()
         If strId = "NAV" Then Return f(8)
         If strId = "PREV_NAV" Then Return f(9)
+        If strId = "DIVIDEND" Then Return f(10)
+        If strId = "RISK_LEVEL" Then Return f(12)
+        If strId.StartsWith("FEE_") AndAlso Array.IndexOf(Fees, strId.Substring(4)) >= 0 Then Return f(26 + Array.IndexOf(Fees, strId.Substring(4)))
+        If strId.StartsWith("ACTUAL_FEE_") AndAlso Array.IndexOf(Fees, strId.Substring(11)) >= 0 Then Return f(32 + Array.IndexOf(Fees, strId.Substring(11)))
         If strId.StartsWith("RETURN_") Then Return Funds.PeriodReturn(f, strId.Substring(7))
         Return ""
+    End Function
+
+    ''' <summary>A condition's value; the client leaves the one it does not use empty (value02 but for Between).</summary>
+    Private Function Value(ByVal oCondition As JToken, ByVal strKey As String) As Decimal
+        Dim str As String = CStr(oCondition(strKey))
+        Return If(String.IsNullOrEmpty(str), 0D, Funds.Dec(str))
     End Function
 
     Private Function Meets(ByVal f As String(), ByVal oCondition As JToken) As Boolean
         Dim strValue As String = Figure(f, CStr(oCondition("id")))
         If strValue = "" OrElse strValue = "-" Then Return False
         Dim decValue As Decimal = Funds.Dec(strValue)
-        Dim dec1 As Decimal = Funds.Dec(If(CStr(oCondition("value01")), "0"))
-        Dim dec2 As Decimal = Funds.Dec(If(CStr(oCondition("value02")), "0"))
+        Dim dec1 As Decimal = Value(oCondition, "value01")
+        Dim dec2 As Decimal = Value(oCondition, "value02")
         Dim intSign As Integer = If(oCondition("operator") Is Nothing OrElse oCondition("operator").Type = JTokenType.Null, 0, CInt(oCondition("operator")("sign")))
         Select Case intSign
             Case 0 : Return decValue > dec1
