@@ -80,8 +80,10 @@ Public Class Part072Tests
                 lv.Items(strID).Selected = True
                 mi.Invoke(lv, {EventArgs.Empty})
             Next
+            ' The story as the reader takes it, "id;yyyy/MM/dd;folder" (data/news.txt: N1004 today, N1002 the day before);
             ' KBANK's story is of category 6900, which this user may not read
-            Assert.Equal({"N1004;0200;True;AOT", "N1002;0200;False;KBANK"}, lstOpened)
+            Dim fnStory As Func(Of String, Integer, String) = Function(id, days) id & ";" & Date.Today.AddDays(-days).ToString("yyyy/MM/dd") & ";" & id
+            Assert.Equal({fnStory("N1004", 0) & ";0200;True;AOT", fnStory("N1002", 1) & ";0200;False;KBANK"}, lstOpened)
         End Using
     End Sub
 
