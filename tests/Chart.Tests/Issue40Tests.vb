@@ -22,8 +22,9 @@ Partial Public Class Part056Tests
     Public Sub VolumeIndicatorDrawsEachDaysVolume()
         Using control As StockChart = VolumeControl()
             Dim serie As String = control.ActiveChart.Indicators.Single().Series(0).Name
-            ' history.txt: Date;Symbol;Open;High;Low;Close;Volume, in board lots of 100 (symbols.txt).
-            Dim volumes = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").OrderBy(Function(r) r(0)).Select(Function(r) CDbl(r(6)) * 100).ToArray()
+            ' history.txt: Date;Symbol;Open;High;Low;Close;Volume in shares; the reply gives board lots
+            ' of 100 (symbols.txt) and the chart shows them in shares again.
+            Dim volumes = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").OrderBy(Function(r) r(0)).Select(Function(r) CDbl(r(6))).ToArray()
             Assert.Equal(volumes, Values(control, serie))
         End Using
     End Sub

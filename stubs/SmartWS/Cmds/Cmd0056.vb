@@ -5,7 +5,8 @@ Imports System.Globalization
 ' (period as 056 Chart.Period: 1 intraday, 2 minute, 3 day ...; dates yyyy-MM-dd). Reply:
 ' "records#title#broadcast index#symbol type#board lot#multiplier#conversion ratio#####trading
 ' date" (today, the day whose trades replay) with records
-' "date,open,high,low,close,volume,value" joined by "|", oldest first. Daily and longer periods
+' "date,open,high,low,close,volume,value" joined by "|", oldest first (the volume in board lots, as
+' the feed's LE gives it: the chart multiplies it by the reply's board lot). Daily and longer periods
 ' take the days of data/history.txt in the range, grouped into one bar a week (4), month (5),
 ' quarter (6) or year (7) (HistoryCmd.GroupByPeriod); intraday and minute periods build bars of
 ' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An index
@@ -23,6 +24,7 @@ Public Class Cmd0056
         Dim intPeriod As Integer = CInt(arrParam(1))
         If Not Symbols().TryGetValue(strSymbol, arrSymbol) Then Return IndexReply(strSymbol, intPeriod, arrParam)
         Dim lstRecords As New List(Of String)
+        Dim dblLot As Double = Math.Max(1, Num(arrSymbol(4)))
         If intPeriod <= 2 Then
             Dim intInterval As Integer = Math.Max(1, CInt(Val(arrParam(2))))
             Dim dictBars As New SortedDictionary(Of Integer, Double())
@@ -45,14 +47,14 @@ Public Class Cmd0056
             Next
             For Each kv As KeyValuePair(Of Integer, Double()) In dictBars
                 Dim strTime As String = Date.Today.AddMinutes(kv.Key).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
-                lstRecords.Add(strTime & "," & String.Join(",", kv.Value.Take(4).Select(Function(d) Fmt(d))) & "," & Fmt(kv.Value(4), "0") & "," & Fmt(kv.Value(5), "0"))
+                lstRecords.Add(strTime & "," & String.Join(",", kv.Value.Take(4).Select(Function(d) Fmt(d))) & "," & Fmt(kv.Value(4) / dblLot, "0") & "," & Fmt(kv.Value(5), "0"))
             Next
         Else
             Dim lstRows As List(Of String()) = Nothing
             If Daily().TryGetValue(strSymbol, lstRows) Then
                 ' Date;Symbol;Open;High;Low;Close;Volume;Value
                 Dim lstDays = lstRows.Where(Function(arr) InRange(ParseDate(arr(0)), arrParam)).
-                                      Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), arr(6), arr(7)}).ToList()
+                                      Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), Fmt(Num(arr(6)) / dblLot, "0"), arr(7)}).ToList()
                 lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
             End If
         End If
