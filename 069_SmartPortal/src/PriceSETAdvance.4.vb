@@ -370,40 +370,40 @@ Partial Public Class PriceSETAdvance
             ElseIf strType = "MAI" OrElse strType = "mai" Then
                 strSymbol = mdlMain.m_MAI.GetAllSymbol()
             ElseIf strType = "SETHD" Then
-                strSymbol = String.Join(";", mdlMain.strListSETHD.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.strListSETHD)
             ElseIf strType.Trim.ToUpper = "DR" Then
-                strSymbol = String.Join(";", mdlMain.arrListOfSymbolDR.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.arrListOfSymbolDR)
             ElseIf strType.Trim.ToUpper = "ETF" Then
-                strSymbol = String.Join(";", mdlMain.arrListOfSymbolETF.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.arrListOfSymbolETF)
             ElseIf strType.Trim.ToUpper = mdlMain.str2L_ETFName.Trim.ToUpper Then
-                strSymbol = String.Join(";", mdlMain.arrListOfSymbol2L_LeveragedETFs.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.arrListOfSymbol2L_LeveragedETFs)
             ElseIf strType.Trim.ToUpper = mdlMain.str2R_ETFName.Trim.ToUpper Then
-                strSymbol = String.Join(";", mdlMain.arrListOfSymbol2R_LeveragedInverseETFs.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.arrListOfSymbol2R_LeveragedInverseETFs)
             ElseIf strType.Trim.ToUpper = mdlMain.str1R_ETFName.Trim.ToUpper Then
-                strSymbol = String.Join(";", mdlMain.arrListOfSymbol1R_InverseETFs.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.arrListOfSymbol1R_InverseETFs)
 
             ElseIf strType.ToString().ToUpper = "SSET" Then
-                strSymbol = String.Join(";", mdlMain.strListsSET.ToArray())
+                strSymbol = EncodeSymbols(mdlMain.strListsSET)
             ElseIf strType.ToString().ToUpper = "SETCLMV" Then
-                strSymbol = String.Join(";", mdlMain.strListSETCLMV.ToArray())
+                strSymbol = EncodeSymbols(mdlMain.strListSETCLMV)
             ElseIf strType.ToString().ToUpper = "SETTHSI" OrElse strType.ToString().ToUpper = mdlMain.strSETTHSIUseName Then
-                strSymbol = String.Join(";", mdlMain.strListSETTHSI.ToArray)
+                strSymbol = EncodeSymbols(mdlMain.strListSETTHSI)
             ElseIf strType.ToString().ToUpper = mdlMain.strSET50FFUseName Then
-                strSymbol = String.Join(";", mdlMain.strListSET50FF.ToArray())
+                strSymbol = EncodeSymbols(mdlMain.strListSET50FF)
 
             ElseIf strType.ToString().ToUpper = mdlMain.strSET100FFUseName Then
-                strSymbol = String.Join(";", mdlMain.strListSET100FF.ToArray())
+                strSymbol = EncodeSymbols(mdlMain.strListSET100FF)
             ElseIf strType.ToString().ToUpper = "SETWB" Then
-                strSymbol = String.Join(";", mdlMain.strListSETWB.ToArray())
+                strSymbol = EncodeSymbols(mdlMain.strListSETWB)
             ElseIf strType = "Warrant" Then
                 strSymbol = mdlMain.m_SET.Warrant.GetAllSymbol()
 
             ElseIf strType = "Derivative Warrant Call" OrElse strType = "DW Call" Then
-                strSymbol = InitialDerivativeWarrant("C")
+                strSymbol = EncodeSymbols(InitialDerivativeWarrant("C").Split(";"c))
 
 
             ElseIf strType = "Derivative Warrant Put" OrElse strType = "DW Put" Then
-                strSymbol = InitialDerivativeWarrant("P")
+                strSymbol = EncodeSymbols(InitialDerivativeWarrant("P").Split(";"c))
 
             ElseIf strType = "" Then
                 If Me.wcPriceSETAdvance1.ControlType = TorneRel.Windows.Forms.PriceSETAdvance.enumControlType.Price Then
@@ -414,14 +414,14 @@ Partial Public Class PriceSETAdvance
                         Dim Symbols() As String
                         str = Me.ToolStripComboBox.Text.ToUpper.Trim
                         Symbols = mdlMain.dicGroupTFEX.Item(str).ToArray
-                        strSymbol = String.Join(";", Symbols)
+                        strSymbol = EncodeSymbols(Symbols)
                     End If
                 ElseIf Me.ToolStripComboBoxSelectGroupSmartRanking.SelectedItem.ToString.Substring(0, 2) <> "--" Then
                     Dim str As String = ""
                     Dim Symbols() As String
                     str = Me.ToolStripComboBoxSelectGroupSmartRanking.Text.ToUpper.Trim
                     Symbols = mdlMain.dicGroupTFEX.Item(str).ToArray
-                    strSymbol = String.Join(";", Symbols)
+                    strSymbol = EncodeSymbols(Symbols)
                 End If
             Else
                 Dim str As String = ""
@@ -431,7 +431,7 @@ Partial Public Class PriceSETAdvance
                 ' a key leaves the result as "".
                 If mdlMain.dicGroupTFEX.ContainsKey(str) Then
                     Symbols = mdlMain.dicGroupTFEX.Item(str).ToArray
-                    strSymbol = String.Join(";", Symbols)
+                    strSymbol = EncodeSymbols(Symbols)
                 End If
             End If
         Catch ex As Exception

@@ -135,7 +135,7 @@ Partial Public Class frmMainModule
     End Sub
 
     Private Sub PriceSSETToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PriceSSETToolStripMenuItem.Click
-        OpenWith(FeatureType.PricesSET, "SSET#" & String.Join(";", strListsSET), 80, 70)
+        OpenWith(FeatureType.PricesSET, "SSET#" & EncodeSymbols(strListsSET), 80, 70)
     End Sub
 
     Private Sub PriceSETCLMVToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PriceSETCLMVToolStripMenuItem.Click
@@ -143,7 +143,7 @@ Partial Public Class frmMainModule
     End Sub
 
     Private Sub PriceSETHDToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PriceSETHDToolStripMenuItem.Click
-        OpenWith(FeatureType.PriceSETHD, "SETHD#" & String.Join(";", strListSETHD), 80, 70)
+        OpenWith(FeatureType.PriceSETHD, "SETHD#" & EncodeSymbols(strListSETHD), 80, 70)
     End Sub
 
     Private Sub PriceSETTHSIToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PriceSETTHSIToolStripMenuItem.Click
@@ -151,7 +151,7 @@ Partial Public Class frmMainModule
     End Sub
 
     Private Sub PriceSETWBToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PriceSETWBToolStripMenuItem.Click
-        OpenWith(FeatureType.PriceSETWB, "SETWB#" & String.Join(";", strListSETWB), 80, 70)
+        OpenWith(FeatureType.PriceSETWB, "SETWB#" & EncodeSymbols(strListSETWB), 80, 70)
     End Sub
 
 #End Region

@@ -203,26 +203,26 @@ Partial Public Class mdiPortal
     End Sub
 
     Public Sub SETCLMVToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SETCLMVToolStripMenuItem.Click
-        ' The argument is "name#symbols" with the symbols joined by ";". A list A, B gives
-        ' "SETCLMV#A;B".
-        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSETCLMV, 5, 5, 80, 70, False, "SETCLMV#" & String.Join(";", strListSETCLMV.ToArray()), False)
+        ' The argument is "name#symbols" with the symbols encoded as the board decodes them and
+        ' joined by ";".
+        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSETCLMV, 5, 5, 80, 70, False, "SETCLMV#" & EncodeSymbols(strListSETCLMV), False)
     End Sub
 
     Public Sub SETTHSIToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SETTHSIToolStripMenuItem.Click
         If bIsSupportSETTHSIChangeName = False Then
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSETTHSI, 5, 5, 80, 70, False, "SETTHSI#" & String.Join(";", strListSETTHSI.ToArray()), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSETTHSI, 5, 5, 80, 70, False, "SETTHSI#" & EncodeSymbols(strListSETTHSI), False)
         Else
             ' When renaming is supported, strSETTHSIUseName replaces the text before "#".
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSETTHSI, 5, 5, 80, 70, False, strSETTHSIUseName & "#" & String.Join(";", strListSETTHSI.ToArray()), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSETTHSI, 5, 5, 80, 70, False, strSETTHSIUseName & "#" & EncodeSymbols(strListSETTHSI), False)
         End If
     End Sub
 
     Public Sub SET50FFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SET50FFToolStripMenuItem.Click
-        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSET50FF, 5, 5, 80, 70, False, strSET50FFUseName & "#" & String.Join(";", strListSET50FF.ToArray()), False)
+        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSET50FF, 5, 5, 80, 70, False, strSET50FFUseName & "#" & EncodeSymbols(strListSET50FF), False)
     End Sub
 
     Public Sub SET100FFToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SET100FFToolStripMenuItem.Click
-        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSET100FF, 5, 5, 80, 70, False, strSET100FFUseName & "#" & String.Join(";", strListSET100FF.ToArray()), False)
+        CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceSET100FF, 5, 5, 80, 70, False, strSET100FFUseName & "#" & EncodeSymbols(strListSET100FF), False)
     End Sub
 
 #Region "Keep log indicator to MongoDB"

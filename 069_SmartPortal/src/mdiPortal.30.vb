@@ -60,14 +60,14 @@ Partial Public Class mdiPortal
     End Sub
 
     ''' <summary>
-    ''' The extra argument is the list name, then "#", then the symbols joined by ";". For example,
-    ''' a name "2L" with symbols A and B gives "2L#A;B". An empty symbol list gives "2L#". A name
-    ''' holding "#" or a symbol holding ";" makes the two parts impossible to tell apart.
+    ''' The extra argument is the list name, then "#", then the symbols, encoded as the board
+    ''' decodes them, joined by ";". An empty symbol list gives "2L#". A name holding "#" or a
+    ''' symbol holding ";" makes the two parts impossible to tell apart.
     ''' </summary>
     Public Sub LeverageETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LeverageETFToolStripMenuItem.Click
         Try
             'Create Client Form
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str2L_ETFName & "#" & String.Join(";", arrListOfSymbol2L_LeveragedETFs.ToArray), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str2L_ETFName & "#" & EncodeSymbols(arrListOfSymbol2L_LeveragedETFs), False)
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
@@ -79,7 +79,7 @@ Partial Public Class mdiPortal
     Public Sub InverseETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles InverseETFToolStripMenuItem.Click
         Try
             'Create Client Form
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str1R_ETFName & "#" & String.Join(";", arrListOfSymbol1R_InverseETFs.ToArray), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str1R_ETFName & "#" & EncodeSymbols(arrListOfSymbol1R_InverseETFs), False)
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
@@ -91,7 +91,7 @@ Partial Public Class mdiPortal
     Public Sub LeveragedInverseETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LeveragedInverseETFToolStripMenuItem.Click
         Try
             'Create Client Form
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str2R_ETFName & "#" & String.Join(";", arrListOfSymbol2R_LeveragedInverseETFs.ToArray), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str2R_ETFName & "#" & EncodeSymbols(arrListOfSymbol2R_LeveragedInverseETFs), False)
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

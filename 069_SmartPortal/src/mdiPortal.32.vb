@@ -103,15 +103,15 @@ Partial Public Class mdiPortal
     End Sub
 
     Private Sub sSETToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SSETToolStripMenuItem.Click
-        OpenFeature(FeatureType.PricesSET, "SSET#" & String.Join(";", strListsSET.ToArray))
+        OpenFeature(FeatureType.PricesSET, "SSET#" & EncodeSymbols(strListsSET))
     End Sub
 
     Private Sub SETHDToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SETHDToolStripMenuItem.Click
-        OpenFeature(FeatureType.PriceSETHD, "SETHD#" & String.Join(";", strListSETHD.ToArray))
+        OpenFeature(FeatureType.PriceSETHD, "SETHD#" & EncodeSymbols(strListSETHD))
     End Sub
 
     Private Sub SETWBToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles SETWBToolStripMenuItem.Click
-        OpenFeature(FeatureType.PriceSETWB, "SETWB#" & String.Join(";", strListSETWB.ToArray))
+        OpenFeature(FeatureType.PriceSETWB, "SETWB#" & EncodeSymbols(strListSETWB))
     End Sub
 
     ''' <summary>A sector of the "Price by Sector" menu: the price board of its symbols.</summary>

@@ -19,6 +19,11 @@ Partial Module mdlFunctions
         Return String.Equals(Flag, "Y", StringComparison.OrdinalIgnoreCase)
     End Function
 
+    ''' <summary>Symbol names joined by ";", each encoded as the boards decode the symbols they open with.</summary>
+    Public Function EncodeSymbols(ByVal lstSymbols As IEnumerable(Of String)) As String
+        Return String.Join(";", lstSymbols.Select(Function(s) CStr(oEncryptDecrypt.Encode(s))))
+    End Function
+
     ''' <summary>The other value of a "Y"/"N" setting (the bar and full-screen toggles).</summary>
     Public Function ConvertFlagOptionToSrting(ByVal Flag As String) As String
         Return If(ConvertFlagOption(Flag), "N", "Y")

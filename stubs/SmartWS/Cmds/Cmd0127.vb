@@ -10,7 +10,8 @@
 ' SYMBOL_SET=the symbols of symbols.txt joined by ";", each encoded symbol#name#industry id#sector
 '   id#ceiling#floor#type#market (A = SET, S = mai)#SET50 (Y/N)#SET100 (Y/N)#board lot#secnum#
 '   last#chg#%chg#prev close#IPO price; then the warrants of warrants.txt (type W, or V for DW) on
-'   their underlying's market, and the DRs (type DR) and ETFs (L) of listed_others.txt
+'   their underlying's market, and the DRs (type DR) and ETFs (L) of listed_others.txt with two
+'   more fields: market code (none here) and ETF type (2L, 1R, 2R: the L&I ETFs; blank otherwise)
 ' SYMBOL_TFEX=the series of tfex_series.txt joined by ";", each series#series#instrument id (its
 '   class)#ceiling#floor (30% off the prior settlement, as Cmd 038)#F or O (the class's last
 '   letter)#underlying#prior settlement#open interest (tfex_book.txt)#instrument type id (the class
@@ -18,6 +19,8 @@
 ' SYMBOL_TFEX_OPTION=the six-character series that options are listed on (Cmd 089), joined by ","
 ' SYMBOL_TFEX_COMBINATION_SERIES=combination#series1#series2 of tfex_combinations.txt, joined by ";"
 ' SYMBOL_FOREIGN_INDEX / _EXCHANGE / _COMMODITIES=symbol#name of foreign.txt's groups, joined by ";"
+' SYMBOL_SET50FF, SYMBOL_SETHD, SYMBOL_SSET ...=the members of each index of index_members.txt but
+'   SET50 and SET100 (flagged in SYMBOL_SET), joined by ";"
 ' As #0127 (a user holding CompressionMode) the reply is packed with CompressString under the key.
 <Cmd("0127"), Cmd("#0127")>
 Public Class Cmd0127
@@ -58,11 +61,11 @@ Public Class Cmd0127
                                          If(w(2) = "DW", "V", w(2)), dictUnderlyingMarket(w(1)), "N", "N", w(10), w(12),
                                          Market.Fmt(If(dblLast = 0, dblPrev, dblLast)), Market.Fmt(dblChg), Market.Fmt(If(dblPrev = 0, 0, dblChg * 100 / dblPrev)), Market.Fmt(dblPrev), "0"}))
         Next
-        ' Symbol;Secnum;Market;InstrumentType;BoardLot;Prev;Last;Volume;Value;ShareType;Name
+        ' Symbol;Secnum;Market;InstrumentType;BoardLot;Prev;Last;Volume;Value;ShareType;Name;ETF type
         For Each o As String() In DataStore.Rows("listed_others.txt")
             Dim dblPrev As Double = Market.Num(o(5)), dblLast As Double = Market.Num(o(6))
             lstSet.Add(String.Join("#", {Encode(o(0)), o(10).Replace("#", Chr(7)), "", "", Market.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False)), Market.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True)),
-                                         o(9), o(3), "N", "N", o(4), o(1), Market.Fmt(dblLast), Market.Fmt(dblLast - dblPrev), Market.Fmt((dblLast - dblPrev) * 100 / dblPrev), Market.Fmt(dblPrev), "0"}))
+                                         o(9), o(3), "N", "N", o(4), o(1), Market.Fmt(dblLast), Market.Fmt(dblLast - dblPrev), Market.Fmt((dblLast - dblPrev) * 100 / dblPrev), Market.Fmt(dblPrev), "0", "", o(11)}))
         Next
         Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("tfex_book.txt")
         Dim lstSeries As List(Of String()) = DataStore.Rows("tfex_series.txt")
@@ -75,7 +78,7 @@ Public Class Cmd0127
         Next
         Dim strOptionSeries As String = String.Join(",", lstSeries.Where(Function(t) t(1).EndsWith("O")).Select(Function(t) t(0).Substring(0, 6)).Distinct())
         Dim fnForeign = Function(strGroup As String) String.Join(";", DataStore.Rows("foreign.txt").Where(Function(f) f(0) = strGroup).Select(Function(f) f(1) & "#" & f(2)))
-        Dim strReply As String = String.Join("|", {
+        Dim strReply As String = String.Join("|", New String() {
             "MARKET_SYMBOL=" & String.Join(";", lstIndexes.Where(Function(x) x(1) = "M" OrElse x(1) = "X").Select(Function(x) x(0))),
             "SET_SHARETYPE=S;Common stock;N,W;Warrant;Y,V;Derivative warrant;Y,DR;Depositary receipt;N,L;ETF;N",
             "INDUSTRY_DATA=" & fnIndustries("SET"),
@@ -87,7 +90,8 @@ Public Class Cmd0127
             "SYMBOL_FOREIGN_INDEX=" & fnForeign("INDEX"),
             "SYMBOL_FOREIGN_EXCHANGE=" & fnForeign("EXCHANGE"),
             "SYMBOL_FOREIGN_COMMODITIES=" & fnForeign("COMMOD"),
-            "SYMBOL_TFEX_COMBINATION_SERIES=" & String.Join(";", DataStore.Rows("tfex_combinations.txt").Select(Function(c) String.Join("#", c)))})
+            "SYMBOL_TFEX_COMBINATION_SERIES=" & String.Join(";", DataStore.Rows("tfex_combinations.txt").Select(Function(c) String.Join("#", c)))}.Concat(
+            dictMembers.Values.Where(Function(m) m(0) <> "SET50" AndAlso m(0) <> "SET100").Select(Function(m) "SYMBOL_" & m(0).ToUpperInvariant() & "=" & m(1).Replace(","c, ";"c))))
         If Not oRequest.Cmd.StartsWith("#") Then Return strReply
         Dim oCompress As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.UTF8) With {.Passphrase = oRequest.Key}
         oCompress.UnCompressed = strReply
