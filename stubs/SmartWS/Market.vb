@@ -77,6 +77,20 @@ Public Module Market
         Return lst
     End Function
 
+    ''' <summary>
+    ''' The points a price change of a symbol moves its market's index by: the SET or MAI index of
+    ''' indices.txt weighs its market's symbols (symbols.txt) by prev close times listed shares
+    ''' (set_book.txt). 0 for a symbol of neither market (the foreign board).
+    ''' </summary>
+    Public Function Impact(ByVal strSymbol As String, ByVal dblChg As Double) As Double
+        Dim lstSymbols As List(Of String()) = DataStore.Rows("symbols.txt")
+        Dim strMarket As String = lstSymbols.First(Function(s) s(0) = strSymbol)(2)
+        If strMarket <> "SET" AndAlso strMarket <> "mai" Then Return 0
+        Dim dictBook As Dictionary(Of String, String()) = SmartWS.Quotes.ByFirstField("set_book.txt")
+        Dim dblMarketCap As Double = lstSymbols.Where(Function(s) s(2) = strMarket).Sum(Function(s) Num(s(5)) * Num(dictBook(s(0))(1)))
+        Return dblChg * Num(dictBook(strSymbol)(1)) * Num(SmartWS.Quotes.ByFirstField("indices.txt")(strMarket.ToUpperInvariant())(1)) / dblMarketCap
+    End Function
+
     ''' <summary>The trading day n weekdays before today (0 = today).</summary>
     Public Function TradingDay(ByVal intDaysBack As Integer) As Date
         Dim dtm As Date = Date.Today

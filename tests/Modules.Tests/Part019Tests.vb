@@ -30,27 +30,27 @@ Public Class Part019Tests
 
     <Fact>
     Public Sub ListsTheDaysGainersAndThoseOfAnEarlierDay()
-        ' history.txt, 2026-12-11: SCC +1.01%, DELTA +0.59%, ADVANC +0.31%; the day before:
-        ' ADVANC, DELTA, CPALL, SCC.
+        ' Today (trades.txt against symbols.txt): PTT +1.46%, KBANK +0.68%, DELTA +0.52%, ADVANC
+        ' +0.43%; the day before (history.txt, 2026-12-11): SCC +1.01%, DELTA +0.59%, ADVANC +0.31%.
         Dim oControl As wcRanking = LoadGainers()
-        Assert.Equal({"SCC", "DELTA", "ADVANC", ""}, Symbols(oControl, 4))
-        Assert.Equal("212.00", oControl.oGridList.TextMatrix(2, 2))
-        Assert.Equal("2026-12-11", oControl.ListOfHistoricalDay(0))
+        Assert.Equal({"PTT", "KBANK", "DELTA", "ADVANC"}, Symbols(oControl, 4))
+        Assert.Equal("34.75", oControl.oGridList.TextMatrix(2, 2))
+        Assert.Equal({"", "2026-12-11"}, oControl.ListOfHistoricalDay.Take(2).ToArray())
 
         Dim iCount As Integer
         AddHandler oControl.LoadComplete, Sub(s, t) iCount += 1
         oControl.GetPrevProcess()
         Assert.True(PumpUntil(Function() iCount = 1))
-        Assert.Equal({"ADVANC", "DELTA", "CPALL", "SCC"}, Symbols(oControl, 4))
+        Assert.Equal({"SCC", "DELTA", "ADVANC", ""}, Symbols(oControl, 4))
     End Sub
 
     <Fact>
     Public Sub ALiveTradeBringsANewGainerToTheTop()
-        ' CPALL at 60.00 against 58.75 is +2.13%, ahead of SCC's +1.01%.
+        ' CPALL at 60.00 against 58.75 is +2.13%, ahead of PTT's +1.46%.
         Dim oControl As wcRanking = LoadGainers()
         oControl.DataIn(LeLine("CPALL", 60, 10, 58.75))
         Assert.True(PumpUntil(Function() oControl.oGridList.TextMatrix(2, 1) = "CPALL", 5000))
-        Assert.Equal({"CPALL", "SCC", "DELTA", "ADVANC"}, Symbols(oControl, 4))
+        Assert.Equal({"CPALL", "PTT", "KBANK", "DELTA"}, Symbols(oControl, 4))
     End Sub
 
     <Fact>
@@ -80,7 +80,7 @@ Public Class Part019Tests
         oControl.GetNextProcess()
         Assert.False(PumpUntil(Function() iCount > 0, 2000))
         Assert.Equal(0, oControl.IndexListOfHistoricalDay)
-        Assert.Equal("SCC", oControl.oGridList.TextMatrix(2, 1))
+        Assert.Equal("PTT", oControl.oGridList.TextMatrix(2, 1))
     End Sub
 
 End Class

@@ -4,18 +4,17 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' wcImpactStock reads (a page: Param "A;B;C", rows in that order; one row: Param "A").
 ' Reply: "|"-separated rows of ";" fields: encoded symbol; impact; last; chg; prev; open; high; low;
 ' %mkt; volume (board lots); value; ceiling; floor; board lot. The impact is the change of the
-' symbol's market value in index points: SET symbols on the SET index, mai symbols on the MAI index
-' (data/indices.txt), each index weighing its symbols by prev close times listed shares
-' (data/set_book.txt). %mkt is the symbol's share of its market's traded value. A blank or unknown
-' symbol gets an empty row (one alone, an empty reply).
+' symbol's market value in index points (Market.Impact): SET symbols on the SET index, mai symbols
+' on the MAI index (data/indices.txt), each index weighing its symbols by prev close times listed
+' shares (data/set_book.txt); the foreign board moves neither. %mkt is the symbol's share of the
+' value traded in its market (instrument type A or S). A blank or unknown symbol gets an empty row
+' (one alone, an empty reply).
 <Cmd("014")>
 Public Class Cmd014
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.SetDay()
-        Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("set_book.txt")
-        Dim dictIndices As Dictionary(Of String, String()) = Quotes.ByFirstField("indices.txt")
         Dim oEncrypt As New EncryptCharacter
         Dim lstRows As New List(Of String)
         For Each strSymbol As String In Split(oRequest.Param, ";")
@@ -25,14 +24,9 @@ Public Class Cmd014
                 Continue For
             End If
             ' InstrumentType (field 3): A = SET, S = mai
-            Dim strType As String = q.Fields(3)
-            Dim lstMarket As List(Of DayQuote) = dictDay.Values.Where(Function(d) d.Fields(3) = strType).ToList()
-            Dim dblMarketCap As Double = lstMarket.Sum(Function(d) d.Prev * Market.Num(dictBook(d.Symbol)(1)))
-            Dim dblIndexPrev As Double = Market.Num(dictIndices(If(strType = "A", "SET", "MAI"))(1))
-            Dim dblImpact As Double = q.Chg * Market.Num(dictBook(q.Symbol)(1)) * dblIndexPrev / dblMarketCap
-            Dim dblMarketValue As Double = lstMarket.Sum(Function(d) d.Value)
+            Dim dblMarketValue As Double = dictDay.Values.Where(Function(d) d.Fields(3) = q.Fields(3)).Sum(Function(d) d.Value)
             lstRows.Add(String.Join(";", {
-                oEncrypt.Encode(q.Symbol), Fmt(dblImpact, "0.0000"), Fmt(q.Last), Fmt(q.Chg), Fmt(q.Prev),
+                oEncrypt.Encode(q.Symbol), Fmt(Market.Impact(q.Symbol, q.Chg), "0.0000"), Fmt(q.Last), Fmt(q.Chg), Fmt(q.Prev),
                 Fmt(q.Open), Fmt(q.High), Fmt(q.Low), Fmt(If(dblMarketValue = 0, 0, q.Value * 100 / dblMarketValue)),
                 Fmt(q.Volume / Market.Num(q.Fields(4)), "0"), Fmt(q.Value, "0"),
                 Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False)), Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True)), q.Fields(4)}))

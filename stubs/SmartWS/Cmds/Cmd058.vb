@@ -2,8 +2,9 @@ Imports System.Globalization
 
 ' Stands in for: the server's Cmd 058, the fundamental ranking that 062 wcTopRanking shows.
 ' Param "rankingType|sortType": 0 P/BV, 1 dividend yield (%), 2 EPS, 3 P/E, each from the current
-' price and financials.txt; sort 0 highest first, 1 lowest first, where for lowest first the
-' values of zero or below (which the client drops) come last.
+' price and financials.txt (a symbol it holds nothing for, as the foreign board's, is left out);
+' sort 0 highest first, 1 lowest first, where for lowest first the values of zero or below (which
+' the client drops) come last.
 ' Reply: "yyyy-MM-dd#encodedSymbol;value,encodedSymbol;value,...", at most 30 items.
 <Cmd("058")>
 Public Class Cmd058
@@ -13,7 +14,8 @@ Public Class Cmd058
         Dim arrParam As String() = oRequest.Param.Split("|"c)
         Dim intRanking As Integer = CInt(arrParam(0)), bAsc As Boolean = CInt(arrParam(1)) = 1
         Dim lstItems As New List(Of KeyValuePair(Of String, Double))
-        For Each q As Market.Quote In Market.Quotes()
+        Dim dictFinancials As Dictionary(Of String, String()) = Quotes.ByFirstField("financials.txt")
+        For Each q As Market.Quote In Market.Quotes().Where(Function(x) dictFinancials.ContainsKey(x.Symbol))
             Dim dblValue As Double
             Select Case intRanking
                 Case 0 : dblValue = q.Price / q.BookValue
