@@ -47,8 +47,10 @@ Public Class Cmd0127
         For Each s As String() In lstSymbols
             Dim q As Market.Quote = dictQuotes(s(0))
             Dim strName As String = If(dictNames.ContainsKey(s(0)), dictNames(s(0))(1), s(0)).Replace("#", Chr(7))
-            Dim strSector As String = If(s(2) = "SET", fnSectorId(s(8)), "")
-            lstSet.Add(String.Join("#", {Encode(s(0)), strName, fnIndustryId(s(2), s(7)), strSector, Market.Fmt(q.Ceiling), Market.Fmt(q.Floor),
+            ' The foreign board's symbols are in the SET's industries and sectors.
+            Dim strMarket As String = If(s(2) = "mai", "mai", "SET")
+            Dim strSector As String = If(strMarket = "SET", fnSectorId(s(8)), "")
+            lstSet.Add(String.Join("#", {Encode(s(0)), strName, fnIndustryId(strMarket, s(7)), strSector, Market.Fmt(q.Ceiling), Market.Fmt(q.Floor),
                                          "S", s(3), fnMember("SET50", s(0)), fnMember("SET100", s(0)), s(4), s(1),
                                          Market.Fmt(q.Price), Market.Fmt(q.Chg), Market.Fmt(q.PChg), Market.Fmt(q.Prev), Market.Fmt(q.IPO)}))
         Next
