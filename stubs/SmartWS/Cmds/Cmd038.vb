@@ -4,9 +4,10 @@
 ' volume; volume; value; open interest; prior settlement; settlement; time; ceiling; floor; PO;
 ' MaxPOTime; POTime; market id; instrument class id. The series come from tfex_series.txt, the
 ' day from tfex_trades.txt (value = price x contracts x multiplier), the book and open interest
-' from tfex_book.txt; ceiling and floor are 30% off the prior settlement, and the settlement is 0
-' until the day's is fixed. A blank or unknown series gets an empty row; an unknown one alone is
-' an error, which the board answers by leaving the typed series without data.
+' from tfex_book.txt (0 for a series it has no row for); ceiling and floor are 30% off the prior
+' settlement, and the settlement is 0 until the day's is fixed. A blank or unknown series gets an
+' empty row; an unknown one alone is an error, which the board answers by leaving the typed series
+' without data.
 <Cmd("038")>
 Public Class Cmd038
     Implements ICmd
@@ -26,7 +27,7 @@ Public Class Cmd038
                 Continue For
             End If
             ' Series;ClassId;MarketId;Underlying;Multiplier;Prev  and  Series;BidVol;Bid;Ask;AskVol;OI
-            Dim arrBook As String() = dictBook(q.Symbol)
+            Dim arrBook As String() = If(dictBook.ContainsKey(q.Symbol), dictBook(q.Symbol), {q.Symbol, "0", "0", "0", "0", "0"})
             lstRows.Add(String.Join(";", {
                 q.Symbol, Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), arrBook(1), arrBook(2), arrBook(3), arrBook(4),
                 Fmt(q.Volume, "0"), Fmt(q.Value * Market.Num(q.Fields(4)), "0"), arrBook(5), q.Fields(5), "0",
