@@ -3,7 +3,8 @@ Imports System.Globalization
 ' Stands in for: the server's Cmd 0038, the top 30 warrants that 028 wcTop30Warrant shows, from
 ' data/warrants.txt and each underlying's price today (Market).
 ' Param "measure|'TYPE1','TYPE2'|date": measure 0 ranks by %discount/premium, highest first; only
-' the listed share types are taken; the date is the client's and is not needed here.
+' the listed share types are taken, named as Cmd 0127 names them (W, V a derivative warrant); the
+' date is the client's and is not needed here.
 ' Reply: "|"-separated records of 17 ";" fields: encodedSymbol;Last;Chg;%Chg;%Discount/Premium;
 ' %Premium on the underlying's previous close;%In/Out of money;AccVol (board lots);AccVal (K฿);
 ' AvgVal5 (K฿);Prev;(unused);Ceiling;Floor;BoardLot;Remaining days;Expiration date.
@@ -21,7 +22,7 @@ Public Class Cmd0038
         Dim lstRows As New List(Of KeyValuePair(Of Double, String))
         For Each arr As String() In DataStore.Rows("warrants.txt")
             ' Symbol;Underlying;ShareType;Exercise;Ratio;ExpirationDays;Prev;Last;Volume;Value;BoardLot;AvgVal5
-            If Not lstTypes.Contains(arr(2)) Then Continue For
+            If Not lstTypes.Contains(If(arr(2) = "DW", "V", arr(2))) Then Continue For
             Dim oUnderlying As Market.Quote = dictUnderlying(arr(1))
             Dim dblExercise As Double = Market.Num(arr(3)), dblRatio As Double = Market.Num(arr(4)), intDays As Integer = CInt(arr(5))
             Dim dblPrev As Double = Market.Num(arr(6)), dblLast As Double = Market.Num(arr(7)), dblLot As Double = Market.Num(arr(10))
