@@ -77,6 +77,8 @@ Public Class RealtimeFeed
         While bRunning
             Dim dictDay As New Dictionary(Of String, OrderBook.DayStats)
             Dim dictBook As New Dictionary(Of String, List(Of OrderBook.Level))
+            ' The value traded so far in each market (instrument type A or S).
+            Dim dictMarketValue As New Dictionary(Of String, Double) From {{"A", 0}, {"S", 0}}
             Dim dblLast As Double = -1
             For Each arrTrade As String() In lstTrades
                 If Not bRunning Then Exit While
@@ -85,7 +87,7 @@ Public Class RealtimeFeed
                 dblLast = dblMinutes
                 If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New OrderBook.DayStats()
                 Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))
-                Broadcast(If(bSet, LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade), TfexLine(dictSeries(arrTrade(1)), dictDay(arrTrade(1)), arrTrade)))
+                Broadcast(If(bSet, LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade, dictMarketValue), TfexLine(dictSeries(arrTrade(1)), dictDay(arrTrade(1)), arrTrade)))
                 ' The side the trade hit, and its book as the day's trades have left it.
                 Dim strSide As String = If(arrTrade(4) = "B", "S", "B")
                 Dim strKey As String = arrTrade(1) & ";" & strSide
@@ -136,8 +138,8 @@ Public Class RealtimeFeed
 
     ''' <summary>
     ''' The 17 fields of 016 TFEX_3S (values = price x contracts x multiplier, as Cmd 038), then the
-    ''' fields that the tickers count back from the end: prior settlement (count-3), ceiling (-2) and
-    ''' floor (-1), 30% off the prior settlement.
+    ''' fields that the clients count back from the end: open interest (count-4, tfex_book.txt, as
+    ''' Cmd 038), prior settlement (-3), ceiling (-2) and floor (-1), 30% off the prior settlement.
     ''' </summary>
     Private Shared Function TfexLine(ByVal arrSeries As String(), ByVal d As OrderBook.DayStats, ByVal arrTrade As String()) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
@@ -146,21 +148,23 @@ Public Class RealtimeFeed
         Return "3S," & String.Join(";", {arrSeries(0), arrTrade(0), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(dblPrice), Fmt(dblVolume, "0"),
             Fmt(dblVolume * dblPrice * dblMultiplier), Fmt(d.Volume, "0"), Fmt(d.Value), Fmt(dblPrice - dblPrev), arrTrade(4),
             Fmt(d.BuyVolume, "0"), Fmt(d.SellVolume, "0"), Fmt(d.BuyValue), Fmt(d.SellValue), Fmt(d.Value / d.Volume / dblMultiplier, "0.0000"),
-            Fmt(dblPrev), Fmt(Math.Round(dblPrev * 1.3, 2)), Fmt(Math.Round(dblPrev * 0.7, 2))})
+            If(OrderBook.Row("tfex_book.txt", arrSeries(0)), {"", "", "", "", "", "0"})(5), Fmt(dblPrev), Fmt(Math.Round(dblPrev * 1.3, 2)), Fmt(Math.Round(dblPrev * 0.7, 2))})
     End Function
 
     Private Shared ReadOnly dictAverages As Dictionary(Of String, Market.Quote) = Market.Quotes().ToDictionary(Function(q) q.Symbol)
 
     ''' <summary>
-    ''' The 38 fields of 016 SET_LE (CompVol, AvgVol5 and AvgVal5 from the five-day averages), then
-    ''' the fields that the clients count back from the end: IPO price (count-7), industry (-6),
-    ''' board lot (-5), instrument type A/S (-4), ceiling (-3), floor (-2), sector (-1). Volumes are
-    ''' in board lots, as Message.GetValue scales them.
+    ''' The 38 fields of 016 SET_LE (CompVol, AvgVol5 and AvgVal5 from the five-day averages; %Mkt
+    ''' the symbol's share of the value its market has traded so far, and the point impact on its
+    ''' market's index, as Cmd 014 gives them), then the fields that the clients count back from the
+    ''' end: IPO price (count-7), industry (-6), board lot (-5), instrument type A/S (-4), ceiling
+    ''' (-3), floor (-2), sector (-1). Volumes are in board lots, as Message.GetValue scales them.
     ''' </summary>
-    Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As OrderBook.DayStats, ByVal arrTrade As String()) As String
+    Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As OrderBook.DayStats, ByVal arrTrade As String(), ByVal dictMarketValue As Dictionary(Of String, Double)) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
         Dim dblLot As Double = Num(arrSymbol(4)), dblPrev As Double = Num(arrSymbol(5))
         d.Add(dblPrice, dblVolume, dblVolume * dblPrice, arrTrade(4), arrTrade(0))
+        dictMarketValue(arrSymbol(3)) += dblVolume * dblPrice
 
         Dim f(44) As String
         For i As Integer = 0 To 44
@@ -178,12 +182,14 @@ Public Class RealtimeFeed
         f(9) = Fmt(dblPrev)
         f(10) = Fmt(dblPrice - dblPrev)
         f(11) = Fmt((dblPrice - dblPrev) * 100 / dblPrev)
+        f(12) = Fmt(d.Value * 100 / dictMarketValue(arrSymbol(3)))
         f(13) = arrSymbol(1)
         ' The day's volume against the five-day average (%), that average in board lots, and the
         ' five-day average value in K฿ (Market, daily.txt).
         Dim oAverages As Market.Quote = dictAverages(arrSymbol(0))
         f(14) = Fmt(d.Volume * 100 / oAverages.AvgVol5)
         f(15) = Fmt(oAverages.AvgVol5 / dblLot, "0")
+        f(16) = Fmt(Market.Impact(arrSymbol(0), dblPrice - dblPrev), "0.0000")
         f(17) = Fmt(oAverages.AvgVal5 / 1000)
         f(18) = arrTrade(4)
         f(19) = Fmt(d.BuyVolume / dblLot, "0")

@@ -13,8 +13,8 @@ Imports TorneRel.Libraries.EncryptCharacter
 '        2 value, 3 gainers, 4 losers; filter "true" keeps a 5-day average value of at least 10
 '        million baht; 0155 leaves out the ETFs of each type excluded ("True": leveraged, inverse,
 '        leveraged inverse, plain).
-'   015  "1" impact gainers, "2" impact losers of the SET today: the points each stock moves the
-'        SET index by (Market.Impact, as Cmd 014).
+'   015  "1" impact gainers, "2" impact losers today: the points each SET or mai stock moves its
+'        market's index by (Market.Impact, as Cmd 014 and the LE lines give it).
 ' Reply: rows "|"-separated, then "#" and the ";"-list of the foreign board's symbol suffixes.
 ' 012/0111/0154/0155 row: Symbol (encoded with 071 EncryptCharacter);Last;Chg;%Chg;%Mkt;Open;High;
 ' Low;Prev;Volume (board lots);Value (thousand baht);Ceiling;Floor;BoardLot. A swing row has the
@@ -59,7 +59,7 @@ Public Class Cmd012
             Case "015"
                 strKind = If(arrParam(0) = "1", "impact gainer", If(arrParam(0) = "2", "impact loser", Nothing))
                 If strKind Is Nothing Then Throw New ArgumentException("unknown impact " & arrParam(0))
-                lstQuotes = Today("SET")
+                lstQuotes = Today("SET").Concat(Today("mai")).ToList()
             Case Else
                 Dim arrKinds As String() = {"volume", "value", "gainer", "loser"}
                 Dim intKind As Integer = CInt(arrParam(0))
