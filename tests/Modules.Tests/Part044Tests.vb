@@ -32,10 +32,11 @@ Public Class Part044Tests
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             Dim strStatus As String = SmartWS.Cmd0046.SessionStatus("DAYNIGHT", Date.Now.TimeOfDay.TotalMinutes)
             ' data/tfex_trades.txt and tfex_book.txt: TXIF (S50Z26, S50H27) 4 deals, 360 contracts,
-            ' open interest 412,350 + 20,412; TXIO (the S50Z26 options) 2 deals, 65 contracts.
-            Assert.Equal({"TXI", "425", "461,972", "6", strStatus, "10:02:45"}, RowText(oGrid, 2))
+            ' open interest 412,350 + 20,412; TXIO (the six S50Z26 options) 2 deals, 65 contracts,
+            ' open interest 70,740.
+            Assert.Equal({"TXI", "425", "503,502", "6", strStatus, "10:02:45"}, RowText(oGrid, 2))
             Assert.Equal({"TXIF", "360", "432,762", "4", strStatus, "10:02:45"}, RowText(oGrid, 3))
-            Assert.Equal({"TXIO", "65", "29,210", "2", strStatus, "09:55:17"}, RowText(oGrid, 4))
+            Assert.Equal({"TXIO", "65", "70,740", "2", strStatus, "09:55:17"}, RowText(oGrid, 4))
             Assert.Equal({"TXS", "TXSF"}, {oGrid.TextMatrix(5, 1), oGrid.TextMatrix(6, 1)})
         End Using
     End Sub
@@ -46,7 +47,7 @@ Public Class Part044Tests
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             wc.DataIn("38,TXIF;10:30:00;10;500")
             Assert.Equal({"TXIF", "500", "432,762", "10", "10:30:00"}, RowText(oGrid, 3).Where(Function(s, i) i <> 4).ToArray())
-            Assert.Equal({"TXI", "565", "461,972", "12", "10:30:00"}, RowText(oGrid, 2).Where(Function(s, i) i <> 4).ToArray())
+            Assert.Equal({"TXI", "565", "503,502", "12", "10:30:00"}, RowText(oGrid, 2).Where(Function(s, i) i <> 4).ToArray())
             wc.DataIn("3I,TXI;I;12:30:00")
             Assert.Equal({"I", "I", "I"}, {oGrid.TextMatrix(2, 5), oGrid.TextMatrix(3, 5), oGrid.TextMatrix(4, 5)})
         End Using

@@ -4,8 +4,9 @@
 ' stock futures: gainers, losers, value, volume, open interest, as 019 asks).
 ' Reply: "|"-separated rows, the top first: Series;Last;Chg;%Chg;Open;High;Low;Prev;Volume;Value;
 ' OpenInt;Ceiling;Floor. A series without a trade today has "-" as its change (019 skips it). The
-' day comes from tfex_trades.txt (value = price x contracts x multiplier), the open interest from
-' tfex_book.txt; ceiling and floor are 30% off the prior settlement, as Cmd 038 gives them.
+' day comes from tfex_trades.txt (value = price x contracts x multiplier, in K฿ as 019 shows the
+' 3S lines' value), the open interest from tfex_book.txt; ceiling and floor are 30% off the prior
+' settlement, as Cmd 038 gives them.
 <Cmd("036")>
 Public Class Cmd036
     Implements ICmd
@@ -33,7 +34,7 @@ Public Class Cmd036
         End Select
         Return String.Join("|", lstQuotes.Select(Function(q) String.Join(";", {
             q.Symbol, Fmt(q.Last), If(q.Volume = 0, "-", Fmt(q.Chg)), If(q.Volume = 0, "-", Fmt(q.PChg)), Fmt(q.Open), Fmt(q.High), Fmt(q.Low),
-            Fmt(q.Prev), Fmt(q.Volume, "0"), Fmt(Value(q), "0"), Fmt(OpenInt(q), "0"), Fmt(Math.Round(q.Prev * 1.3, 2)), Fmt(Math.Round(q.Prev * 0.7, 2))})))
+            Fmt(q.Prev), Fmt(q.Volume, "0"), Fmt(Value(q) / 1000), Fmt(OpenInt(q), "0"), Fmt(Math.Round(q.Prev * 1.3, 2)), Fmt(Math.Round(q.Prev * 0.7, 2))})))
     End Function
 
 End Class

@@ -3,11 +3,11 @@
 ' Reply: "|"-separated rows of ";" fields: series; last; chg; %chg; bid volume; bid; ask; ask
 ' volume; volume; value; open interest; prior settlement; settlement; time; ceiling; floor; PO;
 ' MaxPOTime; POTime; market id; instrument class id. The series come from tfex_series.txt, the
-' day from tfex_trades.txt (value = price x contracts x multiplier), the book and open interest
-' from tfex_book.txt (0 for a series it has no row for); ceiling and floor are 30% off the prior
-' settlement, and the settlement is 0 until the day's is fixed. A blank or unknown series gets an
-' empty row; an unknown one alone is an error, which the board answers by leaving the typed series
-' without data.
+' day from tfex_trades.txt (value = price x contracts x multiplier, in K฿ as the board shows the
+' 3S lines' value), the book and open interest from tfex_book.txt (0 for a series it has no row
+' for); ceiling and floor are 30% off the prior settlement, and the settlement is 0 until the
+' day's is fixed. A blank or unknown series gets an empty row; an unknown one alone is an error,
+' which the board answers by leaving the typed series without data.
 <Cmd("038")>
 Public Class Cmd038
     Implements ICmd
@@ -30,7 +30,7 @@ Public Class Cmd038
             Dim arrBook As String() = If(dictBook.ContainsKey(q.Symbol), dictBook(q.Symbol), {q.Symbol, "0", "0", "0", "0", "0"})
             lstRows.Add(String.Join(";", {
                 q.Symbol, Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), arrBook(1), arrBook(2), arrBook(3), arrBook(4),
-                Fmt(q.Volume, "0"), Fmt(q.Value * Market.Num(q.Fields(4)), "0"), arrBook(5), q.Fields(5), "0",
+                Fmt(q.Volume, "0"), Fmt(q.Value * Market.Num(q.Fields(4)) / 1000), arrBook(5), q.Fields(5), "0",
                 If(q.Time = "", "00:00:00", q.Time), Fmt(Math.Round(q.Prev * 1.3, 2)), Fmt(Math.Round(q.Prev * 0.7, 2)),
                 "0", "", "", q.Fields(2), q.Fields(1)}))
         Next
