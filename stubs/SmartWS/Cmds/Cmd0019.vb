@@ -3,9 +3,10 @@ Imports System.Globalization
 ' Stands in for: the server's Cmd 0019 (a SET symbol) and Cmd 0020 (a TFEX series), the day's trades
 ' of one symbol that 031 wcTradeLog lists. Param: "symbol|HH:mm:ss start|HH:mm:ss end".
 ' Reply: "symbol|trades|ceiling|floor|prev|boardLot|yyyy-MM-dd|yyyy-MM-dd", the trades being the
-' symbol's rows of data/trades.txt (0019) or data/tfex_trades.txt (0020) inside the window, oldest
-' first, joined by "#", each "price;symbol;side;;volume;;HH:mm:ss" (SET: the volume in board lots,
-' as the feed's LE gives it; the client multiplies it by the board lot); then the ceiling and floor
+' symbol's rows of data/trades.txt (0019) or data/tfex_trades.txt (0020) inside the window (one
+' that ends before it starts, as TFEX's 07:40-03:00, runs past midnight), oldest first, joined by
+' "#", each "price;symbol;side;;volume;;HH:mm:ss" (SET: the volume in board lots, as the feed's LE
+' gives it; the client multiplies it by the board lot); then the ceiling and floor
 ' (SET: 30 % from the previous close on the price ticks; TFEX: 30 % of the previous settlement),
 ' the previous close or settlement, the board lot (TFEX: the previous settlement again, which is
 ' what the client reads there), and today's date as the data's first and last day.
@@ -38,7 +39,8 @@ Public Class Cmd0019
         For Each arr As String() In DataStore.Rows(If(bTfex, "tfex_trades.txt", "trades.txt")).OrderBy(Function(t) DataStore.Minutes(t(0)))
             ' Time;Symbol;Price;Volume;Side
             Dim dblTime As Double = DataStore.Minutes(arr(0))
-            If arr(1) <> strSymbol OrElse dblTime < dblFrom OrElse dblTime > dblTo Then Continue For
+            Dim bInside As Boolean = If(dblFrom <= dblTo, dblTime >= dblFrom AndAlso dblTime <= dblTo, dblTime >= dblFrom OrElse dblTime <= dblTo)
+            If arr(1) <> strSymbol OrElse Not bInside Then Continue For
             Dim strVolume As String = If(bTfex, arr(3), (Double.Parse(arr(3), oInv) / Double.Parse(strLot, oInv)).ToString(oInv))
             lstTrades.Add(String.Join(";", arr(2), arr(1), arr(4), "", strVolume, "", arr(0)))
         Next
