@@ -2,8 +2,9 @@ Imports System.Globalization
 
 ' Stands in for: the server's Cmd 0026, the fundamental scan that 055 wcScanTopFundamental shows.
 ' Param "symbolType|subType|tag;value1;value2;comparison;sort#...": symbol type 0 all, 1 SET,
-' 6 mai, any other all; comparison 0 none, 1 =, 2 <>, 3 <, 4 >, 5 >=, 6 <=, 7 between, 8 not
-' between; sort 0 descending, 1 ascending, 2 none. The tags computed from the current price and
+' 6 mai, an index (2 SET50, 3 SET100, 10 SETHD ... as Cmd1009.ScanSymbolType names them) its
+' members in index_members.txt, any other all; comparison 0 none, 1 =, 2 <>, 3 <, 4 >, 5 >=,
+' 6 <=, 7 between, 8 not between; sort 0 descending, 1 ascending, 2 none. The tags computed from the current price and
 ' financials.txt (and daily.txt) are p/e, p/bv, %dividend, dividendcoverage, roe and avgval5 (M฿);
 ' a symbol without a value for a compared tag does not match, other tags are not in the data and
 ' are left out.
@@ -50,7 +51,9 @@ Public Class Cmd0026
         Dim intType As Integer = CInt(arrParam(0))
         Dim lstConditions As New List(Of String())
         If arrParam.Length > 2 Then lstConditions.AddRange(arrParam(2).Split("#"c).Select(Function(c) c.Split(";"c)))
-        Dim lst As IEnumerable(Of Market.Quote) = Market.Quotes().Where(Function(q) (intType <> 1 AndAlso intType <> 6) OrElse q.Market = If(intType = 1, "SET", "mai"))
+        Dim arrIndex As String() = OrderBook.Row("index_members.txt", [Enum].GetName(GetType(Cmd1009.ScanSymbolType), intType))
+        Dim lst As IEnumerable(Of Market.Quote) = Market.Quotes().Where(Function(q) If(arrIndex IsNot Nothing, arrIndex(1).Split(","c).Contains(q.Symbol),
+                                                                                      (intType <> 1 AndAlso intType <> 6) OrElse q.Market = If(intType = 1, "SET", "mai")))
         For Each arrCondition As String() In lstConditions
             Dim strTag As String = arrCondition(0), intComparison As Integer = CInt(arrCondition(3))
             If intComparison = 0 OrElse Not Tags.Contains(strTag.ToLowerInvariant()) Then Continue For

@@ -175,8 +175,8 @@ Public Class Cmd1009
         Return lstQuotes.Where(Function(q) lstMembers.Contains(q.Symbol))
     End Function
 
-    ''' <summary>The index names of the client's symbol types.</summary>
-    Private Enum ScanSymbolType
+    ''' <summary>The index names of the client's symbol types (063's, and 055's for Cmd 0026).</summary>
+    Friend Enum ScanSymbolType
         SET50 = 2
         SET100 = 3
         SETHD = 10
@@ -184,6 +184,8 @@ Public Class Cmd1009
         SETCLMV = 17
         SETTHSI = 18
         SETWB = 19
+        SET50FF = 20
+        SET100FF = 21
     End Enum
 
 End Class
