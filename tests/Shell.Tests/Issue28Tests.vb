@@ -101,9 +101,9 @@ Public Class Issue28Tests
     Public Sub RankingShowsTheDaysGainers()
         Dim oWindow As ModuleController = Open(FeatureType.MostActiveMainBoardGainer, "")
         Assert.IsType(Of Ranking)(oWindow.Form)
-        ' history.txt, 2026-12-11: SCC +1.01 %, DELTA +0.59 %, ADVANC +0.31 %.
+        ' Today (trades.txt): PTT +1.46 %, KBANK +0.68 %, DELTA +0.52 %.
         Assert.True(PumpUntil(Function() Cell(oWindow, 2, 1) <> ""), Logs())
-        Assert.Equal({"SCC", "DELTA", "ADVANC"}, {2, 3, 4}.Select(Function(r) Cell(oWindow, r, 1)))
+        Assert.Equal({"PTT", "KBANK", "DELTA"}, {2, 3, 4}.Select(Function(r) Cell(oWindow, r, 1)))
     End Sub
 
     <Fact>

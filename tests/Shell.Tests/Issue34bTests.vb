@@ -16,7 +16,7 @@ Public Class Issue34bTests
     End Sub
 
     ''' <summary>Starts the program for a user who bought the features; the main window the windows open in.</summary>
-    Private Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
+    Friend Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
         frm = oStart.StartBought(strUser, arrFeatures)
         Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         frmParent.Show()
