@@ -240,6 +240,9 @@ Public Class WebBrowser
             Else
                 strUrl = Controller.GetParameter(My.Resources.resModuleProperty.TEXT_URL, Nothing)
             End If
+            ' A window that has no page of its own yet (opened from the menu) opens its feature's
+            ' page, the TEXT_URL parameter of the feature's permission.
+            If strUrl = "" Then strUrl = Decode(GetValuePermission(FeatureTypeID, My.Resources.resModuleProperty.TEXT_URL))
             ' WebView2 always gets a page. With no link or parameter, it falls back to the main
             ' web address converted to https.
             If mdlMain.bIsUseNewWebBrowser AndAlso strUrl = "" Then

@@ -6,7 +6,7 @@ Imports System.Threading
 ' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
 ' RealtimeFeed serves the broadcast port. Any other GET is a portal page, answered from data/pages
-' (a folder's address from its index.html).
+' (a folder's address from its index.html; the Bank Rate pages' table from data/rates.txt, BankRates).
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
@@ -58,8 +58,9 @@ Public Class SmartServer
             ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
                 RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
-                ' A portal page: data/pages/<path>, each {name} the request's query parameter name.
-                Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) If(oContext.Request.QueryString(m.Groups(1).Value), "")))
+                ' A portal page: data/pages/<path>, each {name} the request's query parameter name
+                ' ({rates}: the Bank Rate table of the query's type).
+                Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) If(m.Groups(1).Value = "rates", BankRates.Table(oContext.Request.QueryString("type")), If(oContext.Request.QueryString(m.Groups(1).Value), ""))))
             Else
                 Reply(oContext, 404, "text/plain", "WS_ERROR: no page " & strPath)
             End If

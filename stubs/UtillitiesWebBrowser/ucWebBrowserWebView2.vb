@@ -4,7 +4,8 @@
 ' the other two names are subclasses of it, so that a control made under any name can be cast to the
 ' tordanoTools name as mdiPortal.10.vb does.
 ' Navigate fetches the page with HttpWebRequest (CustomHeaders sent along), shows its text and raises
-' NavigationCompleted with the page's content, then ItemChanged and TitleDocChanged. There is no
+' NavigationCompleted with the page's content, then ItemChanged and TitleDocChanged; an address typed
+' in the address box (cmbUrl) and Enter navigates there. There is no
 ' script engine: ExecuteScript runs nothing, and the script-driven events (WebMessageReceived,
 ' MouseDownCompleted, KeyDownCompleted, ClickOpenLinkNewWindow) are never raised. The WebView2 event
 ' args are those of the Microsoft.Web.WebView2 package; NavigationCompleted passes Nothing for them,
@@ -47,8 +48,12 @@ Namespace tordanoTools.Utillities.WebBrowser
             m_View.ReadOnly = True
             m_View.ScrollBars = ScrollBars.Vertical
             m_View.Dock = DockStyle.Fill
+            ' The page's text in a fixed-width font, so that its tables' columns line up.
+            m_View.Font = New Font(FontFamily.GenericMonospace, 9)
             m_ToolStrip.Items.Add(cmbUrl)
             m_ToolStrip.Dock = DockStyle.Top
+            ' The address box takes the bar's width.
+            AddHandler m_ToolStrip.Resize, Sub() cmbUrl.Width = Math.Max(120, m_ToolStrip.Width - 30)
             Controls.Add(m_View)
             Controls.Add(m_ToolStrip)
             WebView2 = m_View
@@ -56,6 +61,10 @@ Namespace tordanoTools.Utillities.WebBrowser
                                              RaiseEvent Activated()
                                              RaiseEvent ObjClick()
                                          End Sub
+            ' An address typed in the address box goes there on Enter, as in a browser's.
+            AddHandler cmbUrl.KeyDown, Sub(sender, e)
+                                           If e.KeyCode = Keys.Enter AndAlso cmbUrl.Text.Trim() <> "" Then Navigate(cmbUrl.Text.Trim())
+                                       End Sub
         End Sub
 
         Public Property ShowToolStrip As Boolean
