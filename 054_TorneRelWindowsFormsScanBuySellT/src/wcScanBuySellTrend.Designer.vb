@@ -153,6 +153,8 @@ Partial Class wcScanBuySellTrend
         Me.txtAccVal.MaxLength = 12
         Me.txtAccVal.Name = "txtAccVal"
         Me.txtAccVal.Size = New System.Drawing.Size(80, 27)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.txtAccVal.TextBox.MinimumSize = Me.txtAccVal.Size
         '
         'ToolStripSeparator1
         '
@@ -169,6 +171,8 @@ Partial Class wcScanBuySellTrend
         'ToolStripLabel1
         '
         Me.ToolStripLabel1.Name = "ToolStripLabel1"
+        ' The blank label keeps room for the %Buy/%Sell panel drawn over it (Mono measures its spaces narrower).
+        Me.ToolStripLabel1.AutoSize = False
         Me.ToolStripLabel1.Size = New System.Drawing.Size(139, 24)
         Me.ToolStripLabel1.Text = "                                            "
         '
@@ -185,6 +189,8 @@ Partial Class wcScanBuySellTrend
         Me.txtAvgVal5.MaxLength = 12
         Me.txtAvgVal5.Name = "txtAvgVal5"
         Me.txtAvgVal5.Size = New System.Drawing.Size(80, 27)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.txtAvgVal5.TextBox.MinimumSize = Me.txtAvgVal5.Size
         '
         'ToolStrip1
         '
@@ -251,6 +257,8 @@ Partial Class wcScanBuySellTrend
         Me.txtAccVol.MaxLength = 12
         Me.txtAccVol.Name = "txtAccVol"
         Me.txtAccVol.Size = New System.Drawing.Size(80, 27)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.txtAccVol.TextBox.MinimumSize = Me.txtAccVol.Size
         '
         'Panel1
         '
