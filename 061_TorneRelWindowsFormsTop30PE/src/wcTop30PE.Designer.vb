@@ -145,6 +145,8 @@ Partial Class wcTop30PE
         Me.tstxtAvgVal5.MaxLength = 10
         Me.tstxtAvgVal5.Name = "tstxtAvgVal5"
         Me.tstxtAvgVal5.Size = New System.Drawing.Size(80, 25)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtAvgVal5.TextBox.MinimumSize = Me.tstxtAvgVal5.Size
         Me.tstxtAvgVal5.ToolTipText = "(n x 1,000,000)"
         '
         'tsSeparatorAfterTxtAvgVal5

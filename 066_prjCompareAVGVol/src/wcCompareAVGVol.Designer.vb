@@ -121,6 +121,8 @@ Partial Class wcCompareAVGVol
         Me.tstxtAvgVal5.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
         Me.tstxtAvgVal5.Name = "tstxtAvgVal5"
         Me.tstxtAvgVal5.Size = New System.Drawing.Size(80, 25)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtAvgVal5.TextBox.MinimumSize = Me.tstxtAvgVal5.Size
         '
         'tsSeparatorAftertstxtAvgVal5
         '
@@ -138,6 +140,8 @@ Partial Class wcCompareAVGVol
         Me.tstxtPCMPR.BackColor = System.Drawing.Color.FromArgb(CType(CType(192, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(192, Byte), Integer))
         Me.tstxtPCMPR.Name = "tstxtPCMPR"
         Me.tstxtPCMPR.Size = New System.Drawing.Size(50, 25)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtPCMPR.TextBox.MinimumSize = Me.tstxtPCMPR.Size
         '
         'tsSeparatorAftertstxtPCMPR
         '
@@ -156,6 +160,8 @@ Partial Class wcCompareAVGVol
         Me.tstxtPBuyVol.MaxLength = 7
         Me.tstxtPBuyVol.Name = "tstxtPBuyVol"
         Me.tstxtPBuyVol.Size = New System.Drawing.Size(50, 25)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtPBuyVol.TextBox.MinimumSize = Me.tstxtPBuyVol.Size
         '
         'tsSeparatorAftertstxtPBuyVol
         '
@@ -174,6 +180,8 @@ Partial Class wcCompareAVGVol
         Me.tstxtPSellVol.MaxLength = 7
         Me.tstxtPSellVol.Name = "tstxtPSellVol"
         Me.tstxtPSellVol.Size = New System.Drawing.Size(38, 23)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtPSellVol.TextBox.MinimumSize = Me.tstxtPSellVol.Size
         '
         'tsSeparatorAftertstxtPSellVol
         '
@@ -200,6 +208,8 @@ Partial Class wcCompareAVGVol
         Me.tstxtPChg.MaxLength = 7
         Me.tstxtPChg.Name = "tstxtPChg"
         Me.tstxtPChg.Size = New System.Drawing.Size(50, 23)
+        ' Mono sizes a hosted text box to its text when the strip is laid out (empty: 1 pixel wide), so the width is kept as its minimum.
+        Me.tstxtPChg.TextBox.MinimumSize = Me.tstxtPChg.Size
         '
         'tsSeparatorAftertstxtPChg
         '
