@@ -194,7 +194,7 @@ Public Class Issue28Tests
         Assert.IsType(Of TradeLog)(oOpened.Form)
     End Sub
 
-    Private Shared Function FieldOf(ByVal obj As Object, ByVal strName As String) As Object
+    Friend Shared Function FieldOf(ByVal obj As Object, ByVal strName As String) As Object
         Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.IgnoreCase
         Dim oField As Reflection.FieldInfo = obj.GetType().GetField(strName, Flags)
         If oField Is Nothing Then oField = obj.GetType().GetField("_" & strName, Flags)

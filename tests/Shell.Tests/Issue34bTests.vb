@@ -9,14 +9,14 @@ Imports Xunit
 <Collection("SmartWS")>
 Public Class Issue34bTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Friend ReadOnly oStart As Issue26Tests
 
     Public Sub New(ByVal oServer As ServerFixture)
         oStart = New Issue26Tests(oServer)
     End Sub
 
     ''' <summary>Starts the program for a user who bought the features; the main window the windows open in.</summary>
-    Private Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
+    Friend Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
         frm = oStart.StartBought(strUser, arrFeatures)
         Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         frmParent.Show()

@@ -1,0 +1,182 @@
+Imports System.Globalization
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' Issue 43 (points 1-7, 21): windows whose feature carries its parameters, as the stand-in's #109
+''' gives a feature bought by name (its line of data/features.txt), each opened from its menu after a
+''' start of the program as Issue34bTests starts it.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue43aTests
+
+    Private ReadOnly oServer As ServerFixture
+    Private ReadOnly oShell As Issue34bTests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        Me.oServer = oServer
+        oShell = New Issue34bTests(oServer)
+    End Sub
+
+    ''' <summary>The program started for a user who bought the feature, its menu item clicked: the window it opened.</summary>
+    Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal) As frmMainModule
+        ' The start's own template, not the one a start before it left active.
+        TemplateList.ActiveTemplate = Nothing
+        oShell.Start("u43a-" & strFeature, frm, strFeature)
+        fnItem(frm).PerformClick()
+        Return TemplateList.ActiveTemplate.Windows.Last(Function(w) w.FeatureTypeId.ToString() = strFeature).Form
+    End Function
+
+    ''' <summary>The texts of a window and of all the controls in it (a web window's page text among them).</summary>
+    Private Shared Function Texts(ByVal oControl As Control) As String
+        Return oControl.Text & vbLf & String.Join(vbLf, oControl.Controls.Cast(Of Control).Select(AddressOf Texts))
+    End Function
+
+    Private Shared Sub KeyDown(ByVal oControl As Control, ByVal oKey As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, {New KeyEventArgs(oKey)})
+    End Sub
+
+    ''' <summary>The average of a term's rates over the banks of data/rates.txt that quote it, as the page shows it.</summary>
+    Private Shared Function AverageRate(ByVal strType As String, ByVal strTerm As String) As String
+        Return SmartWS.DataStore.Rows("rates.txt").Where(Function(r) r(0) = strType AndAlso r(2) = strTerm).Average(Function(r) Double.Parse(r(3), CultureInfo.InvariantCulture)).ToString("0.00", CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>Market > Bank Rate > Interbank Rates: its page (the feature's TEXT_URL), the banks' rates and each term's average.</summary>
+    <Fact>
+    Public Sub InterbankRatesShowsTheRatesOfTheBanks()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oWindow As frmMainModule = OpenBought("InterBankRates", Function(f) f.ToolStripMenuItem73, frm)
+            Assert.True(PumpUntil(Function() Texts(oWindow).Contains("Interbank Rates (% a year)")), Texts(oWindow))
+            Assert.Contains("Average   " & AverageRate("Interbank", "O/N").PadRight(10) & AverageRate("Interbank", "1W"), Texts(oWindow))
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Market > Analysis > Stock Analysis: its own page (the feature's DEFAULT_URL), not Fund Info's.</summary>
+    <Fact>
+    Public Sub StockAnalysisShowsItsPage()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oWindow As frmMainModule = OpenBought("StockAnalysisWeb", Function(f) f.StockAnalysisToolStripMenuItem, frm)
+            Assert.True(PumpUntil(Function() Texts(oWindow).Contains("A listed stock's price")), Texts(oWindow))
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Market > Report > Trade Report Summary: its periods offered, today's special trades listed and its tool bar usable again.</summary>
+    <Fact>
+    Public Sub TradeReportSummaryListsTodaysSpecialTrades()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oControl As Object = CType(OpenBought("TradeReportSummary", Function(f) f.TradeReportSummaryToolStripMenuItem1, frm), TradeReportSummary).wcTradeReportSummary1
+            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(Issue28Tests.FieldOf(oControl, "oGridlist"), TorneRel.Libraries.StockGridView.StockGridList)
+            Dim fnSymbols = Function() Enumerable.Range(1, oGrid.Rows).Select(Function(r) oGrid.TextMatrix(r, 1)).ToList()
+            ' data/special_trades.txt: the trades of today (0 days ago).
+            Dim lstToday As List(Of String) = SmartWS.DataStore.Rows("special_trades.txt").Where(Function(r) r(0) = "0").Select(Function(r) r(4)).Distinct().ToList()
+            Assert.True(PumpUntil(Function() lstToday.All(Function(s) fnSymbols().Contains(s)), 20000), String.Join(",", fnSymbols()))
+            Assert.True(CType(Issue28Tests.FieldOf(oControl, "tsTopMenu"), ToolStrip).Enabled)
+            Assert.Equal("1 Day(s)", CType(Issue28Tests.FieldOf(oControl, "cmbPeriod"), ToolStripComboBox).Text)
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Market > Analysis > Probability Analysis: the rows of its permitted groupings (the market first), not "No Data.".</summary>
+    <Fact>
+    Public Sub ProbabilityAnalysisShowsItsGroupings()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oControl As Object = CType(OpenBought("ProbabilityAnalysis", Function(f) f.ProbabilityAnalysisToolStripMenuItem, frm), ProbabilityAnalysis).wcProbabilityAnalysis1
+            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(Issue28Tests.FieldOf(oControl, "oGridList"), TorneRel.Libraries.StockGridView.StockGridList)
+            Assert.True(PumpUntil(Function() oGrid.Rows >= 3 AndAlso oGrid.TextMatrix(3, 1) <> "", 20000), "no rows")
+            Assert.Equal({"SET", "mai"}, {oGrid.TextMatrix(3, 1), oGrid.TextMatrix(4, 1)})
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Scan > Buy Sell Trend Scan: its symbol groups offered, the scan's rows listed, and its filter boxes wide enough to type in.</summary>
+    <Fact>
+    Public Sub BuySellTrendScanOffersItsGroupsAndScans()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oControl As Object = CType(OpenBought("ScanBuySellTrend", Function(f) f.ScanBuySellTrendToolStripMenuItem, frm), ScanBuySellTrend).wcScanBuySellTrend1
+            Dim oGrid As clsGridList.clsGridList = CType(Issue28Tests.FieldOf(oControl, "oGridList"), clsGridList.clsGridList)
+            Assert.True(PumpUntil(Function() oGrid.Rows >= 2 AndAlso oGrid.TextMatrix(2, 1) <> "", 20000), "no rows")
+            Dim oTypes As ToolStripComboBox = CType(Issue28Tests.FieldOf(oControl, "ComboBox_SymbolType"), ToolStripComboBox)
+            Assert.Equal({"ALL", "SET", "SET50", "SET100", "MAI", "INDUSTRY", "SECTOR", "WARRANT"}, oTypes.Items.Cast(Of String))
+            Assert.Equal(80, CType(Issue28Tests.FieldOf(oControl, "txtAccVol"), ToolStripTextBox).Width)
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Price > Ticker > TFEX > Normal: each trade of the feed shows its side (B/S).</summary>
+    <Fact>
+    Public Sub TfexTickerShowsTheSideOfEachTrade()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oWindow As Ticker = CType(OpenBought("TickerTFEX", Function(f) f.NormalToolStripMenuItem, frm), Ticker)
+            Dim oGrid As clsGridList.clsGridList = CType(Issue28Tests.FieldOf(oWindow.wcTickerSET1, "oGridlist"), clsGridList.clsGridList)
+            Dim intSide As Integer = Enumerable.Range(1, oGrid.Cols).First(Function(c) oGrid.TextMatrix(1, c) = "B/S")
+            Assert.True(PumpUntil(Function() Enumerable.Range(2, Math.Max(0, oGrid.Rows - 1)).Any(Function(r) {"B", "S"}.Contains(oGrid.TextMatrix(r, intSide))), 90000), "no trade with its side")
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Ranking > Most Active Main > Gainer: its AvgVal5 filter button usable, and Prev steps to the
+    ''' trading day before (Cmd 0077's second day), which its rows are then of.
+    ''' </summary>
+    <Fact>
+    Public Sub MostActiveGainerFiltersByAvgVal5AndStepsToThePastDay()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oWindow As Ranking = CType(OpenBought("MostActiveMainBoardGainer", Function(f) f.GainerToolStripMenuItem4, frm), Ranking)
+            Dim oRanking As prjRanking.wcRanking = oWindow.wcRanking1
+            Assert.True(PumpUntil(Function() oRanking.ListOfHistoricalDay.Count > 1 AndAlso oRanking.oGridList.TextMatrix(2, 1) <> "", 20000), "no past days or rows")
+            Dim oFilter As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButton"), ButtonItem)
+            Assert.True(oFilter.Visible AndAlso oFilter.Enable)
+            CType(Issue28Tests.FieldOf(oWindow, "ToolButtonPrev"), ButtonItem).doClick()
+            Dim oDay As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButtonTextDay"), ButtonItem)
+            Assert.True(PumpUntil(Function() oDay.Text = oRanking.ListOfHistoricalDay(1) AndAlso oRanking.oGridList.TextMatrix(2, 1) <> ""), oDay.Text)
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Ranking > Top Ranking > Top 30 P/E: its symbol group and AvgVal5 filters shown (advance mode), the box wide enough to type in.</summary>
+    <Fact>
+    Public Sub Top30PEShowsItsFilters()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oControl As TorneRel.Windows.Forms.Top30PE.wcTop30PE = CType(OpenBought("Top30PE", Function(f) f.Top30PEToolStripMenuItem1, frm), Top30PE).wcTop30PE1
+            ' Once its rows are in (the mode is applied to the tool bar with them).
+            Assert.True(PumpUntil(Function() oControl.oGridList.Rows >= 2 AndAlso oControl.oGridList.TextMatrix(2, 1) <> "", 20000), "no rows")
+            Dim oBox As ToolStripTextBox = CType(Issue28Tests.FieldOf(oControl, "tstxtAvgVal5"), ToolStripTextBox)
+            Assert.True(oBox.Visible AndAlso CType(Issue28Tests.FieldOf(oControl, "tscmbSymbolType"), ToolStripComboBox).Visible, "the filters are hidden")
+            Assert.Equal(80, oBox.Width)
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>File > Smart Browser: an address typed in its address box and Enter opens that page.</summary>
+    <Fact>
+    Public Sub SmartBrowserGoesToTheAddressTyped()
+        Dim frm As mdiPortal = Nothing
+        Try
+            Dim oView As tordanoTools.Utillities.WebBrowser.ucWebBrowserWebView2 = CType(OpenBought("SmartBrowser", Function(f) f.SmartBrownserToolStripMenuItem, frm), WebBrowser).wcWebBrowserNew
+            oView.cmbUrl.Text = "http://127.0.0.1:" & oServer.Port & "/html5/STP/BankRate/Rates.asp?type=Loan"
+            KeyDown(oView.cmbUrl.ComboBox, Keys.Enter)
+            Assert.True(PumpUntil(Function() oView.WebView2.Text.Contains("Loan Rates (% a year)")), oView.WebView2.Text)
+        Finally
+            oShell.oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
