@@ -18,22 +18,21 @@ Public Class Issue33bTests
     End Sub
 
     <Fact>
-    Public Sub SmartBrowserAndBankRatesOpenThePortalsHomePage()
+    Public Sub SmartBrowserOpensThePortalsHomePage()
         Dim oBought As New SmartWS.Entitlements
-        oBought.Features.AddRange({"SmartBrowser", "InterBankRates"})
+        oBought.Features.AddRange({"SmartBrowser"})
         SmartWS.Entitlements.SetFor("u33b-web", oBought)
         ' The portal's address, as the command line's server name gives it (GetPathApplicationUri).
         MainConfig.MainWeb = "http://127.0.0.1:" & oServer.Port & "/"
         Dim frm As mdiPortal = oStart.StartAtConfigPage("u33b-web", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate AndAlso TemplateList.ActiveTemplate IsNot Nothing, 60000), "the start never opened its template")
-            For Each oItem As ToolStripMenuItem In {frm.SmartBrownserToolStripMenuItem, frm.ToolStripMenuItem73}
-                oItem.PerformClick()
-                Dim oWindow As ModuleController = TemplateList.ActiveTemplate.CurrentForm
-                Assert.IsType(Of SmartPortal.WebBrowser)(oWindow.Form)
-                ' The page's title (data/pages/index.html) once it has come; a 404 leaves "Loading...".
-                Assert.True(PumpUntil(Function() oWindow.WebTitle = "SmartPortal", 20000), oItem.Text & ": " & oWindow.WebTitle)
-            Next
+            ' (The Bank Rate windows open their feature's page: Issue43aTests.)
+            frm.SmartBrownserToolStripMenuItem.PerformClick()
+            Dim oWindow As ModuleController = TemplateList.ActiveTemplate.CurrentForm
+            Assert.IsType(Of SmartPortal.WebBrowser)(oWindow.Form)
+            ' The page's title (data/pages/index.html) once it has come; a 404 leaves "Loading...".
+            Assert.True(PumpUntil(Function() oWindow.WebTitle = "SmartPortal", 20000), oWindow.WebTitle)
         Finally
             oStart.Close(frm)
         End Try

@@ -17,12 +17,15 @@ Public Class Issue34bTests
 
     ''' <summary>Starts the program for a user who bought the features; the main window the windows open in.</summary>
     Friend Function Start(ByVal strUser As String, ByRef frm As mdiPortal, ByVal ParamArray arrFeatures As String()) As mdiPortal
+        ' The start's own template: not one that a start before left active.
+        TemplateList.ActiveTemplate = Nothing
         frm = oStart.StartBought(strUser, arrFeatures)
         Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         frmParent.Show()
         PumpUntil(Function() frmParent.TimerStartApplication.Enabled, 3000)
         frmParent.TimerStartApplication.Stop()
-        Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote", 60000), "no template")
+        ' Once its windows are in (CreateStandardTemplate first makes an empty one of that name active).
+        Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote" AndAlso TemplateList.ActiveTemplate.Windows.Count > 0, 60000), "no template")
         Return frmParent
     End Function
 
