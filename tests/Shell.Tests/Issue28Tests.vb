@@ -70,13 +70,16 @@ Public Class Issue28Tests
     ''' <summary>What the program logged (AddErrorToLog) since the window was opened.</summary>
     Friend Shared Function Logs() As String
         ' A line logged on another thread is added there (the window is not shown): read again when one came in between
-        ' (the list's enumerator then throws either exception).
-        Do
+        ' (the list's enumerator then throws either exception), a few times at most: a list left broken by
+        ' two threads adding at once is never read whole.
+        For intTry As Integer = 1 To 20
             Try
                 Return String.Join(vbLf, CType(FieldOf(frmLoggingWindow, "lstLog"), ListBox).Items.Cast(Of String).ToArray())
             Catch ex As Exception When TypeOf ex Is InvalidOperationException OrElse TypeOf ex Is IndexOutOfRangeException
+                Threading.Thread.Sleep(50)
             End Try
-        Loop
+        Next
+        Return "(the log could not be read)"
     End Function
 
     Private Shared Function Cell(ByVal oController As ModuleController, ByVal intRow As Integer, ByVal intCol As Integer) As String
