@@ -23,7 +23,9 @@ Public Class DrawingItem
 
     Public isTitleText As Boolean
     Public doChecked As Boolean
-    Private m_Enable As Boolean
+    ' A cell is enabled and visible until its window says otherwise (Enable, Visible): a click
+    ' reaches only such a one (ButtonItem.Contains, doClick).
+    Private m_Enable As Boolean = True
 
     Public CanChecked As Boolean
 
@@ -40,7 +42,7 @@ Public Class DrawingItem
         End Set
     End Property
 
-    Private m_Visible As Boolean
+    Private m_Visible As Boolean = True
 
     Public Property Visible() As Boolean
         Get

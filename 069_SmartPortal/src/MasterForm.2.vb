@@ -16,16 +16,24 @@ Partial Public Class MasterForm
         End Using
     End Sub
 
-    ''' <summary>The title-bar buttons, right to left from the top right corner.</summary>
+    ''' <summary>
+    ''' The title-bar buttons, right to left from the top right corner: a square each, or as wide as
+    ''' its caption where that is longer than one character (the day, the filters, the remarks).
+    ''' </summary>
     Private Sub DrawMasterButton(ByVal g As Graphics)
         If ListButtons Is Nothing Then Exit Sub
         Dim intTitle As Integer = If(TitleHeight > 0, TitleHeight, 20)
         Dim intSize As Integer = If(SizeButon > 0, SizeButon, 14)
-        Dim x As Integer = Width - GripSize - intSize
+        Dim x As Integer = Width - GripSize
         For Each oButton As ButtonItem In ListButtons
-            oButton.Rect = New Rectangle(x, CInt((intTitle - intSize) / 2), intSize, intSize)
+            Dim intWidth As Integer = intSize
+            If oButton.Text IsNot Nothing AndAlso oButton.Text.Length > 1 AndAlso oButton.FontOfText IsNot Nothing Then
+                intWidth = Math.Max(intSize, CInt(g.MeasureString(oButton.Text, oButton.FontOfText).Width) + 10)
+            End If
+            x -= intWidth
+            oButton.Rect = New Rectangle(x, CInt((intTitle - intSize) / 2), intWidth, intSize)
             oButton.Draw(g)
-            x -= intSize + 2
+            x -= 2
         Next
     End Sub
 End Class

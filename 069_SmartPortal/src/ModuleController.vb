@@ -504,6 +504,13 @@ Public Class ModuleController
                     End If
                 End If
 
+                ' The title band with its buttons and the grip border, as ResizeTemplate and
+                ' SetFormClientSize give the windows already open (pnlClient lies inside them).
+                Form.GripSize = SizeGripBorder
+                Form.TitleHeight = SizeTitleBar
+                Form.titleFont = New Font(objFontName, objFontSize, FontStyle.Bold)
+                Form.ResizepnlClient()
+
                 ' Non-builtin windows let Windows choose a position. The chosen position is saved
                 ' further down.
                 If Not Builtin Then

@@ -94,13 +94,15 @@ Partial Public Class frmMainModule
     End Sub
 
     ''' <summary>
-    ''' Puts a control in pnlControl, the panel that fills the window under the loading panel (and
+    ''' Puts a control in pnlControl, the window's client panel (pnlClient: MasterForm lays it out
+    ''' under the title band with its buttons, inside the grip border), under the loading panel (it
     ''' holds the under-construction label that MasterForm_Load centres on the window).
     ''' </summary>
     Protected Sub AddControl(ByVal ctrl As Control)
-        pnlControl.Dock = DockStyle.Fill
+        pnlClient = pnlControl
         pnlControl.BorderStyle = BorderStyle.None
         pnlControl.Controls.Add(ctrl)
+        ResizepnlClient()
         pnlLoading.BringToFront()
     End Sub
 

@@ -27,7 +27,7 @@ Public Class wcIndustryIndex
 
     Private ReadOnly arrColumn() As String = {"Industry", "Index", "Chg", "%Chg", "Volume", "Value", "Time"}
     ''' <summary>Each column's share of the box (%): Volume and Value hold the longest figures.</summary>
-    Private ReadOnly arrColWidth() As Integer = {14, 13, 11, 10, 17, 21, 14}
+    Private ReadOnly arrColWidth() As Integer = {15, 13, 10, 10, 17, 21, 14}
     Private WithEvents TabControl1 As New TabControl With {.Dock = DockStyle.Top, .Height = 22}
     Private WithEvents PictureBox1 As New PictureBox With {.Dock = DockStyle.Fill}
     Private WithEvents oGridList As New StockGridList

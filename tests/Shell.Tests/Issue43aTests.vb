@@ -137,8 +137,9 @@ Public Class Issue43aTests
     End Sub
 
     ''' <summary>
-    ''' Ranking > Most Active Main > Gainer: its AvgVal5 filter button usable, and Prev steps to the
-    ''' trading day before (Cmd 0077's second day), which its rows are then of.
+    ''' Ranking > Most Active Main > Gainer: its AvgVal5 filter button usable, and Prev, clicked on
+    ''' the window's title band, steps to the trading day before (Cmd 0077's second day), which its
+    ''' rows are then of.
     ''' </summary>
     <Fact>
     Public Sub MostActiveGainerFiltersByAvgVal5AndStepsToThePastDay()
@@ -152,7 +153,11 @@ Public Class Issue43aTests
             Assert.True(PumpUntil(Function() oFilter.Visible AndAlso oFilter.Enable), "the AvgVal5 filter is hidden or off")
             Dim oPrev As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButtonPrev"), ButtonItem)
             Assert.True(PumpUntil(Function() oPrev.Enable), "Prev stays off")
-            oPrev.doClick()
+            ' Clicked as a user does: on the title band, where the window draws it above its control.
+            oWindow.Refresh()
+            Assert.True(Not oPrev.Rect.IsEmpty AndAlso oPrev.Rect.Bottom <= oWindow.pnlControl.Top, oPrev.Rect.ToString() & " " & oWindow.pnlControl.Bounds.ToString())
+            Dim ptPrev As New Point(oPrev.Rect.X + oPrev.Rect.Width \ 2, oPrev.Rect.Y + oPrev.Rect.Height \ 2)
+            GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oWindow, {New MouseEventArgs(MouseButtons.Left, 1, ptPrev.X, ptPrev.Y, 0)})
             Dim oDay As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButtonTextDay"), ButtonItem)
             Assert.True(PumpUntil(Function() oDay.Text = oRanking.ListOfHistoricalDay(1) AndAlso oRanking.oGridList.TextMatrix(2, 1) <> ""), oDay.Text)
         Finally
