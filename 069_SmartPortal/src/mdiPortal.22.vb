@@ -221,9 +221,6 @@ Partial Public Class mdiPortal
             wsAuthorize.Proxy = MainConfig.Myproxy
             wsAuthorize.ReturnValueAsync(MainConfig.KeyAuth, "#109", MainConfig.UserID & "|" & GetVersionApplication)
             AddLogsTaggingGetWS("#109", wsAuthorize.Url)
-
-            ' The title request starts at once, without waiting for "#109" to complete.
-            GetWsTitleAuthen()
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & MethodBase.GetCurrentMethod().ToString() & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

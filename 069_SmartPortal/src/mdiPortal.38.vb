@@ -47,7 +47,8 @@ Partial Public Class mdiPortal
 
     ''' <summary>
     ''' The #109 reply: one record a feature the user holds, joined by "|": the FeatureType name
-    ''' and its parameters "NAME=value", joined by ";". Only these fill dictPermission.
+    ''' and its parameters "NAME=value", joined by ";". Only these fill dictPermission; the title
+    ''' and package (0025) are asked then, as their reply shows Market > Analysis by dictPermission.
     ''' </summary>
     Private Sub wsAuthorize_ReturnValueCompleted(ByVal sender As Object, ByVal e As wsRef.ReturnValueCompletedEventArgs) Handles wsAuthorize.ReturnValueCompleted
         Try
@@ -69,6 +70,7 @@ Partial Public Class mdiPortal
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
+        GetWsTitleAuthen()
         GetWsGroupConfigAuthen()
         GetWebServiceReCheckRemindUserExpired()
     End Sub
