@@ -26,14 +26,15 @@ Public Class Issue26Tests
 
     ''' <summary>
     ''' The main window of a user named on the command line, from the moment its web view hands
-    ''' it the configuration page (the page the command line's server name points at).
+    ''' it the configuration page (the page the command line's server name points at); the replies
+    ''' come back through oContext where a test gives one.
     ''' </summary>
-    Friend Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String) As mdiPortal
+    Friend Function StartAtConfigPage(ByVal strUser As String, ByVal strPage As String, Optional ByVal oContext As SynchronizationContext = Nothing) As mdiPortal
         ' A message box of the start (none is expected) is answered.
         AddHandler oAnswerMessages.Tick, AddressOf AnswerMessage
         oAnswerMessages.Start()
         ' The replies come back on this thread's message loop, as on the program's.
-        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        SynchronizationContext.SetSynchronizationContext(If(oContext, New WindowsFormsSynchronizationContext()))
         Dim frm As New mdiPortal
         Dim hWnd As IntPtr = frm.Handle
         MainConfig.UserID = strUser

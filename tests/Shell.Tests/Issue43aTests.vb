@@ -18,18 +18,13 @@ Public Class Issue43aTests
         oShell = New Issue34bTests(oServer)
     End Sub
 
-    ''' <summary>The program started for a user who bought the feature, its menu item clicked (or, without one, its window opened as the item's handler opens it): the window it opened.</summary>
+    ''' <summary>The program started for a user who bought the feature, its menu item clicked: the window it opened.</summary>
     Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal) As frmMainModule
         oShell.Start("u43a-" & strFeature, frm, strFeature)
-        If fnItem Is Nothing Then
-            ' As its menu item's handler opens it (OpenFeature).
-            CreateClientForm(TemplateList.ActiveTemplate, CType([Enum].Parse(GetType(FeatureType), strFeature), FeatureType), 5, 5, 80, 70, False, "", False)
-        Else
-            Dim oItem As ToolStripItem = fnItem(frm)
-            ' Once the start has enabled the menu item (by the features bought).
-            Assert.True(PumpUntil(Function() oItem.Enabled), strFeature & ": its menu item stays disabled")
-            oItem.PerformClick()
-        End If
+        Dim oItem As ToolStripItem = fnItem(frm)
+        ' Once the start has enabled the menu item (by the features bought).
+        Assert.True(PumpUntil(Function() oItem.Enabled), strFeature & ": its menu item stays disabled")
+        oItem.PerformClick()
         ' (The start template's windows may still be coming in after it.)
         Return TemplateList.ActiveTemplate.Windows.Last(Function(w) w.FeatureTypeId.ToString() = strFeature).Form
     End Function
@@ -96,8 +91,7 @@ Public Class Issue43aTests
     Public Sub ProbabilityAnalysisShowsItsGroupings()
         Dim frm As mdiPortal = Nothing
         Try
-            ' (Its menu, Market > Analysis, is shown only when the start's Cmd 0025 reply comes after #109's.)
-            Dim oControl As Object = CType(OpenBought("ProbabilityAnalysis", Nothing, frm), ProbabilityAnalysis).wcProbabilityAnalysis1
+            Dim oControl As Object = CType(OpenBought("ProbabilityAnalysis", Function(f) f.ProbabilityAnalysisToolStripMenuItem, frm), ProbabilityAnalysis).wcProbabilityAnalysis1
             Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(Issue28Tests.FieldOf(oControl, "oGridList"), TorneRel.Libraries.StockGridView.StockGridList)
             Assert.True(PumpUntil(Function() oGrid.Rows >= 3 AndAlso oGrid.TextMatrix(3, 1) <> "", 20000), "no rows")
             Assert.Equal({"SET", "mai"}, {oGrid.TextMatrix(3, 1), oGrid.TextMatrix(4, 1)})
