@@ -60,12 +60,14 @@ Public Class Issue34bTests
             For i As Integer = 1 To oGrid.Rows
                 If oGrid.TextMatrix(i, 1) <> "" Then Assert.Contains(oGrid.TextMatrix(i, 2), {"200,000", "60,000", "120,000"})
             Next
-            Assert.Equal("&arrowup;", oGrid.TextMatrix(1, 4))
+            ' (The loaded row: the feed, replaying the day, may list the same trade again above it.)
+            Dim intRow As Integer = Enumerable.Range(1, oGrid.Rows).Last(Function(i) oGrid.TextMatrix(i, 2) = "200,000")
+            Assert.Equal("&arrowup;", oGrid.TextMatrix(intRow, 4))
             Dim intLeft As Integer = oGrid.ColumnWidth(1) + oGrid.ColumnWidth(2) + oGrid.ColumnWidth(3), intWidth As Integer = oGrid.ColumnWidth(4)
-            Dim intArrow As Integer = oGrid.ForeColorMatrix(1, 4).ToArgb()
+            Dim intArrow As Integer = oGrid.ForeColorMatrix(intRow, 4).ToArgb()
             Using oBitmap As New Bitmap(oGrid.PictureBox.Width, oGrid.PictureBox.Height)
                 oGrid.PictureBox.DrawToBitmap(oBitmap, New Rectangle(0, 0, oBitmap.Width, oBitmap.Height))
-                Dim fnArrowPixels = Function(x0 As Integer, x1 As Integer) Enumerable.Range(x0, x1 - x0).Sum(Function(x) Enumerable.Range(oGrid.RowItemHeight, oGrid.RowItemHeight).Count(Function(y) oBitmap.GetPixel(x, y).ToArgb() = intArrow))
+                Dim fnArrowPixels = Function(x0 As Integer, x1 As Integer) Enumerable.Range(x0, x1 - x0).Sum(Function(x) Enumerable.Range(oGrid.RowItemHeight * intRow, oGrid.RowItemHeight).Count(Function(y) oBitmap.GetPixel(x, y).ToArgb() = intArrow))
                 Assert.True(fnArrowPixels(intLeft + intWidth \ 3, intLeft + intWidth * 2 \ 3) > 0, "no arrow")
                 Assert.Equal(0, fnArrowPixels(intLeft, intLeft + intWidth \ 4))
             End Using
