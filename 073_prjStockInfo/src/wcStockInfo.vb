@@ -49,7 +49,7 @@ Public Class wcStockInfo
     Public AutoComplete As Boolean = True
     Public DisplayVolume As Boolean
 
-    Public Const ItemNames As String = "Symbol;Last;Chg;%Chg;Prev;Open;High;Low;Avg;Volume;Value;Ceiling;Floor;EPS;BVPS;P/E;P/BV;Dividend;Yield %;IPO;Industry;Sector"
+    Public Const ItemNames As String = "Symbol;Last;Chg;%Chg;Prev;Open;High;Low;Avg;Volume;Value(K฿);Ceiling;Floor;EPS;BVPS;P/E;P/BV;Dividend;Yield %;IPO;Industry;Sector"
 
     Private WithEvents ComboBox_AutoComplete As New ComboBox With {.Dock = DockStyle.Top}
     Private WithEvents gridInfo As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .RowHeadersVisible = False,

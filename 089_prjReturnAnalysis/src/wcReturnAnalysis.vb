@@ -355,7 +355,7 @@ Public Class wcReturnAnalysis
         gridData.Columns.Clear()
         gridData.DefaultCellStyle.ForeColor = NormalColor
         Dim lstNames As New List(Of String) From {"Symbol", If(GraphType = enumGraphType.NVDR, "NVDR Net (MB)", "% Return"), "Last", "Base"}
-        If DisplayVolume Then lstNames.AddRange({"Volume", "Value"})
+        If DisplayVolume Then lstNames.AddRange({"Volume", "Value(K฿)"})
         For Each strName As String In lstNames
             gridData.Columns.Add(strName, strName)
             gridData.Columns(gridData.Columns.Count - 1).SortMode = DataGridViewColumnSortMode.NotSortable

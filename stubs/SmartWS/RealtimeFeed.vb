@@ -158,7 +158,9 @@ Public Class RealtimeFeed
     ''' the symbol's share of the value its market has traded so far, and the point impact on its
     ''' market's index, as Cmd 014 gives them), then the fields that the clients count back from the
     ''' end: IPO price (count-7), industry (-6), board lot (-5), instrument type A/S (-4), ceiling
-    ''' (-3), floor (-2), sector (-1). Volumes are in board lots, as Message.GetValue scales them.
+    ''' (-3), floor (-2), sector (-1). Volumes are in board lots, as Message.GetValue scales them;
+    ''' values (AccValue, AccBuyVal, AccSellVal) in K฿, as 019, 049, 012, 048, 054, 058 and 059 show
+    ''' AccValue under their AccVal(K฿) headers.
     ''' </summary>
     Private Shared Function LeLine(ByVal arrSymbol As String(), ByVal d As OrderBook.DayStats, ByVal arrTrade As String(), ByVal dictMarketValue As Dictionary(Of String, Double)) As String
         Dim dblPrice As Double = Num(arrTrade(2)), dblVolume As Double = Num(arrTrade(3))
@@ -177,7 +179,7 @@ Public Class RealtimeFeed
         f(4) = Fmt(d.Low)
         f(5) = Fmt(dblVolume / dblLot, "0")
         f(6) = arrTrade(0)
-        f(7) = Fmt(d.Value)
+        f(7) = Fmt(d.Value / 1000)
         f(8) = Fmt(d.Open)
         f(9) = Fmt(dblPrev)
         f(10) = Fmt(dblPrice - dblPrev)
@@ -194,8 +196,8 @@ Public Class RealtimeFeed
         f(18) = arrTrade(4)
         f(19) = Fmt(d.BuyVolume / dblLot, "0")
         f(20) = Fmt(d.SellVolume / dblLot, "0")
-        f(21) = Fmt(d.BuyValue)
-        f(22) = Fmt(d.SellValue)
+        f(21) = Fmt(d.BuyValue / 1000)
+        f(22) = Fmt(d.SellValue / 1000)
         f(23) = Fmt(d.Value / d.Volume, "0.0000")
         f(33) = arrSymbol(2)
         f(38) = arrSymbol(6)

@@ -5,7 +5,7 @@
 ' record a requested symbol the data know, joined by "|": "SYMBOL#NAME=value;NAME=value...", a
 ' SET or mai stock's or a TFEX series' day (Quotes.SetDay, TfexDay) or an index of indices.txt
 ' (SET, SET50, SET100, MAI). Figures are written with thousands separators, as the daemon writes
-' its live lines.
+' its live lines; a stock's ACCVAL in K฿, as the daemon passes on the LE lines' AccValue.
 <Cmd("0029")>
 Public Class Cmd0029
     Implements ICmd
@@ -23,7 +23,7 @@ Public Class Cmd0029
             Dim q As DayQuote = Nothing
             If dictSet.TryGetValue(strSymbol, q) Then
                 lst.Add(Record(strSymbol, "LAST", Price(q.Last), "CHG", Price(q.Chg), "%CHG", Price(q.PChg), "OPEN", Price(q.Open), "HIGH", Price(q.High), "LOW", Price(q.Low),
-                               "CLOSE", Price(q.Prev), "ACCVOL", Vol(q.Volume), "ACCVAL", Vol(q.Value), "BUYVOL", Vol(q.BuyVolume), "SELLVOL", Vol(q.SellVolume),
+                               "CLOSE", Price(q.Prev), "ACCVOL", Vol(q.Volume), "ACCVAL", Vol(q.Value / 1000), "BUYVOL", Vol(q.BuyVolume), "SELLVOL", Vol(q.SellVolume),
                                "TIMESTAMP", q.Time, "SECNUM", q.Fields(1), "BOARDLOT", q.Fields(4)))
             ElseIf dictTfex.TryGetValue(strSymbol, q) Then
                 lst.Add(Record(strSymbol, "LAST", Price(q.Last), "CHG", Price(q.Chg), "%CHG", Price(q.PChg), "OPEN", Price(q.Open), "HIGH", Price(q.High), "LOW", Price(q.Low),

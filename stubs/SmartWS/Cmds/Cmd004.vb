@@ -4,9 +4,10 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' wcPriceMultiPage reads (a page: Param "A;B;C", rows in that order; one row: Param "A").
 ' Reply: "|"-separated rows of ";" fields: encoded symbol; prev; last; chg; %chg; PO; avg; bid
 ' volume; bid; offer; offer volume; volume; value; time; ceiling; floor; secnum; board lot;
-' MaxPOTime; POTime; PO volume; base price. Volumes are in board lots, as in the LE lines. The DRs,
-' ETFs and warrants (Quotes.OtherSetDay) have no book: their bid and offer are 0. A blank or
-' unknown symbol gets an empty row (one alone, an empty reply), which the board leaves blank.
+' MaxPOTime; POTime; PO volume; base price. Volumes are in board lots and the value in K฿, as in
+' the LE lines (049 shows both, loaded and live, under AccVol and AccVal(K฿)). The DRs, ETFs and
+' warrants (Quotes.OtherSetDay) have no book: their bid and offer are 0. A blank or unknown symbol
+' gets an empty row (one alone, an empty reply), which the board leaves blank.
 <Cmd("004")>
 Public Class Cmd004
     Implements ICmd
@@ -32,7 +33,7 @@ Public Class Cmd004
                 oEncrypt.Encode(q.Symbol), Fmt(q.Prev), Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg),
                 "0", Fmt(If(q.Volume = 0, 0, q.Value / q.Volume)),
                 Fmt(Market.Num(arrBook(2)) / dblLot, "0"), arrBook(3), arrBook(4), Fmt(Market.Num(arrBook(5)) / dblLot, "0"),
-                Fmt(q.Volume / dblLot, "0"), Fmt(q.Value, "0"), If(q.Time = "", "00:00:00", q.Time),
+                Fmt(q.Volume / dblLot, "0"), Fmt(q.Value / 1000), If(q.Time = "", "00:00:00", q.Time),
                 Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False)), Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True)),
                 q.Fields(1), q.Fields(4), "", "", "0", Fmt(q.Prev)}))
         Next

@@ -3,8 +3,9 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' Stands in for: the server's Cmd 005, the quote of a SET symbol that 058 and 059 wcThreeBBO show.
 ' Param: the symbol (data/symbols.txt). Reply: one ";" record of 94 fields, as 058 reads them:
 ' [0] symbol encoded with 071 EncryptCharacter; [1] last; [2] volume; [3] high; [4] low; [5] time
-' of the last trade; [6] value; [7] open; [8] prev close; [9] change; [10] % change; [13]/[14] buy
-' and sell volume; [15] average price; [16]-[27] price and volume of bid 1-3, then offer 1-3;
+' of the last trade; [6] value (K฿, as the LE lines' AccValue under 058's AccVal(K฿)); [7] open;
+' [8] prev close; [9] change; [10] % change; [13]/[14] buy and sell volume; [15] average price;
+' [16]-[27] price and volume of bid 1-3, then offer 1-3;
 ' [29] ceiling; [30] floor; [33] secnum; [34] board lot; [35] projected open (0: none);
 ' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
 ' [60] base price (prev close); [61]-[70] price and volume of bid 6-10, [71]-[80] of offer 6-10 (the ten-level 059);
@@ -31,7 +32,7 @@ Public Class Cmd005
         f(3) = RealtimeFeed.Fmt(d.High)
         f(4) = RealtimeFeed.Fmt(d.Low)
         f(5) = If(d.Time = "", "00:00:00", d.Time)
-        f(6) = RealtimeFeed.Fmt(d.Value)
+        f(6) = RealtimeFeed.Fmt(d.Value / 1000)
         f(7) = RealtimeFeed.Fmt(d.Open)
         f(8) = RealtimeFeed.Fmt(dblPrev)
         f(9) = RealtimeFeed.Fmt(If(d.Last = 0, 0, d.Last - dblPrev))

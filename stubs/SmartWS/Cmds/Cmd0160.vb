@@ -2,8 +2,9 @@
 ' 073 prjStockInfo.wcStockInfo asks for (Param: the symbol). Computed from symbols.txt, the day's
 ' trades (trades.txt) and financials.txt through Market.Quotes.
 ' Reply, ";" fields: symbol; market; industry; sector; prev; open; high; low; last; chg; %chg;
-' volume (shares); value (baht); average price; ceiling; floor; board lot; IPO price; EPS; book
-' value per share; dividend per share; P/E and P/BV on the previous close; dividend yield (%).
+' volume (shares); value (K฿, as the LE lines' AccValue that 073 shows live in the same row);
+' average price; ceiling; floor; board lot; IPO price; EPS; book value per share; dividend per
+' share; P/E and P/BV on the previous close; dividend yield (%).
 ' An index of indices.txt (SET, SET50, MAI ...) gets its quote of the day in the same fields, with
 ' no market, industry or sector and 0 for the figures an index has none of (volume to yield).
 ' A blank or unknown symbol gets an empty reply.
@@ -16,7 +17,7 @@ Public Class Cmd0160
         Dim q As Market.Quote = Market.Quotes().FirstOrDefault(Function(x) x.Symbol = strSymbol)
         If q Is Nothing Then Return IndexCard(strSymbol)
         Return String.Join(";", {q.Symbol, q.Market, q.Industry, q.Sector, Fmt(q.Prev), Fmt(q.Open), Fmt(q.High), Fmt(q.Low),
-                                 Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), Fmt(q.Volume, "0"), Fmt(q.Value, "0"),
+                                 Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), Fmt(q.Volume, "0"), Fmt(q.Value / 1000),
                                  Fmt(If(q.Volume = 0, 0, q.Value / q.Volume)), Fmt(q.Ceiling), Fmt(q.Floor), Fmt(q.BoardLot, "0"),
                                  Fmt(q.IPO), Fmt(q.EPS), Fmt(q.BookValue), Fmt(q.Dividend),
                                  Fmt(If(q.EPS <= 0, 0, q.Prev / q.EPS)), Fmt(If(q.BookValue = 0, 0, q.Prev / q.BookValue)),

@@ -8,7 +8,8 @@ Imports System.Globalization
 ' (fixed) runs from start to end (yyyy-MM-dd). Reply: "start;end#rows", rows "|"-separated,
 ' "name;base;last;NVDR net value;volume;value": the close on the start day, the last price of the
 ' day (or the close on the end day), the NVDR buy less sell value (baht) of nvdr.txt's days of the
-' period, and the day's volume and value. A symbol without closes is left out.
+' period, and the day's volume and value (K฿, as the LE lines' AccValue that 089 shows live in the
+' same column). A symbol without closes is left out.
 <Cmd("0176")>
 Public Class Cmd0176
     Inherits HistoryCmd
@@ -50,7 +51,7 @@ Public Class Cmd0176
                 Dim q As Market.Quote = dictQuotes(strSymbol)
                 Dim dblLast As Double = If(intEnd >= arrCloses.Length, q.Price, arrCloses(intEnd))
                 Dim dblNvdr As Double = DataStore.Rows("nvdr.txt").Where(Function(r) String.Equals(r(1), strSymbol, StringComparison.OrdinalIgnoreCase) AndAlso lstNvdrDays.Contains(ParseDate(r(0)))).Sum(Function(r) Num(r(3)) - Num(r(5)))
-                lstRows.Add(q.Symbol & ";" & Fmt(arrCloses(intBase)) & ";" & Fmt(dblLast) & ";" & Fmt(dblNvdr, "0") & ";" & Fmt(q.Volume, "0") & ";" & Fmt(q.Value, "0"))
+                lstRows.Add(q.Symbol & ";" & Fmt(arrCloses(intBase)) & ";" & Fmt(dblLast) & ";" & Fmt(dblNvdr, "0") & ";" & Fmt(q.Volume, "0") & ";" & Fmt(q.Value / 1000))
             Next
         End If
         Return DayText(lstDates(intBase)) & ";" & DayText(dtEndDay) & "#" & String.Join("|", lstRows)
