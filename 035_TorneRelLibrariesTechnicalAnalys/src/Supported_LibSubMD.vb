@@ -47,11 +47,12 @@ Public Class SysCommand
 		Dim R As String = ""
 
 		' Name must not be empty, or Substring throws. Names starting with "." take the
-		' mapping of the first matching entry. Of all other names, only "0" maps, to
+		' mapping of the first entry of that name in any case (the list's names are in capitals,
+		' some technicals' symbols are not: TechnicalVolume's "Vol"). Of all other names, only "0" maps, to
 		' "SYS_TIC". Anything unmatched returns "".
 		If Name.Substring(0, 1) = "." Then
 			For Each C In Lists
-				If C.Name = Name Then
+				If String.Equals(C.Name, Name, StringComparison.OrdinalIgnoreCase) Then
 					R = C.Mapping
 					Exit For
 				End If
@@ -65,9 +66,9 @@ Public Class SysCommand
 		Return R
 	End Function
 
-	' The first command named Name, or Nothing.
+	' The first command named Name (in any case, as GetCommand), or Nothing.
 	Public Function GetCommandObject(ByVal Name As String) As Command
-		Return Lists.Find(Function(C) C.Name = Name)
+		Return Lists.Find(Function(C) String.Equals(C.Name, Name, StringComparison.OrdinalIgnoreCase))
 	End Function
 
 	Public Function GetIsOptional(ByVal Name As String) As String

@@ -20,11 +20,9 @@ Partial Public Class StockChart
         Dim Cmd As String = ""
         Dim o As Technical = Nothing
         Try
-            ' Commands are named in capitals (the command box upper-cases what is typed), while some
-            ' technicals' symbols are not (TechnicalVolume's "Vol").
-            Cmd = CommandList.GetCommand("." & ObjProp.IndicatorSymbol.ToUpper)
+            Cmd = CommandList.GetCommand("." & ObjProp.IndicatorSymbol)
             If ObjProp Is Nothing Then Exit Sub
-            CmdIsOptional = CommandList.GetIsOptional("." & ObjProp.IndicatorSymbol.ToUpper)
+            CmdIsOptional = CommandList.GetIsOptional("." & ObjProp.IndicatorSymbol)
 
             ControlState = mdlGlobal.ControlStates.CreatingIndicator
             Dim I As Integer
