@@ -95,7 +95,7 @@ Partial Public Class frmMainModule
         If OpenWithSymbol = "" Then Exit Sub
         Dim strPrefix As String = OpenWithSymbol.ToUpper
         Dim lstDW As List(Of String) = dicSET.Keys.Where(Function(s) s.StartsWith(strPrefix) AndAlso s.Length > strPrefix.Length + 2 AndAlso s.Substring(strPrefix.Length + 2).Contains(strSide)).ToList()
-        OpenWith(FeatureType.PriceWarrant, "DW " & strPrefix & "#" & String.Join(";", lstDW.Select(Function(s) CStr(oEncryptDecrypt.Encode(s)))), 80, 70)
+        OpenWith(FeatureType.PriceWarrant, "DW " & strPrefix & "#" & EncodeSymbols(lstDW), 80, 70)
     End Sub
 
     Private Sub CoverWarrantToolStripMenuItemCall_Click(sender As Object, e As EventArgs) Handles CoverWarrantToolStripMenuItemCall.Click

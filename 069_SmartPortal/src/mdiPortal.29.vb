@@ -400,7 +400,7 @@ Partial Public Class mdiPortal
         Try
             ' The extra argument is "DR#" followed by the symbols, encoded as the board decodes
             ' them, joined with ";"; an empty list gives "DR#".
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, "DR#" & String.Join(";", arrListOfSymbolDR.Select(Function(s) CStr(oEncryptDecrypt.Encode(s)))), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, "DR#" & EncodeSymbols(arrListOfSymbolDR), False)
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
@@ -408,7 +408,7 @@ Partial Public Class mdiPortal
     Public Sub ETFToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ETFToolStripMenuItem.Click
         Try
             ' Same format as the DR list, with str1L_ETFName before the "#".
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str1L_ETFName & "#" & String.Join(";", arrListOfSymbolETF.Select(Function(s) CStr(oEncryptDecrypt.Encode(s)))), False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceNormal, 5, 5, 72, 70, False, str1L_ETFName & "#" & EncodeSymbols(arrListOfSymbolETF), False)
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
