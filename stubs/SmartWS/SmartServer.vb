@@ -52,14 +52,15 @@ Public Class SmartServer
     Private Sub Answer(ByVal oContext As HttpListenerContext)
         Try
             Dim strPath As String = oContext.Request.Url.AbsolutePath
+            Dim strStory As String = If(oContext.Request.HttpMethod = "GET" AndAlso strPath.StartsWith(NewsPage.StoryPath, StringComparison.OrdinalIgnoreCase), NewsPage.Content(strPath), Nothing)
             If (String.Equals(strPath, ServicePath, StringComparison.OrdinalIgnoreCase) OrElse String.Equals(strPath, TemplateServicePath, StringComparison.OrdinalIgnoreCase)) AndAlso oContext.Request.HttpMethod = "POST" Then
                 SoapService.Answer(oContext)
             ElseIf String.Equals(strPath, ConfigPath, StringComparison.OrdinalIgnoreCase) Then
                 Reply(oContext, 200, "text/html", ConfigPage.Content(oContext.Request, intRealtimePort))
             ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
                 RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
-            ElseIf oContext.Request.HttpMethod = "GET" AndAlso strPath.StartsWith(NewsPage.StoryPath, StringComparison.OrdinalIgnoreCase) AndAlso NewsPage.Content(strPath) IsNot Nothing Then
-                Reply(oContext, 200, "text/html", NewsPage.Content(strPath))
+            ElseIf strStory IsNot Nothing Then
+                Reply(oContext, 200, "text/html", strStory)
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
                 ' A portal page: data/pages/<path>, each {name} the request's query parameter name
                 ' ({rates}: the Bank Rate table of the query's type).

@@ -59,7 +59,7 @@ Public Class Cmd012
             Case "015"
                 strKind = If(arrParam(0) = "1", "impact gainer", If(arrParam(0) = "2", "impact loser", Nothing))
                 If strKind Is Nothing Then Throw New ArgumentException("unknown impact " & arrParam(0))
-                lstQuotes = Today("SET").Concat(Today("mai")).ToList()
+                lstQuotes = Today("SET", "mai")
             Case Else
                 Dim arrKinds As String() = {"volume", "value", "gainer", "loser"}
                 Dim intKind As Integer = CInt(arrParam(0))
@@ -106,9 +106,9 @@ Public Class Cmd012
             .Low = q.Low, .Volume = q.Volume, .Value = q.Value, .AvgValue5 = q.AvgVal5, .BoardLot = q.BoardLot}).ToList())
     End Function
 
-    ''' <summary>The symbols of a market (symbols.txt) traded today so far.</summary>
-    Private Shared Function Today(ByVal strMarket As String) As List(Of Quote)
-        Return AllToday().Where(Function(q) q.Market = strMarket AndAlso q.Volume > 0).ToList()
+    ''' <summary>The symbols of the markets (symbols.txt) traded today so far.</summary>
+    Private Shared Function Today(ByVal ParamArray arrMarkets As String()) As List(Of Quote)
+        Return AllToday().Where(Function(q) arrMarkets.Contains(q.Market) AndAlso q.Volume > 0).ToList()
     End Function
 
     ''' <summary>The symbols of a market on a past day of history.txt; the 5-day average value is of the five days up to it.</summary>
