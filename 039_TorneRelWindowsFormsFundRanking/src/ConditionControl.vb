@@ -420,6 +420,8 @@ Public Class ConditionControl
             ' not cut to 20 characters.
             txt.MaxLength = 20
             txt.Size = New Size(width, height)
+            ' Mono sizes a hosted text box to its text when the strip is laid out (0 px when empty), so the width is kept as its minimum.
+            txt.TextBox.MinimumSize = txt.Size
             txt.Text = text
 
         Catch ex As Exception

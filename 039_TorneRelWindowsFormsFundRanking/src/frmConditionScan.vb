@@ -114,6 +114,8 @@ Public Class frmConditionScan
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         ApplyControls()
+        ' The ranking is screened again on the conditions as set.
+        wcFundRanking.GetWebService()
         DialogResult = DialogResult.OK
     End Sub
 
