@@ -947,6 +947,7 @@ Public Class clsSymbol
 
                     .oGridList.TextMatrix(Row, .ColumIDColumn("col_Symbol")) = Symbol
                     .oGridList.TextMatrix(Row, .ColumIDColumn("col_fundasset")) = FundAsset
+                    .oGridList.TextMatrix(Row, .ColumIDColumn("col_fundtype")) = FundType
                     .oGridList.TextMatrix(Row, .ColumIDColumn("col_AssetManagement")) = AssetManagement
 
                     .oGridList.TextMatrix(Row, .ColumIDColumn("col_fundtypename")) = FundTypeName

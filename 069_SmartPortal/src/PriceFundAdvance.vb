@@ -623,9 +623,9 @@ Public Class PriceFundAdvance
         Try
             ' curPageIndex is converted to text to match the parameter type.
             objbtn = GetButtonIndexByPageIndex(curPageIndex)
-            Dim pagename As String = GetDisplayText(cmb.SelectedItem, strCate, cmb_bro)
+            Dim pagename As String = GetDisplayText(cmb.SelectedItem, strCate, cmb_bro?.SelectedItem)
             objbtn.Text = pagename
-            Controller.Pages(curPageIndex).TextName = GetDisplayText(cmb.SelectedItem, strCate, cmb_bro)
+            Controller.Pages(curPageIndex).TextName = GetDisplayText(cmb.SelectedItem, strCate, cmb_bro?.SelectedItem)
             EditPageMatrix(arrSymbol.Length)
             Dim count As Integer = 0
             For i As Integer = 0 To Controller.Pages(curPageIndex).Matrixs.Count - 1
