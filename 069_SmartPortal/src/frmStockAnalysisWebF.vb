@@ -5,4 +5,9 @@
 ''' </summary>
 Public Class frmStockAnalysisWebF
     Inherits wcFundInfoF
+
+    ''' <summary>The page takes a stock of the SET list, not a fund.</summary>
+    Protected Overrides Function IsPageSymbol(ByVal strSymbol As String) As Boolean
+        Return dicSET.ContainsKey(strSymbol)
+    End Function
 End Class

@@ -129,7 +129,7 @@ Partial Public Class wcFundInfoF
                 If strSymbol Is Nothing Then strSymbol = ""
                 strSymbol = strSymbol.Trim.ToUpper
                 If strSymbol = "" Then Exit Sub
-                If arrSymbolListFund.Contains(strSymbol) = False Then Exit Sub
+                If IsPageSymbol(strSymbol) = False Then Exit Sub
                 ' A symbol equal to the saved one is neither posted nor saved again. Together with
                 ' the list check above, only listed fund symbols that differ from the current one
                 ' reach the page script.
@@ -405,7 +405,7 @@ Partial Public Class wcFundInfoF
     End Sub
 
     ''' <summary>
-    ''' Picks the fund in this order: the saved SYMBOLLIST value if it is in arrSymbolListFund, else
+    ''' Picks the fund in this order: the saved SYMBOLLIST value if the page takes it (IsPageSymbol), else
     ''' strDefaultFundSymbol. The default is returned even when it is not listed. On an exception
     ''' the result is "".
     ''' </summary>
@@ -419,7 +419,7 @@ Partial Public Class wcFundInfoF
         Try
             strOldSymbolListNvdr = Controller.GetParameter("SYMBOLLIST", Nothing) : If strOldSymbolListNvdr Is Nothing Then strOldSymbolListNvdr = ""
 
-            If strOldSymbolListNvdr <> "" AndAlso arrSymbolListFund.Contains(strOldSymbolListNvdr) Then
+            If strOldSymbolListNvdr <> "" AndAlso IsPageSymbol(strOldSymbolListNvdr) Then
                 strSymbolNvdr = strOldSymbolListNvdr
             Else
 
@@ -434,6 +434,11 @@ Partial Public Class wcFundInfoF
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
         Return strSymbolNvdr
+    End Function
+
+    ''' <summary>A symbol the page takes: a fund of the fund list (Stock Analysis takes the stocks).</summary>
+    Protected Overridable Function IsPageSymbol(ByVal strSymbol As String) As Boolean
+        Return arrSymbolListFund.Contains(strSymbol)
     End Function
 
     Private Sub tmSetFocus_Elapsed(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
