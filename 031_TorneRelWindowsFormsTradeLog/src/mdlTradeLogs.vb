@@ -16,12 +16,13 @@ Module mdlTradeLogs
         Dim oDeltaDateTime As TimeSpan
 
         Try
-            ' For TFEX or DRx symbols, the start is placed on today and the end on tomorrow.
-            ' Example: 22:00 to 01:00 gives 10800 s. For any two times of day the result is then
-            ' at least 1 s, so the filter in AddDataToTemp keeps every trade.
+            ' For TFEX or DRx symbols, a time up to the session's end (END_TIME_TFEX or
+            ' END_TIME_SET_DRX, after midnight) is placed on tomorrow and any later one on today.
+            ' Example: 22:00 to 01:00 gives 10800 s, and 09:50 to 10:00 stays 600 s.
             If oLogType = enumTradeLogType.TradeLogTFEX OrElse frmMainAppRef.arrListOfSymbolDRx.Contains(frmMainAppRef.SymbolList) = True Then
-                valueStart = Now.ToString("yyyy-MM-dd") & " " & valueStart
-                valueEnd = Now.AddDays(1).ToString("yyyy-MM-dd") & " " & valueEnd
+                Dim dtSessionEnd As Date = CDate(If(oLogType = enumTradeLogType.TradeLogTFEX, frmMainAppRef.END_TIME_TFEX, frmMainAppRef.END_TIME_SET_DRX))
+                valueStart = Now.AddDays(If(CDate(valueStart) <= dtSessionEnd, 1, 0)).ToString("yyyy-MM-dd") & " " & valueStart
+                valueEnd = Now.AddDays(If(CDate(valueEnd) <= dtSessionEnd, 1, 0)).ToString("yyyy-MM-dd") & " " & valueEnd
             End If
             oDeltaDateTime = CDate(valueEnd) - CDate(valueStart)
             d1 = oDeltaDateTime.TotalSeconds
