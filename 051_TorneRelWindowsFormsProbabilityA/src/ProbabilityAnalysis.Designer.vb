@@ -95,7 +95,7 @@ Partial Class ProbabilityAnalysis
         '
         'tslblStartDate
         '
-        Me.tslblStartDate.AutoSize = False
+        Me.tslblStartDate.AutoSize = True
         Me.tslblStartDate.Name = "tslblStartDate"
         Me.tslblStartDate.Size = New System.Drawing.Size(63, 22)
         Me.tslblStartDate.Text = "Loading..."
@@ -108,7 +108,7 @@ Partial Class ProbabilityAnalysis
         '
         'tslblEndDate
         '
-        Me.tslblEndDate.AutoSize = False
+        Me.tslblEndDate.AutoSize = True
         Me.tslblEndDate.Name = "tslblEndDate"
         Me.tslblEndDate.Size = New System.Drawing.Size(63, 22)
         Me.tslblEndDate.Text = "Loading..."

@@ -557,7 +557,8 @@ Public Class ProbabilityAnalysis
 
             For i As Byte = 0 To arrMinColWidth.Length - 1
                 objSize = objGraphics.MeasureString(arrTextColWidth(i).Trim(), oFont)
-                arrMinColWidth(i) = Math.Round(objSize.Width)
+                ' Room beyond the header's text for the cell padding and a value's sign and digits.
+                arrMinColWidth(i) = Math.Round(objSize.Width) + 15
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth", ex.Message)
