@@ -412,7 +412,7 @@ Partial Public Class frmMainModule
 
     Private Sub FundamentalRankingToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FundamentalRankingToolStripMenuItem.Click
         If Not Me.OpenWithSymbol = "" Then
-            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.FundamentalRanking, 5, 5, 50, 70, False, Me.OpenWithSymbol, False)
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.FundamentalRanking, 5, 5, 80, 70, False, Me.OpenWithSymbol, False)
         End If
     End Sub
 

@@ -80,6 +80,11 @@ Public Class wcDividendAnalysis
         AutoComplete = True
     End Sub
 
+    ''' <summary>The yearly totals take at most half of the room below the tool strip (150 px), the payments the rest.</summary>
+    Private Sub wcDividendAnalysis_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Resize
+        gridYear.Height = Math.Min(150, Math.Max(ClientSize.Height - ToolStripMain.Height, 0) \ 2)
+    End Sub
+
 #Region "Connection"
     Public Property KeyAuth() As String
         Get

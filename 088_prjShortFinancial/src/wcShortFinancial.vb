@@ -151,6 +151,8 @@ Public Class wcShortFinancial
         End Get
         Set(ByVal value As Color)
             PictureBox1.BackColor = value
+            optYear.ForeColor = NormalColor
+            optQuarter.ForeColor = NormalColor
             gridData.BackgroundColor = value
             gridData.DefaultCellStyle.BackColor = value
         End Set
