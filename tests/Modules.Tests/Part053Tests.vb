@@ -31,10 +31,10 @@ Public Class Part053Tests
         Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(FieldOf(oControl, "oGridList"), TorneRel.Libraries.StockGridView.StockGridList)
         Assert.True(PumpUntil(Function() oGrid.Rows >= 2 AndAlso oGrid.TextMatrix(2, 1) <> "" AndAlso oGrid.TextMatrix(2, 1) <> "No Data"))
 
-        ' The newest year comes first; each quarter is the data's revenue (million baht) in thousands.
+        ' The newest year comes first; each quarter is the data's revenue in million baht, as the chart's "M Baht".
         Dim dictRevenue As New Dictionary(Of String, Double)
         For Each arr As String() In SmartWS.DataStore.Rows("quarters.txt")
-            If arr(0) = "PTT" Then dictRevenue(arr(1) & "Q" & arr(2)) = Double.Parse(arr(5), CultureInfo.InvariantCulture) * 1000
+            If arr(0) = "PTT" Then dictRevenue(arr(1) & "Q" & arr(2)) = Double.Parse(arr(5), CultureInfo.InvariantCulture)
         Next
         Dim strYear As String = oGrid.TextMatrix(2, 1)
         For intQuarter As Integer = 1 To 4
@@ -59,11 +59,11 @@ Public Class Part053Tests
         Dim oAxis As clsAxis = CType(FieldOf(oControl, "oAxis"), clsAxis)
         Assert.True(PumpUntil(Function() oAxis.ListGroup.Count > 0))
 
-        ' One group a year of the data in the range, oldest first, worth the year's revenue in thousands.
+        ' One group a year of the data in the range, oldest first, worth the year's revenue in million baht.
         Dim dictYears As New SortedDictionary(Of String, Double)
         For Each arr As String() In SmartWS.DataStore.Rows("quarters.txt")
             If arr(0) = "PTT" AndAlso CInt(arr(1)) >= Date.Today.Year - 2 Then
-                dictYears(arr(1)) = If(dictYears.ContainsKey(arr(1)), dictYears(arr(1)), 0) + Double.Parse(arr(5), CultureInfo.InvariantCulture) * 1000
+                dictYears(arr(1)) = If(dictYears.ContainsKey(arr(1)), dictYears(arr(1)), 0) + Double.Parse(arr(5), CultureInfo.InvariantCulture)
             End If
         Next
         Assert.Equal(dictYears.Keys.ToArray(), oAxis.ListGroup.Select(Function(o) o.Name).ToArray())
