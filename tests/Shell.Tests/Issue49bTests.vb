@@ -1,0 +1,63 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' Fund and analysis windows that failed when used (issue 49, items 7, 8 and 11), opened as the
+''' program opens them.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue49bTests
+
+    Private ReadOnly oServer As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oServer = fixture
+        Dim oSetUp As New Issue28Tests(fixture)
+    End Sub
+
+    ''' <summary>Stock Analysis takes a stock symbol sent to the windows of Link 1.</summary>
+    <Fact>
+    Public Sub StockAnalysisTakesTheLinkedStockSymbol()
+        dicSET("PTT") = New clsSymbol
+        ' The package that holds it (Cmd 0025's last field).
+        bStockAnalysisPermission = True
+        Dim oWindow = CType(Issue28Tests.Open(FeatureType.StockAnalysisWeb, "").Form, frmStockAnalysisWebF)
+        If Not oWindow.FormLink Then oWindow.LinkToolStripMenuItem.DropDownItems(0).PerformClick()
+        TemplateList.ActiveTemplate.SendSymbolSETLink("PTT")
+        Assert.Equal("PTT", oWindow.GetSaveSymbol())
+    End Sub
+
+    ''' <summary>Fundamental Ranking opened by Open With has the width it has from the menu.</summary>
+    <Fact>
+    Public Sub FundamentalRankingFromOpenWithIsAsWideAsFromTheMenu()
+        Dim oFrom As frmMainModule = Issue28Tests.Open(FeatureType.FundamentalRanking, "").Form
+        SmartPortal.My.MyProject.Forms.mdiPortal.FundamentalRankingToolStripMenuItem.PerformClick()
+        Dim intMenuWidth As Integer = TemplateList.ActiveTemplate.Windows.Last().Form.Width
+        oFrom.OpenWithSymbol = "PTT"
+        oFrom.FundamentalRankingToolStripMenuItem.PerformClick()
+        Assert.Equal(intMenuWidth, TemplateList.ActiveTemplate.Windows.Last().Form.Width)
+    End Sub
+
+    ''' <summary>Fund Price List Advance: a company and a fund type searched name the page after both.</summary>
+    <Fact>
+    Public Sub FundPriceListPageIsNamedAfterTheCompanyAndType()
+        Dim oStart As New Issue26Tests(oServer)
+        Dim oBought As New SmartWS.Entitlements
+        oBought.Features.Add("PriceFundAdvance")
+        SmartWS.Entitlements.SetFor("user", oBought)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("user", oStart.ConfigPage())
+        Try
+            Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 49"}
+            Dim oWindow As PriceFundAdvance = CType(Issue28Tests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
+            oWindow.ToolStripComboBox1.SelectedItem = oWindow.ToolStripComboBox1.Items.Cast(Of Object).Single(Function(o) o.ToString() = "KSAM")
+            oWindow.ToolStripComboBox.SelectedItem = oWindow.ToolStripComboBox.Items.Cast(Of Object).Single(Function(o) o.ToString() = "Equity General")
+            oWindow.ToolStripSearch.PerformClick()
+            ' A button shows "&&" as "&": KSA&EQU.
+            Assert.True(PumpUntil(Function() oWindow.ToolStripPrice.Items.OfType(Of ToolStripButton)().First().Text = "KSA&&EQU"), oWindow.ToolStripPrice.Items.OfType(Of ToolStripButton)().First().Text)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
