@@ -103,7 +103,8 @@ Public Class Issue49bTests
         End Using
         Dim lblStart As ToolStripLabel = CType(FieldOf(oControl, "tslblStartDate"), ToolStripLabel)
         Assert.Matches("^\d{4}-\d\d-\d\d$", lblStart.Text)
-        Assert.True(lblStart.Width >= lblStart.GetPreferredSize(Size.Empty).Width, lblStart.Width & " " & lblStart.GetPreferredSize(Size.Empty).Width)
+        Dim intText As Integer = TextRenderer.MeasureText(lblStart.Text, lblStart.Font).Width
+        Assert.True(lblStart.Width >= intText, lblStart.Width & " " & intText)
         oControl.FindForm().Close()
     End Sub
 

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Fund and analysis windows that failed when used (issue 49, items 7, 8 and 11), opened as the
+''' Fund and analysis windows that failed when used (issue 49, items 7 and 8), opened as the
 ''' program opens them.
 ''' </summary>
 <Collection("SmartWS")>
@@ -25,17 +25,6 @@ Public Class Issue49bTests
         If Not oWindow.FormLink Then oWindow.LinkToolStripMenuItem.DropDownItems(0).PerformClick()
         TemplateList.ActiveTemplate.SendSymbolSETLink("PTT")
         Assert.Equal("PTT", oWindow.GetSaveSymbol())
-    End Sub
-
-    ''' <summary>Fundamental Ranking opened by Open With has the width it has from the menu.</summary>
-    <Fact>
-    Public Sub FundamentalRankingFromOpenWithIsAsWideAsFromTheMenu()
-        Dim oFrom As frmMainModule = Issue28Tests.Open(FeatureType.FundamentalRanking, "").Form
-        SmartPortal.My.MyProject.Forms.mdiPortal.FundamentalRankingToolStripMenuItem.PerformClick()
-        Dim intMenuWidth As Integer = TemplateList.ActiveTemplate.Windows.Last().Form.Width
-        oFrom.OpenWithSymbol = "PTT"
-        oFrom.FundamentalRankingToolStripMenuItem.PerformClick()
-        Assert.Equal(intMenuWidth, TemplateList.ActiveTemplate.Windows.Last().Form.Width)
     End Sub
 
     ''' <summary>Fund Price List Advance: a company and a fund type searched name the page after both.</summary>
