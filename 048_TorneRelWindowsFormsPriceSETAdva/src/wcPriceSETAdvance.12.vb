@@ -67,6 +67,8 @@ Partial Public Class wcPriceSETAdvance
                     Return ParamPriceSETAdvance.OffVol9.ToString
                 Case "Off/AskVol10"
                     Return ParamPriceSETAdvance.OffVol10.ToString
+                Case "PO/C"
+                    Return ParamPriceSETAdvance.PO.ToString()
                 Case "PO/CVol"
                     Return ParamPriceSETAdvance.POVolume.ToString()
                 Case "%Chg"

@@ -329,10 +329,9 @@ Partial Public Class wcPriceSETAdvance
             If CurMarketStatus <> "" AndAlso dictDisplayPOPC.ContainsKey(CurMarketStatus) Then
                 strPO = dictDisplayPOPC(CurMarketStatus)
             End If
-            ' ParamPriceSETAdvance values are used as grid column indexes, so the enum order
-            ' must match the column order.
-            oGridList.TextMatrix(0, ParamPriceSETAdvance.PO) = strPO
-            oGridList.TextMatrix(0, ParamPriceSETAdvance.POVolume) = strPO & "Vol"
+            ' Grid columns count from 1 (idx), one past the ParamPriceSETAdvance field number.
+            oGridList.TextMatrix(0, idx.PO) = strPO
+            oGridList.TextMatrix(0, idx.POVolume) = strPO & "Vol"
             strPOPC = strPO
             ' Before load, the Finally block of LoadControl does the refresh.
             If bLoaded Then
@@ -357,9 +356,9 @@ Partial Public Class wcPriceSETAdvance
                         ' change in data and show the new values when displayed.
                         If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(Page) Then
                             ' Rows with a blank Symbol cell are left untouched.
-                            If oGridList.TextMatrix(sym.Row, ParamPriceSETAdvance.Symbol) <> "" Then
-                                oGridList.TextMatrix(sym.Row, ParamPriceSETAdvance.PO) = sym.PO
-                                oGridList.TextMatrix(sym.Row, ParamPriceSETAdvance.POVolume) = sym.POVolume
+                            If oGridList.TextMatrix(sym.Row, idx.Symbol) <> "" Then
+                                oGridList.TextMatrix(sym.Row, idx.PO) = sym.PO
+                                oGridList.TextMatrix(sym.Row, idx.POVolume) = sym.POVolume
                             End If
                         End If
                     End If
@@ -377,9 +376,9 @@ Partial Public Class wcPriceSETAdvance
                         sym.PO = strMsgNA
                         sym.POVolume = strMsgNA
                         If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(Page) Then
-                            If oGridList.TextMatrix(sym.Row, ParamPriceSETAdvance.Symbol) <> "" Then
-                                oGridList.TextMatrix(sym.Row, ParamPriceSETAdvance.PO) = sym.PO
-                                oGridList.TextMatrix(sym.Row, ParamPriceSETAdvance.POVolume) = sym.POVolume
+                            If oGridList.TextMatrix(sym.Row, idx.Symbol) <> "" Then
+                                oGridList.TextMatrix(sym.Row, idx.PO) = sym.PO
+                                oGridList.TextMatrix(sym.Row, idx.POVolume) = sym.POVolume
                             End If
                         End If
                     End If
@@ -408,11 +407,11 @@ Partial Public Class wcPriceSETAdvance
                         If oGridList.TextMatrix(Symbol.Row, 1) <> "" Then
                             ' bRefresh chooses RefreshTextMatrix over a direct cell write.
                             If bRefresh Then
-                                RefreshTextMatrix(Symbol.Row, ParamPriceSETAdvance.PO, strMsgNA)
-                                RefreshTextMatrix(Symbol.Row, ParamPriceSETAdvance.POVolume, strMsgNA)
+                                RefreshTextMatrix(Symbol.Row, idx.PO, strMsgNA)
+                                RefreshTextMatrix(Symbol.Row, idx.POVolume, strMsgNA)
                             Else
-                                oGridList.TextMatrix(Symbol.Row, ParamPriceSETAdvance.PO) = strMsgNA
-                                oGridList.TextMatrix(Symbol.Row, ParamPriceSETAdvance.POVolume) = strMsgNA
+                                oGridList.TextMatrix(Symbol.Row, idx.PO) = strMsgNA
+                                oGridList.TextMatrix(Symbol.Row, idx.POVolume) = strMsgNA
                             End If
 
                         End If

@@ -58,7 +58,7 @@ Partial Public Class wcPriceSETAdvance
                 ' The flag is always True here, so DoubleClickColumn fires for every data row,
                 ' with any mouse button and even when the symbol cell is empty.
                 If IsDrawDetailFrame Then
-                    If iCol = ParamPriceSETAdvance.INDUSTRY Then
+                    If iCol = idx.Industry Then
                         ' "N/A" and an empty industry both reach listeners as "", so they only
                         ' test for one empty value.
                         If Not oPages.ActiveSymbol.Industry = "N/A" AndAlso oPages.ActiveSymbol.Industry <> "" Then
@@ -66,7 +66,7 @@ Partial Public Class wcPriceSETAdvance
                         Else
                             RaiseEvent DoubleClickColumn("", iRow, iCol, "", "")
                         End If
-                    ElseIf iCol = ParamPriceSETAdvance.SECTOR Then
+                    ElseIf iCol = idx.Sector Then
                         If Not oPages.ActiveSymbol.Sector = "N/A" AndAlso oPages.ActiveSymbol.Sector <> "" Then
                             RaiseEvent DoubleClickColumn(oPages.ActiveSymbol.Sector, iRow, iCol, "", "")
                         Else
@@ -535,11 +535,11 @@ Partial Public Class wcPriceSETAdvance
 
             ' A FLAG cell acts as a link only when CheckCursorFlag accepts the flag. A BIGLOT cell
             ' acts as a link only when BigLot is non-zero.
-            If Row > 0 AndAlso Col = ParamPriceSETAdvance.FLAG AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).Flag <> "" AndAlso CheckCursorFlag(oPages.ActivePage.FindIndexOf(Row).Flag) Then
+            If Row > 0 AndAlso Col = idx.Flag AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).Flag <> "" AndAlso CheckCursorFlag(oPages.ActivePage.FindIndexOf(Row).Flag) Then
                 isShowBackColor = True
                 strTitle = "Show detial..."
 
-            ElseIf Row > 0 AndAlso Col = ParamPriceSETAdvance.BIGLOT AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).BigLot <> 0 Then
+            ElseIf Row > 0 AndAlso Col = idx.BigLot AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).BigLot <> 0 Then
                 isShowBackColor = True
                 strTitle = "DoubleClick to view BigLot with BigLot Summary.."
             End If
@@ -603,9 +603,9 @@ Partial Public Class wcPriceSETAdvance
             Dim isShow As Boolean = False
 
 
-            If Row > 0 AndAlso Col = ParamPriceSETAdvance.FLAG AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).Flag <> "" AndAlso CheckCursorFlag(oPages.ActivePage.FindIndexOf(Row).Flag) Then
+            If Row > 0 AndAlso Col = idx.Flag AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).Flag <> "" AndAlso CheckCursorFlag(oPages.ActivePage.FindIndexOf(Row).Flag) Then
                 isShow = True
-            ElseIf Row > 0 AndAlso Col = ParamPriceSETAdvance.BIGLOT AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).BigLot <> 0 Then
+            ElseIf Row > 0 AndAlso Col = idx.BigLot AndAlso oPages.ActivePage.FindIndexOf(Row).Symbol <> "" AndAlso oPages.ActivePage.FindIndexOf(Row).BigLot <> 0 Then
                 isShow = True
             End If
             If Row > 0 AndAlso Col = 3 AndAlso oGridList.TextMatrix(Row, 1) <> "" Then

@@ -897,9 +897,13 @@ Partial Public Class wcPriceSETAdvance
         End Try
     End Sub
     Private Sub RefreshPicturebox()
+        PictureBox1.Refresh()
     End Sub
 
     Public Sub RefreshPictureboxProcess()
+        If BackgroundWorker1.IsBusy <> True Then
+            BackgroundWorker1.RunWorkerAsync()
+        End If
     End Sub
 
     Private Sub BackgroundWorker1_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork

@@ -24,7 +24,8 @@ Partial Public Class PriceSETAdvance
         ToolStripLabel1Page = New ToolStripLabel("Page :") With {.Font = oFont}
         ToolStripSeparator11 = New ToolStripSeparator
         ToolStripSeparator22 = New ToolStripSeparator
-        ToolStripPrice = New ToolStrip(ToolStripLabel1Page, ToolStripSeparator11) With {.Dock = DockStyle.Fill, .RenderMode = ToolStripRenderMode.System, .LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow}
+        ToolStripPrice = New ToolStrip With {.Dock = DockStyle.Fill, .RenderMode = ToolStripRenderMode.System, .LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow}
+        ToolStripPrice.Items.AddRange(New ToolStripItem() {ToolStripLabel1Page, ToolStripSeparator11})
         ToolStripComboBox = New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Size = New Size(200, 25)}
         ToolStripSeparator4AfterComboBox = New ToolStripSeparator
         AddButton = New ToolStripButton("Add", My.Resources.Resources.Add) With {.Font = oFont}
@@ -35,7 +36,8 @@ Partial Public Class PriceSETAdvance
         ToolStripSeparator1AfterClearButton = New ToolStripSeparator
         ToolStripCustomize = New ToolStripButton("Customize Column", My.Resources.Resources.Toolbox) With {.Font = oFont}
         ToolStripSeparatorLastPriceA = New ToolStripSeparator
-        ToolStrip2 = New ToolStrip(ToolStripComboBox, ToolStripSeparator4AfterComboBox, AddButton, ToolStripSeparator3AfterAddButton, RemoveButton, ToolStripButton3AfterRemoveButton, ClearButton, ToolStripSeparator1AfterClearButton, ToolStripCustomize, ToolStripSeparatorLastPriceA) With {.Dock = DockStyle.Right, .RenderMode = ToolStripRenderMode.System}
+        ToolStrip2 = New ToolStrip With {.Dock = DockStyle.Right, .RenderMode = ToolStripRenderMode.System, .LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow}
+        ToolStrip2.Items.AddRange(New ToolStripItem() {ToolStripComboBox, ToolStripSeparator4AfterComboBox, AddButton, ToolStripSeparator3AfterAddButton, RemoveButton, ToolStripButton3AfterRemoveButton, ClearButton, ToolStripSeparator1AfterClearButton, ToolStripCustomize, ToolStripSeparatorLastPriceA})
         pnlMenuPriceAdvance = New System.Windows.Forms.Panel With {.Dock = DockStyle.Fill}
         pnlMenuPriceAdvance.Controls.AddRange(New Control() {ToolStripPrice, ToolStrip2})
 
@@ -48,14 +50,16 @@ Partial Public Class PriceSETAdvance
         ToolStripButtonUnsorted = New ToolStripButton("Unsorted") With {.Font = oFont, .DisplayStyle = ToolStripItemDisplayStyle.Text}
         ToolStripSeparator6 = New ToolStripSeparator
         ToolStripComboBoxFavoritesColumn = New ToolStripComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList, .Size = New Size(160, 25)}
-        ToolStripSmartRanking = New ToolStrip(ToolStripComboBoxSelectGroupSmartRanking, ToolStripSeparator111, ToolStripButtonSetting, ToolStripSeparator2, ToolStripLabel1, tslCurrentSortColumn, ToolStripButtonUnsorted, ToolStripSeparator6, ToolStripComboBoxFavoritesColumn) With {.Dock = DockStyle.Fill, .RenderMode = ToolStripRenderMode.System}
+        ToolStripSmartRanking = New ToolStrip With {.Dock = DockStyle.Fill, .RenderMode = ToolStripRenderMode.System}
+        ToolStripSmartRanking.Items.AddRange(New ToolStripItem() {ToolStripComboBoxSelectGroupSmartRanking, ToolStripSeparator111, ToolStripButtonSetting, ToolStripSeparator2, ToolStripLabel1, tslCurrentSortColumn, ToolStripButtonUnsorted, ToolStripSeparator6, ToolStripComboBoxFavoritesColumn})
         ToolStripButtonAddSmartRanking = New ToolStripButton("Add", My.Resources.Resources.Add) With {.Font = oFont}
         ToolStripSeparator3 = New ToolStripSeparator
         ToolStripButtonRemoveSmartRanking = New ToolStripButton("Remove", My.Resources.Resources.DeleteHS) With {.Font = oFont}
         ToolStripSeparator4 = New ToolStripSeparator
         ToolStripButtonClearSmartRanking = New ToolStripButton("Clear") With {.Font = oFont, .DisplayStyle = ToolStripItemDisplayStyle.Text}
         ToolStripSeparator5 = New ToolStripSeparator
-        ToolStrip1 = New ToolStrip(ToolStripButtonAddSmartRanking, ToolStripSeparator3, ToolStripButtonRemoveSmartRanking, ToolStripSeparator4, ToolStripButtonClearSmartRanking, ToolStripSeparator5) With {.Dock = DockStyle.Right, .RenderMode = ToolStripRenderMode.System}
+        ToolStrip1 = New ToolStrip With {.Dock = DockStyle.Right, .RenderMode = ToolStripRenderMode.System, .LayoutStyle = ToolStripLayoutStyle.HorizontalStackWithOverflow}
+        ToolStrip1.Items.AddRange(New ToolStripItem() {ToolStripButtonAddSmartRanking, ToolStripSeparator3, ToolStripButtonRemoveSmartRanking, ToolStripSeparator4, ToolStripButtonClearSmartRanking, ToolStripSeparator5})
         pnlMenuSmartRanking = New System.Windows.Forms.Panel With {.Dock = DockStyle.Fill, .Visible = False}
         pnlMenuSmartRanking.Controls.AddRange(New Control() {ToolStripSmartRanking, ToolStrip1})
 
