@@ -3254,9 +3254,11 @@ Partial Public Class StockChart
                                     userChangePeriod = True
                                     ' The control's AlwayDisplayDefaultRecord is only ever set to
                                     ' True here, when the chart asks for it; this method never
-                                    ' clears it.
+                                    ' clears it. As for a new symbol, the start date of the view
+                                    ' before (a minute view's one day) is not carried over.
                                     If ActiveChart.AlwayDisplayDefaultRecord Then
                                         AlwayDisplayDefaultRecord = True
+                                        ActiveChart.StartDate = ""
                                     End If
                                     If ActiveChart.AutoChangePriceStyleByPeriod = True Then
                                         ActiveChart.ChangePriceStyleByPeriod()
@@ -3268,6 +3270,7 @@ Partial Public Class StockChart
                                     userChangePeriod = True
                                     If ActiveChart.AlwayDisplayDefaultRecord Then
                                         AlwayDisplayDefaultRecord = True
+                                        ActiveChart.StartDate = ""
                                     End If
                                     If ActiveChart.AutoChangePriceStyleByPeriod = True Then
                                         ActiveChart.ChangePriceStyleByPeriod()
@@ -3279,6 +3282,7 @@ Partial Public Class StockChart
                                     userChangePeriod = True
                                     If ActiveChart.AlwayDisplayDefaultRecord Then
                                         AlwayDisplayDefaultRecord = True
+                                        ActiveChart.StartDate = ""
                                     End If
                                     If ActiveChart.AutoChangePriceStyleByPeriod = True Then
                                         ActiveChart.ChangePriceStyleByPeriod()
@@ -3290,6 +3294,7 @@ Partial Public Class StockChart
                                     userChangePeriod = True
                                     If ActiveChart.AlwayDisplayDefaultRecord Then
                                         AlwayDisplayDefaultRecord = True
+                                        ActiveChart.StartDate = ""
                                     End If
                                     If ActiveChart.AutoChangePriceStyleByPeriod = True Then
                                         ActiveChart.ChangePriceStyleByPeriod()
@@ -3301,6 +3306,7 @@ Partial Public Class StockChart
                                     userChangePeriod = True
                                     If ActiveChart.AlwayDisplayDefaultRecord Then
                                         AlwayDisplayDefaultRecord = True
+                                        ActiveChart.StartDate = ""
                                     End If
                                     If ActiveChart.AutoChangePriceStyleByPeriod = True Then
                                         ActiveChart.ChangePriceStyleByPeriod()

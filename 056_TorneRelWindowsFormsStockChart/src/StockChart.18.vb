@@ -118,6 +118,8 @@ Partial Public Class StockChart
                 Me.Invoke(New RefreshGraphCandleHandler(AddressOf RefreshGraphCandleProcess))
                 Exit Sub
             End If
+            ' The indicators take the live bar's changes (doRefreshIndi) before the repaint.
+            RefreshSnapOptimze()
             AxStockChart.Update()
             pbStatus.Refresh()
         Catch ex As Exception

@@ -148,6 +148,8 @@ Partial Public Class StockChart
         End Get
         Set(ByVal value As Color)
             ActiveChart.ForeColor = value
+            ' The close line of the Line and Bar styles is drawn in the fore colour, so it shows on the background.
+            ActiveChart.CloseColor = value
         End Set
     End Property
 

@@ -224,6 +224,8 @@ Partial Public Class StockChart
         InitializeComponent()
         ' The graph's repaint after live data (DataInMessage and UpdateTOCOM start it).
         tmUpdateGraph = New System.Timers.Timer(1000)
+        ' The timer goes with the control: a closed Graph's timer would repaint a window that is gone.
+        AddHandler Disposed, Sub() tmUpdateGraph.Dispose()
     End Sub
 
     ''' <summary>Prepares the control for its first command: the chart, the status strip, the periods and the commands.</summary>
@@ -576,6 +578,8 @@ Partial Public Class StockChart
             Next
             .Update()
         End With
+        ' A price-style command is done once its bars are drawn: the next command is taken.
+        If ControlState = ControlStates.UserChangePriceStyle Then ControlState = ControlStates.Idle
     End Sub
 
     ''' <summary>Replaces a symbol's four price series with the series type of the chart type.</summary>

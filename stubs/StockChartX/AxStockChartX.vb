@@ -7,8 +7,8 @@
 ' and made by AppendValue, one per date; a value never set reads as -987654321. That value and
 ' 035's no-value marker (-9E+08) are not drawn. The string-keyed
 ' Set*Prop settings and the look properties are kept, the COLOR of a series is used. It raises
-' OnClick, OnRButtonDown, OnKeyDown and OnKeyUp from the mouse and keys, and OnError for a series
-' that isn't there.
+' OnClick, OnRButtonDown (and OnBoxRButtonDown for a right click inside a panel), OnKeyDown and
+' OnKeyUp from the mouse and keys, and OnError for a series that isn't there.
 Imports System.ComponentModel
 Imports STOCKCHARTXLib
 
@@ -704,9 +704,18 @@ Namespace AxSTOCKCHARTXLib
             If count > 0 Then m_MouseRecord = FirstVisibleRecord + CInt(Math.Floor(e.X * count / Math.Max(1, PanelBounds(0).Width)))
             If e.Button = MouseButtons.Right Then
                 RaiseEvent OnRButtonDown(Me, EventArgs.Empty)
+                ' A right click inside a panel's box is the chart's own menu.
+                Dim panel As Integer = Enumerable.Range(0, m_Panels.Count).Where(Function(p) PanelBounds(p).Contains(e.Location)).DefaultIfEmpty(-1).First()
+                If panel >= 0 Then RaiseEvent OnBoxRButtonDown(Me, New _DStockChartXEvents_OnBoxRButtonDownEvent(panel))
             Else
                 RaiseEvent OnClick(Me, EventArgs.Empty)
             End If
+        End Sub
+
+        ''' <summary>The chart keeps its right click (WM_CONTEXTMENU does not go on to the parent's menu).</summary>
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            If m.Msg = &H7B Then Return
+            MyBase.WndProc(m)
         End Sub
 
         Protected Overrides Sub OnResize(e As EventArgs)
