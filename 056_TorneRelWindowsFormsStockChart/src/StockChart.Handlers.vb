@@ -64,6 +64,10 @@ Partial Public Class StockChart
         RaiseEvent ShowPriceStyleSetting()
     End Sub
 
+    Private Sub ContextChart_Properties_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ContextChart_Properties.Click
+        ShowChartPropertiesDialog()
+    End Sub
+
     ''' <summary>Takes the active compared symbol off the chart and reloads the others.</summary>
     Private Sub ContextChart_RemoveSymbol_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ContextChart_RemoveSymbol.Click
         If ActiveChart.Symbols.Count <= 1 Then Exit Sub
