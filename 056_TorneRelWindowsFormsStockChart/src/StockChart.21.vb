@@ -280,7 +280,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub LinkWindow1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LinkWindow1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkWindow1.Click
         Try
             ' Each LinkWindow handler passes its fixed window number, 1 to 4.
             SetLinkWindow(1)
@@ -289,7 +289,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub LinkWindow2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LinkWindow2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkWindow2.Click
         Try
             SetLinkWindow(2)
         Catch ex As Exception
@@ -297,7 +297,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub LinkWindow3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LinkWindow3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkWindow3.Click
         Try
             SetLinkWindow(3)
         Catch ex As Exception
@@ -305,7 +305,7 @@ Partial Public Class StockChart
         End Try
     End Sub
 
-    Private Sub LinkWindow4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LinkWindow4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LinkWindow4.Click
         Try
             SetLinkWindow(4)
 
