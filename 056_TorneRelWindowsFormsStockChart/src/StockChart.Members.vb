@@ -462,11 +462,13 @@ Partial Public Class StockChart
         End While
         Dim db As New Database
         If ActiveChart.ProxyString <> "" Then db.OpenDatabase(ActiveChart.ProxyString, ",")
-        ActiveChart.Data(ActiveChart.DataIndex) = db
+        ' No data keeps the bars on the chart (the symbol put back goes on with its live trades).
         If db.GetRecordCount = 0 AndAlso ActiveChart.Symbols.Count <= 1 Then
+            If ActiveChart.Data(ActiveChart.DataIndex) Is Nothing Then ActiveChart.Data(ActiveChart.DataIndex) = db
             OnDataNotFound()
             Exit Sub
         End If
+        ActiveChart.Data(ActiveChart.DataIndex) = db
         ContinueLoadChart()
     End Sub
 

@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
 
-''' <summary>Issue 49 (items 1-3, 5): the Graph window's Day after a minute view, the live bar's volume, the price styles and a closed chart's timer.</summary>
+''' <summary>Issue 49 (items 1-3, 5): the Graph window's Day after a minute view, the live bar's volume and trades after a symbol not found, the price styles and a closed chart's timer.</summary>
 Partial Public Class Part056Tests
 
     ' A live LE line of PTT: price, the trade's volume in board lots and its time.
@@ -46,6 +46,23 @@ Partial Public Class Part056Tests
             Dim volume As Double = CDbl(Bars(control).GetRecordSet.GetValue("Volume", count - 1)) * CDbl(control.ActiveChart.BoardLot)
             WaitFor(Function() Values(control, serie).Last() = volume)
             Assert.Equal(volume, Values(control, serie).Last())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LiveTradeAfterAnUnknownSymbolStillUpdatesTheMinuteChart()
+        Using control As StockChart = ServerControl()
+            Dim errors As New List(Of String)
+            AddHandler control.SendErrorMsg, Sub(method, message) errors.Add(method & " : " & message)
+            Open(control, "PTT", Function() HasBars(control))
+            Open(control, "1", Function() control.ActiveChart.PeriodType = ChartModel.Period.Minute AndAlso HasBars(control) AndAlso CStr(Bars(control).GetRecordSet.GetField("Date").Items(0)).Contains(":"))
+            ' A mistyped symbol: PTT is put back and its trades go on.
+            Open(control, "NOSUCH", Function() False)
+            Dim last As String() = PttTrades().Last()
+            Dim price As Double = CDbl(last(2)) + 1
+            control.DataIn(PttTrade(price, 10, last(0)))
+            Assert.Empty(errors)
+            Assert.Equal(price, Closes(Bars(control)).Last(), 4)
         End Using
     End Sub
 
