@@ -2913,8 +2913,8 @@ Partial Public Class StockChart
                             ' Price-style commands act on the loaded data and never start Worker.
                             ' This method sets ControlState to UserChangePriceStyle and does not
                             ' set it back. The state test at the top ignores input in that state,
-                            ' including SYS_RESETSTATE, so returning to Idle is left to code
-                            ' outside this method.
+                            ' including SYS_RESETSTATE; ChangePriceStyle(True) returns it to Idle
+                            ' once the bars are drawn.
                             ControlState = ControlStates.UserChangePriceStyle
                             ActiveChart.ChartType = Chart.ChartViewStyleType.Candle
                             ActiveChart.SelectPriceStyle(PriceStyle.PriceStyles.Candle)
