@@ -1531,8 +1531,8 @@ Partial Public Class StockGridList
         StockBasicIndicator = IsNumber
         DateAscending = IsDate
         TextAscending = IsString
-        ' Names used by 001 AccumulateNvdrRanking
-        TYPE_SORT_NORMAL = IsString
+        ' Names used by 001 AccumulateNvdrRanking (a plain column: it keeps its own type, so its number formats apply)
+        TYPE_SORT_NORMAL = -1
         ' Other names used by 028, 030, 032
         [Char] = IsString
         [Text] = IsString

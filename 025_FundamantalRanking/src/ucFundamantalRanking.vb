@@ -1198,7 +1198,7 @@ Public Class ucFundamantalRanking
             Dim sizeCol As Double
             For i As Integer = 1 To UBound(Me.arrColName)
 
-                sizeCol = Math.Round(Me.PictureBox1.Width / (Me.arrColName.Length - 1))
+                sizeCol = Math.Round((Me.PictureBox1.Width - oGridList.VScorllBar.Width) / (Me.arrColName.Length - 1))
                 If sizeCol < arrMinWidthColumn(i) Then
                     sizeCol = arrMinWidthColumn(i)
 

@@ -183,7 +183,8 @@ Partial Public Class wcThreeBBO
 
     Private gDC As Graphics
     Public o3BBO As cls3BBO
-    Private dblColWidth As Double
+    ''' <summary>Each of the 8 columns' share of the box's width, in percent.</summary>
+    Private dblColWidth As Double = 100 / 8
     Public dictIPO As Dictionary(Of String, Single)
     Public dictETFFunds As New Dictionary(Of String, String)
     ''' <summary>

@@ -513,7 +513,7 @@ Partial Public Class wcThreeBBO
                 ' Columns take dblColWidth percent of the picture box width, but never go below
                 ' the measured minimum. For example, 25 percent of 300 is 75, and a minimum of 90
                 ' raises that to 90.
-                colWidth = Math.Round(dblColWidth * PictureBox1.Width / 100)
+                colWidth = Math.Round(dblColWidth * (PictureBox1.Width - oGridList.VScorllBar.Width) / 100)
                 If colWidth < arrMinWidthColumn(c) Then colWidth = arrMinWidthColumn(c)
 
                 oGridList.ColumnWidth(c) = colWidth

@@ -176,7 +176,8 @@ Partial Public Class wcThreeBBO
 
     Public o3BBO As cls3BBO
 
-    Private dblColWidth As Double
+    ''' <summary>Each of the 4 columns' share of the box's width, in percent.</summary>
+    Private dblColWidth As Double = 100 / 4
     Public dictIPO As Dictionary(Of String, Single)
     Public dictETFFunds As New Dictionary(Of String, String)
     Private oEncryptDecrypt As New Libraries.EncryptCharacter.EncryptCharacter

@@ -733,7 +733,7 @@ Public Class wcTop30PE
         Try
             If bLoaded Then
                 For i = 1 To arrColName.Length - 1
-                    ColumnWidth = Math.Round(arrColWidth(i) * PictureBox1.Width / 100)
+                    ColumnWidth = Math.Round(arrColWidth(i) * (PictureBox1.Width - oGridList.VScorllBar.Width) / 100)
                     If ColumnWidth < arrMinColWidth(i) Then
                         ColumnWidth = arrMinColWidth(i)
                     End If

@@ -428,7 +428,7 @@ Public Class wcMarketInfo
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
         If Not bLoaded Then Exit Sub
         For c As Integer = 1 To 5
-            oGridList.ColumnWidth(c) = Math.Max(PictureBox1.Width, 300) \ 5
+            oGridList.ColumnWidth(c) = (Math.Max(PictureBox1.Width, 300) - oGridList.VScorllBar.Width) \ 5
         Next
         PictureBox1.Invalidate()
     End Sub

@@ -716,11 +716,16 @@ Public Class wcWarrant
     End Sub
 
     Private Sub Editor_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles cboSymbol.KeyDown, txtValue.KeyDown
-        If e.KeyCode = Keys.Enter Then
+        If e.KeyCode = Keys.Escape Then
+            CType(sender, Control).Visible = False
+        End If
+    End Sub
+
+    ''' <summary>Enter commits: it comes as a key press also while the symbol box shows its suggestions, which keep the key down from it.</summary>
+    Private Sub Editor_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles cboSymbol.KeyPress, txtValue.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then
             CommitEdit(CType(sender, Control).Text)
             e.Handled = True
-        ElseIf e.KeyCode = Keys.Escape Then
-            CType(sender, Control).Visible = False
         End If
     End Sub
 

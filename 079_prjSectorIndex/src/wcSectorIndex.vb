@@ -541,7 +541,7 @@ Public Class wcSectorIndex
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
         If Not bLoaded Then Exit Sub
         For c As Integer = 1 To arrColumn.Length
-            oGridList.ColumnWidth(c) = Math.Max(PictureBox1.Width, 450) \ arrColumn.Length
+            oGridList.ColumnWidth(c) = (Math.Max(PictureBox1.Width, 450) - oGridList.VScorllBar.Width) \ arrColumn.Length
         Next
         PictureBox1.Invalidate()
     End Sub

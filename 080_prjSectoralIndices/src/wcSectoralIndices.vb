@@ -464,7 +464,7 @@ Public Class wcSectoralIndices
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles PictureBox1.Resize
         If Not bLoaded Then Exit Sub
         For c As Integer = 1 To Cols
-            oGridList.ColumnWidth(c) = Math.Max(PictureBox1.Width, 600) \ Cols
+            oGridList.ColumnWidth(c) = (Math.Max(PictureBox1.Width, 600) - oGridList.VScorllBar.Width) \ Cols
         Next
         PictureBox1.Invalidate()
     End Sub

@@ -198,6 +198,7 @@ Public Class ucPercentNvdrTradeValueRanking
             Dim arrData As String() = e.Result.Split("#"c)
             gridRanking.Rows.Clear()
             dictPrev.Clear()
+            gridRanking.DefaultCellStyle.ForeColor = ValueColor
             If arrData.Length < 2 Then Exit Sub
             For Each strRow As String In arrData(1).Split("|"c)
                 Dim f As String() = strRow.Split(";"c)
