@@ -326,9 +326,11 @@ Partial Public Class wcRanking
     Private Sub bgWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         Try
 
-            ' Invoke runs GetWebServiceProcess on the control's UI thread and blocks this worker
-            ' until it returns.
-            Me.Invoke(New GetWebServiceHandelr(AddressOf GetWebServiceProcess))
+            ' GetWebServiceProcess runs on the control's UI thread and this worker waits until it
+            ' returns. BeginInvoke always queues it there; Invoke ran it on this worker while the
+            ' control's window was still being created (its Load starts this worker), so the reply
+            ' came on another thread, before the request's flag and loading panel were set.
+            Me.EndInvoke(Me.BeginInvoke(New GetWebServiceHandelr(AddressOf GetWebServiceProcess)))
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
