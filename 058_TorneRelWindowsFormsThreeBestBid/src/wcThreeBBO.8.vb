@@ -564,9 +564,10 @@ Partial Public Class wcThreeBBO
             Dim j As Byte
 
             For j = 1 To 8
-                ' dblColWidth is a percentage of the box width. For example, 12.5 on 800 px gives
-                ' 100, which is raised to the column minimum if smaller.
-                dblWidth = Round((dblColWidth * PictureBox1.Width / 100))
+                ' dblColWidth is a percentage of the box width beside its vertical scroll bar. For
+                ' example, 12.5 on 818 px (800 beside the bar) gives 100, which is raised to the
+                ' column minimum if smaller.
+                dblWidth = Round((dblColWidth * (PictureBox1.Width - oGridList.VScorllBar.Width) / 100))
                 If dblWidth < arrMinWidthColumn(j) Then
                     dblWidth = arrMinWidthColumn(j)
                 End If

@@ -510,9 +510,9 @@ Partial Public Class wcThreeBBO
             Call GetDC()
             Dim colWidth As Double
             For c As Byte = 1 To 4
-                ' Columns take dblColWidth percent of the picture box width, but never go below
-                ' the measured minimum. For example, 25 percent of 300 is 75, and a minimum of 90
-                ' raises that to 90.
+                ' Columns take dblColWidth percent of the picture box width beside its vertical
+                ' scroll bar, but never go below the measured minimum. For example, 25 percent of
+                ' 300 is 75, and a minimum of 90 raises that to 90.
                 colWidth = Math.Round(dblColWidth * (PictureBox1.Width - oGridList.VScorllBar.Width) / 100)
                 If colWidth < arrMinWidthColumn(c) Then colWidth = arrMinWidthColumn(c)
 

@@ -46,7 +46,9 @@ Public Class Issue48bTests
         wc.LoadControl()
         oForm.Width += 100
         Dim oBox As PictureBox = CType(FieldOf(wc, "PictureBox1"), PictureBox)
-        Assert.InRange(Width(wc.oGridList, 8), oBox.Width - 8, oBox.Width)
+        ' Beside the vertical scroll bar that fewer rows than its 12 bring (each share rounded).
+        Dim intRoom As Integer = oBox.Width - wc.oGridList.VScorllBar.Width
+        Assert.InRange(Width(wc.oGridList, 8), intRoom - 8, intRoom + 4)
         oForm.Close()
 
         Dim wc10 As New Bbo10.wcThreeBBO With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .Parameter = 10, .dictIPO = New Dictionary(Of String, Single),
@@ -57,7 +59,7 @@ Public Class Issue48bTests
         oForm.Width += 100
         oBox = CType(FieldOf(wc10, "PictureBox1"), PictureBox)
         ' Beside its vertical scroll bar, which its 27 rows need (each share rounded).
-        Dim intRoom As Integer = oBox.Width - wc10.oGridList.VScorllBar.Width
+        intRoom = oBox.Width - wc10.oGridList.VScorllBar.Width
         Assert.InRange(Width(wc10.oGridList, 4), intRoom - 4, intRoom + 3)
         oForm.Close()
     End Sub
