@@ -64,10 +64,23 @@ Public Module DailyHistory
     End Function
 
     ''' <summary>
-    ''' "yyyy-MM-dd;value#..." of the days from dtmFrom to dtmTo (both included), or of the last
-    ''' intLast days when intLast is above 0.
+    ''' Today's value so far of a symbol (its last trade, else its previous close, Quotes.SetDay)
+    ''' or, given arrIndex, of that index, computed from its members' as IndexValues computes a day.
     ''' </summary>
-    Public Function SeriesText(ByVal arrValues As Double(), ByVal dtmFrom As Date, ByVal dtmTo As Date, Optional ByVal intLast As Integer = 0) As String
+    Public Function TodayValue(ByVal strSymbol As String, Optional ByVal arrIndex As String() = Nothing) As Double
+        Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.SetDay()
+        Dim fnToday As Func(Of String, Double) = Function(s) If(dictDay(s).Last = 0, dictDay(s).Prev, dictDay(s).Last)
+        If arrIndex Is Nothing Then Return fnToday(strSymbol.ToUpperInvariant())
+        Dim lstMembers As List(Of String) = Members(arrIndex)
+        Return Math.Round(lstMembers.Sum(fnToday) * Double.Parse(arrIndex(5), CultureInfo.InvariantCulture) / lstMembers.Sum(Function(s) Closes(s).Last()), 2)
+    End Function
+
+    ''' <summary>
+    ''' "yyyy-MM-dd;value#..." of the days from dtmFrom to dtmTo (both included), or of the last
+    ''' intLast days when intLast is above 0; today's value (dblToday, when given) ends a range
+    ''' that holds today.
+    ''' </summary>
+    Public Function SeriesText(ByVal arrValues As Double(), ByVal dtmFrom As Date, ByVal dtmTo As Date, Optional ByVal intLast As Integer = 0, Optional ByVal dblToday As Double = Double.NaN) As String
         Dim lstDates As List(Of Date) = TradingDates(arrValues.Length)
         Dim lst As New List(Of String)
         For i As Integer = If(intLast > 0, Math.Max(0, arrValues.Length - intLast), 0) To arrValues.Length - 1
@@ -75,6 +88,7 @@ Public Module DailyHistory
                 lst.Add(lstDates(i).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & ";" & arrValues(i).ToString("0.00", CultureInfo.InvariantCulture))
             End If
         Next
+        If Not Double.IsNaN(dblToday) AndAlso Date.Today >= dtmFrom.Date AndAlso Date.Today <= dtmTo.Date Then lst.Add(Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & ";" & dblToday.ToString("0.00", CultureInfo.InvariantCulture))
         Return String.Join("#", lst)
     End Function
 

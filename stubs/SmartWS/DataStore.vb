@@ -2,6 +2,7 @@ Imports System.IO
 
 ' Stands in for: the vendor's market database. The data are small text files in data/ beside
 ' SmartWS.exe: one record a line, fields separated by ";", lines starting with "#" are comments.
+' The day's trades (trades.txt, tfex_trades.txt) are, in a reply, those the server's feed has sent.
 Public Module DataStore
 
     Public ReadOnly Property Folder As String
@@ -15,6 +16,7 @@ Public Module DataStore
         For Each strLine As String In File.ReadAllLines(Path.Combine(Folder, strFileName))
             If strLine.Trim() <> "" AndAlso Not strLine.StartsWith("#") Then lst.Add(strLine.Split(";"c))
         Next
+        If RealtimeFeed.Current IsNot Nothing AndAlso (strFileName = "trades.txt" OrElse strFileName = "tfex_trades.txt") Then lst = lst.FindAll(AddressOf RealtimeFeed.Current.Sent)
         Return lst
     End Function
 

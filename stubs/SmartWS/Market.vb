@@ -7,6 +7,8 @@ Public Module Market
         Public Symbol, Market, InstrumentType, Industry, Sector As String
         Public BoardLot, Prev, IPO, Open, High, Low, Last, Volume, Value, BuyVolume, SellVolume As Double
         Public AvgVol5, AvgVal5, EPS, BookValue, Dividend As Double
+        ''' <summary>Time of the last trade, "" before the first.</summary>
+        Public Time As String = ""
         ''' <summary>Calendar days from today to the XD date; -1 when none is announced.</summary>
         Public XDDays As Integer = -1
 
@@ -56,7 +58,7 @@ Public Module Market
         For Each d As DayQuote In SetDay().Values
             With dict(d.Symbol)
                 .Open = d.Open : .High = d.High : .Low = d.Low : .Last = d.Last : .Volume = d.Volume : .Value = d.Value
-                .BuyVolume = d.BuyVolume : .SellVolume = d.SellVolume
+                .BuyVolume = d.BuyVolume : .SellVolume = d.SellVolume : .Time = d.Time
             End With
         Next
         For Each arr As String() In DataStore.Rows("daily.txt")

@@ -5,8 +5,11 @@ Imports System.Threading
 
 ' Stands in for: the vendor's real-time broadcast server. Every client connected to
 ' 127.0.0.1:REALTIMEPORT gets the same lines "TYPE,f1;f2;..." ending in a line feed, as 016
-' Message parses them. The day's trades (data/trades.txt, TFEX data/tfex_trades.txt) are replayed in
-' time order, one market minute a second, and then again as a new day; each trade gives an LE line
+' Message parses them. The day's trades (data/trades.txt, TFEX data/tfex_trades.txt) are sent once, in
+' time order, one market minute a second, from when the first client connects (the day opens then;
+' before, no trade has been made); the replies that answer the day
+' answer the trades this feed has sent so far (Current, Sent), so a window counts each trade once,
+' from what it loaded or from the feed. Each trade gives an LE line
 ' (a TFEX series: 3S) and, where data/orderbook.txt has the symbol's book, takes its volume from the
 ' side it hit (a buy from the offers, a sell from the bids, best price first): a TPS or TPB line
 ' (TFEX: 3P) gives that side's new best levels.
@@ -15,6 +18,13 @@ Public Class RealtimeFeed
     Private ReadOnly oListener As TcpListener
     Private ReadOnly lstClients As New List(Of TcpClient)
     Private bRunning As Boolean
+    ''' <summary>The trades (their data lines) that this feed has sent.</summary>
+    Private ReadOnly setSent As New HashSet(Of String)
+    ''' <summary>The feed of the server that the current thread answers a request for; Nothing elsewhere.</summary>
+    <ThreadStatic> Public Shared Current As RealtimeFeed
+    ''' <summary>True once the day's last trade is sent: the replies answer the whole day.</summary>
+    Public DaySent As Boolean
+    Private ReadOnly oOpened As New ManualResetEvent(False)
 
     Public Sub New(ByVal intPort As Integer)
         oListener = New TcpListener(IPAddress.Loopback, intPort)
@@ -47,6 +57,7 @@ Public Class RealtimeFeed
                 SyncLock lstClients
                     lstClients.Add(oClient)
                 End SyncLock
+                oOpened.Set()
             Catch ex As Exception
             End Try
         End While
@@ -74,19 +85,24 @@ Public Class RealtimeFeed
         Dim dictSeries As Dictionary(Of String, String()) = Quotes.ByFirstField("tfex_series.txt")
         Dim lstTrades As List(Of String()) = DataStore.Rows("trades.txt").Concat(DataStore.Rows("tfex_trades.txt")).OrderBy(Function(t) DataStore.Minutes(t(0))).ToList()
 
-        While bRunning
+        While bRunning AndAlso Not oOpened.WaitOne(200)
+        End While
+        If bRunning Then
             Dim dictDay As New Dictionary(Of String, OrderBook.DayStats)
             Dim dictBook As New Dictionary(Of String, List(Of OrderBook.Level))
             ' The value traded so far in each market (instrument type A or S).
             Dim dictMarketValue As New Dictionary(Of String, Double) From {{"A", 0}, {"S", 0}}
             Dim dblLast As Double = -1
             For Each arrTrade As String() In lstTrades
-                If Not bRunning Then Exit While
+                If Not bRunning Then Exit For
                 Dim dblMinutes As Double = DataStore.Minutes(arrTrade(0))
                 If dblLast >= 0 Then Thread.Sleep(CInt(Math.Max(100, Math.Min(1000, (dblMinutes - dblLast) * 1000))))
                 dblLast = dblMinutes
                 If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New OrderBook.DayStats()
                 Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))
+                SyncLock setSent
+                    setSent.Add(String.Join(";", arrTrade))
+                End SyncLock
                 Broadcast(If(bSet, LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade, dictMarketValue), TfexLine(dictSeries(arrTrade(1)), dictDay(arrTrade(1)), arrTrade)))
                 ' The side the trade hit, and its book as the day's trades have left it.
                 Dim strSide As String = If(arrTrade(4) = "B", "S", "B")
@@ -95,9 +111,16 @@ Public Class RealtimeFeed
                 If Not Take(dictBook(strKey), strSide, Num(arrTrade(2)), Num(arrTrade(3))) Then Continue For
                 Broadcast(If(bSet, SetBookLine(dictSymbols(arrTrade(1)), strSide, dictBook(strKey), arrTrade(0)), TfexBookLine(arrTrade(1), strSide, dictBook(strKey), arrTrade(0))))
             Next
-            Thread.Sleep(1000)
-        End While
+            DaySent = bRunning
+        End If
     End Sub
+
+    ''' <summary>Whether this feed has sent a trade (a row of trades.txt or tfex_trades.txt).</summary>
+    Public Function Sent(ByVal arrTrade As String()) As Boolean
+        SyncLock setSent
+            Return setSent.Contains(String.Join(";", arrTrade))
+        End SyncLock
+    End Function
 
     ''' <summary>
     ''' A trade's volume taken from the levels it reached (offers at or below its price, bids at or
@@ -200,7 +223,8 @@ Public Class RealtimeFeed
         f(22) = Fmt(d.SellValue / 1000)
         f(23) = Fmt(d.Value / d.Volume, "0.0000")
         f(33) = arrSymbol(2)
-        f(38) = arrSymbol(6)
+        ' The IPO price is the reference of a stock's first day, when it has no previous close.
+        f(38) = If(dblPrev = 0, arrSymbol(6), "0")
         f(39) = arrSymbol(7)
         f(40) = arrSymbol(4)
         f(41) = arrSymbol(3)

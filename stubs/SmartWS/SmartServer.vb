@@ -16,25 +16,25 @@ Public Class SmartServer
     Public Const ConfigPath As String = "/SmartPortal/Config.asp"
 
     Private ReadOnly oListener As New HttpListener()
-    Private ReadOnly oFeed As RealtimeFeed
+    Public ReadOnly Feed As RealtimeFeed
     Private ReadOnly intRealtimePort As Integer
 
     Public Sub New(ByVal intPort As Integer, ByVal intRealtimePort As Integer)
         oListener.Prefixes.Add("http://127.0.0.1:" & intPort & "/")
         oListener.Prefixes.Add("http://localhost:" & intPort & "/")
-        oFeed = New RealtimeFeed(intRealtimePort)
+        Feed = New RealtimeFeed(intRealtimePort)
         Me.intRealtimePort = intRealtimePort
     End Sub
 
     Public Sub Start()
         oListener.Start()
-        oFeed.Start()
+        Feed.Start()
         Dim oThread As New Thread(AddressOf AcceptLoop) With {.IsBackground = True}
         oThread.Start()
     End Sub
 
     Public Sub [Stop]()
-        oFeed.Stop()
+        Feed.Stop()
         oListener.Close()
     End Sub
 
@@ -50,6 +50,7 @@ Public Class SmartServer
     End Sub
 
     Private Sub Answer(ByVal oContext As HttpListenerContext)
+        RealtimeFeed.Current = Feed
         Try
             Dim strPath As String = oContext.Request.Url.AbsolutePath
             Dim strStory As String = If(oContext.Request.HttpMethod = "GET" AndAlso strPath.StartsWith(NewsPage.StoryPath, StringComparison.OrdinalIgnoreCase), NewsPage.Content(strPath), Nothing)
@@ -73,6 +74,8 @@ Public Class SmartServer
                 Reply(oContext, 500, "text/plain", "WS_ERROR: " & ex.Message)
             Catch
             End Try
+        Finally
+            RealtimeFeed.Current = Nothing
         End Try
     End Sub
 

@@ -48,7 +48,8 @@ Public Class Part060Tests
     Public Sub ShowsEachTradeOfTheFeedOnTop()
         Dim oControl As wcTickers = LoadTicker()
         Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridlist"), clsGridList.clsGridList)
-        Using oClient As New TcpClient("127.0.0.1", oFixture.RealtimePort)
+        ' A server whose day runs (the shared one's day is over).
+        Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
             oClient.ReceiveTimeout = 10000
             Dim oReader As New StreamReader(oClient.GetStream())
             For i As Integer = 1 To 2

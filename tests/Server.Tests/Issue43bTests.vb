@@ -66,7 +66,7 @@ Public Class Issue43bTests
 
     <Fact>
     Public Sub TheFeedCarriesOpenInterestAndTheLeImpactAndMarketShare()
-        Using oClient As New TcpClient("127.0.0.1", oFixture.RealtimePort)
+        Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
             oClient.ReceiveTimeout = 30000
             Dim oReader As New StreamReader(oClient.GetStream())
             Dim o3S As Message = Nothing, oLE As Message = Nothing

@@ -25,7 +25,7 @@ Public Class Issue43cTests
     Public Sub AStocksTradedValueIsInThousandBahtOnTheLiveLineAndInEachReplyThatLoadsItsRow()
         ' ADVANC trades once today (trades.txt): 3,000 shares at 232.00, 696,000 baht.
         Dim strLive As String = Nothing
-        Using oClient As New TcpClient("127.0.0.1", oFixture.RealtimePort)
+        Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
             oClient.ReceiveTimeout = 60000
             Dim oReader As New StreamReader(oClient.GetStream())
             While strLive Is Nothing

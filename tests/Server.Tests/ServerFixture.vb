@@ -4,7 +4,10 @@ Imports Xunit
 
 ''' <summary>
 ''' Starts one stand-in server (stubs/SmartWS) in-process on free ports for every test in the
-''' "SmartWS" collection, and stops it at the end.
+''' "SmartWS" collection, and stops it at the end. The tests find the day over: the server's feed
+''' has sent the day's trades (its day opens when a client connects), which the replies answer. A
+''' test that reads the feed starts a server of its own (New ServerFixture(False)) and reads it
+''' while its day runs.
 ''' </summary>
 Public Class ServerFixture
     Implements IDisposable
@@ -14,8 +17,19 @@ Public Class ServerFixture
     Private ReadOnly oServer As SmartWS.SmartServer
 
     Public Sub New()
+        Me.New(True)
+    End Sub
+
+    Friend Sub New(ByVal bDayOver As Boolean)
         oServer = New SmartWS.SmartServer(Port, RealtimePort)
         oServer.Start()
+        If Not bDayOver Then Return
+        Using oClient As New TcpClient("127.0.0.1", RealtimePort)
+            Dim dtmUntil As Date = Date.Now.AddSeconds(90)
+            While Not oServer.Feed.DaySent AndAlso Date.Now < dtmUntil
+                Threading.Thread.Sleep(200)
+            End While
+        End Using
     End Sub
 
     Public ReadOnly Property ServiceUrl As String

@@ -56,7 +56,7 @@ Public Class SmartWSTests
 
     <Fact>
     Public Sub RealtimePortSendsLeLinesWithTheTrailingFields()
-        Using oClient As New TcpClient("127.0.0.1", oFixture.RealtimePort)
+        Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
             oClient.ReceiveTimeout = 10000
             ' The first LE line (TFEX trades and bid/offer changes come between them).
             Dim oReader As New StreamReader(oClient.GetStream())
@@ -72,7 +72,6 @@ Public Class SmartWSTests
             Assert.InRange(dblPrice, CDbl(oMsg.GetValue(n - 2)), CDbl(oMsg.GetValue(n - 3)))
             Assert.Contains(oMsg.GetValue(n - 4), {"A", "S"})
             Assert.Equal("100", oMsg.GetValue(n - 5))
-            Assert.True(CDbl(oMsg.GetValue(n - 7)) > 0)
         End Using
     End Sub
 

@@ -1,7 +1,8 @@
 ' Stands in for: the server's Cmd 037, the quote of a TFEX series that 058 wcThreeBBO shows.
 ' Param: the series (data/tfex_series.txt). Reply: one ";" record of 55 fields, as 058 reads
 ' them: [0] series; [1] last; [2] change; [3] % change; [4]-[15] volume and price of bid 1-3,
-' then offer 1-3; [16] volume; [17] value; [19] prior settlement; [21] time of the last trade;
+' then offer 1-3; [16] volume; [17] value; [18] open interest (tfex_book.txt, as Cmd 038);
+' [19] prior settlement; [21] time of the last trade;
 ' [22]-[24] open, high, low; [25] prev (the settlement); [26] average; [27] last trading day
 ' (dd/MM/yyyy); [28] deals; [29]/[30] buy and sell volume; [31]/[32] ceiling and floor
 ' (settlement +/- 30%); [39]-[46] volume and price of bid 4, offer 4, bid 5, offer 5;
@@ -32,7 +33,7 @@ Public Class Cmd037
         Next
         f(16) = RealtimeFeed.Fmt(d.Volume, "0")
         f(17) = RealtimeFeed.Fmt(d.Value * RealtimeFeed.Num(arrSeries(4)))
-        f(18) = "0"
+        f(18) = If(OrderBook.Row("tfex_book.txt", arrSeries(0)), {"", "", "", "", "", "0"})(5)
         f(19) = RealtimeFeed.Fmt(dblPrev)
         f(20) = "0"
         f(21) = If(d.Time = "", "00:00:00", d.Time)

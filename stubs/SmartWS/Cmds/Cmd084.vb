@@ -4,8 +4,9 @@ Imports System.Globalization
 ' the day's buyer-initiated and seller-initiated volume (trades.txt) as percentages of the
 ' symbol's volume.
 ' Param "symbolType|group|B or S|AccVol (board lots)|AccVal (K฿)|AvgVal5 (K฿)": symbol type 0
-' all, 1-3 SET (the data's SET stocks are all large), 4 sector, 5 industry (group = the code of
-' symbols.txt), 6 mai, 7 warrants (none here); "B" keeps the stocks whose %Buy beats their %Sell,
+' all, 1 SET, 4 sector, 5 industry (group = the code of symbols.txt), 6 mai, 7 warrants (none
+' here), an index (2 SET50, 3 SET100, 10 SETHD ... as Cmd1009.ScanSymbolType names them) its
+' members in index_members.txt, as Cmd 0026 takes them; "B" keeps the stocks whose %Buy beats their %Sell,
 ' highest %Buy first, "S" the other way; each filled threshold must be exceeded, as the client
 ' checks live prices.
 ' Reply: "#"-separated records "encodedSymbol;Last;Chg;Prev;%Buy;%Sell;AccVol (board lots);
@@ -18,14 +19,15 @@ Public Class Cmd084
         Dim arrParam As String() = oRequest.Param.Split("|"c)
         Dim intType As Integer = CInt(arrParam(0)), strGroup As String = arrParam(1), bBuy As Boolean = arrParam(2) = "B"
         Dim dblVolume As Double = Threshold(arrParam(3)), dblValue As Double = Threshold(arrParam(4)), dblAvgVal5 As Double = Threshold(arrParam(5))
+        Dim arrIndex As String() = OrderBook.Row("index_members.txt", [Enum].GetName(GetType(Cmd1009.ScanSymbolType), intType))
         Dim inGroup As Func(Of Market.Quote, Boolean)
         Select Case intType
             Case 0 : inGroup = Function(q) True
-            Case 1, 2, 3 : inGroup = Function(q) q.Market = "SET"
+            Case 1 : inGroup = Function(q) q.Market = "SET"
             Case 4 : inGroup = Function(q) q.Sector = strGroup
             Case 5 : inGroup = Function(q) q.Industry = strGroup
             Case 6 : inGroup = Function(q) q.Market = "mai"
-            Case Else : inGroup = Function(q) False
+            Case Else : inGroup = Function(q) arrIndex IsNot Nothing AndAlso arrIndex(1).Split(","c).Contains(q.Symbol)
         End Select
         Dim percent As Func(Of Market.Quote, Double) = Function(q) If(bBuy, q.BuyVolume, q.SellVolume) * 100 / q.Volume
         Dim lst = Market.Quotes().Where(Function(q) inGroup(q) AndAlso q.Volume > 0 AndAlso

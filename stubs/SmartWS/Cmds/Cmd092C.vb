@@ -42,7 +42,7 @@ Public Class Cmd092C
 
     ''' <summary>The symbol's values by 048 column number: Symbol 0, Secnum 1, Last 2, Chg 3, %Chg 4,
     ''' Prev 5, Open 6, High 7, Low 8, volume 9 (board lots), value 10 (K฿, as the LE lines' AccValue
-    ''' that 048 shows live in the same AccVal(K฿) column), buy and sell volume 14, 15 and
+    ''' that 048 shows live in the same AccVal(K฿) column), time of the last trade 11, buy and sell volume 14, 15 and
     ''' their % 16, 17, best bid 18 and its volume 21, best offer 24 and its volume 27 (board lots,
     ''' set_book.txt), average price 30, board lot 33, ceiling 34, floor 35, industry 44, sector 45.</summary>
     Private Function Columns(ByVal q As Market.Quote) As Dictionary(Of Integer, String)
@@ -62,6 +62,7 @@ Public Class Cmd092C
         d(8) = Market.Fmt(q.Low)
         d(9) = Market.Fmt(q.Volume / q.BoardLot, "0")
         d(10) = Market.Fmt(q.Value / 1000)
+        d(11) = q.Time
         d(14) = Market.Fmt(q.BuyVolume / q.BoardLot, "0")
         d(15) = Market.Fmt(q.SellVolume / q.BoardLot, "0")
         d(16) = Market.Fmt(q.BuyVolume * 100 / q.Volume)

@@ -6,7 +6,9 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' Reply: five "|" fields: the symbol (encoded with EncryptCharacter) "," its closes; the market
 ' index name "," its values; the industry index "name,no,values"; the sector index
 ' "name,no,values"; the instrument type (A = SET, S = mai). Values are "yyyy-MM-dd;value" items
-' joined by "#" for the weekdays of the range (DailyHistory). An unknown symbol gets empty series.
+' joined by "#" for the weekdays of the range (DailyHistory), ending with today's value so far
+' where the range holds today, the point that the window moves with the live lines. An unknown
+' symbol gets empty series.
 <Cmd("1003")>
 Public Class Cmd1003
     Implements ICmd
@@ -24,10 +26,10 @@ Public Class Cmd1003
         Dim arrMarket As String() = DailyHistory.IndexRow("M", arrSymbol(2), "")
         Dim arrIndustry As String() = DailyHistory.IndexRow("I", arrSymbol(2), arrSymbol(7))
         Dim arrSector As String() = DailyHistory.IndexRow("S", arrSymbol(2), arrSymbol(8))
-        Return strName & "," & DailyHistory.SeriesText(DailyHistory.Closes(strSymbol), dtmFrom, dtmTo) & "|" &
-            arrMarket(0) & "," & DailyHistory.SeriesText(DailyHistory.IndexValues(arrMarket), dtmFrom, dtmTo) & "|" &
-            arrIndustry(0) & "," & arrIndustry(3) & "," & DailyHistory.SeriesText(DailyHistory.IndexValues(arrIndustry), dtmFrom, dtmTo) & "|" &
-            arrSector(0) & "," & arrSector(3) & "," & DailyHistory.SeriesText(DailyHistory.IndexValues(arrSector), dtmFrom, dtmTo) & "|" &
+        Return strName & "," & DailyHistory.SeriesText(DailyHistory.Closes(strSymbol), dtmFrom, dtmTo, 0, DailyHistory.TodayValue(strSymbol)) & "|" &
+            arrMarket(0) & "," & DailyHistory.SeriesText(DailyHistory.IndexValues(arrMarket), dtmFrom, dtmTo, 0, DailyHistory.TodayValue("", arrMarket)) & "|" &
+            arrIndustry(0) & "," & arrIndustry(3) & "," & DailyHistory.SeriesText(DailyHistory.IndexValues(arrIndustry), dtmFrom, dtmTo, 0, DailyHistory.TodayValue("", arrIndustry)) & "|" &
+            arrSector(0) & "," & arrSector(3) & "," & DailyHistory.SeriesText(DailyHistory.IndexValues(arrSector), dtmFrom, dtmTo, 0, DailyHistory.TodayValue("", arrSector)) & "|" &
             arrSymbol(3)
     End Function
 
