@@ -35,6 +35,8 @@ Public Class SmartServer
 
     Public Sub [Stop]()
         Feed.Stop()
+        ' Stopped first: under Mono a listener only closed stays IsListening, and AcceptLoop spins.
+        oListener.Stop()
         oListener.Close()
     End Sub
 

@@ -21,17 +21,19 @@ Public Class Issue50Tests
         Return If(oServer, oFixture).NewService().ReturnValue("USER", strCmd, strParam)
     End Function
 
-    ''' <summary>The lines of a day's feed until it has been quiet for 3 s (at most 60 s).</summary>
+    ''' <summary>The lines of a day's feed until it has been quiet for 3 s (at most 60 s) or closed.</summary>
     Private Shared Function FeedLines(ByVal oClient As TcpClient) As List(Of Message)
         Dim lst As New List(Of Message)
         oClient.ReceiveTimeout = 3000
         Dim oReader As New StreamReader(oClient.GetStream())
         Dim dtmUntil As Date = Date.Now.AddSeconds(60)
         Try
-            While Date.Now < dtmUntil
+            Dim strLine As String = oReader.ReadLine()
+            While strLine IsNot Nothing AndAlso Date.Now < dtmUntil
                 Dim oMsg As New Message
-                oMsg.DataInMsg(oReader.ReadLine())
+                oMsg.DataInMsg(strLine)
                 lst.Add(oMsg)
+                strLine = oReader.ReadLine()
             End While
         Catch ex As IOException
         End Try
