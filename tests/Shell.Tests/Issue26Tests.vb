@@ -82,11 +82,14 @@ Public Class Issue26Tests
 
     <Fact>
     Public Sub StartReachesTheSymbolDataAndTheRealtimeLinesOfTheStandIn()
-        Dim frm As mdiPortal = StartAtConfigPage("u26-start", ConfigPage())
+        ' A server whose day runs (the shared one's day is over), its feed's lines read during it.
+        Dim oDay As New ServerFixture(False)
+        Dim oStart As New Issue26Tests(oDay)
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("u26-start", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "LoadingComponentSuccess was not reached")
-            Assert.Equal(oServer.ServiceUrl, MainConfig.WebService)
-            Assert.Equal(CStr(oServer.RealtimePort), MainConfig.BroadcastPort)
+            Assert.Equal(oDay.ServiceUrl, MainConfig.WebService)
+            Assert.Equal(CStr(oDay.RealtimePort), MainConfig.BroadcastPort)
             Assert.NotEqual("", MainConfig.KeyAuth)
             ' The symbols of the stand-in's symbols.txt, warrants.txt and listed_others.txt, decoded,
             ' in their markets and indexes.
@@ -101,7 +104,8 @@ Public Class Issue26Tests
             ' The start template (the stand-in's data/Templates/Stockquote.xml) opens with its windows.
             Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Name = "Stockquote" AndAlso TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Count(Function(w) w.Form IsNot Nothing AndAlso Not w.Form.IsDisposed) = 3, 60000), "the start template did not open with its windows")
         Finally
-            Close(frm)
+            oStart.Close(frm)
+            oDay.Dispose()
         End Try
     End Sub
 

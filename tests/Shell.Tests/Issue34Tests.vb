@@ -25,7 +25,10 @@ Public Class Issue34Tests
 
     <Fact>
     Public Sub BidOfferVolTakesASetAndATfexSymbolAndItsLadderMovesWithTheFeed()
-        Dim frm As mdiPortal = Start("u34-bov", "BidOfferVolume", "BidOfferVolumeTFEX")
+        ' A server whose day runs (the shared one's day is over).
+        Dim oDay As New ServerFixture(False)
+        Dim oStart As New Issue26Tests(oDay)
+        Dim frm As mdiPortal = oStart.StartBought("u34-bov", "BidOfferVolume", "BidOfferVolumeTFEX")
         Try
             ' Price > Bid Offer > SET > %Vol, the window shown in the main window (the windows'
             ' parent is the program's default instance, which its start made).
@@ -55,6 +58,7 @@ Public Class Issue34Tests
             Assert.True(PumpUntil(Function() Label(oWindow, "lblOff1") = "864.00", 60000), "the ask did not move: " & Label(oWindow, "lblOff1"))
         Finally
             oStart.Close(frm)
+            oDay.Dispose()
         End Try
     End Sub
 

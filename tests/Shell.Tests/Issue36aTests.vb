@@ -170,20 +170,27 @@ Public Class Issue36aTests
         oRule.BuildExpression()
         oRules.Conditions.Add(oRule)
         oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
-        Dim oMain As mdiPortal = Start(strUser)
+        ' A server whose day runs (the shared one's day is over).
+        Dim oDay As New ServerFixture(False)
+        Dim oStart As New Issue36aTests(oDay)
+        Dim oMain As mdiPortal = oStart.Start(strUser)
         Try
             ' PTT trades at 34.50: View > Alert Popup lists it.
             oMain.ViewMenu_AlertPopup.PerformClick()
             Assert.True(PumpUntil(Function() frmAlertPopupWindow.wcPopup.oGridList.TextMatrix(2, 1).Trim = "PTT", 60000), "no alert")
             Assert.Contains("PRICE >= 34", frmAlertPopupWindow.wcPopup.oGridList.TextMatrix(2, 2))
         Finally
-            Close(oMain)
+            oStart.Close(oMain)
+            oDay.Dispose()
         End Try
     End Sub
 
     <Fact>
     Public Sub WorkOfflineShowsOfflineAndStopsTheRealtimeDataUntilClearedAgain()
-        Dim oMain As mdiPortal = Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        ' A server whose day runs (the shared one's day is over).
+        Dim oDay As New ServerFixture(False)
+        Dim oStart As New Issue36aTests(oDay)
+        Dim oMain As mdiPortal = oStart.Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = CType(GetType(mdiPortal).GetField("oMsg3P", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oMain), TorneRel.Libraries.BroadcastMsg.Message)
         Try
             Assert.True(PumpUntil(Function() oMain.ButtonShowStatus.Text = "ONLINE", 30000))
@@ -199,7 +206,8 @@ Public Class Issue36aTests
             Assert.Equal("ONLINE", oMain.ButtonShowStatus.Text)
             Assert.True(PumpUntil(Function() oMsg.MsgType <> "NONE", 60000), "no real-time line after going online")
         Finally
-            Close(oMain)
+            oStart.Close(oMain)
+            oDay.Dispose()
         End Try
     End Sub
 

@@ -113,7 +113,10 @@ Public Class Issue39bTests
         oRule.BuildExpression()
         oRules.Conditions.Add(oRule)
         oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
-        Dim oMain As mdiPortal = oStart.Start(strUser)
+        ' A server whose day runs (the shared one's day is over).
+        Dim oDay As New ServerFixture(False)
+        Dim oDayStart As New Issue36aTests(oDay)
+        Dim oMain As mdiPortal = oDayStart.Start(strUser)
         Try
             ' PTT's trades at 34.50 and 34.75 (data/trades.txt) are buys, up on 34.25.
             oMain.ViewMenu_AlertPopup.PerformClick()
@@ -127,7 +130,8 @@ Public Class Issue39bTests
                 End Using
             End With
         Finally
-            oStart.Close(oMain)
+            oDayStart.Close(oMain)
+            oDay.Dispose()
         End Try
     End Sub
 
