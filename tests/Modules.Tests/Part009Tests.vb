@@ -41,6 +41,9 @@ Public Class Part009Tests
                 lstMarket.Add(arrSet(i).ToString(CultureInfo.CurrentCulture))
             End If
         Next
+        ' Today's point: the day so far (the whole day of trades.txt).
+        lstSymbol.Add(SmartWS.DailyHistory.TodayValue("PTT").ToString(CultureInfo.CurrentCulture))
+        lstMarket.Add(SmartWS.DailyHistory.TodayValue("", SmartWS.DailyHistory.IndexRow("M", "SET", "")).ToString(CultureInfo.CurrentCulture))
     End Sub
 
     <Fact>
