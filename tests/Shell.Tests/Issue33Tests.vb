@@ -20,6 +20,9 @@ Public Class Issue33Tests
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.AddRange({"SmartAlert", "TopActive"})
         SmartWS.Entitlements.SetFor("u33-start", oBought)
+        ' A server whose day runs (the shared one's day is over).
+        Dim oDay As New ServerFixture(False)
+        Dim oStart As New Issue26Tests(oDay)
         Dim frm As mdiPortal = oStart.StartAtConfigPage("u33-start", oStart.ConfigPage())
         Dim frmAlert As frmSmartAlert = Nothing
         Try
@@ -42,6 +45,7 @@ Public Class Issue33Tests
             CType(GetType(mdiPortal).GetField("_TimerSmartAlert", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(frm), System.Windows.Forms.Timer)?.Stop()
             If frmAlert IsNot Nothing AndAlso frmAlert.Ipports1.Connected Then frmAlert.Ipports1.Disconnect()
             oStart.Close(frm)
+            oDay.Dispose()
         End Try
     End Sub
 

@@ -19,8 +19,8 @@ Public Class Issue43aTests
     End Sub
 
     ''' <summary>The program started for a user who bought the feature, its menu item clicked: the window it opened.</summary>
-    Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal) As frmMainModule
-        oShell.Start("u43a-" & strFeature, frm, strFeature)
+    Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal, Optional ByVal oOn As Issue34bTests = Nothing) As frmMainModule
+        Call If(oOn, oShell).Start("u43a-" & strFeature, frm, strFeature)
         Dim oItem As ToolStripItem = fnItem(frm)
         ' Once the start has enabled the menu item (by the features bought).
         Assert.True(PumpUntil(Function() oItem.Enabled), strFeature & ": its menu item stays disabled")
@@ -120,13 +120,17 @@ Public Class Issue43aTests
     <Fact>
     Public Sub TfexTickerShowsTheSideOfEachTrade()
         Dim frm As mdiPortal = Nothing
+        ' A server whose day runs (the shared one's day is over).
+        Dim oDay As New ServerFixture(False)
+        Dim oDayShell As New Issue34bTests(oDay)
         Try
-            Dim oWindow As Ticker = CType(OpenBought("TickerTFEX", Function(f) f.NormalToolStripMenuItem, frm), Ticker)
+            Dim oWindow As Ticker = CType(OpenBought("TickerTFEX", Function(f) f.NormalToolStripMenuItem, frm, oDayShell), Ticker)
             Dim oGrid As clsGridList.clsGridList = CType(Issue28Tests.FieldOf(oWindow.wcTickerSET1, "oGridlist"), clsGridList.clsGridList)
             Dim intSide As Integer = Enumerable.Range(1, oGrid.Cols).First(Function(c) oGrid.TextMatrix(1, c) = "B/S")
             Assert.True(PumpUntil(Function() Enumerable.Range(2, Math.Max(0, oGrid.Rows - 1)).Any(Function(r) {"B", "S"}.Contains(oGrid.TextMatrix(r, intSide))), 90000), "no trade with its side")
         Finally
-            oShell.oStart.Close(frm)
+            oDayShell.oStart.Close(frm)
+            oDay.Dispose()
         End Try
     End Sub
 
