@@ -6,7 +6,7 @@ Imports System.Threading
 ' Stands in for: the vendor's real-time broadcast server. Every client connected to
 ' 127.0.0.1:REALTIMEPORT gets the same lines "TYPE,f1;f2;..." ending in a line feed, as 016
 ' Message parses them. The day's trades (data/trades.txt, TFEX data/tfex_trades.txt) are sent once, in
-' time order, one market minute a second, from when the first client connects (the day opens then;
+' time order, one market minute in MinuteMilliseconds (5 s), from when the first client connects (the day opens then;
 ' before, no trade has been made); the replies that answer the day
 ' answer the trades this feed has sent so far (Current, Sent), so a window counts each trade once,
 ' from what it loaded or from the feed. Each trade gives an LE line
@@ -25,6 +25,8 @@ Public Class RealtimeFeed
     ''' <summary>True once the day's last trade is sent: the replies answer the whole day.</summary>
     Public DaySent As Boolean
     Private ReadOnly oOpened As New ManualResetEvent(False)
+    ''' <summary>The time a market minute takes (ms): long enough for a user to watch the day's trades reach the windows opened after the start.</summary>
+    Public MinuteMilliseconds As Integer = 5000
 
     Public Sub New(ByVal intPort As Integer)
         oListener = New TcpListener(IPAddress.Loopback, intPort)
@@ -96,7 +98,7 @@ Public Class RealtimeFeed
             For Each arrTrade As String() In lstTrades
                 If Not bRunning Then Exit For
                 Dim dblMinutes As Double = DataStore.Minutes(arrTrade(0))
-                If dblLast >= 0 Then Thread.Sleep(CInt(Math.Max(100, Math.Min(1000, (dblMinutes - dblLast) * 1000))))
+                If dblLast >= 0 Then Thread.Sleep(CInt(Math.Max(100, Math.Min(MinuteMilliseconds, (dblMinutes - dblLast) * MinuteMilliseconds))))
                 dblLast = dblMinutes
                 If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New OrderBook.DayStats()
                 Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))

@@ -22,6 +22,7 @@ Public Class ServerFixture
 
     Friend Sub New(ByVal bDayOver As Boolean)
         oServer = New SmartWS.SmartServer(Port, RealtimePort)
+        oServer.Feed.MinuteMilliseconds = 1000
         oServer.Start()
         If Not bDayOver Then Return
         Using oClient As New TcpClient("127.0.0.1", RealtimePort)
