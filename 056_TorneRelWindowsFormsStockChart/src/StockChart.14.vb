@@ -86,7 +86,7 @@ Partial Public Class StockChart
                             ' If the write throws, the original stays and is converted on the next
                             ' call. Any error here is ignored, and the _EFIN check below runs
                             ' anyway.
-                            My.Computer.FileSystem.DeleteFile(CacheFilename, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                            FileIO.FileSystem.DeleteFile(CacheFilename, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                         End If
                     Catch ex As Exception
 

@@ -107,7 +107,7 @@ Partial Public Class StockChart
             isexist = My.Computer.FileSystem.FileExists(MainConfig.LocalCacheChart & "\default.xml")
             If isexist Then
                 ' The file is deleted permanently, not sent to the recycle bin.
-                My.Computer.FileSystem.DeleteFile(
+                FileIO.FileSystem.DeleteFile(
                 MainConfig.LocalCacheChart & "\default.xml",
             Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs,
             Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)

@@ -439,7 +439,7 @@ Public Class frmDownloadFactSheetF
                 ' path is removed. If no file was written, DeleteFile throws, and the error is
                 ' only logged.
                 If strFilePath <> "" Then
-                    My.Computer.FileSystem.DeleteFile(strFilePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                    FileIO.FileSystem.DeleteFile(strFilePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
                 End If
 
             Else

@@ -344,7 +344,7 @@ Partial Public Class frmMainModule
             ' The temporary file is removed only after the clone is registered; if an earlier step
             ' throws, it stays on disk.
             If Dir(path) <> "" Then
-                My.Computer.FileSystem.DeleteFile(path, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                FileIO.FileSystem.DeleteFile(path, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
             End If
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

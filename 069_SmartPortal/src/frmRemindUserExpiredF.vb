@@ -89,13 +89,13 @@ Public Class frmRemindUserExpiredF
                 Else
                     ' WriteAllText below appends, so the old file is deleted first to keep a
                     ' single GUID in it.
-                    My.Computer.FileSystem.DeleteFile(localConfigFolder, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    FileIO.FileSystem.DeleteFile(localConfigFolder, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
                 End If
                 My.Computer.FileSystem.WriteAllText(localConfigFolder, mdtValue, True)
             Else
                 ' Unchecking removes the marker so reminders resume.
                 If System.IO.File.Exists(localConfigFolder) = True Then
-                    My.Computer.FileSystem.DeleteFile(localConfigFolder, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    FileIO.FileSystem.DeleteFile(localConfigFolder, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
                 End If
             End If
         Catch ex As Exception

@@ -317,7 +317,7 @@ Partial Public Class mdiPortal
                                 isFound = My.Computer.FileSystem.FileExists(MainConfig.LocalTemplatePath & "\" & strBTN & ".xml")
 
                                 If isFound Then
-                                    My.Computer.FileSystem.DeleteFile(MainConfig.LocalTemplatePath & "\" & strBTN & ".xml",
+                                    FileIO.FileSystem.DeleteFile(MainConfig.LocalTemplatePath & "\" & strBTN & ".xml",
                                                                   FileIO.UIOption.OnlyErrorDialogs,
                                                                   FileIO.RecycleOption.DeletePermanently)
 

@@ -278,7 +278,7 @@ Partial Public Class mdiPortal
             ' A missing local file is not an error. The in-memory, server and panel removal still
             ' runs in DeleteTemplateProcess.
             If "" <> strFileName AndAlso My.Computer.FileSystem.FileExists(strFileName) Then
-                My.Computer.FileSystem.DeleteFile(strFileName, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                FileIO.FileSystem.DeleteFile(strFileName, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
             End If
 
             DeleteTemplateProcess(TemplateName, frm)

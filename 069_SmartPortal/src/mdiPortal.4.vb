@@ -333,8 +333,8 @@ Partial Public Class mdiPortal
     Private Sub frmSetDetailProxy_RemoveProfileProxy(NameProfile As clsConnectionSetting) Handles frmSetDetailProxy.RemoveProfileProxy
         Try
             frmSetDetailProxy.ComboBox1.Items.Remove(NameProfile)
-            My.Computer.FileSystem.DeleteFile(MainConfig.LocalRootPath & "\CacheProxy\" & NameProfile.Name & ".txt", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
-            My.Computer.FileSystem.DeleteFile(MainConfig.LocalRootPath & "\CacheProxy\" & NameProfile.Name & ".xml", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            FileIO.FileSystem.DeleteFile(MainConfig.LocalRootPath & "\CacheProxy\" & NameProfile.Name & ".txt", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            FileIO.FileSystem.DeleteFile(MainConfig.LocalRootPath & "\CacheProxy\" & NameProfile.Name & ".xml", Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
 
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

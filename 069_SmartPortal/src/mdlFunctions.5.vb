@@ -129,7 +129,7 @@ Partial Module mdlFunctions
                 ' Dir returns "" when the file is absent, so a missing local copy is skipped and
                 ' the server delete still runs. Deleted files go to the Recycle Bin.
                 If Dir(strFile) <> "" Then
-                    My.Computer.FileSystem.DeleteFile(strFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                    FileIO.FileSystem.DeleteFile(strFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
                 End If
 
 
