@@ -1626,7 +1626,7 @@ Public Class AlertSettingsControl
         End Try
     End Sub
 
-    Private Sub cmbCondition_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbOperator.TextChanged
+    Private Sub cmbCondition_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbOperator.TextChanged, cmbOperator.SelectedIndexChanged
         Try
             If Me.cmbOperator.Text.Length > 0 Then
                 Me.txtValue.Enabled = True
