@@ -407,8 +407,8 @@ Partial Module mdlFunctions
             Dim fileName As String
             Dim fName As String
             For Each fileName In fileReader
-                If InStr(fileName, "\") > 0 Then
-                    Name = fileName.Split("\"c)
+                If InStr(fileName, "\") > 0 OrElse InStr(fileName, "/") > 0 Then
+                    Name = fileName.Split("\"c, "/"c)
                     ' The favourite name is the file name with ".xml" removed. The path is then
                     ' rebuilt from the configured folder.
                     fName = Name(UBound(Name)).Replace(".xml", "")
