@@ -688,7 +688,7 @@ Public Class Template
         Try
             For Each Window In Windows
                 Window.Form.Locked = value
-                Window.Form.Invalidate(Window.Form.Region)
+                If Window.Form.Region Is Nothing Then Window.Form.Invalidate() Else Window.Form.Invalidate(Window.Form.Region)
             Next
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + Reflection.MethodBase.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex))
