@@ -54,6 +54,7 @@ Partial Public Class mdiPortal
     Private Sub ShowListSymbol()
         If frmAllSymbol Is Nothing OrElse frmAllSymbol.IsDisposed Then
             frmAllSymbol = New frmAllSymbol
+            frmAllSymbol.Show() ' the tree takes the window's font before its nodes are measured (Mono measures a node once, when it is added)
             Try
                 CreateTSet()
                 CreateTMai()

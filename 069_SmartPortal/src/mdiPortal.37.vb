@@ -50,7 +50,9 @@ Partial Public Class mdiPortal
     ''' TFEX portfolio), SET and TFEX together, the Price and Fundamental and Beta View lists (the
     ''' symbols, sectors, industries and markets their windows list), warrants, the High-Low board's
     ''' symbols (SET, foreign and markets, as its list), the TFEX option
-    ''' series, combinations, the futures analysis series and the underlyings.
+    ''' series, combinations, the futures analysis series, the underlyings, and the Graph's list (the
+    ''' symbols its chart box lists: markets, SET symbols, SET VI, TFEX series and funds as the Graph
+    ''' permission allows them, sectors, industries and foreign; its formulas join as a Graph loads them).
     ''' </summary>
     Private Sub CreateAutoCompleteCollection()
         AutoCPCustomSourceSet.Clear()
@@ -69,6 +71,10 @@ Partial Public Class mdiPortal
         FillAutoComplete(AutoCPCustomSourceCombinationSeries, arrListTFEXCombinationSeries)
         FillAutoComplete(AutoCPCustomSourceFutureAnalysis, arrListTfexSingle, arrListTfexOptionQuoteSymbol)
         FillAutoComplete(AutoCPCustomSourceSetUnderlying, arrSymbolListSetUnderlying)
+        Dim bGraphTfex As Boolean = dictPermission.ContainsKey(FeatureType.Graph) AndAlso GetValuePermission(FeatureType.Graph, "TEXT_SUPPORT_TFEX") = "Y"
+        Dim bGraphFund As Boolean = dictPermission.ContainsKey(FeatureType.Graph) AndAlso GetValuePermission(FeatureType.Graph, "SUPPORT_FUND_DATA") = "Y"
+        FillAutoComplete(AutoCPCustomSourceGraph, strListMarket_Symbol, arrSymbolListSet, arrListSETVISymbol, If(bGraphTfex, arrListTfexFutureSymbol, Nothing), If(bGraphTfex, arrListTfexOptionSymbol, Nothing),
+                         If(bGraphTfex, arrListTfexTradingSymbol, Nothing), If(bGraphTfex, arrListTfexContinuousSymbol, Nothing), arrSymbolListSector, arrSymbolListIndustry, arrSymbolListForeign, arrSymbolListIndustryMAI, If(bGraphFund, arrSymbolListFund, Nothing))
     End Sub
 
     Private Shared Sub FillAutoComplete(ByVal oSource As AutoCompleteStringCollection, ByVal ParamArray arrLists As List(Of String)())
