@@ -211,9 +211,10 @@ Partial Public Class mdiPortal
             doTekeOver = True
 
             ' The bars (the status bar with the template tabs, the quick bar ...) as the user's
-            ' settings set them; the work area (MainVar) is measured with them, and the
-            ' template's windows take their sizes from it.
+            ' settings set them, and the kept theme drawn; the work area (MainVar) is measured with
+            ' them, and the template's windows take their sizes from it.
             SetGeneralConfig()
+            SetColorOption()
             SetSizeClient()
             bgWorkerLoadTemplate = New BackgroundWorker
             If bIsAutoImportTemplate Then
