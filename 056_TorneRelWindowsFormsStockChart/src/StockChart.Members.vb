@@ -466,6 +466,8 @@ Partial Public Class StockChart
             Exit Sub
         End If
         ContinueLoadChart()
+        ' A template's indicators (queued by CreateTechnicalProperty) take the first pass; the symbol's chart is drawn by the second.
+        If ActiveChart.ChartState = Chart.ChartStateType.CreatingChart Then ContinueLoadChart()
     End Sub
 
     ''' <summary>Asks for the active symbol's data again, from the cache check on.</summary>
