@@ -16,10 +16,11 @@ Partial Module mdlFunctions
         frmMainAppRef.SetTemplateByUpdateType(UpdateTemplateType.UpdateOfClose, oTemplate.Name)
     End Sub
 
-    ''' <summary>Imported templates, each sent as a save.</summary>
+    ''' <summary>Imported templates, each sent as a save; one not yet the user's gets its button on the template panel (as a save gives one), which the template dialog lists.</summary>
     Public Sub SaveTemplateToServerNewLists(ByVal Templates As List(Of SaveTemplateDataItem), ByVal bIsClose As Boolean)
         If Templates Is Nothing Then Exit Sub
         For Each oItem As SaveTemplateDataItem In Templates
+            If Not dictTemplateInfoDetail.ContainsKey(oItem.template.Name) Then frmMainAppRef.Invoke(New Action(Sub() frmMainAppRef.AddNewLink(oItem.template.Name, 0, frmMainAppRef.PanelCustomize, False)))
             SaveTemplateToServerNew(oItem.template, oItem.hotkey_id, False, bIsClose, True, 1)
         Next
     End Sub
