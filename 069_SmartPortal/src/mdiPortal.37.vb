@@ -168,6 +168,12 @@ Partial Public Class mdiPortal
                     DataInIndexBoardSET(If(r(0) = "SET", "IU,", "MIU,") & String.Join(";", r(1), r(2), r(3), r(7), r(8), r(6), "", "", "", r(9), r(10), r(11), "", "", "", r(12)))
                 End If
             Next
+            ' TFEX-ALL, the whole market's 38 line (no class): the classes' deals and volume summed, the first class's status.
+            Dim arrClasses()() As String = e.Result.Split("|"c).Select(Function(s) s.Split(";"c)).Where(Function(r) r.Length >= 7).ToArray()
+            If CStr(e.UserState) = "0162" AndAlso arrClasses.Length > 0 Then
+                DataInIndexBoardTFEX("38,;" & arrClasses.Max(Function(r) r(6)) & ";" & arrClasses.Sum(Function(r) Val(r(3))) & ";" & arrClasses.Sum(Function(r) Val(r(4))))
+                SetControlText(menuStatustfex, arrClasses(0)(2))
+            End If
         Catch ex As Exception
             AddErrorToLog("IndexBar_ReturnValueCompleted : " & ex.Message)
         End Try

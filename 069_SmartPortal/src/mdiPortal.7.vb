@@ -162,6 +162,11 @@ Partial Public Class mdiPortal
             If Not IndexBoardSET Is Nothing Then
                 IndexBoardSET.DataIn(Text)
             End If
+            ' The menu bar's compact SET index (Index Bar off, Full Screen): index, change, % change.
+            If Text.StartsWith("IU,") Then
+                Dim arrField() As String = Text.Substring(3).Split(";"c)
+                SetControlText(menulastset, arrField(0)) : SetControlText(menuchgset, arrField(1)) : SetControlText(menuPOSET, arrField(2) & "%")
+            End If
         Catch ex As Exception
             AddErrorToLog("DataIn DataInIndexBoardSET " & ex.Message)
         End Try
@@ -171,6 +176,9 @@ Partial Public Class mdiPortal
             If Not IndexBoardTFEX Is Nothing Then
                 IndexBoardTFEX.DataIn(Text)
             End If
+            ' The whole market's line (no instrument class, "TFEX-ALL"): its deals and volume in the menu bar.
+            Dim arrTfex() As String = Text.Substring(Text.IndexOf(",") + 1).Split(";"c)
+            If arrTfex.Length >= 4 AndAlso arrTfex(0) = "" Then SetControlText(menudealtfex, arrTfex(2)) : SetControlText(menuvoltfex, arrTfex(3))
         Catch ex As Exception
             AddErrorToLog("DataIn DataInIndexBoardTFEX " & ex.Message)
         End Try
