@@ -140,6 +140,12 @@ Partial Public Class mdiPortal
 
     Private Sub TradeLineOrderLogToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TradeLineOrderLogToolStripMenuItem.Click
         Try
+            If Not bBarTradeIsLogin Then
+                frmMainAppRef.DisplayefinBarTradeLogin("", True)
+                If Not bBarTradeIsLogin Then
+                    Exit Sub
+                End If
+            End If
             CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TradeLineOrderLog, 5, 5, 50, 50, False, "", False)
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
