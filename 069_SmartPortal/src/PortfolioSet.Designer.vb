@@ -52,7 +52,7 @@ Partial Class PortfolioSet
         '
         'PortfolioSet
         '
-        Me.Controls.Add(Me.ToolStripPortSET)
+        Me.AddControl(Me.ToolStripPortSET)
         Me.Name = "PortfolioSet"
         Me.ToolStripPortSET.ResumeLayout(False)
         Me.ToolStripPortSET.PerformLayout()
