@@ -1074,6 +1074,7 @@ Public Class News
     ''' </summary>
     Private Sub wcNews1_LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String) Handles wcNews1.LoadComplete
         Try
+            Me.LoadComplete(Symbol, TypeSymbol)
             UpdateTemplate()
             If LabelButtonDate IsNot Nothing Then
 

@@ -128,6 +128,17 @@ Public Class wcNews
             oTopicNews.obj.strFiltersymbol = value
         End Set
     End Property
+    ''' <summary>The symbol a linked window sends (the host's SendSymbolSETLink): that symbol's headlines from the first page.</summary>
+    Public Property SymbolList As String
+        Get
+            Return FilterSymbol
+        End Get
+        Set(value As String)
+            FilterSymbol = value
+            intPage = 1
+            GetNews()
+        End Set
+    End Property
     ''' <summary>Rows per page.</summary>
     Public Property oPage As Integer = 30
     Public Property ExceptCatgory As New List(Of String)
