@@ -818,8 +818,14 @@ Public Class frmExportFileF
                     My.Computer.FileSystem.CreateDirectory(selected_path)
                 End If
 
+                ' A folder that can't be opened (no program here to show it) is logged as the other
+                ' openings of the destination log it, not thrown out of this Finally.
                 If selected_path <> "" Then
-                    Process.Start(selected_path)
+                    Try
+                        Process.Start(selected_path)
+                    Catch ex As Exception
+                        AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+                    End Try
                 End If
             End If
 
