@@ -23,6 +23,18 @@ Public Class CustomTabControl
         End Set
     End Property
 
+    ''' <summary>
+    ''' The pages' area. The template strip's tab row fills its height and leaves the pages none;
+    ''' a page asked for no height keeps the height its window last had (Mono's X11 windows) and then
+    ''' lies over the tabs, hiding their captions and taking their clicks: it is given one pixel.
+    ''' </summary>
+    Public Overrides ReadOnly Property DisplayRectangle() As Rectangle
+        Get
+            Dim rect As Rectangle = MyBase.DisplayRectangle
+            Return New Rectangle(rect.X, rect.Y, rect.Width, Math.Max(1, rect.Height))
+        End Get
+    End Property
+
     Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
         Dim page As TabPage = TabPages(e.Index)
         Dim selected As Boolean = (e.Index = SelectedIndex)
