@@ -1,0 +1,128 @@
+Imports System.Reflection
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' Issue 47, points 8-13: the main window's jobs as a user works them after a start of the program
+''' (as Issue34bTests starts it): the menu bar's compact index, the export's end, the trade-line
+''' order log's broker login, the News window's symbol search, the Portfolio SET title band.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue47bTests
+
+    Private ReadOnly oServer As ServerFixture
+    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oWindows As Issue34bTests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        Me.oServer = oServer
+        oStart = New Issue26Tests(oServer)
+        oWindows = New Issue34bTests(oServer)
+    End Sub
+
+    ''' <summary>Point 8: with the Index Bar off, the menu bar shows the SET index of the start's Cmd 0161 and TFEX-ALL's deals and volume (Cmd 0162's classes summed).</summary>
+    <Fact>
+    Public Sub TheMenuBarsCompactIndexShowsTheIndices()
+        Dim frm As mdiPortal = Nothing
+        oWindows.Start("u47b-index", frm, "IndexBarSET", "IndexBarTFEX")
+        Try
+            Assert.True(PumpUntil(Function() frm.menulastset.Text <> "-" AndAlso frm.menuvoltfex.Text <> "-", 20000), "the compact index stays ""-""")
+            Assert.Equal({"1389.27", "3.85", "0.28%"}, {frm.menulastset.Text, frm.menuchgset.Text, frm.menuPOSET.Text})
+            Assert.Equal({"9", "807"}, {frm.menudealtfex.Text, frm.menuvoltfex.Text})
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Point 10: File > Export of a template of the user's kept on the server throws nothing out of its last step (opening the folder).</summary>
+    <Fact>
+    Public Sub AnExportThrowsNothingOnceItHasCompleted()
+        Dim frm As mdiPortal = Nothing
+        oWindows.Start("u47b-exp", frm)
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "u47b-exp-" & Guid.NewGuid().ToString("N"))
+        Dim oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
+        Try
+            ' E47, saved and kept on the server as the program uploads it (Cmd 0034).
+            Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "E47.xml")
+            Call New Template With {.Name = "E47", .Filename = strFile}.Save()
+            oServer.NewService().ReturnValue(MainConfig.UserID, "0034", frm.GetStrUpdateByClass(New clsUploadDownloadTemplate With {.CustomerID = MainConfig.Customer_UserID,
+                .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "E47", .TemplateValue = IO.File.ReadAllText(strFile)}))
+            dictTemplateInfoDetail("E47") = New TemplateInfoDetailItem With {.template_name = "E47", .type = enumTemplateTypeId.customize_template}
+            frmLoggingWindow = New frmLogging
+            ' (The start's answering of any modal window would close the dialog.)
+            CType(Issue28Tests.FieldOf(oWindows.oStart, "oAnswerMessages"), System.Windows.Forms.Timer).Stop()
+            ' File > Export's dialog: Export once the templates are listed and checked; its messages answered.
+            Using frmExport As New frmExportFileF(strFolder, strFolder)
+                AddHandler oAnswer.Tick, Sub()
+                                             For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                                 If oForm Is frmExport AndAlso frmExport.ButtonExport.Enabled AndAlso frmExport.ListView1.CheckedItems.Count > 0 Then frmExport.ButtonExport.PerformClick()
+                                                 If oForm IsNot frmExport AndAlso oForm.Modal Then oForm.DialogResult = DialogResult.OK
+                                             Next
+                                         End Sub
+                oAnswer.Start()
+                frmExport.ShowDialog()
+            End Using
+            PumpUntil(Function() False, 1000)
+            ' (Here no program opens the folder: that is logged with its own message, not as an exception out of the export's last step.)
+            Assert.DoesNotContain("target of an invocation", Issue28Tests.Logs())
+        Finally
+            oAnswer.Stop()
+            If IO.Directory.Exists(strFolder) Then IO.Directory.Delete(strFolder, True)
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Point 11: Trade Line Order Log without a broker login asks for the login and opens no window.</summary>
+    <Fact>
+    Public Sub TradeLineOrderLogStopsAtTheBrokerLogin()
+        Dim frm As mdiPortal = Nothing
+        oWindows.Start("u47b-tlo", frm, "TradeLineOrder", "TradeLineOrderLog")
+        Try
+            frmBarTradeLogin = Nothing
+            frm.TradeLineOrderLogToolStripMenuItem.PerformClick()
+            Assert.NotNull(frmBarTradeLogin)
+            Assert.DoesNotContain(TemplateList.ActiveTemplate.Windows, Function(w) w.FeatureTypeId = FeatureType.TradeLineOrderLog)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Point 12: a symbol searched in News titles the News window, and the link it sends (on the
+    ''' main window's worker, as StartGetWs hands it on) passes the News window to the linked
+    ''' window opened after it.
+    ''' </summary>
+    <Fact>
+    Public Sub ANewsSearchTitlesTheNewsAndReachesTheLinkedWindows()
+        Dim frm As mdiPortal = Nothing
+        oWindows.Start("u47b-news", frm, "News", "Fundamental")
+        Try
+            frm.NewsMenu.PerformClick()
+            Dim oNews As News = CType(TemplateList.ActiveTemplate.Windows.Last().Form, News)
+            frm.ToolStripMenuItem26.PerformClick()
+            Dim oFundamental As Form = TemplateList.ActiveTemplate.Windows.Last().Form
+            oNews.wcNews1.FilterSymbol = "PTT"
+            oNews.wcNews1.Button_search_Click(Nothing, EventArgs.Empty)
+            Assert.True(PumpUntil(Function() oNews.Text.EndsWith("News PTT"), 10000), oNews.Text)
+            frm.bgWorkerSendSymbolLink.RunWorkerAsync("SET;PTT")
+            Assert.True(PumpUntil(Function() oFundamental.Text.EndsWith("Fundamental PTT"), 20000), oFundamental.Text)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+    ''' <summary>Point 13: Portfolio SET's tool strip lies below its title band.</summary>
+    <Fact>
+    Public Sub PortfolioSetKeepsItsTitleBand()
+        Dim frm As mdiPortal = Nothing
+        oWindows.Start("u47b-port", frm, "PortfolioSET")
+        Try
+            frm.ToolStripMenuItem8.PerformClick()
+            Dim oPortfolio As PortfolioSet = CType(TemplateList.ActiveTemplate.Windows.Last().Form, PortfolioSet)
+            Assert.True(oPortfolio.PointToClient(oPortfolio.ToolStripPortSET.PointToScreen(Point.Empty)).Y >= oPortfolio.TitleHeight)
+        Finally
+            oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
