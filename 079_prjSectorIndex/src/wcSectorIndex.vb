@@ -490,8 +490,9 @@ Public Class wcSectorIndex
         LoadControl()
     End Sub
 
-    Private Sub ComboBox1_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ComboBox1.KeyDown
-        If e.KeyCode = Keys.Enter Then ChangeSector()
+    ''' <summary>Enter picks the typed sector: it comes as a key press also while the box shows its suggestions, which keep the key down from it.</summary>
+    Private Sub ComboBox1_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles ComboBox1.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then ChangeSector()
     End Sub
 
     Private Sub ComboBox1_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox1.SelectionChangeCommitted

@@ -45,7 +45,7 @@ Public Class Part079Tests
 
     Private Shared Sub PressEnter(ByVal wc As wcSectorIndex, ByVal strText As String)
         wc.ComboBox.Text = strText
-        wc.GetType().GetMethod("ComboBox1_KeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(wc, {wc.ComboBox, New KeyEventArgs(Keys.Enter)})
+        wc.GetType().GetMethod("ComboBox1_KeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(wc, {wc.ComboBox, New KeyPressEventArgs(ChrW(Keys.Enter))})
     End Sub
 
     <Fact>
