@@ -383,11 +383,13 @@ Partial Public Class StockChart
         Dim InstanceMAnager As TorneRel.Libraries.TechnicalAnalysis.Technical
         Try
             For I = 0 To ActiveChart.TechnicalWaiting.Count - 1
+                If TemplatePanelIndex.ContainsKey(ActiveChart.TechnicalWaiting.Item(I)) Then ActiveChart.ActivePanelIndex = TemplatePanelIndex(ActiveChart.TechnicalWaiting.Item(I))
                 CreateIndicator(ActiveChart.TechnicalWaiting.Item(I), Nothing)
             Next
             ' The queue is only cleared after every indicator was created; if one fails, the
             ' exception skips the clear and the queue is kept.
             ActiveChart.TechnicalWaiting.Clear()
+            TemplatePanelIndex.Clear()
             For Each ind In ActiveChart.Indicators
                 InstanceMAnager = CType(ind.ObjProperty, TorneRel.Libraries.TechnicalAnalysis.Technical)
                 RefreshIndicator(InstanceMAnager, False, False, True, True, False)

@@ -442,11 +442,15 @@ Partial Public Class StockChart
         ActiveChart.TechnicalWaiting.Add(t)
     End Sub
 
+    ''' <summary>The template's panel each queued indicator goes back to (ContinueLoadWaitingTechnical makes it the active one).</summary>
+    Friend TemplatePanelIndex As New Dictionary(Of Technical, Integer)
+
     ''' <summary>The panel of a serie of the template's indicator at this position.</summary>
     Public Sub CreateTechnicalSerie(ByVal indicatorIndex As Integer, ByVal name As String, ByVal fieldName As String, ByVal displayName As String, ByVal panelIndex As Integer, ByVal visible As Boolean, ByVal displayType As Integer, ByVal lineSize As Integer)
         If indicatorIndex >= ActiveChart.TechnicalWaiting.Count Then Exit Sub
         Dim t As Technical = ActiveChart.TechnicalWaiting(indicatorIndex)
         If panelIndex > 0 Then t.CreateOnActivePanel = panelIndex < ActiveChart.Panels.Count
+        If panelIndex < ActiveChart.Panels.Count Then TemplatePanelIndex(t) = panelIndex
         For Each s As LineSerie In t.LineSeries
             If s.Name = fieldName OrElse s.DisplayName = displayName Then
                 s.DisplayType = CType(displayType, LineSerie.LineSerieTypes)

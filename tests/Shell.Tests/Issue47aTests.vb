@@ -118,6 +118,8 @@ Public Class Issue47aTests
         Assert.Equal(1, oGraph.Controller.Chart.Indicators27.Count)
         oGraph.LoadTemplate()
         Assert.True(PumpUntil(Function() oChart.ActiveChart.ChartState = TorneRel.Windows.Forms.StockChart.Chart.ChartStateType.Idle AndAlso Not oChart.LoadingTemplate, 30000), Issue28Tests.Logs())
+        ' The volume goes back to its own panel: the price panel's scale is the bars' (not down to the volume's 0).
+        Assert.True(oChart.AxStockChart.GetMinY(0) > 0)
     End Sub
 
     ''' <summary>An imported template is offered on the template panel (which File > Template... lists).</summary>
