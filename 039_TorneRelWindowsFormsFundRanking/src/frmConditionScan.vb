@@ -112,8 +112,44 @@ Public Class frmConditionScan
         Next
     End Sub
 
+    ''' <summary>
+    ''' The rows in the string form that InitialConditions parses and GetIndicatorList writes.
+    ''' </summary>
+    Private Function GetConditionList() As String
+        Dim sb As New System.Text.StringBuilder
+        For Each oControl As ConditionControl In pnlConditions.Controls
+            Dim oCondition As clsCondition = DirectCast(oControl.Tag, clsCondition)
+            sb.Append(oCondition.Seq)
+            sb.Append(";"c).Append(oCondition.Tag)
+            sb.Append(";"c).Append(CInt(oCondition.Comparision))
+            sb.Append(";"c).Append(oCondition.Value1)
+            sb.Append(";"c).Append(oCondition.Value2)
+            sb.Append(";"c).Append(CInt(oCondition.SortType))
+            sb.Append(";"c).Append(GetFlagByBoolean(oCondition.Display))
+            sb.Append(";"c).Append(CInt(oCondition.Permission))
+            sb.Append(";"c).Append(CInt(oCondition.ControlType))
+            sb.Append(";"c).Append(GetFlagByBoolean(oCondition.Sortable))
+            sb.Append(";"c).Append(oCondition.ConditionList)
+            sb.Append(";"c).Append(oCondition.ValueList)
+            sb.Append(";"c).Append(oCondition.strDisplay)
+            sb.Append(";"c).Append(wcFundRanking.GetHideColToString(oCondition.HideCol))
+            sb.Append("|"c)
+        Next
+        Dim strRet As String = sb.ToString
+        NormalizeString(strRet)
+        Return strRet
+    End Function
+
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         ApplyControls()
+        ' The conditions as set become the ranking's Condition, which Screener reads while no
+        ' profile is selected; conditions other than the selected profile's leave it unsaved.
+        Dim strConditions As String = GetConditionList()
+        Dim oCriteria As clsCriteria = TryCast(wcFundRanking.ComboBoxProfile.SelectedItem, clsCriteria)
+        If oCriteria Is Nothing OrElse Not oCriteria.Conditions.ToLower.Equals(strConditions.ToLower) Then
+            wcFundRanking.SaveCriteria = "Select Criteria"
+        End If
+        wcFundRanking.InitialConditions(strConditions)
         ' The ranking is screened again on the conditions as set.
         wcFundRanking.GetWebService()
         DialogResult = DialogResult.OK
@@ -129,7 +165,7 @@ Public Class frmConditionScan
             ApplyControls()
             Dim oCriteria As New clsCriteria With {
                 .CriteriaName = oInput.Input,
-                .Conditions = wcFundRanking.Condition,
+                .Conditions = GetConditionList(),
                 .FundTypeId = wcFundRanking.FundTypeId,
                 .FundIndicator = nIndicator.ToString}
             dictCriteria(oCriteria.CriteriaName) = oCriteria
