@@ -1,11 +1,12 @@
 ' Stand-in for the StockChartX ActiveX chart (AxSTOCKCHARTXLib.AxStockChartX), which can't be had:
 ' a plain control that keeps the series, values, panels and drawn objects as its callers set them,
 ' answers their reads (RecordCount, GetValue, SeriesCount, panels, visible records, object
-' positions ...) and draws simply: each visible series but the open, high and low ones as a line in
-' its panel (a candle series as candles in UpColor and DownColor), the line studies, the texts and
-' the vertical record line. Records are numbered from 1
-' and made by AppendValue, one per date; a value never set reads as -987654321. That value and
-' 035's no-value marker (-9E+08) are not drawn. The string-keyed
+' positions ...) and draws simply: each visible series in its panel as its type is named (a price
+' series' Close with its Open, High and Low as candles in UpColor and DownColor, as vertical
+' open-high-low-close bars or as a close line; histograms, dots, crosses, buy and sell marks,
+' labels; any other type as a line), the line studies, the texts and the vertical record line.
+' Records are numbered from 1 and made by AppendValue, one per date; a value never set reads as
+' -987654321. That value and 035's no-value marker (-9E+08) are not drawn. The string-keyed
 ' Set*Prop settings and the look properties are kept, the COLOR of a series is used. It raises
 ' OnClick, OnRButtonDown (and OnBoxRButtonDown for a right click inside a panel), OnKeyDown and
 ' OnKeyUp from the mouse and keys, and OnError for a series that isn't there.
@@ -648,20 +649,15 @@ Namespace AxSTOCKCHARTXLib
                     g.DrawString(range(0).ToString("N" & ScalePrecision), Font, text, bounds(p).Right + 2, bounds(p).Bottom - Font.Height)
                 Next
                 For Each s As Series In m_Series
-                    If Not s.Visible OrElse s.Name.EndsWith("Open", StringComparison.OrdinalIgnoreCase) OrElse
-                       s.Name.EndsWith("High", StringComparison.OrdinalIgnoreCase) OrElse s.Name.EndsWith("Low", StringComparison.OrdinalIgnoreCase) Then Continue For
-                    If (s.Type = SeriesType.SERIES_TYPE_BW_CANDLEGRAPH OrElse s.Type = SeriesType.SERIES_TYPE_CANDLEGRAPH_WITH_WICK) AndAlso s.Name.EndsWith(".Close", StringComparison.OrdinalIgnoreCase) Then
-                        DrawCandles(g, s, toY)
+                    If Not s.Visible Then Continue For
+                    ' A price series' Open, High and Low are drawn with its Close (a close line draws the Close alone).
+                    If PriceTypes.Contains(s.Type) AndAlso {"Open", "High", "Low"}.Any(Function(n) s.Name.EndsWith(n, StringComparison.OrdinalIgnoreCase)) Then Continue For
+                    If PriceTypes.Contains(s.Type) AndAlso s.Type <> SeriesType.SERIES_TYPE_CLOSE_LINE AndAlso s.Name.EndsWith("Close", StringComparison.OrdinalIgnoreCase) Then
+                        DrawPrices(g, s, toY)
                         Continue For
                     End If
-                    Dim points As New List(Of PointF)
-                    For r As Integer = FirstVisibleRecord To LastVisibleRecord
-                        If Not IsNull(s.Values(r - 1)) Then points.Add(New PointF(RecordX(r), toY(s.Panel, s.Values(r - 1))))
-                    Next
-                    Dim color As Object() = Nothing
-                    Using pen As New Pen(If(s.Props.TryGetValue("COLOR", color), ColorTranslator.FromOle(CInt(color(2))), ChartForeColor), Math.Max(1, s.Weight))
-                        If points.Count > 1 Then g.DrawLines(pen, points.ToArray())
-                    End Using
+                    Dim p As Integer = If(s.Panel >= 0 AndAlso s.Panel < bounds.Length, s.Panel, 0)
+                    DrawSeries(g, s, bounds(p), ranges(p), toY)
                 Next
                 For Each o As DrawnObject In m_Objects
                     Using pen As New Pen(ColorTranslator.FromOle(o.Color), Math.Max(1, o.Weight)), brush As New SolidBrush(ColorTranslator.FromOle(o.Color))
@@ -678,23 +674,113 @@ Namespace AxSTOCKCHARTXLib
             End Using
         End Sub
 
-        ''' <summary>A candle series (its Close with the same symbol's Open, High and Low): a wick and a body a record, in UpColor or DownColor.</summary>
-        Private Sub DrawCandles(g As Graphics, close As Series, toY As Func(Of Integer, Double, Single))
-            Dim strSymbol As String = close.Name.Substring(0, close.Name.Length - "Close".Length)
-            Dim open As Series = Find(strSymbol & "Open"), high As Series = Find(strSymbol & "High"), low As Series = Find(strSymbol & "Low")
+        ''' <summary>The series types of four series a symbol (Open, High, Low, Close), drawn from the Close.</summary>
+        Private Shared ReadOnly PriceTypes As SeriesType() = {SeriesType.SERIES_TYPE_BW_CANDLEGRAPH, SeriesType.SERIES_TYPE_CANDLEGRAPH_WITH_WICK,
+            SeriesType.SERIES_TYPE_BREAK_STRONG_TREND, SeriesType.scsCandle, SeriesType.scsCandleDown, SeriesType.SERIES_TYPE_VERTICAL_LINE,
+            SeriesType.SERIES_TYPE_TIC_GRAPH, SeriesType.scsBar, SeriesType.SERIES_TYPE_CLOSE_LINE}
+
+        Private Function SeriesColor(s As Series) As Color
+            Dim color As Object() = Nothing
+            Return If(s.Props.TryGetValue("COLOR", color), ColorTranslator.FromOle(CInt(color(2))), ChartForeColor)
+        End Function
+
+        Private Shared Function ValueAt(s As Series, record As Integer) As Double
+            Return If(s Is Nothing OrElse record > s.Values.Count, NullValue, s.Values(record - 1))
+        End Function
+
+        ''' <summary>The Open, High or Low series that goes with a price series' Close: its symbol's ("PTT.High"), else the last
+        ''' one of its type and panel before it (an overlaid symbol's "@005.high"); Nothing if there is none.</summary>
+        Private Function PricePart(close As Series, part As String) As Series
+            Dim strName As String = close.Name.Substring(0, close.Name.Length - "Close".Length) & part
+            Return If(m_Series.FirstOrDefault(Function(s) String.Equals(s.Name, strName, StringComparison.OrdinalIgnoreCase)),
+                      m_Series.Take(m_Series.IndexOf(close)).LastOrDefault(Function(s) s.Type = close.Type AndAlso s.Panel = close.Panel AndAlso
+                                                                                     s.Name.EndsWith(part, StringComparison.OrdinalIgnoreCase)))
+        End Function
+
+        ''' <summary>
+        ''' A price series (its Close with the Open, High and Low) a record at a time, as its type is named: a candle type as a
+        ''' wick and a body in UpColor or DownColor; a vertical-line bar (and a tic graph, and a bar series) as a line from the
+        ''' high to the low in the High's colour, a tick to the left at the open in the Open's and one to the right at the close
+        ''' in the Close's (the callers give a tic graph's High and Low the background colour, so its two ticks show alone).
+        ''' </summary>
+        Private Sub DrawPrices(g As Graphics, close As Series, toY As Func(Of Integer, Double, Single))
+            Dim open As Series = PricePart(close, "Open"), high As Series = PricePart(close, "High"), low As Series = PricePart(close, "Low")
             Dim sngWidth As Single = Math.Max(1, RecordX(FirstVisibleRecord + 1) - RecordX(FirstVisibleRecord)) * 0.6F
-            For r As Integer = FirstVisibleRecord To LastVisibleRecord
-                Dim c As Double = close.Values(r - 1), o As Double = If(r <= open.Values.Count, open.Values(r - 1), c)
-                If IsNull(c) Then Continue For
-                If IsNull(o) Then o = c
-                Using brush As New SolidBrush(If(c >= o, UpColor, DownColor)), pen As New Pen(If(c >= o, UpColor, DownColor))
-                    If r <= high.Values.Count AndAlso r <= low.Values.Count AndAlso Not IsNull(high.Values(r - 1)) AndAlso Not IsNull(low.Values(r - 1)) Then
-                        g.DrawLine(pen, RecordX(r), toY(close.Panel, high.Values(r - 1)), RecordX(r), toY(close.Panel, low.Values(r - 1)))
+            Dim bBar As Boolean = close.Type = SeriesType.SERIES_TYPE_VERTICAL_LINE OrElse close.Type = SeriesType.SERIES_TYPE_TIC_GRAPH OrElse close.Type = SeriesType.scsBar
+            Dim sngWeight As Single = Math.Max(1, close.Weight)
+            Using penHigh As New Pen(SeriesColor(If(high, close)), sngWeight), penOpen As New Pen(SeriesColor(If(open, close)), sngWeight), penClose As New Pen(SeriesColor(close), sngWeight)
+                For r As Integer = FirstVisibleRecord To LastVisibleRecord
+                    Dim c As Double = close.Values(r - 1), o As Double = ValueAt(open, r), h As Double = ValueAt(high, r), l As Double = ValueAt(low, r)
+                    If IsNull(c) Then Continue For
+                    If IsNull(o) Then o = c
+                    Dim x As Single = RecordX(r)
+                    If bBar Then
+                        If Not IsNull(h) AndAlso Not IsNull(l) Then g.DrawLine(penHigh, x, toY(close.Panel, h), x, toY(close.Panel, l))
+                        g.DrawLine(penOpen, x - sngWidth / 2, toY(close.Panel, o), x, toY(close.Panel, o))
+                        g.DrawLine(penClose, x, toY(close.Panel, c), x + sngWidth / 2, toY(close.Panel, c))
+                        Continue For
                     End If
-                    Dim sngTop As Single = toY(close.Panel, Math.Max(o, c)), sngBottom As Single = toY(close.Panel, Math.Min(o, c))
-                    g.FillRectangle(brush, RecordX(r) - sngWidth / 2, sngTop, sngWidth, Math.Max(1, sngBottom - sngTop))
-                End Using
+                    Using brush As New SolidBrush(If(c >= o, UpColor, DownColor)), pen As New Pen(If(c >= o, UpColor, DownColor))
+                        If Not IsNull(h) AndAlso Not IsNull(l) Then g.DrawLine(pen, x, toY(close.Panel, h), x, toY(close.Panel, l))
+                        Dim sngTop As Single = toY(close.Panel, Math.Max(o, c)), sngBottom As Single = toY(close.Panel, Math.Min(o, c))
+                        g.FillRectangle(brush, x - sngWidth / 2, sngTop, sngWidth, Math.Max(1, sngBottom - sngTop))
+                    End Using
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' A series of one value a record, as its type is named: a histogram (and volume) as columns from 0, or from the panel's
+        ''' foot where no value is below 0, outlined for the outline types; a dot or a cross at each value; a buy mark (a triangle
+        ''' under the value, pointing up) or a sell mark (over it, pointing down); a label as the series' title at the value; any
+        ''' other type as a line through the values.
+        ''' </summary>
+        Private Sub DrawSeries(g As Graphics, s As Series, bounds As Rectangle, range As Double(), toY As Func(Of Integer, Double, Single))
+            Dim points As New List(Of PointF)
+            For r As Integer = FirstVisibleRecord To LastVisibleRecord
+                If Not IsNull(s.Values(r - 1)) Then points.Add(New PointF(RecordX(r), toY(s.Panel, s.Values(r - 1))))
             Next
+            Dim sngWidth As Single = Math.Max(1, RecordX(FirstVisibleRecord + 1) - RecordX(FirstVisibleRecord)) * 0.6F
+            Const Mark As Single = 4
+            Using pen As New Pen(SeriesColor(s), Math.Max(1, s.Weight)), brush As New SolidBrush(SeriesColor(s))
+                Select Case s.Type
+                    Case SeriesType.scsHistogram, SeriesType.scsHistogramDown, SeriesType.scsVolume, SeriesType.scsHistogramOutline, SeriesType.scsHistogramOutlineDown
+                        Dim sngBase As Single = If(range(0) >= 0, bounds.Bottom, toY(s.Panel, Math.Min(0, range(1))))
+                        For Each pt As PointF In points
+                            Dim rect As New RectangleF(pt.X - sngWidth / 2, Math.Min(pt.Y, sngBase), sngWidth, Math.Max(1, Math.Abs(sngBase - pt.Y)))
+                            If s.Type = SeriesType.scsHistogramOutline OrElse s.Type = SeriesType.scsHistogramOutlineDown Then
+                                g.DrawRectangle(pen, rect.X, rect.Y, rect.Width, rect.Height)
+                            Else
+                                g.FillRectangle(brush, rect)
+                            End If
+                        Next
+                    Case SeriesType.scsDot
+                        For Each pt As PointF In points
+                            g.FillEllipse(brush, pt.X - Mark / 2, pt.Y - Mark / 2, Mark, Mark)
+                        Next
+                    Case SeriesType.scsCross
+                        For Each pt As PointF In points
+                            g.DrawLine(pen, pt.X - Mark, pt.Y - Mark, pt.X + Mark, pt.Y + Mark)
+                            g.DrawLine(pen, pt.X - Mark, pt.Y + Mark, pt.X + Mark, pt.Y - Mark)
+                        Next
+                    Case SeriesType.scsBuy, SeriesType.scsBrokerBuy
+                        For Each pt As PointF In points
+                            g.FillPolygon(brush, {New PointF(pt.X, pt.Y + 2), New PointF(pt.X - Mark * 1.5F, pt.Y + 2 + Mark * 2), New PointF(pt.X + Mark * 1.5F, pt.Y + 2 + Mark * 2)})
+                        Next
+                    Case SeriesType.scsSell, SeriesType.scsBrokerSell
+                        For Each pt As PointF In points
+                            g.FillPolygon(brush, {New PointF(pt.X, pt.Y - 2), New PointF(pt.X - Mark * 1.5F, pt.Y - 2 - Mark * 2), New PointF(pt.X + Mark * 1.5F, pt.Y - 2 - Mark * 2)})
+                        Next
+                    Case SeriesType.scsLabel
+                        Dim title As Object() = Nothing
+                        Dim strText As String = If(s.Props.TryGetValue("TITLE", title) AndAlso CStr(title(3)) <> "", CStr(title(3)), s.Name)
+                        For Each pt As PointF In points
+                            g.DrawString(strText, Font, brush, pt.X - g.MeasureString(strText, Font).Width / 2, pt.Y - Font.Height - 2)
+                        Next
+                    Case Else
+                        If points.Count > 1 Then g.DrawLines(pen, points.ToArray())
+                End Select
+            End Using
         End Sub
 
         Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
