@@ -359,10 +359,10 @@ Partial Public Class wcPriceSETAdvance
                 EditRowForSector()
                 If bLoaded = True Then PictureBox1.Refresh()
             End If
-            ' Only rows that exist in the grid are cleared, and the loop stops at the last grid
-            ' row.
+            ' Each row is cleared by the symbol the page itself holds there (the grid may still
+            ' show another page), and the loop stops at the last grid row.
             For j As Integer = 0 To UBound(strSymbols)
-                strSymbol = oGridList.TextMatrix(j + 1, 1)
+                strSymbol = oPages.ActivePage.Symbols(j + 1).Symbol
                 If strSymbol <> "" Then
                     oPages.ActivePage.KeySymbol.Remove(strSymbol)
                     oPages.ActivePage.KeySecnum.Remove(oPages.ActivePage.Symbols(j + 1).Secnum)
