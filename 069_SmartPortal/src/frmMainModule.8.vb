@@ -208,12 +208,19 @@ Partial Public Class frmMainModule
         OpenWith(FeatureType.ShortFinancialAnalysis, OpenWithSymbol)
     End Sub
 
+    ''' <summary>A web window's address of a page for the symbol: the page, the symbol its query (none without the page).</summary>
+    Private Function SymbolPage(ByVal strPage As String) As String
+        Return If(strPage = "", "", strPage & "?symbol=" & OpenWithSymbol)
+    End Function
+
+    ''' <summary>The feature's page (its TEXT_URL permission, as the web window opens it) for the symbol.</summary>
     Private Sub AnnualRegistrationStatementToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AnnualRegistrationStatementToolStripMenuItem.Click
-        OpenWith(FeatureType.AnnualRegistrationStatement, OpenWithSymbol, 85, 92)
+        OpenWith(FeatureType.AnnualRegistrationStatement, SymbolPage(Decode(GetValuePermission(FeatureType.AnnualRegistrationStatement, My.Resources.resModuleProperty.TEXT_URL))), 85, 92)
     End Sub
 
+    ''' <summary>The SAA Consensus page (PathSAAConsensus) for the symbol.</summary>
     Private Sub SAAConsensusToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SAAConsensusToolStripMenuItem.Click
-        OpenWith(FeatureType.SAAConsensus, OpenWithSymbol, 85, 92)
+        OpenWith(FeatureType.SAAConsensus, SymbolPage(PathSAAConsensus), 85, 92)
     End Sub
 
 #End Region

@@ -150,6 +150,8 @@ Partial Public Class mdiPortal
             If IsNumeric(value) Then
                 DequeueLimit = CInt(value)
             End If
+            ' The SAA Consensus page (Open With > Fundamental > SAA Consensus): its feature's page.
+            PathSAAConsensus = Decode(GetValuePermission(FeatureType.SAAConsensus, My.Resources.resModuleProperty.TEXT_URL))
 
             PanelMdi.ContextMenuStrip = ContextMenuMdl
         Catch ex As Exception

@@ -7,7 +7,7 @@ Imports System.Threading
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
 ' RealtimeFeed serves the broadcast port. A GET of /news/... is a news story (NewsPage); any other
 ' GET is a portal page, answered from data/pages (a folder's address from its index.html; the Bank
-' Rate pages' table from data/rates.txt, BankRates).
+' Rate pages' table from data/rates.txt, BankRates; the company pages' tables, CompanyPages).
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
@@ -66,8 +66,9 @@ Public Class SmartServer
                 Reply(oContext, 200, "text/html", strStory)
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
                 ' A portal page: data/pages/<path>, each {name} the request's query parameter name
-                ' ({rates}: the Bank Rate table of the query's type).
-                Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) If(m.Groups(1).Value = "rates", BankRates.Table(oContext.Request.QueryString("type")), If(oContext.Request.QueryString(m.Groups(1).Value), ""))))
+                ' ({rates}: the Bank Rate table of the query's type; {consensus}, {statement}: the
+                ' company page's table of the query's symbol).
+                Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) PageValue(m.Groups(1).Value, oContext.Request.QueryString)))
             Else
                 Reply(oContext, 404, "text/plain", "WS_ERROR: no page " & strPath)
             End If
@@ -80,6 +81,16 @@ Public Class SmartServer
             RealtimeFeed.Current = Nothing
         End Try
     End Sub
+
+    ''' <summary>A page's {name}: the query parameter of that name, or the table that it names.</summary>
+    Private Shared Function PageValue(ByVal strName As String, ByVal oQuery As Specialized.NameValueCollection) As String
+        Select Case strName
+            Case "rates" : Return BankRates.Table(oQuery("type"))
+            Case "consensus" : Return CompanyPages.Consensus(oQuery("symbol"))
+            Case "statement" : Return CompanyPages.AnnualStatement(oQuery("symbol"))
+        End Select
+        Return If(oQuery(strName), "")
+    End Function
 
     ''' <summary>data/pages/<path>; a folder's address (ending in "/", as the portal's own MainWeb) is its index.html.</summary>
     Private Shared Function PagePath(ByVal strPath As String) As String
