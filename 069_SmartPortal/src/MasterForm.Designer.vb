@@ -19,7 +19,12 @@ Partial Class MasterForm
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.tm = New System.Windows.Forms.Timer()
         Me.SuspendLayout()
+        '
+        'tm
+        '
+        Me.tm.Interval = 150
         '
         'MasterForm
         '

@@ -246,6 +246,36 @@ Public Class MasterForm
         End If
     End Sub
 
+    ''' <summary>
+    ''' A left press on a grip starts a resize, one on the title band a move; tm_Tick then follows
+    ''' the cursor and MouseUp ends it. For a move startPos is the cursor; for a resize it is the
+    ''' screen position of the edges opposite the grip, from which tm_Tick takes the new size.
+    ''' </summary>
+    Private Sub MasterForm_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
+        Try
+            If (Not doMousedown) OrElse (Locked) OrElse (e.Button <> MouseButtons.Left) Then Exit Sub
+            For Each btn As ButtonItem In ListButtons
+                If CBool(btn.Contains(e.X, e.Y)) Then Exit Sub
+            Next
+            If ContainResizePoint(e.X, e.Y) Then
+                Dim ptForm As Point = PointToScreen(Point.Empty)
+                startPos.X = If(e.X < GripSize, ptForm.X + Width, ptForm.X)
+                startPos.Y = If(e.Y < GripSize, ptForm.Y + Height, ptForm.Y)
+                userResizing = True
+            ElseIf (e.Y < TitleHeight) Then
+                startPos = Cursor.Position
+                ' The preview starts on the form, so a release before the first tick leaves it there.
+                FormResize.Bounds = RectangleToScreen(New Rectangle(Point.Empty, Size))
+                userMoving = True
+            Else
+                Exit Sub
+            End If
+            tm.Start()
+        Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        End Try
+    End Sub
+
     Private Sub MasterForm_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseMove
         Try
             If (Not doMousedown) OrElse (Locked) Then Exit Sub

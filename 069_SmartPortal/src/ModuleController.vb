@@ -520,6 +520,9 @@ Public Class ModuleController
                 ' A Windows Forms form must stop being top-level before it can be added to another
                 ' control's Controls collection; adding it while still top-level throws.
                 Form.TopLevel = False
+                ' Moved and resized by its title band and grips inside the panel (MasterForm).
+                Form.userResizable = True
+                Form.pnlRef = mdiPortal.PanelMdi
                 mdiPortal.PanelMdi.Controls.Add(Form)
                 Form.BringToFront()
 

@@ -465,13 +465,15 @@ Public Class PriceSET
             If ToolStripComboBox.Tag = "" Then
                 ToolStripComboBox.SelectedIndex = 0
             Else
-                ' Tags arrive upper-cased from a group header, but the warrant items are mixed
+                ' Tags arrive upper-cased from a group header, but the warrant and sSET items are mixed
                 ' case, so they are mapped back to their item text. Other tags must match an item
                 ' as given.
                 If ToolStripComboBox.Tag.ToString.Trim.ToUpper = "WARRANT" Then
                     ToolStripComboBox.SelectedItem = "     Warrant"
                 ElseIf ToolStripComboBox.Tag.ToString.Trim.ToUpper = "DERIVATIVE WARRANT" Then
                     ToolStripComboBox.SelectedItem = "     Derivative Warrant"
+                ElseIf ToolStripComboBox.Tag.ToString.Trim.ToUpper = "SSET" Then
+                    ToolStripComboBox.SelectedItem = "     sSET"
                 Else
                     ToolStripComboBox.SelectedItem = "     " & ToolStripComboBox.Tag.ToString.Trim
                 End If

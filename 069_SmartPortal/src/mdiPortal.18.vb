@@ -237,6 +237,9 @@ Partial Public Class mdiPortal
                     menuStatustfex.Visible = False
                 End If
 
+                ' "IR Info" turned on or off shows or hides the IR item of the last symbol.
+                SetLinkIR(MainConfig.LinkIR)
+
                 If doResize AndAlso FlagReadyLoadTemplate Then
                     SetSizeClient()
 

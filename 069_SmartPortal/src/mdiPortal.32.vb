@@ -195,15 +195,18 @@ Partial Public Class mdiPortal
 #End Region
 
     ''' <summary>
-    ''' The IR panel shows the symbol, with its last price and change (dicSET), when it is a listed
-    ''' company with an IR page (IRLink permission).
+    ''' The menu bar's IR item (tsIR) shows the symbol when it is a listed company with an IR page
+    ''' (IRLink permission) and Settings' "IR Info" is on; the IR panel, with its last price and
+    ''' change (dicSET, then the symbol's trades), opens by a double click on that item.
     ''' </summary>
     Public Sub SetLinkIR(ByVal Symbol As String)
         If Symbol Is Nothing Then Exit Sub
         Symbol = Symbol.Trim.ToUpper
-        Dim bIsIR As Boolean = dictPermission.ContainsKey(FeatureType.IRLink) AndAlso dicListedIR.ContainsKey(Symbol)
-        If bIsIR Then
+        Dim bIsIR As Boolean = ConvertFlagOption(MainGeneral.DisplayIRInfo) AndAlso dictPermission.ContainsKey(FeatureType.IRLink) AndAlso dicListedIR.ContainsKey(Symbol)
+        ' A new symbol starts from its values of the start; the same one keeps those its trades gave.
+        If bIsIR AndAlso Symbol <> MainConfig.LinkIR Then
             MainConfig.LinkIR = Symbol
+            SetControlText(tsIR, Symbol)
             SetControlText(lbIRSymbol, Symbol)
             If dicSET IsNot Nothing AndAlso dicSET.ContainsKey(Symbol) Then
                 SetControlText(lbIRLast, dicSET(Symbol).Last.ToString("#,##0.00"))
@@ -211,7 +214,20 @@ Partial Public Class mdiPortal
                 SetControlText(lbIRPerChg, dicSET(Symbol).PerChg.ToString("#,##0.00"))
             End If
         End If
-        SetControlVisible(PanelMainIR, bIsIR)
+        SetControlVisible(tsIR, bIsIR)
+        If Not bIsIR Then SetControlVisible(PanelMainIR, False)
+    End Sub
+
+    ''' <summary>
+    ''' "Double Click For Show IRPLUS": the IR panel opens (or closes) under the item. The second
+    ''' press of a double click (Clicks 2) is taken, as Mono raises no DoubleClick for a tool-strip item.
+    ''' </summary>
+    Private Sub tsIR_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles tsIR.MouseDown
+        If e.Clicks <> 2 Then Exit Sub
+        Dim ptItem As Point = PointToClient(MenuBar.PointToScreen(New Point(tsIR.Bounds.Right, tsIR.Bounds.Bottom)))
+        PanelMainIR.Location = New Point(Math.Max(0, ptItem.X - PanelMainIR.Width), ptItem.Y)
+        PanelMainIR.Visible = Not PanelMainIR.Visible
+        PanelMainIR.BringToFront()
     End Sub
 
 #Region "News readers"

@@ -70,6 +70,8 @@ Partial Public Class mdiPortal
     ''' <summary>The theme's background behind the web views.</summary>
     Private Sub SetPanelBackColorWebBrowser()
         pnlWebBrowserMainConfig.BackColor = MainColor.MdiBackgroundColor
+        pnlWebBrowserMain2.BackColor = MainColor.MdiBackgroundColor
+        pnlWebBrowserStampSession.BackColor = MainColor.MdiBackgroundColor
     End Sub
 
 #End Region
