@@ -145,18 +145,18 @@ Partial Public Class mdiPortal
             ' oMsg3P is a single shared field reused for every message.
             oMsg3P.DataInMsg(text)
             DataInWindows(text, oMsg3P.MsgType, symbol)
-            ' A trade of the IR panel's symbol brings its last price and change up to date.
-            If oMsg3P.MsgType = "LE" AndAlso symbol = MainConfig.LinkIR Then
-                SetControlText(lbIRLast, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.ExcPrice)).ToString("#,##0.00"))
-                SetControlText(lbIRChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Change)).ToString("#,##0.00"))
-                SetControlText(lbIRPerChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.PChange)).ToString("#,##0.00"))
-            End If
             If Not frmAlert Is Nothing Then
                 frmAlert.DataIn(text, oMsg3P.MsgType)
             End If
             ' The spreadsheet link gets data only while its menu item is visible.
             If ToolStripExcel.Visible Then
                 IpDamons.RecieveTEXT(oMsg3P, symbol)
+            End If
+            ' A trade of the IR panel's symbol brings its last price and change up to date.
+            If oMsg3P.MsgType = "LE" AndAlso symbol = MainConfig.LinkIR Then
+                SetControlText(lbIRLast, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.ExcPrice)).ToString("#,##0.00"))
+                SetControlText(lbIRChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Change)).ToString("#,##0.00"))
+                SetControlText(lbIRPerChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.PChange)).ToString("#,##0.00"))
             End If
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
