@@ -152,6 +152,12 @@ Partial Public Class mdiPortal
             If ToolStripExcel.Visible Then
                 IpDamons.RecieveTEXT(oMsg3P, symbol)
             End If
+            ' A trade of the IR panel's symbol brings its last price and change up to date.
+            If oMsg3P.MsgType = "LE" AndAlso symbol = MainConfig.LinkIR Then
+                SetControlText(lbIRLast, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.ExcPrice)).ToString("#,##0.00"))
+                SetControlText(lbIRChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Change)).ToString("#,##0.00"))
+                SetControlText(lbIRPerChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.PChange)).ToString("#,##0.00"))
+            End If
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
