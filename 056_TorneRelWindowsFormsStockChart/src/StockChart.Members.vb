@@ -158,6 +158,12 @@ Partial Public Class StockChart
         End Get
         Set(ByVal value As String)
             m_strSymbolList = value
+            ' A symbol sent from a linked window loads as one typed in the box and entered does.
+            If ActiveChart IsNot Nothing AndAlso value <> "" Then
+                ControlState = ControlStates.Idle
+                m_Ws.Abort()
+                EnterCommand(UCase(value.Trim), False)
+            End If
         End Set
     End Property
 
