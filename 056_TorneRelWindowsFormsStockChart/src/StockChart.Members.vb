@@ -1015,6 +1015,8 @@ Partial Public Class StockChart
         LinkWindow2.Checked = linkNo = 2
         LinkWindow3.Checked = linkNo = 3
         LinkWindow4.Checked = linkNo = 4
+        ' A loaded symbol is sent to the link group while Link Window is checked.
+        LinkToolStripMenuItem.Checked = linkNo > 0
         RaiseEvent LinkChanged(linkNo > 0)
     End Sub
 

@@ -24,4 +24,19 @@ Public Class Issue55bTests
         Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso CInt(oChart.ActiveChart.Data(0).GetRecordCount) = intBars), Issue28Tests.Logs())
     End Sub
 
+    ''' <summary>A symbol loaded in a Graph put on Link 1 goes to the other windows of Link 1.</summary>
+    <Fact>
+    Public Sub GraphOnLink1SendsItsSymbol()
+        ' The main window's link worker, as its start makes it.
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        If frmMain.bgWorkerSendSymbolLink Is Nothing Then frmMain.bgWorkerSendSymbolLink = New ComponentModel.BackgroundWorker
+        Dim oOther = CType(Issue28Tests.Open(FeatureType.Graph, "KBANK").Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Dim oChart = CType(Issue28Tests.Open(FeatureType.Graph, "KBANK").Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(PumpUntil(Function() oChart.SymbolList = "KBANK" AndAlso oOther.SymbolList = "KBANK" AndAlso oChart.ControlState = TorneRel.Windows.Forms.StockChart.ControlStates.Idle), Issue28Tests.Logs())
+        oOther.SetLinkWindow(1)
+        oChart.SetLinkWindow(1)
+        oChart.EnterCommand("DELTA")
+        Assert.True(PumpUntil(Function() oOther.SymbolList = "DELTA", 20000), Issue28Tests.Logs())
+    End Sub
+
 End Class
