@@ -159,7 +159,7 @@ Partial Public Class StockChart
         Set(ByVal value As String)
             m_strSymbolList = value
             ' A symbol sent from a linked window loads as one typed in the box and entered does.
-            If ActiveChart IsNot Nothing AndAlso value <> "" Then
+            If ActiveChart IsNot Nothing AndAlso value <> "" AndAlso UCase(value.Trim) <> SymbolList Then
                 ControlState = ControlStates.Idle
                 m_Ws.Abort()
                 EnterCommand(UCase(value.Trim), False)
