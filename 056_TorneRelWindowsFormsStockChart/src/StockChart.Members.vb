@@ -158,6 +158,12 @@ Partial Public Class StockChart
         End Get
         Set(ByVal value As String)
             m_strSymbolList = value
+            ' A symbol sent from a linked window loads as one typed in the box and entered does.
+            If ActiveChart IsNot Nothing AndAlso value <> "" AndAlso UCase(value.Trim) <> SymbolList Then
+                ControlState = ControlStates.Idle
+                m_Ws.Abort()
+                EnterCommand(UCase(value.Trim), False)
+            End If
         End Set
     End Property
 
@@ -1009,6 +1015,8 @@ Partial Public Class StockChart
         LinkWindow2.Checked = linkNo = 2
         LinkWindow3.Checked = linkNo = 3
         LinkWindow4.Checked = linkNo = 4
+        ' A loaded symbol is sent to the link group while Link Window is checked.
+        LinkToolStripMenuItem.Checked = linkNo > 0
         RaiseEvent LinkChanged(linkNo > 0)
     End Sub
 
