@@ -1,5 +1,5 @@
 ' Stands in for: the vendor's order books and day statistics. The levels of a symbol's book are
-' worked out from its resting orders in data/orderbook.txt; the day's open, high, low, last and
+' worked out from its resting orders in data/orderbook.txt and the trades that the feed has sent; the day's open, high, low, last and
 ' volumes from its trades (data/trades.txt for SET, data/tfex_trades.txt for TFEX).
 Public Module OrderBook
 
@@ -33,18 +33,40 @@ Public Module OrderBook
 
     ''' <summary>
     ''' The price levels of one side ("B" bids, "S" offers), orders at one price added up, best
-    ''' first; always intCount levels, the missing ones at price and volume 0.
+    ''' first, as the trades that the feed has sent have left them (each took its volume from the
+    ''' side it hit, Take); always intCount levels, the missing ones at price and volume 0.
     ''' </summary>
     Public Function Levels(ByVal strSymbol As String, ByVal strSide As String, ByVal intCount As Integer) As List(Of Level)
         Dim lst As List(Of Level) = DataStore.Rows("orderbook.txt").
             Where(Function(r) r(0) = strSymbol AndAlso r(1) = strSide).
             GroupBy(Function(r) RealtimeFeed.Num(r(2))).
             Select(Function(g) New Level With {.Price = g.Key, .Volume = g.Sum(Function(r) RealtimeFeed.Num(r(3)))}).ToList()
-        lst = If(strSide = "B", lst.OrderByDescending(Function(l) l.Price), lst.OrderBy(Function(l) l.Price)).Take(intCount).ToList()
+        lst = If(strSide = "B", lst.OrderByDescending(Function(l) l.Price), lst.OrderBy(Function(l) l.Price)).ToList()
+        ' Time;Symbol;Price;Volume;Side: a buyer-initiated trade (B) hits the offers, a seller-initiated one the bids.
+        For Each t As String() In DataStore.Rows("trades.txt").Concat(DataStore.Rows("tfex_trades.txt")).Where(Function(r) r(1) = strSymbol AndAlso r(4) <> strSide).OrderBy(Function(r) DataStore.Minutes(r(0)))
+            Take(lst, strSide, RealtimeFeed.Num(t(2)), RealtimeFeed.Num(t(3)))
+        Next
+        lst = lst.Take(intCount).ToList()
         While lst.Count < intCount
             lst.Add(New Level())
         End While
         Return lst
+    End Function
+
+    ''' <summary>
+    ''' A trade's volume taken from the levels it reached (offers at or below its price, bids at or
+    ''' above), best first; False when it reached none.
+    ''' </summary>
+    Public Function Take(ByVal lstLevels As List(Of Level), ByVal strSide As String, ByVal dblPrice As Double, ByVal dblVolume As Double) As Boolean
+        Dim bTaken As Boolean = False
+        While dblVolume > 0 AndAlso lstLevels.Count > 0 AndAlso If(strSide = "S", lstLevels(0).Price <= dblPrice, lstLevels(0).Price >= dblPrice)
+            Dim dblTaken As Double = Math.Min(dblVolume, lstLevels(0).Volume)
+            lstLevels(0).Volume -= dblTaken
+            dblVolume -= dblTaken
+            bTaken = True
+            If lstLevels(0).Volume <= 0 Then lstLevels.RemoveAt(0)
+        End While
+        Return bTaken
     End Function
 
     ''' <summary>The day of a symbol from the trades file (trades.txt or tfex_trades.txt).</summary>

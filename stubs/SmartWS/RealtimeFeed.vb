@@ -12,7 +12,8 @@ Imports System.Threading
 ' from what it loaded or from the feed. Each trade gives an LE line
 ' (a TFEX series: 3S) and, where data/orderbook.txt has the symbol's book, takes its volume from the
 ' side it hit (a buy from the offers, a sell from the bids, best price first): a TPS or TPB line
-' (TFEX: 3P) gives that side's new best levels.
+' (TFEX: 3P) gives that side's new best levels. Then come the market lines that the trade moved
+' (IU or MIU, SI and SIV; TFEX: 38), as the market replies give them (SetMarketLines, TfexMarketLines).
 Public Class RealtimeFeed
 
     Private ReadOnly oListener As TcpListener
@@ -90,8 +91,9 @@ Public Class RealtimeFeed
         While bRunning AndAlso Not oOpened.WaitOne(200)
         End While
         If bRunning Then
+            ' The book and the day that this thread reads are those of the trades sent so far.
+            Current = Me
             Dim dictDay As New Dictionary(Of String, OrderBook.DayStats)
-            Dim dictBook As New Dictionary(Of String, List(Of OrderBook.Level))
             ' The value traded so far in each market (instrument type A or S).
             Dim dictMarketValue As New Dictionary(Of String, Double) From {{"A", 0}, {"S", 0}}
             Dim dblLast As Double = -1
@@ -102,16 +104,21 @@ Public Class RealtimeFeed
                 dblLast = dblMinutes
                 If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New OrderBook.DayStats()
                 Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))
+                ' The side the trade hits, and whether it reaches that side's book (OrderBook.Take).
+                Dim strSide As String = If(arrTrade(4) = "B", "S", "B")
+                Dim bTaken As Boolean = OrderBook.Take(OrderBook.Levels(arrTrade(1), strSide, 10).Where(Function(l) l.Price > 0).ToList(), strSide, Num(arrTrade(2)), Num(arrTrade(3)))
                 SyncLock setSent
                     setSent.Add(String.Join(";", arrTrade))
                 End SyncLock
                 Broadcast(If(bSet, LeLine(dictSymbols(arrTrade(1)), dictDay(arrTrade(1)), arrTrade, dictMarketValue), TfexLine(dictSeries(arrTrade(1)), dictDay(arrTrade(1)), arrTrade)))
-                ' The side the trade hit, and its book as the day's trades have left it.
-                Dim strSide As String = If(arrTrade(4) = "B", "S", "B")
-                Dim strKey As String = arrTrade(1) & ";" & strSide
-                If Not dictBook.ContainsKey(strKey) Then dictBook(strKey) = OrderBook.Levels(arrTrade(1), strSide, 10).Where(Function(l) l.Price > 0).ToList()
-                If Not Take(dictBook(strKey), strSide, Num(arrTrade(2)), Num(arrTrade(3))) Then Continue For
-                Broadcast(If(bSet, SetBookLine(dictSymbols(arrTrade(1)), strSide, dictBook(strKey), arrTrade(0)), TfexBookLine(arrTrade(1), strSide, dictBook(strKey), arrTrade(0))))
+                If bTaken Then
+                    ' The book as the trades sent have left it, which every reply gives (OrderBook.Levels).
+                    Dim lstBook As List(Of OrderBook.Level) = OrderBook.Levels(arrTrade(1), strSide, 10).Where(Function(l) l.Price > 0).ToList()
+                    Broadcast(If(bSet, SetBookLine(dictSymbols(arrTrade(1)), strSide, lstBook, arrTrade(0)), TfexBookLine(arrTrade(1), strSide, lstBook, arrTrade(0))))
+                End If
+                For Each strLine As String In If(bSet, SetMarketLines(dictSymbols(arrTrade(1)), arrTrade), TfexMarketLines(dictSeries(arrTrade(1))))
+                    Broadcast(strLine)
+                Next
             Next
             DaySent = bRunning
         End If
@@ -125,19 +132,65 @@ Public Class RealtimeFeed
     End Function
 
     ''' <summary>
-    ''' A trade's volume taken from the levels it reached (offers at or below its price, bids at or
-    ''' above), best first; False when it reached none.
+    ''' The market lines after a trade of a SET or mai symbol (none for the foreign board): IU (SET)
+    ''' or MIU (mai), the market's figures as Cmd 0161 gives them (with the SET50 and SET100 levels,
+    ''' and the volumes of its advancing, declining and unchanged stocks, Market.Quotes) at the
+    ''' trade's time; then, for a SET symbol, SI (the level of each SET sector of indexes.txt, by its
+    ''' No) and SIV (each sector's "name#volume#value#volume#value", its day and what this trade
+    ''' added), as Cmd 0163 works out a sector's day.
     ''' </summary>
-    Private Shared Function Take(ByVal lstLevels As List(Of OrderBook.Level), ByVal strSide As String, ByVal dblPrice As Double, ByVal dblVolume As Double) As Boolean
-        Dim bTaken As Boolean = False
-        While dblVolume > 0 AndAlso lstLevels.Count > 0 AndAlso If(strSide = "S", lstLevels(0).Price <= dblPrice, lstLevels(0).Price >= dblPrice)
-            Dim dblTaken As Double = Math.Min(dblVolume, lstLevels(0).Volume)
-            lstLevels(0).Volume -= dblTaken
-            dblVolume -= dblTaken
-            bTaken = True
-            If lstLevels(0).Volume <= 0 Then lstLevels.RemoveAt(0)
-        End While
-        Return bTaken
+    Private Shared Function SetMarketLines(ByVal arrSymbol As String(), ByVal arrTrade As String()) As List(Of String)
+        Dim lst As New List(Of String)
+        Dim strMarket As String = arrSymbol(2)
+        If strMarket <> "SET" AndAlso strMarket <> "mai" Then Return lst
+        ' name;index;chg;%chg;high;low;volume;value;trades;advances;declines;unchanged;time
+        Dim arrRows As String()() = CmdTable.Run("", "0161", strMarket & ";SET50;SET100").Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
+        Dim a As String() = arrRows(0)
+        Dim lstQuotes As List(Of Market.Quote) = Market.Quotes()
+        Dim lstTraded As List(Of Market.Quote) = lstQuotes.Where(Function(q) q.Market = strMarket AndAlso q.Last <> 0).ToList()
+        Dim fnVolume As Func(Of Integer, String) = Function(intSign) Fmt(lstTraded.Where(Function(q) Math.Sign(q.Last - q.Prev) = intSign).Sum(Function(q) q.Volume), "0")
+        ' SET_IU / SET_MIU: index, change, %change, value, trades, volume, up/down/unchanged volume,
+        ' advances, declines, unchanged, SET50, market (instrument type), filler, time, (IU: SET100,) high, low.
+        Dim lstFields As New List(Of String) From {a(1), a(2), a(3), a(7), a(8), a(6), fnVolume(1), fnVolume(-1), fnVolume(0), a(9), a(10), a(11), arrRows(1)(1), arrSymbol(3), "", arrTrade(0)}
+        If strMarket = "SET" Then lstFields.Add(arrRows(2)(1))
+        lstFields.AddRange({a(4), a(5)})
+        lst.Add(If(strMarket = "SET", "IU,", "MIU,") & String.Join(";", lstFields))
+        If strMarket <> "SET" Then Return lst
+
+        Dim arrLevels(33) As String
+        Dim lstValues As New List(Of String)
+        For i As Integer = 0 To 33
+            arrLevels(i) = "0"
+        Next
+        ' Name;Kind;Market;No;Listed members;Prev close
+        For Each arrIndex As String() In DataStore.Rows("indexes.txt").Where(Function(r) r(1) = "S" AndAlso r(2) = "SET")
+            ' prev;index;volume;value;time
+            Dim arrDay As String() = Cmd0163.Day(arrIndex, lstQuotes).Split(";"c)
+            Dim intNo As Integer = CInt(arrIndex(3))
+            Dim bTraded As Boolean = arrIndex(0) = arrSymbol(8)
+            arrLevels(intNo - 1) = arrDay(1)
+            While lstValues.Count < intNo
+                lstValues.Add("")
+            End While
+            lstValues(intNo - 1) = String.Join("#", {arrIndex(0), arrDay(2), arrDay(3), If(bTraded, arrTrade(3), "0"), If(bTraded, Fmt(Num(arrTrade(2)) * Num(arrTrade(3)), "0"), "0")})
+        Next
+        Dim strDate As String = Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
+        lst.Add("SI," & String.Join(";", arrLevels) & ";" & arrTrade(0) & ";" & strDate)
+        lst.Add("SIV," & String.Join(":", lstValues) & ";" & strDate & ";" & arrTrade(0))
+        Return lst
+    End Function
+
+    ''' <summary>
+    ''' The 38 lines after a trade of a TFEX series: its class's deals and volume so far, then the
+    ''' whole market's (no class: the classes summed, as the program sums them), from Cmd 0162.
+    ''' </summary>
+    Private Shared Function TfexMarketLines(ByVal arrSeries As String()) As List(Of String)
+        ' marketId;classId;status;deals;volume;openInterest;time
+        Dim arrRows As String()() = CmdTable.Run("", "0162", "").Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
+        Dim a As String() = arrRows.First(Function(r) r(1) = arrSeries(1))
+        ' TFEX_38: class, time, deals, volume.
+        Return New List(Of String) From {"38," & String.Join(";", a(1), a(6), a(3), a(4)),
+            "38,;" & String.Join(";", arrRows.Max(Function(r) r(6)), Fmt(arrRows.Sum(Function(r) Num(r(3))), "0"), Fmt(arrRows.Sum(Function(r) Num(r(4))), "0"))}
     End Function
 
     ''' <summary>Level i of a side as "price;volume" (the volume in units of dblLot), "0;0" past the last level.</summary>

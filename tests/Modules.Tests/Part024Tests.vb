@@ -37,7 +37,7 @@ Public Class Part024Tests
             Dim oGrid As clsGridList.clsGridList = ControlDriver.FieldOf(wc, "oGridList")
             Assert.Equal("PTT", oGrid.TextMatrix(1, 1))
             ' data/orderbook.txt: the two bids at 34.50 add up; offers 35.00 too.
-            Assert.Equal({"1,520,000", "34.50", "34.75", "2,210,000"}, Row(oGrid, 7))
+            Assert.Equal({"1,460,000", "34.50", "34.75", "2,010,000"}, Row(oGrid, 7))
             Assert.Equal({"320,000", "34.25", "35.00", "300,000"}, Row(oGrid, 8))
             Assert.Equal({"10,000", "32.25", "37.00", "15,000"}, Row(oGrid, 16))
 
@@ -55,8 +55,8 @@ Public Class Part024Tests
         Using wc As wcBidOfferVol = Loaded("S50Z26", "TFEX")
             Dim oGrid As clsGridList.clsGridList = ControlDriver.FieldOf(wc, "oGridList")
             Assert.Equal(enumBidOfferVolType.BOVolTFEX, wc.BidOfferVolType)
-            Assert.Equal({"46", "863.70", "863.90", "52"}, Row(oGrid, 7))
-            Assert.Equal({"60", "863.40", "864.20", "18"}, Row(oGrid, 10))
+            Assert.Equal({"46", "863.70", "864.00", "47"}, Row(oGrid, 7))
+            Assert.Equal({"60", "863.40", "864.30", "22"}, Row(oGrid, 10))
         End Using
     End Sub
 

@@ -34,7 +34,8 @@ Public Class Part041Tests
             Dim arrTerms As String() = SmartWS.DataStore.Rows("futures.txt").Find(Function(a) a(0) = arrCase(1))
             Dim arrUnderlying As Double() = If(arrCase(2) = "", SmartWS.DailyHistory.IndexValues(SmartWS.DailyHistory.IndexRow("X", "SET", "SET50")), SmartWS.DailyHistory.Closes(arrCase(2)))
             Dim dblIndex As Double = arrUnderlying(arrUnderlying.Length - 1)
-            Dim dblLast As Double = Double.Parse(arrSeries(5), CultureInfo.InvariantCulture)
+            Dim oDay As SmartWS.DayQuote = SmartWS.Quotes.TfexDay()(arrCase(1))
+            Dim dblLast As Double = If(oDay.Last = 0, Double.Parse(arrSeries(5), CultureInfo.InvariantCulture), oDay.Last)
             Dim dblDays As Double = (Date.ParseExact(arrTerms(1), "yyyy-MM-dd", CultureInfo.InvariantCulture) - Date.Today).TotalDays
             Dim dblYield As Double = Double.Parse(arrTerms(2), CultureInfo.InvariantCulture)
             Dim dblFair As Double = dblIndex * (1 + dblDays / 365 * (Double.Parse(arrTerms(3), CultureInfo.InvariantCulture) - dblYield) / 100)
@@ -46,7 +47,7 @@ Public Class Part041Tests
             Assert.InRange(CDbl(oGrid.TextMatrix(intRow, idx.Basis)) - (dblLast - dblIndex), -0.05, 0.05)
             Assert.InRange(CDbl(oGrid.TextMatrix(intRow, idx.Premium)) - (dblLast - dblFair), -0.05, 0.05)
             Assert.InRange(CDbl(oGrid.TextMatrix(intRow, idx.ImpliedRate)) - dblImplied, -0.05, 0.05)
-            Assert.Equal(CDbl(arrTerms(4)) - CDbl(arrTerms(5)), CDbl(oGrid.TextMatrix(intRow, idx.VolChg)))
+            Assert.Equal(oDay.Volume - CDbl(arrTerms(5)), CDbl(oGrid.TextMatrix(intRow, idx.VolChg)))
             Assert.Equal(dblDays, CDbl(oGrid.TextMatrix(intRow, idx.DaysDelivery)))
         Next
         oControl.FindForm().Close()

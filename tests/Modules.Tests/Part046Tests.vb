@@ -27,13 +27,14 @@ Public Class Part046Tests
         Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
         Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> "" AndAlso oGrid.TextMatrix(3, 6) <> ""))
 
-        ' Each row: the last price is the series' settlement in the data; P/L is the move times
+        ' Each row: the last price is the series' last trade (its settlement before one); P/L is the move times
         ' contracts and multiplier, less commission of the 1-10 tier with VAT.
         Dim arrVat As String() = SmartWS.DataStore.Rows("tfex_commission.txt").Find(Function(a) a(0) = "V")
         Dim dblCommission As Double = CDbl(SmartWS.DataStore.Rows("tfex_commission.txt").Find(Function(a) a(0) = "T" AndAlso a(1) = "1")(3)) * (1 + CDbl(arrVat(1)) / 100)
         For Each arrCase As Object() In {New Object() {2, "S50Z26", 1, 850.0, 2}, New Object() {3, "PTTZ26", -1, 35.0, 5}}
             Dim arrSeries As String() = SmartWS.DataStore.Rows("tfex_series.txt").Find(Function(a) a(0) = CStr(arrCase(1)))
-            Dim dblLast As Double = Double.Parse(arrSeries(5), Globalization.CultureInfo.InvariantCulture)
+            Dim dblTraded As Double = SmartWS.Quotes.TfexDay()(CStr(arrCase(1))).Last
+            Dim dblLast As Double = If(dblTraded = 0, Double.Parse(arrSeries(5), Globalization.CultureInfo.InvariantCulture), dblTraded)
             Dim dblPL As Double = (dblLast - CDbl(arrCase(3))) * CInt(arrCase(2)) * CInt(arrCase(4)) * CDbl(arrSeries(4)) - CInt(arrCase(4)) * dblCommission
             Assert.Equal(dblLast, CDbl(oGrid.TextMatrix(CInt(arrCase(0)), 6)))
             Assert.Equal(Math.Round(dblPL, 2), CDbl(oGrid.TextMatrix(CInt(arrCase(0)), 8)))
@@ -84,7 +85,7 @@ Public Class Part046Tests
         Assert.Equal("NOSUCH", oGrid.TextMatrix(2, 1))
         ' The unknown row keeps no price; the row after it is still priced.
         Assert.Equal("0.00", oGrid.TextMatrix(2, 6))
-        Assert.Equal(862.3, CDbl(oGrid.TextMatrix(3, 6)))
+        Assert.Equal(863.8, CDbl(oGrid.TextMatrix(3, 6)))
         oControl.FindForm().Close()
     End Sub
 

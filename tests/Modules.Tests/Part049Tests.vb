@@ -33,11 +33,12 @@ Public Class Part049Tests
     <Fact>
     Public Sub ShowsLastChangeBookAndValueAndFollowsTheBook()
         ' KBANK: last 149.00 on a prev of 148.00, 1,933 K฿ traded (trades.txt); best bid
-        ' 96,000 shares at 148.50, offer 120,500 at 149.00 (set_book.txt), in board lots of 100.
+        ' 96,000 shares at 148.50, offer 120,500 at 149.00 less the day's buy of 5,000 (orderbook.txt,
+        ' trades.txt), in board lots of 100.
         Dim oControl As wcPriceMultiPage = LoadPriceSet("KBANK;TNP")
         Dim oGrid As clsGridList.clsGridList = oControl.oGridList
         Assert.Equal("KBANK", oGrid.TextMatrix(2, 1))
-        Assert.Equal({149.0, 1.0, 960, 148.5, 149.0, 1205, 1933},
+        Assert.Equal({149.0, 1.0, 960, 148.5, 149.0, 1155, 1933},
                      {2, 3, 5, 6, 7, 8, 10}.Select(Function(c) CDbl(oGrid.TextMatrix(2, c))).ToArray())
         Assert.Equal("10:06:05", oGrid.TextMatrix(2, 11))
         Assert.Equal("TNP", oGrid.TextMatrix(3, 1))

@@ -36,12 +36,12 @@ Public Class Part050Tests
     <Fact>
     Public Sub ShowsSeriesWithBookVolumeAndOpenInterestAndFollowsTrades()
         ' S50Z26: last trade 863.8 on a prior settlement of 862.3, 345 contracts worth 59,601.8 K฿
-        ' at 200 a point (tfex_trades.txt, tfex_series.txt); book 46 at 863.7, 52 at 863.9
-        ' (tfex_book.txt).
+        ' at 200 a point (tfex_trades.txt, tfex_series.txt); book 46 at 863.7, 47 at 864.0
+        ' (orderbook.txt as the day's buy of 85 at 864.2 left it).
         Dim oControl As wcPriceTfexMultiPages = LoadPriceTfex("S50Z26;GOZ26")
         Dim oGrid As clsGridList.clsGridList = oControl.oGridList
         Assert.Equal("S50Z26", oGrid.TextMatrix(2, 1))
-        Assert.Equal({863.8, 1.5, 46, 863.7, 863.9, 52, 345, 59601.8, 862.3},
+        Assert.Equal({863.8, 1.5, 46, 863.7, 864.0, 47, 345, 59601.8, 862.3},
                      {2, 3, 4, 5, 6, 7, 8, 9, 11}.Select(Function(c) CDbl(oGrid.TextMatrix(2, c))).ToArray())
         Assert.Equal("GOZ26", oGrid.TextMatrix(3, 1))
 

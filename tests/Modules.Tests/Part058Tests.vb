@@ -43,7 +43,7 @@ Public Class Part058Tests
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             ' data/trades.txt: PTT traded 34.50, 34.25, 34.75 (prev 34.25); data/orderbook.txt levels.
             Assert.Equal({"PTT", "34.75", "0.50", "1.46"}, Enumerable.Range(1, 4).Select(Function(c) oGrid.TextMatrix(2, c)).ToArray())
-            Assert.Equal({"1,520,000", "34.50", "34.75", "2,210,000"}, Level(oGrid, 2))
+            Assert.Equal({"1,460,000", "34.50", "34.75", "2,010,000"}, Level(oGrid, 2))
             Assert.Equal({"120,000", "33.50", "35.75", "70,000"}, Level(oGrid, 6))
             Assert.Equal({"44.50", "24.00", "34.25"}, {oGrid.TextMatrix(10, 2), oGrid.TextMatrix(10, 3), oGrid.TextMatrix(10, 4)})
             Assert.Equal("380,000", oGrid.TextMatrix(8, 7))
@@ -59,8 +59,8 @@ Public Class Part058Tests
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             Assert.Equal(enumBidOfferType.BBOTfex, wc.BidOfferType)
             Assert.Equal({"S50Z26", "863.80"}, {oGrid.TextMatrix(2, 1), oGrid.TextMatrix(2, 2)})
-            Assert.Equal({"46", "863.70", "863.90", "52"}, Level(oGrid, 2))
-            Assert.Equal({"80", "864.00"}, Level(oGrid, 3).Skip(2).Reverse().ToArray())
+            Assert.Equal({"46", "863.70", "864.00", "47"}, Level(oGrid, 2))
+            Assert.Equal({"40", "864.10"}, Level(oGrid, 3).Skip(2).Reverse().ToArray())
         End Using
     End Sub
 

@@ -45,8 +45,8 @@ Public Class Part059Tests
         Using wc As wcThreeBBO = Loaded("PTT")
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             Assert.Equal({"PTT", "34.75"}, {oGrid.TextMatrix(2, 1), oGrid.TextMatrix(2, 2)})
-            ' data/orderbook.txt, levels 1 and 10.
-            Assert.Equal({"1,520,000", "34.50", "34.75", "2,210,000"}, Level(oGrid, 18))
+            ' data/orderbook.txt as the day's trades left it, levels 1 and 10.
+            Assert.Equal({"1,460,000", "34.50", "34.75", "2,010,000"}, Level(oGrid, 18))
             Assert.Equal({"10,000", "32.25", "37.00", "15,000"}, Level(oGrid, 27))
         End Using
     End Sub

@@ -36,10 +36,10 @@ Public Class Part075Tests
             Assert.Equal("34.50", oGrid.TextMatrix(7, 2))
             Assert.Equal("33.50", oGrid.TextMatrix(11, 2))
             Assert.Equal("", oGrid.TextMatrix(12, 2))
-            ' data/orderbook.txt, five levels: bids 2,465,000 and offers 2,940,000.
+            ' data/orderbook.txt, five levels less the day's sell of 60,000 and buy of 200,000: bids 2,405,000 and offers 2,740,000.
             Dim oBar As clsGridList.clsGridList = GetType(prjBidOfferVol10Spread.wcBidOfferVol).GetField("gGridlist", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(wc)
-            Assert.Equal("45.61%", oBar.TextMatrix(1, 1))
-            Assert.Equal("54.39%", oBar.TextMatrix(1, 2))
+            Assert.Equal("46.74%", oBar.TextMatrix(1, 1))
+            Assert.Equal("53.26%", oBar.TextMatrix(1, 2))
         End Using
     End Sub
 

@@ -92,7 +92,7 @@ Public Class Issue43bTests
     Public Sub EachTfexOptionHasItsOwnBook()
         ' Price List > TFEX, group TXIO: the six options of tfex_series.txt; best bids as orderbook.txt.
         Dim arrRows As String()() = Reply("038", "S50Z26C875;S50Z26P850;S50Z26C850;S50Z26P875;S50Z26C900;S50Z26P900").Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
-        Assert.Equal({"7.8", "8.5", "20.1", "17.0", "2.4", "36.2"}, arrRows.Select(Function(r) r(5)).ToArray())
+        Assert.Equal({"7.80", "8.50", "20.10", "17.00", "2.40", "36.20"}, arrRows.Select(Function(r) r(5)).ToArray())
     End Sub
 
     <Fact>
@@ -102,10 +102,10 @@ Public Class Issue43bTests
         oPack.UnCompressed = "'KBANK13C2409A','PTT','S50Z26'|'2','18','24'|True"
         oPack.Compressed = oFixture.NewService().ReturnValue("USER", "#092_C", oPack.Compressed)
         Dim arrRows As Dictionary(Of String, String)() = oPack.UnCompressed.Split("|"c).Select(Function(r) r.Split("#"c).ToDictionary(Function(f) f.Split(";"c)(0), Function(f) f.Split(";"c)(1))).ToArray()
-        ' warrants.txt's last; set_book.txt's and tfex_book.txt's best bid and offer.
+        ' warrants.txt's last; the best bid and offer as the day's trades left the book.
         Assert.Equal("0.44", arrRows(0)("2"))
         Assert.Equal({"34.75", "34.50", "34.75"}, {arrRows(1)("2"), arrRows(1)("18"), arrRows(1)("24")})
-        Assert.Equal({"863.80", "863.7", "863.9"}, {arrRows(2)("2"), arrRows(2)("18"), arrRows(2)("24")})
+        Assert.Equal({"863.80", "863.70", "864.00"}, {arrRows(2)("2"), arrRows(2)("18"), arrRows(2)("24")})
     End Sub
 
     <Fact>

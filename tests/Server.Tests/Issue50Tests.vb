@@ -85,9 +85,10 @@ Public Class Issue50Tests
 
     <Fact>
     Public Sub EachSetStockHasItsBook()
-        ' set_book.txt: CPALL 310,000 at 58.50, 275,000 at 58.75, in board lots of 100.
+        ' orderbook.txt: CPALL 310,000 at 58.50, 275,000 at 58.75, less the day's sell of 22,000 and
+        ' buy of 18,000 (trades.txt), in board lots of 100.
         Dim arr As String() = Reply("030", "CPALL").Split(";"c)
-        Assert.Equal({58.5, 3100, 58.75, 2750}, {CDbl(arr(1)), CDbl(arr(2)), CDbl(arr(7)), CDbl(arr(8))})
+        Assert.Equal({58.5, 2880, 58.75, 2570}, {CDbl(arr(1)), CDbl(arr(2)), CDbl(arr(7)), CDbl(arr(8))})
     End Sub
 
     <Fact>

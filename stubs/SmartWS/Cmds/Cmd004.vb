@@ -17,7 +17,6 @@ Public Class Cmd004
         For Each q As DayQuote In Quotes.OtherSetDay().Values
             dictDay(q.Symbol) = q
         Next
-        Dim dictBook As Dictionary(Of String, String()) = Quotes.ByFirstField("set_book.txt")
         Dim oEncrypt As New EncryptCharacter
         Dim lstRows As New List(Of String)
         For Each strSymbol As String In Split(oRequest.Param, ";")
@@ -26,13 +25,13 @@ Public Class Cmd004
                 lstRows.Add("")
                 Continue For
             End If
-            ' Symbol;Secnum;Market;InstrumentType;BoardLot;...  and  Symbol;Listed;BidVol;Bid;Offer;OfferVol
+            ' Symbol;Secnum;Market;InstrumentType;BoardLot;...  and the best bid and offer of the book (OrderBook.Levels)
             Dim dblLot As Double = Market.Num(q.Fields(4))
-            Dim arrBook As String() = If(dictBook.ContainsKey(q.Symbol), dictBook(q.Symbol), {q.Symbol, "", "0", "0", "0", "0"})
+            Dim oBid As OrderBook.Level = OrderBook.Levels(q.Symbol, "B", 1)(0), oOffer As OrderBook.Level = OrderBook.Levels(q.Symbol, "S", 1)(0)
             lstRows.Add(String.Join(";", {
                 oEncrypt.Encode(q.Symbol), Fmt(q.Prev), Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg),
                 "0", Fmt(If(q.Volume = 0, 0, q.Value / q.Volume)),
-                Fmt(Market.Num(arrBook(2)) / dblLot, "0"), arrBook(3), arrBook(4), Fmt(Market.Num(arrBook(5)) / dblLot, "0"),
+                Fmt(oBid.Volume / dblLot, "0"), Fmt(oBid.Price), Fmt(oOffer.Price), Fmt(oOffer.Volume / dblLot, "0"),
                 Fmt(q.Volume / dblLot, "0"), Fmt(q.Value / 1000), If(q.Time = "", "00:00:00", q.Time),
                 Fmt(RealtimeFeed.ToTick(q.Prev * 1.3, False)), Fmt(RealtimeFeed.ToTick(q.Prev * 0.7, True)),
                 q.Fields(1), q.Fields(4), "", "", "0", Fmt(q.Prev)}))

@@ -9,7 +9,8 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' [29] ceiling; [30] floor; [33] secnum; [34] board lot; [35] projected open (0: none);
 ' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
 ' [60] base price (prev close); [61]-[70] price and volume of bid 6-10, [71]-[80] of offer 6-10 (the ten-level 059);
-' [82]/[83] False (no order-book state from SC, no opening prices); the rest blank. Volumes in board
+' [82]/[83] False (no order-book state from SC, not in an opening session); [85] Open1, the day's
+' open (0 before the first trade); the rest blank. Volumes in board
 ' lots; book from data/orderbook.txt, day from data/trades.txt.
 <Cmd("005")>
 Public Class Cmd005
@@ -63,6 +64,7 @@ Public Class Cmd005
         f(59) = "True"
         f(82) = "False"
         f(83) = "False"
+        f(85) = RealtimeFeed.Fmt(d.Open)
         Return String.Join(";", f)
     End Function
 

@@ -7,10 +7,10 @@ Imports System.Globalization
 ' date" (today, the day whose trades replay) with records
 ' "date,open,high,low,close,volume,value" joined by "|", oldest first (the volume in board lots, as
 ' the feed's LE gives it: the chart multiplies it by the reply's board lot). Daily and longer periods
-' take the days of data/history.txt in the range, grouped into one bar a week (4), month (5),
+' take the days of data/history.txt in the range and today's bar from the day's trades so far, grouped into one bar a week (4), month (5),
 ' quarter (6) or year (7) (HistoryCmd.GroupByPeriod); intraday and minute periods build bars of
 ' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An index
-' of data/indexes.txt gives its daily values (IndexReply). An unknown symbol gives "######" (no
+' of data/indexes.txt gives its daily values and today's (IndexReply). An unknown symbol gives "######" (no
 ' history).
 <Cmd("0056")>
 Public Class Cmd0056
@@ -51,12 +51,16 @@ Public Class Cmd0056
             Next
         Else
             Dim lstRows As List(Of String()) = Nothing
+            Dim lstDays As New List(Of String())
             If Daily().TryGetValue(strSymbol, lstRows) Then
                 ' Date;Symbol;Open;High;Low;Close;Volume;Value
-                Dim lstDays = lstRows.Where(Function(arr) InRange(ParseDate(arr(0)), arrParam)).
-                                      Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), Fmt(Num(arr(6)) / dblLot, "0"), arr(7)}).ToList()
-                lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
+                lstDays = lstRows.Where(Function(arr) InRange(ParseDate(arr(0)), arrParam)).
+                                  Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), Fmt(Num(arr(6)) / dblLot, "0"), arr(7)}).ToList()
             End If
+            ' Today's bar, from the day's trades so far (Quotes.SetDay).
+            Dim q As DayQuote = Quotes.SetDay()(arrSymbol(0))
+            If q.Volume > 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(q.Open), Fmt(q.High), Fmt(q.Low), Fmt(q.Last), Fmt(q.Volume / dblLot, "0"), Fmt(q.Value, "0")})
+            lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
         Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#1#" & arrSymbol(4) & "#1#1#####" & DayText(Date.Today)
@@ -69,7 +73,7 @@ Public Class Cmd0056
 
     ''' <summary>
     ''' An index of data/indexes.txt (the first row of its name): its daily values on the weekdays
-    ''' before today (DailyHistory.IndexValues), a bar of one value and no volume a day, of a daily or
+    ''' before today (DailyHistory.IndexValues) and today's once a member has traded, a bar of one value and no volume a day, of a daily or
     ''' longer period. Its symbol type is the chart's (Chart.SymbolTypes: 9 the SET index, 10 SET50,
     ''' 12 mai, 7 an industry, 6 a sector) and its broadcast index the row's No.
     ''' </summary>
@@ -83,6 +87,13 @@ Public Class Cmd0056
             For i As Integer = 0 To arrValues.Length - 1
                 If InRange(lstDates(i), arrParam) Then lstDays.Add({DayText(lstDates(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), "0", "0"})
             Next
+            ' Today's level once a member has traded, as the index replies and lines give it (Cmd0163.Day: prev;index;...).
+            Dim lstQuotes As List(Of Market.Quote) = Market.Quotes()
+            Dim lstMembers As List(Of String) = DailyHistory.Members(arrIndex)
+            If lstQuotes.Any(Function(q) lstMembers.Contains(q.Symbol) AndAlso q.Volume > 0) AndAlso InRange(Date.Today, arrParam) Then
+                Dim strToday As String = Cmd0163.Day(arrIndex, lstQuotes).Split(";"c)(1)
+                lstDays.Add({DayText(Date.Today), strToday, strToday, strToday, strToday, "0", "0"})
+            End If
         End If
         Dim intType As Integer
         Select Case arrIndex(1) & arrIndex(0).ToUpper()

@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' Stands in for: the server's Cmd 019, the day's range of SET and mai symbols, indices, exchange
 ' rates and commodities that 067 wcPriceHL draws as high/low bars (a page: Param "A;B;C", rows in
 ' that order; one row: Param "A"). Reply: "|"-separated rows of ";" fields: encoded symbol; prev;
-' open; high; low; last; chg; %chg; time; ceiling; floor. Symbols come from symbols.txt and
+' open; high; low; last; chg; %chg; time (00:00:00 before the first trade); ceiling; floor. Symbols come from symbols.txt and
 ' trades.txt, the others from indices.txt (no ceiling or floor: 0). A blank or unknown symbol gets
 ' an empty row (one alone, an empty reply).
 <Cmd("019")>
@@ -32,7 +32,7 @@ Public Class Cmd019
             End If
             lstRows.Add(String.Join(";", {
                 oEncrypt.Encode(q.Symbol), Market.Fmt(q.Prev), Market.Fmt(q.Open), Market.Fmt(q.High), Market.Fmt(q.Low), Market.Fmt(q.Last),
-                Market.Fmt(q.Chg), Market.Fmt(q.PChg), q.Time, strCeiling, strFloor}))
+                Market.Fmt(q.Chg), Market.Fmt(q.PChg), If(q.Time = "", "00:00:00", q.Time), strCeiling, strFloor}))
         Next
         Return String.Join("|", lstRows)
     End Function

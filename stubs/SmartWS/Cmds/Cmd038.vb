@@ -4,8 +4,8 @@
 ' volume; volume; value; open interest; prior settlement; settlement; time; ceiling; floor; PO;
 ' MaxPOTime; POTime; market id; instrument class id. The series come from tfex_series.txt, the
 ' day from tfex_trades.txt (value = price x contracts x multiplier, in K฿ as the board shows the
-' 3S lines' value), the book and open interest from tfex_book.txt (0 for a series it has no row
-' for); ceiling and floor are 30% off the prior settlement, and the settlement is 0 until the
+' 3S lines' value), the best bid and ask of the book as the feed has left it (OrderBook.Levels), the
+' open interest from tfex_book.txt (0 for a series it has no row for); ceiling and floor are 30% off the prior settlement, and the settlement is 0 until the
 ' day's is fixed. A blank or unknown series gets an empty row; an unknown one alone is an error,
 ' which the board answers by leaving the typed series without data.
 <Cmd("038")>
@@ -26,10 +26,11 @@ Public Class Cmd038
                 lstRows.Add("")
                 Continue For
             End If
-            ' Series;ClassId;MarketId;Underlying;Multiplier;Prev  and  Series;BidVol;Bid;Ask;AskVol;OI
+            ' Series;ClassId;MarketId;Underlying;Multiplier;Prev  and  Series;BidVol;Bid;Ask;AskVol;OI; the best bid and ask of the book (OrderBook.Levels)
             Dim arrBook As String() = If(dictBook.ContainsKey(q.Symbol), dictBook(q.Symbol), {q.Symbol, "0", "0", "0", "0", "0"})
+            Dim oBid As OrderBook.Level = OrderBook.Levels(q.Symbol, "B", 1)(0), oAsk As OrderBook.Level = OrderBook.Levels(q.Symbol, "S", 1)(0)
             lstRows.Add(String.Join(";", {
-                q.Symbol, Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), arrBook(1), arrBook(2), arrBook(3), arrBook(4),
+                q.Symbol, Fmt(q.Last), Fmt(q.Chg), Fmt(q.PChg), Fmt(oBid.Volume, "0"), Fmt(oBid.Price), Fmt(oAsk.Price), Fmt(oAsk.Volume, "0"),
                 Fmt(q.Volume, "0"), Fmt(q.Value * Market.Num(q.Fields(4)) / 1000), arrBook(5), q.Fields(5), "0",
                 If(q.Time = "", "00:00:00", q.Time), Fmt(Math.Round(q.Prev * 1.3, 2)), Fmt(Math.Round(q.Prev * 0.7, 2)),
                 "0", "", "", q.Fields(2), q.Fields(1)}))

@@ -2,15 +2,17 @@ Imports System.Globalization
 
 ' Stands in for: the server's Cmd 047, the quotes of TFEX series that 046 wcPortfolioTFEX values
 ' positions with. Param: one series or "S1;S2;...". Reply: one record a series, in the order
-' asked, joined by "|": "last;change;multiplier;ceiling;floor" from data/tfex_series.txt. With no
-' trade in the data the last price is the prior settlement (change 0); futures may move 30% from
-' it, options have no limit ("$"). An unknown series gets an empty record.
+' asked, joined by "|": "last;change;multiplier;ceiling;floor" from data/tfex_series.txt and the
+' day's trades (Quotes.TfexDay), in the settlement's decimals; before its first trade the last
+' price is the prior settlement (change 0); futures may move 30% from it, options have no limit ("$"). An unknown series gets an
+' empty record.
 <Cmd("047")>
 Public Class Cmd047
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim lstRecords As New List(Of String)
+        Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.TfexDay()
         For Each strSymbol As String In oRequest.Param.Split(";"c)
             ' Series;ClassId;MarketId;Underlying;Multiplier;Prev settlement
             Dim arr As String() = DataStore.Rows("tfex_series.txt").Find(Function(a) String.Equals(a(0), strSymbol.Trim(), StringComparison.OrdinalIgnoreCase))
@@ -19,7 +21,9 @@ Public Class Cmd047
             Else
                 Dim dblPrev As Double = Double.Parse(arr(5), CultureInfo.InvariantCulture)
                 Dim bOption As Boolean = arr(1).EndsWith("O")
-                lstRecords.Add(arr(5) & ";0;" & arr(4) & ";" &
+                ' The last price and change in the settlement's decimals, as the window shows them.
+                Dim q As DayQuote = dictDay(arr(0)), strFormat As String = "0." & New String("0"c, arr(5).Length - arr(5).IndexOf("."c) - 1)
+                lstRecords.Add(If(q.Last = 0, arr(5), q.Last.ToString(strFormat, CultureInfo.InvariantCulture)) & ";" & q.Chg.ToString(strFormat, CultureInfo.InvariantCulture) & ";" & arr(4) & ";" &
                     If(bOption, "$", Price(dblPrev * 1.3)) & ";" & If(bOption, "$", Price(dblPrev * 0.7)))
             End If
         Next

@@ -44,15 +44,13 @@ Public Class Cmd092C
     ''' Prev 5, Open 6, High 7, Low 8, volume 9 (board lots), value 10 (K฿, as the LE lines' AccValue
     ''' that 048 shows live in the same AccVal(K฿) column), time of the last trade 11, buy and sell volume 14, 15 and
     ''' their % 16, 17, best bid 18 and its volume 21, best offer 24 and its volume 27 (board lots,
-    ''' set_book.txt), average price 30, board lot 33, ceiling 34, floor 35, industry 44, sector 45.</summary>
+    ''' AddBook), average price 30, board lot 33, ceiling 34, floor 35, industry 44, sector 45.</summary>
     Private Function Columns(ByVal q As Market.Quote) As Dictionary(Of Integer, String)
         Dim strSecnum As String = DataStore.Rows("symbols.txt").First(Function(s) s(0) = q.Symbol)(1)
         Dim d As New Dictionary(Of Integer, String) From {
             {0, Market.Encode(q.Symbol)}, {1, strSecnum}, {5, Market.Fmt(q.Prev)}, {33, Market.Fmt(q.BoardLot, "0")},
             {34, Market.Fmt(q.Ceiling)}, {35, Market.Fmt(q.Floor)}, {44, q.Industry}, {45, q.Sector}}
-        ' Symbol;Listed shares;Best bid volume (shares);Best bid;Best offer;Best offer volume (shares)
-        Dim arrBook As String() = OrderBook.Row("set_book.txt", q.Symbol)
-        If arrBook IsNot Nothing Then AddBook(d, arrBook(3), Market.Num(arrBook(2)) / q.BoardLot, arrBook(4), Market.Num(arrBook(5)) / q.BoardLot)
+        AddBook(d, q.Symbol, q.BoardLot)
         d(2) = Market.Fmt(q.Last)
         d(3) = Market.Fmt(q.Chg)
         d(4) = Market.Fmt(q.PChg)
@@ -92,7 +90,7 @@ Public Class Cmd092C
 
     ''' <summary>A TFEX series' values, as Cmd 038 gives them (volumes in contracts, value = price x
     ''' contracts x multiplier, here in K฿ as the board's 3S reader keeps it, ceiling and floor 30%
-    ''' off the prior settlement, the settlement 0 until the day's is fixed, the book and open
+    ''' off the prior settlement, the settlement 0 until the day's is fixed, the book (AddBook) and open
     ''' interest of tfex_book.txt), by 048 column: also time 11, prior settlement 89, settlement 91,
     ''' open interest 92, multiplier 93, class 96, market 97.</summary>
     Private Function TfexColumns(ByVal q As DayQuote) As Dictionary(Of Integer, String)
@@ -102,9 +100,9 @@ Public Class Cmd092C
             {0, Market.Encode(q.Symbol)}, {5, Market.Fmt(q.Prev)}, {33, "1"}, {34, Market.Fmt(Math.Round(q.Prev * 1.3, 2))}, {35, Market.Fmt(Math.Round(q.Prev * 0.7, 2))},
             {89, Market.Fmt(q.Prev)}, {91, "0"}, {93, q.Fields(4)}, {96, q.Fields(1)}, {97, q.Fields(2)}}
         ' Series;Best bid volume;Best bid;Best ask;Best ask volume;Open interest
+        AddBook(d, q.Symbol, 1)
         Dim arrBook As String() = OrderBook.Row("tfex_book.txt", q.Symbol)
         If arrBook IsNot Nothing Then
-            AddBook(d, arrBook(2), Market.Num(arrBook(1)), arrBook(3), Market.Num(arrBook(4)))
             d(92) = arrBook(5)
         End If
         d(2) = Market.Fmt(q.Last)
@@ -121,12 +119,14 @@ Public Class Cmd092C
         Return d
     End Function
 
-    ''' <summary>The best bid (18) and offer (24) and their volumes (21, 27).</summary>
-    Private Shared Sub AddBook(ByVal d As Dictionary(Of Integer, String), ByVal strBid As String, ByVal dblBidVolume As Double, ByVal strOffer As String, ByVal dblOfferVolume As Double)
-        d(18) = strBid
-        d(21) = Market.Fmt(dblBidVolume, "0")
-        d(24) = strOffer
-        d(27) = Market.Fmt(dblOfferVolume, "0")
+    ''' <summary>The best bid (18) and offer (24) and their volumes (21, 27, in units of dblLot) of the book as the feed has left it (OrderBook.Levels); none for a symbol without a book.</summary>
+    Private Shared Sub AddBook(ByVal d As Dictionary(Of Integer, String), ByVal strSymbol As String, ByVal dblLot As Double)
+        Dim oBid As OrderBook.Level = OrderBook.Levels(strSymbol, "B", 1)(0), oOffer As OrderBook.Level = OrderBook.Levels(strSymbol, "S", 1)(0)
+        If oBid.Price = 0 AndAlso oOffer.Price = 0 Then Return
+        d(18) = Market.Fmt(oBid.Price)
+        d(21) = Market.Fmt(oBid.Volume / dblLot, "0")
+        d(24) = Market.Fmt(oOffer.Price)
+        d(27) = Market.Fmt(oOffer.Volume / dblLot, "0")
     End Sub
 
 End Class

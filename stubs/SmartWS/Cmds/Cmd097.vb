@@ -4,9 +4,10 @@ Imports System.Globalization
 ' value, basis, premium and implied rate from. Param: one series or "S1;S2;...". Reply: one
 ' record a series, in the order asked, joined by "|": "symbol;last;prior settle;ceiling;floor;
 ' days to delivery;dividend yield;underlying value;volume;previous volume;fund rate;underlying".
-' The series and its settlement come from data/tfex_series.txt (no trade in the data, so the last
-' price is the settlement; futures may move 30% from it), the terms from data/futures.txt, the
-' underlying's value from DailyHistory (the SET50 index, or the stock's last close). An unknown
+' The series and its settlement come from data/tfex_series.txt (futures may move 30% from it), the
+' last price (in the settlement's decimals) and today's volume from the day's trades
+' (Quotes.TfexDay; the last price is the settlement before the first), the other terms from data/futures.txt, the underlying's value from
+' DailyHistory (the SET50 index, or the stock's last close). An unknown
 ' series gets an empty record (only semicolons), or "" when it is the only one asked.
 <Cmd("097")>
 Public Class Cmd097
@@ -15,6 +16,7 @@ Public Class Cmd097
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim arrSymbols As String() = oRequest.Param.Split(";"c)
         Dim lstRecords As New List(Of String)
+        Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.TfexDay()
         For Each strSymbol As String In arrSymbols
             ' Series;ClassId;MarketId;Underlying;Multiplier;Prev settlement
             Dim arrSeries As String() = DataStore.Rows("tfex_series.txt").Find(Function(a) String.Equals(a(0), strSymbol.Trim(), StringComparison.OrdinalIgnoreCase))
@@ -26,8 +28,9 @@ Public Class Cmd097
             End If
             Dim dblSettle As Double = Double.Parse(arrSeries(5), CultureInfo.InvariantCulture)
             Dim intDays As Integer = Math.Max(0, CInt((Date.ParseExact(arrTerms(1), "yyyy-MM-dd", CultureInfo.InvariantCulture) - Date.Today).TotalDays))
-            lstRecords.Add(String.Join(";", {arrSeries(0), arrSeries(5), arrSeries(5), Price(dblSettle * 1.3), Price(dblSettle * 0.7),
-                CStr(intDays), arrTerms(2), Price(UnderlyingValue(arrSeries(3))), arrTerms(4), arrTerms(5), arrTerms(3), arrSeries(3)}))
+            Dim q As DayQuote = dictDay(arrSeries(0)), strFormat As String = "0." & New String("0"c, arrSeries(5).Length - arrSeries(5).IndexOf("."c) - 1)
+            lstRecords.Add(String.Join(";", {arrSeries(0), If(q.Last = 0, arrSeries(5), q.Last.ToString(strFormat, CultureInfo.InvariantCulture)), arrSeries(5), Price(dblSettle * 1.3), Price(dblSettle * 0.7),
+                CStr(intDays), arrTerms(2), Price(UnderlyingValue(arrSeries(3))), q.Volume.ToString("0", CultureInfo.InvariantCulture), arrTerms(5), arrTerms(3), arrSeries(3)}))
         Next
         Return String.Join("|", lstRecords)
     End Function
