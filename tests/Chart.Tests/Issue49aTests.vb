@@ -26,8 +26,8 @@ Partial Public Class Part056Tests
             Open(control, ".D", Function() control.ActiveChart.PeriodType = ChartModel.Period.Day AndAlso HasBars(control) AndAlso Not CStr(Bars(control).GetRecordSet.GetField("Date").Items(0)).Contains(":"))
             Assert.False(bNotFound)
             Assert.Equal("PTT", control.ActiveChart.ActiveSymbol)
-            Dim rows = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").ToList()
-            Assert.Equal(CDbl(rows.Last()(5)), Closes(Bars(control)).Last(), 4)
+            ' Today's bar (trades.txt) ends the days.
+            Assert.Equal(SmartWS.Quotes.SetDay()("PTT").Last, Closes(Bars(control)).Last(), 4)
         End Using
     End Sub
 

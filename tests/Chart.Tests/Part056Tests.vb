@@ -207,9 +207,10 @@ Public Class Part056Tests
     Public Sub OpeningASymbolLoadsItsDailyBarsFromTheServer()
         Using control As StockChart = ServerControl()
             Open(control, "PTT", Function() HasBars(control))
+            ' history.txt's days, then today's bar from the day's trades.
             Dim rows = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").ToList()
-            Assert.Equal(rows.Count, CInt(Bars(control).GetRecordCount))
-            Assert.Equal(CDbl(rows.Last()(5)), Closes(Bars(control)).Last(), 4)
+            Assert.Equal(rows.Count + 1, CInt(Bars(control).GetRecordCount))
+            Assert.Equal(SmartWS.Quotes.SetDay()("PTT").Last, Closes(Bars(control)).Last(), 4)
         End Using
     End Sub
 
@@ -292,8 +293,10 @@ Public Class Part056Tests
             Open(control, "PTT", Function() HasBars(control))
             Open(control, ".W", Function() control.ActiveChart.PeriodType = ChartModel.Period.Week AndAlso HasBars(control) AndAlso
                                            CInt(Bars(control).GetRecordCount) < SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").Count())
-            ' history.txt: Date;Symbol;Open;High;Low;Close; weeks from Sunday.
-            Dim weeks = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").OrderBy(Function(r) r(0)).
+            ' history.txt: Date;Symbol;Open;High;Low;Close, and today's bar (trades.txt); weeks from Sunday.
+            Dim oToday As SmartWS.DayQuote = SmartWS.Quotes.SetDay()("PTT")
+            Dim arrToday As String() = {Date.Today.ToString("yyyy-MM-dd"), "PTT", CStr(oToday.Open), CStr(oToday.High), CStr(oToday.Low), CStr(oToday.Last)}
+            Dim weeks = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").Concat({arrToday}).OrderBy(Function(r) r(0)).
                 GroupBy(Function(r) Date.Parse(r(0)).AddDays(-CInt(Date.Parse(r(0)).DayOfWeek))).ToList()
             Dim rs As Recordset = Bars(control).GetRecordSet
             Dim last = weeks.Last().ToList()

@@ -147,9 +147,9 @@ Public Class Issue28Tests
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Assert.IsType(Of StockChart)(oWindow.Form)
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
-        ' data/history.txt: KBANK's daily bars, all of them in the chart.
+        ' data/history.txt: KBANK's daily bars, all of them in the chart, and today's (trades.txt).
         Assert.True(PumpUntil(Function() oChart.ActiveChart.Data.Count > 0 AndAlso oChart.ActiveChart.Data(0).GetRecordCount > 0), Logs())
-        Assert.Equal(SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "KBANK").Count(), CInt(oChart.ActiveChart.Data(0).GetRecordCount))
+        Assert.Equal(SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "KBANK").Count() + 1, CInt(oChart.ActiveChart.Data(0).GetRecordCount))
         Assert.Equal("KBANK", oChart.SymbolList)
     End Sub
 
