@@ -221,7 +221,7 @@ Public Class wcStockInfo
     Private Sub GetWebService()
         Try
             ComboBox_AutoComplete.Text = m_SymbolList
-            RaiseEvent StartGetWs(m_SymbolList, "S")
+            RaiseEvent StartGetWs(m_SymbolList, "SET")
             RaiseEvent EnableLoading()
             WebServices.ReturnValueAsync(m_KeyAuth, "0160", m_SymbolList, m_SymbolList)
         Catch ex As Exception
@@ -348,6 +348,16 @@ Public Class wcStockInfo
 
     Private Sub ComboBox_AutoComplete_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox_AutoComplete.SelectionChangeCommitted
         ChangeSymbol(CStr(ComboBox_AutoComplete.SelectedItem))
+    End Sub
+
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBox_AutoComplete.Text = m_SymbolList
     End Sub
 
     Private Sub gridInfo_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles gridInfo.CellDoubleClick

@@ -214,7 +214,7 @@ Public Class wcForecast
     Private Sub GetWebService()
         Try
             ComboBox_AutoComplete.Text = m_SymbolList
-            RaiseEvent StartGetWs(m_SymbolList, "S")
+            RaiseEvent StartGetWs(m_SymbolList, "SET")
             Dim strExcept As String = String.Join(",", ExceptCatgory.Where(Function(c) c.Trim <> "").Select(Function(c) "'" & c.Trim & "'"))
             WebServices.ReturnValueAsync(m_KeyAuth, "0172", m_SymbolList & "|" & strExcept, m_SymbolList)
         Catch ex As Exception
@@ -301,8 +301,9 @@ Public Class wcForecast
         If e.RowIndex >= 0 Then RaiseEvent DoubleClickColumn(CStr(gridForecast.Rows(e.RowIndex).Tag))
     End Sub
 
-    Private Sub ComboBox_AutoComplete_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ComboBox_AutoComplete.KeyDown
-        If e.KeyCode = Keys.Enter Then ChangeSymbol(ComboBox_AutoComplete.Text)
+    ''' <summary>Enter picks the typed symbol: it comes as a key press also while the box shows its suggestions, which keep the key down from it.</summary>
+    Private Sub ComboBox_AutoComplete_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles ComboBox_AutoComplete.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then ChangeSymbol(ComboBox_AutoComplete.Text)
     End Sub
 
     Private Sub ComboBox_AutoComplete_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox_AutoComplete.SelectionChangeCommitted

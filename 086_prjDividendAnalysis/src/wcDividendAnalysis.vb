@@ -347,7 +347,7 @@ Public Class wcDividendAnalysis
         Try
             Dim arrRange As Integer() = YearRange()
             FillToolStrip(arrRange)
-            RaiseEvent StartGetWs(m_SymbolList, "S")
+            RaiseEvent StartGetWs(m_SymbolList, "SET")
             RaiseEvent EnableLoading()
             WebServices.ReturnValueAsync(m_KeyAuth, "0174", m_SymbolList & "|" & arrRange(0) & "|" & arrRange(1), m_SymbolList & "|" & arrRange(0) & "|" & arrRange(1))
         Catch ex As Exception
@@ -429,8 +429,9 @@ Public Class wcDividendAnalysis
         If m_SymbolList <> "" Then GetWebService()
     End Sub
 
-    Private Sub ComboBox_AutoComplete_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles ComboBox_AutoComplete.KeyDown
-        If e.KeyCode = Keys.Enter Then ChangeSymbol(ComboBox_AutoComplete.Text)
+    ''' <summary>Enter picks the typed symbol: it comes as a key press also while the box shows its suggestions, which keep the key down from it.</summary>
+    Private Sub ComboBox_AutoComplete_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles ComboBox_AutoComplete.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then ChangeSymbol(ComboBox_AutoComplete.Text)
     End Sub
 
     Private Sub ComboBox_AutoComplete_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox_AutoComplete.SelectionChangeCommitted

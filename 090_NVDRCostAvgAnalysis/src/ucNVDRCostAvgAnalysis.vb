@@ -226,7 +226,7 @@ Public Class ucNVDRCostAvgAnalysis
 
     Private Sub GetWebService()
         Try
-            RaiseEvent StartGetWs(GetListSymbol, "S")
+            RaiseEvent StartGetWs("", "SET")
             RaiseEvent EnableLoading()
             strAsked = String.Join("|", ModeType, GetListSymbol, m_StartDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture),
                                    m_EndDate.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture), PreviousDay)
@@ -327,12 +327,13 @@ Public Class ucNVDRCostAvgAnalysis
         ApplyPeriod()
     End Sub
 
-    ''' <summary>A symbol typed or picked from the host's list is added; the list is asked for again.</summary>
+    ''' <summary>A symbol typed or picked from the host's list is added and sent to the linked windows; the list is asked for again.</summary>
     Private Sub AddSymbol(ByVal strSymbol As String)
         strSymbol = strSymbol.Trim.ToUpper
         If strSymbol = "" OrElse lstSymbols.Contains(strSymbol) OrElse Not ComboBoxAutoComplete.Items.Contains(strSymbol) Then Exit Sub
         lstSymbols.Add(strSymbol)
         ComboBoxAutoComplete.Text = ""
+        RaiseEvent StartGetWs(strSymbol, "SET")
         GetWebService()
     End Sub
 

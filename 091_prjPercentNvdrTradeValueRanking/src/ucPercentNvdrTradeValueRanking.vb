@@ -182,7 +182,7 @@ Public Class ucPercentNvdrTradeValueRanking
 
     Private Sub GetWebService()
         Try
-            RaiseEvent StartGetWs(SymbolType, "S")
+            RaiseEvent StartGetWs("", "SET")
             RaiseEvent EnableLoading()
             WebServices.ReturnValueAsync(m_KeyAuth, "0180", SymbolType, SymbolType)
         Catch ex As Exception

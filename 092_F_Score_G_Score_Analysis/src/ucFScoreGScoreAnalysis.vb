@@ -209,7 +209,7 @@ Public Class ucFScoreGScoreAnalysis
     Private Sub GetWebService()
         If m_SymbolList = "" Then Exit Sub
         Try
-            RaiseEvent StartGetWs(m_SymbolList, "S")
+            RaiseEvent StartGetWs(m_SymbolList, "SET")
             RaiseEvent EnableLoading()
             strAsked = m_SymbolList & "|" & m_TypeList
             WebServices.ReturnValueAsync(m_KeyAuth, "0181", strAsked, strAsked)

@@ -69,7 +69,8 @@ Public Class ucPePbvAvgAnalysis
         Controls.Add(gridAvg)
         Controls.Add(lblInfo)
         Controls.Add(pnlTop)
-        AddHandler ComboBoxAutoComplete.KeyDown, Sub(s, e) If e.KeyCode = Keys.Enter Then ChangeSymbol(ComboBoxAutoComplete.Text)
+        ' Enter comes as a key press also while the box shows its suggestions, which keep the key down from it.
+        AddHandler ComboBoxAutoComplete.KeyPress, Sub(s, e) If e.KeyChar = ChrW(Keys.Enter) Then ChangeSymbol(ComboBoxAutoComplete.Text)
         AddHandler ComboBoxAutoComplete.SelectionChangeCommitted, Sub(s, e) ChangeSymbol(CStr(ComboBoxAutoComplete.SelectedItem))
         AddHandler ComboBoxFeature.SelectionChangeCommitted, Sub(s, e) Feature = ComboBoxFeature.Text
         For Each cmb As ComboBox In {ComboBox_90Day, ComboBox_120Day, ComboBox_180Day}
@@ -362,7 +363,7 @@ Public Class ucPePbvAvgAnalysis
     Private Sub GetWebService()
         Try
             ComboBoxAutoComplete.Text = m_SymbolList
-            RaiseEvent StartGetWs(m_SymbolList, "S")
+            RaiseEvent StartGetWs(m_SymbolList, "SET")
             RaiseEvent EnableLoading()
             intAskedDays = MaxDays()
             WebServices.ReturnValueAsync(m_KeyAuth, "0183", m_SymbolList & ";" & m_Feature & ";" & intAskedDays, m_SymbolList & ";" & m_Feature & ";" & intAskedDays)
