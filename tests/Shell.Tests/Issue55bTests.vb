@@ -16,12 +16,12 @@ Public Class Issue55bTests
         Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "KBANK")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         Assert.True(PumpUntil(Function() oChart.ActiveChart.Data.Count > 0 AndAlso oChart.ActiveChart.Data(0).GetRecordCount > 0), Issue28Tests.Logs())
-        ' Link Window > 1, then a window of Link 1 sends PTT.
+        ' Link Window > 1, then a window of Link 1 sends PTT (its history, and today's bar once it has traded).
         oChart.SetLinkWindow(1)
         LinkModuleNumber = 1
         TemplateList.ActiveTemplate.SendSymbolSETLink("PTT")
         Dim intBars As Integer = SmartWS.DataStore.Rows("history.txt").Where(Function(r) r(1) = "PTT").Count()
-        Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso CInt(oChart.ActiveChart.Data(0).GetRecordCount) = intBars), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso CInt(oChart.ActiveChart.Data(0).GetRecordCount) >= intBars), Issue28Tests.Logs())
     End Sub
 
     ''' <summary>A symbol loaded in a Graph put on Link 1 goes to the other windows of Link 1.</summary>
