@@ -136,6 +136,8 @@ Partial Public Class StockChart
 
             'Do not pass suggesstion text to ActiveChart . Just handle on SelectedValueChanged Event 
             If e.KeyCode = Keys.Enter Then
+                ' Handled here, the Enter key press does not come again (cmbSymbol_KeyPress).
+                e.SuppressKeyPress = True
 
                 ' Leave the busy state and stop any pending web service call, since
                 ' SelectedIndexChanged loads a symbol only while ControlState is Idle.
@@ -211,6 +213,14 @@ Partial Public Class StockChart
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' Enter while the box shows its suggestions: Mono gives it as a key press only (the list keeps
+    ''' the key down from the box), so it is handled as a key down of Enter.
+    ''' </summary>
+    Private Sub cmbSymbol_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmbSymbol.KeyPress
+        If e.KeyChar = ChrW(Keys.Enter) Then cmbSymbol_KeyDown(sender, New KeyEventArgs(Keys.Enter))
+    End Sub
 
     Private Sub cmbSymbol_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles cmbSymbol.MouseDown
         Try
