@@ -119,21 +119,7 @@ Public Class frmConditionScan
         Dim sb As New System.Text.StringBuilder
         For Each oControl As ConditionControl In pnlConditions.Controls
             Dim oCondition As clsCondition = DirectCast(oControl.Tag, clsCondition)
-            sb.Append(oCondition.Seq)
-            sb.Append(";"c).Append(oCondition.Tag)
-            sb.Append(";"c).Append(CInt(oCondition.Comparision))
-            sb.Append(";"c).Append(oCondition.Value1)
-            sb.Append(";"c).Append(oCondition.Value2)
-            sb.Append(";"c).Append(CInt(oCondition.SortType))
-            sb.Append(";"c).Append(GetFlagByBoolean(oCondition.Display))
-            sb.Append(";"c).Append(CInt(oCondition.Permission))
-            sb.Append(";"c).Append(CInt(oCondition.ControlType))
-            sb.Append(";"c).Append(GetFlagByBoolean(oCondition.Sortable))
-            sb.Append(";"c).Append(oCondition.ConditionList)
-            sb.Append(";"c).Append(oCondition.ValueList)
-            sb.Append(";"c).Append(oCondition.strDisplay)
-            sb.Append(";"c).Append(wcFundRanking.GetHideColToString(oCondition.HideCol))
-            sb.Append("|"c)
+            wcFundRanking.AppendCondition(sb, oCondition.Seq, oCondition)
         Next
         Dim strRet As String = sb.ToString
         NormalizeString(strRet)

@@ -1236,6 +1236,25 @@ Public Class ucFundRanking
         Return oRet
     End Function
 
+    ''' <summary>One condition in the field order InitialConditions parses, ending in "|".</summary>
+    Friend Sub AppendCondition(ByVal sb As System.Text.StringBuilder, ByVal Seq As String, ByVal oCondition As clsCondition)
+        sb.Append(Seq)
+        sb.Append(";"c).Append(oCondition.Tag)
+        sb.Append(";"c).Append(CInt(oCondition.Comparision))
+        sb.Append(";"c).Append(oCondition.Value1)
+        sb.Append(";"c).Append(oCondition.Value2)
+        sb.Append(";"c).Append(CInt(oCondition.SortType))
+        sb.Append(";"c).Append(GetFlagByBoolean(oCondition.Display))
+        sb.Append(";"c).Append(CInt(oCondition.Permission))
+        sb.Append(";"c).Append(CInt(oCondition.ControlType))
+        sb.Append(";"c).Append(GetFlagByBoolean(oCondition.Sortable))
+        sb.Append(";"c).Append(oCondition.ConditionList)
+        sb.Append(";"c).Append(oCondition.ValueList)
+        sb.Append(";"c).Append(oCondition.strDisplay)
+        sb.Append(";"c).Append(GetHideColToString(oCondition.HideCol))
+        sb.Append("|"c)
+    End Sub
+
     Public Function GetHideColToString(ByVal oRet As enumHideCol) As String
         Dim strRet As String = "Y"
         Select Case oRet
@@ -2876,21 +2895,7 @@ Public Class ucFundRanking
 
                 ' Each entry is written in the field order InitialConditions parses, ends in "|",
                 ' and carries HideCol as "Y" or "N".
-                sb.Append(i)
-                sb.Append(";"c).Append(oConPeriod.Tag)
-                sb.Append(";"c).Append(CInt(oConPeriod.Comparision))
-                sb.Append(";"c).Append(oConPeriod.Value1)
-                sb.Append(";"c).Append(oConPeriod.Value2)
-                sb.Append(";"c).Append(CInt(oConPeriod.SortType))
-                sb.Append(";"c).Append(GetFlagByBoolean(oConPeriod.Display))
-                sb.Append(";"c).Append(CInt(oConPeriod.Permission))
-                sb.Append(";"c).Append(CInt(oConPeriod.ControlType))
-                sb.Append(";"c).Append(GetFlagByBoolean(oConPeriod.Sortable))
-                sb.Append(";"c).Append(oConPeriod.ConditionList)
-                sb.Append(";"c).Append(oConPeriod.ValueList)
-                sb.Append(";"c).Append(oConPeriod.strDisplay)
-                sb.Append(";"c).Append(GetHideColToString(oConPeriod.HideCol))
-                sb.Append("|"c)
+                AppendCondition(sb, i, oConPeriod)
 
                 oConditions.Conditions.Add(oConPeriod)
                 i = i + 1
