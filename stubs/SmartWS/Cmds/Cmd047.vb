@@ -22,12 +22,22 @@ Public Class Cmd047
                 Dim dblPrev As Double = Double.Parse(arr(5), CultureInfo.InvariantCulture)
                 Dim bOption As Boolean = arr(1).EndsWith("O")
                 ' The last price and change in the settlement's decimals, as the window shows them.
-                Dim q As DayQuote = dictDay(arr(0)), strFormat As String = "0." & New String("0"c, arr(5).Length - arr(5).IndexOf("."c) - 1)
-                lstRecords.Add(If(q.Last = 0, arr(5), q.Last.ToString(strFormat, CultureInfo.InvariantCulture)) & ";" & q.Chg.ToString(strFormat, CultureInfo.InvariantCulture) & ";" & arr(4) & ";" &
+                Dim q As DayQuote = dictDay(arr(0))
+                lstRecords.Add(LastPrice(arr(5), q) & ";" & InDecimalsOf(arr(5), q.Chg) & ";" & arr(4) & ";" &
                     If(bOption, "$", Price(dblPrev * 1.3)) & ";" & If(bOption, "$", Price(dblPrev * 0.7)))
             End If
         Next
         Return String.Join("|", lstRecords)
+    End Function
+
+    ''' <summary>The series' last price in its prior settlement's decimals; the settlement before its first trade.</summary>
+    Friend Shared Function LastPrice(ByVal strSettlement As String, ByVal q As DayQuote) As String
+        Return If(q.Last = 0, strSettlement, InDecimalsOf(strSettlement, q.Last))
+    End Function
+
+    ''' <summary>A value in as many decimals as the prior settlement has.</summary>
+    Private Shared Function InDecimalsOf(ByVal strSettlement As String, ByVal dbl As Double) As String
+        Return dbl.ToString("0." & New String("0"c, strSettlement.Length - strSettlement.IndexOf("."c) - 1), CultureInfo.InvariantCulture)
     End Function
 
     Private Function Price(ByVal dbl As Double) As String

@@ -28,8 +28,8 @@ Public Class Cmd097
             End If
             Dim dblSettle As Double = Double.Parse(arrSeries(5), CultureInfo.InvariantCulture)
             Dim intDays As Integer = Math.Max(0, CInt((Date.ParseExact(arrTerms(1), "yyyy-MM-dd", CultureInfo.InvariantCulture) - Date.Today).TotalDays))
-            Dim q As DayQuote = dictDay(arrSeries(0)), strFormat As String = "0." & New String("0"c, arrSeries(5).Length - arrSeries(5).IndexOf("."c) - 1)
-            lstRecords.Add(String.Join(";", {arrSeries(0), If(q.Last = 0, arrSeries(5), q.Last.ToString(strFormat, CultureInfo.InvariantCulture)), arrSeries(5), Price(dblSettle * 1.3), Price(dblSettle * 0.7),
+            Dim q As DayQuote = dictDay(arrSeries(0))
+            lstRecords.Add(String.Join(";", {arrSeries(0), Cmd047.LastPrice(arrSeries(5), q), arrSeries(5), Price(dblSettle * 1.3), Price(dblSettle * 0.7),
                 CStr(intDays), arrTerms(2), Price(UnderlyingValue(arrSeries(3))), q.Volume.ToString("0", CultureInfo.InvariantCulture), arrTerms(5), arrTerms(3), arrSeries(3)}))
         Next
         Return String.Join("|", lstRecords)
