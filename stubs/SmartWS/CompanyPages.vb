@@ -55,7 +55,15 @@ Public Module CompanyPages
         Return lst.Sum(Function(r) Number(r(intField))).ToString("#,##0.0", Invariant)
     End Function
 
-    Private Function Row(ByVal strCell As String, ByVal arrCells As String()) As String
+    ''' <summary>The symbol that a company page is asked for: its "symbol" query, or the symbol whose
+    ''' company id (symbols.txt's Secnum, Cmd 005's field 36) is its "com_id" query.</summary>
+    Public Function SymbolOf(ByVal oQuery As Specialized.NameValueCollection) As String
+        If oQuery("symbol") IsNot Nothing Then Return oQuery("symbol")
+        Dim arrSymbol As String() = DataStore.Rows("symbols.txt").Find(Function(r) r(1) = oQuery("com_id"))
+        Return If(arrSymbol Is Nothing, If(oQuery("com_id"), ""), arrSymbol(0))
+    End Function
+
+    Public Function Row(ByVal strCell As String, ByVal arrCells As String()) As String
         Return "<tr>" & String.Concat(arrCells.Select(Function(s) "<" & strCell & ">" & s.PadRight(18) & "</" & strCell & ">")) & "</tr>" & vbLf
     End Function
 
