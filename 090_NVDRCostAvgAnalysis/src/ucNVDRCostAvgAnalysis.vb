@@ -345,6 +345,16 @@ Public Class ucNVDRCostAvgAnalysis
         AddSymbol(CStr(ComboBoxAutoComplete.SelectedItem))
     End Sub
 
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBoxAutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped; the symbols shown stay.</summary>
+    Public Sub OnEsc()
+        ComboBoxAutoComplete.Text = ""
+    End Sub
+
     ''' <summary>Delete on a row takes its symbol off the list.</summary>
     Private Sub gridCost_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles gridCost.KeyDown
         If e.KeyCode <> Keys.Delete OrElse gridCost.CurrentRow Is Nothing Then Exit Sub
