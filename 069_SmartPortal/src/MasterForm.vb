@@ -253,10 +253,14 @@ Public Class MasterForm
     ''' </summary>
     Private Sub MasterForm_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
         Try
-            If (Not doMousedown) OrElse (Locked) OrElse (e.Button <> MouseButtons.Left) Then Exit Sub
+            If (Not doMousedown) OrElse (e.Button <> MouseButtons.Left) Then Exit Sub
             For Each btn As ButtonItem In ListButtons
                 If CBool(btn.Contains(e.X, e.Y)) Then Exit Sub
             Next
+            ' A press on the title band or frame activates the module window as a click on its
+            ' hosted control does (the control's Activated event calls Active), also when locked.
+            If TypeOf Me Is frmMainModule Then CType(Me, frmMainModule).Active()
+            If (Locked) Then Exit Sub
             If ContainResizePoint(e.X, e.Y) Then
                 Dim ptForm As Point = PointToScreen(Point.Empty)
                 startPos.X = If(e.X < GripSize, ptForm.X + Width, ptForm.X)
