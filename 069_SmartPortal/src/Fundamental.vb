@@ -236,8 +236,6 @@ Public Class Fundamental
         mdlMain.frmMainAppRef.Drag(strSymbol, Color)
     End Sub
     Private Sub wcFundamental1_LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String) Handles wcFundamental1.LoadComplete
-        ' The title built when the window is activated or left again names the symbol through FullName.
-        Controller.FullName = Symbol
         Me.LoadComplete(Symbol, TypeSymbol)
     End Sub
     Private Sub wcFundamental1_OpenForecast(ByVal Symbol As String) Handles wcFundamental1.OpenForecast

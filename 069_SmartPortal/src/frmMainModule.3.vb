@@ -178,7 +178,7 @@ Partial Public Class frmMainModule
                     ' logged, not raised.
                     If Authorize Then
                         If Not Controller Is Nothing Then
-                            Me.SetTextForm(" " & Trim(Controller.Caption) & Trim(Controller.FullName))
+                            Me.SetTextForm(" " & Trim(Controller.Caption) & Controller.FullName)
                         End If
                         Try
                             RegisterHotKey(frmMainAppRef.Handle)

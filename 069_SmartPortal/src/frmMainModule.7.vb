@@ -128,10 +128,12 @@ Partial Public Class frmMainModule
     ''' <summary>
     ''' The control has loaded data for a symbol: the loading panel goes and the title shows the
     ''' caption and symbol. Returns the symbol's full name (SET symbols), for controls that show it.
+    ''' FullName keeps the symbol for the title built when the window is activated or left again.
     ''' </summary>
     Protected Function LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String) As String
         SetHideLoading()
         If Controller IsNot Nothing Then
+            Controller.FullName = Symbol
             SetTextForm(Controller.Caption & If(String.IsNullOrEmpty(Symbol), "", " " & Symbol))
         End If
         If Symbol IsNot Nothing AndAlso dicSET IsNot Nothing AndAlso dicSET.ContainsKey(Symbol.Trim.ToUpper) Then Return dicSET(Symbol.Trim.ToUpper).Title
