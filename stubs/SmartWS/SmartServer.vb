@@ -67,7 +67,7 @@ Public Class SmartServer
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
                 ' A portal page: data/pages/<path>, each {name} the request's query parameter name
                 ' ({rates}: the Bank Rate table of the query's type; {consensus}, {statement}: the
-                ' company page's table of the query's symbol).
+                ' company page's table of the query's symbol; the Stock Focus pages' names: StockFocus).
                 Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) PageValue(m.Groups(1).Value, oContext.Request.QueryString)))
             Else
                 Reply(oContext, 404, "text/plain", "WS_ERROR: no page " & strPath)
@@ -88,6 +88,12 @@ Public Class SmartServer
             Case "rates" : Return BankRates.Table(oQuery("type"))
             Case "consensus" : Return CompanyPages.Consensus(oQuery("symbol"))
             Case "statement" : Return CompanyPages.AnnualStatement(oQuery("symbol"))
+            Case "focus_symbol" : Return StockFocus.FocusSymbol(oQuery)
+            Case "sign_history" : Return StockFocus.SignHistory(CompanyPages.SymbolOf(oQuery))
+            Case "security_statistic" : Return StockFocus.SecurityStatistic(CompanyPages.SymbolOf(oQuery))
+            Case "financial" : Return StockFocus.Financial(CompanyPages.SymbolOf(oQuery))
+            Case "investment" : Return StockFocus.Investment(CompanyPages.SymbolOf(oQuery))
+            Case "factsheet" : Return StockFocus.FactSheet(CompanyPages.SymbolOf(oQuery))
         End Select
         Return If(oQuery(strName), "")
     End Function

@@ -1,0 +1,9 @@
+<html>
+<head><title>Security Statistic {focus_symbol}</title></head>
+<body>
+<h1>Security Statistic: {focus_symbol}</h1>
+<p>The listing, today's trades, the 52-week range and the daily prices (baht), volumes (shares) and values (baht).</p>
+<table>
+{security_statistic}</table>
+</body>
+</html>
