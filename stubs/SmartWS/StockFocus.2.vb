@@ -12,7 +12,7 @@ Imports System.Net
 ' statements.txt figures, newest first; investment.aspx's {investment}: the ratios on the price (the
 ' last trade, else the previous close) and financials.txt's per-share figures, with the net margin
 ' of the last four quarters and the last quarter's current ratio; factsheet.aspx's {factsheet}: the
-' company, its day, 52-week range, ratios, last year's results and dividends on one page. The pages'
+' company, its day, 52-week range, ratios, last year's results and newest sign on one page. The pages'
 ' titles name the symbol ({focus_symbol}). A symbol that symbols.txt lacks gets a page that says so.
 Partial Public NotInheritable Class StockFocus
 
