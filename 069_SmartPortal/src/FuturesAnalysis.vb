@@ -750,7 +750,7 @@ Public Class FuturesAnalysis
                 TextBoxName.Text = ""
                 ' The text box leaves the strip, so its Visible turns False and later checks know
                 ' no rename is open.
-                tsPageNumber.Items.Remove(TextBoxName)
+                RemoveRenameBox(tsPageNumber, TextBoxName)
                 MyBase.UpdateTemplate()
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, curPageName)
 

@@ -166,7 +166,7 @@ Partial Public Class ImpactStock
                 TextBoxName.Text = ""
                 ' The text box is taken off the strip, so its Visible reads False until the next
                 ' rename.
-                Me.ToolStripStock.Items.Remove(TextBoxName)
+                RemoveRenameBox(Me.ToolStripStock, TextBoxName)
                 UpdateTemplate()
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, curPageName)
             End If

@@ -327,7 +327,7 @@ Partial Class PortfolioTFEX
                 TextBoxName.Text = ""
                 ' Removing the text box and making the tagged button visible again restores the
                 ' strip to one button per page.
-                Me.ToolStripPortTFEX.Items.Remove(TextBoxName)
+                RemoveRenameBox(Me.ToolStripPortTFEX, TextBoxName)
                 Me.UpdateTemplate()
                 Me.Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, Me.curPageName)
             End If

@@ -856,7 +856,7 @@ Public Class PriceFundAdvance
                 Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).TextName = TextBoxName.Text
                 curPageName = Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).Name
                 TextBoxName.Text = ""
-                ToolStripPrice.Items.Remove(TextBoxName)
+                RemoveRenameBox(ToolStripPrice, TextBoxName)
                 MyBase.UpdateTemplate()
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, curPageName)
             End If

@@ -249,7 +249,7 @@ Partial Public Class PriceHighLow
                 TextBoxName.Text = ""
                 ' The text box is taken out of the strip so only page buttons and separators
                 ' remain between pages.
-                ToolStripPriceHL.Items.Remove(TextBoxName)
+                RemoveRenameBox(ToolStripPriceHL, TextBoxName)
                 UpdateTemplate()
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, curPageName)
             End If

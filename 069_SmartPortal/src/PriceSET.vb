@@ -858,7 +858,7 @@ Public Class PriceSET
                 Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).TextName = TextBoxName.Text
                 curPageName = Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).Name
                 TextBoxName.Text = ""
-                ToolStripPrice.Items.Remove(TextBoxName)
+                RemoveRenameBox(ToolStripPrice, TextBoxName)
                 ' The new name is saved with the template.
                 MyBase.UpdateTemplate()
                 Controller.SetParameter(resModuleProperty.TEXT_CURRENT_PAGE, curPageName)

@@ -273,10 +273,10 @@ Partial Public Class PriceSETAdvance
                 curPageName = Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).Name
                 TextBoxName.Text = ""
                 If wcPriceSETAdvance1.ControlType = enumControlType.Price Then
-                    Me.ToolStripPrice.Items.Remove(TextBoxName)
+                    RemoveRenameBox(Me.ToolStripPrice, TextBoxName)
 
                 Else
-                    Me.ToolStripSmartRanking.Items.Remove(TextBoxName)
+                    RemoveRenameBox(Me.ToolStripSmartRanking, TextBoxName)
                 End If
                 MyBase.UpdateTemplate()
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, curPageName)

@@ -711,7 +711,7 @@ Public Class PriceTFEX
                 Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).TextName = TextBoxName.Text
                 curPageName = Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).Name
                 TextBoxName.Text = ""
-                tsPageNumber.Items.Remove(TextBoxName)
+                RemoveRenameBox(tsPageNumber, TextBoxName)
                 MyBase.UpdateTemplate()
                 Controller.SetParameter(resModuleProperty.TEXT_CURRENT_PAGE, curPageName)
             End If

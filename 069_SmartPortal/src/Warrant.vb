@@ -575,7 +575,7 @@ RECV_TEXT:
                 TextBoxName.Text = ""
                 ' Removing the editor leaves only page buttons and separators after the label,
                 ' which the Remove handler's index arithmetic depends on.
-                ToolStripWarrant.Items.Remove(TextBoxName)
+                RemoveRenameBox(ToolStripWarrant, TextBoxName)
 
                 MyBase.UpdateTemplate()
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_CURRENT_PAGE, curPageName)

@@ -82,4 +82,14 @@ Partial Module mdlFunctions
         Return GetTemplateID(TemplateName) <> FeatureType.None
     End Function
 
+    ''' <summary>
+    ''' A page's rename box taken off its tool strip once the new name is in (the boards' TxtKeyDown).
+    ''' The strip takes the focus first: Mono paints a focused tool-strip text box with its strip's
+    ''' renderer, and one that has left its strip then fails (NullReferenceException) and ends the program.
+    ''' </summary>
+    Public Sub RemoveRenameBox(ByVal oStrip As ToolStrip, ByVal TextBoxName As ToolStripTextBox)
+        oStrip.Focus()
+        oStrip.Items.Remove(TextBoxName)
+    End Sub
+
 End Module

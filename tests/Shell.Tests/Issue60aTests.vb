@@ -1,0 +1,50 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>
+''' Issue 60 (item 1): a board's page renamed as a user renames it, on the screen: a double-click on
+''' the page button, the name typed and Return.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue60aTests
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        Dim oSetUp As New Issue28Tests(fixture)
+    End Sub
+
+    ''' <summary>The real mouse and keys (xdotool, on the test's display).</summary>
+    Private Shared Sub Xdo(ByVal strArgs As String)
+        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False})
+            p.WaitForExit()
+        End Using
+        PumpUntil(Function() False, 500)
+    End Sub
+
+    ''' <summary>Price SET Normal's page 1 renamed MYFAV: the button reads MYFAV, the page keeps the name, and the window paints without an error.</summary>
+    <Fact>
+    Public Sub APageRenamedOnTheScreenTakesItsName()
+        Dim oWindow As PriceSET = CType(Issue28Tests.Open(FeatureType.PriceNormal, "").Form, PriceSET)
+        ' On the screen, in the main window's client area and clear of the other windows the test display shows.
+        oWindow.Bounds = New Rectangle(oWindow.Parent.PointToClient(New Point(400, 520)), New Size(800, 300))
+        Assert.True(PumpUntil(Function() oWindow.wcPriceSET1.FlagGetWs), Issue28Tests.Logs())
+        Dim oPage As ToolStripButton = oWindow.ToolStripPrice.Items.OfType(Of ToolStripButton)().First()
+        Dim ptPage As Point = oWindow.ToolStripPrice.PointToScreen(New Point(oPage.Bounds.X + oPage.Width \ 2, oPage.Bounds.Y + oPage.Height \ 2))
+        ' An exception in a window's message (its paint) comes to Application.ThreadException, where the program's start ends the program.
+        Dim lstErrors As New List(Of Exception)
+        Dim oOnError As New Threading.ThreadExceptionEventHandler(Sub(o, e) lstErrors.Add(e.Exception))
+        AddHandler Application.ThreadException, oOnError
+        Try
+            Xdo("mousemove " & ptPage.X & " " & ptPage.Y & " click --repeat 2 --delay 100 1")
+            Xdo("key End BackSpace BackSpace BackSpace")
+            Xdo("type MYFAV")
+            Xdo("key Return")
+            oWindow.Refresh()
+        Finally
+            RemoveHandler Application.ThreadException, oOnError
+        End Try
+        Assert.Empty(lstErrors)
+        Assert.Equal("MYFAV", oPage.Text)
+        Assert.Equal("MYFAV", oWindow.Controller.Pages(0).TextName)
+    End Sub
+
+End Class
