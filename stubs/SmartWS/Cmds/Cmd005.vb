@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports TorneRel.Libraries.EncryptCharacter
 
 ' Stands in for: the server's Cmd 005, the quote of a SET symbol that 058 and 059 wcThreeBBO show.
@@ -6,7 +7,10 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' of the last trade; [6] value (K฿, as the LE lines' AccValue under 058's AccVal(K฿)); [7] open;
 ' [8] prev close; [9] change; [10] % change; [13]/[14] buy and sell volume; [15] average price;
 ' [16]-[27] price and volume of bid 1-3, then offer 1-3;
-' [29] ceiling; [30] floor; [33] secnum; [34] board lot; [35] projected open (0: none);
+' [29] ceiling; [30] floor; [32] the symbol's signs of today, comma-separated (Signs); [33] secnum;
+' [34] board lot; [35] projected open (0: none); [36] company id (the secnum, as the Stock Focus
+' pages take it, CompanyPages.SymbolOf); [38]/[39] 52-week high and low, of the days of
+' data/history.txt in the year to today and today's trades (blank with neither);
 ' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
 ' [60] base price (prev close); [61]-[70] price and volume of bid 6-10, [71]-[80] of offer 6-10 (the ten-level 059);
 ' [82]/[83] False (no order-book state from SC, not in an opening session); [85] Open1, the day's
@@ -48,9 +52,16 @@ Public Class Cmd005
         f(28) = "0"
         f(29) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False))
         f(30) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True))
+        f(32) = Signs(arrSymbol(0))
         f(33) = arrSymbol(1)
         f(34) = arrSymbol(4)
         f(35) = "0"
+        f(36) = arrSymbol(1)
+        Dim lstYear As List(Of String()) = DataStore.Rows("history.txt").FindAll(Function(r) r(1) = arrSymbol(0) AndAlso Date.ParseExact(r(0), "yyyy-MM-dd", CultureInfo.InvariantCulture) > Date.Today.AddYears(-1))
+        Dim lstHighs As List(Of Double) = lstYear.Select(Function(r) RealtimeFeed.Num(r(3))).ToList()
+        Dim lstLows As List(Of Double) = lstYear.Select(Function(r) RealtimeFeed.Num(r(4))).ToList()
+        If d.Deals > 0 Then lstHighs.Add(d.High) : lstLows.Add(d.Low)
+        If lstHighs.Count > 0 Then f(38) = RealtimeFeed.Fmt(lstHighs.Max()) : f(39) = RealtimeFeed.Fmt(lstLows.Min())
         For i As Integer = 3 To 4
             f(40 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0")
             f(42 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")
@@ -66,6 +77,19 @@ Public Class Cmd005
         f(83) = "False"
         f(85) = RealtimeFeed.Fmt(d.Open)
         Return String.Join(";", f)
+    End Function
+
+    ''' <summary>
+    ''' The signs of a symbol today: XD on its XD date (a dividend of data/dividends.txt, or the XD
+    ''' date that data/financials.txt puts 0 days after today), then those of data/signs.txt.
+    ''' </summary>
+    Public Shared Function Signs(ByVal strSymbol As String) As String
+        Dim strToday As String = Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
+        Dim lst As New List(Of String)
+        If DataStore.Rows("dividends.txt").Exists(Function(r) r(0) = strSymbol AndAlso r(1) = strToday) OrElse
+           DataStore.Rows("financials.txt").Exists(Function(r) r(0) = strSymbol AndAlso r(4) = "0") Then lst.Add("XD")
+        lst.AddRange(DataStore.Rows("signs.txt").Where(Function(r) r(0) = strSymbol).Select(Function(r) r(1)))
+        Return String.Join(",", lst)
     End Function
 
 End Class
