@@ -14,11 +14,13 @@ Public Class clsIndex
         End Get
     End Property
 
-    ''' <summary>Sets a new level and its change against the previous close.</summary>
+    ''' <summary>Sets a new level, its change against the previous close and the day's high and low it passes (0 before the first).</summary>
     Public Sub SetLevel(ByVal dblIndex As Double)
         Dim dblPrev As Double = Prev
         Index = dblIndex
         Chg = dblIndex - dblPrev
         PChg = If(dblPrev = 0, 0, Chg * 100 / dblPrev)
+        If High = 0 OrElse dblIndex > High Then High = dblIndex
+        If Low = 0 OrElse dblIndex < Low Then Low = dblIndex
     End Sub
 End Class

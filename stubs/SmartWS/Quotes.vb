@@ -4,7 +4,7 @@ Imports System.Globalization
 ' series, from which Cmds 004, 014, 019 and 038 and Market.Quotes answer. A day is summed from
 ' all of its trades in data/trades.txt (TFEX: data/tfex_trades.txt) on the previous close or
 ' settlement in symbols.txt (tfex_series.txt); volumes are in shares or contracts, values in baht
-' of price.
+' of price. An index's day moves with its members' trades (IndexDay).
 Public Class DayQuote
     Public Symbol As String
     ''' <summary>The symbol's row in symbols.txt or tfex_series.txt.</summary>
@@ -55,6 +55,58 @@ Public Module Quotes
             Dim arrUnderlying As String() = dictMarket(arr(1))
             dict(arr(0)) = New DayQuote With {.Symbol = arr(0), .Fields = {arr(0), arr(12), arrUnderlying(2), arrUnderlying(3), arr(10), arr(6)},
                                               .Prev = Num(arr(6)), .Last = Num(arr(7)), .Volume = Num(arr(8)), .Value = Num(arr(9))}
+        Next
+        Return dict
+    End Function
+
+    ''' <summary>
+    ''' The day so far of an index of the given members on its previous close: after each of the
+    ''' members' trades (trades.txt, in time order) the level is the previous close moved as the
+    ''' members' summed price (last, or previous close before a trade) against their summed previous
+    ''' closes (symbols.txt). Open is the first such level, High and Low the day's extremes, Last the
+    ''' latest (0 before the first trade), with the members' volume, value and last trade time.
+    ''' </summary>
+    Public Function IndexDay(ByVal lstMembers As IEnumerable(Of String), ByVal dblPrev As Double) As DayQuote
+        Dim setMembers As New HashSet(Of String)(lstMembers)
+        Dim dictPrice As Dictionary(Of String, Double) = DataStore.Rows("symbols.txt").Where(Function(s) setMembers.Contains(s(0))).ToDictionary(Function(s) s(0), Function(s) Num(s(5)))
+        Dim dblSumPrev As Double = dictPrice.Values.Sum()
+        Dim d As New DayQuote With {.Prev = dblPrev}
+        ' Time;Symbol;Price;Volume;Side
+        For Each arrTrade As String() In DataStore.Rows("trades.txt").Where(Function(t) setMembers.Contains(t(1))).OrderBy(Function(t) DataStore.Minutes(t(0)))
+            dictPrice(arrTrade(1)) = Num(arrTrade(2))
+            Dim dblLevel As Double = If(dblSumPrev = 0, dblPrev, dblPrev * dictPrice.Values.Sum() / dblSumPrev)
+            If d.Volume = 0 Then d.Open = dblLevel : d.High = dblLevel : d.Low = dblLevel
+            d.High = Math.Max(d.High, dblLevel)
+            d.Low = Math.Min(d.Low, dblLevel)
+            d.Last = dblLevel
+            d.Volume += Num(arrTrade(3))
+            d.Value += Num(arrTrade(3)) * Num(arrTrade(2))
+            d.Time = arrTrade(0)
+        Next
+        Return d
+    End Function
+
+    ''' <summary>The members of an index: the SET or MAI market's symbols (symbols.txt), or those index_members.txt lists; none for another name.</summary>
+    Public Function IndexMembers(ByVal strKey As String) As List(Of String)
+        If strKey = "SET" OrElse strKey = "MAI" Then Return DataStore.Rows("symbols.txt").Where(Function(s) Key(s(2)) = strKey).Select(Function(s) s(0)).ToList()
+        Dim arrList As String() = Nothing
+        If ByFirstField("index_members.txt").TryGetValue(strKey, arrList) Then Return arrList(1).Split(","c).ToList()
+        Return New List(Of String)
+    End Function
+
+    ''' <summary>
+    ''' indices.txt's rows by symbol (Symbol;Prev;Open;High;Low;Last;Time), those of an index with
+    ''' members (SET, SET50, SET100, MAI) worked out from the members' trades so far on the file's
+    ''' Prev (IndexDay): before the first trade the level is the previous close, with no open, high,
+    ''' low or time.
+    ''' </summary>
+    Public Function Indices() As Dictionary(Of String, String())
+        Dim dict As Dictionary(Of String, String()) = ByFirstField("indices.txt")
+        For Each strKey As String In dict.Keys.ToList()
+            Dim lstMembers As List(Of String) = IndexMembers(strKey)
+            If lstMembers.Count = 0 Then Continue For
+            Dim d As DayQuote = IndexDay(lstMembers, Num(dict(strKey)(1)))
+            dict(strKey) = {strKey, dict(strKey)(1), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(If(d.Last = 0, d.Prev, d.Last)), d.Time}
         Next
         Return dict
     End Function

@@ -32,14 +32,14 @@ Public Class Part067Tests
 
     <Fact>
     Public Sub ShowsTheDaysRangeOfStocksAndIndicesAndFollowsTrades()
-        ' AOT traded 61.75 then 61.50 on a prev of 61.50 (trades.txt); SET from indices.txt.
+        ' AOT traded 61.75 then 61.50 on a prev of 61.50 (trades.txt); SET moved by its members' trades (1,385.42 to 1,388.71, high 1,389.12).
         Dim oControl As wcPriceHL = LoadPriceHL("AOT;SET")
         Dim oGrid As clsGridList.clsGridList = oControl.oGridList
         Assert.Equal({"AOT", "61.50", "61.75", "61.75", "61.50", "61.50"},
                      {oGrid.TextMatrix(2, 1), oGrid.TextMatrix(2, 2), oGrid.TextMatrix(2, 3), oGrid.TextMatrix(2, 4), oGrid.TextMatrix(2, 5), oGrid.TextMatrix(2, 6)})
         Assert.Equal("SET", oGrid.TextMatrix(3, 1))
-        Assert.Equal(1391.75, CDbl(oGrid.TextMatrix(3, 4)))
-        Assert.Equal(1389.27, CDbl(oGrid.TextMatrix(3, 6)))
+        Assert.Equal(1389.12, CDbl(oGrid.TextMatrix(3, 4)))
+        Assert.Equal(1388.71, CDbl(oGrid.TextMatrix(3, 6)))
 
         ' A trade at 62.00 on the feed raises high and last.
         oControl.DataIn(Part012Tests.LeLine("AOT", "62.00", "0.50", "61.50", "0"))

@@ -74,9 +74,9 @@ Public Class Part073Tests
         Host(oControl)
         oControl.SymbolList = "SET50"
         oControl.LoadControl()
-        ' data/indices.txt: SET50 prev 872.15, open 872.60, high 876.90, low 870.05, last 874.48
+        ' SET50: prev 872.15 (data/indices.txt), moved by its five members' trades to 876.24, low 872.56
         Assert.True(PumpUntil(Function() Shown(oControl, "Last") <> ""))
-        Assert.Equal({"SET50", "874.48", "2.33", "0.27", "872.15", "876.90", "870.05"},
+        Assert.Equal({"SET50", "876.24", "4.09", "0.47", "872.15", "876.24", "872.56"},
                      {"Symbol", "Last", "Chg", "%Chg", "Prev", "High", "Low"}.Select(Function(s) Shown(oControl, s)))
         oControl.FindForm().Close()
     End Sub

@@ -31,9 +31,9 @@ Public Class Part074Tests
     Public Sub ShowsABlockOfThirteenRowsPerIndex()
         Using wc As wcMarketInfo = Loaded()
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
-            ' data/indices.txt: SET 1389.27 on 1385.42; the SET symbols' trades in trades.txt.
-            Assert.Equal({"SET", "1,389.27", "+3.85", "+0.28", "12:30:00"}, Enumerable.Range(1, 5).Select(Function(c) oGrid.TextMatrix(3, c)).ToArray())
-            Assert.Equal({"1,391.75", "1,382.60", "1,385.42", "539,500", "25,674,750", "13", "4", "1", "2"}, Column(oGrid, 4, 2, 9))
+            ' SET on 1385.42 (data/indices.txt), moved by the SET symbols' trades in trades.txt.
+            Assert.Equal({"SET", "1,388.71", "+3.29", "+0.24", "10:07:20"}, Enumerable.Range(1, 5).Select(Function(c) oGrid.TextMatrix(3, c)).ToArray())
+            Assert.Equal({"1,389.12", "1,385.83", "1,385.42", "539,500", "25,674,750", "13", "4", "1", "2"}, Column(oGrid, 4, 2, 9))
             Assert.Equal({"SET", "SET50", "SET100", "MAI"}, {oGrid.TextMatrix(1, 1), oGrid.TextMatrix(14, 1), oGrid.TextMatrix(27, 1), oGrid.TextMatrix(40, 1)})
         End Using
     End Sub
@@ -71,7 +71,7 @@ Public Class Part074Tests
             Dim intRows As Integer = oGrid.Rows
             wc.DataIn("IS,SET;13:00:00;;NOSUCH;;500.00;1.00;0.20;1;100;1000;0;0;0;1;0;0;501.00;499.00")
             Assert.Equal(intRows, oGrid.Rows)
-            Assert.Equal("1,389.27", oGrid.TextMatrix(3, 2))
+            Assert.Equal("1,388.71", oGrid.TextMatrix(3, 2))
             Assert.Null(strError)
         End Using
     End Sub

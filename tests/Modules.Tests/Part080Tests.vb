@@ -42,10 +42,10 @@ Public Class Part080Tests
     Public Sub ShowsIndicesThenIndustriesWithTheirSectors()
         Using wc As wcSectoralIndices = Loaded()
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
-            ' data/indices.txt levels; RESOURC and its sector ENERG from indexes.txt moved as PTT's trades.
+            ' The indices, industries and sectors of indexes.txt, each moved by its members' trades.
             Assert.Equal({"Index", "Last"}, Cells(oGrid, 1, 7, 2))
-            Assert.Equal({"SET", "1,389.27", "+3.85", "+0.28", "539,500", "25,674,750", "mai", "342.56", "+1.28", "+0.38", "66,000", "343,100"}, Cells(oGrid, 2, 1, 12))
-            Assert.Equal({"SET50", "874.48", ""}, {oGrid.TextMatrix(3, 1), oGrid.TextMatrix(3, 2), oGrid.TextMatrix(3, 7)})
+            Assert.Equal({"SET", "1,388.71", "+3.29", "+0.24", "539,500", "25,674,750", "mai", "346.23", "+4.95", "+1.45", "66,000", "343,100"}, Cells(oGrid, 2, 1, 12))
+            Assert.Equal({"SET50", "876.24", ""}, {oGrid.TextMatrix(3, 1), oGrid.TextMatrix(3, 2), oGrid.TextMatrix(3, 7)})
             Assert.Equal("Industry / Sector", oGrid.TextMatrix(4, 1))
             Assert.Equal({"RESOURC", "213.42", "+3.07", "+1.46", "380,000", "13,145,000"}, Cells(oGrid, 5, 1, 6))
             Assert.Equal({"ENERG", "20,811.75", "+299.45", "+1.46", "380,000", "13,145,000"}, Cells(oGrid, 6, 1, 6))
@@ -90,7 +90,7 @@ Public Class Part080Tests
             AddHandler wc.SendErrorMsg, Sub(s, m) strError = m
             wc.DataIn("IS,SET;13:00:00;;NOSUCH;;500.00;1.00;0.20;1;100;1000;0;0;0;1;0;0;501.00;499.00")
             Assert.Equal(20, oGrid.Rows)
-            Assert.Equal("1,389.27", oGrid.TextMatrix(2, 2))
+            Assert.Equal("1,388.71", oGrid.TextMatrix(2, 2))
             Assert.Null(strError)
             wc.FindForm().Close()
         End Using

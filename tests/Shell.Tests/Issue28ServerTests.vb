@@ -72,9 +72,9 @@ Public Class Issue28ServerTests
                 oStream.Write(arrAsk, 0, arrAsk.Length)
                 Dim tLine As Threading.Tasks.Task(Of String) = New IO.StreamReader(oStream).ReadLineAsync()
                 Assert.True(PumpUntil(Function() tLine.IsCompleted, 20000), "no snapshot")
-                ' trades.txt: PTT last 34.75; indices.txt: SET 1,389.27.
+                ' trades.txt: PTT last 34.75; SET 1,388.71 (moved by its members' trades).
                 Assert.StartsWith("PTT#LAST=34.75;", tLine.Result)
-                Assert.Contains("|SET#INDEX=1,389.27;", tLine.Result)
+                Assert.Contains("|SET#INDEX=1,388.71;", tLine.Result)
             End Using
         Finally
             oStart.Close(frm)

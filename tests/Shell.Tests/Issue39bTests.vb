@@ -86,9 +86,9 @@ Public Class Issue39bTests
         Dim oMain As mdiPortal = oStart.Start(strUser)
         Dim fnRows = Function(oBoard As TorneRel.Windows.Forms.IndexBoard) String.Join(vbLf, CType(GetType(TorneRel.Windows.Forms.IndexBoard).GetField("dictRows", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oBoard), SortedDictionary(Of String, KeyValuePair(Of String, Integer))).Values.Select(Function(r) r.Key))
         Try
-            ' The stand-in's SET index (indices.txt), as Market Info shows it, in the theme's colours.
-            Assert.True(PumpUntil(Function() fnRows(oMain.IndexBoardSET).Contains("SET  1389.27  3.85 (0.28%)"), 30000), fnRows(oMain.IndexBoardSET))
-            Assert.Contains("mai  342.56", fnRows(oMain.IndexBoardSET))
+            ' The stand-in's SET index (moved by its members' trades), as Market Info shows it, in the theme's colours.
+            Assert.True(PumpUntil(Function() fnRows(oMain.IndexBoardSET).Contains("SET  1388.71  3.29 (0.24%)"), 30000), fnRows(oMain.IndexBoardSET))
+            Assert.Contains("mai  346.23", fnRows(oMain.IndexBoardSET))
             Assert.True(PumpUntil(Function() fnRows(oMain.IndexBoardTFEX).StartsWith("TFEX  "), 10000))
             Assert.False(oMain.IndexBoardSET.UpColor.IsEmpty)
             ' A real-time IU line moves the SET bar, and the TFEX bar takes none.

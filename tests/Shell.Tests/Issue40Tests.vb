@@ -128,8 +128,8 @@ Public Class Issue40Tests
         Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         Assert.True(PumpUntil(Function() oChart.SymbolList = "SET" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
-        ' The SET's level today (data/indices.txt), after its close on the day before (indexes.txt).
-        Assert.Equal(1389.27, CDbl(oChart.ActiveChart.Data(0).GetRecordSet.GetValue("Close", CInt(oChart.ActiveChart.Data(0).GetRecordCount) - 1)), 2)
+        ' The SET's level today (moved by its members' trades), after its close on the day before (indexes.txt).
+        Assert.Equal(1388.71, CDbl(oChart.ActiveChart.Data(0).GetRecordSet.GetValue("Close", CInt(oChart.ActiveChart.Data(0).GetRecordCount) - 1)), 2)
     End Sub
 
     ''' <summary>News: a double-clicked headline opens in the reader with its story (data/news.txt).</summary>

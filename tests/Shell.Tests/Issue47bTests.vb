@@ -27,7 +27,7 @@ Public Class Issue47bTests
         oWindows.Start("u47b-index", frm, "IndexBarSET", "IndexBarTFEX")
         Try
             Assert.True(PumpUntil(Function() frm.menulastset.Text <> "-" AndAlso frm.menuvoltfex.Text <> "-", 20000), "the compact index stays ""-""")
-            Assert.Equal({"1389.27", "3.85", "0.28%"}, {frm.menulastset.Text, frm.menuchgset.Text, frm.menuPOSET.Text})
+            Assert.Equal({"1388.71", "3.29", "0.24%"}, {frm.menulastset.Text, frm.menuchgset.Text, frm.menuPOSET.Text})
             Assert.Equal({"9", "807"}, {frm.menudealtfex.Text, frm.menuvoltfex.Text})
         Finally
             oStart.Close(frm)

@@ -4,7 +4,7 @@
 ' of data/rtd_layout.txt joined by "|", each its field names joined by ";"; the snapshot is one
 ' record a requested symbol the data know, joined by "|": "SYMBOL#NAME=value;NAME=value...", a
 ' SET or mai stock's or a TFEX series' day (Quotes.SetDay, TfexDay) or an index of indices.txt
-' (SET, SET50, SET100, MAI). Figures are written with thousands separators, as the daemon writes
+' (SET, SET50, SET100, MAI), its level moved by its members' trades (Quotes.Indices). Figures are written with thousands separators, as the daemon writes
 ' its live lines; a stock's ACCVAL in K฿, as the daemon passes on the LE lines' AccValue.
 <Cmd("0029")>
 Public Class Cmd0029
@@ -17,7 +17,7 @@ Public Class Cmd0029
             strLayout = String.Join("|", DataStore.Rows("rtd_layout.txt").Select(Function(r) String.Join(";", r.Skip(1))))
         End If
         Dim dictSet As Dictionary(Of String, DayQuote) = Quotes.SetDay(), dictTfex As Dictionary(Of String, DayQuote) = Quotes.TfexDay()
-        Dim dictIndices As Dictionary(Of String, String()) = Quotes.ByFirstField("indices.txt")
+        Dim dictIndices As Dictionary(Of String, String()) = Quotes.Indices()
         Dim lst As New List(Of String)
         For Each strSymbol As String In arrParam(0).Split(";"c).Select(Function(s) Quotes.Key(s)).Distinct()
             Dim q As DayQuote = Nothing

@@ -73,8 +73,8 @@ Public Class Cmd0056
 
     ''' <summary>
     ''' An index of data/indexes.txt (the first row of its name): its daily values on the weekdays
-    ''' before today (DailyHistory.IndexValues) and today's once a member has traded, a bar of one value and no volume a day, of a daily or
-    ''' longer period. Its symbol type is the chart's (Chart.SymbolTypes: 9 the SET index, 10 SET50,
+    ''' before today (DailyHistory.IndexValues), a bar of one value and no volume a day, and today's
+    ''' open, high, low and level once a member has traded, of a daily or longer period. Its symbol type is the chart's (Chart.SymbolTypes: 9 the SET index, 10 SET50,
     ''' 12 mai, 7 an industry, 6 a sector) and its broadcast index the row's No.
     ''' </summary>
     Private Shared Function IndexReply(ByVal strSymbol As String, ByVal intPeriod As Integer, ByVal arrParam As String()) As String
@@ -87,13 +87,9 @@ Public Class Cmd0056
             For i As Integer = 0 To arrValues.Length - 1
                 If InRange(lstDates(i), arrParam) Then lstDays.Add({DayText(lstDates(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), "0", "0"})
             Next
-            ' Today's level once a member has traded, as the index replies and lines give it (Cmd0163.Day: prev;index;...).
-            Dim lstQuotes As List(Of Market.Quote) = Market.Quotes()
-            Dim lstMembers As List(Of String) = DailyHistory.Members(arrIndex)
-            If lstQuotes.Any(Function(q) lstMembers.Contains(q.Symbol) AndAlso q.Volume > 0) AndAlso InRange(Date.Today, arrParam) Then
-                Dim strToday As String = Cmd0163.Day(arrIndex, lstQuotes).Split(";"c)(1)
-                lstDays.Add({DayText(Date.Today), strToday, strToday, strToday, strToday, "0", "0"})
-            End If
+            ' Today's open, high, low and level once a member has traded, as the index replies and lines give them (Quotes.IndexDay).
+            Dim d As DayQuote = Quotes.IndexDay(DailyHistory.Members(arrIndex), Num(arrIndex(5)))
+            If d.Volume > 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(d.Last), "0", "0"})
         End If
         Dim intType As Integer
         Select Case arrIndex(1) & arrIndex(0).ToUpper()

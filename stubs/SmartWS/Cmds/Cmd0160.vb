@@ -5,7 +5,8 @@
 ' volume (shares); value (K฿, as the LE lines' AccValue that 073 shows live in the same row);
 ' average price; ceiling; floor; board lot; IPO price; EPS; book value per share; dividend per
 ' share; P/E and P/BV on the previous close; dividend yield (%).
-' An index of indices.txt (SET, SET50, MAI ...) gets its quote of the day in the same fields, with
+' An index of indices.txt (SET, SET50, MAI ...: Quotes.Indices, the SET, SET50, SET100 and MAI
+' levels moved by their members' trades) gets its quote of the day in the same fields, with
 ' no market, industry or sector and 0 for the figures an index has none of (volume to yield).
 ' A blank or unknown symbol gets an empty reply.
 <Cmd("0160")>
@@ -26,7 +27,7 @@ Public Class Cmd0160
 
     Private Shared Function IndexCard(ByVal strSymbol As String) As String
         Dim arr As String() = Nothing
-        If Not Quotes.ByFirstField("indices.txt").TryGetValue(strSymbol, arr) Then Return ""
+        If Not Quotes.Indices().TryGetValue(strSymbol, arr) Then Return ""
         ' Symbol;Prev;Open;High;Low;Last;Time
         Dim q As New DayQuote With {.Symbol = arr(0), .Prev = Market.Num(arr(1)), .Open = Market.Num(arr(2)),
             .High = Market.Num(arr(3)), .Low = Market.Num(arr(4)), .Last = Market.Num(arr(5))}

@@ -16,22 +16,15 @@ Public Class Cmd0163
     End Function
 
     ''' <summary>
-    ''' "prev;index;volume;value;time" of an indexes.txt row today: the level is the previous close
-    ''' moved as the members' summed price (last, or previous close before a trade) against their
-    ''' summed previous closes; volume and value are summed over the members' trades of trades.txt,
-    ''' the time is the last of those trades. An index that indices.txt holds takes its previous
-    ''' close, level and time from there, as Cmd 0161 does.
+    ''' "prev;index;volume;value;time" of an indexes.txt row today: the level moves with the members'
+    ''' trades (Quotes.IndexDay; the previous close before the first); volume and value are summed
+    ''' over the members' trades of trades.txt, the time is the last of those trades.
     ''' </summary>
     Public Shared Function Day(ByVal arrIndex As String(), ByVal lstQuotes As List(Of Market.Quote)) As String
         Dim setMembers As New HashSet(Of String)(DailyHistory.Members(arrIndex))
         Dim lstMembers As List(Of Market.Quote) = lstQuotes.Where(Function(q) setMembers.Contains(q.Symbol)).ToList()
-        Dim dblPrev As Double = Num(arrIndex(5)), dblSumPrev As Double = lstMembers.Sum(Function(q) q.Prev)
-        Dim dblIndex As Double = If(dblSumPrev = 0, dblPrev, dblPrev * lstMembers.Sum(Function(q) q.Price) / dblSumPrev)
-        Dim strTime As String = DataStore.Rows("trades.txt").Where(Function(t) setMembers.Contains(t(1))).Select(Function(t) t(0)).DefaultIfEmpty("").Max()
-        ' Symbol;Prev;Open;High;Low;Last;Time
-        Dim arrLevel As String() = DataStore.Rows("indices.txt").Find(Function(a) a(0) = Quotes.Key(arrIndex(0)))
-        If arrLevel IsNot Nothing Then dblPrev = Num(arrLevel(1)) : dblIndex = Num(arrLevel(5)) : strTime = arrLevel(6)
-        Return String.Join(";", {Fmt(dblPrev), Fmt(dblIndex), Fmt(lstMembers.Sum(Function(q) q.Volume), "0"), Fmt(lstMembers.Sum(Function(q) q.Value), "0"), strTime})
+        Dim d As DayQuote = Quotes.IndexDay(setMembers, Num(arrIndex(5)))
+        Return String.Join(";", {Fmt(d.Prev), Fmt(If(d.Last = 0, d.Prev, d.Last)), Fmt(lstMembers.Sum(Function(q) q.Volume), "0"), Fmt(lstMembers.Sum(Function(q) q.Value), "0"), d.Time})
     End Function
 
 End Class

@@ -2,13 +2,14 @@
 ' real-time FRIDX, FOREX and COMMOD (and IU) messages update them. No request code for it is in the
 ' tree; 0166 is this stand-in's. Param: the board (Index, Exchange or Commod, any case). Reply:
 ' "|"-separated rows in the order of data/foreign.txt, one per symbol of that group whose day
-' indices.txt holds: symbol;name;prev;open;high;low;last;chg;%chg;time. Another param: empty.
+' indices.txt holds (the SET's moved by its members' trades, Quotes.Indices):
+' symbol;name;prev;open;high;low;last;chg;%chg;time. Another param: empty.
 <Cmd("0166")>
 Public Class Cmd0166
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
-        Dim dictIndices As Dictionary(Of String, String()) = Quotes.ByFirstField("indices.txt")
+        Dim dictIndices As Dictionary(Of String, String()) = Quotes.Indices()
         Dim strGroup As String = Quotes.Key(oRequest.Param)
         Dim lstRows As New List(Of String)
         For Each arr As String() In DataStore.Rows("foreign.txt")

@@ -4,7 +4,8 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' rates and commodities that 067 wcPriceHL draws as high/low bars (a page: Param "A;B;C", rows in
 ' that order; one row: Param "A"). Reply: "|"-separated rows of ";" fields: encoded symbol; prev;
 ' open; high; low; last; chg; %chg; time (00:00:00 before the first trade); ceiling; floor. Symbols come from symbols.txt and
-' trades.txt, the others from indices.txt (no ceiling or floor: 0). A blank or unknown symbol gets
+' trades.txt, the others from indices.txt (no ceiling or floor: 0; the SET, SET50, SET100 and MAI
+' levels moved by their members' trades, Quotes.Indices). A blank or unknown symbol gets
 ' an empty row (one alone, an empty reply).
 <Cmd("019")>
 Public Class Cmd019
@@ -12,7 +13,7 @@ Public Class Cmd019
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.SetDay()
-        Dim dictIndices As Dictionary(Of String, String()) = Quotes.ByFirstField("indices.txt")
+        Dim dictIndices As Dictionary(Of String, String()) = Quotes.Indices()
         Dim oEncrypt As New EncryptCharacter
         Dim lstRows As New List(Of String)
         For Each strSymbol As String In Split(oRequest.Param, ";")
