@@ -7,7 +7,8 @@ Imports System.Threading
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
 ' RealtimeFeed serves the broadcast port. A GET of /news/... is a news story (NewsPage); any other
 ' GET is a portal page, answered from data/pages (a folder's address from its index.html; the Bank
-' Rate pages' table from data/rates.txt, BankRates; the company pages' tables, CompanyPages).
+' Rate pages' table from data/rates.txt, BankRates; the company pages' tables, CompanyPages and
+' StockFocus).
 Public Class SmartServer
 
     Public Const ServicePath As String = "/SmartWS/Service.asmx"
@@ -67,7 +68,8 @@ Public Class SmartServer
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then
                 ' A portal page: data/pages/<path>, each {name} the request's query parameter name
                 ' ({rates}: the Bank Rate table of the query's type; {consensus}, {statement}: the
-                ' company page's table of the query's symbol).
+                ' company page's table of the query's symbol; {symbol}: the query's symbol, or its
+                ' com_id's; {overview} ...: the Stock Focus page's table of that symbol).
                 Reply(oContext, 200, "text/html", Regex.Replace(File.ReadAllText(PagePath(strPath)), "\{(\w+)\}", Function(m) PageValue(m.Groups(1).Value, oContext.Request.QueryString)))
             Else
                 Reply(oContext, 404, "text/plain", "WS_ERROR: no page " & strPath)
@@ -88,6 +90,12 @@ Public Class SmartServer
             Case "rates" : Return BankRates.Table(oQuery("type"))
             Case "consensus" : Return CompanyPages.Consensus(oQuery("symbol"))
             Case "statement" : Return CompanyPages.AnnualStatement(oQuery("symbol"))
+            Case "symbol" : Return CompanyPages.SymbolOf(oQuery)
+            Case "overview" : Return StockFocus.Overview(CompanyPages.SymbolOf(oQuery))
+            Case "director" : Return StockFocus.Director(CompanyPages.SymbolOf(oQuery))
+            Case "holder" : Return StockFocus.Holder(CompanyPages.SymbolOf(oQuery))
+            Case "right_benefit" : Return StockFocus.RightBenefit(CompanyPages.SymbolOf(oQuery))
+            Case "paidup_capital" : Return StockFocus.PaidUpCapital(CompanyPages.SymbolOf(oQuery))
         End Select
         Return If(oQuery(strName), "")
     End Function
