@@ -4,7 +4,7 @@ Imports System.Net
 ' Stands in for (this part): five of the Stock Focus pages of a symbol (the symbol that
 ' CompanyPages.SymbolOf reads from the page's query), laid out by data/pages/stockfocus/<page>.aspx:
 ' history.aspx's {sign_history}, the symbol's signs newest first: the XD of each dividend of
-' dividends.txt and the XD date that financials.txt announces, named as set_status.txt names the
+' dividends.txt, the XD date that financials.txt announces and today's signs of signs.txt, named as set_status.txt names the
 ' sign; security_statistic.aspx's {security_statistic}: symbols.txt's listing, set_book.txt's listed
 ' shares and the market value on the previous close, today's trades, the 52-week high and low of
 ' history.txt's days within a year and today's, the average close, volume and value of its last
@@ -13,10 +13,8 @@ Imports System.Net
 ' last trade, else the previous close) and financials.txt's per-share figures, with the net margin
 ' of the last four quarters and the last quarter's current ratio; factsheet.aspx's {factsheet}: the
 ' company, its day, 52-week range, ratios, last year's results and newest sign on one page. The pages'
-' titles name the symbol ({focus_symbol}). A symbol that symbols.txt lacks gets a page that says so.
+' titles name the symbol ({symbol}). A symbol that symbols.txt lacks gets a page that says so.
 Partial Public NotInheritable Class StockFocus
-
-    Private Shared ReadOnly FocusInvariant As CultureInfo = CultureInfo.InvariantCulture
 
     Public Shared Function SignHistory(ByVal strSymbol As String) As String
         If FocusSymbolRow(strSymbol) Is Nothing Then Return NoSymbol(strSymbol)
@@ -36,10 +34,10 @@ Partial Public NotInheritable Class StockFocus
         Dim arrBook As String() = DataStore.Rows("set_book.txt").Find(Function(r) r(0) = strSymbol)
         Dim sb As New Text.StringBuilder(CompanyPages.Row("td", {"Market", arrSymbol(2), "Industry", arrSymbol(7), "Sector", arrSymbol(8)}))
         sb.Append(CompanyPages.Row("td", {"Board lot", arrSymbol(4), "IPO price", arrSymbol(6), "Prev close", arrSymbol(5)}))
-        If arrBook IsNot Nothing Then sb.Append(CompanyPages.Row("td", {"Listed shares", Num(arrBook(1)).ToString("#,##0", FocusInvariant), "Market value (M)", (Num(arrBook(1)) * Num(arrSymbol(5)) / 1000000.0).ToString("#,##0.0", FocusInvariant)}))
+        If arrBook IsNot Nothing Then sb.Append(CompanyPages.Row("td", {"Listed shares", Num(arrBook(1)).ToString("#,##0", Invariant), "Market value (M)", (Num(arrBook(1)) * Num(arrSymbol(5)) / 1000000.0).ToString("#,##0.0", Invariant)}))
         Dim oDay As DayQuote = Quotes.SetDay()(strSymbol)
         sb.Append(If(oDay.Volume = 0, CompanyPages.Row("td", {"Today", "No trade yet"}),
-                     CompanyPages.Row("td", {"Today", "Open " & Fmt(oDay.Open), "High " & Fmt(oDay.High), "Low " & Fmt(oDay.Low), "Last " & Fmt(oDay.Last), "Volume " & oDay.Volume.ToString("#,##0", FocusInvariant)})))
+                     CompanyPages.Row("td", {"Today", "Open " & Fmt(oDay.Open), "High " & Fmt(oDay.High), "Low " & Fmt(oDay.Low), "Last " & Fmt(oDay.Last), "Volume " & oDay.Volume.ToString("#,##0", Invariant)})))
         Dim arrRange As String() = YearRange(strSymbol)
         If arrRange IsNot Nothing Then sb.Append(CompanyPages.Row("td", {"52-week high", arrRange(0), arrRange(1), "52-week low", arrRange(2), arrRange(3)}))
         ' history.txt: Date;Symbol;Open;High;Low;Close;Volume;Value
@@ -47,12 +45,12 @@ Partial Public NotInheritable Class StockFocus
         For Each intDays As Integer In {5, 10}
             Dim lstLast As List(Of String()) = lstDays.Skip(Math.Max(0, lstDays.Count - intDays)).ToList()
             If lstLast.Count = 0 Then Exit For
-            sb.Append(CompanyPages.Row("td", {"Average " & intDays & " days", "Close " & lstLast.Average(Function(r) Num(r(5))).ToString("0.00", FocusInvariant),
-                                              "Volume " & lstLast.Average(Function(r) Num(r(6))).ToString("#,##0", FocusInvariant), "Value " & lstLast.Average(Function(r) Num(r(7))).ToString("#,##0", FocusInvariant)}))
+            sb.Append(CompanyPages.Row("td", {"Average " & intDays & " days", "Close " & lstLast.Average(Function(r) Num(r(5))).ToString("0.00", Invariant),
+                                              "Volume " & lstLast.Average(Function(r) Num(r(6))).ToString("#,##0", Invariant), "Value " & lstLast.Average(Function(r) Num(r(7))).ToString("#,##0", Invariant)}))
         Next
         sb.Append(CompanyPages.Row("th", {"Date", "Open", "High", "Low", "Close", "Volume", "Value"}))
         For Each arr As String() In Enumerable.Reverse(lstDays)
-            sb.Append(CompanyPages.Row("td", {arr(0), arr(2), arr(3), arr(4), arr(5), Num(arr(6)).ToString("#,##0", FocusInvariant), Num(arr(7)).ToString("#,##0", FocusInvariant)}))
+            sb.Append(CompanyPages.Row("td", {arr(0), arr(2), arr(3), arr(4), arr(5), Num(arr(6)).ToString("#,##0", Invariant), Num(arr(7)).ToString("#,##0", Invariant)}))
         Next
         Return sb.ToString()
     End Function
@@ -107,10 +105,6 @@ Partial Public NotInheritable Class StockFocus
     End Function
 
     ''' <summary>The symbol a page is asked for, for its title.</summary>
-    Public Shared Function FocusSymbol(ByVal oQuery As Specialized.NameValueCollection) As String
-        Return WebUtility.HtmlEncode(CompanyPages.SymbolOf(oQuery))
-    End Function
-
     Private Shared Function FocusSymbolRow(ByVal strSymbol As String) As String()
         Return DataStore.Rows("symbols.txt").Find(Function(r) r(0) = strSymbol)
     End Function
@@ -120,11 +114,11 @@ Partial Public NotInheritable Class StockFocus
     End Function
 
     Private Shared Function Million(ByVal dblValue As Double) As String
-        Return dblValue.ToString("#,##0.0", FocusInvariant)
+        Return dblValue.ToString("#,##0.0", Invariant)
     End Function
 
-    ''' <summary>The symbol's signs, newest first: Date;Sign;Dividend;Payment date;Meaning.</summary>
-    Private Shared Function Signs(ByVal strSymbol As String) As List(Of String())
+    ''' <summary>The symbol's signs, newest first: Date;Sign;Dividend;Payment date;Meaning (those of today also Cmd 005's).</summary>
+    Friend Shared Function Signs(ByVal strSymbol As String) As List(Of String())
         ' set_status.txt: Kind;Code;Description (F: a symbol's sign)
         Dim arrXD As String() = DataStore.Rows("set_status.txt").Find(Function(r) r(0) = "F" AndAlso r(1) = "XD")
         Dim lst As New List(Of String())
@@ -135,19 +129,23 @@ Partial Public NotInheritable Class StockFocus
         ' financials.txt: Symbol;EPS;Book value per share;Dividend per share;XD date (calendar days after today)
         Dim arrFinancial As String() = DataStore.Rows("financials.txt").Find(Function(r) r(0) = strSymbol)
         If arrFinancial IsNot Nothing AndAlso arrFinancial(4) <> "" Then
-            Dim strDate As String = Date.Today.AddDays(CInt(arrFinancial(4))).ToString("yyyy-MM-dd", FocusInvariant)
+            Dim strDate As String = Date.Today.AddDays(CInt(arrFinancial(4))).ToString("yyyy-MM-dd", Invariant)
             If Not lst.Exists(Function(r) r(0) = strDate) Then lst.Add({strDate, "XD", "-", "announced", arrXD(2)})
         End If
+        ' signs.txt: Symbol;Sign (posted today)
+        For Each arr As String() In DataStore.Rows("signs.txt").Where(Function(r) r(0) = strSymbol)
+            lst.Add({Date.Today.ToString("yyyy-MM-dd", Invariant), arr(1), "-", "-", DataStore.Rows("set_status.txt").Find(Function(r) r(0) = "F" AndAlso r(1) = arr(1))(2)})
+        Next
         Return lst.OrderByDescending(Function(r) r(0)).ToList()
     End Function
 
-    ''' <summary>The 52-week high, its date, low and its date, of history.txt's days within a year and today's trades; Nothing without days.</summary>
-    Private Shared Function YearRange(ByVal strSymbol As String) As String()
-        Dim strFrom As String = Date.Today.AddYears(-1).ToString("yyyy-MM-dd", FocusInvariant)
+    ''' <summary>The 52-week high, its date, low and its date, of history.txt's days within a year and today's trades (also Cmd 005's); Nothing without days.</summary>
+    Friend Shared Function YearRange(ByVal strSymbol As String) As String()
+        Dim strFrom As String = Date.Today.AddYears(-1).ToString("yyyy-MM-dd", Invariant)
         ' history.txt: Date;Symbol;Open;High;Low;Close;Volume;Value
         Dim lst As List(Of String()) = DataStore.Rows("history.txt").Where(Function(r) r(1) = strSymbol AndAlso String.CompareOrdinal(r(0), strFrom) > 0).ToList()
         Dim oDay As DayQuote = Quotes.SetDay()(strSymbol)
-        If oDay.Volume > 0 Then lst.Add({Date.Today.ToString("yyyy-MM-dd", FocusInvariant), strSymbol, Fmt(oDay.Open), Fmt(oDay.High), Fmt(oDay.Low), Fmt(oDay.Last)})
+        If oDay.Volume > 0 Then lst.Add({Date.Today.ToString("yyyy-MM-dd", Invariant), strSymbol, Fmt(oDay.Open), Fmt(oDay.High), Fmt(oDay.Low), Fmt(oDay.Last)})
         If lst.Count = 0 Then Return Nothing
         Dim arrHigh As String() = lst.OrderByDescending(Function(r) Num(r(3))).First(), arrLow As String() = lst.OrderBy(Function(r) Num(r(4))).First()
         Return {Fmt(Num(arrHigh(3))), arrHigh(0), Fmt(Num(arrLow(4))), arrLow(0)}
@@ -170,7 +168,7 @@ Partial Public NotInheritable Class StockFocus
         If arrLast IsNot Nothing Then lst.Add({"Current ratio", fnRatio(Num(arrLast(4)), Num(arrLast(5)))})
         Dim arrBook As String() = DataStore.Rows("set_book.txt").Find(Function(r) r(0) = strSymbol)
         If arrBook IsNot Nothing Then lst.Add({"Market value (M)", Million(q.Price * Num(arrBook(1)) / 1000000.0)})
-        lst.Add({"Next XD", If(q.XDDays < 0, "-", Date.Today.AddDays(q.XDDays).ToString("yyyy-MM-dd", FocusInvariant))})
+        lst.Add({"Next XD", If(q.XDDays < 0, "-", Date.Today.AddDays(q.XDDays).ToString("yyyy-MM-dd", Invariant))})
         Return lst
     End Function
 

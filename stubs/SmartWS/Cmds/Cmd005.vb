@@ -10,7 +10,7 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' [29] ceiling; [30] floor; [32] the symbol's signs of today, comma-separated (Signs); [33] secnum;
 ' [34] board lot; [35] projected open (0: none); [36] company id (the secnum, as the Stock Focus
 ' pages take it, CompanyPages.SymbolOf); [38]/[39] 52-week high and low, of the days of
-' data/history.txt in the year to today and today's trades (blank with neither);
+' data/history.txt in the year to today and today's trades (StockFocus.YearRange; blank with neither);
 ' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
 ' [60] base price (prev close); [61]-[70] price and volume of bid 6-10, [71]-[80] of offer 6-10 (the ten-level 059);
 ' [82]/[83] False (no order-book state from SC, not in an opening session); [85] Open1, the day's
@@ -57,11 +57,8 @@ Public Class Cmd005
         f(34) = arrSymbol(4)
         f(35) = "0"
         f(36) = arrSymbol(1)
-        Dim lstYear As List(Of String()) = DataStore.Rows("history.txt").FindAll(Function(r) r(1) = arrSymbol(0) AndAlso Date.ParseExact(r(0), "yyyy-MM-dd", CultureInfo.InvariantCulture) > Date.Today.AddYears(-1))
-        Dim lstHighs As List(Of Double) = lstYear.Select(Function(r) RealtimeFeed.Num(r(3))).ToList()
-        Dim lstLows As List(Of Double) = lstYear.Select(Function(r) RealtimeFeed.Num(r(4))).ToList()
-        If d.Deals > 0 Then lstHighs.Add(d.High) : lstLows.Add(d.Low)
-        If lstHighs.Count > 0 Then f(38) = RealtimeFeed.Fmt(lstHighs.Max()) : f(39) = RealtimeFeed.Fmt(lstLows.Min())
+        Dim arrRange As String() = StockFocus.YearRange(arrSymbol(0))
+        If arrRange IsNot Nothing Then f(38) = arrRange(0) : f(39) = arrRange(2)
         For i As Integer = 3 To 4
             f(40 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Price) : f(41 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0")
             f(42 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Price) : f(43 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")
@@ -79,17 +76,10 @@ Public Class Cmd005
         Return String.Join(";", f)
     End Function
 
-    ''' <summary>
-    ''' The signs of a symbol today: XD on its XD date (a dividend of data/dividends.txt, or the XD
-    ''' date that data/financials.txt puts 0 days after today), then those of data/signs.txt.
-    ''' </summary>
+    ''' <summary>The signs of a symbol today (those of its sign history dated today), comma-separated.</summary>
     Public Shared Function Signs(ByVal strSymbol As String) As String
         Dim strToday As String = Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
-        Dim lst As New List(Of String)
-        If DataStore.Rows("dividends.txt").Exists(Function(r) r(0) = strSymbol AndAlso r(1) = strToday) OrElse
-           DataStore.Rows("financials.txt").Exists(Function(r) r(0) = strSymbol AndAlso r(4) = "0") Then lst.Add("XD")
-        lst.AddRange(DataStore.Rows("signs.txt").Where(Function(r) r(0) = strSymbol).Select(Function(r) r(1)))
-        Return String.Join(",", lst)
+        Return String.Join(",", StockFocus.Signs(strSymbol).Where(Function(r) r(0) = strToday).Select(Function(r) r(1)))
     End Function
 
 End Class

@@ -1,7 +1,7 @@
 <html>
-<head><title>Fact Sheet {focus_symbol}</title></head>
+<head><title>Fact Sheet {symbol}</title></head>
 <body>
-<h1>Fact Sheet: {focus_symbol}</h1>
+<h1>Fact Sheet: {symbol}</h1>
 <p>The company at a glance.</p>
 <table>
 {factsheet}</table>

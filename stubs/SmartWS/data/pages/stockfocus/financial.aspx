@@ -1,7 +1,7 @@
 <html>
-<head><title>Financial {focus_symbol}</title></head>
+<head><title>Financial {symbol}</title></head>
 <body>
-<h1>Financial: {focus_symbol}</h1>
+<h1>Financial: {symbol}</h1>
 <p>The quarterly results, balance sheet and cash flow (million baht), newest first.</p>
 <table>
 {financial}</table>

@@ -1,7 +1,7 @@
 <html>
-<head><title>Investment {focus_symbol}</title></head>
+<head><title>Investment {symbol}</title></head>
 <body>
-<h1>Investment: {focus_symbol}</h1>
+<h1>Investment: {symbol}</h1>
 <p>The investment ratios on the price (the last trade, else the previous close).</p>
 <table>
 {investment}</table>

@@ -1,7 +1,7 @@
 <html>
-<head><title>Security Statistic {focus_symbol}</title></head>
+<head><title>Security Statistic {symbol}</title></head>
 <body>
-<h1>Security Statistic: {focus_symbol}</h1>
+<h1>Security Statistic: {symbol}</h1>
 <p>The listing, today's trades, the 52-week range and the daily prices (baht), volumes (shares) and values (baht).</p>
 <table>
 {security_statistic}</table>
