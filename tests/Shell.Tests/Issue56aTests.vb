@@ -15,8 +15,8 @@ Public Class Issue56aTests
         Dim oSetUp As New Issue28Tests(fixture)
     End Sub
 
-    ''' <summary>The real mouse (xdotool, on the test's display), as a user drags.</summary>
-    Private Shared Sub Mouse(ByVal strArgs As String)
+    ''' <summary>The real mouse and keys (xdotool, on the test's display), as a user drags or types.</summary>
+    Friend Shared Sub Mouse(ByVal strArgs As String)
         Using p As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False})
             p.WaitForExit()
         End Using

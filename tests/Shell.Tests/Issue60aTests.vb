@@ -12,14 +12,6 @@ Public Class Issue60aTests
         Dim oSetUp As New Issue28Tests(fixture)
     End Sub
 
-    ''' <summary>The real mouse and keys (xdotool, on the test's display).</summary>
-    Private Shared Sub Xdo(ByVal strArgs As String)
-        Using p As Process = Process.Start(New ProcessStartInfo("xdotool", strArgs) With {.UseShellExecute = False})
-            p.WaitForExit()
-        End Using
-        PumpUntil(Function() False, 500)
-    End Sub
-
     ''' <summary>Price SET Normal's page 1 renamed MYFAV: the button reads MYFAV, the page keeps the name, and the window paints without an error.</summary>
     <Fact>
     Public Sub APageRenamedOnTheScreenTakesItsName()
@@ -34,10 +26,10 @@ Public Class Issue60aTests
         Dim oOnError As New Threading.ThreadExceptionEventHandler(Sub(o, e) lstErrors.Add(e.Exception))
         AddHandler Application.ThreadException, oOnError
         Try
-            Xdo("mousemove " & ptPage.X & " " & ptPage.Y & " click --repeat 2 --delay 100 1")
-            Xdo("key End BackSpace BackSpace BackSpace")
-            Xdo("type MYFAV")
-            Xdo("key Return")
+            Issue56aTests.Mouse("mousemove " & ptPage.X & " " & ptPage.Y & " click --repeat 2 --delay 100 1")
+            Issue56aTests.Mouse("key End BackSpace BackSpace BackSpace")
+            Issue56aTests.Mouse("type MYFAV")
+            Issue56aTests.Mouse("key Return")
             oWindow.Refresh()
         Finally
             RemoveHandler Application.ThreadException, oOnError
