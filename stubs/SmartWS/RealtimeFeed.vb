@@ -165,7 +165,7 @@ Public Class RealtimeFeed
         ' Name;Kind;Market;No;Listed members;Prev close
         For Each arrIndex As String() In DataStore.Rows("indexes.txt").Where(Function(r) r(1) = "S" AndAlso r(2) = "SET")
             ' prev;index;volume;value;time
-            Dim arrDay As String() = Cmd0163.Day(arrIndex, lstQuotes).Split(";"c)
+            Dim arrDay As String() = Cmd0163.Day(arrIndex).Split(";"c)
             Dim intNo As Integer = CInt(arrIndex(3))
             Dim bTraded As Boolean = arrIndex(0) = arrSymbol(8)
             arrLevels(intNo - 1) = arrDay(1)

@@ -26,13 +26,14 @@ Partial Public NotInheritable Class StockFocus
         Dim bKnown As Boolean
         Dim sb As New Text.StringBuilder(CompanyLine(strSymbol, bKnown))
         If Not bKnown Then Return sb.ToString()
-        Dim q As Market.Quote = Market.Quotes().Find(Function(x) x.Symbol = strSymbol)
+        ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;Prev close;IPO price;Industry;Sector
+        Dim arrSymbol As String() = Quotes.ByFirstField("symbols.txt")(strSymbol)
         Dim arrCapital As String() = DataStore.Rows("paidup.txt").FindLast(Function(r) r(0) = strSymbol)
         Dim dblShares As Double = Market.Num(Quotes.ByFirstField("set_book.txt")(strSymbol)(1))
         ' quarters.txt: Symbol;Year;Quarter;As of;Net profit;Revenue (in year and quarter order)
         Dim arrQuarter As String() = DataStore.Rows("quarters.txt").FindLast(Function(r) r(0) = strSymbol)
-        sb.Append(CompanyPages.Row("td", {"Symbol", strSymbol})).Append(CompanyPages.Row("td", {"Company id", Quotes.ByFirstField("symbols.txt")(strSymbol)(1)}))
-        sb.Append(CompanyPages.Row("td", {"Market", q.Market})).Append(CompanyPages.Row("td", {"Industry", q.Industry})).Append(CompanyPages.Row("td", {"Sector", q.Sector}))
+        sb.Append(CompanyPages.Row("td", {"Symbol", strSymbol})).Append(CompanyPages.Row("td", {"Company id", arrSymbol(1)}))
+        sb.Append(CompanyPages.Row("td", {"Market", arrSymbol(2)})).Append(CompanyPages.Row("td", {"Industry", arrSymbol(7)})).Append(CompanyPages.Row("td", {"Sector", arrSymbol(8)}))
         sb.Append(CompanyPages.Row("td", {"Par value", arrCapital(2)}))
         sb.Append(CompanyPages.Row("td", {"Paid-up capital", Market.Fmt(Market.Num(arrCapital(2)) * Market.Num(arrCapital(3)), "#,##0")}))
         sb.Append(CompanyPages.Row("td", {"Listed shares", Market.Fmt(dblShares, "#,##0")}))

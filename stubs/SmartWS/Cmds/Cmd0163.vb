@@ -10,21 +10,18 @@ Public Class Cmd0163
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim strMarket As String = If(oRequest.Param, "").Trim()
-        Dim lstQuotes As List(Of Market.Quote) = Market.Quotes()
         Return String.Join("|", DataStore.Rows("indexes.txt").Where(Function(a) a(1) = "I" AndAlso String.Equals(a(2), strMarket, StringComparison.OrdinalIgnoreCase)).
-            Select(Function(a) a(0) & ";" & a(3) & ";" & Day(a, lstQuotes)))
+            Select(Function(a) a(0) & ";" & a(3) & ";" & Day(a)))
     End Function
 
     ''' <summary>
     ''' "prev;index;volume;value;time" of an indexes.txt row today: the level moves with the members'
-    ''' trades (Quotes.IndexDay; the previous close before the first); volume and value are summed
-    ''' over the members' trades of trades.txt, the time is the last of those trades.
+    ''' trades (Quotes.IndexDay; the previous close before the first), with the volume and value of
+    ''' the members' trades of trades.txt and the time of the last of them.
     ''' </summary>
-    Public Shared Function Day(ByVal arrIndex As String(), ByVal lstQuotes As List(Of Market.Quote)) As String
-        Dim setMembers As New HashSet(Of String)(DailyHistory.Members(arrIndex))
-        Dim lstMembers As List(Of Market.Quote) = lstQuotes.Where(Function(q) setMembers.Contains(q.Symbol)).ToList()
-        Dim d As DayQuote = Quotes.IndexDay(setMembers, Num(arrIndex(5)))
-        Return String.Join(";", {Fmt(d.Prev), Fmt(If(d.Last = 0, d.Prev, d.Last)), Fmt(lstMembers.Sum(Function(q) q.Volume), "0"), Fmt(lstMembers.Sum(Function(q) q.Value), "0"), d.Time})
+    Public Shared Function Day(ByVal arrIndex As String()) As String
+        Dim d As DayQuote = Quotes.IndexDay(DailyHistory.Members(arrIndex), Num(arrIndex(5)))
+        Return String.Join(";", {Fmt(d.Prev), Fmt(If(d.Last = 0, d.Prev, d.Last)), Fmt(d.Volume, "0"), Fmt(d.Value, "0"), d.Time})
     End Function
 
 End Class

@@ -20,7 +20,7 @@ Public Class Cmd0164
             Dim setMembers As New HashSet(Of String)(DailyHistory.Members(arrIndex))
             Dim lstMembers As List(Of Market.Quote) = lstQuotes.Where(Function(q) setMembers.Contains(q.Symbol)).ToList()
             Dim dblPrev As Double = lstMembers.Sum(Function(q) q.Prev), dblEPS As Double = lstMembers.Sum(Function(q) q.EPS), dblBook As Double = lstMembers.Sum(Function(q) q.BookValue)
-            Dim arrDay As String() = Cmd0163.Day(arrIndex, lstQuotes).Split(";"c)
+            Dim arrDay As String() = Cmd0163.Day(arrIndex).Split(";"c)
             lstRows.Add(String.Join(";", {arrIndex(0), arrDay(0), arrDay(1), arrDay(2), arrDay(3), Fmt(If(dblEPS > 0, dblPrev / dblEPS, 0)), Fmt(If(dblBook > 0, dblPrev / dblBook, 0)), arrDay(4)}))
         Next
         Return String.Join("|", lstRows)

@@ -9,18 +9,17 @@ Public Class Cmd0165
     Implements ICmd
 
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
-        Dim lstQuotes As List(Of Market.Quote) = Market.Quotes()
         Dim lstIndexes As List(Of String()) = DataStore.Rows("indexes.txt")
         Dim lstRows As New List(Of String)
         For Each a As String() In lstIndexes.Where(Function(x) x(1) = "M" OrElse x(1) = "X")
-            lstRows.Add("i;" & a(0) & ";" & a(2) & ";" & Cmd0163.Day(a, lstQuotes))
+            lstRows.Add("i;" & a(0) & ";" & a(2) & ";" & Cmd0163.Day(a))
         Next
         For Each strMarket As String In lstIndexes.Where(Function(x) x(1) = "M").Select(Function(x) x(2))
             For Each a As String() In lstIndexes.Where(Function(x) x(1) = "I" AndAlso x(2) = strMarket)
-                lstRows.Add("n;" & a(0) & ";" & a(2) & ";" & Cmd0163.Day(a, lstQuotes))
+                lstRows.Add("n;" & a(0) & ";" & a(2) & ";" & Cmd0163.Day(a))
                 For Each s As String() In lstIndexes.Where(Function(x) x(1) = "S" AndAlso x(2) = strMarket)
                     Dim strFirst As String = DailyHistory.Members(s).FirstOrDefault()
-                    If strFirst IsNot Nothing AndAlso DailyHistory.SymbolRow(strFirst)(7) = a(0) Then lstRows.Add("s;" & s(0) & ";" & s(2) & ";" & Cmd0163.Day(s, lstQuotes))
+                    If strFirst IsNot Nothing AndAlso DailyHistory.SymbolRow(strFirst)(7) = a(0) Then lstRows.Add("s;" & s(0) & ";" & s(2) & ";" & Cmd0163.Day(s))
                 Next
             Next
         Next
