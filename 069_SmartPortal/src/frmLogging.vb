@@ -10,6 +10,15 @@ Public Class frmLogging
     Public Sub New()
         Text = "Error List"
         Size = New Size(600, 300)
+        ' The title band and close button the theme gives the other windows (SetColorForms).
+        doButtonClose = True
+        If MainColor IsNot Nothing Then
+            FormColor = MainColor.ActiveFormColor
+            BorderColor = MainColor.BorderFormColor
+            FontColor = MainColor.TitleFontColor
+        End If
+        TitleHeight = SizeTitleBar
+        GripSize = SizeGripBorder
         pnlClient = New System.Windows.Forms.Panel
         Controls.Add(pnlClient)
         pnlClient.Controls.Add(lstLog)
