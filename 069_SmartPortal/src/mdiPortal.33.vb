@@ -29,7 +29,8 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' A new, empty template in its own tab (the quick bar's New, or the last tab closed): "_Blank",
     ''' the name whose save asks for a real one (SaveTemplateProcess, QuickSaveAs_Click); one more
-    ''' while it is open is numbered.
+    ''' while it is open is numbered. The windows of the template before are hidden, as a tab switch
+    ''' hides them (TemplateList.LoadTemplate).
     ''' </summary>
     Public Sub CreateBlankTemplate()
         Dim strName As String = "_Blank"
@@ -38,6 +39,7 @@ Partial Public Class mdiPortal
             intNumber += 1
             strName = "Template" & intNumber
         End While
+        TemplateList.CloseAllForms()
         Dim oTemplate As New Template
         oTemplate.Name = strName
         TemplateList.Templates.Add(oTemplate)
