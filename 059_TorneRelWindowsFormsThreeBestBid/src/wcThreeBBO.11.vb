@@ -47,13 +47,14 @@ Partial Public Class wcThreeBBO
     End Sub
 
     ''' <summary>
-    ''' As 058 does: a double-click on the last price (2,2) or the change (2,3) reports the cell; one on
-    ''' the ten bid/offer levels (rows 18-27, the hand cells) opens the bid/offer volume view.
+    ''' As 058 does: a double-click on the last price (2,2), the change (2,3), a SET sign cell (4,3) that
+    ''' shows a flag or a numeric big lot/block trade cell (14,4) reports the cell; one on the ten
+    ''' bid/offer levels (rows 18-27, the hand cells) opens the bid/offer volume view.
     ''' </summary>
     Private Sub PictureBox1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDoubleClick
         If Not FlagGetWs OrElse m_SymbolList = "" OrElse o3BBO Is Nothing OrElse Not oGridList.OnMouseDown(e.X, e.Y) Then Exit Sub
         Dim iRow As Integer = oGridList.RowSel, iCol As Integer = oGridList.ColSel
-        If iRow = 2 AndAlso (iCol = 2 OrElse iCol = 3) Then
+        If (iRow = 2 AndAlso (iCol = 2 OrElse iCol = 3)) OrElse (iRow = 4 AndAlso iCol = 3 AndAlso Trim(o3BBO.Flag) <> "" AndAlso BidOfferType = enumBidOfferType.BBOSet) OrElse (iRow = 14 AndAlso iCol = 4 AndAlso IsNumeric(oGridList.TextMatrix(14, 4))) Then
             RaiseEvent DoubleClickColumn(m_SymbolList, iRow, iCol, o3BBO.Flag, CStr(o3BBO.CommID))
         ElseIf e.Button = MouseButtons.Left AndAlso o3BBO.Symbol <> "" AndAlso iRow >= 18 AndAlso iRow <= 27 AndAlso iCol >= 1 AndAlso iCol <= 4 Then
             RaiseEvent OpenBidOffPVol(m_SymbolList)

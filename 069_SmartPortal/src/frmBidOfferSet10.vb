@@ -593,8 +593,8 @@ Public Class frmBidOfferSet10
 
     Private Sub wcBidOfferSET10_DoubleClickColumn(ByVal Symbol As String, ByVal Row As Integer, ByVal Col As Integer, ByVal Flag As String, ByVal CommID As String) Handles wcBidOfferSET10.DoubleClickColumn
         ' Each double-clicked cell has its own action: row 2 column 2 opens a graph, row 2 column
-        ' 3 sends the symbol to linked windows, row 4 column 3 opens stock-focus pages, and row 10
-        ' column 8 opens a summary window.
+        ' 3 sends the symbol to linked windows, row 4 column 3 opens stock-focus pages, and row 14
+        ' column 4 (the big lot or block trade) opens a summary window.
         If Symbol <> "" AndAlso Col = 2 AndAlso Row = 2 Then
             mdiPortal.OpenGraph(Symbol)
         ElseIf Symbol <> "" AndAlso Col = 3 AndAlso Row = 2 Then
@@ -626,7 +626,7 @@ Public Class frmBidOfferSet10
 
         ElseIf Symbol <> "" AndAlso Row = 4 AndAlso Col = 3 Then
             OpenStockFocus(Symbol, Flag, CommID)
-        ElseIf Symbol <> "" AndAlso Row = 10 AndAlso Col = 8 Then
+        ElseIf Symbol <> "" AndAlso Row = 14 AndAlso Col = 4 Then
             If wcBidOfferSET10.BidOfferType = TorneRel.Windows.Forms.ThreeBestBidOffer10.enumBidOfferType.SET Then
                 If dictPermission.ContainsKey(FeatureType.PutThroughSummary) Then
                     CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PutThroughSummary, 0, 0, 60, 90, False, "", False)

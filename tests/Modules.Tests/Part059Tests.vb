@@ -12,16 +12,16 @@ Public Class Part059Tests
     End Sub
 
     ''' <summary>The control set up as 069 frmBidOfferSet10 does, loaded on one SET symbol.</summary>
-    Private Function Loaded(ByVal strSymbol As String) As wcThreeBBO
+    Friend Function Loaded(ByVal strSymbol As String) As wcThreeBBO
         Dim wc As New wcThreeBBO With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .Parameter = 10}
-        wc.SymbolListSet = New List(Of String) From {"PTT", "AOT"}
+        wc.SymbolListSet = New List(Of String) From {"PTT", "AOT", "SCC"}
         wc.SymbolListTfex = New List(Of String)
         wc.oListOfSymbolDR = New List(Of String)
         wc.oListOfSymbolDRx = New List(Of String)
         wc.dictIPO = New Dictionary(Of String, Single)
         wc.arrSign = New List(Of String)
         wc.arrRightBenefit = New List(Of String)
-        wc.ComboBox.AutoCompleteCustomSource.AddRange({"PTT", "AOT"})
+        wc.ComboBox.AutoCompleteCustomSource.AddRange({"PTT", "AOT", "SCC"})
         ControlDriver.Host(wc)
         wc.FontName = "Arial"
         wc.FontSize = 9
@@ -52,7 +52,7 @@ Public Class Part059Tests
     End Sub
 
     ''' <summary>A double-click on a cell of the painted grid, as the mouse gives it.</summary>
-    Private Shared Sub DoubleClick(ByVal pb As PictureBox, ByVal oGrid As StockGridList, ByVal intRow As Integer, ByVal intCol As Integer)
+    Friend Shared Sub DoubleClick(ByVal pb As PictureBox, ByVal oGrid As StockGridList, ByVal intRow As Integer, ByVal intCol As Integer)
         Dim e As New MouseEventArgs(MouseButtons.Left, 2, oGrid.GetCellLeft(intRow, intCol) + 2, oGrid.GetCellTop(intRow, intCol) + 2, 0)
         GetType(Control).GetMethod("OnMouseDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(pb, {e})
     End Sub
