@@ -197,13 +197,13 @@ Partial Public Class mdiPortal
     ''' <summary>
     ''' The menu bar's IR item (tsIR) shows the symbol when it is a listed company with an IR page
     ''' (IRLink permission) and Settings' "IR Info" is on; the IR panel, with its last price and
-    ''' change (dicSET, then the symbol's trades), opens by a double click on that item.
+    ''' change of the moment (dicSET, which the trades keep up to date), opens by a double click on that item.
     ''' </summary>
     Public Sub SetLinkIR(ByVal Symbol As String)
         If Symbol Is Nothing Then Exit Sub
         Symbol = Symbol.Trim.ToUpper
         Dim bIsIR As Boolean = ConvertFlagOption(MainGeneral.DisplayIRInfo) AndAlso dictPermission.ContainsKey(FeatureType.IRLink) AndAlso dicListedIR.ContainsKey(Symbol)
-        ' A new symbol starts from its values of the start; the same one keeps those its trades gave.
+        ' A new symbol shows its values of the moment; the same one keeps those its trades gave.
         If bIsIR AndAlso Symbol <> MainConfig.LinkIR Then
             MainConfig.LinkIR = Symbol
             SetControlText(tsIR, Symbol)

@@ -152,7 +152,12 @@ Partial Public Class mdiPortal
             If ToolStripExcel.Visible Then
                 IpDamons.RecieveTEXT(oMsg3P, symbol)
             End If
-            ' A trade of the IR panel's symbol brings its last price and change up to date.
+            ' A trade brings the symbol's last price and change (dicSET) up to date, and the IR panel's of its symbol.
+            If oMsg3P.MsgType = "LE" AndAlso dicSET IsNot Nothing AndAlso dicSET.ContainsKey(symbol) Then
+                dicSET(symbol).Last = CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.ExcPrice))
+                dicSET(symbol).Chg = CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Change))
+                dicSET(symbol).PerChg = CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.PChange))
+            End If
             If oMsg3P.MsgType = "LE" AndAlso symbol = MainConfig.LinkIR Then
                 SetControlText(lbIRLast, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.ExcPrice)).ToString("#,##0.00"))
                 SetControlText(lbIRChg, CDbl(oMsg3P.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.Change)).ToString("#,##0.00"))
