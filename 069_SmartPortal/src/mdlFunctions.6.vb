@@ -63,9 +63,10 @@ Partial Module mdlFunctions
                 .doCompare = doCompare
                 .CreateNewForm()
             End With
-            oTemplate.CurrentForm = oController
             oTemplate.Windows.Add(oController)
             If oController.Form IsNot Nothing Then oController.Form.RefreshProperties()
+            ' One opened by the user becomes the active window as a press makes it (Active), the one before inactive.
+            If oController.Form IsNot Nothing AndAlso Not Builtin Then oController.Form.Active() Else oTemplate.CurrentForm = oController
         Catch ex As Exception
             AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try

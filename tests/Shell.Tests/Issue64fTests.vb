@@ -1,0 +1,34 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>Issue 64, item 6: a module window opened from a menu is the active one.</summary>
+<Collection("SmartWS")>
+Public Class Issue64fTests
+
+    Private ReadOnly oWindows As Issue34bTests
+
+    Public Sub New(ByVal oServer As ServerFixture)
+        oWindows = New Issue34bTests(oServer)
+    End Sub
+
+    ''' <summary>Price > Normal twice: the second window opens in the active colour, the first turns inactive.</summary>
+    <Fact>
+    Public Sub AWindowOpenedFromAMenuIsDrawnActive()
+        Dim frm As mdiPortal = Nothing
+        oWindows.Start("u64f-active", frm, "PricesSET", "PriceNormal")
+        Try
+            frm.NormalToolStripMenuItem1.PerformClick()
+            Dim oFirst As frmMainModule = TemplateList.ActiveTemplate.Windows.Last().Form
+            frm.NormalToolStripMenuItem1.PerformClick()
+            Dim oSecond As ModuleController = TemplateList.ActiveTemplate.Windows.Last()
+            Assert.NotSame(oFirst, oSecond.Form)
+            Assert.Same(oSecond, TemplateList.ActiveTemplate.CurrentForm)
+            Assert.Equal(MainColor.ActiveFormColor, oSecond.Form.FormColor)
+            Assert.Equal(MainColor.DeActiveFormColor, oFirst.FormColor)
+            Assert.NotEqual(MainColor.ActiveFormColor, MainColor.DeActiveFormColor)
+        Finally
+            oWindows.oStart.Close(frm)
+        End Try
+    End Sub
+
+End Class
