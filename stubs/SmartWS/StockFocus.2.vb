@@ -62,6 +62,8 @@ Partial Public NotInheritable Class StockFocus
         If lstQuarters.Count = 0 Then Return CompanyPages.Row("td", {"No statement of " & strSymbol})
         ' statements.txt: Symbol;Year;Quarter;Total assets;Current assets;Current liabilities;Long-term debt;Shares;Gross profit;Operating cash flow;Capex;...
         Dim lstStatements As List(Of String()) = DataStore.Rows("statements.txt").Where(Function(r) r(0) = strSymbol).ToList()
+        ' set_book.txt: Symbol;Listed shares;... (the EPS is on the listed shares, in millions as the profit is)
+        Dim dblShares As Double = Num(Quotes.ByFirstField("set_book.txt")(strSymbol)(1)) / 1000000.0
         Dim sbIncome As New Text.StringBuilder(CompanyPages.Row("th", {"Quarter", "As of", "Revenue", "Gross profit", "Net profit", "Net margin (%)", "EPS (baht)"}))
         Dim sbBalance As New Text.StringBuilder(CompanyPages.Row("th", {"Quarter", "Total assets", "Current assets", "Current liab.", "Long-term debt", "Operating CF", "Capex"}))
         For Each arr As String() In lstQuarters
@@ -72,7 +74,7 @@ Partial Public NotInheritable Class StockFocus
                 sbIncome.Append(CompanyPages.Row("td", {strQuarter, arr(3), Million(dblRevenue), "-", Million(dblProfit), Fmt(If(dblRevenue = 0, 0, dblProfit * 100 / dblRevenue)), "-"}))
                 Continue For
             End If
-            sbIncome.Append(CompanyPages.Row("td", {strQuarter, arr(3), Million(dblRevenue), Million(Num(arrStatement(8))), Million(dblProfit), Fmt(If(dblRevenue = 0, 0, dblProfit * 100 / dblRevenue)), Fmt(dblProfit / Num(arrStatement(7)))}))
+            sbIncome.Append(CompanyPages.Row("td", {strQuarter, arr(3), Million(dblRevenue), Million(Num(arrStatement(8))), Million(dblProfit), Fmt(If(dblRevenue = 0, 0, dblProfit * 100 / dblRevenue)), Fmt(dblProfit / dblShares)}))
             sbBalance.Append(CompanyPages.Row("td", {strQuarter, Million(Num(arrStatement(3))), Million(Num(arrStatement(4))), Million(Num(arrStatement(5))), Million(Num(arrStatement(6))), Million(Num(arrStatement(9))), Million(Num(arrStatement(10)))}))
         Next
         Return sbIncome.Append(sbBalance).ToString()

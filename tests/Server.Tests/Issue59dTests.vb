@@ -47,9 +47,9 @@ Public Class Issue59dTests
 
     <Fact>
     Public Sub FinancialGivesEachQuartersResultsAndStatements()
-        ' KBANK 2026 Q3: net profit 15,277.8 on revenue 122,222.4 (quarters.txt), 3,156 million shares (statements.txt).
+        ' KBANK 2026 Q3: net profit 15,277.8 on revenue 122,222.4 (quarters.txt), EPS on 2,369,327,593 listed shares (set_book.txt).
         Dim arrCells As String() = Cells(Page("financial", "symbol=KBANK"))
-        Assert.Contains("2026 Q3|2026-11-14|122,222.4|52,409.7|15,277.8|12.50|4.84", arrCells)
+        Assert.Contains("2026 Q3|2026-11-14|122,222.4|52,409.7|15,277.8|12.50|6.45", arrCells)
         Assert.Contains("2026 Q3|745,975.1|233,658.0|168,768.0|155,035.2|22,720.6|15,570.1", arrCells)
     End Sub
 

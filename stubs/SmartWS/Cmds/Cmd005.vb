@@ -7,9 +7,11 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' of the last trade; [6] value (K฿, as the LE lines' AccValue under 058's AccVal(K฿)); [7] open;
 ' [8] prev close; [9] change; [10] % change; [13]/[14] buy and sell volume; [15] average price;
 ' [16]-[27] price and volume of bid 1-3, then offer 1-3;
-' [29] ceiling; [30] floor; [32] the symbol's signs of today, comma-separated (Signs); [33] secnum;
+' [29] ceiling; [30] floor; [31] %premium of the foreign board (SYMBOL-F) over the share, as 058
+' computes it from their lasts (blank until both have traded); [32] the symbol's signs of today, comma-separated (Signs); [33] secnum;
 ' [34] board lot; [35] projected open (0: none); [36] company id (the secnum, as the Stock Focus
-' pages take it, CompanyPages.SymbolOf); [38]/[39] 52-week high and low, of the days of
+' pages take it, CompanyPages.SymbolOf); [37] the foreign board's last (blank before its first
+' trade); [38]/[39] 52-week high and low, of the days of
 ' data/history.txt in the year to today and today's trades (StockFocus.YearRange; blank with neither);
 ' [40]-[47] bid 4, offer 4, bid 5, offer 5; [58]/[59] False/True (a share, no warrant);
 ' [60] base price (prev close); [61]-[70] price and volume of bid 6-10, [71]-[80] of offer 6-10 (the ten-level 059);
@@ -52,6 +54,9 @@ Public Class Cmd005
         f(28) = "0"
         f(29) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False))
         f(30) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True))
+        Dim dblForeign As Double = OrderBook.Day("trades.txt", arrSymbol(0) & "-F").Last
+        If dblForeign <> 0 Then f(37) = RealtimeFeed.Fmt(dblForeign)
+        If dblForeign <> 0 AndAlso d.Last <> 0 Then f(31) = RealtimeFeed.Fmt((dblForeign - d.Last) * 100 / d.Last, "0.000")
         f(32) = Signs(arrSymbol(0))
         f(33) = arrSymbol(1)
         f(34) = arrSymbol(4)

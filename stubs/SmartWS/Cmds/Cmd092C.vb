@@ -4,7 +4,8 @@
 ' the same way: one row a symbol entry in order, "|"-separated (an empty row for an empty or
 ' unknown entry), each "column;value" pairs joined by "#", the symbol (column 0, encoded) first.
 ' Symbol, Secnum, Prev, board lot, ceiling and floor (and a TFEX series' multiplier) come with every
-' row, as the board's row writer and its 3S reader read them whatever columns it shows. The entries are the SET and mai symbols (the day of
+' row, as the board's row writer and its 3S reader read them whatever columns it shows; so do High,
+' Low and the average price, that it computes Swing and %Fluct with (048 clsSymbol.CalPriceAdvance). The entries are the SET and mai symbols (the day of
 ' Market.Quotes), the warrants, DRs and ETFs (Quotes.OtherSetDay) and the TFEX series
 ' (Quotes.TfexDay); columns the data hold nothing for are left out, but last, chg and %chg, 0
 ' before a trade (the board computes with them).
@@ -34,7 +35,7 @@ Public Class Cmd092C
                 lstRows.Add("")
                 Continue For
             End If
-            lstRows.Add(String.Join("#", {0, 1, 5, 33, 34, 35, 93}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
+            lstRows.Add(String.Join("#", {0, 1, 5, 7, 8, 30, 33, 34, 35, 93}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
         Next
         oCompress.UnCompressed = String.Join("|", lstRows)
         Return oCompress.Compressed
