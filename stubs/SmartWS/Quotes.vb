@@ -86,17 +86,17 @@ Public Module Quotes
         Return d
     End Function
 
-    ''' <summary>The members of an index: the SET or MAI market's symbols (symbols.txt), or those index_members.txt lists; none for another name.</summary>
+    ''' <summary>The members of an index: the SET or MAI market's symbols (symbols.txt), or those index_members.txt lists (its name in any case, sSET as SSET); none for another name.</summary>
     Public Function IndexMembers(ByVal strKey As String) As List(Of String)
         If strKey = "SET" OrElse strKey = "MAI" Then Return DataStore.Rows("symbols.txt").Where(Function(s) Key(s(2)) = strKey).Select(Function(s) s(0)).ToList()
-        Dim arrList As String() = Nothing
-        If ByFirstField("index_members.txt").TryGetValue(strKey, arrList) Then Return arrList(1).Split(","c).ToList()
+        Dim arrList As String() = DataStore.Rows("index_members.txt").Find(Function(a) Key(a(0)) = strKey)
+        If arrList IsNot Nothing Then Return arrList(1).Split(","c).ToList()
         Return New List(Of String)
     End Function
 
     ''' <summary>
     ''' indices.txt's rows by symbol (Symbol;Prev;Open;High;Low;Last;Time), those of an index with
-    ''' members (SET, SET50, SET100, MAI) worked out from the members' trades so far on the file's
+    ''' members (SET, MAI and those of index_members.txt) worked out from the members' trades so far on the file's
     ''' Prev (IndexDay): before the first trade the level is the previous close, with no open, high,
     ''' low or time.
     ''' </summary>
@@ -116,9 +116,10 @@ Public Module Quotes
         Return DataStore.Rows(strFileName).ToDictionary(Function(arr) arr(0))
     End Function
 
-    ''' <summary>A symbol that a client sent, as the data files write it.</summary>
+    ''' <summary>A symbol that a client sent, as the data files write it (SETESG, the program's name for the SETTHSI index, mdlMain.strSETTHSIUseName, as SETTHSI).</summary>
     Public Function Key(ByVal strSymbol As String) As String
-        Return strSymbol.Trim().ToUpperInvariant()
+        Dim strKey As String = strSymbol.Trim().ToUpperInvariant()
+        Return If(strKey = "SETESG", "SETTHSI", strKey)
     End Function
 
     Private Function Summed(ByVal strListFile As String, ByVal intPrevField As Integer, ByVal strTradesFile As String) As Dictionary(Of String, DayQuote)

@@ -58,7 +58,7 @@ Public Class Issue59aTests
     <Fact>
     Public Sub TheSetGraphsBarOfTodayHasTheDaysOpenHighLowAndLevel()
         Dim strBars As String = Reply("0056", "SET|3|1||").Split("#"c)(0)
-        Assert.Equal(Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & ",1385.83,1389.12,1385.83,1388.71,0,0", strBars.Split("|"c).Last())
+        Assert.Equal(Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture) & ",1385.83,1389.12,1385.83,1388.71,540,25674750", strBars.Split("|"c).Last())
     End Sub
 
 End Class

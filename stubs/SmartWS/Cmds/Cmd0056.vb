@@ -72,13 +72,14 @@ Public Class Cmd0056
     End Function
 
     ''' <summary>
-    ''' An index of data/indexes.txt (the first row of its name): its daily values on the weekdays
+    ''' An index of data/indexes.txt (the first row of its name, Quotes.Key): its daily values on the weekdays
     ''' before today (DailyHistory.IndexValues), a bar of one value and no volume a day, and today's
-    ''' open, high, low and level once a member has traded, of a daily or longer period. Its symbol type is the chart's (Chart.SymbolTypes: 9 the SET index, 10 SET50,
-    ''' 12 mai, 7 an industry, 6 a sector) and its broadcast index the row's No.
+    ''' open, high, low and level once a member has traded, with the members' volume in thousands (as
+    ''' the chart reads the IU and IS lines' volume) and value, of a daily or longer period. Its symbol type is the chart's (Chart.SymbolTypes: 9 the SET index, 10 SET50,
+    ''' 11 SET100, 19 SETHD, 24 SETCLMV, 25 SETTHSI, 28 SETWB, 29 sSET, 12 mai, 7 an industry, 6 a sector) and its broadcast index the row's No.
     ''' </summary>
     Private Shared Function IndexReply(ByVal strSymbol As String, ByVal intPeriod As Integer, ByVal arrParam As String()) As String
-        Dim arrIndex As String() = DataStore.Rows("indexes.txt").Find(Function(a) String.Equals(a(0), strSymbol, StringComparison.OrdinalIgnoreCase))
+        Dim arrIndex As String() = DataStore.Rows("indexes.txt").Find(Function(a) String.Equals(a(0), Quotes.Key(strSymbol), StringComparison.OrdinalIgnoreCase))
         If arrIndex Is Nothing Then Return "######"
         Dim lstDays As New List(Of String())
         If intPeriod > 2 Then
@@ -87,14 +88,20 @@ Public Class Cmd0056
             For i As Integer = 0 To arrValues.Length - 1
                 If InRange(lstDates(i), arrParam) Then lstDays.Add({DayText(lstDates(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), Fmt(arrValues(i)), "0", "0"})
             Next
-            ' Today's open, high, low and level once a member has traded, as the index replies and lines give them (Quotes.IndexDay).
+            ' Today's open, high, low, level, volume and value once a member has traded, as the index replies and lines give them (Quotes.IndexDay).
             Dim d As DayQuote = Quotes.IndexDay(DailyHistory.Members(arrIndex), Num(arrIndex(5)))
-            If d.Volume > 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(d.Last), "0", "0"})
+            If d.Volume > 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(d.Open), Fmt(d.High), Fmt(d.Low), Fmt(d.Last), Fmt(d.Volume / 1000, "0"), Fmt(d.Value, "0")})
         End If
         Dim intType As Integer
         Select Case arrIndex(1) & arrIndex(0).ToUpper()
             Case "MSET" : intType = 9
             Case "XSET50" : intType = 10
+            Case "XSET100" : intType = 11
+            Case "XSETHD" : intType = 19
+            Case "XSETCLMV" : intType = 24
+            Case "XSETTHSI" : intType = 25
+            Case "XSETWB" : intType = 28
+            Case "XSSET" : intType = 29
             Case "MMAI" : intType = 12
             Case Else : intType = If(arrIndex(1) = "I", 7, 6)
         End Select
