@@ -13,7 +13,7 @@ Imports System.Threading
 ' (a TFEX series: 3S) and, where data/orderbook.txt has the symbol's book, takes its volume from the
 ' side it hit (a buy from the offers, a sell from the bids, best price first): a TPS or TPB line
 ' (TFEX: 3P) gives that side's new best levels. Then come the market lines that the trade moved
-' (IU or MIU, SI and SIV; TFEX: 38), as the market replies give them (SetMarketLines, TfexMarketLines).
+' (IU or MIU, IS, SI and SIV; TFEX: 38), as the market replies give them (SetMarketLines, TfexMarketLines).
 Public Class RealtimeFeed
 
     Private ReadOnly oListener As TcpListener
@@ -135,9 +135,9 @@ Public Class RealtimeFeed
     ''' The market lines after a trade of a SET or mai symbol (none for the foreign board): IU (SET)
     ''' or MIU (mai), the market's figures as Cmd 0161 gives them (with the SET50 and SET100 levels,
     ''' and the volumes of its advancing, declining and unchanged stocks, Market.Quotes) at the
-    ''' trade's time; then, for a SET symbol, SI (the level of each SET sector of indexes.txt, by its
-    ''' No) and SIV (each sector's "name#volume#value#volume#value", its day and what this trade
-    ''' added), as Cmd 0163 works out a sector's day.
+    ''' trade's time; then, for a SET symbol, IS (IndexLines), SI (the level of each SET sector of
+    ''' indexes.txt, by its No) and SIV (each sector's "name#volume#value#volume#value", its day and
+    ''' what this trade added), as Cmd 0163 works out a sector's day.
     ''' </summary>
     Private Shared Function SetMarketLines(ByVal arrSymbol As String(), ByVal arrTrade As String()) As List(Of String)
         Dim lst As New List(Of String)
@@ -156,6 +156,7 @@ Public Class RealtimeFeed
         lstFields.AddRange({a(4), a(5)})
         lst.Add(If(strMarket = "SET", "IU,", "MIU,") & String.Join(";", lstFields))
         If strMarket <> "SET" Then Return lst
+        lst.AddRange(IndexLines(arrSymbol(0), arrTrade(0), lstQuotes))
 
         Dim arrLevels(33) As String
         Dim lstValues As New List(Of String)
@@ -177,6 +178,32 @@ Public Class RealtimeFeed
         Dim strDate As String = Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
         lst.Add("SI," & String.Join(";", arrLevels) & ";" & arrTrade(0) & ";" & strDate)
         lst.Add("SIV," & String.Join(":", lstValues) & ";" & strDate & ";" & arrTrade(0))
+        Return lst
+    End Function
+
+    ''' <summary>
+    ''' The IS lines after a trade of a SET symbol: one for each index of index_members.txt that holds
+    ''' the symbol and has a level (Quotes.Indices), by its group number, with the figures that Cmd
+    ''' 0161 gives it (its members' day, Quotes.IndexDay) as the IU line gives the SET's.
+    ''' </summary>
+    Private Shared Function IndexLines(ByVal strSymbol As String, ByVal strTime As String, ByVal lstQuotes As List(Of Market.Quote)) As List(Of String)
+        Dim lst As New List(Of String)
+        Dim dictLevels As Dictionary(Of String, String()) = Quotes.Indices()
+        ' Index;Symbols;Group
+        Dim lstIndexes As List(Of String()) = DataStore.Rows("index_members.txt").Where(Function(r) dictLevels.ContainsKey(r(0)) AndAlso r(1).Split(","c).Contains(strSymbol)).ToList()
+        If lstIndexes.Count = 0 Then Return lst
+        Dim arrRows As String() = CmdTable.Run("", "0161", String.Join(";", lstIndexes.Select(Function(r) r(0)))).Split("|"c)
+        For i As Integer = 0 To lstIndexes.Count - 1
+            ' name;index;chg;%chg;high;low;volume;value;trades;advances;declines;unchanged;time (none for a name 0161 does not know)
+            Dim a As String() = arrRows(i).Split(";"c)
+            If a.Length < 13 Then Continue For
+            Dim setMembers As New HashSet(Of String)(lstIndexes(i)(1).Split(","c))
+            Dim lstTraded As List(Of Market.Quote) = lstQuotes.Where(Function(q) setMembers.Contains(q.Symbol) AndAlso q.Last <> 0).ToList()
+            Dim fnVolume As Func(Of Integer, String) = Function(intSign) Fmt(lstTraded.Where(Function(q) Math.Sign(q.Last - q.Prev) = intSign).Sum(Function(q) q.Volume), "0")
+            ' SET_IS: market (A), time, type (A), group, filler, index, change, %change, trades, volume,
+            ' value, up/down/unchanged volume, advances, declines, unchanged, high, low.
+            lst.Add("IS," & String.Join(";", {"A", strTime, "A", lstIndexes(i)(2), "", a(1), a(2), a(3), a(8), a(6), a(7), fnVolume(1), fnVolume(-1), fnVolume(0), a(9), a(10), a(11), a(4), a(5)}))
+        Next
         Return lst
     End Function
 
