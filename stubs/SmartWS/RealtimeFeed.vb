@@ -190,7 +190,7 @@ Public Class RealtimeFeed
         Dim lst As New List(Of String)
         Dim dictLevels As Dictionary(Of String, String()) = Quotes.Indices()
         ' Index;Symbols;Group
-        Dim lstIndexes As List(Of String()) = DataStore.Rows("index_members.txt").Where(Function(r) dictLevels.ContainsKey(r(0)) AndAlso r(1).Split(","c).Contains(strSymbol)).ToList()
+        Dim lstIndexes As List(Of String()) = DataStore.Rows("index_members.txt").Where(Function(r) dictLevels.ContainsKey(Quotes.Key(r(0))) AndAlso r(1).Split(","c).Contains(strSymbol)).ToList()
         If lstIndexes.Count = 0 Then Return lst
         Dim arrRows As String() = CmdTable.Run("", "0161", String.Join(";", lstIndexes.Select(Function(r) r(0)))).Split("|"c)
         For i As Integer = 0 To lstIndexes.Count - 1

@@ -27,10 +27,10 @@ Public Class Issue63aTests
                 End While
             Catch ex As IOException
             End Try
-            ' DELTA is in SET100, not in SET50: its trade is followed by SET100's IS line alone.
+            ' DELTA is in SET100, sSET and SETTHSI, not in SET50: its trade is followed by their IS lines alone.
             Dim intDelta As Integer = lst.FindIndex(Function(m) m.MsgType = "LE" AndAlso m.GetValue(Message.SET_LE.Share) = "DELTA")
             Dim intNext As Integer = lst.FindIndex(intDelta + 1, Function(m) m.MsgType = "LE")
-            Assert.Equal({"90"}, lst.GetRange(intDelta, intNext - intDelta).Where(Function(m) m.MsgType = "IS").Select(Function(m) m.GetValue(Message.SET_IS.SectorNo)))
+            Assert.Equal({"90", "89", "86"}, lst.GetRange(intDelta, intNext - intDelta).Where(Function(m) m.MsgType = "IS").Select(Function(m) m.GetValue(Message.SET_IS.SectorNo)))
             ' The last IS of each index: its level, change, %change, high, low, volume, value, trades,
             ' advances, declines and unchanged as Cmd 0161 gives them.
             Dim arrRows As String()() = oDay.NewService().ReturnValue("USER", "0161", "SET50;SET100").Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
