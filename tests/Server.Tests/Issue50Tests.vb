@@ -22,7 +22,7 @@ Public Class Issue50Tests
     End Function
 
     ''' <summary>The lines of a day's feed until it has been quiet for 3 s (at most 60 s) or closed.</summary>
-    Private Shared Function FeedLines(ByVal oClient As TcpClient) As List(Of Message)
+    Friend Shared Function FeedLines(ByVal oClient As TcpClient) As List(Of Message)
         Dim lst As New List(Of Message)
         oClient.ReceiveTimeout = 3000
         Dim oReader As New StreamReader(oClient.GetStream())

@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.IO
 Imports System.Net.Sockets
 Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
@@ -83,19 +82,7 @@ Public Class Issue54aTests
     <Fact>
     Public Sub TheFeedSendsTheIndexSectorAndTfexLinesThatTheTradesMove()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As New List(Of Message)
-            oClient.ReceiveTimeout = 3000
-            Dim oReader As New StreamReader(oClient.GetStream())
-            Try
-                Dim strLine As String = oReader.ReadLine()
-                While strLine IsNot Nothing
-                    Dim oMsg As New Message
-                    oMsg.DataInMsg(strLine)
-                    lst.Add(oMsg)
-                    strLine = oReader.ReadLine()
-                End While
-            Catch ex As IOException
-            End Try
+            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
             ' The last IU and MIU carry the day's value as Market Info (Cmd 0161) gives it.
             Dim arrMarket As String()() = Reply("0161", "SET;MAI", oDay).Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
             Assert.Equal(arrMarket(0)(7), lst.Last(Function(m) m.MsgType = "IU").GetValue(Message.SET_IU.VTotValTraded))

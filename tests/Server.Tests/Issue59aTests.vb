@@ -1,5 +1,4 @@
 Imports System.Globalization
-Imports System.IO
 Imports System.Net.Sockets
 Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
@@ -34,19 +33,7 @@ Public Class Issue59aTests
     <Fact>
     Public Sub TheFeedsIndexLinesMoveWithTheTrades()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As New List(Of Message)
-            oClient.ReceiveTimeout = 3000
-            Dim oReader As New StreamReader(oClient.GetStream())
-            Try
-                Dim strLine As String = oReader.ReadLine()
-                While strLine IsNot Nothing
-                    Dim oMsg As New Message
-                    oMsg.DataInMsg(strLine)
-                    lst.Add(oMsg)
-                    strLine = oReader.ReadLine()
-                End While
-            Catch ex As IOException
-            End Try
+            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
             ' PTT's first trade put the SET at 1385.83; the last IU gives the day's level, high and low.
             Dim oFirst As Message = lst.First(Function(m) m.MsgType = "IU"), oLast As Message = lst.Last(Function(m) m.MsgType = "IU")
             Assert.Equal({"1385.83", "872.56", "1939.20"}, {oFirst.GetValue(Message.SET_IU.Index), oFirst.GetValue(Message.SET_IU.IdxSET50), oFirst.GetValue(Message.SET_IU.IdxSET100)})

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports System.Net.Sockets
 Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
@@ -14,19 +13,7 @@ Public Class Issue63aTests
     <Fact>
     Public Sub TheFeedSendsIsLinesForTheIndicesOfTheTradedSymbol()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As New List(Of Message)
-            oClient.ReceiveTimeout = 3000
-            Dim oReader As New StreamReader(oClient.GetStream())
-            Try
-                Dim strLine As String = oReader.ReadLine()
-                While strLine IsNot Nothing
-                    Dim oMsg As New Message
-                    oMsg.DataInMsg(strLine)
-                    lst.Add(oMsg)
-                    strLine = oReader.ReadLine()
-                End While
-            Catch ex As IOException
-            End Try
+            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
             ' DELTA is in SET100, sSET and SETTHSI, not in SET50: its trade is followed by their IS lines alone.
             Dim intDelta As Integer = lst.FindIndex(Function(m) m.MsgType = "LE" AndAlso m.GetValue(Message.SET_LE.Share) = "DELTA")
             Dim intNext As Integer = lst.FindIndex(intDelta + 1, Function(m) m.MsgType = "LE")
