@@ -173,6 +173,25 @@ Public Class Message
         Return m_MsgData(Index)
     End Function
 
+    ''' <summary>
+    ''' The index of an IS line's group number (SectorNo, with MarketID "A") as the chart reads it,
+    ''' the renamed ones under the host's names; "" for another group.
+    ''' </summary>
+    Public Shared Function IndexOfGroup(ByVal strGroup As String, Optional ByVal strSETTHSI As String = "SETTHSI", Optional ByVal strSET50FF As String = "SET50FF", Optional ByVal strSET100FF As String = "SET100FF") As String
+        Select Case Val(strGroup)
+            Case 95 : Return "SET50"
+            Case 90 : Return "SET100"
+            Case 88 : Return "SETHD"
+            Case 87 : Return "SETCLMV"
+            Case 86 : Return strSETTHSI
+            Case 89 : Return "sSET"
+            Case 85 : Return "SETWB"
+            Case 81 : Return strSET50FF
+            Case 80 : Return strSET100FF
+        End Select
+        Return ""
+    End Function
+
     Public Function GetValue(ByVal Index As SET_IU) As String
         Return m_MsgData(Index)
     End Function

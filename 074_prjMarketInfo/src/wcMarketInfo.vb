@@ -290,22 +290,6 @@ Public Class wcMarketInfo
         Return oIndexes.FirstOrDefault(Function(o) String.Equals(o.Name, strName.Trim, StringComparison.OrdinalIgnoreCase))
     End Function
 
-    ''' <summary>The index of an IS line's group number, as the chart reads it; "" for another group.</summary>
-    Private Function GroupName(ByVal strGroup As String) As String
-        Select Case Val(strGroup)
-            Case 95 : Return "SET50"
-            Case 90 : Return "SET100"
-            Case 88 : Return "SETHD"
-            Case 87 : Return "SETCLMV"
-            Case 86 : Return If(IsSupportSETTHSIChangeName AndAlso SETTHSIUseName <> "", SETTHSIUseName, "SETTHSI")
-            Case 89 : Return "sSET"
-            Case 85 : Return "SETWB"
-            Case 81 : Return SET50FFUseName
-            Case 80 : Return SET100FFUseName
-        End Select
-        Return ""
-    End Function
-
     ''' <summary>
     ''' IU updates SET (and the SET50 and SET100 levels it carries), MIU updates MAI, IS (market A) the
     ''' index of its group number. An index the board does not show is ignored.
@@ -334,7 +318,7 @@ Public Class wcMarketInfo
                         oMsg.GetValue(Message.SET_MIU.Declines), oMsg.GetValue(Message.SET_MIU.NoChg), oMsg.GetValue(Message.SET_MIU.IdxTime)})
                 Case "IS"
                     If oMsg.GetValue(Message.SET_IS.MarketID) <> "A" Then Exit Sub
-                    oIndex = FindIndex(GroupName(oMsg.GetValue(Message.SET_IS.SectorNo)))
+                    oIndex = FindIndex(Message.IndexOfGroup(oMsg.GetValue(Message.SET_IS.SectorNo), If(IsSupportSETTHSIChangeName AndAlso SETTHSIUseName <> "", SETTHSIUseName, "SETTHSI"), SET50FFUseName, SET100FFUseName))
                     If oIndex Is Nothing Then Exit Sub
                     SetFigures(oIndex, {oMsg.GetValue(Message.SET_IS.Index), oMsg.GetValue(Message.SET_IS.Change), oMsg.GetValue(Message.SET_IS.PercentChange),
                         oMsg.GetValue(Message.SET_IS.High), oMsg.GetValue(Message.SET_IS.Low), oMsg.GetValue(Message.SET_IS.TotSharesTraded),

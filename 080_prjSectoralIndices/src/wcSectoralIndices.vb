@@ -6,7 +6,8 @@ Imports TorneRel.Libraries.BroadcastMsg
 ''' %change, volume and value from columns 1 and 7), then each industry ("n" row, on the title
 ''' colour) followed by its sectors ("s" rows), both: name, index, change, %change, volume, value
 ''' under the part's caption row. It loads with Cmd 0165 and
-''' follows IU (SET with the SET50 and SET100 levels) and IS (any index by its code and market),
+''' follows IU (SET with the SET50 and SET100 levels) and IS (market A: an index by its group number;
+''' another market: by its code),
 ''' which the host passes to DataIn.
 ''' </summary>
 Public Class wcSectoralIndices
@@ -324,8 +325,9 @@ Public Class wcSectoralIndices
     End Function
 
     ''' <summary>
-    ''' IU updates SET and the SET50 and SET100 levels it carries; IS the index of its code in its
-    ''' market. An index the board does not show is ignored.
+    ''' IU updates SET and the SET50 and SET100 levels it carries; IS of market A the index of its
+    ''' group number (as the chart reads it), of another market the index of its code there. An
+    ''' index the board does not show is ignored.
     ''' </summary>
     Public Sub DataIn(ByVal text As String)
         Try
@@ -343,7 +345,9 @@ Public Class wcSectoralIndices
                         Next
                     Next
                 Case "IS"
-                    For Each o As clsIndexRow In FindIndex(oMsg.GetValue(Message.SET_IS.SectorNo), oMsg.GetValue(Message.SET_IS.MarketID))
+                    Dim strMarket As String = oMsg.GetValue(Message.SET_IS.MarketID), strIndex As String = oMsg.GetValue(Message.SET_IS.SectorNo)
+                    If strMarket = "A" Then strIndex = Message.IndexOfGroup(strIndex) : strMarket = ""
+                    For Each o As clsIndexRow In FindIndex(strIndex, strMarket)
                         SetFigures(o, oMsg.GetValue(Message.SET_IS.Index), oMsg.GetValue(Message.SET_IS.TotSharesTraded), oMsg.GetValue(Message.SET_IS.VTotValTraded))
                     Next
             End Select

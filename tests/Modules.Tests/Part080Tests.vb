@@ -12,7 +12,7 @@ Public Class Part080Tests
     End Sub
 
     ''' <summary>The control set up and loaded as 069 SectoralIndices does.</summary>
-    Private Function Loaded() As wcSectoralIndices
+    Friend Function Loaded() As wcSectoralIndices
         Dim wc As New wcSectoralIndices With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl}
         ControlDriver.Host(wc)
         Dim bLoaded As Boolean

@@ -1,0 +1,29 @@
+Imports prjSectoralIndices
+Imports TorneRel.Libraries.StockGridView
+Imports Xunit
+
+''' <summary>
+''' Issue 64 (item 1, the other windows): Sectoral Indices reads an IS line's index as the
+''' chart does, by its group number (95 SET50, 89 sSET ...) with market A.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue64gTests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    <Fact>
+    Public Sub SectoralIndicesMovesTheIndexOfTheGroupNumber()
+        Using wc As wcSectoralIndices = New Part080Tests(oFixture).Loaded()
+            Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
+            ' sSET (the SSET row, prev 842.67) is the second index of row 4; only IS lines move it.
+            wc.DataIn("IS,A;13:00:00;A;89;;850.67;8.00;0.95;12;20000;1000000;0;0;0;2;0;0;851.00;842.00")
+            Assert.Equal({"SSET", "850.67", "+8.00", "+0.95", "20,000", "1,000,000"}, Enumerable.Range(7, 6).Select(Function(c) oGrid.TextMatrix(4, c)).ToArray())
+            wc.FindForm().Close()
+        End Using
+    End Sub
+
+End Class
