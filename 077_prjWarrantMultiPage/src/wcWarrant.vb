@@ -561,8 +561,9 @@ Public Class wcWarrant
     End Sub
 
     ''' <summary>
-    ''' LE moves a warrant's last price (and volume) or an underlying's; IS an index underlying's
-    ''' level. A symbol not on the page shown is ignored.
+    ''' LE moves a warrant's last price (and volume) or an underlying's; IS (market A) an index
+    ''' underlying's level, the index of its group number as the chart reads it. A symbol not on the
+    ''' page shown is ignored.
     ''' </summary>
     Public Sub DataIn(ByVal text As String)
         Try
@@ -579,7 +580,7 @@ Public Class wcWarrant
                         If o.Underlying = strSymbol Then o.UnderlyingLast = dblLast : lstFlash.Add(New Point(i + 2, 5))
                     Next
                 Case "IS"
-                    Dim strIndex As String = oMsg.GetValue(Message.SET_IS.SectorNo).Trim
+                    Dim strIndex As String = If(oMsg.GetValue(Message.SET_IS.MarketID) = "A", Message.IndexOfGroup(oMsg.GetValue(Message.SET_IS.SectorNo)), "")
                     For i As Integer = 0 To CurrentPage.Count - 1
                         Dim o As clsWarrantColumn = CurrentPage(i)
                         If o.Underlying <> "" AndAlso String.Equals(o.Underlying, strIndex, StringComparison.OrdinalIgnoreCase) Then

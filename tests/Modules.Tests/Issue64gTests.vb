@@ -1,9 +1,10 @@
 Imports prjSectoralIndices
+Imports prjWarrantMultiPage
 Imports TorneRel.Libraries.StockGridView
 Imports Xunit
 
 ''' <summary>
-''' Issue 64 (item 1, the other windows): Sectoral Indices reads an IS line's index as the
+''' Issue 64 (item 1, the other windows): Sectoral Indices and Warrant read an IS line's index as the
 ''' chart does, by its group number (95 SET50, 89 sSET ...) with market A.
 ''' </summary>
 <Collection("SmartWS")>
@@ -24,6 +25,20 @@ Public Class Issue64gTests
             Assert.Equal({"SSET", "850.67", "+8.00", "+0.95", "20,000", "1,000,000"}, Enumerable.Range(7, 6).Select(Function(c) oGrid.TextMatrix(4, c)).ToArray())
             wc.FindForm().Close()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub WarrantMovesAnUnderlyingIndexByItsGroupNumber()
+        Dim wc As wcWarrant = New Part077Tests(oFixture).Loaded()
+        Try
+            ' A warrant on SET50, as a SET50 derivative warrant has it (the stand-in's warrants are on stocks).
+            Dim lstPage As List(Of clsWarrantColumn) = wc.GetType().GetProperty("CurrentPage", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(wc)
+            lstPage(0).Underlying = "SET50"
+            wc.DataIn("IS,A;13:00:00;A;95;;880.15;8.00;0.92;25;300000;15000000;0;0;0;3;1;1;881.00;871.00")
+            Assert.Equal("880.15", wc.gridlist.TextMatrix(5, 2))
+        Finally
+            wc.FindForm().Close()
+        End Try
     End Sub
 
 End Class

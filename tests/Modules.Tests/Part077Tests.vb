@@ -12,7 +12,7 @@ Public Class Part077Tests
     End Sub
 
     ''' <summary>The control set up as 069 Warrant does, its first page loaded from saved lists.</summary>
-    Private Function Loaded() As wcWarrant
+    Friend Function Loaded() As wcWarrant
         Dim wc As New wcWarrant With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
         ControlDriver.Host(wc)
         wc.DateNow = Date.Today.ToString("yyyy-MM-dd HH:mm:ss")
