@@ -147,11 +147,11 @@ Public Class RealtimeFeed
         Dim arrRows As String()() = CmdTable.Run("", "0161", strMarket & ";SET50;SET100").Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
         Dim a As String() = arrRows(0)
         Dim lstQuotes As List(Of Market.Quote) = Market.Quotes()
-        Dim lstTraded As List(Of Market.Quote) = lstQuotes.Where(Function(q) q.Market = strMarket AndAlso q.Last <> 0).ToList()
-        Dim fnVolume As Func(Of Integer, String) = Function(intSign) Fmt(lstTraded.Where(Function(q) Math.Sign(q.Last - q.Prev) = intSign).Sum(Function(q) q.Volume), "0")
         ' SET_IU / SET_MIU: index, change, %change, value, trades, volume, up/down/unchanged volume,
         ' advances, declines, unchanged, SET50, market (instrument type), filler, time, (IU: SET100,) high, low.
-        Dim lstFields As New List(Of String) From {a(1), a(2), a(3), a(7), a(8), a(6), fnVolume(1), fnVolume(-1), fnVolume(0), a(9), a(10), a(11), arrRows(1)(1), arrSymbol(3), "", arrTrade(0)}
+        Dim lstFields As New List(Of String) From {a(1), a(2), a(3), a(7), a(8), a(6)}
+        lstFields.AddRange(SignVolumes(lstQuotes.Where(Function(q) q.Market = strMarket)))
+        lstFields.AddRange({a(9), a(10), a(11), arrRows(1)(1), arrSymbol(3), "", arrTrade(0)})
         If strMarket = "SET" Then lstFields.Add(arrRows(2)(1))
         lstFields.AddRange({a(4), a(5)})
         lst.Add(If(strMarket = "SET", "IU,", "MIU,") & String.Join(";", lstFields))
@@ -183,28 +183,32 @@ Public Class RealtimeFeed
 
     ''' <summary>
     ''' The IS lines after a trade of a SET symbol: one for each index of index_members.txt that holds
-    ''' the symbol and has a level (Quotes.Indices), by its group number, with the figures that Cmd
+    ''' the symbol and has a level (a row of indices.txt), by its group number, with the figures that Cmd
     ''' 0161 gives it (its members' day, Quotes.IndexDay) as the IU line gives the SET's.
     ''' </summary>
     Private Shared Function IndexLines(ByVal strSymbol As String, ByVal strTime As String, ByVal lstQuotes As List(Of Market.Quote)) As List(Of String)
         Dim lst As New List(Of String)
-        Dim dictLevels As Dictionary(Of String, String()) = Quotes.Indices()
+        Dim dictLevels As Dictionary(Of String, String()) = Quotes.ByFirstField("indices.txt")
         ' Index;Symbols;Group
         Dim lstIndexes As List(Of String()) = DataStore.Rows("index_members.txt").Where(Function(r) dictLevels.ContainsKey(Quotes.Key(r(0))) AndAlso r(1).Split(","c).Contains(strSymbol)).ToList()
         If lstIndexes.Count = 0 Then Return lst
         Dim arrRows As String() = CmdTable.Run("", "0161", String.Join(";", lstIndexes.Select(Function(r) r(0)))).Split("|"c)
         For i As Integer = 0 To lstIndexes.Count - 1
-            ' name;index;chg;%chg;high;low;volume;value;trades;advances;declines;unchanged;time (none for a name 0161 does not know)
+            ' name;index;chg;%chg;high;low;volume;value;trades;advances;declines;unchanged;time
             Dim a As String() = arrRows(i).Split(";"c)
-            If a.Length < 13 Then Continue For
             Dim setMembers As New HashSet(Of String)(lstIndexes(i)(1).Split(","c))
-            Dim lstTraded As List(Of Market.Quote) = lstQuotes.Where(Function(q) setMembers.Contains(q.Symbol) AndAlso q.Last <> 0).ToList()
-            Dim fnVolume As Func(Of Integer, String) = Function(intSign) Fmt(lstTraded.Where(Function(q) Math.Sign(q.Last - q.Prev) = intSign).Sum(Function(q) q.Volume), "0")
             ' SET_IS: market (A), time, type (A), group, filler, index, change, %change, trades, volume,
             ' value, up/down/unchanged volume, advances, declines, unchanged, high, low.
-            lst.Add("IS," & String.Join(";", {"A", strTime, "A", lstIndexes(i)(2), "", a(1), a(2), a(3), a(8), a(6), a(7), fnVolume(1), fnVolume(-1), fnVolume(0), a(9), a(10), a(11), a(4), a(5)}))
+            lst.Add("IS," & String.Join(";", {"A", strTime, "A", lstIndexes(i)(2), "", a(1), a(2), a(3), a(8), a(6), a(7)}.
+                Concat(SignVolumes(lstQuotes.Where(Function(q) setMembers.Contains(q.Symbol)))).Concat({a(9), a(10), a(11), a(4), a(5)})))
         Next
         Return lst
+    End Function
+
+    ''' <summary>The volume of the traded ones of these quotes that are up, down and unchanged on their previous close.</summary>
+    Private Shared Function SignVolumes(ByVal lstQuotes As IEnumerable(Of Market.Quote)) As String()
+        Dim lstTraded As List(Of Market.Quote) = lstQuotes.Where(Function(q) q.Last <> 0).ToList()
+        Return {1, -1, 0}.Select(Function(intSign) Fmt(lstTraded.Where(Function(q) Math.Sign(q.Last - q.Prev) = intSign).Sum(Function(q) q.Volume), "0")).ToArray()
     End Function
 
     ''' <summary>
