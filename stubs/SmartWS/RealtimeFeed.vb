@@ -13,7 +13,7 @@ Imports System.Threading
 ' (a TFEX series: 3S) and, where data/orderbook.txt has the symbol's book, takes its volume from the
 ' side it hit (a buy from the offers, a sell from the bids, best price first): a TPS or TPB line
 ' (TFEX: 3P) gives that side's new best levels. Then come the market lines that the trade moved
-' (IU or MIU, IS, SI and SIV; TFEX: 38), as the market replies give them (SetMarketLines, TfexMarketLines).
+' (IU or MIU, IV and IVV or IM and IVM, IS, SI and SIV; TFEX: 38), as the market replies give them (SetMarketLines, TfexMarketLines).
 Public Class RealtimeFeed
 
     Private ReadOnly oListener As TcpListener
@@ -135,9 +135,10 @@ Public Class RealtimeFeed
     ''' The market lines after a trade of a SET or mai symbol (none for the foreign board): IU (SET)
     ''' or MIU (mai), the market's figures as Cmd 0161 gives them (with the SET50 and SET100 levels,
     ''' and the volumes of its advancing, declining and unchanged stocks, Market.Quotes) at the
-    ''' trade's time; then, for a SET symbol, IS (IndexLines), SI (the level of each SET sector of
+    ''' trade's time; IV and IVV (mai: IM and IVM), its market's industries as SI and SIV give the
+    ''' sectors; then, for a SET symbol, IS (IndexLines), SI (the level of each SET sector of
     ''' indexes.txt, by its No) and SIV (each sector's "name#volume#value#volume#value", its day and
-    ''' what this trade added), as Cmd 0163 works out a sector's day.
+    ''' what this trade added), as Cmd 0163 works out a sector's day (GroupDays).
     ''' </summary>
     Private Shared Function SetMarketLines(ByVal arrSymbol As String(), ByVal arrTrade As String()) As List(Of String)
         Dim lst As New List(Of String)
@@ -155,30 +156,47 @@ Public Class RealtimeFeed
         If strMarket = "SET" Then lstFields.Add(arrRows(2)(1))
         lstFields.AddRange({a(4), a(5)})
         lst.Add(If(strMarket = "SET", "IU,", "MIU,") & String.Join(";", lstFields))
+        Dim strDate As String = Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
+        ' SET_IV / SET_IM: market (instrument type), two fillers, time, date, industries 1-8.
+        Dim arrIndustries(7) As String
+        Dim strIndustries As String = GroupDays("I", arrSymbol, arrTrade, arrIndustries)
+        lst.Add(If(strMarket = "SET", "IV,", "IM,") & String.Join(";", {arrSymbol(3), "", "", arrTrade(0), strDate}.Concat(arrIndustries)))
+        lst.Add(If(strMarket = "SET", "IVV,", "IVM,") & strIndustries & ";" & strDate & ";" & arrTrade(0))
         If strMarket <> "SET" Then Return lst
         lst.AddRange(IndexLines(arrSymbol(0), arrTrade(0), lstQuotes))
 
         Dim arrLevels(33) As String
+        Dim strSectors As String = GroupDays("S", arrSymbol, arrTrade, arrLevels)
+        lst.Add("SI," & String.Join(";", arrLevels) & ";" & arrTrade(0) & ";" & strDate)
+        lst.Add("SIV," & strSectors & ";" & strDate & ";" & arrTrade(0))
+        Return lst
+    End Function
+
+    ''' <summary>
+    ''' The sectors (strKind "S") or industries ("I") of the traded symbol's market in indexes.txt:
+    ''' each one's level in arrLevels by its No ("0" for a No with none), and the return value, their
+    ''' "name#volume#value#volume#value" entries joined by ":" (the day, as Cmd 0163 works it out,
+    ''' and what this trade added).
+    ''' </summary>
+    Private Shared Function GroupDays(ByVal strKind As String, ByVal arrSymbol As String(), ByVal arrTrade As String(), ByVal arrLevels As String()) As String
         Dim lstValues As New List(Of String)
-        For i As Integer = 0 To 33
+        For i As Integer = 0 To arrLevels.Length - 1
             arrLevels(i) = "0"
         Next
         ' Name;Kind;Market;No;Listed members;Prev close
-        For Each arrIndex As String() In DataStore.Rows("indexes.txt").Where(Function(r) r(1) = "S" AndAlso r(2) = "SET")
+        For Each arrIndex As String() In DataStore.Rows("indexes.txt").Where(Function(r) r(1) = strKind AndAlso r(2) = arrSymbol(2))
             ' prev;index;volume;value;time
             Dim arrDay As String() = Cmd0163.Day(arrIndex).Split(";"c)
             Dim intNo As Integer = CInt(arrIndex(3))
-            Dim bTraded As Boolean = arrIndex(0) = arrSymbol(8)
+            ' The symbol's industry (7) or sector (8).
+            Dim bTraded As Boolean = arrIndex(0) = arrSymbol(If(strKind = "I", 7, 8))
             arrLevels(intNo - 1) = arrDay(1)
             While lstValues.Count < intNo
                 lstValues.Add("")
             End While
             lstValues(intNo - 1) = String.Join("#", {arrIndex(0), arrDay(2), arrDay(3), If(bTraded, arrTrade(3), "0"), If(bTraded, Fmt(Num(arrTrade(2)) * Num(arrTrade(3)), "0"), "0")})
         Next
-        Dim strDate As String = Date.Today.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
-        lst.Add("SI," & String.Join(";", arrLevels) & ";" & arrTrade(0) & ";" & strDate)
-        lst.Add("SIV," & String.Join(":", lstValues) & ";" & strDate & ";" & arrTrade(0))
-        Return lst
+        Return String.Join(":", lstValues)
     End Function
 
     ''' <summary>
