@@ -5,7 +5,9 @@
 ' [19] prior settlement; [21] time of the last trade;
 ' [22]-[24] open, high, low; [25] prev (the settlement); [26] average; [27] last trading day
 ' (dd/MM/yyyy); [28] deals; [29]/[30] buy and sell volume; [31]/[32] ceiling and floor
-' (settlement +/- 30%); [39]-[46] volume and price of bid 4, offer 4, bid 5, offer 5;
+' (settlement +/- 30%); [34]-[38] the underlying's (tfex_series.txt) last, % change, prev, ceiling
+' and floor: an index's as Cmd 0161 gives them (Quotes.Indices; no ceiling or floor), a stock's as
+' Cmd 005 gives its day (blank for another underlying); [39]-[46] volume and price of bid 4, offer 4, bid 5, offer 5;
 ' [47] multiplier; [51] class id; [52] market id; [54] the class's session status at the
 ' server's time. Book from data/orderbook.txt, day from data/tfex_trades.txt.
 <Cmd("037")>
@@ -49,6 +51,15 @@ Public Class Cmd037
         f(31) = RealtimeFeed.Fmt(dblPrev * 1.3)
         f(32) = RealtimeFeed.Fmt(dblPrev * 0.7)
         f(33) = "0"
+        Dim arrIndex As String() = Nothing, arrStock As String() = OrderBook.Row("symbols.txt", arrSeries(3))
+        If Quotes.Indices().TryGetValue(Quotes.Key(arrSeries(3)), arrIndex) Then
+            Dim dblIndexPrev As Double = RealtimeFeed.Num(arrIndex(1)), dblIndexLast As Double = RealtimeFeed.Num(arrIndex(5))
+            f(34) = RealtimeFeed.Fmt(dblIndexLast) : f(35) = RealtimeFeed.Fmt(If(dblIndexPrev = 0, 0, (dblIndexLast - dblIndexPrev) * 100 / dblIndexPrev))
+            f(36) = RealtimeFeed.Fmt(dblIndexPrev) : f(37) = "0" : f(38) = "0"
+        ElseIf arrStock IsNot Nothing Then
+            Dim arrQuote As String() = New Cmd005().Reply(New CmdRequest With {.Param = arrStock(0)}).Split(";"c)
+            f(34) = arrQuote(1) : f(35) = arrQuote(10) : f(36) = arrQuote(8) : f(37) = arrQuote(29) : f(38) = arrQuote(30)
+        End If
         For i As Integer = 3 To 4
             f(39 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Volume, "0") : f(40 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstBids(i).Price)
             f(41 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Volume, "0") : f(42 + 4 * (i - 3)) = RealtimeFeed.Fmt(lstOffers(i).Price)
