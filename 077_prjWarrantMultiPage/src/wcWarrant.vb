@@ -716,6 +716,17 @@ Public Class wcWarrant
         End Select
     End Sub
 
+    ''' <summary>Space (the host's hot key): the symbol box opens over the selected warrant's symbol (the first warrant's when none is).</summary>
+    Public Sub OnSpaceBar()
+        If bLoaded AndAlso m_FlagGetWs Then BeginEdit(RowSymbol, Math.Max(oGridList.ColSel, 2))
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): the open box closes without its entry; the cell keeps the symbol shown.</summary>
+    Public Sub OnEsc()
+        cboSymbol.Visible = False
+        txtValue.Visible = False
+    End Sub
+
     Private Sub Editor_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles cboSymbol.KeyDown, txtValue.KeyDown
         If e.KeyCode = Keys.Escape Then
             CType(sender, Control).Visible = False

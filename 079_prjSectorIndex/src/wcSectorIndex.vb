@@ -500,6 +500,16 @@ Public Class wcSectorIndex
         ChangeSector()
     End Sub
 
+    ''' <summary>Space (the host's hot key): the sector box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox1.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the sector box is dropped for the sector of the row it would change.</summary>
+    Public Sub OnEsc()
+        If oRows.Count > 0 Then ComboBox1.Text = oRows(If(oGridList.RowSel >= 1 AndAlso oGridList.RowSel <= oRows.Count, oGridList.RowSel - 1, 0)).Name
+    End Sub
+
     Private Sub ComboBox1_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles ComboBox1.Enter
         RaiseEvent Activated()
     End Sub

@@ -345,6 +345,16 @@ Public Class ucPePbvAvgAnalysis
     End Sub
 
     ''' <summary>A longer period than the reply holds asks again; a shorter one is computed from it.</summary>
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBoxAutoComplete.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        ComboBoxAutoComplete.Text = m_SymbolList
+    End Sub
+
     Private Sub PeriodChanged()
         If Not bLoaded Then Exit Sub
         RaiseItemChange()
