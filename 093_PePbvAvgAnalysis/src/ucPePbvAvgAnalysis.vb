@@ -344,7 +344,6 @@ Public Class ucPePbvAvgAnalysis
         GetWebService()
     End Sub
 
-    ''' <summary>A longer period than the reply holds asks again; a shorter one is computed from it.</summary>
     ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
     Public Sub OnSpaceBar()
         ComboBoxAutoComplete.Focus()
@@ -355,6 +354,7 @@ Public Class ucPePbvAvgAnalysis
         ComboBoxAutoComplete.Text = m_SymbolList
     End Sub
 
+    ''' <summary>A longer period than the reply holds asks again; a shorter one is computed from it.</summary>
     Private Sub PeriodChanged()
         If Not bLoaded Then Exit Sub
         RaiseItemChange()
