@@ -550,6 +550,15 @@ Public Class wcBetaView
         End Try
     End Sub
 
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown ("Enter" before any).</summary>
+    Public Sub OnEsc()
+        Try
+            ComboBox_AutoComplete.Text = If(m_SymbolList = "", "Enter", m_SymbolList)
+        Catch ex As exception
+            RaiseEvent SendErrorMsg("Sub OnEsc", ex.Message)
+        End Try
+    End Sub
+
     Private Sub SetTitleBgColor()
         Try
             ' Steps through title rows 2, 7 and 12.

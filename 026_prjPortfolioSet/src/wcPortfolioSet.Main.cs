@@ -364,6 +364,21 @@ namespace prjPortfolioSet
 			this.SymbolList = BuildSymbolList();
 		}
 
+		/// <summary>Space (the host's hot key): the symbol box opens on the row after the one last edited, the first after the last.</summary>
+		public void OnSpaceBar()
+		{
+			if (this.bLoaded)
+				ShowEditor(this.intEditRow >= 2 && this.intEditRow < this.oGridlist.Rows ? this.intEditRow + 1 : 2, (int)PortfolioColumn.Symbol);
+		}
+
+		/// <summary>Esc (the host sends it also when the window is deactivated): the open editor is dropped and the cell keeps what it shows; a dropped symbol box opens again on the next Space.</summary>
+		public void OnEsc()
+		{
+			if (this.ComboBox_AutoComplete.Visible)
+				this.intEditRow--;
+			VisibleControl();
+		}
+
 		private string BuildSymbolList()
 		{
 			List<clsSymbol> lst = this.oListOfSymbols.Symbols;

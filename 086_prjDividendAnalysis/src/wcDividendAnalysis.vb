@@ -318,6 +318,11 @@ Public Class wcDividendAnalysis
         If m_SymbolList <> "" Then GetWebService()
     End Sub
 
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        ComboBox_AutoComplete.Focus()
+    End Sub
+
     ''' <summary>Only a symbol of the list the host gives (ComboBox items) is asked for; other text is left.</summary>
     Private Sub ChangeSymbol(ByVal strSymbol As String)
         strSymbol = strSymbol.Trim.ToUpper
