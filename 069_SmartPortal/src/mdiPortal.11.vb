@@ -297,9 +297,28 @@ CONTINUE_SAVE:
                         Dim ChildObject As ModuleController = mytemplate.Windows(index)
 
                         ' Only visible windows are copied, each refreshed from its form first with
-                        ' UpdateController.
+                        ' UpdateController and the form's bounds, so the saved file keeps them.
                         If ChildObject.Form.Visible Then
                             ChildObject.Form.UpdateController()
+                            If Not ChildObject.FormInOut Then
+                                ChildObject.Left = ((ChildObject.Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
+                                ChildObject.Top = ((ChildObject.Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
+                                ChildObject.Width = ((ChildObject.Form.Width * 100) / MainVar.MaxWidth)
+                                ChildObject.Height = ((ChildObject.Form.Height * 100) / MainVar.MaxHeight)
+                            Else
+                                If ChildObject.Form.Left < 0 Then
+                                    ChildObject.SetParameter("OUT_LEFT", 0)
+                                Else
+                                    ChildObject.SetParameter("OUT_LEFT", ChildObject.Form.Left)
+                                End If
+                                If ChildObject.Form.Top < 0 Then
+                                    ChildObject.SetParameter("OUT_TOP", 0)
+                                Else
+                                    ChildObject.SetParameter("OUT_TOP", ChildObject.Form.Top)
+                                End If
+                                ChildObject.SetParameter("OUT_WIDTH", ChildObject.Form.Width)
+                                ChildObject.SetParameter("OUT_HEIGHT", ChildObject.Form.Height)
+                            End If
                             ChildObject.ParentTemplate = TemplateName
                             newTemplate.Windows.Add(ChildObject)
                         End If
@@ -332,7 +351,7 @@ CONTINUE_SAVE:
                         LoadTemplate(TemplateName)
 
                         Dim cc As ModuleController = Nothing
-                        ' The layout copy has its own Try, so a failure is only logged and the
+                        ' The GraphName reset has its own Try, so a failure is only logged and the
                         ' loaded template is still shown.
                         Try
                             ' Windows of the old template are matched to the newly loaded template
@@ -342,25 +361,6 @@ CONTINUE_SAVE:
                                 If ChildObject.Form.BuildIn Then
                                     cc = TemplateList.ActiveTemplate.Windows(index)
                                     cc.GraphName = ""
-                                    If Not ChildObject.FormInOut Then
-                                        cc.Left = ((ChildObject.Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
-                                        cc.Top = ((ChildObject.Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
-                                        cc.Width = ((ChildObject.Form.Width * 100) / MainVar.MaxWidth)
-                                        cc.Height = ((ChildObject.Form.Height * 100) / MainVar.MaxHeight)
-                                    Else
-                                        If ChildObject.Form.Left < 0 Then
-                                            ChildObject.SetParameter("OUT_LEFT", 0)
-                                        Else
-                                            ChildObject.SetParameter("OUT_LEFT", ChildObject.Form.Left)
-                                        End If
-                                        If ChildObject.Form.Top < 0 Then
-                                            ChildObject.SetParameter("OUT_TOP", 0)
-                                        Else
-                                            ChildObject.SetParameter("OUT_TOP", ChildObject.Form.Top)
-                                        End If
-                                        cc.SetParameter("OUT_WIDTH", ChildObject.Form.Width)
-                                        cc.SetParameter("OUT_HEIGHT", ChildObject.Form.Height)
-                                    End If
                                 End If
                             Next
                         Catch ex As Exception

@@ -1,0 +1,24 @@
+Imports SmartPortal
+Imports Xunit
+
+''' <summary>Issue 68 item 2: Save As under a new name keeps the windows' moves and resizes (with Issue36aTests' start and Issue39aTests' save).</summary>
+Partial Public Class Issue36aTests
+
+    <Fact>
+    Public Sub SaveAsKeepsAMovedAndResizedWindowsBounds()
+        Dim oMain As mdiPortal = Start("u68c-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Try
+            ' The start template's first window moved up and right and narrowed by the user.
+            Dim oForm As Form = TemplateList.ActiveTemplate.Windows(0).Form
+            oForm.Bounds = New Rectangle(oForm.Left + 30, oForm.Top - 40, oForm.Width - 100, oForm.Height)
+            Dim oMoved As Rectangle = oForm.Bounds
+            SaveTemplateAs(oMain, "T68c")
+            ' The new template's window (made from the file just saved) stands where the user left it.
+            Dim oShown As Rectangle = TemplateList.GetTemplateByName("T68c").Windows(0).Form.Bounds
+            Assert.True(Math.Abs(oShown.X - oMoved.X) <= 1 AndAlso Math.Abs(oShown.Y - oMoved.Y) <= 1 AndAlso Math.Abs(oShown.Width - oMoved.Width) <= 1, oShown.ToString() & " <> " & oMoved.ToString())
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
+End Class
