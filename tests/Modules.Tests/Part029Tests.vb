@@ -35,13 +35,13 @@ Public Class Part029Tests
     Public Sub TheZonesAreTheAverageAndStandardDeviationsOfTheSymbolsPEWithTheirForecastPrices()
         Dim oControl As ucPePbvZone_Analysis = NewControl()
         Assert.True(PumpUntil(Function() Grid(oControl).Rows.Count = 5))
-        Dim arrPE As Double() = SmartWS.DailyHistory.Closes("PTT").Select(Function(c) Math.Round(c / 3.42, 2)).ToArray()
+        Dim arrPE As Double() = SmartWS.DailyHistory.Closes("PTT").Select(Function(c) Math.Round(c / 2.79, 2)).ToArray()
         Dim dblAvg As Double = Math.Round(arrPE.Average(), 2)
         Dim oRow As DataGridViewRow = Grid(oControl).Rows(2)
         Assert.Equal("Avg", oRow.Cells(0).Value)
         Assert.Equal(dblAvg.ToString("0.00"), oRow.Cells(1).Value)
         Assert.Equal((arrPE.Count(Function(r) r >= dblAvg) * 100.0 / arrPE.Length).ToString("0.00"), oRow.Cells(2).Value)
-        Assert.Equal((dblAvg * 3.42 * 1.28 * 1.28).ToString("0.00"), oRow.Cells(3).Value)
+        Assert.Equal((dblAvg * 2.79 * 1.28 * 1.28).ToString("0.00"), oRow.Cells(3).Value)
         ' Min-Max spreads the zones from the highest ratio down to the lowest, on the same reply.
         oControl.ComboBoxGroupSpread.SelectedIndex = 1
         Assert.Equal(arrPE.Max().ToString("0.00"), Grid(oControl).Rows(0).Cells(1).Value)

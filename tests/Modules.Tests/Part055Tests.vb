@@ -27,12 +27,12 @@ Public Class Part055Tests
 
     <Fact>
     Public Sub ScanShowsTheStocksMatchingTheConditionsSorted()
-        ' ROE = EPS / book value per share (financials.txt): ADVANC 34.29, DELTA 24.49, CPALL 19.39,
-        ' TNP 17.39 are above 14; the others are not.
+        ' ROE = EPS / book value per share (financials.txt): ADVANC 31.56, CPALL 22.19, TNP 21.74,
+        ' BE8 19.27, DELTA 18.78 are above 14; the others are not.
         Dim oGrid As StockGridList = Scan("14.00")
-        Assert.Equal(5, oGrid.Rows)
-        Assert.Equal({"ADVANC", "DELTA", "CPALL", "TNP"}, {2, 3, 4, 5}.Select(Function(r) oGrid.TextMatrix(r, 1)).ToArray())
-        Assert.Equal({"> 14.00", "34.29", "17.39"}, {oGrid.TextMatrix(1, 4), oGrid.TextMatrix(2, 4), oGrid.TextMatrix(5, 4)})
+        Assert.Equal(6, oGrid.Rows)
+        Assert.Equal({"ADVANC", "CPALL", "TNP", "BE8", "DELTA"}, {2, 3, 4, 5, 6}.Select(Function(r) oGrid.TextMatrix(r, 1)).ToArray())
+        Assert.Equal({"> 14.00", "31.56", "18.78"}, {oGrid.TextMatrix(1, 4), oGrid.TextMatrix(2, 4), oGrid.TextMatrix(6, 4)})
     End Sub
 
     <Fact>

@@ -29,7 +29,7 @@ Public Class Part061Tests
         ' SCC has a loss and ADVANC, BE8 and TNP average less.
         Dim oGrid As StockGridList = LoadTop30PE().oGridList
         Assert.Equal({"1. KBANK", "2. PTT", "3. CPALL", "4. DELTA", "5. AOT", ""}, {2, 3, 4, 5, 6, 7}.Select(Function(r) oGrid.TextMatrix(r, 1)).ToArray())
-        Assert.Equal("8.37", oGrid.TextMatrix(2, 7))
+        Assert.Equal("6.19", oGrid.TextMatrix(2, 7))
         Assert.Equal("149.00", oGrid.TextMatrix(2, 2))
         Assert.Equal("1.00", oGrid.TextMatrix(2, 3))
         Assert.Equal("13,000", oGrid.TextMatrix(2, 4))

@@ -26,13 +26,13 @@ Public Class Part062Tests
 
     <Fact>
     Public Sub RanksByPEFromTheLowestWithTheDate()
-        ' P/E = last price / EPS (trades.txt, financials.txt): KBANK 149.00 / 17.80, PTT 34.75 / 3.42.
+        ' P/E = last price / EPS (trades.txt, financials.txt): KBANK 149.00 / 24.09, PTT 34.75 / 2.79.
         Dim oControl As wcTopRanking = LoadTopRanking(enumRankingType.PE, enumSortType.Asc)
         Dim oGrid As StockGridList = CType(FieldOf(oControl, "oGridList"), StockGridList)
         Assert.Equal("1. KBANK", oGrid.TextMatrix(2, 1))
-        Assert.Equal(8.37, CDbl(oGrid.TextMatrix(2, 2)))
+        Assert.Equal(6.19, CDbl(oGrid.TextMatrix(2, 2)))
         Assert.Equal("2. PTT", oGrid.TextMatrix(3, 1))
-        Assert.Equal(10.16, CDbl(oGrid.TextMatrix(3, 2)))
+        Assert.Equal(12.46, CDbl(oGrid.TextMatrix(3, 2)))
         Assert.Equal(Date.Today.ToString("dd/MM/yy"), CType(FieldOf(oControl, "LabelDate"), Label).Text)
     End Sub
 

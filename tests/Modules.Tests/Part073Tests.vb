@@ -34,8 +34,8 @@ Public Class Part073Tests
         Assert.Equal((q.Last - q.Prev).ToString("0.00"), Shown(oControl, "Chg"))
         Assert.Equal(q.High.ToString("0.00"), Shown(oControl, "High"))
         Assert.Equal(q.Volume.ToString("#,##0"), Shown(oControl, "Volume"))
-        Assert.Equal("3.42", Shown(oControl, "EPS"))
-        Assert.Equal((q.Last / 3.42).ToString("0.00"), Shown(oControl, "P/E"))
+        Assert.Equal("2.79", Shown(oControl, "EPS"))
+        Assert.Equal((q.Last / 2.79).ToString("0.00"), Shown(oControl, "P/E"))
         Assert.Equal((q.Last / 38.1).ToString("0.00"), Shown(oControl, "P/BV"))
         Assert.Equal("ENERG", Shown(oControl, "Sector"))
         oControl.FindForm().Close()
@@ -49,7 +49,7 @@ Public Class Part073Tests
         oControl.DataIn(LeLine("PTT", 36.5, 10, 34.25))
         Assert.Equal("36.50", Shown(oControl, "Last"))
         Assert.Equal("2.25", Shown(oControl, "Chg"))
-        Assert.Equal((36.5 / 3.42).ToString("0.00"), Shown(oControl, "P/E"))
+        Assert.Equal((36.5 / 2.79).ToString("0.00"), Shown(oControl, "P/E"))
         Assert.Equal("PTT", Shown(oControl, "Symbol"))
         oControl.FindForm().Close()
     End Sub
@@ -63,7 +63,7 @@ Public Class Part073Tests
         oControl.SymbolList = "NOSUCH"
         Assert.False(bAsked)
         Assert.Equal("PTT", oControl.SymbolList)
-        Assert.Equal("3.42", Shown(oControl, "EPS"))
+        Assert.Equal("2.79", Shown(oControl, "EPS"))
         oControl.FindForm().Close()
     End Sub
 

@@ -53,7 +53,7 @@ Public Class Part079Tests
         Using wc As wcSectorIndex = Loaded(False)
             Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
             ' data/indexes.txt ENERG (prev 20512.30) moved as PTT's trades; P/E and P/BV from financials.txt.
-            Assert.Equal({"ENERG", "20,811.75", "+299.45", "+1.46", "20,512.30", "10.01", "0.90", "380,000", "13,145,000"}, RowText(oGrid, 1))
+            Assert.Equal({"ENERG", "20,811.75", "+299.45", "+1.46", "20,512.30", "12.28", "0.90", "380,000", "13,145,000"}, RowText(oGrid, 1))
             Assert.Equal(Enumerable.Repeat("", 9).ToArray(), RowText(oGrid, 2))
             Assert.Equal({"NOSUCH", ""}, RowText(oGrid, 3).Take(2).ToArray())
             Assert.Equal({"BANK", "398.43", "+2.67", "+0.67"}, RowText(oGrid, 4).Take(4).ToArray())
@@ -78,7 +78,7 @@ Public Class Part079Tests
             wc.doAction = True
             wc.DataIn(strSI)
             wc.DataIn("SIV,1#400000#14000000::3#20000#8000000;14/12/2026;13:01:00")
-            Assert.Equal({"ENERG", "20,900.00", "+387.70", "+1.89", "20,512.30", "10.01", "0.90", "400,000", "14,000,000"}, RowText(oGrid, 1))
+            Assert.Equal({"ENERG", "20,900.00", "+387.70", "+1.89", "20,512.30", "12.28", "0.90", "400,000", "14,000,000"}, RowText(oGrid, 1))
             Assert.Equal({"BANK", "400.00", "+4.24"}, RowText(oGrid, 4).Take(3).ToArray())
             Assert.Equal({"20,000", "8,000,000"}, RowText(oGrid, 4).Skip(7).ToArray())
             wc.FindForm().Close()

@@ -36,8 +36,8 @@ Public Class Part083Tests
         Dim oControl As wcFundamental = NewControl()
         Dim q As SmartWS.Market.Quote = SmartWS.Market.Quotes().First(Function(x) x.Symbol = "PTT")
         Assert.Equal(q.Price.ToString("0.00"), Shown(oControl, "Price"))
-        Assert.Equal("3.42", Shown(oControl, "EPS"))
-        Assert.Equal((q.Price / 3.42).ToString("0.00"), Shown(oControl, "P/E"))
+        Assert.Equal("2.79", Shown(oControl, "EPS"))
+        Assert.Equal((q.Price / 2.79).ToString("0.00"), Shown(oControl, "P/E"))
         Assert.Equal((2.0 * 100 / q.Price).ToString("0.00"), Shown(oControl, "Yield %"))
         ' data/quarters.txt: 8 quarters of PTT, newest first
         Dim oQuarters As DataGridView = CType(FieldOf(oControl, "gridQuarter"), DataGridView)
@@ -55,7 +55,7 @@ Public Class Part083Tests
         oControl.DataIn(LeLine("KBANK", 150, 10, 148))
         oControl.DataIn(LeLine("PTT", 36.5, 10, 34.25))
         Assert.Equal("36.50", Shown(oControl, "Price"))
-        Assert.Equal((36.5 / 3.42).ToString("0.00"), Shown(oControl, "P/E"))
+        Assert.Equal((36.5 / 2.79).ToString("0.00"), Shown(oControl, "P/E"))
         Dim strNow As String = Date.Today.ToString("yyyy-MM-dd") & " 11:30:00"
         oControl.DataIn("NH,AOT#AOT other news#" & strNow & "#N2001#0200#6800#TRANS#E#")
         oControl.DataIn("NH,PTT#PTT excepted news#" & strNow & "#N2003#0500#6700#ENERG#E#")

@@ -55,9 +55,9 @@ Public Class Issue59dTests
 
     <Fact>
     Public Sub InvestmentRatiosAreOnTheLastTrade()
-        ' PTT last traded 34.75: on EPS 3.42, book value 38.10 and dividend 2.00 (financials.txt); no P/E on SCC's loss.
+        ' PTT last traded 34.75: on EPS 2.79, book value 38.10 and dividend 2.00 (financials.txt); no P/E on SCC's loss.
         Dim arrCells As String() = Cells(Page("investment", "symbol=PTT"))
-        Assert.Equal({"P/E|10.16", "P/BV|0.91", "Dividend yield %|5.76"}, arrCells.Where(Function(s) s.StartsWith("P/") OrElse s.StartsWith("Dividend yield")).ToArray())
+        Assert.Equal({"P/E|12.46", "P/BV|0.91", "Dividend yield %|5.76"}, arrCells.Where(Function(s) s.StartsWith("P/") OrElse s.StartsWith("Dividend yield")).ToArray())
         Assert.Contains("P/E|-", Cells(Page("investment", "symbol=SCC")))
     End Sub
 
