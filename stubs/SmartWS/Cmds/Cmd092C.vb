@@ -5,7 +5,9 @@
 ' unknown entry), each "column;value" pairs joined by "#", the symbol (column 0, encoded) first.
 ' Symbol, Secnum, Prev, board lot, ceiling and floor (and a TFEX series' multiplier) come with every
 ' row, as the board's row writer and its 3S reader read them whatever columns it shows; so do High,
-' Low and the average price, that it computes Swing and %Fluct with (048 clsSymbol.CalPriceAdvance). The entries are the SET and mai symbols (the day of
+' Low and the average price, that it computes Swing and %Fluct with (048 clsSymbol.CalPriceAdvance), and EPS,
+' listed shares and book value per share, that it works P/E, P/BV and market cap out of on each trade
+' (048 wcPriceSETAdvance.3.vb:815). The entries are the SET and mai symbols (the day of
 ' Market.Quotes), the warrants, DRs and ETFs (Quotes.OtherSetDay) and the TFEX series
 ' (Quotes.TfexDay); columns the data hold nothing for are left out, but last, chg and %chg, 0
 ' before a trade (the board computes with them).
@@ -35,7 +37,7 @@ Public Class Cmd092C
                 lstRows.Add("")
                 Continue For
             End If
-            lstRows.Add(String.Join("#", {0, 1, 5, 7, 8, 30, 33, 34, 35, 93}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
+            lstRows.Add(String.Join("#", {0, 1, 5, 7, 8, 30, 33, 34, 35, 93, 51, 54, 60}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
         Next
         oCompress.UnCompressed = String.Join("|", lstRows)
         Return oCompress.Compressed
@@ -45,13 +47,30 @@ Public Class Cmd092C
     ''' Prev 5, Open 6, High 7, Low 8, volume 9 (board lots), value 10 (K฿, as the LE lines' AccValue
     ''' that 048 shows live in the same AccVal(K฿) column), time of the last trade 11, buy and sell volume 14, 15 and
     ''' their % 16, 17, best bid 18 and its volume 21, best offer 24 and its volume 27 (board lots,
-    ''' AddBook), average price 30, board lot 33, ceiling 34, floor 35, industry 44, sector 45.</summary>
+    ''' AddBook), average price 30, board lot 33, ceiling 34, floor 35, industry 44, sector 45; on the
+    ''' price (the last, else Prev) and financials.txt: P/E 49, P/BV 50, EPS 51, dividend yield 52 (%, and
+    ''' 42, the board's Yield(%)), book value per share 60; listed shares 54 of set_book.txt and the
+    ''' market cap 43 (M฿).</summary>
     Private Function Columns(ByVal q As Market.Quote) As Dictionary(Of Integer, String)
         Dim strSecnum As String = DataStore.Rows("symbols.txt").First(Function(s) s(0) = q.Symbol)(1)
         Dim d As New Dictionary(Of Integer, String) From {
             {0, Market.Encode(q.Symbol)}, {1, strSecnum}, {5, Market.Fmt(q.Prev)}, {33, Market.Fmt(q.BoardLot, "0")},
             {34, Market.Fmt(q.Ceiling)}, {35, Market.Fmt(q.Floor)}, {44, q.Industry}, {45, q.Sector}}
         AddBook(d, q.Symbol, q.BoardLot)
+        ' financials.txt: Symbol;EPS;Book value per share;Dividend per share;XD days. set_book.txt: Symbol;Listed shares;...
+        If OrderBook.Row("financials.txt", q.Symbol) IsNot Nothing Then
+            If q.EPS <> 0 Then d(49) = Market.Fmt(q.Price / q.EPS)
+            d(50) = Market.Fmt(q.Price / q.BookValue)
+            d(51) = Market.Fmt(q.EPS)
+            d(52) = Market.Fmt(q.Dividend * 100 / q.Price)
+            d(42) = d(52)
+            d(60) = Market.Fmt(q.BookValue)
+        End If
+        Dim arrBook As String() = OrderBook.Row("set_book.txt", q.Symbol)
+        If arrBook IsNot Nothing Then
+            d(54) = arrBook(1)
+            d(43) = Market.Fmt(Market.Num(arrBook(1)) * q.Price / 1000000)
+        End If
         d(2) = Market.Fmt(q.Last)
         d(3) = Market.Fmt(q.Chg)
         d(4) = Market.Fmt(q.PChg)
