@@ -14,6 +14,7 @@ Imports System.Threading
 ' side it hit (a buy from the offers, a sell from the bids, best price first): a TPS or TPB line
 ' (TFEX: 3P) gives that side's new best levels. Then come the market lines that the trade moved
 ' (IU or MIU, IS, SI and SIV; TFEX: 38), as the market replies give them (SetMarketLines, TfexMarketLines).
+' Today's special trades (data/special_trades.txt) come among them at their times, as PD lines (SendSpecialTrade).
 Public Class RealtimeFeed
 
     Private ReadOnly oListener As TcpListener
@@ -86,7 +87,7 @@ Public Class RealtimeFeed
             dictSymbols(arr(0)) = arr
         Next
         Dim dictSeries As Dictionary(Of String, String()) = Quotes.ByFirstField("tfex_series.txt")
-        Dim lstTrades As List(Of String()) = DataStore.Rows("trades.txt").Concat(DataStore.Rows("tfex_trades.txt")).OrderBy(Function(t) DataStore.Minutes(t(0))).ToList()
+        Dim lstTrades As List(Of String()) = DataStore.Rows("trades.txt").Concat(DataStore.Rows("tfex_trades.txt")).Concat(SpecialTrades()).OrderBy(Function(t) DataStore.Minutes(t(0))).ToList()
 
         While bRunning AndAlso Not oOpened.WaitOne(200)
         End While
@@ -102,6 +103,7 @@ Public Class RealtimeFeed
                 Dim dblMinutes As Double = DataStore.Minutes(arrTrade(0))
                 If dblLast >= 0 Then Thread.Sleep(CInt(Math.Max(100, Math.Min(MinuteMilliseconds, (dblMinutes - dblLast) * MinuteMilliseconds))))
                 dblLast = dblMinutes
+                If arrTrade.Length > 5 Then SendSpecialTrade(dictSymbols(arrTrade(1)), arrTrade) : Continue For
                 If Not dictDay.ContainsKey(arrTrade(1)) Then dictDay(arrTrade(1)) = New OrderBook.DayStats()
                 Dim bSet As Boolean = dictSymbols.ContainsKey(arrTrade(1))
                 ' The side the trade hits, and whether it reaches that side's book (OrderBook.Take).
@@ -130,6 +132,27 @@ Public Class RealtimeFeed
             Return setSent.Contains(String.Join(";", arrTrade))
         End SyncLock
     End Function
+
+    ''' <summary>
+    ''' Today's special trades (special_trades.txt, 0 days ago) as Time;Symbol;Price;Volume;Board;ConfirmNo;
+    ''' in a reply, those this feed has sent (all of them with no feed).
+    ''' </summary>
+    Friend Shared Function SpecialTrades() As List(Of String())
+        Dim lst As List(Of String()) = DataStore.Rows("special_trades.txt").Where(Function(r) r(0) = "0").Select(Function(r) {r(1), r(4), r(5), r(6), r(3), r(2)}).ToList()
+        Return If(Current Is Nothing, lst, lst.FindAll(AddressOf Current.Sent))
+    End Function
+
+    ''' <summary>
+    ''' Sends a special trade as 016 SET_PD: confirm no, secnum, volume (shares, as 058 and 059 divide it
+    ''' by the board lot), price, board (B = big lot), time; then prev close (count-3), board lot (-2)
+    ''' and symbol (-1), as 004 and 064 read them.
+    ''' </summary>
+    Private Sub SendSpecialTrade(ByVal arrSymbol As String(), ByVal arrSpecial As String())
+        SyncLock setSent
+            setSent.Add(String.Join(";", arrSpecial))
+        End SyncLock
+        Broadcast("PD," & String.Join(";", {arrSpecial(5), arrSymbol(1), arrSpecial(3), arrSpecial(2), arrSpecial(4), arrSpecial(0), arrSymbol(5), arrSymbol(4), arrSymbol(0)}))
+    End Sub
 
     ''' <summary>
     ''' The market lines after a trade of a SET or mai symbol (none for the foreign board): IU (SET)

@@ -67,13 +67,13 @@ Public Class Issue41Tests
         Assert.NotEqual(0, InkIn(oGrid, 2, 8))
     End Sub
 
-    ''' <summary>Best 10 Bid Offer: the BigLot cell shows PTT's (none: N/A) and the feed's bid changes take.</summary>
+    ''' <summary>Best 10 Bid Offer: the BigLot cell shows PTT's (special_trades.txt: 1,500,000 + 1,000,000 shares) and the feed's bid changes take.</summary>
     <Fact>
     Public Sub Best10BidOfferShowsTheBigLotAndTakesTheFeed()
         Dim oWindow As frmBidOfferSet10 = CType(Issue28Tests.Open(FeatureType.BidOffer10Spread, "PTT").Form, frmBidOfferSet10)
         Dim oGrid As StockGridList = oWindow.wcBidOfferSET10.oGridList
         Assert.True(PumpUntil(Function() oGrid.TextMatrix(14, 4) <> ""), Issue28Tests.Logs())
-        Assert.Equal("N/A", oGrid.TextMatrix(14, 4))
+        Assert.Equal("2,500,000", oGrid.TextMatrix(14, 4))
         oWindow.DataInText("TPB,PTT;34.60;500;34.50;1800;34.25;3200;1101;10:50:00;34.00;4100;33.75;950", "TPB", "PTT")
         PumpUntil(Function() False, 1000)
         Assert.DoesNotContain("Interval", Issue28Tests.Logs())

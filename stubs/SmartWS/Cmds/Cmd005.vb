@@ -6,7 +6,8 @@ Imports TorneRel.Libraries.EncryptCharacter
 ' [0] symbol encoded with 071 EncryptCharacter; [1] last; [2] volume; [3] high; [4] low; [5] time
 ' of the last trade; [6] value (K฿, as the LE lines' AccValue under 058's AccVal(K฿)); [7] open;
 ' [8] prev close; [9] change; [10] % change; [13]/[14] buy and sell volume; [15] average price;
-' [16]-[27] price and volume of bid 1-3, then offer 1-3;
+' [16]-[27] price and volume of bid 1-3, then offer 1-3; [28] the big lots (board B) of today's
+' special trades so far (RealtimeFeed.SpecialTrades), as the feed's PD lines add them;
 ' [29] ceiling; [30] floor; [31] %premium of the foreign board (SYMBOL-F) over the share, as 058
 ' computes it from their lasts (blank until both have traded); [32] the symbol's signs of today, comma-separated (Signs); [33] secnum;
 ' [34] board lot; [35] projected open (0: none); [36] company id (the secnum, as the Stock Focus
@@ -51,7 +52,7 @@ Public Class Cmd005
             f(16 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Price) : f(17 + 2 * i) = RealtimeFeed.Fmt(lstBids(i).Volume / dblLot, "0")
             f(22 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Price) : f(23 + 2 * i) = RealtimeFeed.Fmt(lstOffers(i).Volume / dblLot, "0")
         Next
-        f(28) = "0"
+        f(28) = RealtimeFeed.Fmt(RealtimeFeed.SpecialTrades().Where(Function(r) r(1) = arrSymbol(0) AndAlso r(4) = "B").Sum(Function(r) RealtimeFeed.Num(r(3))) / dblLot, "0")
         f(29) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 1.3, False))
         f(30) = RealtimeFeed.Fmt(RealtimeFeed.ToTick(dblPrev * 0.7, True))
         Dim dblForeign As Double = OrderBook.Day("trades.txt", arrSymbol(0) & "-F").Last
