@@ -20,14 +20,7 @@ Public Class Issue68bTests
 
     <Fact>
     Public Sub PortfolioOpensTheSymbolBoxOnSpaceAndDropsItOnEsc()
-        Dim oControl As New wcPortfolioSet With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
-        oControl.ComboBox.Items.AddRange({"PTT", "KBANK"})
-        Dim bLoaded As Boolean = False
-        AddHandler oControl.LoadComplete, Sub(s, t) bLoaded = True
-        Host(oControl)
-        oControl.SymbolList = "PTT;KBANK;#2;PTT;30;1000;0;0;;|3;KBANK;150;200;155;100;140;160|4;;;;;;;#7;0.25"
-        oControl.LoadControl()
-        Assert.True(PumpUntil(Function() bLoaded))
+        Dim oControl As wcPortfolioSet = New Part026Tests(oFixture).NewControl()
         Dim oRef As Object = oControl
         oRef.OnspaceBar()
         PumpUntil(Function() False, 200)

@@ -23,7 +23,7 @@ Public Class Part026Tests
     Private intLoads As Integer
 
     ''' <summary>The control set up as 069 PortfolioSet does (NewControl, BackGroundProcess, LoadTemplate), priced by Cmd 034.</summary>
-    Private Function NewControl(Optional ByVal oAlerts As AlertSettingsControl = Nothing) As wcPortfolioSet
+    Friend Function NewControl(Optional ByVal oAlerts As AlertSettingsControl = Nothing) As wcPortfolioSet
         Dim oControl As New wcPortfolioSet With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
         oControl.ComboBox.Items.AddRange({"PTT", "KBANK", "SCC"})
         AddHandler oControl.LoadComplete, Sub(s, t) intLoads += 1
