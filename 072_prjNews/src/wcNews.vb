@@ -20,7 +20,7 @@ Public Class wcNews
         English = 2
     End Enum
 
-    ''' <summary>The filter values of the request; News.vb sets obj.strFiltersymbol.</summary>
+    ''' <summary>The filter values of the request; News.vb sets obj.strFiltersymbol, and each request keeps its symbol there (the symbol shown).</summary>
     Public Class clsTopicNews
         Public Class clsFilter
             Public strFiltersymbol As String = ""
@@ -357,6 +357,7 @@ Public Class wcNews
     Private Sub GetNews()
         Try
             RaiseEvent StartGetWs(FilterSymbol, "")
+            oTopicNews.obj.strFiltersymbol = FilterSymbol
             Dim strLang As String = If(Language = LanguageType.Thai, "T", If(Language = LanguageType.English, "E", "L"))
             Dim strExcept As String = String.Join(",", ExceptCatgory.Where(Function(c) c.Trim() <> "").Select(Function(c) "'" & c.Trim() & "'"))
             Dim strParam As String = String.Join("|", Topic, Source, Category, Sector.Replace("'", ""), StartDate, EndDate, NewsSource,
@@ -420,6 +421,22 @@ Public Class wcNews
         ' The reader takes the story as "id;yyyy/MM/dd;folder" (as 045 wcNewsBar and 011 wcNewsBCS hand it on).
         Dim strStory As String = String.Join(";", oItem.Name, CDate(oItem.Text).ToString("yyyy/MM/dd"), oItem.SubItems(0).Tag)
         RaiseEvent ItemDoubleClick(strStory, oItem.SubItems(3).Text, CBool(oItem.Tag), oItem.SubItems(1).Text, "", "", "")
+    End Sub
+
+    ''' <summary>A right press offers the symbol of the headline under the pointer to the host's Open With menu.</summary>
+    Private Sub ListViewNews_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ListViewNews.MouseDown
+        Dim oItem As ListViewItem = ListViewNews.GetItemAt(e.X, e.Y)
+        If e.Button = MouseButtons.Right AndAlso oItem IsNot Nothing AndAlso oItem.SubItems(1).Text <> "" Then RaiseEvent OpenWith(oItem.SubItems(1).Text)
+    End Sub
+
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        Combobox.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        Combobox.Text = oTopicNews.obj.strFiltersymbol
     End Sub
 
     Private Sub ListViewNews_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ListViewNews.MouseUp

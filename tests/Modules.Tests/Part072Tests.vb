@@ -12,7 +12,7 @@ Public Class Part072Tests
     End Sub
 
     ''' <summary>The news control set up as 069 News.vb sets it, the rows per page from its permission.</summary>
-    Private Function NewNews() As wcNews
+    Friend Function NewNews() As wcNews
         Return New wcNews With {.Name = "wcNews1", .KeyAuth = "USER", .URL = oFixture.ServiceUrl, .SetMyTimeOut = 10000,
                                 .CurrentDate = Date.Today.ToString("yyyy-MM-dd"), .oPage = 3}
     End Function

@@ -1,0 +1,54 @@
+Imports System.Reflection
+Imports prjNews
+Imports Xunit
+
+''' <summary>
+''' Issue 72 (items 1 and 2) for 072 wcNews: a right press on a headline offers its symbol to the
+''' host's Open With menu (News.vb handles OpenWith: SetValue_OpenWith); frmMainModule.PressHotKey
+''' calls OnspaceBar and OnEsc late-bound on a News window's control: Space puts the typing in the
+''' symbol box, Esc drops the text typed there for the symbol shown.
+''' </summary>
+<Collection("SmartWS")>
+Public Class Issue72bTests
+
+    Private ReadOnly oFixture As ServerFixture
+
+    Public Sub New(ByVal fixture As ServerFixture)
+        oFixture = fixture
+    End Sub
+
+    <Fact>
+    Public Sub ARightPressOnAHeadlineOffersItsSymbolToOpenWith()
+        Dim wc = New Part072Tests(oFixture).NewNews()
+        Dim lstOpenWith As New List(Of String)
+        AddHandler wc.OpenWith, Sub(s) lstOpenWith.Add(s)
+        Using oForm = Host(wc)
+            wc.Button_search_Click(Nothing, EventArgs.Empty)
+            Dim lv = CType(FieldOf(wc, "ListViewNews"), ListView)
+            ' data/news.txt, newest first: N1007 PTT, N1006 DELTA (the second row)
+            Dim oBounds As Rectangle = lv.Items("N1006").Bounds
+            Dim mi = GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic)
+            mi.Invoke(lv, {New MouseEventArgs(MouseButtons.Right, 1, oBounds.X + 200, oBounds.Y + 3, 0)})
+            Assert.Equal({"DELTA"}, lstOpenWith)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SpaceOpensTheSymbolBoxAndEscDropsTheTyping()
+        Dim wc = New Part072Tests(oFixture).NewNews()
+        Using oForm = Host(wc)
+            Dim lv = CType(FieldOf(wc, "ListViewNews"), ListView)
+            lv.Focus()
+            Dim oRef As Object = wc
+            oRef.OnspaceBar()
+            PumpUntil(Function() False, 200)
+            Assert.True(wc.Combobox.Focused)
+            wc.Combobox.Text = "PTT"
+            wc.Button_search_Click(Nothing, EventArgs.Empty)
+            wc.Combobox.Text = "KBA"
+            oRef.OnEsc()
+            Assert.Equal("PTT", wc.Combobox.Text)
+        End Using
+    End Sub
+
+End Class
