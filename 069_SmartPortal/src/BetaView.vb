@@ -238,6 +238,8 @@ Partial Public Class BetaView
                 .FontHeaderColor = MainColor.FontHeader
                 .TitleBgColor = MainColor.TitleBg
                 .HighlightColor = MainColor.HighLight
+                .BgComboBoxColor = MainColor.BgColorComboBox
+                .FontComboBoxColor = MainColor.FontColorComboBox
             End With
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))

@@ -402,6 +402,7 @@ Partial Public Class StockChart
     ''' </summary>
     Public Sub StockChart_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Try
+            If wcStockChart1 Is Nothing Then Exit Sub
             wcStockChart1.UpdatePanel(False)
             wcStockChart1.ComboBox.Focus()
         Catch ex As Exception
