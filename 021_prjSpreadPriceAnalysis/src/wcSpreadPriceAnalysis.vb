@@ -75,6 +75,7 @@ Public Class wcSpreadPriceAnalysis
             arrGrids(i).Columns(4).Visible = False
             AddHandler arrGrids(i).CellDoubleClick, AddressOf Grid_CellDoubleClick
             AddHandler arrGrids(i).CellMouseEnter, AddressOf Grid_CellMouseEnter
+            AddHandler arrGrids(i).CellMouseDown, AddressOf Grid_CellMouseDown
             AddHandler arrGrids(i).MouseLeave, AddressOf Grid_MouseLeave
             AddHandler arrGrids(i).Enter, AddressOf Grid_Enter
         Next
@@ -418,6 +419,11 @@ Public Class wcSpreadPriceAnalysis
 
     Private Sub Grid_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
         If e.RowIndex >= 0 Then RaiseEvent DoubleClickColumn(CStr(CType(sender, DataGridView).Rows(e.RowIndex).Cells(1).Value), e.RowIndex + 1, e.ColumnIndex + 1)
+    End Sub
+
+    ''' <summary>A right click on a row names its symbol for the host's Open-With menu.</summary>
+    Private Sub Grid_CellMouseDown(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs)
+        If e.Button = MouseButtons.Right AndAlso e.RowIndex >= 0 Then RaiseEvent OpenWith(CStr(CType(sender, DataGridView).Rows(e.RowIndex).Cells(1).Value))
     End Sub
 
     Private Sub Grid_CellMouseEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)

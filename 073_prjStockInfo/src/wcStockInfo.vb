@@ -364,6 +364,11 @@ Public Class wcStockInfo
         If e.RowIndex >= 0 Then RaiseEvent DoubleClickColumn(m_SymbolList, CByte(e.RowIndex + 1), CByte(e.ColumnIndex + 1))
     End Sub
 
+    ''' <summary>A right click names the card's symbol for the host's Open-With menu.</summary>
+    Private Sub gridInfo_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles gridInfo.MouseDown
+        If e.Button = MouseButtons.Right AndAlso m_SymbolList <> "" Then RaiseEvent OpenWith(m_SymbolList)
+    End Sub
+
     Private Sub gridInfo_Enter(ByVal sender As Object, ByVal e As EventArgs) Handles gridInfo.Enter, ComboBox_AutoComplete.Enter
         RaiseEvent Activated()
     End Sub

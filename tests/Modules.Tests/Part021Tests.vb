@@ -4,7 +4,7 @@ Imports Xunit
 Public Class Part021Tests
 
     ''' <summary>The control set up as 069 SpreadPriceAnalysis does (NewControl, LoadTemplate, VisibleChanged).</summary>
-    Private Shared Function NewControl() As wcSpreadPriceAnalysis
+    Friend Shared Function NewControl() As wcSpreadPriceAnalysis
         Dim oControl As New wcSpreadPriceAnalysis With {.KeyAuth = "USER"}
         Host(oControl)
         oControl.Row = 20

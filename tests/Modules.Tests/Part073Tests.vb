@@ -11,7 +11,7 @@ Public Class Part073Tests
     End Sub
 
     ''' <summary>The control set up as 069 StockInfo does (NewControl, BackGroundProcess, LoadTemplate) on PTT.</summary>
-    Private Function NewControl() As wcStockInfo
+    Friend Function NewControl() As wcStockInfo
         Dim oControl As New wcStockInfo With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl}
         oControl.ComboBox.Items.AddRange({"PTT", "KBANK", "SCC"})
         Host(oControl)
