@@ -361,6 +361,12 @@ Public Class ucNVDRCostAvgAnalysis
         If lstSymbols.Remove(CStr(gridCost.CurrentRow.Cells(1).Value)) Then GetWebService()
     End Sub
 
+    ''' <summary>A right click on a row names its symbol for the host's Open With menu.</summary>
+    Private Sub gridCost_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles gridCost.MouseDown
+        Dim intRow As Integer = gridCost.HitTest(e.X, e.Y).RowIndex
+        If e.Button = MouseButtons.Right AndAlso intRow >= 0 Then RaiseEvent OpenWith(CStr(gridCost.Rows(intRow).Cells(1).Value))
+    End Sub
+
     Private Sub gridCost_CellDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles gridCost.CellDoubleClick
         If e.RowIndex >= 0 Then RaiseEvent DoubleClickColumn(CStr(gridCost.Rows(e.RowIndex).Cells(1).Value), e.RowIndex + 1, e.ColumnIndex + 1)
     End Sub

@@ -258,6 +258,12 @@ Public Class ucPercentNvdrTradeValueRanking
         End If
     End Sub
 
+    ''' <summary>A right click on a row names its symbol for the host's Open With menu.</summary>
+    Private Sub gridRanking_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles gridRanking.MouseDown
+        Dim intRow As Integer = gridRanking.HitTest(e.X, e.Y).RowIndex
+        If e.Button = MouseButtons.Right AndAlso intRow >= 0 Then RaiseEvent OpenWith(CStr(gridRanking.Rows(intRow).Cells(1).Value))
+    End Sub
+
     Private Sub gridRanking_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles gridRanking.MouseLeave
         RaiseEvent MouseLeaveColumn(False)
     End Sub

@@ -279,4 +279,19 @@ Public Class ucFScoreGScoreAnalysis
         RaiseEvent Activated()
     End Sub
 
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    Public Sub OnSpaceBar()
+        cboSymbol.Focus()
+    End Sub
+
+    ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
+    Public Sub OnEsc()
+        cboSymbol.Text = m_SymbolList
+    End Sub
+
+    ''' <summary>A right click names the symbol shown for the host's Open With menu.</summary>
+    Private Sub gridScore_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles gridScore.MouseDown
+        If e.Button = MouseButtons.Right AndAlso m_SymbolList <> "" Then RaiseEvent OpenWith(m_SymbolList)
+    End Sub
+
 End Class

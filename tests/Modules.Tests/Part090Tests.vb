@@ -11,7 +11,7 @@ Public Class Part090Tests
     End Sub
 
     ''' <summary>The control set up as 069 NVDRCostAverageAnalysis does (NewControl, BackGroundProcess, LoadTemplate).</summary>
-    Private Function NewControl(ByVal intMode As Integer, ByRef strPeriod As String) As ucNVDRCostAvgAnalysis
+    Friend Function NewControl(ByVal intMode As Integer, ByRef strPeriod As String) As ucNVDRCostAvgAnalysis
         Dim oControl As New ucNVDRCostAvgAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
         oControl.ComboBoxAutoComplete.Items.AddRange({"PTT", "KBANK", "SCC"})
         Host(oControl)

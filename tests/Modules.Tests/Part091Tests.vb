@@ -11,7 +11,7 @@ Public Class Part091Tests
     End Sub
 
     ''' <summary>The control set up as 069 PercentNVDRTradeRanking does (NewControl, LoadTemplate), on the saved market index.</summary>
-    Private Function NewControl(ByVal strIndex As String) As ucPercentNvdrTradeValueRanking
+    Friend Function NewControl(ByVal strIndex As String) As ucPercentNvdrTradeValueRanking
         Dim oControl As New ucPercentNvdrTradeValueRanking With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
         Host(oControl)
         oControl.SymbolType = "SET"

@@ -11,7 +11,7 @@ Public Class Part092Tests
     End Sub
 
     ''' <summary>The control set up as 069 frmFScoreGScoreAnalysis does (NewControl, LoadTemplate) on PTT.</summary>
-    Private Function NewControl(ByVal bDisplayGscore As Boolean) As ucFScoreGScoreAnalysis
+    Friend Function NewControl(ByVal bDisplayGscore As Boolean) As ucFScoreGScoreAnalysis
         Dim oControl As New ucFScoreGScoreAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
         Host(oControl)
         oControl.oListSymbols.AddRange({"PTT", "KBANK"})
