@@ -37,7 +37,8 @@ Public Class Cmd092C
                 lstRows.Add("")
                 Continue For
             End If
-            lstRows.Add(String.Join("#", {0, 1, 5, 7, 8, 30, 33, 34, 35, 93, 51, 54, 60}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
+            ' Last (2) before listed shares (54): 048's SetValueToList works the market cap out of the Last it holds when 54 comes.
+            lstRows.Add(String.Join("#", {0, 1, 5, 7, 8, 30, 33, 34, 35, 93, 51, 2, 54, 60}.Concat(lstColumns).Distinct().Where(Function(c) dictQuote.ContainsKey(c)).Select(Function(c) c & ";" & dictQuote(c))))
         Next
         oCompress.UnCompressed = String.Join("|", lstRows)
         Return oCompress.Compressed
