@@ -9,7 +9,10 @@ Imports System.Globalization
 ' the feed's LE gives it: the chart multiplies it by the reply's board lot). Daily and longer periods
 ' take the days of data/history.txt in the range and today's bar from the day's trades so far, grouped into one bar a week (4), month (5),
 ' quarter (6) or year (7) (HistoryCmd.GroupByPeriod); intraday and minute periods build bars of
-' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. An index
+' "interval" minutes (at least 1) from the day's trades in data/trades.txt, dated today. A TFEX
+' series (type 2, its multiplier, board lot 1, values x multiplier; bars from data/tfex_trades.txt), a DR, ETF or
+' warrant (type 1) and a foreign index (3), exchange rate (4) or commodity (5) of data/foreign.txt
+' take their days before today from data/history_others.txt and today's bar from their day (OtherDay). An index
 ' of data/indexes.txt gives its daily values and today's (IndexReply). An unknown symbol gives "######" (no
 ' history).
 <Cmd("0056")>
@@ -22,13 +25,27 @@ Public Class Cmd0056
         Dim strSymbol As String = arrParam(0).Trim()
         Dim arrSymbol As String() = Nothing
         Dim intPeriod As Integer = CInt(arrParam(1))
-        If Not Symbols().TryGetValue(strSymbol, arrSymbol) Then Return IndexReply(strSymbol, intPeriod, arrParam)
+        ' The symbol's day so far and days before, its symbol type (Chart.SymbolTypes), multiplier and trades: a SET or mai symbol's, else another's (OtherDay).
+        Dim q As DayQuote = Nothing, lstRows As List(Of String()) = Nothing
+        Dim strType As String = "1", strMultiplier As String = "1", strTrades As String = "trades.txt"
+        If Symbols().TryGetValue(strSymbol, arrSymbol) Then
+            q = Quotes.SetDay()(arrSymbol(0))
+            Daily().TryGetValue(strSymbol, lstRows)
+        Else
+            q = OtherDay(Quotes.Key(strSymbol), strType)
+            If q Is Nothing Then Return IndexReply(strSymbol, intPeriod, arrParam)
+            lstRows = OtherDays(q.Symbol)
+            ' A DR's, ETF's or warrant's row is laid out as symbols.txt's; a series or foreign symbol has no secnum and a board lot of 1.
+            arrSymbol = If(strType = "1", q.Fields, {q.Symbol, "0", "", "", "1"})
+            If strType = "2" Then strMultiplier = q.Fields(4) : strTrades = "tfex_trades.txt"
+        End If
+        Dim dblMultiplier As Double = Num(strMultiplier)
         Dim lstRecords As New List(Of String)
         Dim dblLot As Double = Math.Max(1, Num(arrSymbol(4)))
         If intPeriod <= 2 Then
             Dim intInterval As Integer = Math.Max(1, CInt(Val(arrParam(2))))
             Dim dictBars As New SortedDictionary(Of Integer, Double())
-            For Each arr As String() In DataStore.Rows("trades.txt")
+            For Each arr As String() In DataStore.Rows(strTrades)
                 ' Time;Symbol;Price;Volume;Side
                 If Not String.Equals(arr(1), strSymbol, StringComparison.OrdinalIgnoreCase) Then Continue For
                 Dim intSlot As Integer = CInt(Math.Floor(DataStore.Minutes(arr(0)) / intInterval)) * intInterval
@@ -47,23 +64,49 @@ Public Class Cmd0056
             Next
             For Each kv As KeyValuePair(Of Integer, Double()) In dictBars
                 Dim strTime As String = Date.Today.AddMinutes(kv.Key).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)
-                lstRecords.Add(strTime & "," & String.Join(",", kv.Value.Take(4).Select(Function(d) Fmt(d))) & "," & Fmt(kv.Value(4) / dblLot, "0") & "," & Fmt(kv.Value(5), "0"))
+                lstRecords.Add(strTime & "," & String.Join(",", kv.Value.Take(4).Select(Function(d) Fmt(d))) & "," & Fmt(kv.Value(4) / dblLot, "0") & "," & Fmt(kv.Value(5) * dblMultiplier, "0"))
             Next
         Else
-            Dim lstRows As List(Of String()) = Nothing
             Dim lstDays As New List(Of String())
-            If Daily().TryGetValue(strSymbol, lstRows) Then
+            If lstRows IsNot Nothing Then
                 ' Date;Symbol;Open;High;Low;Close;Volume;Value
                 lstDays = lstRows.Where(Function(arr) InRange(ParseDate(arr(0)), arrParam)).
                                   Select(Function(arr) {arr(0), arr(2), arr(3), arr(4), arr(5), Fmt(Num(arr(6)) / dblLot, "0"), arr(7)}).ToList()
             End If
-            ' Today's bar, from the day's trades so far (Quotes.SetDay).
-            Dim q As DayQuote = Quotes.SetDay()(arrSymbol(0))
-            If q.Volume > 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(q.Open), Fmt(q.High), Fmt(q.Low), Fmt(q.Last), Fmt(q.Volume / dblLot, "0"), Fmt(q.Value, "0")})
+            ' Today's bar, from the day's trades so far (Quotes.SetDay) or the other symbol's day; prices in up to four decimals (an exchange rate's).
+            If q.Last <> 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(q.Open, "0.00##"), Fmt(q.High, "0.00##"), Fmt(q.Low, "0.00##"), Fmt(q.Last, "0.00##"), Fmt(q.Volume / dblLot, "0"), Fmt(q.Value * dblMultiplier, "0")})
             lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
-        Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#1#" & arrSymbol(4) & "#1#1#####" & DayText(Date.Today)
+        Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#" & strType & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#####" & DayText(Date.Today)
+    End Function
+
+    ''' <summary>
+    ''' The day so far of a symbol beside symbols.txt's and its symbol type (Chart.SymbolTypes): a TFEX series (2), its
+    ''' trades of tfex_trades.txt summed as Cmd 037 sums them (Quotes.TfexDay); a DR, ETF or warrant (1) as the boards
+    ''' give its day (Quotes.OtherSetDay: one price, the last); a foreign index (3), exchange rate (4) or commodity (5) of
+    ''' foreign.txt with indices.txt's open, high, low and last and no volume (the SET, moved by its members' trades,
+    ''' is an index of IndexReply). Nothing for another symbol.
+    ''' </summary>
+    Private Shared Function OtherDay(ByVal strSymbol As String, ByRef strType As String) As DayQuote
+        Dim q As DayQuote = Nothing
+        If Quotes.TfexDay().TryGetValue(strSymbol, q) Then strType = "2" : Return q
+        If Quotes.OtherSetDay().TryGetValue(strSymbol, q) Then
+            q.Open = q.Last : q.High = q.Last : q.Low = q.Last
+            Return q
+        End If
+        ' foreign.txt: Group;Symbol;Name; indices.txt: Symbol;Prev;Open;High;Low;Last;Time
+        Dim arrForeign As String() = DataStore.Rows("foreign.txt").Find(Function(a) a(1) = strSymbol)
+        Dim arrDay As String() = Nothing
+        If arrForeign Is Nothing OrElse Quotes.IndexMembers(strSymbol).Count > 0 OrElse Not Quotes.ByFirstField("indices.txt").TryGetValue(strSymbol, arrDay) Then Return Nothing
+        strType = CStr(Array.IndexOf({"INDEX", "EXCHANGE", "COMMOD"}, arrForeign(0)) + 3)
+        Return New DayQuote With {.Symbol = strSymbol, .Prev = Num(arrDay(1)), .Open = Num(arrDay(2)), .High = Num(arrDay(3)), .Low = Num(arrDay(4)), .Last = Num(arrDay(5))}
+    End Function
+
+    ''' <summary>The symbol's rows of data/history_others.txt laid out as history.txt's, each dated by its days back (DailyHistory.TradingDates), oldest first.</summary>
+    Private Shared Function OtherDays(ByVal strSymbol As String) As List(Of String())
+        Return DataStore.Rows("history_others.txt").Where(Function(a) a(1) = strSymbol).
+                         Select(Function(a) {DayText(DailyHistory.TradingDates(CInt(a(0)))(0))}.Concat(a.Skip(1)).ToArray()).OrderBy(Function(a) a(0)).ToList()
     End Function
 
     ''' <summary>The day is within the request's start and end (either may be empty).</summary>
