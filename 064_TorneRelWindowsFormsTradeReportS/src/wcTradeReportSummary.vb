@@ -1088,15 +1088,15 @@ Public Class wcTradeReportSummary
                             Dim j As Integer = 0
                             For j = 0 To UBound(strSplit)
                                 Try
-                                    strSymbol = strSplit(1)
-                                    ' The dictionary key is the symbol as received, while the
-                                    ' decoded form is stored in SymbolKey; trades in section 1 are
-                                    ' matched by the same received string.
+                                    strSymbol = oEncryptDecrypt.Decode(strSplit(1))
+                                    ' The dictionary key is the decoded symbol, as stored in
+                                    ' SymbolKey and as PD lines give it (DataIn); trades in
+                                    ' section 1 are matched by their symbol decoded the same way.
                                     If Not dictListTrade.Item(m_TradeType).ContainsKey(strSymbol) Then
                                         dictListTrade.Item(m_TradeType).Add(strSymbol, New clsListOfItem)
                                         With dictListTrade.Item(m_TradeType).Item(strSymbol)
                                             .Row = strSplit(0)
-                                            .SymbolKey = oEncryptDecrypt.Decode(strSymbol)
+                                            .SymbolKey = strSymbol
                                             .Transaction = strSplit(2)
                                             .Volume = strSplit(3)
                                             .Value = strSplit(4)
@@ -1131,12 +1131,12 @@ Public Class wcTradeReportSummary
                         If strValue(i).Trim <> "" Then
 
                             strSplit = strValue(i).Split(";"c)
-                            strSymbol = strSplit(0).Trim
+                            strSymbol = oEncryptDecrypt.Decode(strSplit(0).Trim)
 
                             If dictListTrade.Item(m_TradeType).ContainsKey(strSymbol) Then
                                 oTrade = New clsItem
                                 With oTrade
-                                    .Symbol = oEncryptDecrypt.Decode(strSymbol)
+                                    .Symbol = strSymbol
                                     .Transaction = strSplit(1)
                                     .Volume = strSplit(2)
                                     .Value = strSplit(3)

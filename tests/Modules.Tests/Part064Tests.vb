@@ -12,7 +12,7 @@ Public Class Part064Tests
     End Sub
 
     ''' <summary>The report as 069 TradeReportSummary.vb sets it up and loads it.</summary>
-    Private Function LoadedReport(ByVal oForm As Form, ByVal strTradeType As String, ByRef strRemark As String) As StockGridList
+    Friend Function LoadedReport(ByVal oForm As Form, ByVal strTradeType As String, ByRef strRemark As String) As StockGridList
         Dim wc As New wcTradeReportSummary With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .Dock = DockStyle.Fill,
                                                  .Periods = "Today;1|5 Days;5", .SavePeriod = "1", .TradeType = strTradeType}
         Dim bDone As Boolean, strText As String = ""
@@ -26,7 +26,7 @@ Public Class Part064Tests
         Return CType(FieldOf(wc, "oGridlist"), StockGridList)
     End Function
 
-    Private Shared Function RowOf(ByVal oGrid As StockGridList, ByVal strSymbol As String) As Integer
+    Friend Shared Function RowOf(ByVal oGrid As StockGridList, ByVal strSymbol As String) As Integer
         Return Enumerable.Range(1, oGrid.Rows).First(Function(r) oGrid.TextMatrix(r, idx.Symbol) = strSymbol)
     End Function
 

@@ -3,6 +3,7 @@ Imports TorneRel.Libraries.EncryptCharacter
 
 ' Stands in for: the server's Cmd 0058, the trade report summary that 064 wcTradeReportSummary
 ' shows: per-symbol totals of the special trades of data/special_trades.txt.
+' Of today's, those the feed has sent as PD lines so far (RealtimeFeed.SpecialTrades): a window counts each once.
 ' Param: "tradeType|days|maxDays": the board (B, F, Y, M; ALL = every board) and the period in
 ' days counted back from today (1 = today). Reply: "master#detail#dates":
 '   master rows "row;symbol;transactions;volume;value;boardLot" joined by "|", by value, largest first;
@@ -26,9 +27,11 @@ Public Class Cmd0058
         Dim lstOrder As New List(Of String)
         Dim dictTrans As New Dictionary(Of String, Integer), dictVolume As New Dictionary(Of String, Double), dictValue As New Dictionary(Of String, Double)
         Dim lstDetail As New List(Of String)
+        Dim lstSentToday As List(Of String()) = RealtimeFeed.SpecialTrades()
         For Each arr As String() In DataStore.Rows("special_trades.txt")
             ' DaysAgo;Time;ConfirmNo;Board;Symbol;Price;Volume
             If CInt(arr(0)) >= intDays OrElse (strType <> "ALL" AndAlso arr(3) <> strType) Then Continue For
+            If arr(0) = "0" AndAlso Not lstSentToday.Exists(Function(r) r(5) = arr(2)) Then Continue For
             Dim strSymbol As String = oEncrypt.Encode(arr(4))
             Dim dblVolume As Double = Double.Parse(arr(6), oInv)
             Dim dblValue As Double = Double.Parse(arr(5), oInv) * dblVolume / 1000000
