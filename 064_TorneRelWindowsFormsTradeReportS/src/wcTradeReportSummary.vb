@@ -899,6 +899,8 @@ Public Class wcTradeReportSummary
         Try
             ' With one row or none there is nothing to order.
             If oGridlist.Rows > 1 Then
+                ' Nothing sorted yet (the load had one row or none): ordered as after a full load.
+                If oGridlist.CurrentColumnSort Is Nothing Then SortColumeValue() : Exit Sub
                 ' Re-sorts by the column currently sorted. The stored direction is flipped before
                 ' SortProcess is called, so keep the flip and the SortProcess call together when
                 ' changing either.

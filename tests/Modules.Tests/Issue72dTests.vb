@@ -29,4 +29,21 @@ Public Class Issue72dTests
         End Using
     End Sub
 
+    ''' <summary>Opened before any trade of its type (no row, nothing sorted), the window orders the PD lines' rows by value as a load does, without an error.</summary>
+    <Fact>
+    Public Sub PdLinesAfterAnEmptyLoadAreOrderedByValue()
+        Using oForm As New Form With {.Width = 800, .Height = 400}
+            Dim oGrid = New Part064Tests(oFixture).LoadedReport(oForm, "X", Nothing)
+            Dim wc = CType(oForm.Controls(0), wcTradeReportSummary)
+            Dim lstErrors As New List(Of String)
+            AddHandler wc.SendErrorMsg, Sub(s, m) lstErrors.Add(s & ": " & m)
+            wc.DataIn("PD,900901;1102;100000;50.00;X;15:00:00;50.00;100;AOT")
+            wc.DataIn("PD,900902;1101;100000;10.00;X;15:01:00;10.00;100;TNP")
+            Assert.Empty(lstErrors)
+            ' The rows as drawn (ItemsSort), by value in the order a load gives (SortColumeValue).
+            Dim lstShown = oGrid.ItemsSort.Select(Function(i) oGrid.TextMatrix(i + oGrid.StepFirstRow, idx.Symbol)).Where(Function(t) t <> "").ToList()
+            Assert.Equal({"TNP", "AOT"}, lstShown)
+        End Using
+    End Sub
+
 End Class
