@@ -27,6 +27,8 @@ Public Class RouteRequest
     Public Method As String
     Public Body As String
     Public Query As Specialized.NameValueCollection
+    ''' <summary>"http://host:port" that the request came to (its Host), where this server's own documents are.</summary>
+    Public Origin As String
 End Class
 
 Public Module RestApi
@@ -39,7 +41,7 @@ Public Module RestApi
             SmartServer.Reply(oContext, 404, "application/json", "{""status"":""404"",""msg"":""WS_ERROR: unknown route " & strRoute & """,""data"":null}")
             Return
         End If
-        Dim oRequest As New RouteRequest With {.Route = strRoute, .Method = oContext.Request.HttpMethod, .Query = oContext.Request.QueryString}
+        Dim oRequest As New RouteRequest With {.Route = strRoute, .Method = oContext.Request.HttpMethod, .Query = oContext.Request.QueryString, .Origin = oContext.Request.Url.GetLeftPart(UriPartial.Authority)}
         Using oReader As New StreamReader(oContext.Request.InputStream, Text.Encoding.UTF8)
             oRequest.Body = oReader.ReadToEnd()
         End Using

@@ -5,7 +5,8 @@ Imports System.Threading
 
 ' Stands in for: the vendor's web server on the portal host. One HttpListener on 127.0.0.1 serves
 ' the SOAP service (/SmartWS/Service.asmx, and as the template service /SmartWSTemplate/Service.asmx) and the REST fund API (/FundAPI/<route>); a
-' RealtimeFeed serves the broadcast port. A GET of /news/... is a news story (NewsPage); any other
+' RealtimeFeed serves the broadcast port. A GET of /news/... is a news story (NewsPage); of a fund's
+' fact-sheet address (funds.txt) the placeholder data/factsheet.pdf; any other
 ' GET is a portal page, answered from data/pages (a folder's address from its index.html; the Bank
 ' Rate pages' table from data/rates.txt, BankRates; the company pages' tables, CompanyPages and
 ' StockFocus).
@@ -63,6 +64,9 @@ Public Class SmartServer
                 Reply(oContext, 200, "text/html", ConfigPage.Content(oContext.Request, intRealtimePort))
             ElseIf strPath.StartsWith(FundApiPath, StringComparison.OrdinalIgnoreCase) Then
                 RestApi.Answer(oContext, strPath.Substring(FundApiPath.Length).Trim("/"c))
+            ElseIf oContext.Request.HttpMethod = "GET" AndAlso Funds.All().Any(Function(f) String.Equals(f(14), strPath, StringComparison.OrdinalIgnoreCase)) Then
+                ' A fund's fact sheet, at the address funds.txt gives it: the placeholder document data/factsheet.pdf.
+                Reply(oContext, 200, "application/pdf", File.ReadAllBytes(Path.Combine(DataStore.Folder, "factsheet.pdf")))
             ElseIf strStory IsNot Nothing Then
                 Reply(oContext, 200, "text/html", strStory)
             ElseIf oContext.Request.HttpMethod = "GET" AndAlso File.Exists(PagePath(strPath)) Then

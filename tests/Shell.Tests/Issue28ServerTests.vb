@@ -46,17 +46,9 @@ Public Class Issue28ServerTests
             Assert.Equal({"KFSDIV", "KT-FIXED", "SCBSET", "TMBGOLD"}, arrSymbolListFund)
             Assert.Equal("KSAM", dictFundBroker("C0001").sPCNameEn)
             ' data/funds.txt: KT-FIXED has no fact sheet.
-            Assert.Equal("http://127.0.0.1/factsheet/KFSDIV.pdf", dictSymbolFund("KFSDIV").FactSheetUrl)
+            ' The fact sheet is the stand-in's own, at the program's server address (Issue72cTests downloads it).
+            Assert.Equal(New Uri(MainConfig.WebService).GetLeftPart(UriPartial.Authority) & "/factsheet/KFSDIV.pdf", dictSymbolFund("KFSDIV").FactSheetUrl)
             Assert.Equal("", dictSymbolFund("KT-FIXED").FactSheetUrl)
-            ' A fund window's Fact Sheet (Fund) item opens the fund's fact sheet in the Smart Browser
-            ' (in a template of the user's: the stand-in serves no start template).
-            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
-            Dim oWindow As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceFundNormal, 5, 5, 60, 60, False, "", False)
-            oWindow.Form.OpenWithSymbol = "KFSDIV"
-            oWindow.Form.ContextMenuStrip1.Show(oWindow.Form, Drawing.Point.Empty)
-            oWindow.Form.FactSheetFundToolStripMenuItem.PerformClick()
-            Assert.Equal(FeatureType.SmartBrowser, TemplateList.ActiveTemplate.Windows.Last().FeatureTypeId)
-            Assert.Equal("http://127.0.0.1/factsheet/KFSDIV.pdf", TemplateList.ActiveTemplate.Windows.Last().InitialValue)
         Finally
             oStart.Close(frm)
         End Try

@@ -20,6 +20,11 @@ Public Module Funds
         Return All().FirstOrDefault(Function(f) f(0).Equals(strSymbol.Trim(), StringComparison.OrdinalIgnoreCase))
     End Function
 
+    ''' <summary>The fund's fact sheet at this server's address (SmartServer serves it), "-" for a fund that has none.</summary>
+    Public Function FactSheetUrl(ByVal arrFund As String(), ByVal oRequest As RouteRequest) As String
+        Return If(arrFund(14) = "-", "-", oRequest.Origin & arrFund(14))
+    End Function
+
     ''' <summary>The fund's return (%) over the period, "" when the period is unknown.</summary>
     Public Function PeriodReturn(ByVal arrFund As String(), ByVal strPeriod As String) As String
         Dim i As Integer = Array.IndexOf(Periods, strPeriod.ToUpper())

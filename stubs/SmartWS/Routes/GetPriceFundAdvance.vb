@@ -23,7 +23,7 @@ Public Class GetPriceFundAdvance
             Else
                 Dim dictCols As New Dictionary(Of String, Object)
                 For Each intCol As Integer In {0}.Concat(lstColumns).Distinct()
-                    Dim strValue As String = ColumnValue(f, intCol)
+                    Dim strValue As String = If(intCol = 56, Funds.FactSheetUrl(f, oRequest), ColumnValue(f, intCol))
                     If strValue IsNot Nothing Then dictCols(intCol.ToString()) = New With {.Name = intCol.ToString(), .Value = strValue}
                 Next
                 dictRow(f(0)) = dictCols
@@ -59,7 +59,6 @@ Public Class GetPriceFundAdvance
             Case 48 : Return f(3)
             Case 49 To 54 : Return f(32 + intCol - 49)   ' fees actually charged
             Case 55 : Return f(6)
-            Case 56 : Return f(14)
         End Select
         Return Nothing
     End Function

@@ -19,7 +19,7 @@ Public Class GetPriceFundNormal
             lstItems.Add(New With {.symbol = Market.Encode(f(0)), .fullname = f(1), .proj_id = f(2), .unique_id = f(3), .fund_type = f(5),
                          .nav = decNav, .prev_nav = decPrev, .chg = decNav - decPrev, .pchg = Math.Round((decNav - decPrev) * 100 / decPrev, 4),
                          .return_1m = Funds.Dec(f(17)), .return_1y = Funds.Dec(f(21)), .dividend = f(10), .risk_level = f(12), .timestamp = f(13),
-                         .fund_type_name = f(6), .fund_type_asset = f(7), .is_dividend = (f(11) = "Y"), .fact_sheet = f(14)})
+                         .fund_type_name = f(6), .fund_type_asset = f(7), .is_dividend = (f(11) = "Y"), .fact_sheet = Funds.FactSheetUrl(f, oRequest)})
         Next
         Return Funds.Envelope(lstItems)
     End Function
