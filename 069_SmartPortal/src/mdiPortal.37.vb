@@ -125,9 +125,23 @@ Partial Public Class mdiPortal
         End Try
     End Sub
 
-    ''' <summary>A fund's fact sheet (a document of the fund web service) opens in the browser window.</summary>
+    ''' <summary>
+    ''' A fund's fact sheet (a document of the fund web service): the download dialog saves it as the
+    ''' fund's symbol; its Open opens the saved file (Open Folder opened the folder itself).
+    ''' </summary>
     Public Sub DownloadFundFactSheet(ByVal strSymbol As String, ByVal strUrl As String)
-        If strUrl <> "" Then DetectOpenLinkUrl(strUrl)
+        If strUrl = "" Then Exit Sub
+        Try
+            If frmDownloadFactSheet Is Nothing OrElse frmDownloadFactSheet.IsDisposed Then frmDownloadFactSheet = New frmDownloadFactSheetF
+            frmDownloadFactSheet.strSymbol = strSymbol
+            frmDownloadFactSheet.Url = strUrl
+            frmDownloadFactSheet.SetDefaultValue()
+            If frmDownloadFactSheet.ShowDialog(Me) = DialogResult.OK AndAlso frmDownloadFactSheet.OpenType = frmDownloadFactSheetF.enumOpenType.open_file Then
+                Process.Start(frmDownloadFactSheet.strFilePath)
+            End If
+        Catch ex As Exception
+            AddErrorToLog("DownloadFundFactSheet : " & ex.Message)
+        End Try
     End Sub
 
     ''' <summary>An order of the trade-line log, double-clicked: the chart of its symbol, where its line is drawn.</summary>

@@ -52,7 +52,7 @@ Public Class Issue26Tests
         Return frm
     End Function
 
-    Private ReadOnly oAnswerMessages As New System.Windows.Forms.Timer With {.Interval = 200}
+    Friend ReadOnly oAnswerMessages As New System.Windows.Forms.Timer With {.Interval = 200}
 
     Private Sub AnswerMessage(ByVal sender As Object, ByVal e As EventArgs)
         For Each oForm As Form In Application.OpenForms.Cast(Of Form).ToArray()

@@ -9,11 +9,9 @@ Imports Xunit
 <Collection("SmartWS")>
 Public Class Issue43bTests
 
-    Private ReadOnly oStart As Issue26Tests
     Private ReadOnly oWindows As Issue34bTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
         oWindows = New Issue34bTests(oServer)
     End Sub
 
@@ -36,7 +34,7 @@ Public Class Issue43bTests
             frm.LeverageETFToolStripMenuItem.PerformClick()
             Assert.Equal({"S50L2X"}, BoardSymbols(CType(TemplateList.ActiveTemplate.Windows.Last().Form, PriceSET)))
         Finally
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 
@@ -51,7 +49,7 @@ Public Class Issue43bTests
             Dim oBoard As TorneRel.Windows.Forms.PriceSETAdvance.wcPriceSETAdvance = CType(TemplateList.ActiveTemplate.Windows.Last().Form, PriceSETAdvance).wcPriceSETAdvance1
             Assert.Equal("KBANK13C2409A;DELTA13C2410B;CPALL13C2408A", oBoard.SymbolList)
         Finally
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 

@@ -11,12 +11,10 @@ Imports Xunit
 Public Class Issue47bTests
 
     Private ReadOnly oServer As ServerFixture
-    Private ReadOnly oStart As Issue26Tests
     Private ReadOnly oWindows As Issue34bTests
 
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
-        oStart = New Issue26Tests(oServer)
         oWindows = New Issue34bTests(oServer)
     End Sub
 
@@ -30,7 +28,7 @@ Public Class Issue47bTests
             Assert.Equal({"1388.71", "3.29", "0.24%"}, {frm.menulastset.Text, frm.menuchgset.Text, frm.menuPOSET.Text})
             Assert.Equal({"9", "807"}, {frm.menudealtfex.Text, frm.menuvoltfex.Text})
         Finally
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 
@@ -68,7 +66,7 @@ Public Class Issue47bTests
         Finally
             oAnswer.Stop()
             If IO.Directory.Exists(strFolder) Then IO.Directory.Delete(strFolder, True)
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 
@@ -83,7 +81,7 @@ Public Class Issue47bTests
             Assert.NotNull(frmBarTradeLogin)
             Assert.DoesNotContain(TemplateList.ActiveTemplate.Windows, Function(w) w.FeatureTypeId = FeatureType.TradeLineOrderLog)
         Finally
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 
@@ -107,7 +105,7 @@ Public Class Issue47bTests
             frm.bgWorkerSendSymbolLink.RunWorkerAsync("SET;PTT")
             Assert.True(PumpUntil(Function() oFundamental.Text.EndsWith("Fundamental PTT"), 20000), oFundamental.Text)
         Finally
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 
@@ -121,7 +119,7 @@ Public Class Issue47bTests
             Dim oPortfolio As PortfolioSet = CType(TemplateList.ActiveTemplate.Windows.Last().Form, PortfolioSet)
             Assert.True(oPortfolio.PointToClient(oPortfolio.ToolStripPortSET.PointToScreen(Point.Empty)).Y >= oPortfolio.TitleHeight)
         Finally
-            oStart.Close(frm)
+            oWindows.oStart.Close(frm)
         End Try
     End Sub
 
