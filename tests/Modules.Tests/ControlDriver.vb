@@ -51,4 +51,15 @@ Public Module ControlDriver
         oControl.CreateControl()
     End Sub
 
+    ''' <summary>A right mouse press on the control at a point, as Windows Forms delivers it.</summary>
+    Public Sub RightPress(ByVal oControl As Control, ByVal oPoint As Point)
+        GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oControl, {New MouseEventArgs(MouseButtons.Right, 1, oPoint.X, oPoint.Y, 0)})
+    End Sub
+
+    ''' <summary>A right mouse press in the middle of a grid's cell.</summary>
+    Public Sub RightPress(ByVal oGrid As DataGridView, ByVal intRow As Integer, ByVal intCol As Integer)
+        Dim r As Rectangle = oGrid.GetCellDisplayRectangle(intCol, intRow, False)
+        RightPress(oGrid, New Point(r.Left + r.Width \ 2, r.Top + r.Height \ 2))
+    End Sub
+
 End Module

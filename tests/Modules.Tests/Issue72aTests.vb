@@ -16,13 +16,6 @@ Public Class Issue72aTests
         oFixture = fixture
     End Sub
 
-    ''' <summary>A right mouse press on a grid's cell, as the pointer gives it.</summary>
-    Private Shared Sub RightPress(ByVal oGrid As DataGridView, ByVal intRow As Integer, ByVal intCol As Integer)
-        Dim r As Rectangle = oGrid.GetCellDisplayRectangle(intCol, intRow, False)
-        Dim e As New MouseEventArgs(MouseButtons.Right, 1, r.Left + r.Width \ 2, r.Top + r.Height \ 2, 0)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oGrid, {e})
-    End Sub
-
     <Fact>
     Public Sub ARightClickOnPriceAndFundamentalOffersTheCardsSymbolToOpenWith()
         Dim oControl As wcStockInfo = New Part073Tests(oFixture).NewControl()

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports prjNews
 Imports Xunit
 
@@ -27,8 +26,7 @@ Public Class Issue72bTests
             Dim lv = CType(FieldOf(wc, "ListViewNews"), ListView)
             ' data/news.txt, newest first: N1007 PTT, N1006 DELTA (the second row)
             Dim oBounds As Rectangle = lv.Items("N1006").Bounds
-            Dim mi = GetType(Control).GetMethod("OnMouseDown", BindingFlags.Instance Or BindingFlags.NonPublic)
-            mi.Invoke(lv, {New MouseEventArgs(MouseButtons.Right, 1, oBounds.X + 200, oBounds.Y + 3, 0)})
+            RightPress(lv, New Point(oBounds.X + 200, oBounds.Y + 3))
             Assert.Equal({"DELTA"}, lstOpenWith)
         End Using
     End Sub

@@ -18,19 +18,12 @@ Public Class Issue72gTests
         oFixture = fixture
     End Sub
 
-    ''' <summary>A right mouse press on the grid over the row's symbol, as Windows Forms delivers it.</summary>
-    Private Shared Sub RightPress(ByVal oGrid As DataGridView, ByVal intRow As Integer)
-        Dim oPoint As Point = Point.Add(oGrid.GetCellDisplayRectangle(1, intRow, False).Location, New Size(5, 5))
-        GetType(DataGridView).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).
-            Invoke(oGrid, {New MouseEventArgs(MouseButtons.Right, 1, oPoint.X, oPoint.Y, 0)})
-    End Sub
-
     <Fact>
     Public Sub ARightPressOffersTheRowsOrTheWindowsSymbolToOpenWith()
         Dim strPeriod As String = "", strSymbol As String = Nothing
         Dim oCost As ucNVDRCostAvgAnalysis = New Part090Tests(oFixture).NewControl(1, strPeriod)
         AddHandler oCost.OpenWith, Sub(s) strSymbol = s
-        RightPress(CType(FieldOf(oCost, "gridCost"), DataGridView), 1)
+        RightPress(CType(FieldOf(oCost, "gridCost"), DataGridView), 1, 1)
         Assert.Equal("PTT", strSymbol)
         oCost.FindForm().Close()
 
@@ -38,14 +31,14 @@ Public Class Issue72gTests
         Dim oGrid As DataGridView = CType(FieldOf(oRanking, "gridRanking"), DataGridView)
         strSymbol = Nothing
         AddHandler oRanking.OpenWith, Sub(s) strSymbol = s
-        RightPress(oGrid, 1)
+        RightPress(oGrid, 1, 1)
         Assert.Equal(CStr(oGrid.Rows(1).Cells(1).Value), strSymbol)
         oRanking.FindForm().Close()
 
         strSymbol = Nothing
         Dim oScore As ucFScoreGScoreAnalysis = New Part092Tests(oFixture).NewControl(True)
         AddHandler oScore.OpenWith, Sub(s) strSymbol = s
-        RightPress(CType(FieldOf(oScore, "gridScore"), DataGridView), 0)
+        RightPress(CType(FieldOf(oScore, "gridScore"), DataGridView), 0, 1)
         Assert.Equal("PTT", strSymbol)
         oScore.FindForm().Close()
     End Sub
