@@ -209,25 +209,7 @@ Partial Public Class mdiPortal
                             Child.Builtin = True
                             IsStandardTemplate(TemplateName)
                         End If
-                        If Not Child.FormInOut Then
-                            Child.Left = ((Child.Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
-                            Child.Top = ((Child.Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
-                            Child.Width = ((Child.Form.Width * 100) / MainVar.MaxWidth)
-                            Child.Height = ((Child.Form.Height * 100) / MainVar.MaxHeight)
-                        Else
-                            If Child.Form.Left < 0 Then
-                                Child.SetParameter("OUT_LEFT", 0)
-                            Else
-                                Child.SetParameter("OUT_LEFT", Child.Form.Left)
-                            End If
-                            If Child.Form.Top < 0 Then
-                                Child.SetParameter("OUT_TOP", 0)
-                            Else
-                                Child.SetParameter("OUT_TOP", Child.Form.Top)
-                            End If
-                            Child.SetParameter("OUT_WIDTH", Child.Form.Width)
-                            Child.SetParameter("OUT_HEIGHT", Child.Form.Height)
-                        End If
+                        KeepFormBounds(Child)
                         Child.ParentTemplate = TemplateName
                     Next
                     Dim arr2 As New ArrayList
@@ -300,25 +282,7 @@ CONTINUE_SAVE:
                         ' UpdateController and the form's bounds, so the saved file keeps them.
                         If ChildObject.Form.Visible Then
                             ChildObject.Form.UpdateController()
-                            If Not ChildObject.FormInOut Then
-                                ChildObject.Left = ((ChildObject.Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
-                                ChildObject.Top = ((ChildObject.Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
-                                ChildObject.Width = ((ChildObject.Form.Width * 100) / MainVar.MaxWidth)
-                                ChildObject.Height = ((ChildObject.Form.Height * 100) / MainVar.MaxHeight)
-                            Else
-                                If ChildObject.Form.Left < 0 Then
-                                    ChildObject.SetParameter("OUT_LEFT", 0)
-                                Else
-                                    ChildObject.SetParameter("OUT_LEFT", ChildObject.Form.Left)
-                                End If
-                                If ChildObject.Form.Top < 0 Then
-                                    ChildObject.SetParameter("OUT_TOP", 0)
-                                Else
-                                    ChildObject.SetParameter("OUT_TOP", ChildObject.Form.Top)
-                                End If
-                                ChildObject.SetParameter("OUT_WIDTH", ChildObject.Form.Width)
-                                ChildObject.SetParameter("OUT_HEIGHT", ChildObject.Form.Height)
-                            End If
+                            KeepFormBounds(ChildObject)
                             ChildObject.ParentTemplate = TemplateName
                             newTemplate.Windows.Add(ChildObject)
                         End If
@@ -377,6 +341,31 @@ CONTINUE_SAVE:
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
 
+    End Sub
+    ''' <summary>
+    ''' The window's bounds as its form has them: a percentage of the main area, or the
+    ''' OUT_ parameters of a window outside it (negative coordinates saved as 0).
+    ''' </summary>
+    Private Sub KeepFormBounds(ByVal Child As ModuleController)
+        If Not Child.FormInOut Then
+            Child.Left = ((Child.Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
+            Child.Top = ((Child.Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
+            Child.Width = ((Child.Form.Width * 100) / MainVar.MaxWidth)
+            Child.Height = ((Child.Form.Height * 100) / MainVar.MaxHeight)
+        Else
+            If Child.Form.Left < 0 Then
+                Child.SetParameter("OUT_LEFT", 0)
+            Else
+                Child.SetParameter("OUT_LEFT", Child.Form.Left)
+            End If
+            If Child.Form.Top < 0 Then
+                Child.SetParameter("OUT_TOP", 0)
+            Else
+                Child.SetParameter("OUT_TOP", Child.Form.Top)
+            End If
+            Child.SetParameter("OUT_WIDTH", Child.Form.Width)
+            Child.SetParameter("OUT_HEIGHT", Child.Form.Height)
+        End If
     End Sub
     Public Sub SaveTemplate(ByVal TemplateName As String)
         Try
