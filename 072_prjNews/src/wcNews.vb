@@ -60,7 +60,7 @@ Public Class wcNews
     Private WithEvents ButtonNext As New Button With {.Text = ">", .Width = 30}
     Private WithEvents ButtonSearch As New Button With {.Text = "Search", .Width = 60}
     Private WithEvents ButtonReset As New Button With {.Text = "Reset", .Width = 60}
-    Public ReadOnly Combobox As New TextBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
+    Public WithEvents Combobox As New TextBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
     Public ReadOnly ComboboxHL As New TextBox With {.Width = 100, .AutoCompleteMode = AutoCompleteMode.SuggestAppend, .AutoCompleteSource = AutoCompleteSource.CustomSource}
     Public ReadOnly LabelDate As New Label With {.AutoSize = True}
     Private ReadOnly LabelPage As New Label With {.AutoSize = True}
@@ -313,6 +313,11 @@ Public Class wcNews
         GetNews()
     End Sub
 
+    ''' <summary>Return in the symbol box searches as the Search button does.</summary>
+    Private Sub Combobox_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Combobox.KeyDown
+        If e.KeyCode = Keys.Return Then Button_search_Click(sender, e)
+    End Sub
+
     Public Sub Button_reset_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ButtonReset.Click
         FilterSymbol = ""
         Category = ""
@@ -423,10 +428,10 @@ Public Class wcNews
         RaiseEvent ItemDoubleClick(strStory, oItem.SubItems(3).Text, CBool(oItem.Tag), oItem.SubItems(1).Text, "", "", "")
     End Sub
 
-    ''' <summary>A right press offers the symbol of the headline under the pointer to the host's Open With menu.</summary>
+    ''' <summary>A right press offers the symbol of the headline under the pointer to the host's Open With menu ("" for a headline without one, so the host hides Open With).</summary>
     Private Sub ListViewNews_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ListViewNews.MouseDown
         Dim oItem As ListViewItem = ListViewNews.GetItemAt(e.X, e.Y)
-        If e.Button = MouseButtons.Right AndAlso oItem IsNot Nothing AndAlso oItem.SubItems(1).Text <> "" Then RaiseEvent OpenWith(oItem.SubItems(1).Text)
+        If e.Button = MouseButtons.Right AndAlso oItem IsNot Nothing Then RaiseEvent OpenWith(oItem.SubItems(1).Text)
     End Sub
 
     ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
