@@ -13,8 +13,10 @@ Imports System.Globalization
 ' series (type 2, its multiplier, board lot 1, values x multiplier; bars from data/tfex_trades.txt), a DR, ETF or
 ' warrant (type 1) and a foreign index (3), exchange rate (4) or commodity (5) of data/foreign.txt
 ' take their days before today from data/history_others.txt and today's bar from their day (OtherDay). An index
-' of data/indexes.txt gives its daily values and today's (IndexReply). An unknown symbol gives "######" (no
-' history).
+' of data/indexes.txt gives its daily values and today's (IndexReply). A TFEX class's or market's continuous
+' contract (its id and "_CON", as 069 MarketInfoTfex opens it, e.g. "TXIF_CON") gives its nearest series' chart,
+' the first series of that class or market in data/tfex_series.txt, titled with the symbol asked for. An unknown
+' symbol gives "######" (no history).
 <Cmd("0056")>
 Public Class Cmd0056
     Inherits HistoryCmd
@@ -23,6 +25,9 @@ Public Class Cmd0056
     Public Function Reply(ByVal oRequest As CmdRequest) As String Implements ICmd.Reply
         Dim arrParam As String() = oRequest.Param.Split("|"c)
         Dim strSymbol As String = arrParam(0).Trim()
+        ' A continuous contract "ID_CON": the first series of tfex_series.txt (Series;ClassId;MarketId;...) whose class or market is ID.
+        Dim arrNearest As String() = DataStore.Rows("tfex_series.txt").Find(Function(a) a(1) & "_CON" = Quotes.Key(strSymbol) OrElse a(2) & "_CON" = Quotes.Key(strSymbol))
+        If arrNearest IsNot Nothing Then strSymbol = arrNearest(0)
         Dim arrSymbol As String() = Nothing
         Dim intPeriod As Integer = CInt(arrParam(1))
         ' The symbol's day so far and days before, its symbol type (Chart.SymbolTypes), multiplier and trades: a SET or mai symbol's, else another's (OtherDay).
@@ -78,7 +83,7 @@ Public Class Cmd0056
             lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
-        Return String.Join("|", lstRecords) & "#" & arrSymbol(0) & "#" & arrSymbol(1) & "#" & strType & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#####" & DayText(Date.Today)
+        Return String.Join("|", lstRecords) & "#" & If(arrNearest Is Nothing, arrSymbol(0), arrParam(0).Trim()) & "#" & arrSymbol(1) & "#" & strType & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#####" & DayText(Date.Today)
     End Function
 
     ''' <summary>
