@@ -884,10 +884,11 @@ Public Class wcTradeReportSummary
 #Region "Sort Column Value"
     Private Sub SortColumeValue()
         Try
-            ' After a full load the grid defaults to Value(M฿), largest first.
+            ' After a full load the grid defaults to Value(M฿), largest first: SortProcess
+            ' flips the direction of the current column, so Asc here sorts Desc.
             If oGridlist.Rows > 1 Then
                 oGridlist.CurrentColumnSort = oGridlist.GetColumnByName("Value(M฿)")
-                oGridlist.TypeSorting = StockGridList.TypeSort.Desc
+                oGridlist.TypeSorting = StockGridList.TypeSort.Asc
                 oGridlist.SortProcess(oGridlist.GetColumnByName("Value(M฿)"))
             End If
         Catch ex As Exception

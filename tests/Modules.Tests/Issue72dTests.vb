@@ -42,7 +42,7 @@ Public Class Issue72dTests
             Assert.Empty(lstErrors)
             ' The rows as drawn (ItemsSort), by value in the order a load gives (SortColumeValue).
             Dim lstShown = oGrid.ItemsSort.Select(Function(i) oGrid.TextMatrix(i + oGrid.StepFirstRow, idx.Symbol)).Where(Function(t) t <> "").ToList()
-            Assert.Equal({"TNP", "AOT"}, lstShown)
+            Assert.Equal({"AOT", "TNP"}, lstShown)
         End Using
     End Sub
 
