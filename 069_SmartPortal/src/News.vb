@@ -1220,6 +1220,7 @@ Public Class News
 
     End Sub
     Private Sub News_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If wcNews1 Is Nothing Then Exit Sub
         wcNews1.LoadControl()
 
     End Sub

@@ -46,8 +46,8 @@ Partial Public Class mdiPortal
         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.Graph, 20, 20, 50, 50, False, Symbol, False)
     End Sub
 
-    ''' <summary>Shows the column under the mouse as a tool tip on the grid's picture box, when tool tips are on (Settings, General).</summary>
-    Public Sub MouseOverColumn(ByVal oPictureBox As PictureBox, ByVal strColumn As String)
+    ''' <summary>Shows the column under the mouse as a tool tip on the control under it (the grid's picture box, or the label or panel that %Vol passes), when tool tips are on (Settings, General).</summary>
+    Public Sub MouseOverColumn(ByVal oPictureBox As Control, ByVal strColumn As String)
         If oPictureBox Is Nothing Then Exit Sub
         If ToolTipColumn Is Nothing Then ToolTipColumn = New ToolTip
         If strColumn <> "" AndAlso ConvertFlagOption(MainGeneral.Tooltip) Then

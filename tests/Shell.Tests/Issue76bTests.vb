@@ -1,0 +1,27 @@
+Imports SmartPortal
+Imports Xunit
+
+' Issue 76 item 2: News opened from the menu by a user without the News feature.
+Partial Public Class Issue28Tests
+
+    ''' <summary>News from the menu without the feature opens "Not Authorized !" and the main window stays.</summary>
+    <Fact>
+    Public Sub NewsWithoutTheFeatureOpensNotAuthorized()
+        dictPermission.Remove(FeatureType.News)
+        frmLoggingWindow = New frmLogging
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        frmMainAppRef = frmMain
+        If Not frmMain.Visible Then
+            frmMain.Show()
+            PumpUntil(Function() frmMain.TimerStartApplication.Enabled, 3000)
+            frmMain.TimerStartApplication.Stop()
+        End If
+        frmMain.NewsMenu.PerformClick()
+        PumpUntil(Function() False, 500)
+        Assert.False(frmMain.IsDisposed)
+        Dim oNews As News = CType(TemplateList.ActiveTemplate.Windows.Last().Form, News)
+        Assert.True(oNews.pnlAuthorize.Visible)
+        Assert.Equal("Not Authorized !", oNews.Label1.Text)
+    End Sub
+
+End Class
