@@ -47,7 +47,7 @@ Public Class Part090Tests
         Assert.Equal("2026-12-07 - 2026-12-11", strPeriod)
         Assert.Equal({"KBANK", "PTT"}, oGrid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)).ToArray())
         Assert.Equal(Cost("PTT", "2026-12-07"), oGrid.Rows(1).Cells(3).Value)
-        Assert.Equal("34.25", oGrid.Rows(1).Cells(2).Value)
+        Assert.Equal("34.75", oGrid.Rows(1).Cells(2).Value)
         oControl.DataIn(LeLine("PTT", 40, 10, 34.25))
         Dim dblCost As Double = CDbl(Cost("PTT", "2026-12-07"))
         Assert.Equal("40.00", oGrid.Rows(1).Cells(2).Value)

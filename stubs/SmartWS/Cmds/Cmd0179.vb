@@ -4,7 +4,8 @@
 ' two dates, mode 2 its last "days" trading days; symbols comma-separated, blank = every NVDR stock.
 ' Reply: "firstDay#lastDay#rows", rows "|"-separated: symbol;buy volume;buy value;sell volume;
 ' sell value;average buy;average sell;net volume;net value;net cost (net value / net volume);
-' last close. Symbols in symbol order; a symbol with no NVDR trades in the period is left out.
+' last (its last price so far today where it has traded, Quotes.SetDay, else its last close).
+' Symbols in symbol order; a symbol with no NVDR trades in the period is left out.
 <Cmd("0179")>
 Public Class Cmd0179
     Inherits HistoryCmd
@@ -38,13 +39,14 @@ Public Class Cmd0179
 
         Dim dictDaily As Dictionary(Of String, List(Of String())) = Daily()
         Dim dtToday As Date = TradingDays().First()
+        Dim dictDay As Dictionary(Of String, DayQuote) = Quotes.SetDay()
         Dim lstRows As New List(Of String)
         For Each kv As KeyValuePair(Of String, Double()) In dictSum
             Dim s As Double() = kv.Value
             Dim dblNetVolume As Double = s(0) - s(2), dblNetValue As Double = s(1) - s(3)
             lstRows.Add(String.Join(";", kv.Key, Fmt(s(0), "0"), Fmt(s(1), "0"), Fmt(s(2), "0"), Fmt(s(3), "0"),
                                     Fmt(If(s(0) = 0, 0, s(1) / s(0))), Fmt(If(s(2) = 0, 0, s(3) / s(2))), Fmt(dblNetVolume, "0"), Fmt(dblNetValue, "0"),
-                                    Fmt(If(dblNetVolume = 0, 0, dblNetValue / dblNetVolume)), Fmt(CloseOn(dictDaily(kv.Key), dtToday))))
+                                    Fmt(If(dblNetVolume = 0, 0, dblNetValue / dblNetVolume)), Fmt(If(dictDay(kv.Key).Last <> 0, dictDay(kv.Key).Last, CloseOn(dictDaily(kv.Key), dtToday)))))
         Next
         Return DayText(lstWindow.First()) & "#" & DayText(lstWindow.Last()) & "#" & String.Join("|", lstRows)
     End Function
