@@ -1168,7 +1168,7 @@ Public Class News
     Private Sub SetTitleText()
         Try
             Dim strSectorName As String = ""
-            If wcNews1.Sector <> "" AndAlso dicSector.ContainsKey(wcNews1.Sector.Replace("'", "")) Then
+            If wcNews1 IsNot Nothing AndAlso wcNews1.Sector <> "" AndAlso dicSector.ContainsKey(wcNews1.Sector.Replace("'", "")) Then
                 strSectorName = " : " & dicSector(wcNews1.Sector.Replace("'", "")).Title
             End If
             If StrSouceName <> "" Then
@@ -1230,6 +1230,7 @@ Public Class News
     ''' later whether they are displayed.
     ''' </summary>
     Private Sub News_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+        If wcNews1 Is Nothing Then Exit Sub
         Try
             ToolButtonReset = New ButtonItem
             With ToolButtonReset

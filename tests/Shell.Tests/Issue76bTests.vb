@@ -4,7 +4,7 @@ Imports Xunit
 ' Issue 76 item 2: News opened from the menu by a user without the News feature.
 Partial Public Class Issue28Tests
 
-    ''' <summary>News from the menu without the feature opens "Not Authorized !" and the main window stays.</summary>
+    ''' <summary>News from the menu without the feature opens "Not Authorized !", the main window stays and the window logs no error.</summary>
     <Fact>
     Public Sub NewsWithoutTheFeatureOpensNotAuthorized()
         dictPermission.Remove(FeatureType.News)
@@ -22,6 +22,7 @@ Partial Public Class Issue28Tests
         Dim oNews As News = CType(TemplateList.ActiveTemplate.Windows.Last().Form, News)
         Assert.True(oNews.pnlAuthorize.Visible)
         Assert.Equal("Not Authorized !", oNews.Label1.Text)
+        Assert.DoesNotContain("SmartPortal.News,", Logs())
     End Sub
 
 End Class
