@@ -2,8 +2,8 @@ Imports prjNews
 Imports Xunit
 
 ''' <summary>
-''' Issue 72 (items 1 and 2) for 072 wcNews: a right press on a headline offers its symbol to the
-''' host's Open With menu (News.vb handles OpenWith: SetValue_OpenWith); frmMainModule.PressHotKey
+''' Issue 72 (items 1 and 2) for 072 wcNews: a right press on a headline offers its symbol ("" for a
+''' market headline, issue 76 item 3) to the host's Open With menu (News.vb handles OpenWith: SetValue_OpenWith); frmMainModule.PressHotKey
 ''' calls OnspaceBar and OnEsc late-bound on a News window's control: Space puts the typing in the
 ''' symbol box, Esc drops the text typed there for the symbol shown.
 ''' </summary>
@@ -19,15 +19,17 @@ Public Class Issue72bTests
     <Fact>
     Public Sub ARightPressOnAHeadlineOffersItsSymbolToOpenWith()
         Dim wc = New Part072Tests(oFixture).NewNews()
+        wc.oPage = 30
         Dim lstOpenWith As New List(Of String)
         AddHandler wc.OpenWith, Sub(s) lstOpenWith.Add(s)
         Using oForm = Host(wc)
             wc.Button_search_Click(Nothing, EventArgs.Empty)
             Dim lv = CType(FieldOf(wc, "ListViewNews"), ListView)
-            ' data/news.txt, newest first: N1007 PTT, N1006 DELTA (the second row)
-            Dim oBounds As Rectangle = lv.Items("N1006").Bounds
-            RightPress(lv, New Point(oBounds.X + 200, oBounds.Y + 3))
-            Assert.Equal({"DELTA"}, lstOpenWith)
+            ' data/news.txt: N1006 DELTA, N1003 "Market outlook" without a symbol, which offers "" (issue 76 item 3)
+            For Each strID In {"N1006", "N1003"}
+                RightPress(lv, New Point(lv.Items(strID).Bounds.X + 200, lv.Items(strID).Bounds.Y + 3))
+            Next
+            Assert.Equal({"DELTA", ""}, lstOpenWith)
         End Using
     End Sub
 

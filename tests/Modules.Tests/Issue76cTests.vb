@@ -2,9 +2,8 @@ Imports prjNews
 Imports Xunit
 
 ''' <summary>
-''' Issue 76 (items 3 and 4) for 072 wcNews: a right press on a headline without a symbol (a market
-''' headline) offers "" to the host's Open With, so the previous headline's symbol is not kept there;
-''' Return in the symbol box searches as the Search button does.
+''' Issue 76 item 4 for 072 wcNews: Return in the symbol box searches as the Search button does (item 3,
+''' a market headline's right press, is in Issue72bTests).
 ''' </summary>
 <Collection("SmartWS")>
 Public Class Issue76cTests
@@ -13,23 +12,6 @@ Public Class Issue76cTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         oFixture = fixture
-    End Sub
-
-    <Fact>
-    Public Sub ARightPressOnAMarketHeadlineOffersNoSymbol()
-        Dim wc = New Part072Tests(oFixture).NewNews()
-        wc.oPage = 30
-        Dim lstOpenWith As New List(Of String)
-        AddHandler wc.OpenWith, Sub(s) lstOpenWith.Add(s)
-        Using oForm = Host(wc)
-            wc.Button_search_Click(Nothing, EventArgs.Empty)
-            Dim lv = CType(FieldOf(wc, "ListViewNews"), ListView)
-            ' data/news.txt: N1007 PTT, N1003 "Market outlook" without a symbol
-            For Each strID In {"N1007", "N1003"}
-                RightPress(lv, New Point(lv.Items(strID).Bounds.X + 200, lv.Items(strID).Bounds.Y + 3))
-            Next
-            Assert.Equal({"PTT", ""}, lstOpenWith)
-        End Using
     End Sub
 
     <Fact>
