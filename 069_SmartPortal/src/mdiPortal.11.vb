@@ -151,29 +151,11 @@ Partial Public Class mdiPortal
                             If Not Child.Builtin Then
                                 pendingWindowToRemove.Add(Child)
                             Else
-                                If Not Child.FormInOut Then
-                                    ' Built-in windows of a standard template only get new
-                                    ' percentages when the template is customizable and not of the
-                                    ' standard type.
-                                    If (TemplateList.ActiveTemplate.TemplateTypeId <> enumTemplateTypeId.standard_template) AndAlso (TemplateList.ActiveTemplate.Customizable) Then
-                                        Child.Left = ((Child.Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
-                                        Child.Top = ((Child.Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
-                                        Child.Width = ((Child.Form.Width * 100) / MainVar.MaxWidth)
-                                        Child.Height = ((Child.Form.Height * 100) / MainVar.MaxHeight)
-                                    End If
-                                Else
-                                    If Child.Form.Left < 0 Then
-                                        Child.SetParameter("OUT_LEFT", 0)
-                                    Else
-                                        Child.SetParameter("OUT_LEFT", Child.Form.Left)
-                                    End If
-                                    If Child.Form.Top < 0 Then
-                                        Child.SetParameter("OUT_TOP", 0)
-                                    Else
-                                        Child.SetParameter("OUT_TOP", Child.Form.Top)
-                                    End If
-                                    Child.SetParameter("OUT_WIDTH", Child.Form.Width)
-                                    Child.SetParameter("OUT_HEIGHT", Child.Form.Height)
+                                ' Built-in windows of a standard template only get new
+                                ' percentages when the template is customizable and not of the
+                                ' standard type; one outside the main area always keeps its bounds.
+                                If Child.FormInOut OrElse ((TemplateList.ActiveTemplate.TemplateTypeId <> enumTemplateTypeId.standard_template) AndAlso (TemplateList.ActiveTemplate.Customizable)) Then
+                                    KeepFormBounds(Child)
                                 End If
                                 Child.ParentTemplate = TemplateName
                             End If
