@@ -434,9 +434,10 @@ Public Class wcNews
         If e.Button = MouseButtons.Right AndAlso oItem IsNot Nothing Then RaiseEvent OpenWith(oItem.SubItems(1).Text)
     End Sub
 
-    ''' <summary>Space (the host's hot key): the symbol box takes the typing.</summary>
+    ''' <summary>Space (the host's hot key): the symbol box takes the typing, which replaces the symbol shown (as the other windows' symbol combo boxes select their text on focus).</summary>
     Public Sub OnSpaceBar()
         Combobox.Focus()
+        Combobox.SelectAll()
     End Sub
 
     ''' <summary>Esc (the host sends it also when the window is deactivated): text typed in the symbol box is dropped for the symbol shown.</summary>
