@@ -163,12 +163,12 @@ Public Class Chart
         If parts.Length > 1 Then ATCTime = parts(1)
     End Sub
 
-    ''' <summary>A real-time message concerns this chart when it names one of its symbols (or, without a symbol field, its index or sector).</summary>
+    ''' <summary>A real-time message concerns this chart when it names one of its symbols or the series a continuous chart refers to (ReferredSymbol), or, without a symbol field, its index or sector.</summary>
     Public Function IsAcceptMessage(ByVal m As TorneRel.Libraries.BroadcastMsg.Message) As Boolean
         If m Is Nothing OrElse Symbols.Count = 0 Then Return False
         If m.GetFieldCount = 0 Then Return False
         Dim first As String = m.GetValue(0)
-        If Symbols.Contains(first) Then Return True
+        If Symbols.Contains(first) OrElse (ReferredSymbol <> "" AndAlso first = ReferredSymbol) Then Return True
         Select Case m.MsgType
             Case "IU", "MIU", "IS", "IVV", "IV", "SIV", "NH", "FRIDX", "FOREX", "COMM", "COMMOD"
                 Return True

@@ -444,6 +444,8 @@ Partial Public Class StockChart
         If arr.Length > 4 AndAlso arr(4) <> "" Then ActiveChart.BoardLot = arr(4)
         If arr.Length > 5 AndAlso arr(5) <> "" Then ActiveChart.Multiplier = arr(5)
         If arr.Length > 6 AndAlso arr(6) <> "" Then ActiveChart.ConversionRatio = arr(6)
+        ' A continuous contract's series (field 7), whose live trades its chart takes; none for another symbol.
+        ActiveChart.ReferredSymbol = If(arr.Length > 7, arr(7), "")
         ActiveProxy.TradingDate = If(arr.Length > 11 AndAlso arr(11) <> "", arr(11), ActiveChart.ServerDate)
         If arr(0) <> "" Then
             ActiveProxy.UpdateProxyData(arr(0))

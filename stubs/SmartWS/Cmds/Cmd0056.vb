@@ -15,7 +15,8 @@ Imports System.Globalization
 ' take their days before today from data/history_others.txt and today's bar from their day (OtherDay). An index
 ' of data/indexes.txt gives its daily values and today's (IndexReply). A TFEX class's or market's continuous
 ' contract (its id and "_CON", as 069 MarketInfoTfex opens it, e.g. "TXIF_CON") gives its nearest series' chart,
-' the first series of that class or market in data/tfex_series.txt, titled with the symbol asked for. An unknown
+' the first series of that class or market in data/tfex_series.txt, titled with the symbol asked for, of symbol type
+' 14 (SymbolTFEXContinue) with that series in field 7 (the chart's ReferredSymbol, whose live trades it takes). An unknown
 ' symbol gives "######" (no history).
 <Cmd("0056")>
 Public Class Cmd0056
@@ -83,7 +84,7 @@ Public Class Cmd0056
             lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
         End If
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
-        Return String.Join("|", lstRecords) & "#" & If(arrNearest Is Nothing, arrSymbol(0), arrParam(0).Trim()) & "#" & arrSymbol(1) & "#" & strType & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#####" & DayText(Date.Today)
+        Return String.Join("|", lstRecords) & "#" & If(arrNearest Is Nothing, arrSymbol(0), arrParam(0).Trim()) & "#" & arrSymbol(1) & "#" & If(arrNearest Is Nothing, strType, "14") & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#" & If(arrNearest Is Nothing, "", arrNearest(0)) & "####" & DayText(Date.Today)
     End Function
 
     ''' <summary>
