@@ -83,8 +83,11 @@ Public Class Cmd0056
             If q.Last <> 0 AndAlso InRange(Date.Today, arrParam) Then lstDays.Add({DayText(Date.Today), Fmt(q.Open, "0.00##"), Fmt(q.High, "0.00##"), Fmt(q.Low, "0.00##"), Fmt(q.Last, "0.00##"), Fmt(q.Volume / dblLot, "0"), Fmt(q.Value * dblMultiplier, "0")})
             lstRecords.AddRange(GroupByPeriod(lstDays, intPeriod).Select(Function(arr) String.Join(",", arr)))
         End If
+        ' A continuous contract: titled as asked for, symbol type 14 (SymbolTFEXContinue), its series in field 7.
+        Dim strTitle As String = arrSymbol(0), strReferred As String = ""
+        If arrNearest IsNot Nothing Then strTitle = arrParam(0).Trim() : strType = "14" : strReferred = arrNearest(0)
         ' symbols.txt: Symbol;Secnum;Market;InstrumentType;BoardLot;...
-        Return String.Join("|", lstRecords) & "#" & If(arrNearest Is Nothing, arrSymbol(0), arrParam(0).Trim()) & "#" & arrSymbol(1) & "#" & If(arrNearest Is Nothing, strType, "14") & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#" & If(arrNearest Is Nothing, "", arrNearest(0)) & "####" & DayText(Date.Today)
+        Return String.Join("|", lstRecords) & "#" & strTitle & "#" & arrSymbol(1) & "#" & strType & "#" & arrSymbol(4) & "#" & strMultiplier & "#1#" & strReferred & "####" & DayText(Date.Today)
     End Function
 
     ''' <summary>
