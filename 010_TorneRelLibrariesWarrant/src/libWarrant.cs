@@ -80,8 +80,9 @@ namespace TorneRel.Libraries.Warrant
             }
             // This unguarded calculation only acts as a gate. If it is not a finite number, the
             // premium stays at zero.
-            checkValue = Strings.FormatNumber((((Conversions.ToDouble(StrW) / Conversions.ToDouble(ConversionRatio) + Convert.ToDouble(StrK)) / Convert.ToDouble(StrS)) - 1d) * 100d, 2, TriState.True, TriState.UseDefault, TriState.UseDefault);
-            if (HasValue(Conversions.ToDouble(checkValue)))
+            double gateValue = (((Convert.ToDouble(warrant) / Convert.ToDouble(conversion) + Convert.ToDouble(StrK)) / Convert.ToDouble(StrS)) - 1d) * 100d;
+            checkValue = Strings.FormatNumber(gateValue, 2, TriState.True, TriState.UseDefault, TriState.UseDefault);
+            if (HasValue(gateValue))
             {
                 if (warrant != 0 && conversion != 0)
                 {
@@ -259,12 +260,12 @@ namespace TorneRel.Libraries.Warrant
                 else
                 {
                     // For puts, Nd1 holds N(-d1) and nd2 holds N(-d2). The put value therefore
-                    // pairs nd2 with the stock and nd1 with the strike.
+                    // pairs nd2 with the strike and nd1 with the stock.
                     nd1 = NormDist((d1 * -1), 0, 1);
                     // Global Nd1
                     Nd1 = nd1;
                     nd2 = NormDist((d2 * -1), 0, 1);
-                    optionValue = Conversions.ToDouble(S) * nd2 / Math.Exp(Conversions.ToDouble(Q) * Conversions.ToDouble(TimeL)) - Conversions.ToDouble(k) * nd1 / Math.Exp(rate * Conversions.ToDouble(TimeL));
+                    optionValue = Conversions.ToDouble(k) * nd2 / Math.Exp(rate * Conversions.ToDouble(TimeL)) - Conversions.ToDouble(S) * nd1 / Math.Exp(Conversions.ToDouble(Q) * Conversions.ToDouble(TimeL));
                 }
             }
             catch (Exception ex)
