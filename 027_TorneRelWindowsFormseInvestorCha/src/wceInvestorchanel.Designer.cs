@@ -614,6 +614,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             this.InitializeComponent();
             this.tmTimer = new System.Timers.Timer();
             this.tmTimer.Interval = 400.0;
+            this.tmTimer.SynchronizingObject = this;
         }
 
         private void pnlTop_MouseDown(object sender, MouseEventArgs e)
