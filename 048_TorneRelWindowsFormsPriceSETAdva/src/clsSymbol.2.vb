@@ -293,7 +293,7 @@ Partial Public Class clsSymbol
                 Nd1 = libWarrant.NormDist(d1 * -1, 0.0, 1.0)
                 libWarrant.Nd1 = Nd1
                 Nd2 = libWarrant.NormDist(d2 * -1, 0.0, 1.0)
-                Return CDbl(S) * Nd2 / Math.Exp(CDbl(Q) * TimeL) - (CDbl(k) * Nd1 / Math.Exp(rfRate * TimeL))
+                Return CDbl(k) * Nd2 / Math.Exp(rfRate * TimeL) - (CDbl(S) * Nd1 / Math.Exp(CDbl(Q) * TimeL))
             End If
         Catch ex As Exception
             Throw New Exception
