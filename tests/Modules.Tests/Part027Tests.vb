@@ -26,9 +26,14 @@ Public Class Part027Tests
     Public Sub LoadControlOpensTheChannelAddressAsAWebPage()
         Dim lstErrors As New List(Of String)
         Dim wc = NewChannel("127.0.0.1:" & oFixture.Port & "/einvestor", lstErrors)
+        Dim intTickThread As Integer = -1
+        AddHandler CType(FieldOf(wc, "tmTimer"), Timers.Timer).Elapsed, Sub() intTickThread = Threading.Thread.CurrentThread.ManagedThreadId
         Using oForm = Host(wc)
             wc.LoadControl()
             Assert.True(PumpUntil(Function() wc.Url.StartsWith("http://"), 5000))
+            ' The timer's tick, which navigates, runs on the window's thread, where a browser control lives.
+            Assert.True(PumpUntil(Function() intTickThread <> -1, 5000))
+            Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, intTickThread)
             Assert.Equal("http://127.0.0.1:" & oFixture.Port & "/einvestor", wc.Url)
             Assert.False(CType(FieldOf(wc, "lblInfo"), Label).Visible)
             Assert.Empty(lstErrors)
