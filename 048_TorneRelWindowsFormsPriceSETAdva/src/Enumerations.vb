@@ -149,7 +149,7 @@ Public Enum ParamPriceSETAdvance
     OffVol9
     OffVol10
     ' Names that the colour setters and the warrant request of another version of the board use
-    ' (wcPriceSETAdvance.7.vb); their columns come after the board's own and stay out of the
+    ' (wcPriceSETAdvance.ValueColorsAndColumnChecks.vb); their columns come after the board's own and stay out of the
     ' column dialog (enumColNoDisplay).
     AllInPremium
     Ask

@@ -3,7 +3,7 @@
 ''' their callers; 047 links this file): available and shown columns, Add/Remove/Up/Down, OK, Cancel
 ''' and Use default (DialogResult.Retry); a profile name with Save and Remove keeps the current layout
 ''' and sort. The control reads the result through ClickOK / ClickCancel / ClickUseDefault. Each part
-''' declares RefMain, its control; 048 adds the sort column and order (frmCustomizeColumn.2.vb).
+''' declares RefMain, its control; 048 adds the sort column and order (frmCustomizeColumn.SortColumn.vb).
 ''' </summary>
 Partial Public Class frmCustomizeColumn
     Inherits Form

@@ -8,7 +8,7 @@ Partial Public Class frmIndicatorDialog
     Public autoSelectMaker As String = ""
     Public autoSelectExpert As String = ""
     ''' <summary>
-    ''' The dialog starts in the AddNew state (PropertiesState is in frmIndicatorDialog.7.vb). Code
+    ''' The dialog starts in the AddNew state (PropertiesState is in frmIndicatorDialog.SimulateAndBuilderList.vb). Code
     ''' must set Update explicitly to treat it as editing an existing indicator.
     ''' </summary>
     Private FormStatus As PropertiesState = PropertiesState.AddNew

@@ -69,7 +69,7 @@ Partial Public Class frmIndicatorDialog2
     Private Submitted As Boolean
     ''' <summary>
     ''' Without an explicit assignment this holds Loading, the first member of PropertiesState
-    ''' (frmIndicatorDialog2.7.vb) with value 0.
+    ''' (frmIndicatorDialog2.SimulateAndSearch.vb) with value 0.
     ''' </summary>
     Private FormStatus As PropertiesState
 

@@ -7,7 +7,7 @@
 ' row, as the board's row writer and its 3S reader read them whatever columns it shows; so do High,
 ' Low and the average price, that it computes Swing and %Fluct with (048 clsSymbol.CalPriceAdvance), and EPS,
 ' listed shares and book value per share, that it works P/E, P/BV and market cap out of on each trade
-' (048 wcPriceSETAdvance.3.vb:815). The entries are the SET and mai symbols (the day of
+' (048 wcPriceSETAdvance.DataInProcess.vb:815). The entries are the SET and mai symbols (the day of
 ' Market.Quotes), the warrants, DRs and ETFs (Quotes.OtherSetDay) and the TFEX series
 ' (Quotes.TfexDay); columns the data hold nothing for are left out, but last, chg and %chg, 0
 ' before a trade (the board computes with them).
