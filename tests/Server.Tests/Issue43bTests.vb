@@ -59,7 +59,7 @@ Public Class Issue43bTests
 
     <Fact>
     Public Sub ASwingRowCarriesTheSwingAsTheLiveRowComputesIt()
-        ' PTT today: high 34.75, low 34.25, prev 34.25 (wcRanking.11: Chg = high - low, %Chg = Chg / Prev).
+        ' PTT today: high 34.75, low 34.25, prev 34.25 (wcRanking.SwingSortingAndPictureBox: Chg = high - low, %Chg = Chg / Prev).
         Dim arrRow As String() = Rows("012", "M|11|0||False")(0)
         Assert.Equal({"0.50", (0.5 / 34.25).ToString("0.0000", Globalization.CultureInfo.InvariantCulture)}, {arrRow(2), arrRow(3)})
     End Sub
