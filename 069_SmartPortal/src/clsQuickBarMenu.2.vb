@@ -1,5 +1,5 @@
 ''' <summary>
-''' The side panel of one quick-bar link button (mdiPortal.13.vb: one per entry of the 107 menu
+''' The side panel of one quick-bar link button (mdiPortal.QuickBarReplyAndNewsBar.vb: one per entry of the 107 menu
 ''' reply): a title bar with close and pin buttons, the loading and refresh panels shown while its
 ''' links (108) are asked for, and the tabs that SetDataTopanel fills; it slides in from the left
 ''' like the template panel, and its width follows the quick bar's splitter.

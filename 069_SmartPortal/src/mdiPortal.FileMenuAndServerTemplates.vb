@@ -1,6 +1,6 @@
 ' The File menu of the main window (template dialog, import, export, work offline, clear screen,
 ' exit) and the members that keep the user's templates on the server (Cmds 0032, 0034, 0035 of
-' mdiPortal.25/26.vb) that the template code calls and that no part of mdiPortal declared.
+' mdiPortal.IpportDaemonsAndServerTemplates.vb and mdiPortal.ServerTemplateReplies.vb) that the template code calls and that no part of mdiPortal declared.
 
 Partial Public Class mdiPortal
 

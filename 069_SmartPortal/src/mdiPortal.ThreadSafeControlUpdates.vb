@@ -5,7 +5,7 @@ Partial Public Class mdiPortal
 
     Private ToolTipColumn As ToolTip
 
-#Region "Thread-safe control updates (the delegates are in mdiPortal.30.vb)"
+#Region "Thread-safe control updates (the delegates are in mdiPortal.MenuHandlersAndNestedTypes.vb)"
 
     Public Sub SetControlEnabled(ByVal oitem As Object, ByVal bRet As Boolean)
         If Me.InvokeRequired Then

@@ -1,5 +1,5 @@
 ' The template saves that the template list, the main window and the import dialog send to the
-' server through the main window (mdiPortal.26.vb), and that no file declared; the list of the
+' server through the main window (mdiPortal.ServerTemplateReplies.vb), and that no file declared; the list of the
 ' user's templates (dictTemplateInfoDetail) that they fill.
 
 Partial Module mdlFunctions

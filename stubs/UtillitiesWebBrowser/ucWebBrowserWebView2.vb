@@ -2,7 +2,7 @@
 ' WebView2 browser that can't be had here. The callers name it under three namespaces
 ' (tordanoTools, efinTools and draveVo .Utillities.WebBrowser); this is the one implementation, and
 ' the other two names are subclasses of it, so that a control made under any name can be cast to the
-' tordanoTools name as mdiPortal.10.vb does.
+' tordanoTools name as mdiPortal.ThemeApplyAndTemplateNames.vb does.
 ' Navigate fetches the page with HttpWebRequest (CustomHeaders sent along), shows its text and raises
 ' NavigationCompleted with the page's content, then ItemChanged and TitleDocChanged; an address typed
 ' in the address box (cmbUrl) and Enter navigates there. There is no
