@@ -1,4 +1,0 @@
-Partial Class frmMainModule
-    Inherits MasterForm
-
-End Class
