@@ -33,7 +33,7 @@ Partial Public Class wcRanking
         InVisible = 0
         Enable = 1
         Disable = 2
-        ' Names the 069 Ranking window uses (Ranking.2, .6, .7, .8): hidden, or shown greyed
+        ' Names the 069 Ranking window uses (Ranking.PermissionsAndController, .ControlEvents, .ExcludeButtons, .HistoricalDays): hidden, or shown greyed
         None = InVisible
         NoPermission = InVisible
         Visible = Disable

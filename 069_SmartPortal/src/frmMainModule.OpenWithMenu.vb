@@ -1,4 +1,4 @@
-' The Open-With items of the module menu (frmMainModule.2.Designer.vb) that no part of
+' The Open-With items of the module menu (frmMainModule.Components.Designer.vb) that no part of
 ' frmMainModule handled: each opens the window of its feature for the symbol the hosted control
 ' last reported (OpenWithSymbol), in the form of InitialValue that the window reads.
 
