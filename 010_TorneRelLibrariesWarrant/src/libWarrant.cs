@@ -51,7 +51,6 @@ namespace TorneRel.Libraries.Warrant
             decimal breakEvenRatio = default(decimal);
             decimal ratioLessOne = default(decimal);
             string result = Conversions.ToString(0);
-            string checkValue = "";
             decimal conversion;
             decimal warrant;
             decimal exercise;
@@ -81,7 +80,6 @@ namespace TorneRel.Libraries.Warrant
             // This unguarded calculation only acts as a gate. If it is not a finite number, the
             // premium stays at zero.
             double gateValue = (((Convert.ToDouble(warrant) / Convert.ToDouble(conversion) + Convert.ToDouble(StrK)) / Convert.ToDouble(StrS)) - 1d) * 100d;
-            checkValue = Strings.FormatNumber(gateValue, 2, TriState.True, TriState.UseDefault, TriState.UseDefault);
             if (HasValue(gateValue))
             {
                 if (warrant != 0 && conversion != 0)
@@ -228,7 +226,6 @@ namespace TorneRel.Libraries.Warrant
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception eX = ex;
                 // Any failure surfaces as a bare Exception with no message or inner exception.
                 throw new Exception();
             }
@@ -271,7 +268,6 @@ namespace TorneRel.Libraries.Warrant
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception eX = ex;
                 throw new Exception();
             }
 
@@ -330,7 +326,6 @@ namespace TorneRel.Libraries.Warrant
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception eX = ex;
                 throw new Exception();
             }
             return probability;
