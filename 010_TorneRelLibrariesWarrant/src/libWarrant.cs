@@ -299,14 +299,14 @@ namespace TorneRel.Libraries.Warrant
                 }
                 else
                 {
-                    double temp = 0d;
+                    double absScaled = 0d;
                     if (HasValue(scaled))
                     {
-                        temp = Math.Abs(scaled);
+                        absScaled = Math.Abs(scaled);
                     }
                     // For |scaled| up to 3.09 the index is at most 309, the last slot of the
                     // 310-entry table.
-                    index = checked((int)Math.Round(Math.Round(temp, 2) * 100d));
+                    index = checked((int)Math.Round(Math.Round(absScaled, 2) * 100d));
                     // The sign test uses the raw inputs, so a value exactly at the mean returns
                     // 0.5.
                     if (dblX > dblMean)
