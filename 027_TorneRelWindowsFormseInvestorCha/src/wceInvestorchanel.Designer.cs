@@ -29,7 +29,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = ActivatedEvent;
-                    ActivatedEventHandler value2 = (ActivatedEventHandler)Delegate.Combine((Delegate)(object)obj, (Delegate)(object)value);
+                    ActivatedEventHandler value2 = (ActivatedEventHandler)Delegate.Combine(obj, value);
                     ActivatedEvent = Interlocked.CompareExchange(ref this.ActivatedEvent, value2, obj);
                 }
                 while (ActivatedEvent != obj);
@@ -41,7 +41,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = ActivatedEvent;
-                    ActivatedEventHandler value2 = (ActivatedEventHandler)Delegate.Remove((Delegate)(object)obj, (Delegate)(object)value);
+                    ActivatedEventHandler value2 = (ActivatedEventHandler)Delegate.Remove(obj, value);
                     ActivatedEvent = Interlocked.CompareExchange(ref this.ActivatedEvent, value2, obj);
                 }
                 while (ActivatedEvent != obj);
@@ -61,7 +61,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = ItemChangedEvent;
-                    ItemChangedEventHandler value2 = (ItemChangedEventHandler)Delegate.Combine((Delegate)(object)obj, (Delegate)(object)value);
+                    ItemChangedEventHandler value2 = (ItemChangedEventHandler)Delegate.Combine(obj, value);
                     ItemChangedEvent = Interlocked.CompareExchange(ref this.ItemChangedEvent, value2, obj);
                 }
                 while (ItemChangedEvent != obj);
@@ -73,7 +73,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = ItemChangedEvent;
-                    ItemChangedEventHandler value2 = (ItemChangedEventHandler)Delegate.Remove((Delegate)(object)obj, (Delegate)(object)value);
+                    ItemChangedEventHandler value2 = (ItemChangedEventHandler)Delegate.Remove(obj, value);
                     ItemChangedEvent = Interlocked.CompareExchange(ref this.ItemChangedEvent, value2, obj);
                 }
                 while (ItemChangedEvent != obj);
@@ -93,7 +93,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = TitleDocChangedEvent;
-                    TitleDocChangedEventHandler value2 = (TitleDocChangedEventHandler)Delegate.Combine((Delegate)(object)obj, (Delegate)(object)value);
+                    TitleDocChangedEventHandler value2 = (TitleDocChangedEventHandler)Delegate.Combine(obj, value);
                     TitleDocChangedEvent = Interlocked.CompareExchange(ref this.TitleDocChangedEvent, value2, obj);
                 }
                 while (TitleDocChangedEvent != obj);
@@ -105,7 +105,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = TitleDocChangedEvent;
-                    TitleDocChangedEventHandler value2 = (TitleDocChangedEventHandler)Delegate.Remove((Delegate)(object)obj, (Delegate)(object)value);
+                    TitleDocChangedEventHandler value2 = (TitleDocChangedEventHandler)Delegate.Remove(obj, value);
                     TitleDocChangedEvent = Interlocked.CompareExchange(ref this.TitleDocChangedEvent, value2, obj);
                 }
                 while (TitleDocChangedEvent != obj);
@@ -125,7 +125,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = SendErrorMsgEvent;
-                    SendErrorMsgEventHandler value2 = (SendErrorMsgEventHandler)Delegate.Combine((Delegate)(object)obj, (Delegate)(object)value);
+                    SendErrorMsgEventHandler value2 = (SendErrorMsgEventHandler)Delegate.Combine(obj, value);
                     SendErrorMsgEvent = Interlocked.CompareExchange(ref this.SendErrorMsgEvent, value2, obj);
                 }
                 while (SendErrorMsgEvent != obj);
@@ -137,7 +137,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = SendErrorMsgEvent;
-                    SendErrorMsgEventHandler value2 = (SendErrorMsgEventHandler)Delegate.Remove((Delegate)(object)obj, (Delegate)(object)value);
+                    SendErrorMsgEventHandler value2 = (SendErrorMsgEventHandler)Delegate.Remove(obj, value);
                     SendErrorMsgEvent = Interlocked.CompareExchange(ref this.SendErrorMsgEvent, value2, obj);
                 }
                 while (SendErrorMsgEvent != obj);
@@ -157,7 +157,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = NewWindowEvent;
-                    NewWindowEventHandler value2 = (NewWindowEventHandler)Delegate.Combine((Delegate)(object)obj, (Delegate)(object)value);
+                    NewWindowEventHandler value2 = (NewWindowEventHandler)Delegate.Combine(obj, value);
                     NewWindowEvent = Interlocked.CompareExchange(ref this.NewWindowEvent, value2, obj);
                 }
                 while (NewWindowEvent != obj);
@@ -169,7 +169,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = NewWindowEvent;
-                    NewWindowEventHandler value2 = (NewWindowEventHandler)Delegate.Remove((Delegate)(object)obj, (Delegate)(object)value);
+                    NewWindowEventHandler value2 = (NewWindowEventHandler)Delegate.Remove(obj, value);
                     NewWindowEvent = Interlocked.CompareExchange(ref this.NewWindowEvent, value2, obj);
                 }
                 while (NewWindowEvent != obj);
@@ -729,7 +729,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = WantToCloseEvent;
-                    WantToCloseEventHandler value2 = (WantToCloseEventHandler)Delegate.Combine((Delegate)(object)obj, (Delegate)(object)value);
+                    WantToCloseEventHandler value2 = (WantToCloseEventHandler)Delegate.Combine(obj, value);
                     WantToCloseEvent = Interlocked.CompareExchange(ref this.WantToCloseEvent, value2, obj);
                 }
                 while (WantToCloseEvent != obj);
@@ -741,7 +741,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
                 do
                 {
                     obj = WantToCloseEvent;
-                    WantToCloseEventHandler value2 = (WantToCloseEventHandler)Delegate.Remove((Delegate)(object)obj, (Delegate)(object)value);
+                    WantToCloseEventHandler value2 = (WantToCloseEventHandler)Delegate.Remove(obj, value);
                     WantToCloseEvent = Interlocked.CompareExchange(ref this.WantToCloseEvent, value2, obj);
                 }
                 while (WantToCloseEvent != obj);
