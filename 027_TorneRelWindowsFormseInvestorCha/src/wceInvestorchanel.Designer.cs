@@ -231,11 +231,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub LoadControl", ex2.Message);
+                    sendErrorMsgEvent("Sub LoadControl", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -257,11 +256,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub WebBrowser1_NavigatingExtended", ex2.Message);
+                    sendErrorMsgEvent("Sub WebBrowser1_NavigatingExtended", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -281,11 +279,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub webBrowser1_NewWindowExtended", ex2.Message);
+                    sendErrorMsgEvent("Sub webBrowser1_NewWindowExtended", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -300,11 +297,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub webBrowser1_StatusTextChanged", ex2.Message);
+                    sendErrorMsgEvent("Sub webBrowser1_StatusTextChanged", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -323,11 +319,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub webBrowser1_DocumentTitleChanged", ex2.Message);
+                    sendErrorMsgEvent("Sub webBrowser1_DocumentTitleChanged", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -345,11 +340,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub webBrowser1_ProgressChanged", ex2.Message);
+                    sendErrorMsgEvent("Sub webBrowser1_ProgressChanged", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -368,11 +362,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub statusStrip1_ItemClicked", ex2.Message);
+                    sendErrorMsgEvent("Sub statusStrip1_ItemClicked", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -391,11 +384,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub DocumentClicked", ex2.Message);
+                    sendErrorMsgEvent("Sub DocumentClicked", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -422,11 +414,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub AddEventClick", ex2.Message);
+                    sendErrorMsgEvent("Sub AddEventClick", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -444,11 +435,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub StopWebBrowser", ex2.Message);
+                    sendErrorMsgEvent("Sub StopWebBrowser", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -466,11 +456,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub LoadWebBrowser", ex2.Message);
+                    sendErrorMsgEvent("Sub LoadWebBrowser", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -496,11 +485,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub Navigate", ex2.Message);
+                    sendErrorMsgEvent("Sub Navigate", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -520,11 +508,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (UriFormatException ex)
             {
                 ProjectData.SetProjectError(ex);
-                UriFormatException ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub webBrowser1_Navigated", ex2.Message);
+                    sendErrorMsgEvent("Sub webBrowser1_Navigated", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -544,11 +531,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub WebBrowser1_DocumentCompleted", ex2.Message);
+                    sendErrorMsgEvent("Sub WebBrowser1_DocumentCompleted", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -592,11 +578,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub tmTimer_Elapsed", ex2.Message);
+                    sendErrorMsgEvent("Sub tmTimer_Elapsed", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -630,11 +615,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub pnlTop_MouseDown", ex2.Message);
+                    sendErrorMsgEvent("Sub pnlTop_MouseDown", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -650,11 +634,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub SetPositionInfo", ex2.Message);
+                    sendErrorMsgEvent("Sub SetPositionInfo", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
@@ -672,11 +655,10 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception ex2 = ex;
                 SendErrorMsgEventHandler sendErrorMsgEvent = this.SendErrorMsgEvent;
                 if (sendErrorMsgEvent != null)
                 {
-                    sendErrorMsgEvent("Sub wceInvestorchanel_Resize", ex2.Message);
+                    sendErrorMsgEvent("Sub wceInvestorchanel_Resize", ex.Message);
                 }
                 ProjectData.ClearProjectError();
             }
