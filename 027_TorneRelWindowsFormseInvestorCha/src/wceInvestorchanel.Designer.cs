@@ -25,26 +25,26 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             add
             {
                 ActivatedEventHandler ActivatedEvent = this.ActivatedEvent;
-                ActivatedEventHandler obj;
+                ActivatedEventHandler expected;
                 do
                 {
-                    obj = ActivatedEvent;
-                    ActivatedEventHandler value2 = (ActivatedEventHandler)Delegate.Combine(obj, value);
-                    ActivatedEvent = Interlocked.CompareExchange(ref this.ActivatedEvent, value2, obj);
+                    expected = ActivatedEvent;
+                    ActivatedEventHandler updated = (ActivatedEventHandler)Delegate.Combine(expected, value);
+                    ActivatedEvent = Interlocked.CompareExchange(ref this.ActivatedEvent, updated, expected);
                 }
-                while (ActivatedEvent != obj);
+                while (ActivatedEvent != expected);
             }
             remove
             {
                 ActivatedEventHandler ActivatedEvent = this.ActivatedEvent;
-                ActivatedEventHandler obj;
+                ActivatedEventHandler expected;
                 do
                 {
-                    obj = ActivatedEvent;
-                    ActivatedEventHandler value2 = (ActivatedEventHandler)Delegate.Remove(obj, value);
-                    ActivatedEvent = Interlocked.CompareExchange(ref this.ActivatedEvent, value2, obj);
+                    expected = ActivatedEvent;
+                    ActivatedEventHandler updated = (ActivatedEventHandler)Delegate.Remove(expected, value);
+                    ActivatedEvent = Interlocked.CompareExchange(ref this.ActivatedEvent, updated, expected);
                 }
-                while (ActivatedEvent != obj);
+                while (ActivatedEvent != expected);
             }
         }
 
@@ -57,26 +57,26 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             add
             {
                 ItemChangedEventHandler ItemChangedEvent = this.ItemChangedEvent;
-                ItemChangedEventHandler obj;
+                ItemChangedEventHandler expected;
                 do
                 {
-                    obj = ItemChangedEvent;
-                    ItemChangedEventHandler value2 = (ItemChangedEventHandler)Delegate.Combine(obj, value);
-                    ItemChangedEvent = Interlocked.CompareExchange(ref this.ItemChangedEvent, value2, obj);
+                    expected = ItemChangedEvent;
+                    ItemChangedEventHandler updated = (ItemChangedEventHandler)Delegate.Combine(expected, value);
+                    ItemChangedEvent = Interlocked.CompareExchange(ref this.ItemChangedEvent, updated, expected);
                 }
-                while (ItemChangedEvent != obj);
+                while (ItemChangedEvent != expected);
             }
             remove
             {
                 ItemChangedEventHandler ItemChangedEvent = this.ItemChangedEvent;
-                ItemChangedEventHandler obj;
+                ItemChangedEventHandler expected;
                 do
                 {
-                    obj = ItemChangedEvent;
-                    ItemChangedEventHandler value2 = (ItemChangedEventHandler)Delegate.Remove(obj, value);
-                    ItemChangedEvent = Interlocked.CompareExchange(ref this.ItemChangedEvent, value2, obj);
+                    expected = ItemChangedEvent;
+                    ItemChangedEventHandler updated = (ItemChangedEventHandler)Delegate.Remove(expected, value);
+                    ItemChangedEvent = Interlocked.CompareExchange(ref this.ItemChangedEvent, updated, expected);
                 }
-                while (ItemChangedEvent != obj);
+                while (ItemChangedEvent != expected);
             }
         }
 
@@ -89,26 +89,26 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             add
             {
                 TitleDocChangedEventHandler TitleDocChangedEvent = this.TitleDocChangedEvent;
-                TitleDocChangedEventHandler obj;
+                TitleDocChangedEventHandler expected;
                 do
                 {
-                    obj = TitleDocChangedEvent;
-                    TitleDocChangedEventHandler value2 = (TitleDocChangedEventHandler)Delegate.Combine(obj, value);
-                    TitleDocChangedEvent = Interlocked.CompareExchange(ref this.TitleDocChangedEvent, value2, obj);
+                    expected = TitleDocChangedEvent;
+                    TitleDocChangedEventHandler updated = (TitleDocChangedEventHandler)Delegate.Combine(expected, value);
+                    TitleDocChangedEvent = Interlocked.CompareExchange(ref this.TitleDocChangedEvent, updated, expected);
                 }
-                while (TitleDocChangedEvent != obj);
+                while (TitleDocChangedEvent != expected);
             }
             remove
             {
                 TitleDocChangedEventHandler TitleDocChangedEvent = this.TitleDocChangedEvent;
-                TitleDocChangedEventHandler obj;
+                TitleDocChangedEventHandler expected;
                 do
                 {
-                    obj = TitleDocChangedEvent;
-                    TitleDocChangedEventHandler value2 = (TitleDocChangedEventHandler)Delegate.Remove(obj, value);
-                    TitleDocChangedEvent = Interlocked.CompareExchange(ref this.TitleDocChangedEvent, value2, obj);
+                    expected = TitleDocChangedEvent;
+                    TitleDocChangedEventHandler updated = (TitleDocChangedEventHandler)Delegate.Remove(expected, value);
+                    TitleDocChangedEvent = Interlocked.CompareExchange(ref this.TitleDocChangedEvent, updated, expected);
                 }
-                while (TitleDocChangedEvent != obj);
+                while (TitleDocChangedEvent != expected);
             }
         }
 
@@ -121,26 +121,26 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             add
             {
                 SendErrorMsgEventHandler SendErrorMsgEvent = this.SendErrorMsgEvent;
-                SendErrorMsgEventHandler obj;
+                SendErrorMsgEventHandler expected;
                 do
                 {
-                    obj = SendErrorMsgEvent;
-                    SendErrorMsgEventHandler value2 = (SendErrorMsgEventHandler)Delegate.Combine(obj, value);
-                    SendErrorMsgEvent = Interlocked.CompareExchange(ref this.SendErrorMsgEvent, value2, obj);
+                    expected = SendErrorMsgEvent;
+                    SendErrorMsgEventHandler updated = (SendErrorMsgEventHandler)Delegate.Combine(expected, value);
+                    SendErrorMsgEvent = Interlocked.CompareExchange(ref this.SendErrorMsgEvent, updated, expected);
                 }
-                while (SendErrorMsgEvent != obj);
+                while (SendErrorMsgEvent != expected);
             }
             remove
             {
                 SendErrorMsgEventHandler SendErrorMsgEvent = this.SendErrorMsgEvent;
-                SendErrorMsgEventHandler obj;
+                SendErrorMsgEventHandler expected;
                 do
                 {
-                    obj = SendErrorMsgEvent;
-                    SendErrorMsgEventHandler value2 = (SendErrorMsgEventHandler)Delegate.Remove(obj, value);
-                    SendErrorMsgEvent = Interlocked.CompareExchange(ref this.SendErrorMsgEvent, value2, obj);
+                    expected = SendErrorMsgEvent;
+                    SendErrorMsgEventHandler updated = (SendErrorMsgEventHandler)Delegate.Remove(expected, value);
+                    SendErrorMsgEvent = Interlocked.CompareExchange(ref this.SendErrorMsgEvent, updated, expected);
                 }
-                while (SendErrorMsgEvent != obj);
+                while (SendErrorMsgEvent != expected);
             }
         }
 
@@ -153,26 +153,26 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             add
             {
                 NewWindowEventHandler NewWindowEvent = this.NewWindowEvent;
-                NewWindowEventHandler obj;
+                NewWindowEventHandler expected;
                 do
                 {
-                    obj = NewWindowEvent;
-                    NewWindowEventHandler value2 = (NewWindowEventHandler)Delegate.Combine(obj, value);
-                    NewWindowEvent = Interlocked.CompareExchange(ref this.NewWindowEvent, value2, obj);
+                    expected = NewWindowEvent;
+                    NewWindowEventHandler updated = (NewWindowEventHandler)Delegate.Combine(expected, value);
+                    NewWindowEvent = Interlocked.CompareExchange(ref this.NewWindowEvent, updated, expected);
                 }
-                while (NewWindowEvent != obj);
+                while (NewWindowEvent != expected);
             }
             remove
             {
                 NewWindowEventHandler NewWindowEvent = this.NewWindowEvent;
-                NewWindowEventHandler obj;
+                NewWindowEventHandler expected;
                 do
                 {
-                    obj = NewWindowEvent;
-                    NewWindowEventHandler value2 = (NewWindowEventHandler)Delegate.Remove(obj, value);
-                    NewWindowEvent = Interlocked.CompareExchange(ref this.NewWindowEvent, value2, obj);
+                    expected = NewWindowEvent;
+                    NewWindowEventHandler updated = (NewWindowEventHandler)Delegate.Remove(expected, value);
+                    NewWindowEvent = Interlocked.CompareExchange(ref this.NewWindowEvent, updated, expected);
                 }
-                while (NewWindowEvent != obj);
+                while (NewWindowEvent != expected);
             }
         }
 
@@ -549,17 +549,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                ElapsedEventHandler value2 = tmTimer_Elapsed;
+                ElapsedEventHandler handler = tmTimer_Elapsed;
                 System.Timers.Timer tmTimer = this._tmTimer;
                 if (tmTimer != null)
                 {
-                    tmTimer.Elapsed -= value2;
+                    tmTimer.Elapsed -= handler;
                 }
                 this._tmTimer = value;
                 tmTimer = this._tmTimer;
                 if (tmTimer != null)
                 {
-                    tmTimer.Elapsed += value2;
+                    tmTimer.Elapsed += handler;
                 }
             }
         }
@@ -707,26 +707,26 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             add
             {
                 WantToCloseEventHandler WantToCloseEvent = this.WantToCloseEvent;
-                WantToCloseEventHandler obj;
+                WantToCloseEventHandler expected;
                 do
                 {
-                    obj = WantToCloseEvent;
-                    WantToCloseEventHandler value2 = (WantToCloseEventHandler)Delegate.Combine(obj, value);
-                    WantToCloseEvent = Interlocked.CompareExchange(ref this.WantToCloseEvent, value2, obj);
+                    expected = WantToCloseEvent;
+                    WantToCloseEventHandler updated = (WantToCloseEventHandler)Delegate.Combine(expected, value);
+                    WantToCloseEvent = Interlocked.CompareExchange(ref this.WantToCloseEvent, updated, expected);
                 }
-                while (WantToCloseEvent != obj);
+                while (WantToCloseEvent != expected);
             }
             remove
             {
                 WantToCloseEventHandler WantToCloseEvent = this.WantToCloseEvent;
-                WantToCloseEventHandler obj;
+                WantToCloseEventHandler expected;
                 do
                 {
-                    obj = WantToCloseEvent;
-                    WantToCloseEventHandler value2 = (WantToCloseEventHandler)Delegate.Remove(obj, value);
-                    WantToCloseEvent = Interlocked.CompareExchange(ref this.WantToCloseEvent, value2, obj);
+                    expected = WantToCloseEvent;
+                    WantToCloseEventHandler updated = (WantToCloseEventHandler)Delegate.Remove(expected, value);
+                    WantToCloseEvent = Interlocked.CompareExchange(ref this.WantToCloseEvent, updated, expected);
                 }
-                while (WantToCloseEvent != obj);
+                while (WantToCloseEvent != expected);
             }
         }
 
@@ -940,17 +940,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = statusStrip1_ItemClicked;
+                EventHandler handler = statusStrip1_ItemClicked;
                 StatusStrip statusStrip1 = this._statusStrip1;
                 if (statusStrip1 != null)
                 {
-                    statusStrip1.Click -= value2;
+                    statusStrip1.Click -= handler;
                 }
                 this._statusStrip1 = value;
                 statusStrip1 = this._statusStrip1;
                 if (statusStrip1 != null)
                 {
-                    statusStrip1.Click += value2;
+                    statusStrip1.Click += handler;
                 }
             }
         }
@@ -990,17 +990,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                MouseEventHandler value2 = pnlTop_MouseDown;
+                MouseEventHandler handler = pnlTop_MouseDown;
                 Panel pnlTop = this._pnlTop;
                 if (pnlTop != null)
                 {
-                    pnlTop.MouseDown -= value2;
+                    pnlTop.MouseDown -= handler;
                 }
                 this._pnlTop = value;
                 pnlTop = this._pnlTop;
                 if (pnlTop != null)
                 {
-                    pnlTop.MouseDown += value2;
+                    pnlTop.MouseDown += handler;
                 }
             }
         }
@@ -1014,17 +1014,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                MouseEventHandler value2 = pnlTop_MouseDown;
+                MouseEventHandler handler = pnlTop_MouseDown;
                 Label lblTop = this._lblTop;
                 if (lblTop != null)
                 {
-                    lblTop.MouseDown -= value2;
+                    lblTop.MouseDown -= handler;
                 }
                 this._lblTop = value;
                 lblTop = this._lblTop;
                 if (lblTop != null)
                 {
-                    lblTop.MouseDown += value2;
+                    lblTop.MouseDown += handler;
                 }
             }
         }
@@ -1038,17 +1038,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = statusStrip1_ItemClicked;
+                EventHandler handler = statusStrip1_ItemClicked;
                 Label lblInfo = this._lblInfo;
                 if (lblInfo != null)
                 {
-                    lblInfo.Click -= value2;
+                    lblInfo.Click -= handler;
                 }
                 this._lblInfo = value;
                 lblInfo = this._lblInfo;
                 if (lblInfo != null)
                 {
-                    lblInfo.Click += value2;
+                    lblInfo.Click += handler;
                 }
             }
         }
@@ -1062,17 +1062,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = btnRefresh_Click;
+                EventHandler handler = btnRefresh_Click;
                 Button btnRefresh = this._btnRefresh;
                 if (btnRefresh != null)
                 {
-                    btnRefresh.Click -= value2;
+                    btnRefresh.Click -= handler;
                 }
                 this._btnRefresh = value;
                 btnRefresh = this._btnRefresh;
                 if (btnRefresh != null)
                 {
-                    btnRefresh.Click += value2;
+                    btnRefresh.Click += handler;
                 }
             }
         }
@@ -1086,17 +1086,17 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = btnHome_Click;
+                EventHandler handler = btnHome_Click;
                 Button btnHome = this._btnHome;
                 if (btnHome != null)
                 {
-                    btnHome.Click -= value2;
+                    btnHome.Click -= handler;
                 }
                 this._btnHome = value;
                 btnHome = this._btnHome;
                 if (btnHome != null)
                 {
-                    btnHome.Click += value2;
+                    btnHome.Click += handler;
                 }
             }
         }
