@@ -201,7 +201,7 @@ namespace prjPortfolioSet
 				ShowTotals();
 			}
 			catch (Exception ex) {
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 			}
 			finally {
 				this.FlagGetWs = true;

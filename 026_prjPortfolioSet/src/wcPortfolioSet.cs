@@ -121,13 +121,13 @@ namespace prjPortfolioSet
 									RefreshFontColor(Conversions.ToByte(nRow), 7, textColor);
 									RefreshTextMatrix(Conversions.ToByte(nRow), 5, Conversions.ToString(valSymbol.Last));
 									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.PortChg));
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PL));
+									textColor = GetCompareColor(0, valSymbol.PL);
 									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
 									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.PL));
 
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PerPL));
+									textColor = GetCompareColor(0, valSymbol.PerPL);
 									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(Convert.ToDouble(valSymbol.PerPL), "#,##0.00"));
+									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(valSymbol.PerPL, "#,##0.00"));
 
 									break;
 
@@ -140,13 +140,13 @@ namespace prjPortfolioSet
 									// Chg
 									RefreshFontColor(Conversions.ToByte(nRow), 7, GetCompareColor(0, valSymbol.SellChg));
 									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.SellChg));
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPL));
+									textColor = GetCompareColor(0, valSymbol.SellPL);
 									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
 									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.SellPL));
 
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPerPL));
+									textColor = GetCompareColor(0, valSymbol.SellPerPL);
 									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(Convert.ToDouble(valSymbol.SellPerPL), "#,##0.00"));
+									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
 
 									break;
 							}
@@ -188,7 +188,7 @@ namespace prjPortfolioSet
 					{
 						// Here nRow is the position in the list and is used only for indexing.
 						// dRow below is the grid row that all drawing uses.
-						nRow = (short)Convert.ToInt32(this.oListOfSymbols.Symbols.IndexOf(valSymbol));
+						nRow = (short)this.oListOfSymbols.Symbols.IndexOf(valSymbol);
 						if (Operators.CompareString(valSymbol.Symbol, LeSecnum, false) == 0)
 						{
 							// we have found a match!
@@ -217,13 +217,13 @@ namespace prjPortfolioSet
 							// reference type. The element at nRow is valSymbol itself, and the
 							// calculations below update the same object whose PL, SellPL and
 							// PortChg are drawn afterwards.
-							this.oListOfSymbols.Symbols[(int)nRow] = valSymbol;
+							this.oListOfSymbols.Symbols[nRow] = valSymbol;
 							// Calculate last
-							this.oListOfSymbols.Symbols[(int)nRow].CalCulateLast(this.dblCM, this.dblVat);
-							this.oListOfSymbols.Symbols[(int)nRow].CalCulateSell(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[nRow].CalCulateLast(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[nRow].CalCulateSell(this.dblCM, this.dblVat);
 							//Calculate New Price
-							this.oListOfSymbols.Symbols[(int)nRow].CalCulateNewPrice(this.dblCM, this.dblVat);
-							this.oListOfSymbols.Symbols[(int)nRow] = valSymbol;
+							this.oListOfSymbols.Symbols[nRow].CalCulateNewPrice(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[nRow] = valSymbol;
 
 							// currLast was taken before Last was overwritten. A flash only happens
 							// when the price actually moved, flashing is on and the Last view is
@@ -270,14 +270,14 @@ namespace prjPortfolioSet
 									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 5, Conversions.ToString(valSymbol.Last));
 									//portchg
 									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.PortChg));
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PL));
+									oPriceColor = GetCompareColor(0, valSymbol.PL);
 									//PL
 									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
 									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.PL));
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PerPL));
+									oPriceColor = GetCompareColor(0, valSymbol.PerPL);
 									//PerPL
 									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(Convert.ToDouble(valSymbol.PerPL), "#,##0.00"));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(valSymbol.PerPL, "#,##0.00"));
 									break;
 
 								case ColType.Sell:
@@ -290,13 +290,13 @@ namespace prjPortfolioSet
 									// Chg
 									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, GetCompareColor(0, valSymbol.SellChg));
 									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.SellChg));
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPL));
+									oPriceColor = GetCompareColor(0, valSymbol.SellPL);
 									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
 									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.SellPL));
 
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPerPL));
+									oPriceColor = GetCompareColor(0, valSymbol.SellPerPL);
 									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(Convert.ToDouble(valSymbol.SellPerPL), "#,##0.00"));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
 									break;
 							}
 						}
@@ -310,7 +310,7 @@ namespace prjPortfolioSet
 						// view currently shown.
 						case ColType.Last:
 							this.oListOfSymbols.CalToTalPLLast();
-							double pldouble = Convert.ToDouble(this.oListOfSymbols.TotalPLLast);
+							double pldouble = this.oListOfSymbols.TotalPLLast;
 							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
 
 							// Compute TotalPerPL
@@ -318,26 +318,26 @@ namespace prjPortfolioSet
 
 							// This holds the total percentage P/L shown in tstxtTotalPPL;
 							// pertotalplLast below holds the total cost.
-							double totalcost = Convert.ToDouble(this.oListOfSymbols.TotaPerPLLast);
+							double totalcost = this.oListOfSymbols.TotaPerPLLast;
 
 							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
 							// Compute Total Cost
 							this.oListOfSymbols.CalTotalCost();
-							double pertotalplLast = Convert.ToDouble(this.oListOfSymbols.TotalCost);
+							double pertotalplLast = this.oListOfSymbols.TotalCost;
 							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
 							break;
 						case ColType.Sell:
 							this.oListOfSymbols.CalToTalPLSell();
-							pldouble = Convert.ToDouble(this.oListOfSymbols.TotalPLSell);
+							pldouble = this.oListOfSymbols.TotalPLSell;
 							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
 							// Compute TotalPerPL
 							this.oListOfSymbols.CalToTalperPLSell();
 
-							totalcost = Convert.ToDouble(this.oListOfSymbols.TotalPerPLSell);
+							totalcost = this.oListOfSymbols.TotalPerPLSell;
 							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
 							// Compute Total Cost
 							this.oListOfSymbols.CalTotalCost();
-							pertotalplLast = Convert.ToDouble(this.oListOfSymbols.TotalCost);
+							pertotalplLast = this.oListOfSymbols.TotalCost;
 							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
 							break;
 					}
@@ -348,7 +348,7 @@ namespace prjPortfolioSet
 				// redrawn; the error is only logged.
 				ProjectData.SetProjectError(ex);
 				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -393,7 +393,7 @@ namespace prjPortfolioSet
 								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), ">=", tmp.Upper, "Port: ");
 
 						}
-						this.oListOfSymbols.Symbols[(int)i] = tmp;
+						this.oListOfSymbols.Symbols[i] = tmp;
 					}
 
 					this.load_ws.ReturnValueAsync(this.m_KeyAuth, "034", s1);
@@ -408,7 +408,7 @@ namespace prjPortfolioSet
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
 				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -428,7 +428,7 @@ namespace prjPortfolioSet
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
 				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -553,7 +553,7 @@ namespace prjPortfolioSet
 					ProjectData.SetProjectError(ex);
 					Exception __unusedException1__ = ex;
 
-					this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+					this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
 					ProjectData.ClearProjectError();
 				}
 			}
@@ -618,7 +618,7 @@ namespace prjPortfolioSet
 
 			PictureBox1.Refresh();
 
-			this.Rows = (double)this.m_Rows;
+			this.Rows = this.m_Rows;
 
 				int i, j2 = default(int);
 				clsSymbol newSymbol = default(clsSymbol);
@@ -646,7 +646,7 @@ namespace prjPortfolioSet
 				ProjectData.SetProjectError(ex);
 				Exception __unusedException1__ = ex;
 
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -699,7 +699,7 @@ namespace prjPortfolioSet
 				ProjectData.SetProjectError(ex);
 				Exception __unusedException1__ = ex;
 
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
 				ProjectData.ClearProjectError();
 			}
 			finally {
