@@ -628,7 +628,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
         {
             try
             {
-                Point location = new Point((int)Math.Round((double)base.Width / 2.0 - (double)this.lblInfo.Width / 2.0), (int)Math.Round((double)base.Height / 2.0 - (double)this.lblInfo.Height / 2.0));
+                Point location = new Point((int)Math.Round(base.Width / 2.0 - this.lblInfo.Width / 2.0), (int)Math.Round(base.Height / 2.0 - this.lblInfo.Height / 2.0));
                 this.lblInfo.Location = location;
             }
             catch (Exception ex)
