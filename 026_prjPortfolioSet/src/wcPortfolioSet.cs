@@ -47,11 +47,8 @@ namespace prjPortfolioSet
 				if (Operators.CompareString(this.oMsg.MsgType, "SS", false) == 0)
 				{
 					string secNum = "";
-					string[] splitedData = null;
 
 					string strAlertSymbol = "";
-					string strData = Text;
-					byte Row = 0;
 					Color textColor = default(Color);
 					int nRow = 0;
 
@@ -347,8 +344,7 @@ namespace prjPortfolioSet
 				// Any failure abandons the rest of the message, which can leave a row partly
 				// redrawn; the error is only logged.
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -407,8 +403,7 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -427,8 +422,7 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -459,7 +453,6 @@ namespace prjPortfolioSet
 						}
 						catch (Exception ex) {
 							ProjectData.SetProjectError(ex);
-							Exception __unusedException1__ = ex;
 							ProjectData.ClearProjectError();
 						}
 
@@ -551,9 +544,8 @@ namespace prjPortfolioSet
 				}
 				catch (Exception ex) {
 					ProjectData.SetProjectError(ex);
-					Exception __unusedException1__ = ex;
 
-					this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+					this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 					ProjectData.ClearProjectError();
 				}
 			}
@@ -610,7 +602,6 @@ namespace prjPortfolioSet
 				}
 				catch (Exception ex) {
 					ProjectData.SetProjectError(ex);
-					Exception __unusedException2__ = ex;
 					ProjectData.ClearProjectError();
 				}
 				this.tstxtVat.Text = Strings.Format(this.dblVat, "#,##0.00"); this.tstxtCM.Text = Strings.Format(this.dblCM, "#,##0.0000"); this.tstxtTotalCost.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00");
@@ -644,9 +635,8 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
 
-				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -697,9 +687,8 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
 
-				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 			finally {
