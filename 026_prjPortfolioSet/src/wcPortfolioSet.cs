@@ -307,35 +307,33 @@ namespace prjPortfolioSet
 						// view currently shown.
 						case ColType.Last:
 							this.oListOfSymbols.CalToTalPLLast();
-							double pldouble = this.oListOfSymbols.TotalPLLast;
-							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
+							double totalPL = this.oListOfSymbols.TotalPLLast;
+							this.tstxtTotalPL.Text = Strings.Format(totalPL, "#,##0.00");
 
 							// Compute TotalPerPL
 							this.oListOfSymbols.CalToTalperPLLast();
 
-							// This holds the total percentage P/L shown in tstxtTotalPPL;
-							// pertotalplLast below holds the total cost.
-							double totalcost = this.oListOfSymbols.TotaPerPLLast;
+							double totalPerPL = this.oListOfSymbols.TotaPerPLLast;
 
-							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
+							this.tstxtTotalPPL.Text = Strings.Format(totalPerPL, "#,##0.00");
 							// Compute Total Cost
 							this.oListOfSymbols.CalTotalCost();
-							double pertotalplLast = this.oListOfSymbols.TotalCost;
-							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
+							double totalCost = this.oListOfSymbols.TotalCost;
+							this.tstxtTotalCost.Text = Strings.Format(totalCost, "#,##0.00");
 							break;
 						case ColType.Sell:
 							this.oListOfSymbols.CalToTalPLSell();
-							pldouble = this.oListOfSymbols.TotalPLSell;
-							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
+							totalPL = this.oListOfSymbols.TotalPLSell;
+							this.tstxtTotalPL.Text = Strings.Format(totalPL, "#,##0.00");
 							// Compute TotalPerPL
 							this.oListOfSymbols.CalToTalperPLSell();
 
-							totalcost = this.oListOfSymbols.TotalPerPLSell;
-							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
+							totalPerPL = this.oListOfSymbols.TotalPerPLSell;
+							this.tstxtTotalPPL.Text = Strings.Format(totalPerPL, "#,##0.00");
 							// Compute Total Cost
 							this.oListOfSymbols.CalTotalCost();
-							pertotalplLast = this.oListOfSymbols.TotalCost;
-							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
+							totalCost = this.oListOfSymbols.TotalCost;
+							this.tstxtTotalCost.Text = Strings.Format(totalCost, "#,##0.00");
 							break;
 					}
 				}
@@ -354,45 +352,45 @@ namespace prjPortfolioSet
             try {
                 if (this.FlagGetWs) {
 					//035915|Y,OSSP1;1;0;2;2;N;N;0;0;|Y,OSSP|N,CSL|Y,CSLS|N,FW|N,RCL|Y,BLA|N,CENTEL|N,STEC-WA|Y,SCC|
-					string[] a = Strings.Split(txt, "#", -1, CompareMethod.Binary);
-					string s1 = a[0];
-					string[] b = Strings.Split(a[1], "|", -1, CompareMethod.Binary);
-					clsSymbol tmp = default(clsSymbol);
-					string[] c;
+					string[] parts = Strings.Split(txt, "#", -1, CompareMethod.Binary);
+					string symbols = parts[0];
+					string[] records = Strings.Split(parts[1], "|", -1, CompareMethod.Binary);
+					clsSymbol holding = default(clsSymbol);
+					string[] fields;
 					byte i = default(byte);
 					var loopTo = (byte)(this.oListOfSymbols.Symbols.Count - 1);
 					for (i = 0; i <= loopTo; i++) {
-						tmp = this.oListOfSymbols.Symbols[i];
-						// b needs at least one record per holding in the list. A short list
+						holding = this.oListOfSymbols.Symbols[i];
+						// records must hold one record per holding in the list. A short list
 						// throws, and the catch then skips the web service call and leaves
 						// FlagGetWs set.
-						c = Strings.Split(b[i], ";", -1, CompareMethod.Binary);
-						tmp.Row = Conversions.ToInteger(c[0]);
-						tmp.Symbol = c[1];
-						tmp.Price = Conversions.ToDouble(this.mdlFunctions.ChkVal(c[2]));
-						tmp.Qty = Conversions.ToInteger(this.mdlFunctions.ChkVal(c[3]));
-						tmp.SellPrice = Conversions.ToDouble(this.mdlFunctions.ChkVal(c[4]));
-						tmp.SellQty = Conversions.ToInteger(this.mdlFunctions.ChkVal(c[5]));
-						tmp.Lower = c[6];
+						fields = Strings.Split(records[i], ";", -1, CompareMethod.Binary);
+						holding.Row = Conversions.ToInteger(fields[0]);
+						holding.Symbol = fields[1];
+						holding.Price = Conversions.ToDouble(this.mdlFunctions.ChkVal(fields[2]));
+						holding.Qty = Conversions.ToInteger(this.mdlFunctions.ChkVal(fields[3]));
+						holding.SellPrice = Conversions.ToDouble(this.mdlFunctions.ChkVal(fields[4]));
+						holding.SellQty = Conversions.ToInteger(this.mdlFunctions.ChkVal(fields[5]));
+						holding.Lower = fields[6];
 						// An empty Lower or Upper is still stored but raises no alert.
-						if (Operators.CompareString(c[6], "", false) != 0) {
+						if (Operators.CompareString(fields[6], "", false) != 0) {
 							// The first argument is the zero-based holding index. Data rows start
 							// at grid row 2, so Row 5 gives 3, and a Row below 2 makes ToByte
 							// throw.
 							if (this.AlertSettingEvent != null)
-								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), "<=", tmp.Lower, "Port: ");
+								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(holding.Row) - 2), Conversions.ToByte(holding.Row), holding.Symbol, Conversions.ToString(holding.Price), "<=", holding.Lower, "Port: ");
 						}
 
-						tmp.Upper = c[7];
-						if (Operators.CompareString(c[7], "", false) != 0) {
+						holding.Upper = fields[7];
+						if (Operators.CompareString(fields[7], "", false) != 0) {
 							if (this.AlertSettingEvent != null)
-								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), ">=", tmp.Upper, "Port: ");
+								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(holding.Row) - 2), Conversions.ToByte(holding.Row), holding.Symbol, Conversions.ToString(holding.Price), ">=", holding.Upper, "Port: ");
 
 						}
-						this.oListOfSymbols.Symbols[i] = tmp;
+						this.oListOfSymbols.Symbols[i] = holding;
 					}
 
-					this.load_ws.ReturnValueAsync(this.m_KeyAuth, "034", s1);
+					this.load_ws.ReturnValueAsync(this.m_KeyAuth, "034", symbols);
 
 					// Clearing FlagGetWs stops both this method and DataIn until SetNewFormat runs
 					// again.
@@ -456,32 +454,32 @@ namespace prjPortfolioSet
 							ProjectData.ClearProjectError();
 						}
 
-						string[] a = null;
-						string[] b = null;
-						a = Strings.Split(this.strSymbolList, "#", -1, CompareMethod.Binary);
-						string s = a[0];
-						b = Strings.Split(s, ";", -1, CompareMethod.Binary);
+						string[] parts = null;
+						string[] symbolNames = null;
+						parts = Strings.Split(this.strSymbolList, "#", -1, CompareMethod.Binary);
+						string symbols = parts[0];
+						symbolNames = Strings.Split(symbols, ";", -1, CompareMethod.Binary);
 						// The row count is the number of ";" fields in the first "#" part, empty
 						// ones included: "A;B;" gives 3 rows.
-						double n = b.Length;
+						double rowCount = symbolNames.Length;
 						this.oListOfSymbols.Symbols = null;
 						// The previous holdings are discarded and the grid rows are recreated
 						// empty.
 						this.oListOfSymbols = new clsListOfSymbols();
-						this.Rows = n;
+						this.Rows = rowCount;
 
 						this.oGridlist.RemoveAllItem();
 						this.SetFormatHeadTable();
 						byte i = default(byte);
 						// The bound is a byte, so at most 255 rows are added.
-						var loopTo = (byte)Math.Round(n);
+						var loopTo = (byte)Math.Round(rowCount);
 						for (i = 1; i <= loopTo; i++)
 							this.oGridlist.AddItem("");
 
 						// The third "#" part gives VAT, then commission, separated by ";".
-						string[] c2 = Strings.Split(a[2], ";", -1, CompareMethod.Binary);
-						this.Vat = Conversions.ToDouble(c2[0]);
-						this.CM = Conversions.ToDouble(c2[1]);
+						string[] vatAndCM = Strings.Split(parts[2], ";", -1, CompareMethod.Binary);
+						this.Vat = Conversions.ToDouble(vatAndCM[0]);
+						this.CM = Conversions.ToDouble(vatAndCM[1]);
 					}
 
 					int j = default(int);
