@@ -110,40 +110,40 @@ namespace prjPortfolioSet
 							switch (this.eColumnType) {
 								case ColType.Last:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(nRow), 1, textColor);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.Symbol, textColor);
 									// Prce
-									RefreshFontColor(Conversions.ToByte(nRow), 5, textColor);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.Last, textColor);
 									textColor = GetCompareColor(0, valSymbol.PortChg);
 									//Chg
-									RefreshFontColor(Conversions.ToByte(nRow), 7, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 5, Conversions.ToString(valSymbol.Last));
-									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.PortChg));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.Last, Conversions.ToString(valSymbol.Last));
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.PortChg));
 									textColor = GetCompareColor(0, valSymbol.PL);
-									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.PL));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.PL));
 
 									textColor = GetCompareColor(0, valSymbol.PerPL);
-									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(valSymbol.PerPL, "#,##0.00"));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.PerPL, "#,##0.00"));
 
 									break;
 
 								case ColType.Sell:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(nRow), 1, textColor);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.Symbol, textColor);
 									// Prce
-									RefreshFontColor(Conversions.ToByte(nRow), 6, oNormalColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 6, Conversions.ToString(valSymbol.SellPrice));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.SellPrice, oNormalColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.SellPrice, Conversions.ToString(valSymbol.SellPrice));
 									// Chg
-									RefreshFontColor(Conversions.ToByte(nRow), 7, GetCompareColor(0, valSymbol.SellChg));
-									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.SellChg));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, GetCompareColor(0, valSymbol.SellChg));
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.SellChg));
 									textColor = GetCompareColor(0, valSymbol.SellPL);
-									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.SellPL));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.SellPL));
 
 									textColor = GetCompareColor(0, valSymbol.SellPerPL);
-									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
 
 									break;
 							}
@@ -227,11 +227,11 @@ namespace prjPortfolioSet
 							// shown.
 							if (currLast != valSymbol.Last && this.bFlash == true && this.eColumnType == ColType.Last)
 							{
-								this.oGridlist.FlashActive(Convert.ToInt32(Math.Round(dRow)), 5);
+								this.oGridlist.FlashActive(Convert.ToInt32(Math.Round(dRow)), (int)PortfolioColumn.Last);
 							}
 							// Cost is refreshed in both views, outside the column-type switch.
-							RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 4, this.oValueColor);
-							RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 4, Conversions.ToString(valSymbol.Cost));
+							RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Cost, this.oValueColor);
+							RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Cost, Conversions.ToString(valSymbol.Cost));
 
 							// No price, or no reference price (neither yesterday close nor IPO),
 							// gives the no-change colour. A price exactly equal to the ceiling or
@@ -255,45 +255,45 @@ namespace prjPortfolioSet
 							{
 								case ColType.Last:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 1, oPriceColor);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Symbol, oPriceColor);
 
 									// Prce
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 5, oPriceColor);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Last, oPriceColor);
 									// Symbol and Price take the price colour first. oPriceColor is
 									// then reused for Chg, PL and PerPL, so this order must stay.
 									oPriceColor = GetCompareColor(0, valSymbol.PortChg);
 									//Chg
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 5, Conversions.ToString(valSymbol.Last));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Last, Conversions.ToString(valSymbol.Last));
 									//portchg
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.PortChg));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.PortChg));
 									oPriceColor = GetCompareColor(0, valSymbol.PL);
 									//PL
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.PL));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.PL));
 									oPriceColor = GetCompareColor(0, valSymbol.PerPL);
 									//PerPL
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(valSymbol.PerPL, "#,##0.00"));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.PerPL, "#,##0.00"));
 									break;
 
 								case ColType.Sell:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 1, oPriceColor);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Symbol, oPriceColor);
 
 									// Prce
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 6, this.oNormalColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 6, Conversions.ToString(valSymbol.SellPrice));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.SellPrice, this.oNormalColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.SellPrice, Conversions.ToString(valSymbol.SellPrice));
 									// Chg
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, GetCompareColor(0, valSymbol.SellChg));
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.SellChg));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, GetCompareColor(0, valSymbol.SellChg));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.SellChg));
 									oPriceColor = GetCompareColor(0, valSymbol.SellPL);
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.SellPL));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.SellPL));
 
 									oPriceColor = GetCompareColor(0, valSymbol.SellPerPL);
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
 									break;
 							}
 						}
@@ -487,51 +487,51 @@ namespace prjPortfolioSet
 					// Row 1 is the header; data rows start at 2.
 					for (j = 2; j <= loopTo1; j++) {
 						//Symbol
-						this.oGridlist.set_TextAlignMatrix(j, 1, StockGridList.TextAlign.TextLeft);
-						//Last
-						this.oGridlist.set_TextAlignMatrix(j, 2, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Symbol, StockGridList.TextAlign.TextLeft);
+						//Price
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Price, StockGridList.TextAlign.TextCenter);
 						//Qty
-						this.oGridlist.set_TextAlignMatrix(j, 3, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Qty, StockGridList.TextAlign.TextCenter);
 						//Cost
-						this.oGridlist.set_TextAlignMatrix(j, 4, StockGridList.TextAlign.TextCenter);
-						//PRICE
-						this.oGridlist.set_TextAlignMatrix(j, 5, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Cost, StockGridList.TextAlign.TextCenter);
+						//Last
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Last, StockGridList.TextAlign.TextCenter);
 						//SellPRICE
 
-						this.oGridlist.set_TextAlignMatrix(j, 6, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.SellPrice, StockGridList.TextAlign.TextCenter);
 						//Chg
-						this.oGridlist.set_TextAlignMatrix(j, 7, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.PortChg, StockGridList.TextAlign.TextCenter);
 						//PL
-						this.oGridlist.set_TextAlignMatrix(j, 8, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.PL, StockGridList.TextAlign.TextCenter);
 						//PerPL
-						this.oGridlist.set_TextAlignMatrix(j, 9, StockGridList.TextAlign.TextCenter);
-						//Last
-						this.oGridlist.set_TextAlignMatrix(j, 10, StockGridList.TextAlign.TextCenter);
-						//PerChg
-						this.oGridlist.set_TextAlignMatrix(j, 11, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.PerPL, StockGridList.TextAlign.TextCenter);
+						//Lower
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Lower, StockGridList.TextAlign.TextCenter);
+						//Upper
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Upper, StockGridList.TextAlign.TextCenter);
 
-						this.oGridlist.set_FormatStringMatrix(j, 1, "");
-						//Last
-						this.oGridlist.set_FormatStringMatrix(j, 2, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Symbol, "");
+						//Price
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Price, "#,##0.00");
 						//Qty
-						this.oGridlist.set_FormatStringMatrix(j, 3, "#,##0");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Qty, "#,##0");
 						//Cost
-						this.oGridlist.set_FormatStringMatrix(j, 4, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Cost, "#,##0.00");
 						//MarketPrice
-						this.oGridlist.set_FormatStringMatrix(j, 5, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Last, "#,##0.00");
 						//MarketChg
-						this.oGridlist.set_FormatStringMatrix(j, 7, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.PortChg, "#,##0.00");
 						//SellPRICE
 
-						this.oGridlist.set_FormatStringMatrix(j, 6, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.SellPrice, "#,##0.00");
 						//PL
-						this.oGridlist.set_FormatStringMatrix(j, 8, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.PL, "#,##0.00");
 
-						this.oGridlist.set_FormatStringMatrix(j, 9, "#,##0.00");
-						//Last
-						this.oGridlist.set_FormatStringMatrix(j, 10, "#,##0.00");
-						//PerChg
-						this.oGridlist.set_FormatStringMatrix(j, 11, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.PerPL, "#,##0.00");
+						//Lower
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Lower, "#,##0.00");
+						//Upper
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Upper, "#,##0.00");
 
 					}
 
