@@ -51,7 +51,6 @@ namespace TorneRel.Libraries.Warrant
             decimal breakEvenRatio = default(decimal);
             decimal ratioLessOne = default(decimal);
             string result = Conversions.ToString(0);
-            string checkValue = "";
             decimal conversion;
             decimal warrant;
             decimal exercise;
@@ -81,7 +80,6 @@ namespace TorneRel.Libraries.Warrant
             // This unguarded calculation only acts as a gate. If it is not a finite number, the
             // premium stays at zero.
             double gateValue = (((Convert.ToDouble(warrant) / Convert.ToDouble(conversion) + Convert.ToDouble(StrK)) / Convert.ToDouble(StrS)) - 1d) * 100d;
-            checkValue = Strings.FormatNumber(gateValue, 2, TriState.True, TriState.UseDefault, TriState.UseDefault);
             if (HasValue(gateValue))
             {
                 if (warrant != 0 && conversion != 0)
@@ -228,7 +226,6 @@ namespace TorneRel.Libraries.Warrant
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception eX = ex;
                 // Any failure surfaces as a bare Exception with no message or inner exception.
                 throw new Exception();
             }
@@ -271,7 +268,6 @@ namespace TorneRel.Libraries.Warrant
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception eX = ex;
                 throw new Exception();
             }
 
@@ -303,14 +299,14 @@ namespace TorneRel.Libraries.Warrant
                 }
                 else
                 {
-                    double temp = 0d;
+                    double absScaled = 0d;
                     if (HasValue(scaled))
                     {
-                        temp = Math.Abs(scaled);
+                        absScaled = Math.Abs(scaled);
                     }
                     // For |scaled| up to 3.09 the index is at most 309, the last slot of the
                     // 310-entry table.
-                    index = checked((int)Math.Round(Math.Round(temp, 2) * 100d));
+                    index = checked((int)Math.Round(Math.Round(absScaled, 2) * 100d));
                     // The sign test uses the raw inputs, so a value exactly at the mean returns
                     // 0.5.
                     if (dblX > dblMean)
@@ -330,7 +326,6 @@ namespace TorneRel.Libraries.Warrant
             catch (Exception ex)
             {
                 ProjectData.SetProjectError(ex);
-                Exception eX = ex;
                 throw new Exception();
             }
             return probability;

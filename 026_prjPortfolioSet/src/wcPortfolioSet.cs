@@ -47,11 +47,8 @@ namespace prjPortfolioSet
 				if (Operators.CompareString(this.oMsg.MsgType, "SS", false) == 0)
 				{
 					string secNum = "";
-					string[] splitedData = null;
 
 					string strAlertSymbol = "";
-					string strData = Text;
-					byte Row = 0;
 					Color textColor = default(Color);
 					int nRow = 0;
 
@@ -113,40 +110,40 @@ namespace prjPortfolioSet
 							switch (this.eColumnType) {
 								case ColType.Last:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(nRow), 1, textColor);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.Symbol, textColor);
 									// Prce
-									RefreshFontColor(Conversions.ToByte(nRow), 5, textColor);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.Last, textColor);
 									textColor = GetCompareColor(0, valSymbol.PortChg);
 									//Chg
-									RefreshFontColor(Conversions.ToByte(nRow), 7, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 5, Conversions.ToString(valSymbol.Last));
-									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.PortChg));
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PL));
-									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.PL));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.Last, Conversions.ToString(valSymbol.Last));
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.PortChg));
+									textColor = GetCompareColor(0, valSymbol.PL);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.PL));
 
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PerPL));
-									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(Convert.ToDouble(valSymbol.PerPL), "#,##0.00"));
+									textColor = GetCompareColor(0, valSymbol.PerPL);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.PerPL, "#,##0.00"));
 
 									break;
 
 								case ColType.Sell:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(nRow), 1, textColor);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.Symbol, textColor);
 									// Prce
-									RefreshFontColor(Conversions.ToByte(nRow), 6, oNormalColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 6, Conversions.ToString(valSymbol.SellPrice));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.SellPrice, oNormalColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.SellPrice, Conversions.ToString(valSymbol.SellPrice));
 									// Chg
-									RefreshFontColor(Conversions.ToByte(nRow), 7, GetCompareColor(0, valSymbol.SellChg));
-									RefreshTextMatrix(Conversions.ToByte(nRow), 7, Conversions.ToString(valSymbol.SellChg));
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPL));
-									RefreshFontColor(Conversions.ToByte(nRow), 8, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 8, Conversions.ToString(valSymbol.SellPL));
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, GetCompareColor(0, valSymbol.SellChg));
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.SellChg));
+									textColor = GetCompareColor(0, valSymbol.SellPL);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.SellPL));
 
-									textColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPerPL));
-									RefreshFontColor(Conversions.ToByte(nRow), 9, textColor);
-									RefreshTextMatrix(Conversions.ToByte(nRow), 9, Strings.Format(Convert.ToDouble(valSymbol.SellPerPL), "#,##0.00"));
+									textColor = GetCompareColor(0, valSymbol.SellPerPL);
+									RefreshFontColor(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, textColor);
+									RefreshTextMatrix(Conversions.ToByte(nRow), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
 
 									break;
 							}
@@ -188,7 +185,7 @@ namespace prjPortfolioSet
 					{
 						// Here nRow is the position in the list and is used only for indexing.
 						// dRow below is the grid row that all drawing uses.
-						nRow = (short)Convert.ToInt32(this.oListOfSymbols.Symbols.IndexOf(valSymbol));
+						nRow = (short)this.oListOfSymbols.Symbols.IndexOf(valSymbol);
 						if (Operators.CompareString(valSymbol.Symbol, LeSecnum, false) == 0)
 						{
 							// we have found a match!
@@ -217,24 +214,24 @@ namespace prjPortfolioSet
 							// reference type. The element at nRow is valSymbol itself, and the
 							// calculations below update the same object whose PL, SellPL and
 							// PortChg are drawn afterwards.
-							this.oListOfSymbols.Symbols[(int)nRow] = valSymbol;
+							this.oListOfSymbols.Symbols[nRow] = valSymbol;
 							// Calculate last
-							this.oListOfSymbols.Symbols[(int)nRow].CalCulateLast(this.dblCM, this.dblVat);
-							this.oListOfSymbols.Symbols[(int)nRow].CalCulateSell(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[nRow].CalCulateLast(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[nRow].CalCulateSell(this.dblCM, this.dblVat);
 							//Calculate New Price
-							this.oListOfSymbols.Symbols[(int)nRow].CalCulateNewPrice(this.dblCM, this.dblVat);
-							this.oListOfSymbols.Symbols[(int)nRow] = valSymbol;
+							this.oListOfSymbols.Symbols[nRow].CalCulateNewPrice(this.dblCM, this.dblVat);
+							this.oListOfSymbols.Symbols[nRow] = valSymbol;
 
 							// currLast was taken before Last was overwritten. A flash only happens
 							// when the price actually moved, flashing is on and the Last view is
 							// shown.
 							if (currLast != valSymbol.Last && this.bFlash == true && this.eColumnType == ColType.Last)
 							{
-								this.oGridlist.FlashActive(Convert.ToInt32(Math.Round(dRow)), 5);
+								this.oGridlist.FlashActive(Convert.ToInt32(Math.Round(dRow)), (int)PortfolioColumn.Last);
 							}
 							// Cost is refreshed in both views, outside the column-type switch.
-							RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 4, this.oValueColor);
-							RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 4, Conversions.ToString(valSymbol.Cost));
+							RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Cost, this.oValueColor);
+							RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Cost, Conversions.ToString(valSymbol.Cost));
 
 							// No price, or no reference price (neither yesterday close nor IPO),
 							// gives the no-change colour. A price exactly equal to the ceiling or
@@ -258,45 +255,45 @@ namespace prjPortfolioSet
 							{
 								case ColType.Last:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 1, oPriceColor);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Symbol, oPriceColor);
 
 									// Prce
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 5, oPriceColor);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Last, oPriceColor);
 									// Symbol and Price take the price colour first. oPriceColor is
 									// then reused for Chg, PL and PerPL, so this order must stay.
 									oPriceColor = GetCompareColor(0, valSymbol.PortChg);
 									//Chg
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 5, Conversions.ToString(valSymbol.Last));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Last, Conversions.ToString(valSymbol.Last));
 									//portchg
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.PortChg));
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PL));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.PortChg));
+									oPriceColor = GetCompareColor(0, valSymbol.PL);
 									//PL
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.PL));
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.PerPL));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.PL));
+									oPriceColor = GetCompareColor(0, valSymbol.PerPL);
 									//PerPL
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(Convert.ToDouble(valSymbol.PerPL), "#,##0.00"));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.PerPL, "#,##0.00"));
 									break;
 
 								case ColType.Sell:
 									// Symbol
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 1, oPriceColor);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.Symbol, oPriceColor);
 
 									// Prce
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 6, this.oNormalColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 6, Conversions.ToString(valSymbol.SellPrice));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.SellPrice, this.oNormalColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.SellPrice, Conversions.ToString(valSymbol.SellPrice));
 									// Chg
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 7, GetCompareColor(0, valSymbol.SellChg));
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 7, Conversions.ToString(valSymbol.SellChg));
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPL));
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 8, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 8, Conversions.ToString(valSymbol.SellPL));
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, GetCompareColor(0, valSymbol.SellChg));
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PortChg, Conversions.ToString(valSymbol.SellChg));
+									oPriceColor = GetCompareColor(0, valSymbol.SellPL);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PL, Conversions.ToString(valSymbol.SellPL));
 
-									oPriceColor = GetCompareColor(0, Convert.ToDouble(valSymbol.SellPerPL));
-									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), 9, oPriceColor);
-									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), 9, Strings.Format(Convert.ToDouble(valSymbol.SellPerPL), "#,##0.00"));
+									oPriceColor = GetCompareColor(0, valSymbol.SellPerPL);
+									RefreshFontColor(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, oPriceColor);
+									RefreshTextMatrix(Conversions.ToByte(Math.Round(dRow)), (byte)PortfolioColumn.PerPL, Strings.Format(valSymbol.SellPerPL, "#,##0.00"));
 									break;
 							}
 						}
@@ -310,35 +307,33 @@ namespace prjPortfolioSet
 						// view currently shown.
 						case ColType.Last:
 							this.oListOfSymbols.CalToTalPLLast();
-							double pldouble = Convert.ToDouble(this.oListOfSymbols.TotalPLLast);
-							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
+							double totalPL = this.oListOfSymbols.TotalPLLast;
+							this.tstxtTotalPL.Text = Strings.Format(totalPL, "#,##0.00");
 
 							// Compute TotalPerPL
 							this.oListOfSymbols.CalToTalperPLLast();
 
-							// This holds the total percentage P/L shown in tstxtTotalPPL;
-							// pertotalplLast below holds the total cost.
-							double totalcost = Convert.ToDouble(this.oListOfSymbols.TotaPerPLLast);
+							double totalPerPL = this.oListOfSymbols.TotaPerPLLast;
 
-							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
+							this.tstxtTotalPPL.Text = Strings.Format(totalPerPL, "#,##0.00");
 							// Compute Total Cost
 							this.oListOfSymbols.CalTotalCost();
-							double pertotalplLast = Convert.ToDouble(this.oListOfSymbols.TotalCost);
-							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
+							double totalCost = this.oListOfSymbols.TotalCost;
+							this.tstxtTotalCost.Text = Strings.Format(totalCost, "#,##0.00");
 							break;
 						case ColType.Sell:
 							this.oListOfSymbols.CalToTalPLSell();
-							pldouble = Convert.ToDouble(this.oListOfSymbols.TotalPLSell);
-							this.tstxtTotalPL.Text = Strings.Format(pldouble, "#,##0.00");
+							totalPL = this.oListOfSymbols.TotalPLSell;
+							this.tstxtTotalPL.Text = Strings.Format(totalPL, "#,##0.00");
 							// Compute TotalPerPL
 							this.oListOfSymbols.CalToTalperPLSell();
 
-							totalcost = Convert.ToDouble(this.oListOfSymbols.TotalPerPLSell);
-							this.tstxtTotalPPL.Text = Strings.Format(totalcost, "#,##0.00");
+							totalPerPL = this.oListOfSymbols.TotalPerPLSell;
+							this.tstxtTotalPPL.Text = Strings.Format(totalPerPL, "#,##0.00");
 							// Compute Total Cost
 							this.oListOfSymbols.CalTotalCost();
-							pertotalplLast = Convert.ToDouble(this.oListOfSymbols.TotalCost);
-							this.tstxtTotalCost.Text = Strings.Format(pertotalplLast, "#,##0.00");
+							totalCost = this.oListOfSymbols.TotalCost;
+							this.tstxtTotalCost.Text = Strings.Format(totalCost, "#,##0.00");
 							break;
 					}
 				}
@@ -347,8 +342,7 @@ namespace prjPortfolioSet
 				// Any failure abandons the rest of the message, which can leave a row partly
 				// redrawn; the error is only logged.
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -358,45 +352,45 @@ namespace prjPortfolioSet
             try {
                 if (this.FlagGetWs) {
 					//035915|Y,OSSP1;1;0;2;2;N;N;0;0;|Y,OSSP|N,CSL|Y,CSLS|N,FW|N,RCL|Y,BLA|N,CENTEL|N,STEC-WA|Y,SCC|
-					string[] a = Strings.Split(txt, "#", -1, CompareMethod.Binary);
-					string s1 = a[0];
-					string[] b = Strings.Split(a[1], "|", -1, CompareMethod.Binary);
-					clsSymbol tmp = default(clsSymbol);
-					string[] c;
+					string[] parts = Strings.Split(txt, "#", -1, CompareMethod.Binary);
+					string symbols = parts[0];
+					string[] records = Strings.Split(parts[1], "|", -1, CompareMethod.Binary);
+					clsSymbol holding = default(clsSymbol);
+					string[] fields;
 					byte i = default(byte);
 					var loopTo = (byte)(this.oListOfSymbols.Symbols.Count - 1);
 					for (i = 0; i <= loopTo; i++) {
-						tmp = this.oListOfSymbols.Symbols[i];
-						// b needs at least one record per holding in the list. A short list
+						holding = this.oListOfSymbols.Symbols[i];
+						// records must hold one record per holding in the list. A short list
 						// throws, and the catch then skips the web service call and leaves
 						// FlagGetWs set.
-						c = Strings.Split(b[i], ";", -1, CompareMethod.Binary);
-						tmp.Row = Conversions.ToInteger(c[0]);
-						tmp.Symbol = c[1];
-						tmp.Price = Conversions.ToDouble(this.mdlFunctions.ChkVal(c[2]));
-						tmp.Qty = Conversions.ToInteger(this.mdlFunctions.ChkVal(c[3]));
-						tmp.SellPrice = Conversions.ToDouble(this.mdlFunctions.ChkVal(c[4]));
-						tmp.SellQty = Conversions.ToInteger(this.mdlFunctions.ChkVal(c[5]));
-						tmp.Lower = c[6];
+						fields = Strings.Split(records[i], ";", -1, CompareMethod.Binary);
+						holding.Row = Conversions.ToInteger(fields[0]);
+						holding.Symbol = fields[1];
+						holding.Price = Conversions.ToDouble(this.mdlFunctions.ChkVal(fields[2]));
+						holding.Qty = Conversions.ToInteger(this.mdlFunctions.ChkVal(fields[3]));
+						holding.SellPrice = Conversions.ToDouble(this.mdlFunctions.ChkVal(fields[4]));
+						holding.SellQty = Conversions.ToInteger(this.mdlFunctions.ChkVal(fields[5]));
+						holding.Lower = fields[6];
 						// An empty Lower or Upper is still stored but raises no alert.
-						if (Operators.CompareString(c[6], "", false) != 0) {
+						if (Operators.CompareString(fields[6], "", false) != 0) {
 							// The first argument is the zero-based holding index. Data rows start
 							// at grid row 2, so Row 5 gives 3, and a Row below 2 makes ToByte
 							// throw.
 							if (this.AlertSettingEvent != null)
-								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), "<=", tmp.Lower, "Port: ");
+								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(holding.Row) - 2), Conversions.ToByte(holding.Row), holding.Symbol, Conversions.ToString(holding.Price), "<=", holding.Lower, "Port: ");
 						}
 
-						tmp.Upper = c[7];
-						if (Operators.CompareString(c[7], "", false) != 0) {
+						holding.Upper = fields[7];
+						if (Operators.CompareString(fields[7], "", false) != 0) {
 							if (this.AlertSettingEvent != null)
-								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(tmp.Row) - 2), Conversions.ToByte(tmp.Row), tmp.Symbol, Conversions.ToString(tmp.Price), ">=", tmp.Upper, "Port: ");
+								this.AlertSettingEvent(Conversions.ToByte(Conversions.ToShort(holding.Row) - 2), Conversions.ToByte(holding.Row), holding.Symbol, Conversions.ToString(holding.Price), ">=", holding.Upper, "Port: ");
 
 						}
-						this.oListOfSymbols.Symbols[(int)i] = tmp;
+						this.oListOfSymbols.Symbols[i] = holding;
 					}
 
-					this.load_ws.ReturnValueAsync(this.m_KeyAuth, "034", s1);
+					this.load_ws.ReturnValueAsync(this.m_KeyAuth, "034", symbols);
 
 					// Clearing FlagGetWs stops both this method and DataIn until SetNewFormat runs
 					// again.
@@ -407,8 +401,7 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -427,8 +420,7 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -459,36 +451,35 @@ namespace prjPortfolioSet
 						}
 						catch (Exception ex) {
 							ProjectData.SetProjectError(ex);
-							Exception __unusedException1__ = ex;
 							ProjectData.ClearProjectError();
 						}
 
-						string[] a = null;
-						string[] b = null;
-						a = Strings.Split(this.strSymbolList, "#", -1, CompareMethod.Binary);
-						string s = a[0];
-						b = Strings.Split(s, ";", -1, CompareMethod.Binary);
+						string[] parts = null;
+						string[] symbolNames = null;
+						parts = Strings.Split(this.strSymbolList, "#", -1, CompareMethod.Binary);
+						string symbols = parts[0];
+						symbolNames = Strings.Split(symbols, ";", -1, CompareMethod.Binary);
 						// The row count is the number of ";" fields in the first "#" part, empty
 						// ones included: "A;B;" gives 3 rows.
-						double n = b.Length;
+						double rowCount = symbolNames.Length;
 						this.oListOfSymbols.Symbols = null;
 						// The previous holdings are discarded and the grid rows are recreated
 						// empty.
 						this.oListOfSymbols = new clsListOfSymbols();
-						this.Rows = n;
+						this.Rows = rowCount;
 
 						this.oGridlist.RemoveAllItem();
 						this.SetFormatHeadTable();
 						byte i = default(byte);
 						// The bound is a byte, so at most 255 rows are added.
-						var loopTo = (byte)Math.Round(n);
+						var loopTo = (byte)Math.Round(rowCount);
 						for (i = 1; i <= loopTo; i++)
 							this.oGridlist.AddItem("");
 
 						// The third "#" part gives VAT, then commission, separated by ";".
-						string[] c2 = Strings.Split(a[2], ";", -1, CompareMethod.Binary);
-						this.Vat = Conversions.ToDouble(c2[0]);
-						this.CM = Conversions.ToDouble(c2[1]);
+						string[] vatAndCM = Strings.Split(parts[2], ";", -1, CompareMethod.Binary);
+						this.Vat = Conversions.ToDouble(vatAndCM[0]);
+						this.CM = Conversions.ToDouble(vatAndCM[1]);
 					}
 
 					int j = default(int);
@@ -496,51 +487,51 @@ namespace prjPortfolioSet
 					// Row 1 is the header; data rows start at 2.
 					for (j = 2; j <= loopTo1; j++) {
 						//Symbol
-						this.oGridlist.set_TextAlignMatrix(j, 1, StockGridList.TextAlign.TextLeft);
-						//Last
-						this.oGridlist.set_TextAlignMatrix(j, 2, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Symbol, StockGridList.TextAlign.TextLeft);
+						//Price
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Price, StockGridList.TextAlign.TextCenter);
 						//Qty
-						this.oGridlist.set_TextAlignMatrix(j, 3, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Qty, StockGridList.TextAlign.TextCenter);
 						//Cost
-						this.oGridlist.set_TextAlignMatrix(j, 4, StockGridList.TextAlign.TextCenter);
-						//PRICE
-						this.oGridlist.set_TextAlignMatrix(j, 5, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Cost, StockGridList.TextAlign.TextCenter);
+						//Last
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Last, StockGridList.TextAlign.TextCenter);
 						//SellPRICE
 
-						this.oGridlist.set_TextAlignMatrix(j, 6, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.SellPrice, StockGridList.TextAlign.TextCenter);
 						//Chg
-						this.oGridlist.set_TextAlignMatrix(j, 7, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.PortChg, StockGridList.TextAlign.TextCenter);
 						//PL
-						this.oGridlist.set_TextAlignMatrix(j, 8, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.PL, StockGridList.TextAlign.TextCenter);
 						//PerPL
-						this.oGridlist.set_TextAlignMatrix(j, 9, StockGridList.TextAlign.TextCenter);
-						//Last
-						this.oGridlist.set_TextAlignMatrix(j, 10, StockGridList.TextAlign.TextCenter);
-						//PerChg
-						this.oGridlist.set_TextAlignMatrix(j, 11, StockGridList.TextAlign.TextCenter);
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.PerPL, StockGridList.TextAlign.TextCenter);
+						//Lower
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Lower, StockGridList.TextAlign.TextCenter);
+						//Upper
+						this.oGridlist.set_TextAlignMatrix(j, (int)PortfolioColumn.Upper, StockGridList.TextAlign.TextCenter);
 
-						this.oGridlist.set_FormatStringMatrix(j, 1, "");
-						//Last
-						this.oGridlist.set_FormatStringMatrix(j, 2, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Symbol, "");
+						//Price
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Price, "#,##0.00");
 						//Qty
-						this.oGridlist.set_FormatStringMatrix(j, 3, "#,##0");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Qty, "#,##0");
 						//Cost
-						this.oGridlist.set_FormatStringMatrix(j, 4, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Cost, "#,##0.00");
 						//MarketPrice
-						this.oGridlist.set_FormatStringMatrix(j, 5, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Last, "#,##0.00");
 						//MarketChg
-						this.oGridlist.set_FormatStringMatrix(j, 7, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.PortChg, "#,##0.00");
 						//SellPRICE
 
-						this.oGridlist.set_FormatStringMatrix(j, 6, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.SellPrice, "#,##0.00");
 						//PL
-						this.oGridlist.set_FormatStringMatrix(j, 8, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.PL, "#,##0.00");
 
-						this.oGridlist.set_FormatStringMatrix(j, 9, "#,##0.00");
-						//Last
-						this.oGridlist.set_FormatStringMatrix(j, 10, "#,##0.00");
-						//PerChg
-						this.oGridlist.set_FormatStringMatrix(j, 11, "#,##0.00");
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.PerPL, "#,##0.00");
+						//Lower
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Lower, "#,##0.00");
+						//Upper
+						this.oGridlist.set_FormatStringMatrix(j, (int)PortfolioColumn.Upper, "#,##0.00");
 
 					}
 
@@ -551,9 +542,8 @@ namespace prjPortfolioSet
 				}
 				catch (Exception ex) {
 					ProjectData.SetProjectError(ex);
-					Exception __unusedException1__ = ex;
 
-					this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+					this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 					ProjectData.ClearProjectError();
 				}
 			}
@@ -610,7 +600,6 @@ namespace prjPortfolioSet
 				}
 				catch (Exception ex) {
 					ProjectData.SetProjectError(ex);
-					Exception __unusedException2__ = ex;
 					ProjectData.ClearProjectError();
 				}
 				this.tstxtVat.Text = Strings.Format(this.dblVat, "#,##0.00"); this.tstxtCM.Text = Strings.Format(this.dblCM, "#,##0.0000"); this.tstxtTotalCost.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00"); this.tstxtTotalPPL.Text = Strings.Format(Conversion.Val("0.00"), "#,##0.00");
@@ -618,7 +607,7 @@ namespace prjPortfolioSet
 
 			PictureBox1.Refresh();
 
-			this.Rows = (double)this.m_Rows;
+			this.Rows = this.m_Rows;
 
 				int i, j2 = default(int);
 				clsSymbol newSymbol = default(clsSymbol);
@@ -644,9 +633,8 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
 
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 		}
@@ -697,9 +685,8 @@ namespace prjPortfolioSet
 			}
 			catch (Exception ex) {
 				ProjectData.SetProjectError(ex);
-				Exception __unusedException1__ = ex;
 
-				this.mdlFunctions.AddErrorToLog((string)System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), __unusedException1__);
+				this.mdlFunctions.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex);
 				ProjectData.ClearProjectError();
 			}
 			finally {
