@@ -224,17 +224,17 @@ namespace prjPortfolioSet
 			double dblChg = bSell ? s.SellChg : s.PortChg;
 			double dblPL = bSell ? s.SellPL : s.PL;
 			double dblPerPL = bSell ? s.SellPerPL : s.PerPL;
-			RefreshTextMatrix(r, 1, s.Symbol);
-			RefreshTextMatrix(r, 2, Conversions.ToString(s.Price));
-			RefreshTextMatrix(r, 3, Conversions.ToString(bSell ? s.SellQty : s.Qty));
-			RefreshTextMatrix(r, 4, Conversions.ToString(s.Cost));
-			RefreshTextMatrix(r, 5, Conversions.ToString(s.Last));
-			RefreshTextMatrix(r, 6, Conversions.ToString(s.SellPrice));
-			RefreshTextMatrix(r, 7, Conversions.ToString(dblChg));
-			RefreshTextMatrix(r, 8, Conversions.ToString(dblPL));
-			RefreshTextMatrix(r, 9, Strings.Format(dblPerPL, "#,##0.00"));
-			RefreshTextMatrix(r, 10, s.Lower);
-			RefreshTextMatrix(r, 11, s.Upper);
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Symbol, s.Symbol);
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Price, Conversions.ToString(s.Price));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Qty, Conversions.ToString(bSell ? s.SellQty : s.Qty));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Cost, Conversions.ToString(s.Cost));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Last, Conversions.ToString(s.Last));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.SellPrice, Conversions.ToString(s.SellPrice));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.PortChg, Conversions.ToString(dblChg));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.PL, Conversions.ToString(dblPL));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.PerPL, Strings.Format(dblPerPL, "#,##0.00"));
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Lower, s.Lower);
+			RefreshTextMatrix(r, (byte)PortfolioColumn.Upper, s.Upper);
 			Color oPriceColor;
 			if (s.Last == 0 || (s.Prev == 0 && s.IPO == 0))
 				oPriceColor = this.oNoChgColor;
@@ -244,14 +244,14 @@ namespace prjPortfolioSet
 				oPriceColor = this.oFloorColor;
 			else
 				oPriceColor = GetCompareColor(0, s.Chg);
-			RefreshFontColor(r, 1, oPriceColor);
-			RefreshFontColor(r, 5, oPriceColor);
-			foreach (byte c in new byte[] { 2, 3, 6, 10, 11 })
+			RefreshFontColor(r, (byte)PortfolioColumn.Symbol, oPriceColor);
+			RefreshFontColor(r, (byte)PortfolioColumn.Last, oPriceColor);
+			foreach (byte c in new byte[] { (byte)PortfolioColumn.Price, (byte)PortfolioColumn.Qty, (byte)PortfolioColumn.SellPrice, (byte)PortfolioColumn.Lower, (byte)PortfolioColumn.Upper })
 				RefreshFontColor(r, c, this.oNormalColor);
-			RefreshFontColor(r, 4, this.oValueColor);
-			RefreshFontColor(r, 7, GetCompareColor(0, dblChg));
-			RefreshFontColor(r, 8, GetCompareColor(0, dblPL));
-			RefreshFontColor(r, 9, GetCompareColor(0, dblPerPL));
+			RefreshFontColor(r, (byte)PortfolioColumn.Cost, this.oValueColor);
+			RefreshFontColor(r, (byte)PortfolioColumn.PortChg, GetCompareColor(0, dblChg));
+			RefreshFontColor(r, (byte)PortfolioColumn.PL, GetCompareColor(0, dblPL));
+			RefreshFontColor(r, (byte)PortfolioColumn.PerPL, GetCompareColor(0, dblPerPL));
 		}
 
 		private void ShowTotals()
