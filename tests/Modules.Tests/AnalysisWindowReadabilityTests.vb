@@ -5,7 +5,7 @@ Imports Xunit
 ''' each control set up as its 069 window sets it, on the window's black, and read as drawn.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue42Tests
+Public Class AnalysisWindowReadabilityTests
 
     Private ReadOnly oFixture As ServerFixture
 

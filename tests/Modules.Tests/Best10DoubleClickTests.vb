@@ -7,7 +7,7 @@ Imports Xunit
 ''' (14,4), which frmBidOfferSet10 answers with Sign History and the summary window, as 058's grid does.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue64dTests
+Public Class Best10DoubleClickTests
 
     Private ReadOnly oFixture As ServerFixture
 

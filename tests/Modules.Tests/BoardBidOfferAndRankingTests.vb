@@ -8,7 +8,7 @@ Imports Bbo10 = TorneRel.Windows.Forms.ThreeBestBidOffer10
 ''' control set up as its 069 window sets it and used as a user does.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue48bTests
+Public Class BoardBidOfferAndRankingTests
 
     Private ReadOnly oFixture As ServerFixture
 

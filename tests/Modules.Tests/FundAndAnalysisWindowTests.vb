@@ -7,7 +7,7 @@ Imports Xunit
 ''' its 069 window sets it, driven as a user drives it, on the stand-in's data.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue49bTests
+Public Class FundAndAnalysisWindowTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -6,7 +6,7 @@ Imports Xunit
 ''' Screener reads, the control set up with its Default profile as 069 frmFundRanking sets it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue56cTests
+Public Class FundRankingConditionTests
 
     Private ReadOnly oFixture As ServerFixture
 

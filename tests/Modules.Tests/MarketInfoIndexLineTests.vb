@@ -7,7 +7,7 @@ Imports Xunit
 ''' (95 SET50, 90 SET100 ...) with market A, so the block's volume, value, trades and breadth move.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue64aTests
+Public Class MarketInfoIndexLineTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -8,7 +8,7 @@ Imports Xunit
 ''' symbol box, Esc drops the text typed there for the symbol shown.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue72bTests
+Public Class NewsOpenWithAndHotKeyTests
 
     Private ReadOnly oFixture As ServerFixture
 

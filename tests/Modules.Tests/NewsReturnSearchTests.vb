@@ -3,10 +3,10 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 76 item 4 for 072 wcNews: Return in the symbol box searches as the Search button does (item 3,
-''' a market headline's right press, is in Issue72bTests).
+''' a market headline's right press, is in NewsOpenWithAndHotKeyTests).
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue76cTests
+Public Class NewsReturnSearchTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -5,7 +5,7 @@ Imports Xunit
 ''' Issue 79 item 2 for 072 wcNews: after a search, Space and a typed symbol replace the symbol shown.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue79bTests
+Public Class NewsSymbolReplaceTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -7,7 +7,7 @@ Imports Xunit
 ''' was typed there and the symbols shown stay.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue60cTests
+Public Class NvdrCostAverageHotKeyTests
 
     Private ReadOnly oFixture As ServerFixture
 

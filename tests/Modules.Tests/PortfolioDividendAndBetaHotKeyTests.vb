@@ -10,7 +10,7 @@ Imports Xunit
 ''' lacked them. Space puts the typing in the symbol box, Esc puts back the symbol shown.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue68bTests
+Public Class PortfolioDividendAndBetaHotKeyTests
 
     Private ReadOnly oFixture As ServerFixture
 

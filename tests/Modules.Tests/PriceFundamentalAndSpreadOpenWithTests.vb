@@ -8,7 +8,7 @@ Imports Xunit
 ''' names the card's symbol, or the symbol of the row under the pointer.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue72aTests
+Public Class PriceFundamentalAndSpreadOpenWithTests
 
     Private ReadOnly oFixture As ServerFixture
 

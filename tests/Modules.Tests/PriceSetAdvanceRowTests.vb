@@ -6,7 +6,7 @@ Imports Xunit
 ''' of ParamPriceSETAdvance that it uses as a grid column meets its column (idx, one up).
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue48aTests
+Public Class PriceSetAdvanceRowTests
 
     Private ReadOnly oFixture As ServerFixture
 

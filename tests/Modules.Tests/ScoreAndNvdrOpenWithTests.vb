@@ -10,7 +10,7 @@ Imports Xunit
 ''' host's Space and Esc (frmMainModule.PressHotKey calls OnspaceBar and OnEsc late-bound).
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue72gTests
+Public Class ScoreAndNvdrOpenWithTests
 
     Private ReadOnly oFixture As ServerFixture
 

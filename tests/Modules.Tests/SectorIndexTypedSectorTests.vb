@@ -7,7 +7,7 @@ Imports Xunit
 ''' and the row's last column shows beside the vertical scroll bar.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue48cTests
+Public Class SectorIndexTypedSectorTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -9,7 +9,7 @@ Imports Xunit
 ''' symbol box, Esc drops what was typed there for the symbol shown.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue68aTests
+Public Class SectorPePbvAndWarrantHotKeyTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -8,7 +8,7 @@ Imports Xunit
 ''' chart does, by its group number (95 SET50, 89 sSET ...) with market A.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue64gTests
+Public Class SectoralIndicesAndWarrantIndexLineTests
 
     Private ReadOnly oFixture As ServerFixture
 

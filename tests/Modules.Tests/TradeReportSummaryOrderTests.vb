@@ -6,7 +6,7 @@ Imports Xunit
 ''' first, and a PD line keeps that order.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue76eTests
+Public Class TradeReportSummaryOrderTests
 
     Private ReadOnly oFixture As ServerFixture
 

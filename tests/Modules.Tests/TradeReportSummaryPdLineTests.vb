@@ -6,7 +6,7 @@ Imports Xunit
 ''' PD lines (plain symbols) alike, so a PD line for a listed symbol adds to its row.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue72dTests
+Public Class TradeReportSummaryPdLineTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -5,7 +5,7 @@ Imports Xunit
 ''' SetValueToList works the market cap out of ListedShare x the Last it already holds.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue71cTests
+Public Class AdvancedBoardFieldOrderTests
 
     Private ReadOnly oFixture As ServerFixture
 

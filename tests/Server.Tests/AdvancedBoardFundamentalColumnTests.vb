@@ -5,7 +5,7 @@ Imports Xunit
 ''' and market cap (M฿) from financials.txt and set_book.txt, on the last price; the day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue67dTests
+Public Class AdvancedBoardFundamentalColumnTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -7,7 +7,7 @@ Imports Xunit
 ''' (symbol type 14) of that series (field 7, issue 79 item 1). The day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue75aTests
+Public Class ContinuousChartReplyTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -7,7 +7,7 @@ Imports Xunit
 ''' quarter, no paid-up capital (paidup.txt) having changed in the years statements.txt covers.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue67eTests
+Public Class EpsAndPaidUpDataTests
 
     Private ReadOnly oFixture As ServerFixture
 

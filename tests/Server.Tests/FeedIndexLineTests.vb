@@ -8,12 +8,12 @@ Imports Xunit
 ''' carrying the figures that Market Info (Cmd 0161) gives the index.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue63aTests
+Public Class FeedIndexLineTests
 
     <Fact>
     Public Sub TheFeedSendsIsLinesForTheIndicesOfTheTradedSymbol()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
+            Dim lst As List(Of Message) = TradeOnceAndDataAgreementTests.FeedLines(oClient)
             ' DELTA is in SET100, sSET and SETTHSI, not in SET50: its trade is followed by their IS lines alone.
             Dim intDelta As Integer = lst.FindIndex(Function(m) m.MsgType = "LE" AndAlso m.GetValue(Message.SET_LE.Share) = "DELTA")
             Dim intNext As Integer = lst.FindIndex(intDelta + 1, Function(m) m.MsgType = "LE")

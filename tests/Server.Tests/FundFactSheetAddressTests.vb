@@ -6,7 +6,7 @@ Imports Xunit
 ''' to, and a GET of that address gives the stand-in's placeholder document.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue71dTests
+Public Class FundFactSheetAddressTests
 
     Private ReadOnly oFixture As ServerFixture
 

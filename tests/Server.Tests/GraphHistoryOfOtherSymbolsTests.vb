@@ -7,7 +7,7 @@ Imports Xunit
 ''' symbol's day, a series' intraday bars, and the symbol type, board lot and multiplier the chart reads. The day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue71aTests
+Public Class GraphHistoryOfOtherSymbolsTests
 
     Private ReadOnly oFixture As ServerFixture
 

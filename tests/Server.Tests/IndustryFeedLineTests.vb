@@ -7,12 +7,12 @@ Imports Xunit
 ''' level at field No + 4 and its "name#volume#value" at entry No, as Cmd 0163 works out its day.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue67aTests
+Public Class IndustryFeedLineTests
 
     <Fact>
     Public Sub TheFeedSendsEachIndustrysDayAsCmd0163GivesIt()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
+            Dim lst As List(Of Message) = TradeOnceAndDataAgreementTests.FeedLines(oClient)
             ' Industry 1 of each market: RESOURC (SET; 213.42, 380,000 shares), TECH (mai).
             For Each arrMarket As String() In {({"SET", "IV", "IVV"}), ({"mai", "IM", "IVM"})}
                 ' name;no;prev;index;volume;value;time

@@ -9,7 +9,7 @@ Imports Xunit
 ''' and low, in Cmd 0161, the feed's IU/MIU lines and Cmd 0056's bar of today.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue59aTests
+Public Class MarketIndexLevelTests
 
     Private ReadOnly oFixture As ServerFixture
 
@@ -33,7 +33,7 @@ Public Class Issue59aTests
     <Fact>
     Public Sub TheFeedsIndexLinesMoveWithTheTrades()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
+            Dim lst As List(Of Message) = TradeOnceAndDataAgreementTests.FeedLines(oClient)
             ' PTT's first trade put the SET at 1385.83; the last IU gives the day's level, high and low.
             Dim oFirst As Message = lst.First(Function(m) m.MsgType = "IU"), oLast As Message = lst.Last(Function(m) m.MsgType = "IU")
             Assert.Equal({"1385.83", "872.56", "1939.20"}, {oFirst.GetValue(Message.SET_IU.Index), oFirst.GetValue(Message.SET_IU.IdxSET50), oFirst.GetValue(Message.SET_IU.IdxSET100)})

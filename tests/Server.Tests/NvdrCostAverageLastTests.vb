@@ -6,7 +6,7 @@ Imports Xunit
 ''' traded (090 ucNVDRCostAvgAnalysis shows it as Last), not its last close.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue75bTests
+Public Class NvdrCostAverageLastTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -7,7 +7,7 @@ Imports Xunit
 ''' its members' volume and value. The day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue63bTests
+Public Class OtherIndexLevelTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -7,7 +7,7 @@ Imports Xunit
 ''' page's EPS on the listed shares; the day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue63cTests
+Public Class PremiumFluctuationAndEpsTests
 
     Private ReadOnly oFixture As ServerFixture
 

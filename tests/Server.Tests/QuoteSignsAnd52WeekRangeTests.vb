@@ -5,7 +5,7 @@ Imports Xunit
 ''' (36) and its 52-week high and low (38/39), which 058 wcThreeBBO shows and opens Stock Focus by.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue59bTests
+Public Class QuoteSignsAnd52WeekRangeTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -8,7 +8,7 @@ Imports Xunit
 ''' trade log and scan windows read, each called as its window calls it and read as it reads it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue43bTests
+Public Class RankingBoardAndScanReplyTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -9,7 +9,7 @@ Imports Xunit
 ''' the SET100 level, readable group colours and the index, sector and TFEX market lines.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue54aTests
+Public Class RepliesFollowTheDaysTradesTests
 
     Private ReadOnly oFixture As ServerFixture
 
@@ -82,7 +82,7 @@ Public Class Issue54aTests
     <Fact>
     Public Sub TheFeedSendsTheIndexSectorAndTfexLinesThatTheTradesMove()
         Using oDay As New ServerFixture(False), oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-            Dim lst As List(Of Message) = Issue50Tests.FeedLines(oClient)
+            Dim lst As List(Of Message) = TradeOnceAndDataAgreementTests.FeedLines(oClient)
             ' The last IU and MIU carry the day's value as Market Info (Cmd 0161) gives it.
             Dim arrMarket As String()() = Reply("0161", "SET;MAI", oDay).Split("|"c).Select(Function(r) r.Split(";"c)).ToArray()
             Assert.Equal(arrMarket(0)(7), lst.Last(Function(m) m.MsgType = "IU").GetValue(Message.SET_IU.VTotValTraded))

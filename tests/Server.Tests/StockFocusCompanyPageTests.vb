@@ -7,7 +7,7 @@ Imports Xunit
 ''' as a Best Bid Offer's sign cell asks Right Benefits (by com_id).
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue59cTests
+Public Class StockFocusCompanyPageTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -9,7 +9,7 @@ Imports Xunit
 ''' Best Bid Offer's sign cell (com_id) ask for them, computed from the data files; the day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue59dTests
+Public Class StockFocusStatisticPageTests
 
     Private ReadOnly oFixture As ServerFixture
 

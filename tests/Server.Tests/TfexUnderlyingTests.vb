@@ -6,7 +6,7 @@ Imports Xunit
 ''' the day is over.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue67cTests
+Public Class TfexUnderlyingTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -9,7 +9,7 @@ Imports Xunit
 ''' replies agree with its own data files, each called as its window calls it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue50Tests
+Public Class TradeOnceAndDataAgreementTests
 
     Private ReadOnly oFixture As ServerFixture
 

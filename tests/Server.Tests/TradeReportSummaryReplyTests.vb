@@ -5,7 +5,7 @@ Imports Xunit
 ''' Issue 71 (item 2): Cmd 0058 (Trade Report Summary) answers today's special trades only once the
 ''' feed has sent them as PD lines, as Cmd 005's field 28 counts them; earlier days' in full.
 ''' </summary>
-Public Class Issue71bTests
+Public Class TradeReportSummaryReplyTests
 
     <Fact>
     Public Sub TodaysSpecialTradesAreAnsweredOnceTheFeedHasSentThem()
@@ -15,7 +15,7 @@ Public Class Issue71bTests
             ' Yesterday's two and the day before's one stay in the five days.
             Assert.Equal({"900101", "900201", "900202"}, oDay.NewService().ReturnValue("USER", "0058", "ALL|5|30").Split("#"c)(1).Split("|"c).Select(Function(r) r.Split(";"c)(4)).ToArray())
             Using oClient As New TcpClient("127.0.0.1", oDay.RealtimePort)
-                Issue50Tests.FeedLines(oClient)
+                TradeOnceAndDataAgreementTests.FeedLines(oClient)
             End Using
             Assert.Equal({"900301", "900302", "900303", "900304", "900305", "900306"}, oDay.NewService().ReturnValue("USER", "0058", "ALL|1|30").Split("#"c)(1).Split("|"c).Select(Function(r) r.Split(";"c)(4)).ToArray())
         End Using

@@ -9,7 +9,7 @@ Imports Xunit
 ''' live line and in each reply that loads the same row.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue43cTests
+Public Class TradedValueUnitTests
 
     Private ReadOnly oFixture As ServerFixture
 

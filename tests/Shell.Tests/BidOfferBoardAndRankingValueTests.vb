@@ -4,18 +4,18 @@ Imports Xunit
 
 ''' <summary>
 ''' Bid/offer, price boards and rankings that showed wrong or no values (issue 41): each window
-''' opened as the program opens it (Issue28Tests.Open, or the menus of a started program), given
+''' opened as the program opens it (ModuleWindowTests.Open, or the menus of a started program), given
 ''' its input as a user gives it and read as its screen shows it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue41Tests
+Public Class BidOfferBoardAndRankingValueTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
-        Dim oSetUp As New Issue28Tests(fixture)
-        oStart = New Issue26Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
+        oStart = New ProgramStartTests(fixture)
         arrSymbolListSet = New List(Of String) From {"PTT", "AOT", "KBANK"}
     End Sub
 
@@ -54,15 +54,15 @@ Public Class Issue41Tests
     ''' <summary>Best Bid Offer: the best bid and offer volumes are drawn, and a changed one flashes and comes back.</summary>
     <Fact>
     Public Sub BestBidOfferDrawsItsBestVolumesAndEndsTheirFlash()
-        Dim oWindow As BidOfferSET = CType(Issue28Tests.Open(FeatureType.ThreeBestBidOffer, "PTT").Form, BidOfferSET)
+        Dim oWindow As BidOfferSET = CType(ModuleWindowTests.Open(FeatureType.ThreeBestBidOffer, "PTT").Form, BidOfferSET)
         ' At a module window's size, as a user leaves it.
         oWindow.Size = New Size(900, 500)
         Dim oGrid As StockGridList = oWindow.wcBidOfferSET1.oGridList
-        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 5) <> "" AndAlso oGrid.TextMatrix(2, 8) <> ""), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 5) <> "" AndAlso oGrid.TextMatrix(2, 8) <> ""), ModuleWindowTests.Logs())
         ' PTT's best bid volume goes from 1,520,000 to 50,000 shares.
         oWindow.DataInText("TPB,PTT;34.60;500;34.50;1800;34.25;3200;1101;10:50:00;34.00;4100;33.75;950", "TPB", "PTT")
-        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 5) = "50,000"), Issue28Tests.Logs())
-        Assert.True(PumpUntil(Function() oGrid.GetItemMatrix(2, 5).BackColorMatrix = oGrid.BackColor, 3000), "the flash stayed: " & Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 5) = "50,000"), ModuleWindowTests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.GetItemMatrix(2, 5).BackColorMatrix = oGrid.BackColor, 3000), "the flash stayed: " & ModuleWindowTests.Logs())
         Assert.NotEqual(0, InkIn(oGrid, 2, 5))
         Assert.NotEqual(0, InkIn(oGrid, 2, 8))
     End Sub
@@ -70,22 +70,22 @@ Public Class Issue41Tests
     ''' <summary>Best 10 Bid Offer: the BigLot cell shows PTT's (special_trades.txt: 1,500,000 + 1,000,000 shares) and the feed's bid changes take.</summary>
     <Fact>
     Public Sub Best10BidOfferShowsTheBigLotAndTakesTheFeed()
-        Dim oWindow As frmBidOfferSet10 = CType(Issue28Tests.Open(FeatureType.BidOffer10Spread, "PTT").Form, frmBidOfferSet10)
+        Dim oWindow As frmBidOfferSet10 = CType(ModuleWindowTests.Open(FeatureType.BidOffer10Spread, "PTT").Form, frmBidOfferSet10)
         Dim oGrid As StockGridList = oWindow.wcBidOfferSET10.oGridList
-        Assert.True(PumpUntil(Function() oGrid.TextMatrix(14, 4) <> ""), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(14, 4) <> ""), ModuleWindowTests.Logs())
         Assert.Equal("2,500,000", oGrid.TextMatrix(14, 4))
         oWindow.DataInText("TPB,PTT;34.60;500;34.50;1800;34.25;3200;1101;10:50:00;34.00;4100;33.75;950", "TPB", "PTT")
         PumpUntil(Function() False, 1000)
-        Assert.DoesNotContain("Interval", Issue28Tests.Logs())
-        Assert.DoesNotContain("Conversion from string", Issue28Tests.Logs())
+        Assert.DoesNotContain("Interval", ModuleWindowTests.Logs())
+        Assert.DoesNotContain("Conversion from string", ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>Top 30 Active by volume lists the most active first (data/trades.txt: PTT 380,000 shares, SCC 1,500).</summary>
     <Fact>
     Public Sub Top30ActiveListsTheMostActiveFirst()
-        Dim oWindow As TopActive = CType(Issue28Tests.Open(FeatureType.TopActive, "", Bought(FeatureType.TopActive)).Form, TopActive)
-        Dim oGrid As StockGridList = Issue28Tests.FieldOf(oWindow.wcTopActive1, "oGridlist")
-        Assert.True(PumpUntil(Function() oGrid.Columns.Count > 0 AndAlso oGrid.Rows > 1 AndAlso oGrid.TextMatrix(1, 1) <> ""), Issue28Tests.Logs())
+        Dim oWindow As TopActive = CType(ModuleWindowTests.Open(FeatureType.TopActive, "", Bought(FeatureType.TopActive)).Form, TopActive)
+        Dim oGrid As StockGridList = ModuleWindowTests.FieldOf(oWindow.wcTopActive1, "oGridlist")
+        Assert.True(PumpUntil(Function() oGrid.Columns.Count > 0 AndAlso oGrid.Rows > 1 AndAlso oGrid.TextMatrix(1, 1) <> ""), ModuleWindowTests.Logs())
         Dim lstShown As List(Of String) = oGrid.ItemsSort.Select(Function(i) oGrid.TextMatrix(i + oGrid.StepFirstRow, 1)).Where(Function(s) s <> "").ToList()
         Assert.Equal("PTT", lstShown.First())
         Assert.Equal("SCC", lstShown.Last())
@@ -96,7 +96,7 @@ Public Class Issue41Tests
     <InlineData(FeatureType.XDRanking)>
     <InlineData(FeatureType.TopActive)>
     Public Sub TheAvgVal5BoxIsWideEnoughToTypeIn(ByVal oFeature As FeatureType)
-        Dim oWindow As frmMainModule = Issue28Tests.Open(oFeature, "", If(oFeature = FeatureType.TopActive, Bought(oFeature), Nothing)).Form
+        Dim oWindow As frmMainModule = ModuleWindowTests.Open(oFeature, "", If(oFeature = FeatureType.TopActive, Bought(oFeature), Nothing)).Form
         Dim oBox As ToolStripTextBox = If(oFeature = FeatureType.XDRanking, CType(oWindow, XDRanking).wcXDRanking.ToolStripTextBox, CType(oWindow, TopActive).wcTopActive1.cTextBox)
         PumpUntil(Function() False, 500)
         oBox.Owner.PerformLayout()
@@ -106,17 +106,17 @@ Public Class Issue41Tests
     ''' <summary>Beta View by Symbol loads a second symbol; the Beta View by Sector item opens no window of its own.</summary>
     <Fact>
     Public Sub BetaViewTakesASecondSymbolAndItsSectorMenuOpensNoEmptyWindow()
-        Dim oWindow As BetaView = CType(Issue28Tests.Open(FeatureType.BetaViewBySymbol, "").Form, BetaView)
+        Dim oWindow As BetaView = CType(ModuleWindowTests.Open(FeatureType.BetaViewBySymbol, "").Form, BetaView)
         Dim oBeta As TorneRel.Windows.Forms.BetaView.wcBetaView = oWindow.wcBetaView1
         ' The symbols the start lists for it.
         AutoCPCustomSourceStockInfo.AddRange({"PTT", "KBANK"})
         oBeta.AutoComplete = True
         For Each strSymbol As String In {"PTT", "KBANK"}
-            Assert.True(PumpUntil(Function() CBool(Issue28Tests.FieldOf(oBeta, "FlagGetWS"))), Issue28Tests.Logs())
-            Issue34bTests.Enter(oBeta.ComboBox, strSymbol)
-            Assert.True(PumpUntil(Function() oBeta.SymbolList = strSymbol AndAlso CBool(Issue28Tests.FieldOf(oBeta, "FlagGetWS"))), Issue28Tests.Logs())
+            Assert.True(PumpUntil(Function() CBool(ModuleWindowTests.FieldOf(oBeta, "FlagGetWS"))), ModuleWindowTests.Logs())
+            TypedSymbolWindowTests.Enter(oBeta.ComboBox, strSymbol)
+            Assert.True(PumpUntil(Function() oBeta.SymbolList = strSymbol AndAlso CBool(ModuleWindowTests.FieldOf(oBeta, "FlagGetWS"))), ModuleWindowTests.Logs())
         Next
-        Assert.DoesNotContain("DateTime", Issue28Tests.Logs())
+        Assert.DoesNotContain("DateTime", ModuleWindowTests.Logs())
         Dim intWindows As Integer = TemplateList.ActiveTemplate.Windows.Count
         SmartPortal.My.MyProject.Forms.mdiPortal.BetaViewBySectorlToolStripMenuItem.PerformClick()
         Assert.Equal(intWindows, TemplateList.ActiveTemplate.Windows.Count)
@@ -127,7 +127,7 @@ Public Class Issue41Tests
     Public Sub PriceHighLowTakesATypedSymbol()
         Dim frm As mdiPortal = oStart.StartBought("u41-hl", "PriceHighLow")
         Try
-            ' The main window the windows open in, once the start's template is in (as Issue34bTests start).
+            ' The main window the windows open in, once the start's template is in (as TypedSymbolWindowTests start).
             Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
             frmParent.Show()
             PumpUntil(Function() frmParent.TimerStartApplication.Enabled, 3000)
@@ -138,7 +138,7 @@ Public Class Issue41Tests
             Dim oBoard As prjPriceHL.wcPriceHL = oWindow.wcPriceHL1
             Assert.True(PumpUntil(Function() oBoard.ComBoBox.AutoCompleteCustomSource.Count > 0), "no symbols to take")
             oBoard.OnSpacebar()
-            Issue34bTests.Enter(oBoard.ComBoBox, "PTT")
+            TypedSymbolWindowTests.Enter(oBoard.ComBoBox, "PTT")
             Assert.True(PumpUntil(Function() Enumerable.Range(2, oBoard.oGridList.Rows - 1).Any(Function(r) oBoard.oGridList.TextMatrix(r, 1) = "PTT")), "PTT was refused")
         Finally
             oStart.Close(frm)
@@ -148,13 +148,13 @@ Public Class Issue41Tests
     ''' <summary>Price List Warrant: a click on the Symbol cell opens its box, and the warrant typed there is shown.</summary>
     <Fact>
     Public Sub WarrantBoardTakesASymbolTypedInItsSymbolCell()
-        Dim oWindow As Warrant = CType(Issue28Tests.Open(FeatureType.Warrant, "").Form, Warrant)
+        Dim oWindow As Warrant = CType(ModuleWindowTests.Open(FeatureType.Warrant, "").Form, Warrant)
         Dim oBoard As prjWarrantMultiPage.wcWarrant = oWindow.wcWarrant1
         ClickCell(oBoard.gridlist, 1, 2)
         Assert.True(oBoard.Combobox.Visible, "no symbol box")
-        Issue34bTests.Enter(oBoard.Combobox, "PTT-W1")
+        TypedSymbolWindowTests.Enter(oBoard.Combobox, "PTT-W1")
         ' data/warrants.txt: PTT-W1 last 5.35.
-        Assert.True(PumpUntil(Function() oBoard.gridlist.TextMatrix(2, 2) = "5.35"), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oBoard.gridlist.TextMatrix(2, 2) = "5.35"), ModuleWindowTests.Logs())
         Assert.NotEqual(0, InkIn(oBoard.gridlist, 2, 2))
     End Sub
 
@@ -162,16 +162,16 @@ Public Class Issue41Tests
     <Fact>
     Public Sub PriceSetAdvanceTakesASymbolTypedInItsSymbolCell()
         AutoCPCustomSourceSet.AddRange({"PTT", "AOT", "KBANK"})
-        Dim oWindow As PriceSETAdvance = CType(Issue28Tests.Open(FeatureType.PriceSETAdvance, "").Form, PriceSETAdvance)
+        Dim oWindow As PriceSETAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceSETAdvance, "").Form, PriceSETAdvance)
         Dim oBoard As TorneRel.Windows.Forms.PriceSETAdvance.wcPriceSETAdvance = oWindow.wcPriceSETAdvance1
         oBoard.AutoComplete = True
-        Assert.True(PumpUntil(Function() CBool(Issue28Tests.FieldOf(oBoard, "bGetWs"))), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() CBool(ModuleWindowTests.FieldOf(oBoard, "bGetWs"))), ModuleWindowTests.Logs())
         ClickCell(oBoard.oGridList, 1, 1)
         Assert.True(oBoard.ComboBox.Visible, "no symbol box")
-        Issue34bTests.Enter(oBoard.ComboBox, "PTT")
+        TypedSymbolWindowTests.Enter(oBoard.ComboBox, "PTT")
         ' data/trades.txt: PTT last traded at 34.75.
         Dim idxLast As Integer = TorneRel.Windows.Forms.PriceSETAdvance.idx.Last
-        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(1, 1) = "PTT" AndAlso oBoard.oGridList.TextMatrix(1, idxLast) <> ""), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(1, 1) = "PTT" AndAlso oBoard.oGridList.TextMatrix(1, idxLast) <> ""), ModuleWindowTests.Logs())
         Assert.Equal(34.75, CDbl(oBoard.oGridList.TextMatrix(1, idxLast)))
     End Sub
 
@@ -180,28 +180,28 @@ Public Class Issue41Tests
     <InlineData(FeatureType.CompareAvgVol5Vertical, "oGridVertical")>
     <InlineData(FeatureType.CompareAvgVol5Horizontal, "oGridHorizonRight")>
     Public Sub CompareAvgVol5NamesItsColumns(ByVal oFeature As FeatureType, ByVal strGrid As String)
-        Dim oWindow As CompareAvgVol = CType(Issue28Tests.Open(oFeature, "").Form, CompareAvgVol)
-        Dim oGrid As clsGridList.clsGridList = Issue28Tests.FieldOf(oWindow.wcCompareAvgVol1, strGrid)
-        Assert.True(PumpUntil(Function() oGrid IsNot Nothing AndAlso oGrid.Rows > 1), Issue28Tests.Logs())
+        Dim oWindow As CompareAvgVol = CType(ModuleWindowTests.Open(oFeature, "").Form, CompareAvgVol)
+        Dim oGrid As clsGridList.clsGridList = ModuleWindowTests.FieldOf(oWindow.wcCompareAvgVol1, strGrid)
+        Assert.True(PumpUntil(Function() oGrid IsNot Nothing AndAlso oGrid.Rows > 1), ModuleWindowTests.Logs())
         Assert.Equal({"No.", "Symbol", "AvgVol5", "TradeVol", "%CMPR", "Last", "%Chg"}, Enumerable.Range(1, 7).Select(Function(c) oGrid.TextMatrix(1, c)).ToArray())
     End Sub
 
     ''' <summary>Top 30 P/E opens without an error.</summary>
     <Fact>
     Public Sub Top30PeOpensWithoutAnError()
-        Dim oWindow As Top30PE = CType(Issue28Tests.Open(FeatureType.Top30PE, "").Form, Top30PE)
+        Dim oWindow As Top30PE = CType(ModuleWindowTests.Open(FeatureType.Top30PE, "").Form, Top30PE)
         Dim oGrid As StockGridList = oWindow.wcTop30PE1.oGridList
-        Assert.True(PumpUntil(Function() oGrid.Rows > 2 AndAlso oGrid.TextMatrix(2, 1) <> ""), Issue28Tests.Logs())
-        Assert.DoesNotContain("SetBgColor", Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows > 2 AndAlso oGrid.TextMatrix(2, 1) <> ""), ModuleWindowTests.Logs())
+        Assert.DoesNotContain("SetBgColor", ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>Industry Index: each value fits its column (RESOURC's 13,145,000 was cut to 3,145,000).</summary>
     <Fact>
     Public Sub IndustryIndexFitsEachValueInItsColumn()
-        Dim oWindow As IndustryIndex = CType(Issue28Tests.Open(FeatureType.IndustryIndex, "").Form, IndustryIndex)
+        Dim oWindow As IndustryIndex = CType(ModuleWindowTests.Open(FeatureType.IndustryIndex, "").Form, IndustryIndex)
         oWindow.Size = New Size(545, 504)
-        Dim oGrid As StockGridList = Issue28Tests.FieldOf(oWindow.wcIndustryIndex1, "oGridList")
-        Assert.True(PumpUntil(Function() oGrid.Rows > 0 AndAlso oGrid.TextMatrix(1, 6) <> ""), Issue28Tests.Logs())
+        Dim oGrid As StockGridList = ModuleWindowTests.FieldOf(oWindow.wcIndustryIndex1, "oGridList")
+        Assert.True(PumpUntil(Function() oGrid.Rows > 0 AndAlso oGrid.TextMatrix(1, 6) <> ""), ModuleWindowTests.Logs())
         PumpUntil(Function() False, 300)
         ' Measured as the grid draws its text: in the cell less its padding.
         Using oFont As New Font(oGrid.FontName, oGrid.FontSize), g As Graphics = oGrid.PictureBox.CreateGraphics()
@@ -217,10 +217,10 @@ Public Class Issue41Tests
     ''' <summary>Sector Summary: an industry's row holds its figures under the captions, as its sectors' rows.</summary>
     <Fact>
     Public Sub SectorSummaryShowsIndustriesUnderTheCaptions()
-        Dim oWindow As SectoralIndices = CType(Issue28Tests.Open(FeatureType.SectorSummary, "").Form, SectoralIndices)
-        Dim oGrid As StockGridList = Issue28Tests.FieldOf(oWindow.wcSectoralIndices1, "oGridList")
+        Dim oWindow As SectoralIndices = CType(ModuleWindowTests.Open(FeatureType.SectorSummary, "").Form, SectoralIndices)
+        Dim oGrid As StockGridList = ModuleWindowTests.FieldOf(oWindow.wcSectoralIndices1, "oGridList")
         Dim fnRow As Func(Of String, Integer) = Function(s) Enumerable.Range(1, oGrid.Rows).FirstOrDefault(Function(r) oGrid.TextMatrix(r, 1) = s)
-        Assert.True(PumpUntil(Function() oGrid.Rows > 5 AndAlso fnRow("ENERG") > 0), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows > 5 AndAlso fnRow("ENERG") > 0), ModuleWindowTests.Logs())
         Dim intCaption As Integer = fnRow("Industry / Sector")
         ' RESOURC is all ENERG (data/indexes.txt): the same volume and value under the same captions.
         For Each strCaption As String In {"Volume", "Value"}

@@ -1,8 +1,8 @@
 Imports SmartPortal
 Imports Xunit
 
-' Issue 76 item 1: the tool tip of %Vol's BID/OFFER band (the window opened as Issue28Tests opens it).
-Partial Public Class Issue28Tests
+' Issue 76 item 1: the tool tip of %Vol's BID/OFFER band (the window opened as ModuleWindowTests opens it).
+Partial Public Class ModuleWindowTests
 
     ''' <summary>The mouse over %Vol SET's BID label gives the label its tool tip, with no cast error logged.</summary>
     <Fact>

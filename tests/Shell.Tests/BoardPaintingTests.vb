@@ -6,7 +6,7 @@ Imports Xunit
 ''' each opened from its menu on the program's main window against the stand-in server.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue35aTests
+Public Class BoardPaintingTests
 
     Public Sub New(ByVal oServer As ServerFixture)
         MainConfig.WebService = oServer.ServiceUrl

@@ -5,21 +5,21 @@ Imports Xunit
 ''' <summary>
 ''' Issue 43 (points 1-7, 21): windows whose feature carries its parameters, as the stand-in's #109
 ''' gives a feature bought by name (its line of data/features.txt), each opened from its menu after a
-''' start of the program as Issue34bTests starts it.
+''' start of the program as TypedSymbolWindowTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue43aTests
+Public Class BoughtFeatureWindowTests
 
     Private ReadOnly oServer As ServerFixture
-    Private ReadOnly oShell As Issue34bTests
+    Private ReadOnly oShell As TypedSymbolWindowTests
 
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
-        oShell = New Issue34bTests(oServer)
+        oShell = New TypedSymbolWindowTests(oServer)
     End Sub
 
     ''' <summary>The program started for a user who bought the feature, its menu item clicked: the window it opened.</summary>
-    Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal, Optional ByVal oOn As Issue34bTests = Nothing) As frmMainModule
+    Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal, Optional ByVal oOn As TypedSymbolWindowTests = Nothing) As frmMainModule
         Call If(oOn, oShell).Start("u43a-" & strFeature, frm, strFeature)
         Dim oItem As ToolStripItem = fnItem(frm)
         ' Once the start has enabled the menu item (by the features bought).
@@ -74,13 +74,13 @@ Public Class Issue43aTests
         Dim frm As mdiPortal = Nothing
         Try
             Dim oControl As Object = CType(OpenBought("TradeReportSummary", Function(f) f.TradeReportSummaryToolStripMenuItem1, frm), TradeReportSummary).wcTradeReportSummary1
-            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(Issue28Tests.FieldOf(oControl, "oGridlist"), TorneRel.Libraries.StockGridView.StockGridList)
+            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(ModuleWindowTests.FieldOf(oControl, "oGridlist"), TorneRel.Libraries.StockGridView.StockGridList)
             Dim fnSymbols = Function() Enumerable.Range(1, oGrid.Rows).Select(Function(r) oGrid.TextMatrix(r, 1)).ToList()
             ' data/special_trades.txt: the trades of today (0 days ago).
             Dim lstToday As List(Of String) = SmartWS.DataStore.Rows("special_trades.txt").Where(Function(r) r(0) = "0").Select(Function(r) r(4)).Distinct().ToList()
             Assert.True(PumpUntil(Function() lstToday.All(Function(s) fnSymbols().Contains(s)), 20000), String.Join(",", fnSymbols()))
-            Assert.True(CType(Issue28Tests.FieldOf(oControl, "tsTopMenu"), ToolStrip).Enabled)
-            Assert.Equal("1 Day(s)", CType(Issue28Tests.FieldOf(oControl, "cmbPeriod"), ToolStripComboBox).Text)
+            Assert.True(CType(ModuleWindowTests.FieldOf(oControl, "tsTopMenu"), ToolStrip).Enabled)
+            Assert.Equal("1 Day(s)", CType(ModuleWindowTests.FieldOf(oControl, "cmbPeriod"), ToolStripComboBox).Text)
         Finally
             oShell.oStart.Close(frm)
         End Try
@@ -92,7 +92,7 @@ Public Class Issue43aTests
         Dim frm As mdiPortal = Nothing
         Try
             Dim oControl As Object = CType(OpenBought("ProbabilityAnalysis", Function(f) f.ProbabilityAnalysisToolStripMenuItem, frm), ProbabilityAnalysis).wcProbabilityAnalysis1
-            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(Issue28Tests.FieldOf(oControl, "oGridList"), TorneRel.Libraries.StockGridView.StockGridList)
+            Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = CType(ModuleWindowTests.FieldOf(oControl, "oGridList"), TorneRel.Libraries.StockGridView.StockGridList)
             Assert.True(PumpUntil(Function() oGrid.Rows >= 3 AndAlso oGrid.TextMatrix(3, 1) <> "", 20000), "no rows")
             Assert.Equal({"SET", "mai"}, {oGrid.TextMatrix(3, 1), oGrid.TextMatrix(4, 1)})
         Finally
@@ -106,11 +106,11 @@ Public Class Issue43aTests
         Dim frm As mdiPortal = Nothing
         Try
             Dim oControl As Object = CType(OpenBought("ScanBuySellTrend", Function(f) f.ScanBuySellTrendToolStripMenuItem, frm), ScanBuySellTrend).wcScanBuySellTrend1
-            Dim oGrid As clsGridList.clsGridList = CType(Issue28Tests.FieldOf(oControl, "oGridList"), clsGridList.clsGridList)
+            Dim oGrid As clsGridList.clsGridList = CType(ModuleWindowTests.FieldOf(oControl, "oGridList"), clsGridList.clsGridList)
             Assert.True(PumpUntil(Function() oGrid.Rows >= 2 AndAlso oGrid.TextMatrix(2, 1) <> "", 20000), "no rows")
-            Dim oTypes As ToolStripComboBox = CType(Issue28Tests.FieldOf(oControl, "ComboBox_SymbolType"), ToolStripComboBox)
+            Dim oTypes As ToolStripComboBox = CType(ModuleWindowTests.FieldOf(oControl, "ComboBox_SymbolType"), ToolStripComboBox)
             Assert.Equal({"ALL", "SET", "SET50", "SET100", "MAI", "INDUSTRY", "SECTOR", "WARRANT"}, oTypes.Items.Cast(Of String))
-            Assert.Equal(80, CType(Issue28Tests.FieldOf(oControl, "txtAccVol"), ToolStripTextBox).Width)
+            Assert.Equal(80, CType(ModuleWindowTests.FieldOf(oControl, "txtAccVol"), ToolStripTextBox).Width)
         Finally
             oShell.oStart.Close(frm)
         End Try
@@ -122,10 +122,10 @@ Public Class Issue43aTests
         Dim frm As mdiPortal = Nothing
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
-        Dim oDayShell As New Issue34bTests(oDay)
+        Dim oDayShell As New TypedSymbolWindowTests(oDay)
         Try
             Dim oWindow As Ticker = CType(OpenBought("TickerTFEX", Function(f) f.NormalToolStripMenuItem, frm, oDayShell), Ticker)
-            Dim oGrid As clsGridList.clsGridList = CType(Issue28Tests.FieldOf(oWindow.wcTickerSET1, "oGridlist"), clsGridList.clsGridList)
+            Dim oGrid As clsGridList.clsGridList = CType(ModuleWindowTests.FieldOf(oWindow.wcTickerSET1, "oGridlist"), clsGridList.clsGridList)
             Dim intSide As Integer = Enumerable.Range(1, oGrid.Cols).First(Function(c) oGrid.TextMatrix(1, c) = "B/S")
             Assert.True(PumpUntil(Function() Enumerable.Range(2, Math.Max(0, oGrid.Rows - 1)).Any(Function(r) {"B", "S"}.Contains(oGrid.TextMatrix(r, intSide))), 90000), "no trade with its side")
         Finally
@@ -146,17 +146,17 @@ Public Class Issue43aTests
             Dim oWindow As Ranking = CType(OpenBought("MostActiveMainBoardGainer", Function(f) f.GainerToolStripMenuItem4, frm), Ranking)
             Dim oRanking As prjRanking.wcRanking = oWindow.wcRanking1
             Assert.True(PumpUntil(Function() oRanking.ListOfHistoricalDay.Count > 1 AndAlso oRanking.oGridList.TextMatrix(2, 1) <> "", 20000), "no past days or rows")
-            Dim oFilter As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButton"), ButtonItem)
+            Dim oFilter As ButtonItem = CType(ModuleWindowTests.FieldOf(oWindow, "ToolButton"), ButtonItem)
             ' (Its buttons are made when the window is shown.)
             Assert.True(PumpUntil(Function() oFilter.Visible AndAlso oFilter.Enable), "the AvgVal5 filter is hidden or off")
-            Dim oPrev As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButtonPrev"), ButtonItem)
+            Dim oPrev As ButtonItem = CType(ModuleWindowTests.FieldOf(oWindow, "ToolButtonPrev"), ButtonItem)
             Assert.True(PumpUntil(Function() oPrev.Enable), "Prev stays off")
             ' Clicked as a user does: on the title band, where the window draws it above its control.
             oWindow.Refresh()
             Assert.True(Not oPrev.Rect.IsEmpty AndAlso oPrev.Rect.Bottom <= oWindow.pnlControl.Top, oPrev.Rect.ToString() & " " & oWindow.pnlControl.Bounds.ToString())
             Dim ptPrev As New Point(oPrev.Rect.X + oPrev.Rect.Width \ 2, oPrev.Rect.Y + oPrev.Rect.Height \ 2)
             GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oWindow, {New MouseEventArgs(MouseButtons.Left, 1, ptPrev.X, ptPrev.Y, 0)})
-            Dim oDay As ButtonItem = CType(Issue28Tests.FieldOf(oWindow, "ToolButtonTextDay"), ButtonItem)
+            Dim oDay As ButtonItem = CType(ModuleWindowTests.FieldOf(oWindow, "ToolButtonTextDay"), ButtonItem)
             Assert.True(PumpUntil(Function() oDay.Text = oRanking.ListOfHistoricalDay(1) AndAlso oRanking.oGridList.TextMatrix(2, 1) <> ""), oDay.Text)
         Finally
             oShell.oStart.Close(frm)
@@ -171,8 +171,8 @@ Public Class Issue43aTests
             Dim oControl As TorneRel.Windows.Forms.Top30PE.wcTop30PE = CType(OpenBought("Top30PE", Function(f) f.Top30PEToolStripMenuItem1, frm), Top30PE).wcTop30PE1
             ' Once its rows are in (the mode is applied to the tool bar with them).
             Assert.True(PumpUntil(Function() oControl.oGridList.Rows >= 2 AndAlso oControl.oGridList.TextMatrix(2, 1) <> "", 20000), "no rows")
-            Dim oBox As ToolStripTextBox = CType(Issue28Tests.FieldOf(oControl, "tstxtAvgVal5"), ToolStripTextBox)
-            Assert.True(oBox.Visible AndAlso CType(Issue28Tests.FieldOf(oControl, "tscmbSymbolType"), ToolStripComboBox).Visible, "the filters are hidden")
+            Dim oBox As ToolStripTextBox = CType(ModuleWindowTests.FieldOf(oControl, "tstxtAvgVal5"), ToolStripTextBox)
+            Assert.True(oBox.Visible AndAlso CType(ModuleWindowTests.FieldOf(oControl, "tscmbSymbolType"), ToolStripComboBox).Visible, "the filters are hidden")
             Assert.Equal(80, oBox.Width)
         Finally
             oShell.oStart.Close(frm)

@@ -3,15 +3,15 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The start of a user who has bought features (issue 33), as Issue26Tests starts the program.
+''' The start of a user who has bought features (issue 33), as ProgramStartTests starts the program.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue33Tests
+Public Class BoughtFeaturesStartTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     <Fact>
@@ -22,7 +22,7 @@ Public Class Issue33Tests
         SmartWS.Entitlements.SetFor("u33-start", oBought)
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
-        Dim oStart As New Issue26Tests(oDay)
+        Dim oStart As New ProgramStartTests(oDay)
         Dim frm As mdiPortal = oStart.StartAtConfigPage("u33-start", oStart.ConfigPage())
         Dim frmAlert As frmSmartAlert = Nothing
         Try

@@ -3,10 +3,10 @@ Imports Xunit
 
 ''' <summary>Issue 64 (item 3): View > Error List opens with the theme's title band and a close button.</summary>
 <Collection("SmartWS")>
-Public Class Issue64cTests
+Public Class ErrorListTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>The item clicked, then a left click on the close button at the band's right end.</summary>

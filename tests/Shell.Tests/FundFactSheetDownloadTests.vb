@@ -4,15 +4,15 @@ Imports Xunit
 ''' <summary>
 ''' Issue 72 item 3: a fund window's Open With > Fact Sheet (Fund) shows the download dialog
 ''' frmDownloadFactSheetF with the fund's symbol and fact-sheet address, which saves the stand-in's
-''' document (started as Issue28ServerTests starts a fund user).
+''' document (started as StartIRFundAndRtdTests starts a fund user).
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue72cTests
+Public Class FundFactSheetDownloadTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     <Fact>

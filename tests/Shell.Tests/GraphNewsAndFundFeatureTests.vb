@@ -6,14 +6,14 @@ Imports Xunit
 ''' against the stand-in server, with the parameters its feature carries in data/features.txt.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue40Tests
+Public Class GraphNewsAndFundFeatureTests
 
     Private ReadOnly oServer As ServerFixture
     Private Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
 
     Public Sub New(ByVal fixture As ServerFixture)
         oServer = fixture
-        Dim oSetup As New Issue28Tests(fixture)
+        Dim oSetup As New ModuleWindowTests(fixture)
         MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "Issue40")).FullName
         MainConfig.MainWeb = "http://127.0.0.1:" & oServer.Port & "/"
     End Sub
@@ -79,14 +79,14 @@ Public Class Issue40Tests
     ''' </summary>
     <Fact>
     Public Sub IndicatorDialogAddsAnRsiPanelAndAnAverageOnThePrice()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "PTT", Bought(FeatureType.Graph, "Graph"))
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.Graph, "PTT", Bought(FeatureType.Graph, "Graph"))
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
-        Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oChart.SymbolList = "PTT" AndAlso oChart.AxStockChart.RecordCount > 0), ModuleWindowTests.Logs())
         Dim intStep As Integer = 0
         WhileModal(Of TorneRel.Windows.Forms.StockChart.frmIndicatorDialog)(
             Sub() SmartPortal.My.MyProject.Forms.mdiPortal.ShowIndicatorDialogButton.PerformClick(),
             Function(d)
-                Dim fnField As Func(Of String, Object) = Function(n) Issue28Tests.FieldOf(d, n)
+                Dim fnField As Func(Of String, Object) = Function(n) ModuleWindowTests.FieldOf(d, n)
                 Select Case intStep
                     Case 0
                         Assert.NotEmpty(CType(fnField("TreeViewIndicator"), TreeView).Nodes)
@@ -112,7 +112,7 @@ Public Class Issue40Tests
             End Function)
         Dim fnSerie As Func(Of String, String) = Function(s) oChart.ActiveChart.Indicators.First(Function(i) CType(i.ObjProperty, TorneRel.Libraries.TechnicalAnalysis.Technical).Symbol = s).Series(0).Name
         Dim ax = oChart.AxStockChart
-        Assert.True(ax.GetPanelBySeriesName(fnSerie("RSI")) > 0, Issue28Tests.Logs())
+        Assert.True(ax.GetPanelBySeriesName(fnSerie("RSI")) > 0, ModuleWindowTests.Logs())
         Assert.DoesNotContain(oChart.ActiveChart.Indicators, Function(i) i.Series.Any(Function(s) ax.GetPanelBySeriesName(s.Name) = ax.GetPanelBySeriesName(fnSerie("RSI"))) AndAlso
                                                                      Not {"RSI", "OBL", "OSL"}.Contains(CType(i.ObjProperty, TorneRel.Libraries.TechnicalAnalysis.Technical).Symbol))
         Assert.Equal(0, ax.GetPanelBySeriesName(fnSerie("SMAV")))
@@ -125,9 +125,9 @@ Public Class Issue40Tests
     ''' <summary>Graph: a new chart opens on the SET index with its daily values.</summary>
     <Fact>
     Public Sub GraphOpensOnTheSetIndex()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.Graph, "")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
-        Assert.True(PumpUntil(Function() oChart.SymbolList = "SET" AndAlso oChart.AxStockChart.RecordCount > 0), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oChart.SymbolList = "SET" AndAlso oChart.AxStockChart.RecordCount > 0), ModuleWindowTests.Logs())
         ' The SET's level today (moved by its members' trades), after its close on the day before (indexes.txt).
         Assert.Equal(1388.71, CDbl(oChart.ActiveChart.Data(0).GetRecordSet.GetValue("Close", CInt(oChart.ActiveChart.Data(0).GetRecordCount) - 1)), 2)
     End Sub
@@ -135,22 +135,22 @@ Public Class Issue40Tests
     ''' <summary>News: a double-clicked headline opens in the reader with its story (data/news.txt).</summary>
     <Fact>
     Public Sub ADoubleClickedHeadlineShowsItsStory()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.News, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.News, "")
         Dim lv As ListView = CType(oWindow.Form.RefControl, prjNews.wcNews).Controls.OfType(Of ListView).Single()
-        Assert.True(PumpUntil(Function() lv.Items.ContainsKey("N1003")), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() lv.Items.ContainsKey("N1003")), ModuleWindowTests.Logs())
         lv.Items("N1003").Selected = True
         Raise(lv, "OnDoubleClick", EventArgs.Empty)
         Dim oReader As frmReadNewsDetailBCS = Application.OpenForms.OfType(Of frmReadNewsDetailBCS).Single()
         Dim strStory As String = SmartWS.DataStore.Rows("news.txt").Single(Function(r) r(2) = "N1003")(10)
-        Assert.True(PumpUntil(Function() Texts(oReader).Any(Function(t) t.Contains(strStory))), String.Join("|", Texts(oReader)) & Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() Texts(oReader).Any(Function(t) t.Contains(strStory))), String.Join("|", Texts(oReader)) & ModuleWindowTests.Logs())
         oReader.Close()
     End Sub
 
     ''' <summary>News: the bar's buttons and page label take the toolbar colours the News window hands on.</summary>
     <Fact>
     Public Sub NewsBarTakesTheToolbarColours()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.News, "")
-        Dim oBar = CType(Issue28Tests.FieldOf(oWindow.Form.RefControl, "ToolStrip1"), Control)
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.News, "")
+        Dim oBar = CType(ModuleWindowTests.FieldOf(oWindow.Form.RefControl, "ToolStrip1"), Control)
         Dim btnSearch = oBar.Controls.OfType(Of Button).Single(Function(b) b.Text = "Search")
         Assert.Equal({MainColor.BgColorToolStrip, MainColor.FontColorToolStrip}, {btnSearch.BackColor, btnSearch.ForeColor})
         Assert.NotEqual(btnSearch.BackColor, btnSearch.ForeColor)
@@ -160,10 +160,10 @@ Public Class Issue40Tests
     <Fact>
     Public Sub ObviNexTvNavigatesToTheChannelPage()
         Dim oPermission As clsPermission = Bought(FeatureType.SeldaraThaiTV, "ObviNexTV")
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.SeldaraThaiTV, "", oPermission)
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.SeldaraThaiTV, "", oPermission)
         Dim oChannel = CType(oWindow.Form, eInvestorChannel).wcEInestorChannel
         Assert.Equal(oPermission.ParamList.Single().Value, oChannel.Url)
-        Assert.False(CType(Issue28Tests.FieldOf(oChannel, "lblInfo"), Label).Visible)
+        Assert.False(CType(ModuleWindowTests.FieldOf(oChannel, "lblInfo"), Label).Visible)
         Using oClient As New Net.WebClient
             Assert.Contains("obviNex TV", oClient.DownloadString(oChannel.Url))
         End Using
@@ -175,7 +175,7 @@ Public Class Issue40Tests
     ''' </summary>
     <Fact>
     Public Sub FundPriceListShowsTheCompanysFunds()
-        Dim oStart As New Issue26Tests(oServer)
+        Dim oStart As New ProgramStartTests(oServer)
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.Add("PriceFundAdvance")
         SmartWS.Entitlements.SetFor("user", oBought)
@@ -183,7 +183,7 @@ Public Class Issue40Tests
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
             If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 40"}
-            Dim oWindow As PriceFundAdvance = CType(Issue28Tests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
+            Dim oWindow As PriceFundAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
             oWindow.ToolStripComboBox1.SelectedItem = oWindow.ToolStripComboBox1.Items.Cast(Of Object).Single(Function(o) o.ToString() = "KSAM")
             oWindow.ToolStripSearch.PerformClick()
             ' data/funds.txt: KFSDIV is KSAM's fund.
@@ -205,12 +205,12 @@ Public Class Issue40Tests
         ' The main window's link worker, as its start makes it.
         Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         If frmMain.bgWorkerSendSymbolLink Is Nothing Then frmMain.bgWorkerSendSymbolLink = New ComponentModel.BackgroundWorker
-        Dim oInfo = CType(Issue28Tests.Open(FeatureType.FundInfo, "").Form, wcFundInfoF)
-        Dim oRanking As ModuleController = Issue28Tests.Open(FeatureType.FundRanking, "")
+        Dim oInfo = CType(ModuleWindowTests.Open(FeatureType.FundInfo, "").Form, wcFundInfoF)
+        Dim oRanking As ModuleController = ModuleWindowTests.Open(FeatureType.FundRanking, "")
         Dim oControl As Control = oRanking.Form.RefControl
         Dim oGrid = CType(oControl, TorneRel.Windows.Forms.FundRanking.ucFundRanking).oGridlist
-        Dim pic = CType(Issue28Tests.FieldOf(oControl, "PictureBox1"), PictureBox)
-        Assert.True(PumpUntil(Function() Enumerable.Range(2, 4).Any(Function(r) Cell(oGrid, r, 1) = "SCBSET")), Issue28Tests.Logs())
+        Dim pic = CType(ModuleWindowTests.FieldOf(oControl, "PictureBox1"), PictureBox)
+        Assert.True(PumpUntil(Function() Enumerable.Range(2, 4).Any(Function(r) Cell(oGrid, r, 1) = "SCBSET")), ModuleWindowTests.Logs())
         ' Both linked as a user links them, by the windows' Link > Link 1.
         For Each oForm As frmMainModule In {CType(oInfo, frmMainModule), oRanking.Form}
             If Not oForm.FormLink Then oForm.LinkToolStripMenuItem.DropDownItems(0).PerformClick()
@@ -223,45 +223,45 @@ Public Class Issue40Tests
                                    Where oGrid.OnMouseDown(x * 4, y * 2) AndAlso oGrid.ColSel > 2 AndAlso oGrid.RowSel > 1 AndAlso Cell(oGrid, oGrid.RowSel, 1) = "SCBSET"
                                    Select New Drawing.Point(x * 4, y * 2)).First()
         Raise(pic, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, pt.X, pt.Y, 0))
-        Assert.True(PumpUntil(Function() oInfo.GetSaveSymbol() = "SCBSET"), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oInfo.GetSaveSymbol() = "SCBSET"), ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>Fund Ranking: its Condition... dialog lists a row for each condition.</summary>
     <Fact>
     Public Sub FundRankingConditionDialogListsTheConditions()
-        Dim oRanking As ModuleController = Issue28Tests.Open(FeatureType.FundRanking, "")
+        Dim oRanking As ModuleController = ModuleWindowTests.Open(FeatureType.FundRanking, "")
         Dim oControl As Control = oRanking.Form.RefControl
         PumpUntil(Function() False, 2000)
         Dim intRows As Integer = 0
         Dim fnRows As Func(Of Control, Integer) = Nothing
         fnRows = Function(c) If(TypeOf c Is TorneRel.Windows.Forms.FundRanking.ConditionControl, 1, 0) + c.Controls.Cast(Of Control).Sum(fnRows)
         WhileModal(Of TorneRel.Windows.Forms.FundRanking.frmConditionScan)(
-            Sub() CType(Issue28Tests.FieldOf(oControl, "tsbtnSetCondition"), ToolStripButton).PerformClick(),
+            Sub() CType(ModuleWindowTests.FieldOf(oControl, "tsbtnSetCondition"), ToolStripButton).PerformClick(),
             Function(d)
                 intRows = fnRows(d)
                 Return True
             End Function)
-        Assert.True(intRows > 0, Issue28Tests.Logs())
+        Assert.True(intRows > 0, ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>Fund Screener: a condition NAV > 16 lists the funds above it (data/funds.txt).</summary>
     <Fact>
     Public Sub FundScreenerListsTheFundsThatMeetTheCondition()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.FundScreener, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.FundScreener, "")
         Dim oControl = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.FundScreener.wcFundScreener)
         Dim oGrid As DataGridView = oControl.Controls.OfType(Of DataGridView).Single()
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 4), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 4), ModuleWindowTests.Logs())
         WhileModal(Of TorneRel.Windows.Forms.FundScreener.frmConditionSetting)(
-            Sub() CType(Issue28Tests.FieldOf(oControl, "btnCondition"), ToolStripButton).PerformClick(),
+            Sub() CType(ModuleWindowTests.FieldOf(oControl, "btnCondition"), ToolStripButton).PerformClick(),
             Function(d)
-                CType(Issue28Tests.FieldOf(d, "txtValuationValue01"), TextBox).Text = "16"
-                CType(Issue28Tests.FieldOf(d, "btnAddCondition"), Button).PerformClick()
-                CType(Issue28Tests.FieldOf(d, "btnScanValue"), Button).PerformClick()
+                CType(ModuleWindowTests.FieldOf(d, "txtValuationValue01"), TextBox).Text = "16"
+                CType(ModuleWindowTests.FieldOf(d, "btnAddCondition"), Button).PerformClick()
+                CType(ModuleWindowTests.FieldOf(d, "btnScanValue"), Button).PerformClick()
                 Return True
             End Function)
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 2), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 2), ModuleWindowTests.Logs())
         Assert.Equal({"KFSDIV", "SCBSET"}, oGrid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(0).Value)))
-        Assert.DoesNotContain("SelectedIndex", Issue28Tests.Logs())
+        Assert.DoesNotContain("SelectedIndex", ModuleWindowTests.Logs())
     End Sub
 
 End Class

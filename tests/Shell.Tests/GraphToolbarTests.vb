@@ -6,23 +6,23 @@ Imports Xunit
 ''' with the stand-in's history of its symbol.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue27GraphToolbarTests
+Public Class GraphToolbarTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         ' The settings of the started program, pointed at the stand-in (as the module windows' tests set them).
-        Dim oSetup As New Issue28Tests(fixture)
+        Dim oSetup As New ModuleWindowTests(fixture)
     End Sub
 
     Private Shared Function OpenChart() As TorneRel.Windows.Forms.StockChart.StockChart
         MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27GraphToolbar")
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.Graph, "KBANK")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.Graph, "KBANK")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         ' The history loaded and drawn (the chart's load ends with LoadSymbolCompleted).
         Dim blnDrawn As Boolean = False
         AddHandler oChart.LoadSymbolCompleted, Sub() blnDrawn = True
-        Assert.True(PumpUntil(Function() blnDrawn), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() blnDrawn), ModuleWindowTests.Logs())
         ' The window's title bar got its close button (its font follows the title font).
-        Assert.DoesNotContain("CreateButtonClose", Issue28Tests.Logs())
+        Assert.DoesNotContain("CreateButtonClose", ModuleWindowTests.Logs())
         Return oChart
     End Function
 

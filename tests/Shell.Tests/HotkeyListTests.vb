@@ -1,8 +1,8 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 36, the main window's template bar and hot keys as a user sees them (with Issue36aTests' start).</summary>
-Partial Public Class Issue36aTests
+''' <summary>Issue 36, the main window's template bar and hot keys as a user sees them (with MainWindowJobTests' start).</summary>
+Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub TheHotkeysListShowsTheKeyAUserGaveATemplate()

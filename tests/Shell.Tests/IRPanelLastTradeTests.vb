@@ -3,17 +3,17 @@ Imports Xunit
 
 ''' <summary>Issue 64, item 5: the IR panel of a symbol chosen after it has traded.</summary>
 <Collection("SmartWS")>
-Public Class Issue64eTests
+Public Class IRPanelLastTradeTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>A symbol typed after its trade shows that trade's last price and change, not the start's.</summary>
     <Fact>
     Public Sub TheIRPanelShowsTheLastOfTheMoment()
         Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
-        Issue28Tests.Open(FeatureType.PriceNormal, "")
+        ModuleWindowTests.Open(FeatureType.PriceNormal, "")
         dictPermission(FeatureType.IRLink) = New clsPermission With {.FeaturesType = FeatureType.IRLink}
         dicListedIR("PTT") = New clsSymbol With {.Name = "PTT"}
         dicListedIR("KBANK") = New clsSymbol With {.Name = "KBANK"}

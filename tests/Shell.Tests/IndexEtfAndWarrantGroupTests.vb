@@ -4,15 +4,15 @@ Imports Xunit
 ''' <summary>
 ''' Issue 43 (points 8-20), the stand-in's groups as the program opens them: the index and L&amp;I ETF
 ''' boards of the Price menu and the Smart Ranking of the derivative warrants, each opened from its
-''' menu after a start of the program as Issue34bTests starts it.
+''' menu after a start of the program as TypedSymbolWindowTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue43bTests
+Public Class IndexEtfAndWarrantGroupTests
 
-    Private ReadOnly oWindows As Issue34bTests
+    Private ReadOnly oWindows As TypedSymbolWindowTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oWindows = New Issue34bTests(oServer)
+        oWindows = New TypedSymbolWindowTests(oServer)
     End Sub
 
     ''' <summary>The symbols a price board (049) shows on its first page, once its rows came.</summary>
@@ -44,7 +44,7 @@ Public Class Issue43bTests
         oWindows.Start("u43b-smart", frm, "SmartRankingSET", "PriceSETAdvance")
         Try
             ' Ranking > Smart Ranking > DW Call: the call DWs of warrants.txt (their quotes come
-            ' from #092_C, Issue43bTests of Server.Tests).
+            ' from #092_C, RankingBoardAndScanReplyTests of Server.Tests).
             frm.DerivativeSmartRankingWarrantCallToolStripMenuItem.PerformClick()
             Dim oBoard As TorneRel.Windows.Forms.PriceSETAdvance.wcPriceSETAdvance = CType(TemplateList.ActiveTemplate.Windows.Last().Form, PriceSETAdvance).wcPriceSETAdvance1
             Assert.Equal("KBANK13C2409A;DELTA13C2410B;CPALL13C2408A", oBoard.SymbolList)

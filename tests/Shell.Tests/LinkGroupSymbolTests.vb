@@ -6,10 +6,10 @@ Imports Xunit
 ''' Return while their box suggests, answer Space and Esc, and keep their symbol in the title.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue55aTests
+Public Class LinkGroupSymbolTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
         arrSymbolListSet.Clear()
         arrSymbolListSet.AddRange({"ADVANC", "CPALL", "KBANK"})
         ' The main window's link worker, as its start makes it.
@@ -19,7 +19,7 @@ Public Class Issue55aTests
 
     ''' <summary>A window opened from the menus, put on Link 1 as a user does (Link > Link 1), its symbol list loaded.</summary>
     Private Shared Function OpenOnLink1(ByVal oFeature As FeatureType) As frmMainModule
-        Dim oForm As frmMainModule = Issue28Tests.Open(oFeature, "").Form
+        Dim oForm As frmMainModule = ModuleWindowTests.Open(oFeature, "").Form
         oForm.BackGroundProcess()
         If Not oForm.FormLink Then oForm.LinkToolStripMenuItem.DropDownItems(0).PerformClick()
         Return oForm
@@ -43,13 +43,13 @@ Public Class Issue55aTests
         PumpUntil(Function() Not SmartPortal.My.MyProject.Forms.mdiPortal.bgWorkerSendSymbolLink.IsBusy)
         oInfo.wcStockInfo1.ComboBox.Text = "CPALL"
         PressReturn(oInfo.wcStockInfo1.ComboBox, True)
-        Assert.True(PumpUntil(Function() CStr(oBBO.RefControl.SymbolList) = "CPALL"), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() CStr(oBBO.RefControl.SymbolList) = "CPALL"), ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>Item 3: Fundamental loads a symbol typed and Return that comes only as a key press.</summary>
     <Fact>
     Public Sub FundamentalLoadsASymbolTypedAndReturn()
-        Dim oWindow As Fundamental = CType(Issue28Tests.Open(FeatureType.Fundamental, "").Form, Fundamental)
+        Dim oWindow As Fundamental = CType(ModuleWindowTests.Open(FeatureType.Fundamental, "").Form, Fundamental)
         oWindow.BackGroundProcess()
         oWindow.wcFundamental1.ComboBox.Text = "ADVANC"
         PressReturn(oWindow.wcFundamental1.ComboBox, False)
@@ -59,7 +59,7 @@ Public Class Issue55aTests
     ''' <summary>Item 4: Esc (the host's hot key 300) in Price &amp; Fundamental drops the text typed for the symbol shown.</summary>
     <Fact>
     Public Sub PriceAndFundamentalAnswersEsc()
-        Dim oInfo As StockInfo = CType(Issue28Tests.Open(FeatureType.PriceANDFundamental, "").Form, StockInfo)
+        Dim oInfo As StockInfo = CType(ModuleWindowTests.Open(FeatureType.PriceANDFundamental, "").Form, StockInfo)
         oInfo.BackGroundProcess()
         oInfo.wcStockInfo1.SymbolList = "KBANK"
         oInfo.wcStockInfo1.ComboBox.Text = "CP"
@@ -70,13 +70,13 @@ Public Class Issue55aTests
     ''' <summary>Item 5: Fundamental's title keeps its symbol when the window is activated again.</summary>
     <Fact>
     Public Sub FundamentalsTitleKeepsItsSymbol()
-        Dim oWindow As Fundamental = CType(Issue28Tests.Open(FeatureType.Fundamental, "").Form, Fundamental)
+        Dim oWindow As Fundamental = CType(ModuleWindowTests.Open(FeatureType.Fundamental, "").Form, Fundamental)
         oWindow.BackGroundProcess()
         oWindow.wcFundamental1.ComboBox.Text = "KBANK"
         PressReturn(oWindow.wcFundamental1.ComboBox, False)
-        Assert.True(PumpUntil(Function() oWindow.Text.Contains("KBANK") AndAlso Not oWindow.Text.Contains("Loading")), oWindow.Text & " " & Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oWindow.Text.Contains("KBANK") AndAlso Not oWindow.Text.Contains("Loading")), oWindow.Text & " " & ModuleWindowTests.Logs())
         ' The user goes to another window and back.
-        Issue28Tests.Open(FeatureType.PriceANDFundamental, "").Form.Active()
+        ModuleWindowTests.Open(FeatureType.PriceANDFundamental, "").Form.Active()
         oWindow.Active()
         Assert.Contains("KBANK", oWindow.Text)
     End Sub

@@ -7,7 +7,7 @@ Imports Xunit
 ''' shared/UNJOINED.md), reached as the user reaches them, on the program's main window.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue27HandlerTests
+Public Class MainWindowHandlerTests
 
     ''' <summary>The module windows' controls reach the stand-in server, as the program's reach its web service.</summary>
     Public Sub New(ByVal oServer As ServerFixture)

@@ -8,7 +8,7 @@ Imports Xunit
 ''' program's start against the stand-in, through its menus and dialogs.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue36aTests
+Public Class MainWindowJobTests
 
     Private ReadOnly oServer As ServerFixture
     Private ReadOnly oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
@@ -172,7 +172,7 @@ Public Class Issue36aTests
         oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
-        Dim oStart As New Issue36aTests(oDay)
+        Dim oStart As New MainWindowJobTests(oDay)
         Dim oMain As mdiPortal = oStart.Start(strUser)
         Try
             ' PTT trades at 34.50: View > Alert Popup lists it.
@@ -189,7 +189,7 @@ Public Class Issue36aTests
     Public Sub WorkOfflineShowsOfflineAndStopsTheRealtimeDataUntilClearedAgain()
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
-        Dim oStart As New Issue36aTests(oDay)
+        Dim oStart As New MainWindowJobTests(oDay)
         Dim oMain As mdiPortal = oStart.Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = CType(GetType(mdiPortal).GetField("oMsg3P", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oMain), TorneRel.Libraries.BroadcastMsg.Message)
         Try

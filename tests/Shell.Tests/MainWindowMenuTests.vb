@@ -5,7 +5,7 @@ Imports Xunit
 ''' The main window's own jobs of issue 27 (first half): its menu items open their windows on the
 ''' active template, the quick bar's hit reaches its action, the File menu's template members.
 ''' </summary>
-Public Class Issue27MenuTests
+Public Class MainWindowMenuTests
 
     Private Shared Function NewMainWindow() As mdiPortal
         ' The user's colours and fonts as the start sets them when the user has none saved.

@@ -9,7 +9,7 @@ Imports Xunit
 ''' (NEW_TEMPLATE_0002) with its windows; a template name the program refuses.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue27TemplateTests
+Public Class MainWindowTemplateTests
 
     Private ReadOnly oServer As ServerFixture
     Private ReadOnly oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}

@@ -9,7 +9,7 @@ Imports Xunit
 ''' the program's main window (its default instance, as the dialogs reach it) and its dialogs.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue27ToolsTests
+Public Class MainWindowToolsTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -8,14 +8,14 @@ Imports Xunit
 ''' a chart picked in the graph toolbar's box and an imported template in the lists.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue47aTests
+Public Class MainWindowUnderMonoTests
 
     Private ReadOnly oServer As ServerFixture
 
     Public Sub New(ByVal fixture As ServerFixture)
         oServer = fixture
         ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
         ' The program's log window of this thread (one another test made on its thread is not pumped).
         frmLoggingWindow = New frmLogging
     End Sub
@@ -87,7 +87,7 @@ Public Class Issue47aTests
     ''' <summary>A theme kept (its MDI background gold) is drawn at the next start.</summary>
     <Fact>
     Public Sub TheKeptThemeIsDrawnAtTheStart()
-        Dim oStart As New Issue36aTests(oServer)
+        Dim oStart As New MainWindowJobTests(oServer)
         Dim strUser As String = "u47a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim oMain As mdiPortal = oStart.Start(strUser)
         Dim oColor As clsColorSetting = New clsColorSetting With {.NameOfTheme = "Pink", .MdiBackgroundColor = Color.Gold}
@@ -109,15 +109,15 @@ Public Class Issue47aTests
         For Each strParam As String In SmartWS.DataStore.Rows("features.txt").First(Function(r) r(0) = "Graph").Skip(1)
             oBought.ParamList.Add(New clsParameters With {.Name = strParam.Split("="c)(0), .Value = strParam.Split("="c)(1)})
         Next
-        Dim oGraph As StockChart = CType(Issue28Tests.Open(FeatureType.Graph, "SET", oBought).Form, StockChart)
+        Dim oGraph As StockChart = CType(ModuleWindowTests.Open(FeatureType.Graph, "SET", oBought).Form, StockChart)
         Dim oChart As TorneRel.Windows.Forms.StockChart.StockChart = oGraph.wcStockChart1
-        Assert.True(PumpUntil(Function() oChart.ActiveChart.ChartState = TorneRel.Windows.Forms.StockChart.Chart.ChartStateType.Idle AndAlso oChart.AxStockChart.RecordCount > 0 AndAlso oChart.ActiveChart.Indicators.Count > 0, 30000), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oChart.ActiveChart.ChartState = TorneRel.Windows.Forms.StockChart.Chart.ChartStateType.Idle AndAlso oChart.AxStockChart.RecordCount > 0 AndAlso oChart.ActiveChart.Indicators.Count > 0, 30000), ModuleWindowTests.Logs())
         ' The start's template worker, which the window's save asks about.
         If SmartPortal.My.MyProject.Forms.mdiPortal.bgWorkerLoadTemplate Is Nothing Then SmartPortal.My.MyProject.Forms.mdiPortal.bgWorkerLoadTemplate = New ComponentModel.BackgroundWorker
         oGraph.UpdateController()
         Assert.Equal(1, oGraph.Controller.Chart.Indicators27.Count)
         oGraph.LoadTemplate()
-        Assert.True(PumpUntil(Function() oChart.ActiveChart.ChartState = TorneRel.Windows.Forms.StockChart.Chart.ChartStateType.Idle AndAlso Not oChart.LoadingTemplate, 30000), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oChart.ActiveChart.ChartState = TorneRel.Windows.Forms.StockChart.Chart.ChartStateType.Idle AndAlso Not oChart.LoadingTemplate, 30000), ModuleWindowTests.Logs())
         ' The volume goes back to its own panel: the price panel's scale is the bars' (not down to the volume's 0).
         Assert.True(oChart.AxStockChart.GetMinY(0) > 0)
     End Sub

@@ -4,18 +4,18 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 47, points 8-13: the main window's jobs as a user works them after a start of the program
-''' (as Issue34bTests starts it): the menu bar's compact index, the export's end, the trade-line
+''' (as TypedSymbolWindowTests starts it): the menu bar's compact index, the export's end, the trade-line
 ''' order log's broker login, the News window's symbol search, the Portfolio SET title band.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue47bTests
+Public Class MainWindowUserJobTests
 
     Private ReadOnly oServer As ServerFixture
-    Private ReadOnly oWindows As Issue34bTests
+    Private ReadOnly oWindows As TypedSymbolWindowTests
 
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
-        oWindows = New Issue34bTests(oServer)
+        oWindows = New TypedSymbolWindowTests(oServer)
     End Sub
 
     ''' <summary>Point 8: with the Index Bar off, the menu bar shows the SET index of the start's Cmd 0161 and TFEX-ALL's deals and volume (Cmd 0162's classes summed).</summary>
@@ -48,7 +48,7 @@ Public Class Issue47bTests
             dictTemplateInfoDetail("E47") = New TemplateInfoDetailItem With {.template_name = "E47", .type = enumTemplateTypeId.customize_template}
             frmLoggingWindow = New frmLogging
             ' (The start's answering of any modal window would close the dialog.)
-            CType(Issue28Tests.FieldOf(oWindows.oStart, "oAnswerMessages"), System.Windows.Forms.Timer).Stop()
+            CType(ModuleWindowTests.FieldOf(oWindows.oStart, "oAnswerMessages"), System.Windows.Forms.Timer).Stop()
             ' File > Export's dialog: Export once the templates are listed and checked; its messages answered.
             Using frmExport As New frmExportFileF(strFolder, strFolder)
                 AddHandler oAnswer.Tick, Sub()
@@ -62,7 +62,7 @@ Public Class Issue47bTests
             End Using
             PumpUntil(Function() False, 1000)
             ' (Here no program opens the folder: that is logged with its own message, not as an exception out of the export's last step.)
-            Assert.DoesNotContain("target of an invocation", Issue28Tests.Logs())
+            Assert.DoesNotContain("target of an invocation", ModuleWindowTests.Logs())
         Finally
             oAnswer.Stop()
             If IO.Directory.Exists(strFolder) Then IO.Directory.Delete(strFolder, True)

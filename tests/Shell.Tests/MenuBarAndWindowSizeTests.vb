@@ -7,12 +7,12 @@ Imports Xunit
 ''' opened the wrong window or none open their own.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue32Tests
+Public Class MenuBarAndWindowSizeTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     <Fact>
@@ -38,7 +38,7 @@ Public Class Issue32Tests
     End Sub
 
     <Fact>
-    Public Sub MenuItemsOfTheIssueOpenTheirOwnWindows()
+    Public Sub MenuItemsThatOpenedAnotherWindowOpenTheirOwn()
         If MainColor Is Nothing Then MainColor = New clsColorSetting
         If MainFont Is Nothing Then MainFont = New clsFontSetting
         Using oMain As New mdiPortal

@@ -9,7 +9,7 @@ Imports Xunit
 ''' real-time lines through DataInText.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue28Tests
+Public Class ModuleWindowTests
 
     Private ReadOnly oFixture As ServerFixture
 

@@ -5,10 +5,10 @@ Imports Xunit
 ''' Issue 64 (item 2): the quick bar's New hides the windows of the template before, as a tab switch does.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue64bTests
+Public Class NewTemplateHidesWindowsTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>Market Info open in a new template, then New: the new template is active and Market Info is hidden.</summary>
@@ -17,7 +17,7 @@ Public Class Issue64bTests
         Dim oMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         oMain.QuickButtonNewTemplate.PerformClick()
         Dim oBefore As Template = TemplateList.ActiveTemplate
-        Dim oForm As frmMainModule = Issue28Tests.Open(FeatureType.MarketInfo, "").Form
+        Dim oForm As frmMainModule = ModuleWindowTests.Open(FeatureType.MarketInfo, "").Form
         Assert.True(oForm.Visible)
 
         oMain.QuickButtonNewTemplate.PerformClick()

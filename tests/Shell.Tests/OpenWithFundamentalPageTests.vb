@@ -4,15 +4,15 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 55 (item 6): Open With > Fundamental > SAA Consensus and Annual Registration Statement
-''' open the symbol's page of the feature, after a start of the program as Issue34bTests starts it.
+''' open the symbol's page of the feature, after a start of the program as TypedSymbolWindowTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue55cTests
+Public Class OpenWithFundamentalPageTests
 
-    Private ReadOnly oShell As Issue34bTests
+    Private ReadOnly oShell As TypedSymbolWindowTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oShell = New Issue34bTests(oServer)
+        oShell = New TypedSymbolWindowTests(oServer)
     End Sub
 
     ''' <summary>The texts of a window and of all the controls in it (a web window's page text among them).</summary>

@@ -3,12 +3,12 @@ Imports Xunit
 
 ''' <summary>Issue 64, item 6: a module window opened from a menu is the active one.</summary>
 <Collection("SmartWS")>
-Public Class Issue64fTests
+Public Class OpenedWindowActiveTests
 
-    Private ReadOnly oWindows As Issue34bTests
+    Private ReadOnly oWindows As TypedSymbolWindowTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oWindows = New Issue34bTests(oServer)
+        oWindows = New TypedSymbolWindowTests(oServer)
     End Sub
 
     ''' <summary>Price > Normal twice: the second window opens in the active colour, the first turns inactive.</summary>

@@ -7,14 +7,14 @@ Imports Xunit
 ''' the start's security-protocol report on a user's second start.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue33bTests
+Public Class PortalWebWindowTests
 
     Private ReadOnly oServer As ServerFixture
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     <Fact>
@@ -27,7 +27,7 @@ Public Class Issue33bTests
         Dim frm As mdiPortal = oStart.StartAtConfigPage("u33b-web", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate AndAlso TemplateList.ActiveTemplate IsNot Nothing, 60000), "the start never opened its template")
-            ' (The Bank Rate windows open their feature's page: Issue43aTests.)
+            ' (The Bank Rate windows open their feature's page: BoughtFeatureWindowTests.)
             frm.SmartBrownserToolStripMenuItem.PerformClick()
             Dim oWindow As ModuleController = TemplateList.ActiveTemplate.CurrentForm
             Assert.IsType(Of SmartPortal.WebBrowser)(oWindow.Form)
@@ -53,7 +53,7 @@ Public Class Issue33bTests
             ' The start's first steps (StartUpApplication): its web service, then the protocols tried.
             frm.wsAuthen = New TorneRel.Libraries.WebService.wsRef.Service With {.Url = oServer.ServiceUrl}
             GetType(mdiPortal).GetMethod("DetectSecurityProtocol", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(frm, Nothing)
-            Assert.True(PumpUntil(Function() IO.File.ReadAllText(strReport).Contains("REPORT SECURITY PROTOCOL"), 10000), Issue28Tests.Logs())
+            Assert.True(PumpUntil(Function() IO.File.ReadAllText(strReport).Contains("REPORT SECURITY PROTOCOL"), 10000), ModuleWindowTests.Logs())
             Assert.DoesNotContain("the first start's report", IO.File.ReadAllText(strReport))
         Finally
             frm.Dispose()

@@ -6,17 +6,17 @@ Imports Xunit
 ''' overflow whose drop-down draws them blank.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue48aTests
+Public Class PriceSetAdvanceToolStripTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>Price SET Advance: Select Group, Add, Remove, Clear and Customize Column on the strip.</summary>
     <Fact>
     Public Sub PriceSetAdvanceShowsItsToolsOnItsStrip()
-        Dim oWindow As PriceSETAdvance = CType(Issue28Tests.Open(FeatureType.PriceSETAdvance, "").Form, PriceSETAdvance)
+        Dim oWindow As PriceSETAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceSETAdvance, "").Form, PriceSETAdvance)
         PumpUntil(Function() oWindow.Visible)
         For Each oItem As ToolStripItem In {oWindow.ToolStripComboBox, oWindow.AddButton, oWindow.RemoveButton, oWindow.ClearButton, oWindow.ToolStripCustomize}
             ' An item draws through its owner's renderer; with none it draws nothing.

@@ -10,7 +10,7 @@ Imports Xunit
 ''' connection, and the messages of a start that can't go on.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue26Tests
+Public Class ProgramStartTests
 
     Private ReadOnly oServer As ServerFixture
 
@@ -84,7 +84,7 @@ Public Class Issue26Tests
     Public Sub StartReachesTheSymbolDataAndTheRealtimeLinesOfTheStandIn()
         ' A server whose day runs (the shared one's day is over), its feed's lines read during it.
         Dim oDay As New ServerFixture(False)
-        Dim oStart As New Issue26Tests(oDay)
+        Dim oStart As New ProgramStartTests(oDay)
         Dim frm As mdiPortal = oStart.StartAtConfigPage("u26-start", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "LoadingComponentSuccess was not reached")

@@ -1,8 +1,8 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 68 item 2: Save As under a new name keeps the windows' moves and resizes (with Issue36aTests' start and Issue39aTests' save).</summary>
-Partial Public Class Issue36aTests
+''' <summary>Issue 68 item 2: Save As under a new name keeps the windows' moves and resizes (with MainWindowJobTests' start and Issue39aTests' save).</summary>
+Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub SaveAsKeepsAMovedAndResizedWindowsBounds()

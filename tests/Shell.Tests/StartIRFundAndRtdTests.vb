@@ -6,15 +6,15 @@ Imports Xunit
 ''' What the start asks of the stand-in beside the symbols (issues 27/28): the listed companies
 ''' with an IR page (Cmd 0186), the fund list and fact sheets (FundSymbols, FundFactSheetUrl) and
 ''' the Excel RTD daemon with its snapshot (Cmd 0029), each through a start of the program as
-''' Issue26Tests starts it.
+''' ProgramStartTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue28ServerTests
+Public Class StartIRFundAndRtdTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     ''' <summary>The main window of a user who bought the features, started and loaded.</summary>
@@ -46,7 +46,7 @@ Public Class Issue28ServerTests
             Assert.Equal({"KFSDIV", "KT-FIXED", "SCBSET", "TMBGOLD"}, arrSymbolListFund)
             Assert.Equal("KSAM", dictFundBroker("C0001").sPCNameEn)
             ' data/funds.txt: KT-FIXED has no fact sheet.
-            ' The fact sheet is the stand-in's own, at the program's server address (Issue72cTests downloads it).
+            ' The fact sheet is the stand-in's own, at the program's server address (FundFactSheetDownloadTests downloads it).
             Assert.Equal(New Uri(MainConfig.WebService).GetLeftPart(UriPartial.Authority) & "/factsheet/KFSDIV.pdf", dictSymbolFund("KFSDIV").FactSheetUrl)
             Assert.Equal("", dictSymbolFund("KT-FIXED").FactSheetUrl)
         Finally

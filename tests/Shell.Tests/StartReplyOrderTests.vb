@@ -8,13 +8,13 @@ Imports Xunit
 ''' package of Cmd 0025, whichever reply the server gives first.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue43dTests
+Public Class StartReplyOrderTests
 
     Private Const User As String = "u43d-order"
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     ''' <summary>

@@ -4,15 +4,15 @@ Imports Xunit
 ''' <summary>
 ''' The symbol data of the start (issue 34): the lists that the windows check a typed symbol
 ''' against, the TFEX series of the stand-in's Cmd 0127 and the real-time feed's bid/offer lines,
-''' each through a start of the program as Issue26Tests starts it.
+''' each through a start of the program as ProgramStartTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue34Tests
+Public Class StartSymbolDataTests
 
-    Private ReadOnly oStart As Issue26Tests
+    Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     Private Function Start(ByVal strUser As String, ByVal ParamArray arrFeatures As String()) As mdiPortal
@@ -27,7 +27,7 @@ Public Class Issue34Tests
     Public Sub BidOfferVolTakesASetAndATfexSymbolAndItsLadderMovesWithTheFeed()
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
-        Dim oStart As New Issue26Tests(oDay)
+        Dim oStart As New ProgramStartTests(oDay)
         Dim frm As mdiPortal = oStart.StartBought("u34-bov", "BidOfferVolume", "BidOfferVolumeTFEX")
         Try
             ' Price > Bid Offer > SET > %Vol, the window shown in the main window (the windows'

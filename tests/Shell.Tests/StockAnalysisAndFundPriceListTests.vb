@@ -6,13 +6,13 @@ Imports Xunit
 ''' program opens them.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue49bTests
+Public Class StockAnalysisAndFundPriceListTests
 
     Private ReadOnly oServer As ServerFixture
 
     Public Sub New(ByVal fixture As ServerFixture)
         oServer = fixture
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>Stock Analysis takes a stock symbol sent to the windows of Link 1.</summary>
@@ -21,7 +21,7 @@ Public Class Issue49bTests
         dicSET("PTT") = New clsSymbol
         ' The package that holds it (Cmd 0025's last field).
         bStockAnalysisPermission = True
-        Dim oWindow = CType(Issue28Tests.Open(FeatureType.StockAnalysisWeb, "").Form, frmStockAnalysisWebF)
+        Dim oWindow = CType(ModuleWindowTests.Open(FeatureType.StockAnalysisWeb, "").Form, frmStockAnalysisWebF)
         If Not oWindow.FormLink Then oWindow.LinkToolStripMenuItem.DropDownItems(0).PerformClick()
         TemplateList.ActiveTemplate.SendSymbolSETLink("PTT")
         Assert.Equal("PTT", oWindow.GetSaveSymbol())
@@ -30,7 +30,7 @@ Public Class Issue49bTests
     ''' <summary>Fund Price List Advance: a company and a fund type searched name the page after both.</summary>
     <Fact>
     Public Sub FundPriceListPageIsNamedAfterTheCompanyAndType()
-        Dim oStart As New Issue26Tests(oServer)
+        Dim oStart As New ProgramStartTests(oServer)
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.Add("PriceFundAdvance")
         SmartWS.Entitlements.SetFor("user", oBought)
@@ -38,7 +38,7 @@ Public Class Issue49bTests
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
             If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 49"}
-            Dim oWindow As PriceFundAdvance = CType(Issue28Tests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
+            Dim oWindow As PriceFundAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
             oWindow.ToolStripComboBox1.SelectedItem = oWindow.ToolStripComboBox1.Items.Cast(Of Object).Single(Function(o) o.ToString() = "KSAM")
             oWindow.ToolStripComboBox.SelectedItem = oWindow.ToolStripComboBox.Items.Cast(Of Object).Single(Function(o) o.ToString() = "Equity General")
             oWindow.ToolStripSearch.PerformClick()

@@ -4,9 +4,9 @@ Imports Xunit
 
 ''' <summary>
 ''' Issue 39, points 1-6: the main window's templates and hot keys as a user works them (with
-''' Issue36aTests' start and dialogs).
+''' MainWindowJobTests' start and dialogs).
 ''' </summary>
-Partial Public Class Issue36aTests
+Partial Public Class MainWindowJobTests
 
     ''' <summary>File > Template...: the active template saved under the name (its tab comes up).</summary>
     Private Sub SaveTemplateAs(ByVal oMain As mdiPortal, ByVal strName As String)

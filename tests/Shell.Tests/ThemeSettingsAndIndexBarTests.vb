@@ -5,17 +5,17 @@ Imports Xunit
 
 ''' <summary>
 ''' The main window's own jobs (issue 39, points 7-12: the theme, the general settings, the index
-''' bar, the alert popup, the trade-line terms), from the program's start as Issue36aTests starts it.
+''' bar, the alert popup, the trade-line terms), from the program's start as MainWindowJobTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue39bTests
+Public Class ThemeSettingsAndIndexBarTests
 
     Private ReadOnly oServer As ServerFixture
-    Private ReadOnly oStart As Issue36aTests
+    Private ReadOnly oStart As MainWindowJobTests
 
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
-        oStart = New Issue36aTests(oServer)
+        oStart = New MainWindowJobTests(oServer)
     End Sub
 
     ''' <summary>A node of the Options tree clicked: its page is shown.</summary>
@@ -39,9 +39,9 @@ Public Class Issue39bTests
                                                                                       d.Button2.PerformClick()
                                                                                       d.Close()
                                                                                   End Sub)
-            Assert.True(PumpUntil(Function() oMain.MenuBarPanel.BackgroundImage IsNot oBefore, 10000), "the theme's picture was not drawn: " & Issue28Tests.Logs())
-            Assert.DoesNotContain("OutOfMemory", Issue28Tests.Logs())
-            Assert.DoesNotContain("SetColorFormClients", Issue28Tests.Logs())
+            Assert.True(PumpUntil(Function() oMain.MenuBarPanel.BackgroundImage IsNot oBefore, 10000), "the theme's picture was not drawn: " & ModuleWindowTests.Logs())
+            Assert.DoesNotContain("OutOfMemory", ModuleWindowTests.Logs())
+            Assert.DoesNotContain("SetColorFormClients", ModuleWindowTests.Logs())
 
             ' The quick bar hidden (View > Smart Bar), then Options' Restore: the default settings apply.
             oMain.QuickBarToolStripMenuItem.PerformClick()
@@ -51,7 +51,7 @@ Public Class Issue39bTests
                                                                                       d.ButtonRestoreGeneral.PerformClick()
                                                                                       d.Close()
                                                                                   End Sub)
-            Assert.True(PumpUntil(Function() oMain.PanelLeft.Visible, 10000), "Restore did not apply: " & Issue28Tests.Logs())
+            Assert.True(PumpUntil(Function() oMain.PanelLeft.Visible, 10000), "Restore did not apply: " & ModuleWindowTests.Logs())
         Finally
             oStart.Close(oMain)
         End Try
@@ -115,7 +115,7 @@ Public Class Issue39bTests
         oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
-        Dim oDayStart As New Issue36aTests(oDay)
+        Dim oDayStart As New MainWindowJobTests(oDay)
         Dim oMain As mdiPortal = oDayStart.Start(strUser)
         Try
             ' PTT's trades at 34.50 and 34.75 (data/trades.txt) are buys, up on 34.25.

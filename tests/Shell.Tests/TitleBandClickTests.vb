@@ -6,17 +6,17 @@ Imports Xunit
 ''' and brings it to the front, as a click on its control does.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue60dTests
+Public Class TitleBandClickTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>Fundamental behind an active Best Bid Offer: a left click on Fundamental's title band.</summary>
     <Fact>
     Public Sub AClickOnTheTitleBandActivatesTheWindowAndBringsItToTheFront()
-        Dim oBehind As frmMainModule = Issue28Tests.Open(FeatureType.Fundamental, "").Form
-        Dim oFront As frmMainModule = Issue28Tests.Open(FeatureType.ThreeBestBidOffer, "").Form
+        Dim oBehind As frmMainModule = ModuleWindowTests.Open(FeatureType.Fundamental, "").Form
+        Dim oFront As frmMainModule = ModuleWindowTests.Open(FeatureType.ThreeBestBidOffer, "").Form
         oFront.Active()
         Dim e As New MouseEventArgs(MouseButtons.Left, 1, oBehind.Width \ 3, oBehind.TitleHeight \ 2 + 1, 0)
         For Each strEvent As String In {"OnMouseDown", "OnMouseUp"}

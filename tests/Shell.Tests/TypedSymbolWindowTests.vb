@@ -4,15 +4,15 @@ Imports Xunit
 ''' <summary>
 ''' Issue 34, the windows that take a typed symbol under Mono: Trade Log Analysis (its time
 ''' pickers and its totals) and the 3 best bids/offers (its symbol box opens on Space), each opened
-''' from its menu after a start of the program as Issue34Tests starts it.
+''' from its menu after a start of the program as StartSymbolDataTests starts it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue34bTests
+Public Class TypedSymbolWindowTests
 
-    Friend ReadOnly oStart As Issue26Tests
+    Friend ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)
-        oStart = New Issue26Tests(oServer)
+        oStart = New ProgramStartTests(oServer)
     End Sub
 
     ''' <summary>Starts the program for a user who bought the features; the main window the windows open in.</summary>

@@ -6,13 +6,13 @@ Imports Xunit
 ''' theme, the IR item and panel of a typed symbol, and the sSET board's group box.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue56aTests
+Public Class WindowDragWebViewAndIRTests
 
     Private ReadOnly oServer As ServerFixture
 
     Public Sub New(ByVal fixture As ServerFixture)
         oServer = fixture
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     ''' <summary>The real mouse and keys (xdotool, on the test's display), as a user drags or types.</summary>
@@ -26,7 +26,7 @@ Public Class Issue56aTests
     ''' <summary>Item 1: a window dragged by its title band moves by the drag, once the button is released; a click leaves it.</summary>
     <Fact>
     Public Sub AWindowDraggedByItsTitleBandMoves()
-        Dim oForm As frmMainModule = Issue28Tests.Open(FeatureType.News, "PTT").Form
+        Dim oForm As frmMainModule = ModuleWindowTests.Open(FeatureType.News, "PTT").Form
         ' On the screen (the main window is wider than the test's display).
         Dim rectStart As New Rectangle(oForm.Parent.PointToClient(New Point(200, 300)), New Size(300, 200))
         oForm.Bounds = rectStart
@@ -46,7 +46,7 @@ Public Class Issue56aTests
     ''' <summary>Item 2: the web views' panels take the theme's background with the start.</summary>
     <Fact>
     Public Sub TheWebViewPanelsTakeTheThemesBackground()
-        Dim oStart As New Issue26Tests(oServer)
+        Dim oStart As New ProgramStartTests(oServer)
         Dim frm As mdiPortal = oStart.StartBought("u56a-panels")
         Try
             Assert.True(PumpUntil(Function() frm.PanelMdi.BackColor = MainColor.MdiBackgroundColor), "the theme was not applied")
@@ -64,7 +64,7 @@ Public Class Issue56aTests
     <Fact>
     Public Sub ATypedIRSymbolShowsTheIRItemAsIRInfoSays()
         Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
-        Issue28Tests.Open(FeatureType.PriceNormal, "")
+        ModuleWindowTests.Open(FeatureType.PriceNormal, "")
         dictPermission(FeatureType.IRLink) = New clsPermission With {.FeaturesType = FeatureType.IRLink}
         dicListedIR("KBANK") = New clsSymbol With {.Name = "KBANK"}
         dicSET("KBANK") = New clsSymbol With {.Name = "KBANK", .Last = 148}
@@ -87,7 +87,7 @@ Public Class Issue56aTests
     <Fact>
     Public Sub TheSSetBoardShowsItsGroup()
         Dim frm As mdiPortal = Nothing
-        Dim oWindows As New Issue34bTests(oServer)
+        Dim oWindows As New TypedSymbolWindowTests(oServer)
         oWindows.Start("u56a-sset", frm, "PricesSET", "PriceNormal")
         Try
             frm.SSETToolStripMenuItem.PerformClick()

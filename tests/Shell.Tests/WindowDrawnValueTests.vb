@@ -3,14 +3,14 @@ Imports Xunit
 
 ''' <summary>
 ''' Windows that get their data but draw it wrongly (issue 35, from the blank cells on): each opened
-''' as the program opens it (Issue28Tests.Open) and read as its screen shows it.
+''' as the program opens it (ModuleWindowTests.Open) and read as its screen shows it.
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue35bTests
+Public Class WindowDrawnValueTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 
     Private Shared Function FieldOf(ByVal obj As Object, ByVal strName As String) As Object
@@ -29,31 +29,31 @@ Public Class Issue35bTests
     <Fact>
     Public Sub ReturnAnalysisDrawsEachRowsSymbolLastAndBase()
         arrListSet50Symbol = New List(Of String) From {"PTT", "KBANK", "ADVANC"}
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.ReturnAnalysis, "SET50")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.ReturnAnalysis, "SET50")
         Dim oGrid = CType(FieldOf(oWindow.Form.RefControl, "gridData"), DataGridView)
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 3), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 3), ModuleWindowTests.Logs())
         Assert.Equal("", BlankCells(oGrid))
     End Sub
 
     <Fact>
     Public Sub ShortFinancialDrawsItsItemNames()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.ShortFinancialAnalysis, "PTT")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.ShortFinancialAnalysis, "PTT")
         Dim oGrid = CType(FieldOf(oWindow.Form.RefControl, "gridData"), DataGridView)
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 1), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count > 1), ModuleWindowTests.Logs())
         Assert.Equal("Net Profit", CStr(oGrid.Rows(1).Cells(0).Value))
         Assert.Equal("", BlankCells(oGrid))
     End Sub
 
     <Fact>
     Public Sub SpreadPriceAnalysisDrawsTheTimeAndSymbolOfAMove()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.SpreadPriceAnalysis, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.SpreadPriceAnalysis, "")
         Dim oGrid = CType(CType(FieldOf(oWindow.Form.RefControl, "arrGrids"), DataGridView())(0), DataGridView)
         ' PTT from 34.00 to 34.25 and 34.50: one price spread each, then two within the minutes.
         For Each strPrice As String In {"34.00", "34.25", "34.50"}
             oWindow.Form.DataInText("LE,PTT;" & strPrice & ";" & String.Join(";", Enumerable.Repeat("0", 43)), "LE", "PTT")
             PumpUntil(Function() False, 100)
         Next
-        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 1), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oGrid.Rows.Count = 1), ModuleWindowTests.Logs())
         oGrid.ClearSelection()
         Assert.Equal("PTT", CStr(oGrid.Rows(0).Cells(1).Value))
         Assert.Equal("", BlankCells(oGrid))
@@ -64,9 +64,9 @@ Public Class Issue35bTests
 
     <Fact>
     Public Sub PortfolioTotalsStripShowsItsValueBoxes()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.PortfolioSET, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.PortfolioSET, "")
         Dim oTotal = CType(FieldOf(oWindow.Form.RefControl, "tstxtTotalCost"), ToolStripTextBox)
-        Assert.True(PumpUntil(Function() oTotal.Text <> ""), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() oTotal.Text <> ""), ModuleWindowTests.Logs())
         ' Wide enough for the total it holds, as the strip lays it out.
         Assert.True(oTotal.TextBox.Width >= 80, oTotal.TextBox.Width.ToString())
     End Sub
@@ -76,7 +76,7 @@ Public Class Issue35bTests
         Dim arrSymbols As String() = {"PTT", "KBANK", "ADVANC"}
         arrSymbolListSet = arrSymbols.ToList()
         MainConfig.LocalTemplateUserSmartRankingPath = IO.Path.GetTempPath()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.SmartRankingSET, String.Join(";", arrSymbols.Select(Function(x) CStr(oEncryptDecrypt.Encode(x)))))
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.SmartRankingSET, String.Join(";", arrSymbols.Select(Function(x) CStr(oEncryptDecrypt.Encode(x)))))
         Dim oGrid As TorneRel.Libraries.StockGridView.StockGridList = oWindow.Form.RefControl.oGridList
         Assert.Equal("%Chg", oGrid.CurrentColumnSort.Name)
         PumpUntil(Function() False, 1000)
@@ -113,7 +113,7 @@ Public Class Issue35bTests
         For Each strParam As String In SmartWS.DataStore.Rows("features.txt").First(Function(r) r(0) = "TickerNormal").Skip(1)
             oBought.ParamList.Add(New clsParameters With {.Name = strParam.Split("="c)(0), .Value = strParam.Split("="c)(1)})
         Next
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.TickerNormal, "", oBought)
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.TickerNormal, "", oBought)
         ' At a module window's size, as a user leaves it.
         oWindow.Form.Size = New Size(900, 500)
         Dim oGrid As clsGridList.clsGridList = CType(FieldOf(CType(oWindow.Form, Ticker).wcTickerSET1, "oGridlist"), clsGridList.clsGridList)
@@ -123,7 +123,7 @@ Public Class Issue35bTests
         Assert.True(PumpUntil(Function()
                                   intRow = Enumerable.Range(2, Math.Max(0, oGrid.Rows - 1)).FirstOrDefault(Function(r) oGrid.TextMatrix(r, 9) = "10:01:02")
                                   Return intRow > 0
-                              End Function), Issue28Tests.Logs())
+                              End Function), ModuleWindowTests.Logs())
         ' 120 board lots of 100 shares.
         Assert.Equal("12,000", oGrid.TextMatrix(intRow, 4))
         Assert.Equal("B", oGrid.TextMatrix(intRow, 3))
@@ -145,28 +145,28 @@ Public Class Issue35bTests
     ''' <summary>P/E &amp; P/BV Zone takes the symbol's trades: the live price is the one its zones are read against.</summary>
     <Fact>
     Public Sub PePbvZoneTakesTheSymbolsTrades()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.PePbvZoneAnalysis, CStr(oEncryptDecrypt.Encode("PTT")))
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.PePbvZoneAnalysis, CStr(oEncryptDecrypt.Encode("PTT")))
         Dim lblInfo = CType(FieldOf(oWindow.Form.RefControl, "lblInfo"), Label)
-        Assert.True(PumpUntil(Function() lblInfo.Text.Contains(" Close ")), Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() lblInfo.Text.Contains(" Close ")), ModuleWindowTests.Logs())
         oWindow.Form.DataInText(TradeLine("PTT", "40.25", 4000, 50, "B", "10:01:01"), "LE", "PTT")
-        Assert.True(PumpUntil(Function() lblInfo.Text.Contains(" Close 40.25 ")), lblInfo.Text & vbLf & Issue28Tests.Logs())
+        Assert.True(PumpUntil(Function() lblInfo.Text.Contains(" Close 40.25 ")), lblInfo.Text & vbLf & ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>A closed window leaves its template: the trades that follow reach no window that is gone.</summary>
     <Fact>
     Public Sub AClosedWindowTakesNoMoreTrades()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.SpreadPriceAnalysis, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.SpreadPriceAnalysis, "")
         oWindow.Form.Close()
         Assert.DoesNotContain(oWindow, TemplateList.ActiveTemplate.Windows)
         SmartPortal.My.MyProject.Forms.mdiPortal.DataInWindows(TradeLine("PTT", "34.75", 4000, 50, "B", "10:01:01"), "LE", "PTT")
         PumpUntil(Function() False, 500)
-        Assert.DoesNotContain("DataInProcess", Issue28Tests.Logs())
+        Assert.DoesNotContain("DataInProcess", ModuleWindowTests.Logs())
     End Sub
 
     ''' <summary>A window opened for a feature is titled with the feature's name, not the module form's placeholder.</summary>
     <Fact>
     Public Sub AWindowIsTitledWithItsFeaturesName()
-        Dim oWindow As ModuleController = Issue28Tests.Open(FeatureType.MarketInfo, "")
+        Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.MarketInfo, "")
         Assert.Contains(GetWindowCaption(FeatureType.MarketInfo), oWindow.Form.Text)
     End Sub
 

@@ -6,10 +6,10 @@ Imports Xunit
 ''' another window and back (the title built at activation names it through Controller.FullName).
 ''' </summary>
 <Collection("SmartWS")>
-Public Class Issue60bTests
+Public Class WindowTitleSymbolTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        Dim oSetUp As New Issue28Tests(fixture)
+        Dim oSetUp As New ModuleWindowTests(fixture)
         ' The symbol boxes offer the start's list of symbols.
         If Not arrSymbolListSet.Contains("PTT") Then arrSymbolListSet.Add("PTT")
     End Sub
@@ -17,10 +17,10 @@ Public Class Issue60bTests
     ''' <summary>Forecast opened on PTT, another window activated, then Forecast again: its title still names PTT.</summary>
     <Fact>
     Public Sub ForecastsTitleKeepsItsSymbol()
-        Dim oWindow As frmMainModule = Issue28Tests.Open(FeatureType.Forecast, "PTT").Form
+        Dim oWindow As frmMainModule = ModuleWindowTests.Open(FeatureType.Forecast, "PTT").Form
         oWindow.BackGroundProcess()
-        Assert.True(PumpUntil(Function() oWindow.Text.Contains("PTT") AndAlso Not oWindow.Text.Contains("Loading")), oWindow.Text & " " & Issue28Tests.Logs())
-        Issue28Tests.Open(FeatureType.PriceANDFundamental, "").Form.Active()
+        Assert.True(PumpUntil(Function() oWindow.Text.Contains("PTT") AndAlso Not oWindow.Text.Contains("Loading")), oWindow.Text & " " & ModuleWindowTests.Logs())
+        ModuleWindowTests.Open(FeatureType.PriceANDFundamental, "").Form.Active()
         oWindow.Active()
         Assert.Contains("- PTT", oWindow.Text)
     End Sub
@@ -28,11 +28,11 @@ Public Class Issue60bTests
     ''' <summary>The same for a window whose title at activation is its caption and FullName alone (P/E &amp; P/BV Avg Analysis).</summary>
     <Fact>
     Public Sub PePbvAvgAnalysisTitleKeepsItsSymbol()
-        Dim oWindow As frmMainModule = Issue28Tests.Open(FeatureType.PePbvAvgAnalysis, "").Form
+        Dim oWindow As frmMainModule = ModuleWindowTests.Open(FeatureType.PePbvAvgAnalysis, "").Form
         oWindow.BackGroundProcess()
         oWindow.RefControl.SymbolList = "PTT"
-        Assert.True(PumpUntil(Function() oWindow.Text.Contains("PTT") AndAlso Not oWindow.Text.Contains("Loading")), oWindow.Text & " " & Issue28Tests.Logs())
-        Issue28Tests.Open(FeatureType.PriceANDFundamental, "").Form.Active()
+        Assert.True(PumpUntil(Function() oWindow.Text.Contains("PTT") AndAlso Not oWindow.Text.Contains("Loading")), oWindow.Text & " " & ModuleWindowTests.Logs())
+        ModuleWindowTests.Open(FeatureType.PriceANDFundamental, "").Form.Active()
         oWindow.Active()
         Assert.EndsWith("Analysis - PTT", oWindow.Text)
     End Sub

@@ -5,7 +5,7 @@ Imports TorneRel.Windows.Forms.StockChart
 Imports Xunit
 
 ''' <summary>Issue 54 item 9: the chart stand-in draws the price style the Graph sets as it is named.</summary>
-Public Class Issue54bTests
+Public Class ChartStandInPriceStyleTests
 
     <Fact>
     Public Sub BarStyleDrawsEachRecordAsAnOpenHighLowCloseBar()
