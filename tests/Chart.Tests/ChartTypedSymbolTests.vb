@@ -2,7 +2,7 @@ Imports TorneRel.Windows.Forms.StockChart
 Imports System.Windows.Forms
 Imports Xunit
 
-''' <summary>Issue 55 (typed symbols): a symbol typed in the Graph's box and Return loads it.</summary>
+''' <summary>A symbol typed in the Graph's box and Return loads it.</summary>
 Partial Public Class Part056Tests
 
     ''' <summary>Return while the box suggests comes as a key press only (Mono): the chart loads the typed symbol.</summary>

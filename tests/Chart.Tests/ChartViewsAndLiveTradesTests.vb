@@ -4,7 +4,7 @@ Imports System.Windows.Forms
 Imports Xunit
 Imports ChartModel = TorneRel.Windows.Forms.StockChart.Chart
 
-''' <summary>Issue 49 (items 1-3, 5): the Graph window's Day after a minute view, the live bar's volume and trades after a symbol not found, the price styles and a closed chart's timer.</summary>
+''' <summary>The Graph window's Day after a minute view, the live bar's volume and trades after a symbol not found, the price styles and a closed chart's timer.</summary>
 Partial Public Class Part056Tests
 
     ' A live LE line of PTT: price, the trade's volume in board lots and its time.

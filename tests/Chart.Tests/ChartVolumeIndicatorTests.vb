@@ -2,7 +2,7 @@ Imports TorneRel.Libraries.TechnicalAnalysis
 Imports TorneRel.Windows.Forms.StockChart
 Imports Xunit
 
-''' <summary>Issue 40: the chart's volume indicator on the history and on a live trade (the chart alone, against the stand-in).</summary>
+''' <summary>The chart's volume indicator on the history and on a live trade (the chart alone, against the stand-in).</summary>
 Partial Public Class Part056Tests
 
     ' PTT's daily bars with the volume indicator, named in the command list as the Graph feature names it.

@@ -1,7 +1,7 @@
 Imports TorneRel.Windows.Forms.StockChart
 Imports Xunit
 
-''' <summary>Issue 79 (item 1): a continuous contract's Graph (TXI_CON) follows its series' live trades.</summary>
+''' <summary>A continuous contract's Graph (TXI_CON) follows its series' live trades.</summary>
 Partial Public Class Part056Tests
 
     <Fact>

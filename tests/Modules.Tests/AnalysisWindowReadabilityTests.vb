@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Analysis and fundamental windows whose figures were right but could not be read (issue 42):
+''' Analysis and fundamental windows whose figures were right but could not be read:
 ''' each control set up as its 069 window sets it, on the window's black, and read as drawn.
 ''' </summary>
 <Collection("SmartWS")>

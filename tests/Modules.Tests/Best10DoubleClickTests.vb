@@ -3,7 +3,7 @@ Imports TorneRel.Windows.Forms.ThreeBestBidOffer10
 Imports Xunit
 
 ''' <summary>
-''' Issue 64 (item 4): Best 10 reports a double-click on its sign cell (4,3) and on its big lot cell
+''' Best 10 reports a double-click on its sign cell (4,3) and on its big lot cell
 ''' (14,4), which frmBidOfferSet10 answers with Sign History and the summary window, as 058's grid does.
 ''' </summary>
 <Collection("SmartWS")>

@@ -4,7 +4,7 @@ Imports Bbo = TorneRel.Windows.Forms.ThreeBestBidOffer
 Imports Bbo10 = TorneRel.Windows.Forms.ThreeBestBidOffer10
 
 ''' <summary>
-''' Boards, bid/offer and rankings that could not be used or read (issue 48, items 4-9): each
+''' Boards, bid/offer and rankings that could not be used or read: each
 ''' control set up as its 069 window sets it and used as a user does.
 ''' </summary>
 <Collection("SmartWS")>

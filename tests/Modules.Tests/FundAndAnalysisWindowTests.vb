@@ -3,7 +3,7 @@ Imports TorneRel.Windows.Forms.TradeLog
 Imports Xunit
 
 ''' <summary>
-''' Fund and analysis windows that failed when used (issue 49, items 6-11): each control set up as
+''' Fund and analysis windows that failed when used: each control set up as
 ''' its 069 window sets it, driven as a user drives it, on the stand-in's data.
 ''' </summary>
 <Collection("SmartWS")>

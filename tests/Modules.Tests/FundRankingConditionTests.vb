@@ -2,7 +2,7 @@ Imports TorneRel.Windows.Forms.FundRanking
 Imports Xunit
 
 ''' <summary>
-''' Fund Ranking (issue 56, item 6): conditions set with Condition... are the ones the next
+''' Fund Ranking: conditions set with Condition... are the ones the next
 ''' Screener reads, the control set up with its Default profile as 069 frmFundRanking sets it.
 ''' </summary>
 <Collection("SmartWS")>

@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.StockGridView
 Imports Xunit
 
 ''' <summary>
-''' Issue 64 (item 1): Market Info reads an IS line's index as the chart does, by its group number
+''' Market Info reads an IS line's index as the chart does, by its group number
 ''' (95 SET50, 90 SET100 ...) with market A, so the block's volume, value, trades and breadth move.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,8 +2,8 @@ Imports prjNews
 Imports Xunit
 
 ''' <summary>
-''' Issue 72 (items 1 and 2) for 072 wcNews: a right press on a headline offers its symbol ("" for a
-''' market headline, issue 76 item 3) to the host's Open With menu (News.vb handles OpenWith: SetValue_OpenWith); frmMainModule.PressHotKey
+''' 072 wcNews: a right press on a headline offers its symbol ("" for a
+''' market headline) to the host's Open With menu (News.vb handles OpenWith: SetValue_OpenWith); frmMainModule.PressHotKey
 ''' calls OnspaceBar and OnEsc late-bound on a News window's control: Space puts the typing in the
 ''' symbol box, Esc drops the text typed there for the symbol shown.
 ''' </summary>
@@ -25,7 +25,7 @@ Public Class NewsOpenWithAndHotKeyTests
         Using oForm = Host(wc)
             wc.Button_search_Click(Nothing, EventArgs.Empty)
             Dim lv = CType(FieldOf(wc, "ListViewNews"), ListView)
-            ' data/news.txt: N1006 DELTA, N1003 "Market outlook" without a symbol, which offers "" (issue 76 item 3)
+            ' data/news.txt: N1006 DELTA, N1003 "Market outlook" without a symbol, which offers ""
             For Each strID In {"N1006", "N1003"}
                 RightPress(lv, New Point(lv.Items(strID).Bounds.X + 200, lv.Items(strID).Bounds.Y + 3))
             Next

@@ -2,8 +2,8 @@ Imports prjNews
 Imports Xunit
 
 ''' <summary>
-''' Issue 76 item 4 for 072 wcNews: Return in the symbol box searches as the Search button does (item 3,
-''' a market headline's right press, is in NewsOpenWithAndHotKeyTests).
+''' 072 wcNews: Return in the symbol box searches as the Search button does (a market headline's
+''' right press is in NewsOpenWithAndHotKeyTests).
 ''' </summary>
 <Collection("SmartWS")>
 Public Class NewsReturnSearchTests

@@ -2,7 +2,7 @@ Imports prjNews
 Imports Xunit
 
 ''' <summary>
-''' Issue 79 item 2 for 072 wcNews: after a search, Space and a typed symbol replace the symbol shown.
+''' 072 wcNews: after a search, Space and a typed symbol replace the symbol shown.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class NewsSymbolReplaceTests

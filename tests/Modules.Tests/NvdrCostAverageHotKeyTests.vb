@@ -2,7 +2,7 @@ Imports NVDRCostAvgAnalysis
 Imports Xunit
 
 ''' <summary>
-''' Issue 60 (item 3): NVDR Cost Average answers the host's Space and Esc (frmMainModule.PressHotKey
+''' NVDR Cost Average answers the host's Space and Esc (frmMainModule.PressHotKey
 ''' calls OnspaceBar and OnEsc late-bound): Space puts the typing in the symbol box, Esc drops what
 ''' was typed there and the symbols shown stay.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports TorneRel.Windows.Forms.BetaView
 Imports Xunit
 
 ''' <summary>
-''' Issue 68 (item 1): frmMainModule.PressHotKey calls OnspaceBar (Space) and OnEsc (Esc, also on
+''' frmMainModule.PressHotKey calls OnspaceBar (Space) and OnEsc (Esc, also on
 ''' deactivation) late-bound on the window's control; Portfolio, Dividend Analysis and Beta View
 ''' lacked them. Space puts the typing in the symbol box, Esc puts back the symbol shown.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports prjStockInfo
 Imports Xunit
 
 ''' <summary>
-''' Issue 72 (item 1): Price &amp; Fundamental and Spread Price Analysis declared OpenWith but never
+''' Price &amp; Fundamental and Spread Price Analysis declared OpenWith but never
 ''' raised it, so a right click in them never gave the host's Open With a symbol. A right press now
 ''' names the card's symbol, or the symbol of the row under the pointer.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports TorneRel.Windows.Forms.PriceSETAdvance
 Imports Xunit
 
 ''' <summary>
-''' Issue 48 (points 1 and 2): the Advance board (048) repaints a row on a live trade, and each field
+''' The Advance board (048) repaints a row on a live trade, and each field
 ''' of ParamPriceSETAdvance that it uses as a grid column meets its column (idx, one up).
 ''' </summary>
 <Collection("SmartWS")>

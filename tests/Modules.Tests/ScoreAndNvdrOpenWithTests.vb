@@ -4,7 +4,7 @@ Imports prjPercentNvdrTradeValueRanking
 Imports Xunit
 
 ''' <summary>
-''' Issue 72 (items 1 and 2) for F-Score/G-Score, NVDR Cost Average and % NVDR Trade Value Ranking:
+''' F-Score/G-Score, NVDR Cost Average and % NVDR Trade Value Ranking:
 ''' a right press names the symbol under the pointer (a row's) or the window's symbol for the
 ''' host's Open With (its window hides Open With while no symbol is named); F-Score answers the
 ''' host's Space and Esc (frmMainModule.PressHotKey calls OnspaceBar and OnEsc late-bound).

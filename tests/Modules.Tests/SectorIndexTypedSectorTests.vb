@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.StockGridView
 Imports Xunit
 
 ''' <summary>
-''' Issue 48 (point 6, Sector Index): a sector typed in the box and Return fills the selected row,
+''' Sector Index: a sector typed in the box and Return fills the selected row,
 ''' and the row's last column shows beside the vertical scroll bar.
 ''' </summary>
 <Collection("SmartWS")>

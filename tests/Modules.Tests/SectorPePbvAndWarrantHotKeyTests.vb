@@ -4,7 +4,7 @@ Imports TorneRel.Windows.Forms.PePbvAvgAnalysis
 Imports Xunit
 
 ''' <summary>
-''' Issue 68 (item 1): Sector Index, PE/PBV Average and Warrant answer the host's Space and Esc
+''' Sector Index, PE/PBV Average and Warrant answer the host's Space and Esc
 ''' (frmMainModule.PressHotKey calls OnspaceBar and OnEsc late-bound): Space puts the typing in the
 ''' symbol box, Esc drops what was typed there for the symbol shown.
 ''' </summary>

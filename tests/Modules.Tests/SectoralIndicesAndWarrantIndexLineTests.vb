@@ -4,7 +4,7 @@ Imports TorneRel.Libraries.StockGridView
 Imports Xunit
 
 ''' <summary>
-''' Issue 64 (item 1, the other windows): Sectoral Indices and Warrant read an IS line's index as the
+''' Sectoral Indices and Warrant read an IS line's index as the
 ''' chart does, by its group number (95 SET50, 89 sSET ...) with market A.
 ''' </summary>
 <Collection("SmartWS")>

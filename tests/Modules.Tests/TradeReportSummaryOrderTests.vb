@@ -2,7 +2,7 @@ Imports TorneRel.Windows.Forms.TradeReportSummary
 Imports Xunit
 
 ''' <summary>
-''' Issue 76 (item 5): after a load Trade Report Summary orders its rows by Value(M฿), largest
+''' After a load Trade Report Summary orders its rows by Value(M฿), largest
 ''' first, and a PD line keeps that order.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,7 +2,7 @@ Imports TorneRel.Windows.Forms.TradeReportSummary
 Imports Xunit
 
 ''' <summary>
-''' Issue 72 (item 4): Trade Report Summary keys the rows of its reply (symbols encoded) and those of
+''' Trade Report Summary keys the rows of its reply (symbols encoded) and those of
 ''' PD lines (plain symbols) alike, so a PD line for a listed symbol adds to its row.
 ''' </summary>
 <Collection("SmartWS")>

@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 67 (item 2): today's special trades come on the feed as PD lines at their times, and Cmd 005
+''' Today's special trades come on the feed as PD lines at their times, and Cmd 005
 ''' gives a symbol's big lots of the day so far (field 28, BigLot of 058 and 059).
 ''' </summary>
 Public Class BigLotPdLineTests

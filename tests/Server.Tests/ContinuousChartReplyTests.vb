@@ -1,10 +1,10 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 75 (item 1): a TFEX class's or market's continuous chart, as 069 MarketInfoTfex opens the Graph of a row's
+''' A TFEX class's or market's continuous chart, as 069 MarketInfoTfex opens the Graph of a row's
 ''' id with "_CON" after it: Cmd 0056 (as 056 StockChart.RefreshData asks for it) gives its nearest series' chart,
 ''' the first series of the class or market in tfex_series.txt, under the symbol asked for, as a continuous contract
-''' (symbol type 14) of that series (field 7, issue 79 item 1). The day is over.
+''' (symbol type 14) of that series (field 7). The day is over.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class ContinuousChartReplyTests

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 67 (item 5): the data files agree. Stock Info's EPS (Cmd 0171) is the last four quarters'
+''' The data files agree. Stock Info's EPS (Cmd 0171) is the last four quarters'
 ''' net profit of the same reply (million baht) over the listed shares (set_book.txt), as the Stock
 ''' Focus Financial page works it out, and F-Score's "no new shares" (Cmd 0181, F7) holds on each
 ''' quarter, no paid-up capital (paidup.txt) having changed in the years statements.txt covers.

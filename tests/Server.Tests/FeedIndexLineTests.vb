@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 63 (item 1): after each member trade the feed sends an IS line for each index the symbol
+''' After each member trade the feed sends an IS line for each index the symbol
 ''' belongs to, with MarketID "A" and the index's group number (95 SET50, 90 SET100) in SectorNo,
 ''' carrying the figures that Market Info (Cmd 0161) gives the index.
 ''' </summary>

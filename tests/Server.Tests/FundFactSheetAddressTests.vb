@@ -2,7 +2,7 @@ Imports System.Net
 Imports Xunit
 
 ''' <summary>
-''' Issue 71 item 4: FundFactSheetUrl gives each fund's fact sheet at the address the request came
+''' FundFactSheetUrl gives each fund's fact sheet at the address the request came
 ''' to, and a GET of that address gives the stand-in's placeholder document.
 ''' </summary>
 <Collection("SmartWS")>

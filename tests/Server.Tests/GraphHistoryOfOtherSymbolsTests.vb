@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports Xunit
 
 ''' <summary>
-''' Issue 71 (item 1): the Graph's history (Cmd 0056, as 056 StockChart.RefreshData asks for it) of a TFEX series, a DR,
+''' The Graph's history (Cmd 0056, as 056 StockChart.RefreshData asks for it) of a TFEX series, a DR,
 ''' ETF or warrant and a foreign index, exchange rate or commodity: the days before today, today's bar from the
 ''' symbol's day, a series' intraday bars, and the symbol type, board lot and multiplier the chart reads. The day is over.
 ''' </summary>

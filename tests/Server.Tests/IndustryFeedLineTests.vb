@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 67 item 1: after each trade the feed sends IV and IVV (mai: IM and IVM), each industry's
+''' After each trade the feed sends IV and IVV (mai: IM and IVM), each industry's
 ''' level at field No + 4 and its "name#volume#value" at entry No, as Cmd 0163 works out its day.
 ''' </summary>
 <Collection("SmartWS")>

@@ -4,7 +4,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 59 (item 1): the SET, SET50, SET100 and mai levels move with their members' trades, as the
+''' The SET, SET50, SET100 and mai levels move with their members' trades, as the
 ''' sector levels do (the previous close moved as the members' summed price), with the day's high
 ''' and low, in Cmd 0161, the feed's IU/MIU lines and Cmd 0056's bar of today.
 ''' </summary>

@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports Xunit
 
 ''' <summary>
-''' Issue 75 item 2: Cmd 0179 ends a row with the symbol's last price so far today where it has
+''' Cmd 0179 ends a row with the symbol's last price so far today where it has
 ''' traded (090 ucNVDRCostAvgAnalysis shows it as Last), not its last close.
 ''' </summary>
 <Collection("SmartWS")>

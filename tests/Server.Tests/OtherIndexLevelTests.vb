@@ -2,7 +2,7 @@ Imports System.Globalization
 Imports Xunit
 
 ''' <summary>
-''' Issue 63 (items 2 and 3): the other indices Market Info shows have a level that moves with their
+''' The other indices Market Info shows have a level that moves with their
 ''' members' trades; each index with a level has a Graph history, and an index's bar of today has
 ''' its members' volume and value. The day is over.
 ''' </summary>

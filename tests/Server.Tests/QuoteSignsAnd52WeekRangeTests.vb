@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 59 (item 2): the quote of Cmd 005 gives the symbol's signs (field 32), its company id
+''' The quote of Cmd 005 gives the symbol's signs (field 32), its company id
 ''' (36) and its 52-week high and low (38/39), which 058 wcThreeBBO shows and opens Stock Focus by.
 ''' </summary>
 <Collection("SmartWS")>

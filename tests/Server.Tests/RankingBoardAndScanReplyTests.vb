@@ -4,7 +4,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 43 (points 8-20): the stand-in's replies and feed lines that the ranking, board, warrant,
+''' The stand-in's replies and feed lines that the ranking, board, warrant,
 ''' trade log and scan windows read, each called as its window calls it and read as it reads it.
 ''' </summary>
 <Collection("SmartWS")>

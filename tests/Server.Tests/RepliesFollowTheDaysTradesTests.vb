@@ -4,7 +4,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 54 (items 1-8): the stand-in's replies and lines follow the day's trades: the book the
+''' The stand-in's replies and lines follow the day's trades: the book the
 ''' feed leaves, the open, TFEX last and volume, today's chart bar, a time before the first trade,
 ''' the SET100 level, readable group colours and the index, sector and TFEX market lines.
 ''' </summary>

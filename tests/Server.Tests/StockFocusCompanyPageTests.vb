@@ -2,7 +2,7 @@ Imports System.Net
 Imports Xunit
 
 ''' <summary>
-''' Issue 59 (item 3, first half): the Stock Focus pages Overview, Director, Holder, Right Benefits
+''' The Stock Focus pages Overview, Director, Holder, Right Benefits
 ''' and Paid Up Capital/Par Change, asked as the module menu's Open With asks them (by symbol) and
 ''' as a Best Bid Offer's sign cell asks Right Benefits (by com_id).
 ''' </summary>

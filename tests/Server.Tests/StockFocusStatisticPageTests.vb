@@ -4,7 +4,7 @@ Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
-''' Issue 59 (item 3, second half): the Stock Focus pages Sign History, Security Statistic,
+''' The Stock Focus pages Sign History, Security Statistic,
 ''' Financial, Investment and Fact Sheet, asked as the module menu's Open With (symbol) and the
 ''' Best Bid Offer's sign cell (com_id) ask for them, computed from the data files; the day is over.
 ''' </summary>

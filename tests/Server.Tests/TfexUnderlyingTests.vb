@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 67 (item 3): Cmd 037 gives the TFEX series' underlying (tfex_series.txt) at fields 34-38
+''' Cmd 037 gives the TFEX series' underlying (tfex_series.txt) at fields 34-38
 ''' (last, % change, prev, ceiling, floor), as 059 wcThreeBBO reads them for the underlying row;
 ''' the day is over.
 ''' </summary>

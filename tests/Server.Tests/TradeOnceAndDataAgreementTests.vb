@@ -5,7 +5,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 50: a trade reaches a window once (in the loaded day or from the feed), and the stand-in's
+''' A trade reaches a window once (in the loaded day or from the feed), and the stand-in's
 ''' replies agree with its own data files, each called as its window calls it.
 ''' </summary>
 <Collection("SmartWS")>

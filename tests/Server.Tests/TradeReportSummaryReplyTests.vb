@@ -2,7 +2,7 @@ Imports System.Net.Sockets
 Imports Xunit
 
 ''' <summary>
-''' Issue 71 (item 2): Cmd 0058 (Trade Report Summary) answers today's special trades only once the
+''' Cmd 0058 (Trade Report Summary) answers today's special trades only once the
 ''' feed has sent them as PD lines, as Cmd 005's field 28 counts them; earlier days' in full.
 ''' </summary>
 Public Class TradeReportSummaryReplyTests

@@ -4,7 +4,7 @@ Imports TorneRel.Libraries.BroadcastMsg
 Imports Xunit
 
 ''' <summary>
-''' Issue 43.17: a SET stock's traded value in the unit its readers show it in, K฿ (the AccVal(K฿)
+''' A SET stock's traded value in the unit its readers show it in, K฿ (the AccVal(K฿)
 ''' columns of 019, 049, 012, 048, 054 and 058 show the LE lines' AccValue as sent), alike on the
 ''' live line and in each reply that loads the same row.
 ''' </summary>

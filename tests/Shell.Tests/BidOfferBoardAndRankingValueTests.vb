@@ -3,7 +3,7 @@ Imports TorneRel.Libraries.StockGridView
 Imports Xunit
 
 ''' <summary>
-''' Bid/offer, price boards and rankings that showed wrong or no values (issue 41): each window
+''' Bid/offer, price boards and rankings that showed wrong or no values: each window
 ''' opened as the program opens it (ModuleWindowTests.Open, or the menus of a started program), given
 ''' its input as a user gives it and read as its screen shows it.
 ''' </summary>
@@ -13,7 +13,7 @@ Public Class BidOfferBoardAndRankingValueTests
     Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
+        ' The program's settings and lists pointed at the stand-in, as for ModuleWindowTests' windows.
         Dim oSetUp As New ModuleWindowTests(fixture)
         oStart = New ProgramStartTests(fixture)
         arrSymbolListSet = New List(Of String) From {"PTT", "AOT", "KBANK"}

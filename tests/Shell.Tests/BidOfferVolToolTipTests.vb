@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-' Issue 76 item 1: the tool tip of %Vol's BID/OFFER band (the window opened as ModuleWindowTests opens it).
+' The tool tip of %Vol's BID/OFFER band (the window opened as ModuleWindowTests opens it).
 Partial Public Class ModuleWindowTests
 
     ''' <summary>The mouse over %Vol SET's BID label gives the label its tool tip, with no cast error logged.</summary>

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Windows that got their data but drew it wrongly or not at all (issue 35, first three points),
+''' Windows that got their data but drew it wrongly or not at all,
 ''' each opened from its menu on the program's main window against the stand-in server.
 ''' </summary>
 <Collection("SmartWS")>

@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The start of a user who has bought features (issue 33), as ProgramStartTests starts the program.
+''' The start of a user who has bought features, as ProgramStartTests starts the program.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class BoughtFeaturesStartTests

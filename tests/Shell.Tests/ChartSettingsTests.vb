@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-' The chart settings (issue 27's frmChartSettings) of the Graph window that ModuleWindowTests opens.
+' The chart settings (frmChartSettings) of the Graph window that ModuleWindowTests opens.
 Partial Public Class ModuleWindowTests
 
     ''' <summary>The window's Chart Properties item opens the settings with their controls; a colour chosen there and applied is the chart's.</summary>

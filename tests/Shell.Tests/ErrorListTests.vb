@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 64 (item 3): View > Error List opens with the theme's title band and a close button.</summary>
+''' <summary>View > Error List opens with the theme's title band and a close button.</summary>
 <Collection("SmartWS")>
 Public Class ErrorListTests
 

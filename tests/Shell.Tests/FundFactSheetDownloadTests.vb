@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 72 item 3: a fund window's Open With > Fact Sheet (Fund) shows the download dialog
+''' A fund window's Open With > Fact Sheet (Fund) shows the download dialog
 ''' frmDownloadFactSheetF with the fund's symbol and fact-sheet address, which saves the stand-in's
 ''' document (started as StartIRFundAndRtdTests starts a fund user).
 ''' </summary>

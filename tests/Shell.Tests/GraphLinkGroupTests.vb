@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 55, item 2: a Graph on a link group follows the symbol sent to the group.</summary>
+''' <summary>A Graph on a link group follows the symbol sent to the group.</summary>
 <Collection("SmartWS")>
 Public Class GraphLinkGroupTests
 

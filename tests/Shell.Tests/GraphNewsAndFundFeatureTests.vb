@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 40: the Graph, News and Fund windows' jobs, each window opened as the program opens it
+''' The Graph, News and Fund windows' jobs, each window opened as the program opens it
 ''' against the stand-in server, with the parameters its feature carries in data/features.txt.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's own jobs (issue 36, from Graph on): each window opened as the program opens it
+''' The main window's own jobs from Graph on: each window opened as the program opens it
 ''' (its menu's CreateClientForm for its FeatureType) against the stand-in server.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's graph toolbars (issue 27) on a Graph window opened as the program opens it,
+''' The main window's graph toolbars on a Graph window opened as the program opens it,
 ''' with the stand-in's history of its symbol.
 ''' </summary>
 <Collection("SmartWS")>

@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-' Issue 72 items 5 and 6: the Graph window of a user without the feature, and Beta View by Symbol's symbol box (windows opened as ModuleWindowTests opens them).
+' The Graph window of a user without the feature, and Beta View by Symbol's symbol box (windows opened as ModuleWindowTests opens them).
 Partial Public Class ModuleWindowTests
 
     ''' <summary>A Graph window opened by a user who lacks the Graph shows without its chart and logs no error.</summary>

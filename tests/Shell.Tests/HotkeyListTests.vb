@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 36, the main window's template bar and hot keys as a user sees them (with MainWindowJobTests' start).</summary>
+''' <summary>The main window's template bar and hot keys as a user sees them (with MainWindowJobTests' start).</summary>
 Partial Public Class MainWindowJobTests
 
     <Fact>

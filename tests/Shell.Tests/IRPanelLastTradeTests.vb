@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 64, item 5: the IR panel of a symbol chosen after it has traded.</summary>
+''' <summary>The IR panel of a symbol chosen after it has traded.</summary>
 <Collection("SmartWS")>
 Public Class IRPanelLastTradeTests
 

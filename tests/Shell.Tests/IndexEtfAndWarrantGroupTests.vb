@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 43 (points 8-20), the stand-in's groups as the program opens them: the index and L&amp;I ETF
+''' The stand-in's groups as the program opens them: the index and L&amp;I ETF
 ''' boards of the Price menu and the Smart Ranking of the derivative warrants, each opened from its
 ''' menu after a start of the program as TypedSymbolWindowTests starts it.
 ''' </summary>

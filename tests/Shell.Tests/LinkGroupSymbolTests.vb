@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 55 (items 1, 3, 4, 5): the newer windows on a link group send a typed symbol to it, take
+''' The newer windows on a link group send a typed symbol to it, take
 ''' Return while their box suggests, answer Space and Esc, and keep their symbol in the title.
 ''' </summary>
 <Collection("SmartWS")>
@@ -32,7 +32,7 @@ Public Class LinkGroupSymbolTests
         GetType(Control).GetMethod("OnKeyPress", Flags).Invoke(oBox, {New KeyPressEventArgs(ChrW(Keys.Enter))})
     End Sub
 
-    ''' <summary>Item 1: a symbol typed in Price &amp; Fundamental on Link 1 moves the Best Bid Offer on Link 1.</summary>
+    ''' <summary>A symbol typed in Price &amp; Fundamental on Link 1 moves the Best Bid Offer on Link 1.</summary>
     <Fact>
     Public Sub ASymbolTypedInPriceAndFundamentalMovesTheLinkedBestBidOffer()
         ' The Best Bid Offer takes a symbol of its box's suggestions (the start's list).
@@ -46,7 +46,7 @@ Public Class LinkGroupSymbolTests
         Assert.True(PumpUntil(Function() CStr(oBBO.RefControl.SymbolList) = "CPALL"), ModuleWindowTests.Logs())
     End Sub
 
-    ''' <summary>Item 3: Fundamental loads a symbol typed and Return that comes only as a key press.</summary>
+    ''' <summary>Fundamental loads a symbol typed and Return that comes only as a key press.</summary>
     <Fact>
     Public Sub FundamentalLoadsASymbolTypedAndReturn()
         Dim oWindow As Fundamental = CType(ModuleWindowTests.Open(FeatureType.Fundamental, "").Form, Fundamental)
@@ -56,7 +56,7 @@ Public Class LinkGroupSymbolTests
         Assert.Equal("ADVANC", oWindow.wcFundamental1.SymbolList)
     End Sub
 
-    ''' <summary>Item 4: Esc (the host's hot key 300) in Price &amp; Fundamental drops the text typed for the symbol shown.</summary>
+    ''' <summary>Esc (the host's hot key 300) in Price &amp; Fundamental drops the text typed for the symbol shown.</summary>
     <Fact>
     Public Sub PriceAndFundamentalAnswersEsc()
         Dim oInfo As StockInfo = CType(ModuleWindowTests.Open(FeatureType.PriceANDFundamental, "").Form, StockInfo)
@@ -67,7 +67,7 @@ Public Class LinkGroupSymbolTests
         Assert.Equal("KBANK", oInfo.wcStockInfo1.ComboBox.Text)
     End Sub
 
-    ''' <summary>Item 5: Fundamental's title keeps its symbol when the window is activated again.</summary>
+    ''' <summary>Fundamental's title keeps its symbol when the window is activated again.</summary>
     <Fact>
     Public Sub FundamentalsTitleKeepsItsSymbol()
         Dim oWindow As Fundamental = CType(ModuleWindowTests.Open(FeatureType.Fundamental, "").Form, Fundamental)

@@ -4,7 +4,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's own jobs (issue 36: templates, themes, alerts, work offline), from the
+''' The main window's own jobs (templates, themes, alerts, work offline), from the
 ''' program's start against the stand-in, through its menus and dialogs.
 ''' </summary>
 <Collection("SmartWS")>

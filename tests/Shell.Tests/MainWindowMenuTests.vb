@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's own jobs of issue 27 (first half): its menu items open their windows on the
+''' The main window's own jobs (first half): its menu items open their windows on the
 ''' active template, the quick bar's hit reaches its action, the File menu's template members.
 ''' </summary>
 Public Class MainWindowMenuTests

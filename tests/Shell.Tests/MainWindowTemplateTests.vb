@@ -4,7 +4,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's templates (issue 27) against the stand-in: a template saved, kept on the
+''' The main window's templates against the stand-in: a template saved, kept on the
 ''' server from the template dialog (Cmd 0034), listed there (0032) and opened again
 ''' (NEW_TEMPLATE_0002) with its windows; a template name the program refuses.
 ''' </summary>

@@ -5,7 +5,7 @@ Imports TorneRel.Libraries.Serialization
 Imports Xunit
 
 ''' <summary>
-''' The main window's own jobs of issue 27 (second half): settings, hot keys, alerts, news, through
+''' The main window's own jobs (second half): settings, hot keys, alerts, news, through
 ''' the program's main window (its default instance, as the dialogs reach it) and its dialogs.
 ''' </summary>
 <Collection("SmartWS")>

@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's own jobs that failed under Mono (issue 47, items 1-7): alert rules, file
+''' The main window's own jobs that failed under Mono: alert rules, file
 ''' deletes, favourites, Windows > Lock, the symbol tree's Open Graph, the kept theme at the start,
 ''' a chart picked in the graph toolbar's box and an imported template in the lists.
 ''' </summary>
@@ -14,7 +14,7 @@ Public Class MainWindowUnderMonoTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         oServer = fixture
-        ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
+        ' The program's settings and lists pointed at the stand-in, as for ModuleWindowTests' windows.
         Dim oSetUp As New ModuleWindowTests(fixture)
         ' The program's log window of this thread (one another test made on its thread is not pumped).
         frmLoggingWindow = New frmLogging

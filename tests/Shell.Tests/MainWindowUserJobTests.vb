@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 47, points 8-13: the main window's jobs as a user works them after a start of the program
+''' The main window's jobs as a user works them after a start of the program
 ''' (as TypedSymbolWindowTests starts it): the menu bar's compact index, the export's end, the trade-line
 ''' order log's broker login, the News window's symbol search, the Portfolio SET title band.
 ''' </summary>
@@ -18,7 +18,7 @@ Public Class MainWindowUserJobTests
         oWindows = New TypedSymbolWindowTests(oServer)
     End Sub
 
-    ''' <summary>Point 8: with the Index Bar off, the menu bar shows the SET index of the start's Cmd 0161 and TFEX-ALL's deals and volume (Cmd 0162's classes summed).</summary>
+    ''' <summary>With the Index Bar off, the menu bar shows the SET index of the start's Cmd 0161 and TFEX-ALL's deals and volume (Cmd 0162's classes summed).</summary>
     <Fact>
     Public Sub TheMenuBarsCompactIndexShowsTheIndices()
         Dim frm As mdiPortal = Nothing
@@ -32,7 +32,7 @@ Public Class MainWindowUserJobTests
         End Try
     End Sub
 
-    ''' <summary>Point 10: File > Export of a template of the user's kept on the server throws nothing out of its last step (opening the folder).</summary>
+    ''' <summary>File > Export of a template of the user's kept on the server throws nothing out of its last step (opening the folder).</summary>
     <Fact>
     Public Sub AnExportThrowsNothingOnceItHasCompleted()
         Dim frm As mdiPortal = Nothing
@@ -70,7 +70,7 @@ Public Class MainWindowUserJobTests
         End Try
     End Sub
 
-    ''' <summary>Point 11: Trade Line Order Log without a broker login asks for the login and opens no window.</summary>
+    ''' <summary>Trade Line Order Log without a broker login asks for the login and opens no window.</summary>
     <Fact>
     Public Sub TradeLineOrderLogStopsAtTheBrokerLogin()
         Dim frm As mdiPortal = Nothing
@@ -86,7 +86,7 @@ Public Class MainWindowUserJobTests
     End Sub
 
     ''' <summary>
-    ''' Point 12: a symbol searched in News titles the News window, and the link it sends (on the
+    ''' A symbol searched in News titles the News window, and the link it sends (on the
     ''' main window's worker, as StartGetWs hands it on) passes the News window to the linked
     ''' window opened after it.
     ''' </summary>
@@ -109,7 +109,7 @@ Public Class MainWindowUserJobTests
         End Try
     End Sub
 
-    ''' <summary>Point 13: Portfolio SET's tool strip lies below its title band.</summary>
+    ''' <summary>Portfolio SET's tool strip lies below its title band.</summary>
     <Fact>
     Public Sub PortfolioSetKeepsItsTitleBand()
         Dim frm As mdiPortal = Nothing

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 32: once the start is done the menu bar opens and the start template's windows take
+''' Once the start is done the menu bar opens and the start template's windows take
 ''' their sizes from the work area, again when the main window is resized; the menu items that
 ''' opened the wrong window or none open their own.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The module windows (issue 28): each opened as the program opens it, through CreateClientForm and
+''' The module windows: each opened as the program opens it, through CreateClientForm and
 ''' ModuleController for its FeatureType, with its control pointed at the stand-in server as
 ''' NewControl points it (MainConfig's user id and web-service URLs), loaded by LoadTemplate, and fed
 ''' real-time lines through DataInText.
@@ -46,7 +46,7 @@ Public Class ModuleWindowTests
         dictPermission(oFeature) = If(oPermission, New clsPermission With {.FeaturesType = oFeature})
         frmLoggingWindow = New frmLogging
         ' The main window is on the screen, as when the user opens a window from it; its start
-        ' (the config page and sign-in, issue 26) is not what these tests run, so its timer stops.
+        ' (the config page and sign-in, ProgramStartTests) is not what these tests run, so its timer stops.
         Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
         ' The windows report to this main window, not to one that another test's start made (on
         ' its own thread, no longer pumped).

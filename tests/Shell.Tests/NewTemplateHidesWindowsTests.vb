@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 64 (item 2): the quick bar's New hides the windows of the template before, as a tab switch does.
+''' The quick bar's New hides the windows of the template before, as a tab switch does.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class NewTemplateHidesWindowsTests

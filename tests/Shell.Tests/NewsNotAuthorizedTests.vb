@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-' Issue 76 item 2: News opened from the menu by a user without the News feature.
+' News opened from the menu by a user without the News feature.
 Partial Public Class ModuleWindowTests
 
     ''' <summary>News from the menu without the feature opens "Not Authorized !", the main window stays and the window logs no error.</summary>

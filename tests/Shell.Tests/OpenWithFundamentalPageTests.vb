@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 55 (item 6): Open With > Fundamental > SAA Consensus and Annual Registration Statement
+''' Open With > Fundamental > SAA Consensus and Annual Registration Statement
 ''' open the symbol's page of the feature, after a start of the program as TypedSymbolWindowTests starts it.
 ''' </summary>
 <Collection("SmartWS")>

@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 64, item 6: a module window opened from a menu is the active one.</summary>
+''' <summary>A module window opened from a menu is the active one.</summary>
 <Collection("SmartWS")>
 Public Class OpenedWindowActiveTests
 

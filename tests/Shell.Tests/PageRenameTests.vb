@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 60 (item 1): a board's page renamed as a user renames it, on the screen: a double-click on
+''' A board's page renamed as a user renames it, on the screen: a double-click on
 ''' the page button, the name typed and Return.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The module lifecycle of the program (issue 25): a window is a ModuleController of a
+''' The module lifecycle of the program: a window is a ModuleController of a
 ''' FeatureType; saved in a template and loaded back, it opens as its module with its control, the
 ''' real-time message types of its feature and its saved parameters.
 ''' </summary>

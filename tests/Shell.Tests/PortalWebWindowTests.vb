@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The rest of issue 33: the portal's web windows opened from the menus of a started program, and
+''' The portal's web windows opened from the menus of a started program, and
 ''' the start's security-protocol report on a user's second start.
 ''' </summary>
 <Collection("SmartWS")>

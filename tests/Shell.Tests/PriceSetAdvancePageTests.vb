@@ -4,13 +4,13 @@ Imports TorneRel.Windows.Forms.PriceSETAdvance
 Imports Xunit
 
 ''' <summary>
-''' Issue 56 (item 5): Price SET Advance's page buttons: a page shown again keeps its symbols' quotes.
+''' Price SET Advance's page buttons: a page shown again keeps its symbols' quotes.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class PriceSetAdvancePageTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
+        ' The program's settings and lists pointed at the stand-in, as for ModuleWindowTests' windows.
         Dim oSetUp As New ModuleWindowTests(fixture)
         arrSymbolListSet = New List(Of String) From {"PTT", "AOT", "KBANK"}
         AutoCPCustomSourceSet.AddRange({"PTT", "AOT", "KBANK"})

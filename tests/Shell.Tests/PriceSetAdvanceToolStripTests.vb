@@ -2,14 +2,14 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 48 (point 3): the Advance board's tools sit on its tool strip, drawn by it, not in an
+''' The Advance board's tools sit on its tool strip, drawn by it, not in an
 ''' overflow whose drop-down draws them blank.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class PriceSetAdvanceToolStripTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
+        ' The program's settings and lists pointed at the stand-in, as for ModuleWindowTests' windows.
         Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 

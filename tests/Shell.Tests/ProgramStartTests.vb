@@ -5,7 +5,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The start of the program (issue 26) against the stand-in server: the configuration page read
+''' The start of the program against the stand-in server: the configuration page read
 ''' into MainConfig, the authorization, the group settings, the initial symbol data, the real-time
 ''' connection, and the messages of a start that can't go on.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports SmartPortal
 Imports Xunit
 
-''' <summary>Issue 68 item 2: Save As under a new name keeps the windows' moves and resizes (with MainWindowJobTests' start and Issue39aTests' save).</summary>
+''' <summary>Save As under a new name keeps the windows' moves and resizes (with MainWindowJobTests' start and TemplateAndHotkeyTests' save).</summary>
 Partial Public Class MainWindowJobTests
 
     <Fact>

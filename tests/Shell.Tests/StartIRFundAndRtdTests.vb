@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' What the start asks of the stand-in beside the symbols (issues 27/28): the listed companies
+''' What the start asks of the stand-in beside the symbols: the listed companies
 ''' with an IR page (Cmd 0186), the fund list and fact sheets (FundSymbols, FundFactSheetUrl) and
 ''' the Excel RTD daemon with its snapshot (Cmd 0029), each through a start of the program as
 ''' ProgramStartTests starts it.

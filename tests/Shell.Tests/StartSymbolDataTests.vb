@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The symbol data of the start (issue 34): the lists that the windows check a typed symbol
+''' The symbol data of the start: the lists that the windows check a typed symbol
 ''' against, the TFEX series of the stand-in's Cmd 0127 and the real-time feed's bid/offer lines,
 ''' each through a start of the program as ProgramStartTests starts it.
 ''' </summary>

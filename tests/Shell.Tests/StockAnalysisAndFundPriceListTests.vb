@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Fund and analysis windows that failed when used (issue 49, items 7 and 8), opened as the
+''' Fund and analysis windows that failed when used, opened as the
 ''' program opens them.
 ''' </summary>
 <Collection("SmartWS")>

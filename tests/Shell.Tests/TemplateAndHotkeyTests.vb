@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 39, points 1-6: the main window's templates and hot keys as a user works them (with
+''' The main window's templates and hot keys as a user works them (with
 ''' MainWindowJobTests' start and dialogs).
 ''' </summary>
 Partial Public Class MainWindowJobTests

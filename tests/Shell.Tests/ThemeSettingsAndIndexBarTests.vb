@@ -4,7 +4,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' The main window's own jobs (issue 39, points 7-12: the theme, the general settings, the index
+''' The main window's own jobs (the theme, the general settings, the index
 ''' bar, the alert popup, the trade-line terms), from the program's start as MainWindowJobTests starts it.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 60 (item 4): a click on the title band of a window that is not the active one activates it
+''' A click on the title band of a window that is not the active one activates it
 ''' and brings it to the front, as a click on its control does.
 ''' </summary>
 <Collection("SmartWS")>

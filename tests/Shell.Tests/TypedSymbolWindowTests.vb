@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 34, the windows that take a typed symbol under Mono: Trade Log Analysis (its time
+''' The windows that take a typed symbol under Mono: Trade Log Analysis (its time
 ''' pickers and its totals) and the 3 best bids/offers (its symbol box opens on Space), each opened
 ''' from its menu after a start of the program as StartSymbolDataTests starts it.
 ''' </summary>

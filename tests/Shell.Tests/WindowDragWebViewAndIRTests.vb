@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 56, items 1-4: a module window dragged by its title band, the web-view panels after the
+''' A module window dragged by its title band, the web-view panels after the
 ''' theme, the IR item and panel of a typed symbol, and the sSET board's group box.
 ''' </summary>
 <Collection("SmartWS")>
@@ -23,7 +23,7 @@ Public Class WindowDragWebViewAndIRTests
         PumpUntil(Function() False, 300)
     End Sub
 
-    ''' <summary>Item 1: a window dragged by its title band moves by the drag, once the button is released; a click leaves it.</summary>
+    ''' <summary>A window dragged by its title band moves by the drag, once the button is released; a click leaves it.</summary>
     <Fact>
     Public Sub AWindowDraggedByItsTitleBandMoves()
         Dim oForm As frmMainModule = ModuleWindowTests.Open(FeatureType.News, "PTT").Form
@@ -43,7 +43,7 @@ Public Class WindowDragWebViewAndIRTests
         Assert.Equal(rectStart, oForm.Bounds)
     End Sub
 
-    ''' <summary>Item 2: the web views' panels take the theme's background with the start.</summary>
+    ''' <summary>The web views' panels take the theme's background with the start.</summary>
     <Fact>
     Public Sub TheWebViewPanelsTakeTheThemesBackground()
         Dim oStart As New ProgramStartTests(oServer)
@@ -58,7 +58,7 @@ Public Class WindowDragWebViewAndIRTests
     End Sub
 
     ''' <summary>
-    ''' Item 3: a typed IR symbol shows in the menu bar's IR item, not as the panel over the boards,
+    ''' A typed IR symbol shows in the menu bar's IR item, not as the panel over the boards,
     ''' and only while "IR Info" is on; its trades bring the panel's values up to date.
     ''' </summary>
     <Fact>
@@ -83,7 +83,7 @@ Public Class WindowDragWebViewAndIRTests
         Assert.False(frmMain.tsIR.Available)
     End Sub
 
-    ''' <summary>Item 4: Price > SET > sSET opens the board with sSET in its Select Group box.</summary>
+    ''' <summary>Price > SET > sSET opens the board with sSET in its Select Group box.</summary>
     <Fact>
     Public Sub TheSSetBoardShowsItsGroup()
         Dim frm As mdiPortal = Nothing

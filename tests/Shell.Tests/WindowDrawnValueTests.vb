@@ -2,14 +2,14 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Windows that get their data but draw it wrongly (issue 35, from the blank cells on): each opened
+''' Windows that get their data but draw it wrongly: each opened
 ''' as the program opens it (ModuleWindowTests.Open) and read as its screen shows it.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class WindowDrawnValueTests
 
     Public Sub New(ByVal fixture As ServerFixture)
-        ' The program's settings and lists pointed at the stand-in, as for the issue 28 windows.
+        ' The program's settings and lists pointed at the stand-in, as for ModuleWindowTests' windows.
         Dim oSetUp As New ModuleWindowTests(fixture)
     End Sub
 

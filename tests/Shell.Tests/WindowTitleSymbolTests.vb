@@ -2,7 +2,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 60 (item 2): a window that loaded a symbol keeps it in its title when the user goes to
+''' A window that loaded a symbol keeps it in its title when the user goes to
 ''' another window and back (the title built at activation names it through Controller.FullName).
 ''' </summary>
 <Collection("SmartWS")>

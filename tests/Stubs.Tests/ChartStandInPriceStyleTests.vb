@@ -4,7 +4,7 @@ Imports TorneRel.Libraries.TechnicalAnalysis
 Imports TorneRel.Windows.Forms.StockChart
 Imports Xunit
 
-''' <summary>Issue 54 item 9: the chart stand-in draws the price style the Graph sets as it is named.</summary>
+''' <summary>The chart stand-in draws the price style the Graph sets as it is named.</summary>
 Public Class ChartStandInPriceStyleTests
 
     <Fact>
