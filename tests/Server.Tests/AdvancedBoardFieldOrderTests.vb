@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 71 item 3: #092_C sends a row's Last (column 2) before its listed shares (54), as 048's
+''' #092_C sends a row's Last (column 2) before its listed shares (54), as 048's
 ''' SetValueToList works the market cap out of ListedShare x the Last it already holds.
 ''' </summary>
 <Collection("SmartWS")>

@@ -1,7 +1,7 @@
 Imports Xunit
 
 ''' <summary>
-''' Issue 67 item 4: #092_C gives Price SET Advance's P/E, P/BV, EPS, dividend yield, listed shares
+''' #092_C gives Price SET Advance's P/E, P/BV, EPS, dividend yield, listed shares
 ''' and market cap (M฿) from financials.txt and set_book.txt, on the last price; the day is over.
 ''' </summary>
 <Collection("SmartWS")>

@@ -2,7 +2,7 @@ Imports System.Net
 Imports Xunit
 
 ''' <summary>
-''' Issue 63 (items 4, 5 and 6): Cmd 005's %Premium of the foreign board, #092_C's High, Low and
+''' Cmd 005's %Premium of the foreign board, #092_C's High, Low and
 ''' average price with every row (048 computes %Fluct with them), and the Stock Focus Financial
 ''' page's EPS on the listed shares; the day is over.
 ''' </summary>

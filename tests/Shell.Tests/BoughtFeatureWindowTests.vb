@@ -3,7 +3,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 43 (points 1-7, 21): windows whose feature carries its parameters, as the stand-in's #109
+''' Windows whose feature carries its parameters, as the stand-in's #109
 ''' gives a feature bought by name (its line of data/features.txt), each opened from its menu after a
 ''' start of the program as TypedSymbolWindowTests starts it.
 ''' </summary>

@@ -4,7 +4,7 @@ Imports SmartPortal
 Imports Xunit
 
 ''' <summary>
-''' Issue 43 (the start's order): Market > Analysis follows the features of #109 and the title and
+''' The start's order: Market > Analysis follows the features of #109 and the title and
 ''' package of Cmd 0025, whichever reply the server gives first.
 ''' </summary>
 <Collection("SmartWS")>
