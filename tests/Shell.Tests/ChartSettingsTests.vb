@@ -7,7 +7,7 @@ Partial Public Class ModuleWindowTests
     ''' <summary>The window's Chart Properties item opens the settings with their controls; a colour chosen there and applied is the chart's.</summary>
     <Fact>
     Public Sub ChartSettingAppliedReachesTheChart()
-        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue28")
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "ModuleWindowTests")
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         Assert.True(PumpUntil(Function() oChart.ActiveChart.Data.Count > 0), Logs())

@@ -40,7 +40,7 @@ Public Class FundFactSheetDownloadTests
                     oDialog.Close()
                 End Sub
             oLook.Start()
-            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 72c"}
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "FundFactSheetDownloadTests"}
             Dim oWindow As ModuleController = CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PriceFundNormal, 5, 5, 60, 60, False, "", False)
             oWindow.Form.OpenWithSymbol = "KFSDIV"
             oWindow.Form.ContextMenuStrip1.Show(oWindow.Form, Drawing.Point.Empty)

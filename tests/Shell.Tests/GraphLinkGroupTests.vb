@@ -7,7 +7,7 @@ Public Class GraphLinkGroupTests
 
     Public Sub New(ByVal fixture As ServerFixture)
         Dim oSetup As New ModuleWindowTests(fixture)
-        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "Issue55b")).FullName
+        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "GraphLinkGroupTests")).FullName
     End Sub
 
     ''' <summary>A Graph put on Link 1 loads the daily bars of a symbol a Link 1 window sends.</summary>

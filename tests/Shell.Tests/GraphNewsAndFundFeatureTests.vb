@@ -14,7 +14,7 @@ Public Class GraphNewsAndFundFeatureTests
     Public Sub New(ByVal fixture As ServerFixture)
         oServer = fixture
         Dim oSetup As New ModuleWindowTests(fixture)
-        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "Issue40")).FullName
+        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "GraphNewsAndFundFeatureTests")).FullName
         MainConfig.MainWeb = "http://127.0.0.1:" & oServer.Port & "/"
     End Sub
 
@@ -182,7 +182,7 @@ Public Class GraphNewsAndFundFeatureTests
         Dim frm As mdiPortal = oStart.StartAtConfigPage("user", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
-            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 40"}
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "GraphNewsAndFundFeatureTests"}
             Dim oWindow As PriceFundAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
             oWindow.ToolStripComboBox1.SelectedItem = oWindow.ToolStripComboBox1.Items.Cast(Of Object).Single(Function(o) o.ToString() = "KSAM")
             oWindow.ToolStripSearch.PerformClick()

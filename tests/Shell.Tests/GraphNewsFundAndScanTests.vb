@@ -14,7 +14,7 @@ Public Class GraphNewsFundAndScanTests
         oServer = fixture
         ' The settings of the started program, pointed at the stand-in (as the module windows' tests set them).
         Dim oSetup As New ModuleWindowTests(fixture)
-        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "Issue36b")).FullName
+        MainConfig.LocalCachePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "GraphNewsFundAndScanTests")).FullName
     End Sub
 
     Private Shared Function OpenChart(ByVal strSymbol As String) As TorneRel.Windows.Forms.StockChart.StockChart
@@ -139,7 +139,7 @@ Public Class GraphNewsFundAndScanTests
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
             ' The windows open in the program's main window, on the screen as the user sees it.
-            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 36"}
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "GraphNewsFundAndScanTests"}
             Dim oWindow As PriceFundAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
             Assert.Contains("KSAM", oWindow.ToolStripComboBox1.Items.Cast(Of Object).Select(Function(o) o.ToString()))
             Assert.Contains("Equity General", oWindow.ToolStripComboBox.Items.Cast(Of Object).Select(Function(o) o.ToString()))

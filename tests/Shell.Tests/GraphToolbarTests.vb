@@ -14,7 +14,7 @@ Public Class GraphToolbarTests
     End Sub
 
     Private Shared Function OpenChart() As TorneRel.Windows.Forms.StockChart.StockChart
-        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27GraphToolbar")
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "GraphToolbarTests")
         Dim oWindow As ModuleController = ModuleWindowTests.Open(FeatureType.Graph, "KBANK")
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
         ' The history loaded and drawn (the chart's load ends with LoadSymbolCompleted).
@@ -61,13 +61,13 @@ Public Class GraphToolbarTests
                                         oTimer.Stop()
                                         ' Mono's file dialog: a file name typed, then Open.
                                         Dim oFileDialog As Object = oDialog.GetType().GetField("owner", Flags).GetValue(oDialog)
-                                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(oFileDialog), ComboBox).Text = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27Chart.xml")
+                                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(oFileDialog), ComboBox).Text = IO.Path.Combine(IO.Path.GetTempPath(), "GraphToolbarChart.xml")
                                         CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(oFileDialog), Button).PerformClick()
                                     End Sub
             oTimer.Start()
             GetType(Control).GetMethod("OnClick", Flags).Invoke(oMain.btFolderTemplateGraph, New Object() {EventArgs.Empty})
         End Using
-        Assert.EndsWith("Issue27Chart", oMain.ComboBoxChart.Text)
+        Assert.EndsWith("GraphToolbarChart", oMain.ComboBoxChart.Text)
     End Sub
 
 End Class

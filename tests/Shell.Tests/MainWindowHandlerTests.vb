@@ -104,7 +104,7 @@ Public Class MainWindowHandlerTests
     Public Sub TheModuleMenuOpensTheAlertRulesOnTheWindowsSymbol()
         dictPermission(FeatureType.SectorIndex) = New clsPermission With {.FeaturesType = FeatureType.SectorIndex}
         dictPermission(FeatureType.OpenWithAlert) = New clsPermission With {.FeaturesType = FeatureType.OpenWithAlert}
-        MainConfig.LocalConfigAlertFile = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27HandlerAlert.xml")
+        MainConfig.LocalConfigAlertFile = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowHandlerAlert.xml")
         AutoCPCustomSourceAlert.Add("PTT")
         Dim oMain As mdiPortal = MainWindow()
         oMain.SectorIndexToolStripMenuItem.PerformClick()

@@ -44,7 +44,7 @@ Public Class MainWindowToolsTests
 
     <Fact>
     Public Sub ASettingChangedInTheOptionsDialogIsSavedAndReadBack()
-        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27Settings")
+        Dim strDir As String = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowToolsSettings")
         IO.Directory.CreateDirectory(strDir)
         MainConfig.LocalConfigGeneralFile = IO.Path.Combine(strDir, "General.xml")
         MainConfig.LocalConfigFontFile = IO.Path.Combine(strDir, "Font.xml")
@@ -77,7 +77,7 @@ Public Class MainWindowToolsTests
     Public Sub AHotKeyPressedInThePortalOpensItsTemplate()
         Dim oMain As mdiPortal = MainWindow()
         Dim oPrevious As Template = TemplateList.ActiveTemplate
-        Dim oTemplate As New Template With {.Name = "Issue27 F7 layout"}
+        Dim oTemplate As New Template With {.Name = "F7 layout"}
         TemplateList.Templates.Add(oTemplate)
         dictTemplateInfoDetail = New SortedDictionary(Of String, TemplateInfoDetailItem) From {
             {oTemplate.Name, New TemplateInfoDetailItem With {.template_name = oTemplate.Name, .type = enumTemplateTypeId.customize_template, .hotkey_code = "7"}}}
@@ -108,7 +108,7 @@ Public Class MainWindowToolsTests
     <Fact>
     Public Sub AnAlertRuleRaisesItsPopupOnAMatchingRealTimeLineOnly()
         MainWindow()
-        MainConfig.LocalConfigAlertFile = IO.Path.Combine(IO.Path.GetTempPath(), "Issue27Alert.xml")
+        MainConfig.LocalConfigAlertFile = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowToolsAlert.xml")
         MainFont = New clsFontSetting
         MainColor = New clsColorSetting
         frmAlertPopupWindow = New frmAlertPopup

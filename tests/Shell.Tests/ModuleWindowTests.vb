@@ -38,7 +38,7 @@ Public Class ModuleWindowTests
         For Each oField As Reflection.FieldInfo In GetType(ModuleController).Assembly.GetType("SmartPortal.mdlMain").GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Static)
             If oField.GetValue(Nothing) Is Nothing AndAlso oField.FieldType.IsGenericType AndAlso oField.FieldType.GetConstructor(Type.EmptyTypes) IsNot Nothing Then oField.SetValue(Nothing, Activator.CreateInstance(oField.FieldType))
         Next
-        If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 28"}
+        If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "ModuleWindowTests"}
     End Sub
 
     ''' <summary>The feature held (the test's own grant), then its window opened as the menus open it.</summary>
@@ -143,7 +143,7 @@ Public Class ModuleWindowTests
 
     <Fact>
     Public Sub GraphWindowLoadsTheSymbolsHistory()
-        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "Issue28")
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "ModuleWindowTests")
         Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
         Assert.IsType(Of StockChart)(oWindow.Form)
         Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)

@@ -37,7 +37,7 @@ Public Class StockAnalysisAndFundPriceListTests
         Dim frm As mdiPortal = oStart.StartAtConfigPage("user", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start was not loaded")
-            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "Issue 49"}
+            If TemplateList.ActiveTemplate Is Nothing Then TemplateList.ActiveTemplate = New Template With {.Name = "StockAnalysisAndFundPriceListTests"}
             Dim oWindow As PriceFundAdvance = CType(ModuleWindowTests.Open(FeatureType.PriceFundAdvance, "").Form, PriceFundAdvance)
             oWindow.ToolStripComboBox1.SelectedItem = oWindow.ToolStripComboBox1.Items.Cast(Of Object).Single(Function(o) o.ToString() = "KSAM")
             oWindow.ToolStripComboBox.SelectedItem = oWindow.ToolStripComboBox.Items.Cast(Of Object).Single(Function(o) o.ToString() = "Equity General")
