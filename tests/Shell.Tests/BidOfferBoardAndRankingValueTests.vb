@@ -149,6 +149,8 @@ Public Class BidOfferBoardAndRankingValueTests
     <Fact>
     Public Sub WarrantBoardTakesASymbolTypedInItsSymbolCell()
         Dim oWindow As Warrant = CType(ModuleWindowTests.Open(FeatureType.Warrant, "").Form, Warrant)
+        ' At a module window's size, as a user leaves it (the main window that the tests show may be too small for one).
+        oWindow.Size = New Size(900, 500)
         Dim oBoard As prjWarrantMultiPage.wcWarrant = oWindow.wcWarrant1
         ClickCell(oBoard.gridlist, 1, 2)
         Assert.True(oBoard.Combobox.Visible, "no symbol box")
