@@ -72,7 +72,7 @@ Public Class TechnicalNVDR
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -95,16 +95,16 @@ Public Class TechnicalNVDR
         ' With an empty database and a full run, the loop body never executes and an empty
         ' series is published.
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             ' IsNotNullResult flips to True at the first value that differs from NULL_VALUE,
             ' and this method never sets it back to False. In partial mode only the newest
             ' value is checked, so the flag keeps whatever earlier runs left in it.
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -189,7 +189,7 @@ Public Class TechnicalNVDR_VAL
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -203,13 +203,13 @@ Public Class TechnicalNVDR_VAL
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -292,7 +292,7 @@ Public Class TechnicalNVDRAvgPrice
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -306,13 +306,13 @@ Public Class TechnicalNVDRAvgPrice
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -384,7 +384,7 @@ Public Class TechnicalNVDRTradeValue
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -396,13 +396,13 @@ Public Class TechnicalNVDRTradeValue
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -474,7 +474,7 @@ Public Class TechnicalPerNVDRTradeValue
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -486,13 +486,13 @@ Public Class TechnicalPerNVDRTradeValue
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -563,7 +563,7 @@ Public Class TechnicalPerNVDRTradeVolume
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -575,13 +575,13 @@ Public Class TechnicalPerNVDRTradeVolume
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -653,7 +653,7 @@ Public Class TechnicalPNVDR_VAL
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -665,13 +665,13 @@ Public Class TechnicalPNVDR_VAL
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -741,7 +741,7 @@ Public Class TechnicalPNVDR_VOL
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -753,13 +753,13 @@ Public Class TechnicalPNVDR_VOL
         End If
 
         For i = startIndex To recordSize - 1
-            obj = fds.GetValue(i)
+            fieldValue = fds.GetValue(i)
             If Not IsNotNullResult Then
-                If obj <> TechnicalAnalysis.Technical.NULL_VALUE Then
+                If fieldValue <> TechnicalAnalysis.Technical.NULL_VALUE Then
                     IsNotNullResult = True
                 End If
             End If
-            resultField.SetValue(i, obj)
+            resultField.SetValue(i, fieldValue)
         Next
 
         Dim rstResult As New Recordset   ' Used to store the result into a recordset
@@ -837,7 +837,7 @@ Public Class TechnicalRealizedProfitForeign
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -856,13 +856,13 @@ Public Class TechnicalRealizedProfitForeign
         ' placeholder added above.
         If Not Disabled Then
             For i = startIndex To recordSize - 1
-                obj = fds.GetValue(i)
+                fieldValue = fds.GetValue(i)
                 If Not IsNotNullResult Then
-                    If obj <> NULL_VALUE Then
+                    If fieldValue <> NULL_VALUE Then
                         IsNotNullResult = True
                     End If
                 End If
-                resultField.SetValue(i, obj)
+                resultField.SetValue(i, fieldValue)
 
             Next
         End If
@@ -945,7 +945,7 @@ Public Class TechnicalRealizedProfitInstitutions
         Dim startIndex As Integer = 0
         Dim resultField As Field
         resultField = Nothing
-        Dim obj As Double
+        Dim fieldValue As Double
 
         ' Time to populate the array
         If (CalculateMode = TechnicalAnalysis.Technical.CalculationModes.PartialRecords) AndAlso CalculateFields.ContainsKey(serieName) Then
@@ -961,13 +961,13 @@ Public Class TechnicalRealizedProfitInstitutions
         ' or the publishing of Result.
         If Not Disabled Then
             For i = startIndex To recordSize - 1
-                obj = fds.GetValue(i)
+                fieldValue = fds.GetValue(i)
                 If Not IsNotNullResult Then
-                    If obj <> NULL_VALUE Then
+                    If fieldValue <> NULL_VALUE Then
                         IsNotNullResult = True
                     End If
                 End If
-                resultField.SetValue(i, obj)
+                resultField.SetValue(i, fieldValue)
 
             Next
         End If

@@ -128,7 +128,7 @@ Public Class TechnicalFSTO
         Dim BuySKey As String = BUY_STRING
         Dim SellSKey As String = SELL_STRING
 
-        Dim flag As Boolean = False
+        Dim buyFlag As Boolean = False
 
         ' Starts at 1 because each crossover test reads bar i-1.
         Dim startIndex As Integer = 1
@@ -136,10 +136,10 @@ Public Class TechnicalFSTO
         ' The flags are stored as CInt(Boolean), so True is -1 and they are read back with <> 0.
         ' PrevBuyFlag is the state before the last bar; LastBuyFlag is the state after it.
         If Not (MyBase.CalculateValues.ContainsKey("PrevBuyFlag")) Then
-            MyBase.CalculateValues.Add("PrevBuyFlag", CInt(flag))
+            MyBase.CalculateValues.Add("PrevBuyFlag", CInt(buyFlag))
         End If
         If Not (MyBase.CalculateValues.ContainsKey("LastBuyFlag")) Then
-            MyBase.CalculateValues.Add("LastBuyFlag", CInt(flag))
+            MyBase.CalculateValues.Add("LastBuyFlag", CInt(buyFlag))
         End If
         If (MyBase.CalculateMode = CalculationModes.PartialRecords AndAlso MyBase.CalculateFields.ContainsKey(BuySKey)) Then
             buy_field = MyBase.CalculateFields.Item(BuySKey)
@@ -149,10 +149,10 @@ Public Class TechnicalFSTO
             ' cannot compound signals.
             If (size <> buy_field.Items.Count) Then
                 buy_field.Items.Add(NULL_VALUE)
-                flag = (MyBase.CalculateValues.Item("LastBuyFlag") <> 0)
+                buyFlag = (MyBase.CalculateValues.Item("LastBuyFlag") <> 0)
                 MyBase.CalculateValues.Item("PrevBuyFlag") = MyBase.CalculateValues.Item("LastBuyFlag")
             Else
-                flag = (MyBase.CalculateValues.Item("PrevBuyFlag") <> 0)
+                buyFlag = (MyBase.CalculateValues.Item("PrevBuyFlag") <> 0)
                 buy_field.Items.Item(size - 1) = NULL_VALUE
             End If
             ' In partial mode only the last bar is rescanned.
@@ -182,27 +182,27 @@ Public Class TechnicalFSTO
             For i = startIndex To size - 1
                 ' A buy fires only while flat and a sell only while holding, so signals alternate.
                 ' The price recorded is the bar's close.
-                If flag = False AndAlso outK.GetValue(i) >= outD.GetValue(i) AndAlso outK.GetValue(i - 1) < outD.GetValue(i - 1) Then
+                If buyFlag = False AndAlso outK.GetValue(i) >= outD.GetValue(i) AndAlso outK.GetValue(i - 1) < outD.GetValue(i - 1) Then
                     buy_field.SetValue(i, pClose.GetValue(i))
-                    flag = True
+                    buyFlag = True
                 End If
-                If flag = True AndAlso outK.GetValue(i) <= outD.GetValue(i) AndAlso outK.GetValue(i - 1) > outD.GetValue(i - 1) Then
+                If buyFlag = True AndAlso outK.GetValue(i) <= outD.GetValue(i) AndAlso outK.GetValue(i - 1) > outD.GetValue(i - 1) Then
                     sell_field.SetValue(i, pClose.GetValue(i))
-                    flag = False
+                    buyFlag = False
                 End If
                 ' Bars before the last update PrevBuyFlag and the last bar updates LastBuyFlag,
                 ' which keeps the pair consistent with the rules used when the next run starts.
                 If i <> size - 1 Then
                     If MyBase.CalculateValues.ContainsKey("PrevBuyFlag") Then
-                        MyBase.CalculateValues.Item("PrevBuyFlag") = CInt(flag)
+                        MyBase.CalculateValues.Item("PrevBuyFlag") = CInt(buyFlag)
                     Else
-                        MyBase.CalculateValues.Add("PrevBuyFlag", CInt(flag))
+                        MyBase.CalculateValues.Add("PrevBuyFlag", CInt(buyFlag))
                     End If
                 Else
                     If MyBase.CalculateValues.ContainsKey("LastBuyFlag") Then
-                        MyBase.CalculateValues.Item("LastBuyFlag") = CInt(flag)
+                        MyBase.CalculateValues.Item("LastBuyFlag") = CInt(buyFlag)
                     Else
-                        MyBase.CalculateValues.Add("LastBuyFlag", CInt(flag))
+                        MyBase.CalculateValues.Add("LastBuyFlag", CInt(buyFlag))
                     End If
                 End If
 

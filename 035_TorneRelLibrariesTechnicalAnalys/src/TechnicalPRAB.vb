@@ -77,7 +77,7 @@ Public Class TechnicalPRAB
         Dim secondRec As Boolean
         Dim fld As Field
         Dim fldBuy, fldSell As Field
-        Dim flag As Boolean
+        Dim buyFlag As Boolean
         Dim doneTake As Boolean
         Dim max, min, XF, ACC As Single
         Dim ep, prLow, prHigh, preValue, pructValue As Single
@@ -341,16 +341,16 @@ Public Class TechnicalPRAB
         buyName = PRAB_BUY_STRING
         sellName = PRAB_SELL_STRING
 
-        flag = False
+        buyFlag = False
 
         ' Simulation compares each SAR with the one before it, so a full run starts at bar 1.
         startIndex = 1
 
         If Not Me.CalculateValues.ContainsKey("PrevBuyFlag") Then
-            Me.CalculateValues.Add("PrevBuyFlag", CDbl(flag))
+            Me.CalculateValues.Add("PrevBuyFlag", CDbl(buyFlag))
         End If
         If Not Me.CalculateValues.ContainsKey("LastBuyFlag") Then
-            Me.CalculateValues.Add("LastBuyFlag", CDbl(flag))
+            Me.CalculateValues.Add("LastBuyFlag", CDbl(buyFlag))
         End If
 
 
@@ -363,10 +363,10 @@ Public Class TechnicalPRAB
             'Check again to make sure buy field don't contains in CalculateFields variable
             If lngTotal <> fldBuy.Items.Count Then
                 fldBuy.Items.Add(Technical.NULL_VALUE)
-                flag = Me.CalculateValues("LastBuyFlag")
+                buyFlag = Me.CalculateValues("LastBuyFlag")
                 Me.CalculateValues("PrevBuyFlag") = Me.CalculateValues("LastBuyFlag")
             Else
-                flag = Me.CalculateValues("PrevBuyFlag")
+                buyFlag = Me.CalculateValues("PrevBuyFlag")
                 fldBuy.Items(lngTotal - 1) = Technical.NULL_VALUE
             End If
             startIndex = lngTotal - 1
@@ -409,27 +409,27 @@ Public Class TechnicalPRAB
                     ' Buy when flat and the SAR fell below both its previous value and this
                     ' bar's low. Sell when holding and the SAR rose above its previous value
                     ' and this bar's high. Marks use the close from Rs.
-                    If Not flag AndAlso lowPrice > Highprice AndAlso Highprice < ltemp Then
+                    If Not buyFlag AndAlso lowPrice > Highprice AndAlso Highprice < ltemp Then
                         fldBuy.SetValue(ii, rs.GetValue("Close", ii))
-                        flag = True
-                    ElseIf flag AndAlso lowPrice < Highprice AndAlso Highprice > htemp Then
+                        buyFlag = True
+                    ElseIf buyFlag AndAlso lowPrice < Highprice AndAlso Highprice > htemp Then
                         fldSell.SetValue(ii, rs.GetValue("Close", ii))
-                        flag = False
+                        buyFlag = False
                     End If
                 End If
                 ' This is the same Prev and Last split as the SAR state, so a partial call
                 ' resumes consistently.
                 If ii <> lngTotal - 1 Then
                     If Me.CalculateValues.ContainsKey("PrevBuyFlag") Then
-                        Me.CalculateValues.Item("PrevBuyFlag") = CDbl(flag)
+                        Me.CalculateValues.Item("PrevBuyFlag") = CDbl(buyFlag)
                     Else
-                        Me.CalculateValues.Add("PrevBuyFlag", CDbl(flag))
+                        Me.CalculateValues.Add("PrevBuyFlag", CDbl(buyFlag))
                     End If
                 Else
                     If Me.CalculateValues.ContainsKey("LastBuyFlag") Then
-                        Me.CalculateValues.Item("LastBuyFlag") = CDbl(flag)
+                        Me.CalculateValues.Item("LastBuyFlag") = CDbl(buyFlag)
                     Else
-                        Me.CalculateValues.Add("LastBuyFlag", CDbl(flag))
+                        Me.CalculateValues.Add("LastBuyFlag", CDbl(buyFlag))
                     End If
                 End If
 

@@ -93,8 +93,8 @@ Public Class TechnicalPVO
 
         Dim field1, field2 As Field
         Dim recordNo, idx, iFirstIndex As Integer
-        Dim value1 As Double
-        Dim value0, value2, value3, value4 As Double
+        Dim pvoValue As Double
+        Dim prevSignal, pvo, signal, prevPvo As Double
 
         Dim prevBuyFlag As Boolean = False
         Dim iBuySignalIndex As Integer
@@ -207,22 +207,22 @@ Public Class TechnicalPVO
         For idx = firstIndex To iFirstIndex
 
             If idx = iFirstIndex Then
-                value0 = 0
+                prevSignal = 0
             End If
             ' EMA2 comes from Parameters(1) and EMA1 from Parameters(0). Example: EMA2 1200
             ' and EMA1 1000 give (1200 - 1000) / 1000 * 100 = 20. If either EMA is NULL_VALUE,
             ' the result is NULL_VALUE.
             If (ememaField2.GetValue("EMA", idx) <> NULL_VALUE AndAlso ememaField1.GetValue("EMA", idx) <> NULL_VALUE) Then
-                value1 = CDbl(((ememaField2.GetValue("EMA", idx) - ememaField1.GetValue("EMA", idx)) / ememaField1.GetValue("EMA", idx)) * 100)
+                pvoValue = CDbl(((ememaField2.GetValue("EMA", idx) - ememaField1.GetValue("EMA", idx)) / ememaField1.GetValue("EMA", idx)) * 100)
             Else
-                value1 = NULL_VALUE
+                pvoValue = NULL_VALUE
             End If
 
-            If Not Me.IsNotNullResult AndAlso value1 <> NULL_VALUE Then
+            If Not Me.IsNotNullResult AndAlso pvoValue <> NULL_VALUE Then
                 Me.IsNotNullResult = True
             End If
 
-            field.SetValue(idx, value1)
+            field.SetValue(idx, pvoValue)
 
 
         Next
@@ -343,22 +343,22 @@ Public Class TechnicalPVO
         ' Markers are only computed when Simulation is on.
         If Me.Simulation Then
             For idx = iBuySignalIndex To recordNo - 1
-                value2 = field.GetValue(idx)
-                value3 = field2.GetValue(idx)
-                value4 = field.GetValue(idx - 1)
-                value0 = field2.GetValue(idx - 1)
+                pvo = field.GetValue(idx)
+                signal = field2.GetValue(idx)
+                prevPvo = field.GetValue(idx - 1)
+                prevSignal = field2.GetValue(idx - 1)
 
                 ' An index is skipped when either line is NULL_VALUE at that index or at the
                 ' previous one.
-                If value2 <> NULL_VALUE AndAlso value3 <> NULL_VALUE AndAlso value4 <> NULL_VALUE AndAlso value0 <> NULL_VALUE Then
+                If pvo <> NULL_VALUE AndAlso signal <> NULL_VALUE AndAlso prevPvo <> NULL_VALUE AndAlso prevSignal <> NULL_VALUE Then
                     ' A buy needs no open position and PVO above the signal, plus either PVO
                     ' above zero or PVO having been below the signal at the previous index. A
                     ' sell mirrors this while a position is open. Because of the flag, buys
                     ' and sells always alternate.
-                    If (value2 > 0 AndAlso value2 > value3 AndAlso prevBuyFlag = False) OrElse (value2 > value3 AndAlso value4 < value0 AndAlso prevBuyFlag = False) Then
+                    If (pvo > 0 AndAlso pvo > signal AndAlso prevBuyFlag = False) OrElse (pvo > signal AndAlso prevPvo < prevSignal AndAlso prevBuyFlag = False) Then
                         f1.SetValue(idx, fd.GetValue(idx))
                         prevBuyFlag = True
-                    ElseIf (value2 < 0 AndAlso value2 < value3 AndAlso prevBuyFlag) OrElse (value2 < value3 AndAlso value4 > value0 AndAlso prevBuyFlag) Then
+                    ElseIf (pvo < 0 AndAlso pvo < signal AndAlso prevBuyFlag) OrElse (pvo < signal AndAlso prevPvo > prevSignal AndAlso prevBuyFlag) Then
                         f2.SetValue(idx, fd.GetValue(idx))
                         prevBuyFlag = False
                     End If

@@ -132,12 +132,12 @@ Public Class TechnicalSSTO : Inherits Technical
         Dim BuyLabel As String = BUY_STRING
         Dim SellLabel As String = SELL_STRING
 
-        Dim flag As Boolean = False
+        Dim buyFlag As Boolean = False
 
         ' The holding state is stored as a Double, so True is stored as -1 and CBool reads it
         ' back as True.
-        If Not CalculateValues.ContainsKey("PrevBuyFlag") Then CalculateValues.Add("PrevBuyFlag", CDbl(flag))
-        If Not CalculateValues.ContainsKey("LastBuyFlag") Then CalculateValues.Add("LastBuyFlag", CDbl(flag))
+        If Not CalculateValues.ContainsKey("PrevBuyFlag") Then CalculateValues.Add("PrevBuyFlag", CDbl(buyFlag))
+        If Not CalculateValues.ContainsKey("LastBuyFlag") Then CalculateValues.Add("LastBuyFlag", CDbl(buyFlag))
 
         ' Default X axis subscript which will be start calculate 
         Dim StartCalculateCount As Integer = 1
@@ -152,10 +152,10 @@ Public Class TechnicalSSTO : Inherits Technical
             ' bar is restored, so a signal is not doubled.
             If count <> buyField.Items.Count Then
                 buyField.Items.Add(NULL_VALUE)
-                flag = CBool(CalculateValues.Item("LastBuyFlag"))
+                buyFlag = CBool(CalculateValues.Item("LastBuyFlag"))
                 CalculateValues("PrevBuyFlag") = CalculateValues.Item("LastBuyFlag")
             Else
-                flag = CBool(CalculateValues.Item("PrevBuyFlag"))
+                buyFlag = CBool(CalculateValues.Item("PrevBuyFlag"))
                 buyField.Items(count - 1) = NULL_VALUE
             End If
             ' In partial mode only the last bar is evaluated.
@@ -187,16 +187,16 @@ Public Class TechnicalSSTO : Inherits Technical
 
                 ' A buy needs an upward crossing while not holding. For example, %K 40 under
                 ' %D 45 on the previous bar, then %K 50 over %D 48, buys at this bar's close.
-                If Not flag AndAlso fieldK.GetValue(i) >= fieldD.GetValue(i) AndAlso fieldK.GetValue(i - 1) < fieldD.GetValue(i - 1) Then
+                If Not buyFlag AndAlso fieldK.GetValue(i) >= fieldD.GetValue(i) AndAlso fieldK.GetValue(i - 1) < fieldD.GetValue(i - 1) Then
                     'buy 
                     buyField.SetValue(i, closeField.GetValue(i))
-                    flag = True
+                    buyFlag = True
                 End If
                 ' A sell needs a downward crossing while holding, so buys and sells alternate.
-                If flag AndAlso fieldK.GetValue(i) <= fieldD.GetValue(i) AndAlso fieldK.GetValue(i - 1) > fieldD.GetValue(i - 1) Then
+                If buyFlag AndAlso fieldK.GetValue(i) <= fieldD.GetValue(i) AndAlso fieldK.GetValue(i - 1) > fieldD.GetValue(i - 1) Then
                     'sell
                     SellField.SetValue(i, closeField.GetValue(i))
-                    flag = False
+                    buyFlag = False
                 End If
 
                 ' PrevBuyFlag keeps the state after the bar before the last one, and
@@ -204,15 +204,15 @@ Public Class TechnicalSSTO : Inherits Technical
                 ' bar restarts from PrevBuyFlag.
                 If i <> count - 1 Then
                     If CalculateValues.ContainsKey("PrevBuyFlag") Then
-                        CalculateValues.Item("PrevBuyFlag") = CDbl(flag)
+                        CalculateValues.Item("PrevBuyFlag") = CDbl(buyFlag)
                     Else
-                        CalculateValues.Add("PrevBuyFlag", CDbl(flag))
+                        CalculateValues.Add("PrevBuyFlag", CDbl(buyFlag))
                     End If
                 Else
                     If CalculateValues.ContainsKey("LastBuyFlag") Then
-                        CalculateValues.Item("LastBuyFlag") = CDbl(flag)
+                        CalculateValues.Item("LastBuyFlag") = CDbl(buyFlag)
                     Else
-                        CalculateValues.Add("LastBuyFlag", CDbl(flag))
+                        CalculateValues.Add("LastBuyFlag", CDbl(buyFlag))
                     End If
                 End If
 

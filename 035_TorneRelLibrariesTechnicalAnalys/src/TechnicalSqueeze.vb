@@ -302,9 +302,9 @@ Public Class TechnicalSqueeze : Inherits Technical
         squeeze_b_d = NULL_VALUE
 
 
-        ' flag is True while bars count as upper-side bars. It persists across bars that do
+        ' upperSide is True while bars count as upper-side bars. It persists across bars that do
         ' not settle the side.
-        Dim flag As Boolean = False
+        Dim upperSide As Boolean = False
 
         field12 = Rs.GetField("Open")
         field11 = Rs.GetField("Close")
@@ -317,19 +317,19 @@ Public Class TechnicalSqueeze : Inherits Technical
             ' first bar of a new run is drawn in the "up" colour.
             If (Double.Parse(field12.Items(i)) >= Double.Parse(field3.Items(i))) AndAlso (Double.Parse(field11.Items(i)) >= Double.Parse(field3.Items(i))) Then
 
-                flag = True
+                upperSide = True
 
                 squeeze_b_d = NULL_VALUE
 
             ElseIf (Double.Parse(field12.Items(i)) <= Double.Parse(field3.Items(i))) AndAlso (Double.Parse(field11.Items(i)) <= Double.Parse(field3.Items(i))) Then
 
-                flag = False
+                upperSide = False
 
                 squeeze_t_u = NULL_VALUE
 
             End If
 
-            If flag Then
+            If upperSide Then
 
                 ' Upper side: the gap is always non-negative. For example, a Bollinger top of
                 ' 105 against a channel value of 103 gives 2 with a blue zero point. A
