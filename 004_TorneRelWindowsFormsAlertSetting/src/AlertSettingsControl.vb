@@ -1739,7 +1739,7 @@ Public Class AlertSettingsControl
             For Each ViewItem In lvConditions.SelectedItems
 
                 For Each cond In _ConditionList.Conditions
-                    If CType(cond, Object) Is ViewItem.Tag Then
+                    If cond Is ViewItem.Tag Then
 
                         Me.ResetDisabled()
 

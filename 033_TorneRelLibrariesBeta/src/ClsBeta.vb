@@ -79,7 +79,7 @@ Public Class ClsBeta
 
             ' Round-trips through a string to round the sum to five decimals, e.g. 1.234567
             ' becomes 1.23457.
-            Sum = CStr(Sum.ToString("#,##0.00000"))
+            Sum = Sum.ToString("#,##0.00000")
         Catch ex As Exception
 
         End Try
@@ -96,7 +96,7 @@ Public Class ClsBeta
                 intCount = intCount - 1
             Next
 
-            Sum = CStr(Sum.ToString("#,##0.00000"))
+            Sum = Sum.ToString("#,##0.00000")
         Catch ex As Exception
 
         End Try
@@ -113,7 +113,7 @@ Public Class ClsBeta
                 intCount = intCount - 1
             Next
 
-            Sum = CStr(Sum.ToString("#,##0.00000"))
+            Sum = Sum.ToString("#,##0.00000")
         Catch ex As Exception
 
         End Try
@@ -130,7 +130,7 @@ Public Class ClsBeta
                 intCount = intCount - 1
             Next
 
-            Sum = CStr(Sum.ToString("#,##0.00000"))
+            Sum = Sum.ToString("#,##0.00000")
         Catch ex As Exception
 
         End Try
@@ -147,7 +147,7 @@ Public Class ClsBeta
                 intCount = intCount - 1
             Next
 
-            Sum = CStr(Sum.ToString("#,##0.00000"))
+            Sum = Sum.ToString("#,##0.00000")
         Catch ex As Exception
 
         End Try

@@ -538,7 +538,7 @@ Partial Public Class frmIndicatorDialog
 
                 ' Only the button that was clicked is disabled. The other Add button keeps its
                 ' state.
-                CType(sender, Object).Enabled = False
+                sender.Enabled = False
             End If
         Catch ex As Exception
 

@@ -230,7 +230,7 @@ Partial Public Class wcThreeBBO
                                         ' changes that round to the same whole number do not
                                         ' flash. For example, 1,200.4 and 1,200.2 both show as
                                         ' "1,200".
-                                        If CStr(CDbl(o3BBO.BidVol1).ToString("#,##0")) <> CStr(oldBidVolSET1.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.BidVol1).ToString("#,##0") <> oldBidVolSET1.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldBidVolSET1), CStr(o3BBO.BidVol1))
                                                 ' Grid rows 2 to 6 hold levels 1 to 5. Column 5 is
@@ -240,7 +240,7 @@ Partial Public Class wcThreeBBO
                                         End If
                                     End If
                                     If Parameter >= 2 Then
-                                        If CStr(CDbl(o3BBO.BidVol2).ToString("#,##0")) <> CStr(oldBidVolSET2.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.BidVol2).ToString("#,##0") <> oldBidVolSET2.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldBidVolSET2), CStr(o3BBO.BidVol2))
                                                 oGridList.FlashActiveBidOffVol(3, 5, timeFlashActive, colorBidOffVol)
@@ -248,7 +248,7 @@ Partial Public Class wcThreeBBO
                                         End If
                                     End If
                                     If Parameter >= 3 Then
-                                        If CStr(CDbl(o3BBO.BidVol3).ToString("#,##0")) <> CStr(oldBidVolSET3.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.BidVol3).ToString("#,##0") <> oldBidVolSET3.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldBidVolSET3), CStr(o3BBO.BidVol3))
                                                 oGridList.FlashActiveBidOffVol(4, 5, timeFlashActive, colorBidOffVol)
@@ -256,7 +256,7 @@ Partial Public Class wcThreeBBO
                                         End If
                                     End If
                                     If Parameter >= 4 Then
-                                        If CStr(CDbl(o3BBO.BidVol4).ToString("#,##0")) <> CStr(oldBidVolSET4.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.BidVol4).ToString("#,##0") <> oldBidVolSET4.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldBidVolSET4), CStr(o3BBO.BidVol4))
                                                 oGridList.FlashActiveBidOffVol(5, 5, timeFlashActive, colorBidOffVol)
@@ -264,7 +264,7 @@ Partial Public Class wcThreeBBO
                                         End If
                                     End If
                                     If Parameter >= 5 Then
-                                        If CStr(CDbl(o3BBO.BidVol5).ToString("#,##0")) <> CStr(oldBidVolSET5.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.BidVol5).ToString("#,##0") <> oldBidVolSET5.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldBidVolSET5), CStr(o3BBO.BidVol5))
                                                 oGridList.FlashActiveBidOffVol(6, 5, timeFlashActive, colorBidOffVol)
@@ -315,7 +315,7 @@ Partial Public Class wcThreeBBO
                                     Call CalculatePBidOffVolGraph() : SetFontColor()
                                     If Not o3BBO Is Nothing Then o3BBO.RefreshTextMatrix(Me)
                                     If Parameter >= 1 Then
-                                        If CStr(CDbl(o3BBO.OffVol1).ToString("#,##0")) <> CStr(oldOffVolSET1.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.OffVol1).ToString("#,##0") <> oldOffVolSET1.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldOffVolSET1), CStr(o3BBO.OffVol1))
                                                 oGridList.FlashActiveBidOffVol(2, 8, timeFlashActive, colorBidOffVol)
@@ -324,7 +324,7 @@ Partial Public Class wcThreeBBO
                                     End If
 
                                     If Parameter >= 2 Then
-                                        If CStr(CDbl(o3BBO.OffVol2).ToString("#,##0")) <> CStr(oldOffVolSET2.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.OffVol2).ToString("#,##0") <> oldOffVolSET2.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldOffVolSET2), CStr(o3BBO.OffVol2))
                                                 oGridList.FlashActiveBidOffVol(3, 8, timeFlashActive, colorBidOffVol)
@@ -333,7 +333,7 @@ Partial Public Class wcThreeBBO
                                     End If
 
                                     If Parameter >= 3 Then
-                                        If CStr(CDbl(o3BBO.OffVol3).ToString("#,##0")) <> CStr(oldOffVolSET3.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.OffVol3).ToString("#,##0") <> oldOffVolSET3.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldOffVolSET3), CStr(o3BBO.OffVol3))
                                                 oGridList.FlashActiveBidOffVol(4, 8, timeFlashActive, colorBidOffVol)
@@ -342,7 +342,7 @@ Partial Public Class wcThreeBBO
                                     End If
 
                                     If Parameter >= 4 Then
-                                        If CStr(CDbl(o3BBO.OffVol4).ToString("#,##0")) <> CStr(oldOffVolSET4.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.OffVol4).ToString("#,##0") <> oldOffVolSET4.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldOffVolSET4), CStr(o3BBO.OffVol4))
                                                 oGridList.FlashActiveBidOffVol(5, 8, timeFlashActive, colorBidOffVol)
@@ -351,7 +351,7 @@ Partial Public Class wcThreeBBO
                                     End If
 
                                     If Parameter >= 5 Then
-                                        If CStr(CDbl(o3BBO.OffVol5).ToString("#,##0")) <> CStr(oldOffVolSET5.ToString("#,##0")) Then
+                                        If CDbl(o3BBO.OffVol5).ToString("#,##0") <> oldOffVolSET5.ToString("#,##0") Then
                                             If FlashBidOffVol = True Then
                                                 colorBidOffVol = GetCompareBidOffVolColor(CStr(oldOffVolSET5), CStr(o3BBO.OffVol5))
                                                 oGridList.FlashActiveBidOffVol(6, 8, timeFlashActive, colorBidOffVol)

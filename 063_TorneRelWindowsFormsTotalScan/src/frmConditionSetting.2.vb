@@ -200,7 +200,7 @@ Partial Public Class frmConditionSetting
             ' Scan is disabled first, so a separator entry or an error leaves it off.
             btnScanValue.Enabled = False
             ' With no item selected, ToString throws. The error is logged and Scan stays disabled.
-            strSymbolType = CStr(cmbSymbolType.SelectedItem.ToString)
+            strSymbolType = cmbSymbolType.SelectedItem.ToString
             ' Entries containing a run of dashes are list separators and cannot be scanned.
             If InStr(strSymbolType, "----------", CompareMethod.Text) > 0 Then
                 MsgBox("Please re-check your symbol type agian !", MsgBoxStyle.Exclamation, "Warning!")

@@ -193,7 +193,7 @@ Partial Public Class frmMainModule
             Dim mnuCurrent As ToolStripItem = CType(sender, ToolStripItem)
             ' Items are matched by their display text. A menu item whose text differs from the
             ' resContextMenu constants falls to Case Else and does nothing.
-            Select Case CStr(mnuCurrent.Text)
+            Select Case mnuCurrent.Text
                 Case resContextMenu.TEXT_MENU_LINK_1
                     ' FormLink and Controller.Link1 must always change together, and the same
                     ' pairing holds for groups 2 to 4.

@@ -74,7 +74,7 @@ Partial Public Class mdiPortal
                     If Not TemplateList.ActiveTemplate.CurrentForm.Form.Tag Is Nothing Then
                         If TemplateList.ActiveTemplate.CurrentForm.Form.Tag = 99 Then
 
-                            TemplateList.ActiveTemplate.CurrentForm.Form.Tag = CType(PointLineButton.Checked, Object)
+                            TemplateList.ActiveTemplate.CurrentForm.Form.Tag = PointLineButton.Checked
                         End If
                     End If
                 End If

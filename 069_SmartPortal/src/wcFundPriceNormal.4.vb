@@ -260,12 +260,12 @@ Partial Public Class wcFundPriceNormal
             If e.KeyCode = Keys.Enter Then
                 ' The members are reached late-bound through Object. An empty entry keeps the
                 ' stored display name. The new name is saved into the template.
-                CType(TextBoxName.Tag, Object).Visible = True
+                TextBoxName.Tag.Visible = True
                 If TextBoxName.Text = "" Then
                     TextBoxName.Text = Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).TextName
                 End If
-                CType(TextBoxName.Tag, Object).Text = TextBoxName.Text
-                CType(TextBoxName.Tag, Object).Checked = True
+                TextBoxName.Tag.Text = TextBoxName.Text
+                TextBoxName.Tag.Checked = True
                 Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).TextName = TextBoxName.Text
                 curPageName = Controller.Pages(Controller.GetIndexOFPageCollectionByName(TextBoxName.Tag.Name)).Name
                 TextBoxName.Text = ""
