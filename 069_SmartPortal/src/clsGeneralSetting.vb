@@ -99,8 +99,7 @@ Public Class clsGeneralSetting
     ''' mutable.
     ''' </summary>
     Public Function Clone() As clsGeneralSetting
-        Dim cloneObject As clsGeneralSetting = CType(Me.MemberwiseClone(), clsGeneralSetting)
-        Return cloneObject
+        Return CType(Me.MemberwiseClone(), clsGeneralSetting)
     End Function
     ''' <summary>
     ''' At resolution Mode1 the news bar and banner start off. News-bar font defaults follow

@@ -68,8 +68,7 @@ Public Class clsIndustry
   Public Function GetIndexSectorFormID(ByVal ID As Integer) As Integer
     m_ID = ID
     Dim r As Boolean = Sectors.TrueForAll(AddressOf FindSectorID)
-    Dim e As Integer = Sectors.FindIndex(AddressOf FindSectorID)
-    Return e
+    Return Sectors.FindIndex(AddressOf FindSectorID)
   End Function
   ''' <summary>
   ''' This matches against the ID stored by the latest GetIndexSectorFormID call. Called directly,
@@ -91,8 +90,7 @@ Public Class clsIndustry
   Public Function GetIndexSectorFormSymbol(ByVal Symbol As String) As Integer
     m_Symbol = Symbol
     Dim r As Boolean = Sectors.TrueForAll(AddressOf FindSectorSymbol)
-    Dim e As Integer = Sectors.FindIndex(AddressOf FindSectorSymbol)
-    Return e
+    Return Sectors.FindIndex(AddressOf FindSectorSymbol)
   End Function
   Public Function FindSectorSymbol(ByVal S As clsSector) As Boolean
     If S.Name = m_Symbol Then

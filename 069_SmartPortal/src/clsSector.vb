@@ -88,8 +88,7 @@ Public Class clsSector
   Public Function GetIndexSymbol(ByVal Symbol As String) As Integer
     m_Symbol = Symbol
     Dim r As Boolean = _Symbols.TrueForAll(AddressOf FindSymbol)
-    Dim e As Integer = _Symbols.FindIndex(AddressOf FindSymbol)
-    Return e
+    Return _Symbols.FindIndex(AddressOf FindSymbol)
   End Function
 
   ''' <summary>
