@@ -1891,9 +1891,7 @@ Partial Public Class clsGridList
         For I As Long = 1 To UBound(Cells)
 
             If Cells(I).Row = Row And Cells(I).Col = Col Then
-                Dim rColor As Color
-                rColor = Cells(I).BackColor
-                Return rColor
+                Return Cells(I).BackColor
             End If
 
         Next
