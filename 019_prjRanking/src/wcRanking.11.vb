@@ -379,9 +379,9 @@ Partial Public Class wcRanking
             ofont = New Font(m_FontName, m_FontSize)
             Select Case RankingGroup
                 ' Groups 0, 1, 2 and 4 always have 11 columns. Group 3 uses bytColPO.
-                Case 0, 1, 2, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupImpact, enumRankingGroup.GroupTfex, enumRankingGroup.GroupSwing
                     NumberColumn = 11
-                Case 3
+                Case enumRankingGroup.GroupPO
                     NumberColumn = bytColPO
                 Case Else
                     Exit Sub
@@ -501,14 +501,14 @@ Partial Public Class wcRanking
                 stColumn = oGridList.ColSel
                 strSymbol = oGridList.TextMatrix(stRow, 1)
                 Select Case RankingGroup
-                    Case 0, 2, 4
+                    Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupTfex, enumRankingGroup.GroupSwing
                         bColumn = 2
                         bColumn2 = 3
-                    Case 1
+                    Case enumRankingGroup.GroupImpact
                         bColumn = 3
                         bColumn2 = 4
                     ' In this group bColumn is left at 0.
-                    Case 3
+                    Case enumRankingGroup.GroupPO
                         'Only LastColumn
                         bColumn2 = 3
                     Case Else
@@ -517,7 +517,7 @@ Partial Public Class wcRanking
 
                 ' In group 1, column 3 raises the event for any non-blank symbol. Column 4 raises
                 ' it only in Chg style.
-                If RankingGroup = 1 Then 'Double click on Chg column
+                If RankingGroup = enumRankingGroup.GroupImpact Then 'Double click on Chg column
                     If stColumn = bColumn Then 'Value
                         If Trim(strSymbol) <> "" Then
                             RaiseEvent DoubleClickColumn(strSymbol, stRow, stColumn)
@@ -560,7 +560,7 @@ Partial Public Class wcRanking
         Try
             GetDC()
             Select Case RankingGroup
-                Case 0, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                     'Set Width For Each Column
                     For i As Byte = 1 To 11
                         Select Case i
@@ -576,7 +576,7 @@ Partial Public Class wcRanking
                         End If
                         oGridList.ColumnWidth(i) = WCol
                     Next
-                Case 1
+                Case enumRankingGroup.GroupImpact
                     'Set Width For Each Column
                     For i As Byte = 1 To 11
                         Select Case i
@@ -590,7 +590,7 @@ Partial Public Class wcRanking
                         End If
                         oGridList.ColumnWidth(i) = WCol
                     Next
-                Case 2
+                Case enumRankingGroup.GroupTfex
                     'Set Width For Each Column
                     For i As Byte = 1 To 11
                         Select Case i
@@ -604,7 +604,7 @@ Partial Public Class wcRanking
                         End If
                         oGridList.ColumnWidth(i) = WCol
                     Next
-                Case 3
+                Case enumRankingGroup.GroupPO
                     ' 12.5 is 100/8 and 14.2857... is 100/7, which are equal shares of the width
                     ' for eight or seven columns.
                     If DisplayPOVol Then

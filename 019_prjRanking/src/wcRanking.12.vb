@@ -15,7 +15,7 @@ Partial Public Class wcRanking
         Try
             ' The reset runs only for group 1, only after loading, and only while FlagGetWS is
             ' still True.
-            If RankingGroup = 1 AndAlso bLoaded AndAlso FlagGetWS Then
+            If RankingGroup = enumRankingGroup.GroupImpact AndAlso bLoaded AndAlso FlagGetWS Then
                 Me.ChgPChgImpactStyle = enumChgPChgStyle.Chg
                 ' Keeps the text at (1, 4) in step with the style just set to Chg.
                 Me.RefreshTextMatrix(1, 4, "Chg")
@@ -321,7 +321,7 @@ Partial Public Class wcRanking
 
             ' Only group 2 is reported as TFEX; every other group value, including 0, is reported
             ' as SET.
-            If Me.RankingGroup = 2 Then
+            If Me.RankingGroup = enumRankingGroup.GroupTfex Then
                 RaiseEvent StartGetWs("", "TFEX")
             Else
                 RaiseEvent StartGetWs("", "SET")

@@ -21,7 +21,7 @@ Partial Public Class wcRanking
 
             ' Only group 1 (Impact 50) has the chg/%chg column; other groups leave the grid
             ' unchanged.
-            If RankingGroup = 1 Then
+            If RankingGroup = enumRankingGroup.GroupImpact Then
                 ' Set header of chg/%chg column.
                 If ChgPChgImpactStyle = enumChgPChgStyle.Chg Then
                     oGridList.TextMatrix(1, 4) = "Chg"
@@ -80,7 +80,7 @@ Partial Public Class wcRanking
             Select Case RankingGroup
                 ' Groups 0 and 4 share the main board flags; ranking types not listed fall back to
                 ' the main board flag.
-                Case 0, 4 ' Main Board
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing ' Main Board
                     Select Case m_RankingType
                         Case enumRankingType.DerivativeVolume, enumRankingType.DerivativeValue, enumRankingType.DerivativeGainer, enumRankingType.DerivativeLoser
                             oList.bIsGetWsDerivative = False
@@ -95,9 +95,9 @@ Partial Public Class wcRanking
                         Case Else
                             oList.bIsGetWsMainboard = False
                     End Select
-                Case 1 ' Impact 50
+                Case enumRankingGroup.GroupImpact ' Impact 50
                     oList.bIsGetWsImpact = False
-                Case 2 ' Tfex
+                Case enumRankingGroup.GroupTfex ' Tfex
                     Select Case m_RankingType
                         Case enumRankingType.TfexGainer, enumRankingType.TfexLoser, enumRankingType.TfexVolume, enumRankingType.TfexValue, enumRankingType.TfexOpenInt
                             oList.bIsGetWsTfex = False
@@ -109,7 +109,7 @@ Partial Public Class wcRanking
                             oList.bIsGetWsSingleStk = False
                         Case enumRankingType.ProjectOpenGainer, enumRankingType.ProjectOpenLoser, enumRankingType.SwingMainboard, enumRankingType.SwingForeign, enumRankingType.SwingMAI
                     End Select
-                Case 3 ' Project Open
+                Case enumRankingGroup.GroupPO ' Project Open
                     Select Case m_RankingType
                         Case enumRankingType.ProjectOpenGainer, enumRankingType.ProjectOpenLoser
                             oList.bIsGetWsPo = False

@@ -73,7 +73,7 @@ Partial Public Class wcRanking
             End If
             ' Project-open responses raise GetDateTimeServer on every reply, failed ones included,
             ' before any parsing.
-            If RankingGroup = 3 Then
+            If RankingGroup = enumRankingGroup.GroupPO Then
                 RaiseEvent GetDateTimeServer()
             End If
             ' This call runs on every reply, whether it succeeded, failed or is being retried.
@@ -136,7 +136,7 @@ Partial Public Class wcRanking
                     End If
                 End If
                 Select Case RankingGroup
-                    Case 0, 4 'Set, mai
+                    Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing 'Set, mai
                         Select Case m_RankingType
                             Case enumRankingType.ForeignVolume, enumRankingType.ForeignValue, enumRankingType.ForeignGainer, enumRankingType.ForeignLoser
                                 oList.ListForeign.Clear()
@@ -463,7 +463,7 @@ Partial Public Class wcRanking
                     ' 3, previous close at 4 and market percent at 8. Impact and PoPrice go
                     ' through CDbl rather than ChkVal, so a non-numeric value there throws to the
                     ' outer Catch.
-                    Case 1 'impact
+                    Case enumRankingGroup.GroupImpact 'impact
                         oList.ListImpact.Clear()
                         For intI = 0 To UBound(ResultValue)
                             oImpact = New clsImpact
@@ -510,7 +510,7 @@ Partial Public Class wcRanking
                         Next
                     ' TFEX rows keep the symbol as sent, without Decode. Open starts at field 4,
                     ' OpenInt is stored as raw text, and zero ceiling or floor is not replaced.
-                    Case 2 'tfex
+                    Case enumRankingGroup.GroupTfex 'tfex
                         ' A TFEX ranking type outside these three groups fills no list, but the
                         ' grid is still redrawn below.
                         Select Case m_RankingType
@@ -618,7 +618,7 @@ Partial Public Class wcRanking
                         End Select
                     ' Only the gainer and loser types add rows. Any other type leaves ListPO empty
                     ' after the Clear.
-                    Case 3 'project open
+                    Case enumRankingGroup.GroupPO 'project open
                         oList.ListPO.Clear()
                         For intI = 0 To UBound(ResultValue)
                             oPO = New clsPO
@@ -686,7 +686,7 @@ Partial Public Class wcRanking
                 FlagGetWSComplete = True
                 FlagGetWS = True
                 ' Group 2 reports "TFEX" and every other group reports "SET".
-                If RankingGroup = 2 Then
+                If RankingGroup = enumRankingGroup.GroupTfex Then
                     RaiseEvent LoadComplete("", "TFEX")
                 Else
                     RaiseEvent LoadComplete("", "SET")
@@ -696,7 +696,7 @@ Partial Public Class wcRanking
                 ' or parsing threw part-way. It marks that a reply was handled, not that rows
                 ' arrived.
                 Select Case RankingGroup
-                    Case 0, 4 'Set, mai
+                    Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing 'Set, mai
                         Select Case m_RankingType
                             Case enumRankingType.DerivativeVolume, enumRankingType.DerivativeValue, enumRankingType.DerivativeGainer, enumRankingType.DerivativeLoser
                                 oList.bIsGetWsDerivative = True
@@ -711,9 +711,9 @@ Partial Public Class wcRanking
                             Case Else 'mainboard
                                 oList.bIsGetWsMainboard = True
                         End Select
-                    Case 1 ' impact
+                    Case enumRankingGroup.GroupImpact ' impact
                         oList.bIsGetWsImpact = True
-                    Case 2 ' tfex
+                    Case enumRankingGroup.GroupTfex ' tfex
                         Select Case m_RankingType
                             Case enumRankingType.TfexGainer, enumRankingType.TfexLoser, enumRankingType.TfexVolume, enumRankingType.TfexValue, enumRankingType.TfexOpenInt
                                 oList.bIsGetWsTfex = True
@@ -722,7 +722,7 @@ Partial Public Class wcRanking
                             Case enumRankingType.TfexGainer_SingleStk, enumRankingType.TfexLoser_SingleStk, enumRankingType.TfexVolume_SingleStk, enumRankingType.TfexValue_SingleStk, enumRankingType.TfexOpenInt_SingleStk
                                 oList.bIsGetWsSingleStk = True
                         End Select
-                    Case 3 ' project open
+                    Case enumRankingGroup.GroupPO ' project open
                         ' For project open, only the gainer and loser types set the flag.
                         Select Case m_RankingType
                             Case enumRankingType.ProjectOpenGainer, enumRankingType.ProjectOpenLoser

@@ -497,12 +497,12 @@ Partial Public Class wcRanking
             Select Case RankingGroup
                 ' Every group except 3 has 11 header columns. Group 3 uses bytColPO columns. Any
                 ' other group leaves the header untouched.
-                Case 0, 1, 2, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupImpact, enumRankingGroup.GroupTfex, enumRankingGroup.GroupSwing
                     For i = 1 To 11
                         RefreshFontColor(1, i, m_FontHeaderColor)
                     Next i
 
-                Case 3
+                Case enumRankingGroup.GroupPO
                     For i = 1 To bytColPO
                         RefreshFontColor(1, i, m_FontHeaderColor)
                     Next i
@@ -538,12 +538,12 @@ Partial Public Class wcRanking
         Dim i As Byte
         Try
             Select Case RankingGroup
-                Case 0, 1, 2, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupImpact, enumRankingGroup.GroupTfex, enumRankingGroup.GroupSwing
                     For i = 1 To 11
                         RefreshBgColor(1, i, m_HeaderBgColor)
                     Next i
 
-                Case 3
+                Case enumRankingGroup.GroupPO
                     For i = 1 To bytColPO
                         RefreshBgColor(1, i, m_HeaderBgColor)
                     Next i
@@ -630,19 +630,19 @@ Partial Public Class wcRanking
                   enumRankingType.DerivativeVolume, enumRankingType.DerivativeValue, enumRankingType.DerivativeGainer, enumRankingType.DerivativeLoser, _
                   enumRankingType.DRVolume, enumRankingType.DRValue, enumRankingType.DRGainer, enumRankingType.DRLoser, _
                   enumRankingType.ETFVolume, enumRankingType.ETFValue, enumRankingType.ETFGainer, enumRankingType.ETFLoser
-                RankingGroup = 0
+                RankingGroup = enumRankingGroup.GroupMainboard
             Case enumRankingType.ImpactGainer, enumRankingType.ImpactLoser
-                RankingGroup = 1
+                RankingGroup = enumRankingGroup.GroupImpact
             Case enumRankingType.TfexGainer, enumRankingType.TfexLoser, enumRankingType.TfexVolume, enumRankingType.TfexValue, enumRankingType.TfexOpenInt, _
                  enumRankingType.TfexGainer_Option, enumRankingType.TfexLoser_Option, enumRankingType.TfexVolume_Option, enumRankingType.TfexValue_Option, enumRankingType.TfexOpenInt_Option, _
             enumRankingType.TfexGainer_SingleStk, enumRankingType.TfexLoser_SingleStk, _
             enumRankingType.TfexVolume_SingleStk, enumRankingType.TfexValue_SingleStk, _
             enumRankingType.TfexOpenInt_SingleStk
-                RankingGroup = 2
+                RankingGroup = enumRankingGroup.GroupTfex
             Case enumRankingType.ProjectOpenGainer, enumRankingType.ProjectOpenLoser
-                RankingGroup = 3
+                RankingGroup = enumRankingGroup.GroupPO
             Case enumRankingType.SwingForeign, enumRankingType.SwingMAI, enumRankingType.SwingMainboard
-                RankingGroup = 4
+                RankingGroup = enumRankingGroup.GroupSwing
         End Select
     End Sub
 
@@ -664,13 +664,13 @@ Partial Public Class wcRanking
         ' Prev is column 9 for groups 0 and 4, 5 for impact and 8 for TFEX. Project open has no
         ' Prev colouring.
         Select Case RankingGroup
-            Case 0, 4
+            Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                 byteCol = 9
-            Case 1
+            Case enumRankingGroup.GroupImpact
                 byteCol = 5
-            Case 2
+            Case enumRankingGroup.GroupTfex
                 byteCol = 8
-            Case 3
+            Case enumRankingGroup.GroupPO
                 Exit Sub
             Case Else
                 Exit Sub
@@ -687,18 +687,18 @@ Partial Public Class wcRanking
     Private Sub SetVolumeColor()
         Dim i As Byte
         Select Case RankingGroup
-            Case 0, 1, 4
+            Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupImpact, enumRankingGroup.GroupSwing
                 For i = 2 To oGridList.Rows
                     RefreshFontColor(i, 10, m_VolumeColor)
                 Next i
             ' TFEX paints column 9 and column 11 with the volume colour. These are the columns the
             ' volume and open-interest types sort on.
-            Case 2
+            Case enumRankingGroup.GroupTfex
                 For i = 2 To oGridList.Rows
                     RefreshFontColor(i, 9, m_VolumeColor)
                     RefreshFontColor(i, 11, m_VolumeColor)
                 Next i
-            Case 3
+            Case enumRankingGroup.GroupPO
                 For i = 2 To oGridList.Rows
                     RefreshFontColor(i, 7, m_VolumeColor)
                 Next i
@@ -711,7 +711,7 @@ Partial Public Class wcRanking
         ' Acts only for group 0 and only while DisplayVolume is on. BoardLot is overwritten in
         ' place with 1 / BoardLot, so a second call converts the already converted value again.
         Select Case RankingGroup
-            Case 0
+            Case enumRankingGroup.GroupMainboard
                 For Each Data As clsMainboard In oList.ListMainboard
                     If m_DisplayVolume = True Then
                         Data.BoardLot = CInt(1 / Data.BoardLot)
@@ -723,23 +723,23 @@ Partial Public Class wcRanking
     Private Sub SetValueColor()
         Dim i As Byte
         Select Case RankingGroup
-            Case 0, 4
+            Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                 For i = 2 To oGridList.Rows
                     RefreshFontColor(i, 5, m_ValueColor)
                     RefreshFontColor(i, 11, m_ValueColor)
                 Next i
             ' Impact rows carry the value colour in three columns: 2, 9 and 11.
-            Case 1
+            Case enumRankingGroup.GroupImpact
                 For i = 2 To oGridList.Rows
                     RefreshFontColor(i, 2, m_ValueColor)
                     RefreshFontColor(i, 9, m_ValueColor)
                     RefreshFontColor(i, 11, m_ValueColor)
                 Next i
-            Case 2
+            Case enumRankingGroup.GroupTfex
                 For i = 2 To oGridList.Rows
                     RefreshFontColor(i, 10, m_ValueColor)
                 Next i
-            Case 3
+            Case enumRankingGroup.GroupPO
                 Exit Sub
             Case Else
                 'Do Nothing
@@ -761,14 +761,14 @@ Partial Public Class wcRanking
         Dim i As Byte
         Try
             Select Case RankingGroup
-                Case 0, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                     For i = 2 To oGridList.Rows
                         With oGridList
                             .FormatStringMatrix(i, enumColumn.Value) = "#,##0.00"
                             .FormatStringMatrix(i, enumColumn.Price) = "#,##0.00"
                             ' Swing rankings show ChgPrev with three decimals. Board lists use
                             ' two.
-                            If RankingGroup = 4 Then
+                            If RankingGroup = enumRankingGroup.GroupSwing Then
                                 .FormatStringMatrix(i, enumColumn.ChgPrev) = "#,##0.000"
                             Else
                                 .FormatStringMatrix(i, enumColumn.ChgPrev) = "#,##0.00"
@@ -784,7 +784,7 @@ Partial Public Class wcRanking
                             .FormatStringMatrix(i, enumColumn.ValueUSD) = "#,##0"
                         End With
                     Next i
-                Case 1
+                Case enumRankingGroup.GroupImpact
                     For i = 2 To oGridList.Rows
                         With oGridList
                             .FormatStringMatrix(i, enumColumn.Value) = "#,##0.0000"
@@ -800,7 +800,7 @@ Partial Public Class wcRanking
                             .FormatStringMatrix(i, enumColumn.Volume) = "#,##0"
                         End With
                     Next i
-                Case 2
+                Case enumRankingGroup.GroupTfex
                     ' Only the option types get explicit formats here. TFEX futures and
                     ' single-stock rows keep whatever format the grid already holds.
                     If m_RankingType = enumRankingType.TfexOpenInt_Option OrElse _
@@ -823,7 +823,7 @@ Partial Public Class wcRanking
                         Next i
                     End If
 
-                Case 3
+                Case enumRankingGroup.GroupPO
                     For i = 2 To oGridList.Rows
                         With oGridList
                             .FormatStringMatrix(i, enumColumn.Open) = "#,##0.00"

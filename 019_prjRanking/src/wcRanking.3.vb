@@ -39,7 +39,7 @@ Partial Public Class wcRanking
             ' In every branch, rows with a blank symbol in column 1 are skipped and keep their
             ' current colours.
             Select Case RankingGroup
-                Case 0, 4 'Mainboard
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing 'Mainboard
                     ' Maps the ranking type to the list it was drawn from. The three Swing types
                     ' read from the mainboard list. Types not listed leave oList_Type at its Byte
                     ' default of 0.
@@ -167,7 +167,7 @@ Partial Public Class wcRanking
 
                     Next
 
-                Case 1 'Impact
+                Case enumRankingGroup.GroupImpact 'Impact
                     For i = 2 To oGridList.Rows
                         Symbol = oGridList.TextMatrix(i, 1)
 
@@ -286,7 +286,7 @@ Partial Public Class wcRanking
                         End If
 
                     Next
-                Case 2 'Tfex
+                Case enumRankingGroup.GroupTfex 'Tfex
 
 
                     ' Selected_List picks futures (1), options (2) or single-stock (3). Any other
@@ -398,7 +398,7 @@ Partial Public Class wcRanking
                     Next
 
 
-                Case 3 'PO
+                Case enumRankingGroup.GroupPO 'PO
 
                     ' In the PO grid, column 3 holds the figure whose sign colours the first four
                     ' columns.

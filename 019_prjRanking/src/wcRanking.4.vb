@@ -118,7 +118,7 @@ Partial Public Class wcRanking
             ' RankingGroup picks both the column layout and where floor, ceiling and prices come
             ' from. Values outside 0 to 4 leave the colours untouched.
             Select Case RankingGroup
-                Case 0, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                     ' Ranking types not listed below keep intGroup at 0. They fall into the final
                     ' Else and are looked up as MAI, the same as group 3.
                     Dim intGroup As Byte = 0
@@ -264,7 +264,7 @@ Partial Public Class wcRanking
                 ' In the impact layout, last is column 3, change is column 4, previous close is
                 ' column 5, and open, high and low are columns 6 to 8. Column 2 is not coloured,
                 ' and change colours column 4 only.
-                Case 1
+                Case enumRankingGroup.GroupImpact
                     For i = 2 To oGridList.Rows
                         With oGridList
                             strSymbol = oGridList.TextMatrix(i, 1)
@@ -350,7 +350,7 @@ Partial Public Class wcRanking
                     Next
                 ' For futures and options, every price is taken from the list object rather than
                 ' the grid. These values use plain ToString without the "#,##0.00" format.
-                Case 2 '.tfex
+                Case enumRankingGroup.GroupTfex '.tfex
                     ' A ranking type outside these three sets leaves intGroup at 0. No lookup then
                     ' runs and oTfex stays Nothing.
                     Dim intGroup As Byte
@@ -452,7 +452,7 @@ Partial Public Class wcRanking
                 ' In the projected-open layout, symbol through column 4 all take the colour of the
                 ' change sign. Only high (column 5) and low (column 6) are compared with the
                 ' previous close.
-                Case 3
+                Case enumRankingGroup.GroupPO
                     For i = 2 To oGridList.Rows
                         strSymbol = oGridList.TextMatrix(i, 1)
 

@@ -144,7 +144,7 @@ Partial Public Class wcRanking
                 Return
             End If
             ' Only the DR rankings of group 0 are cleared; every other ranking keeps its rows.
-            If RankingGroup = 0 Then
+            If RankingGroup = enumRankingGroup.GroupMainboard Then
                 If m_RankingType = enumRankingType.DRGainer OrElse m_RankingType = enumRankingType.DRLoser OrElse m_RankingType = enumRankingType.DRVolume OrElse m_RankingType = enumRankingType.DRValue Then
                     If oList.ListDR IsNot Nothing Then
 
@@ -168,15 +168,15 @@ Partial Public Class wcRanking
             ' Group 4 reuses the main-board layout with Type 1, which only swaps the Chg and %Chg
             ' headers for Swing and %Swing.
             Select Case RankingGroup
-                Case 0
+                Case enumRankingGroup.GroupMainboard
                     DrawTableMainBoard()
-                Case 1
+                Case enumRankingGroup.GroupImpact
                     DrawTableImpact()
-                Case 2
+                Case enumRankingGroup.GroupTfex
                     DrawTableTfex()
-                Case 3
+                Case enumRankingGroup.GroupPO
                     DrawTablePO()
-                Case 4
+                Case enumRankingGroup.GroupSwing
                     DrawTableMainBoard(1)
                 Case Else
                     ' An unknown group draws nothing and skips the refresh.
@@ -241,7 +241,7 @@ Partial Public Class wcRanking
                 arrTextColumn(9) = "00,000,000"
                 arrTextColumn(10) = "-AccValue(K฿)-"
 
-                If RankingGroup = 1 Then
+                If RankingGroup = enumRankingGroup.GroupImpact Then
                     oGridList.TextUnderlineMatrix(1, 4) = True
                 End If
                 ' The Impact column is always marked as the sort column in this layout.

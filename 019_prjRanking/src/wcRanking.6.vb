@@ -14,7 +14,7 @@ Partial Public Class wcRanking
             ' Groups 0 and 4 use the same segment lists, and the ranking type picks which list to
             ' use.
             Select Case RankingGroup
-                Case 0, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                     Select Case m_RankingType
                         Case enumRankingType.ForeignVolume, enumRankingType.ForeignValue, enumRankingType.ForeignGainer, enumRankingType.ForeignLoser
                             ' An empty list exits without writing any cells, so the grid keeps its
@@ -135,7 +135,7 @@ Partial Public Class wcRanking
                                 If I = 9 Then Exit Sub
                             Next
                     End Select
-                Case 1
+                Case enumRankingGroup.GroupImpact
                     If oList.ListImpact.Count <= 0 Then Exit Sub
                     For I = 0 To oList.ListImpact.Count - 1
                         oImpact = oList.ListImpact.Item(I)
@@ -155,9 +155,9 @@ Partial Public Class wcRanking
                         If I = 9 Then Exit Sub
                     Next
                 ' Group 2 has no volume column to refresh.
-                Case 2
+                Case enumRankingGroup.GroupTfex
                     Exit Sub
-                Case 3
+                Case enumRankingGroup.GroupPO
                     If oList.ListPO.Count <= 0 Then Exit Sub
                     For I = 0 To oList.ListPO.Count - 1
                         oPO = oList.ListPO.Item(I)

@@ -16,7 +16,7 @@ Partial Class wcRanking
             ' RankingGroup 0 and 4 read the same lists, 1 reads the impact list, 2 the Tfex lists
             ' and 3 the offerings list. Any other value writes nothing.
             Select Case RankingGroup
-                Case 0, 4
+                Case enumRankingGroup.GroupMainboard, enumRankingGroup.GroupSwing
                     Select Case m_RankingType
                         Case enumRankingType.DerivativeVolume, enumRankingType.DerivativeValue, enumRankingType.DerivativeGainer, enumRankingType.DerivativeLoser
                             ' An empty list leaves the whole Sub at once, not just this Case, so
@@ -273,7 +273,7 @@ Partial Class wcRanking
                                     If IsNumeric(.PercentChg) AndAlso .Prev > 0 Then
                                         ' Only group 4 shows percent change to three decimals,
                                         ' e.g. 1.23456 shows "1.235". Group 0 shows "1.23".
-                                        If RankingGroup = 4 Then
+                                        If RankingGroup = enumRankingGroup.GroupSwing Then
                                             oGridList.TextMatrix(C, 4) = CDbl(.PercentChg).ToString("#,##0.000")
                                         Else
                                             oGridList.TextMatrix(C, 4) = CDbl(.PercentChg).ToString("#,##0.00")
@@ -303,7 +303,7 @@ Partial Class wcRanking
                     End Select
                 ' The impact layout differs from the other groups: impact in column 2, last in 3,
                 ' a single change column in 4, previous close in 5 and market share in 9.
-                Case 1
+                Case enumRankingGroup.GroupImpact
                     If oList.ListImpact.Count <= 0 Then Exit Sub
                     For R = 0 To oList.ListImpact.Count - 1
 
@@ -366,7 +366,7 @@ Partial Class wcRanking
                 ' This group has no board-lot switch. Column 9 is always the raw volume, 10 is the
                 ' value and 11 is open interest. A ranking type under group 2 that none of these
                 ' Cases lists writes nothing.
-                Case 2
+                Case enumRankingGroup.GroupTfex
                     Select Case m_RankingType
                         Case enumRankingType.TfexGainer, enumRankingType.TfexLoser, enumRankingType.TfexVolume, enumRankingType.TfexValue, enumRankingType.TfexOpenInt
                             If oList.ListTfex.Count <= 0 Then Exit Sub
@@ -528,7 +528,7 @@ Partial Class wcRanking
 
                 ' Offering columns stop at 8: offer price, change, percent change, high, low,
                 ' volume and time.
-                Case 3
+                Case enumRankingGroup.GroupPO
                     If oList.ListPO.Count <= 0 Then Exit Sub
                     For R = 0 To oList.ListPO.Count - 1
                         oPO = oList.ListPO(R)
