@@ -96,13 +96,13 @@ Public Class TechnicalSqueeze : Inherits Technical
 
         Dim data As Database
 
-        Dim field1 As Field
-        Dim field3 As Field
-        Dim field5 As Field
-        Dim field8 As Field
-        Dim field11 As Field
-        Dim field12 As Field
-        Dim field13 As Field
+        Dim bbBottom As Field
+        Dim bbMiddle As Field
+        Dim bbTop As Field
+        Dim kcBottom As Field
+        Dim closeField As Field
+        Dim openField As Field
+        Dim kcTop As Field
 
         Dim thisValue As Double
         Dim squeeze_t_u As Double
@@ -229,13 +229,13 @@ Public Class TechnicalSqueeze : Inherits Technical
             End If
         End If
 
-        field5 = aBollingerBand.Result.Fields(0) ' top of bb
-        field13 = aKeltnerChannel.Result.Fields(0)
+        bbTop = aBollingerBand.Result.Fields(0) ' top of bb
+        kcTop = aKeltnerChannel.Result.Fields(0)
 
-        field1 = aBollingerBand.Result.Fields(2) ' bottom of bb
-        field8 = aKeltnerChannel.Result.Fields(2) ' bottom of kc
+        bbBottom = aBollingerBand.Result.Fields(2) ' bottom of bb
+        kcBottom = aKeltnerChannel.Result.Fields(2) ' bottom of kc
 
-        field3 = aBollingerBand.Result.Fields(1) ' middle of bb
+        bbMiddle = aBollingerBand.Result.Fields(1) ' middle of bb
 
         count = 0
 
@@ -306,8 +306,8 @@ Public Class TechnicalSqueeze : Inherits Technical
         ' not settle the side.
         Dim upperSide As Boolean = False
 
-        field12 = Rs.GetField("Open")
-        field11 = Rs.GetField("Close")
+        openField = Rs.GetField("Open")
+        closeField = Rs.GetField("Close")
         For i As Integer = count To total - 1
 
 
@@ -315,13 +315,13 @@ Public Class TechnicalSqueeze : Inherits Technical
             ' one with both at or below is lower-side. A bar that straddles the middle keeps
             ' the previous side. Switching sides clears the other side's previous gap, so the
             ' first bar of a new run is drawn in the "up" colour.
-            If (Double.Parse(field12.Items(i)) >= Double.Parse(field3.Items(i))) AndAlso (Double.Parse(field11.Items(i)) >= Double.Parse(field3.Items(i))) Then
+            If (Double.Parse(openField.Items(i)) >= Double.Parse(bbMiddle.Items(i))) AndAlso (Double.Parse(closeField.Items(i)) >= Double.Parse(bbMiddle.Items(i))) Then
 
                 upperSide = True
 
                 squeeze_b_d = NULL_VALUE
 
-            ElseIf (Double.Parse(field12.Items(i)) <= Double.Parse(field3.Items(i))) AndAlso (Double.Parse(field11.Items(i)) <= Double.Parse(field3.Items(i))) Then
+            ElseIf (Double.Parse(openField.Items(i)) <= Double.Parse(bbMiddle.Items(i))) AndAlso (Double.Parse(closeField.Items(i)) <= Double.Parse(bbMiddle.Items(i))) Then
 
                 upperSide = False
 
@@ -334,13 +334,13 @@ Public Class TechnicalSqueeze : Inherits Technical
                 ' Upper side: the gap is always non-negative. For example, a Bollinger top of
                 ' 105 against a channel value of 103 gives 2 with a blue zero point. A
                 ' Bollinger top of 101 against 103 also gives 2, but with a pink zero point.
-                If (Double.Parse(field5.Items(i)) <> NULL_VALUE) AndAlso (Double.Parse(field13.Items(i)) <> NULL_VALUE) Then
+                If (Double.Parse(bbTop.Items(i)) <> NULL_VALUE) AndAlso (Double.Parse(kcTop.Items(i)) <> NULL_VALUE) Then
 
-                    If (Double.Parse(field5.Items(i)) > Double.Parse(field13.Items(i))) Then
-                        thisValue = Double.Parse(field5.Items(i)) - Double.Parse(field13.Items(i))
+                    If (Double.Parse(bbTop.Items(i)) > Double.Parse(kcTop.Items(i))) Then
+                        thisValue = Double.Parse(bbTop.Items(i)) - Double.Parse(kcTop.Items(i))
                         fieldZEROBLUE_STRING.SetValue(i, 0)
                     Else
-                        thisValue = Double.Parse(field13.Items(i)) - Double.Parse(field5.Items(i))
+                        thisValue = Double.Parse(kcTop.Items(i)) - Double.Parse(bbTop.Items(i))
                         fieldZEROPINK_STRING.SetValue(i, 0)
                     End If
                 End If
@@ -367,13 +367,13 @@ Public Class TechnicalSqueeze : Inherits Technical
                 ' Lower side: the gap is never positive. For example, a Bollinger bottom of 95
                 ' below a channel bottom of 97 gives -2 with a blue zero point. A Bollinger
                 ' bottom of 99 above 97 gives 97 - 99 = -2 with a pink zero point.
-                If (Double.Parse(field1.Items(i)) <> NULL_VALUE) AndAlso (Double.Parse(field8.Items(i)) <> NULL_VALUE) Then
+                If (Double.Parse(bbBottom.Items(i)) <> NULL_VALUE) AndAlso (Double.Parse(kcBottom.Items(i)) <> NULL_VALUE) Then
 
-                    If (Double.Parse(field1.Items(i)) < Double.Parse(field8.Items(i))) Then
-                        thisValue = Double.Parse(field1.Items(i)) - Double.Parse(field8.Items(i))
+                    If (Double.Parse(bbBottom.Items(i)) < Double.Parse(kcBottom.Items(i))) Then
+                        thisValue = Double.Parse(bbBottom.Items(i)) - Double.Parse(kcBottom.Items(i))
                         fieldZEROBLUE_STRING.SetValue(i, 0)
                     Else
-                        thisValue = Double.Parse(field8.Items(i)) - Double.Parse(field1.Items(i))
+                        thisValue = Double.Parse(kcBottom.Items(i)) - Double.Parse(bbBottom.Items(i))
                         fieldZEROPINK_STRING.SetValue(i, 0)
                     End If
 
