@@ -91,7 +91,7 @@ Public Class TechnicalPVO
 
         Dim field As Field = Nothing
 
-        Dim field1, field2 As Field
+        Dim histField, signalField As Field
         Dim recordNo, idx, iFirstIndex As Integer
         Dim pvoValue As Double
         Dim prevSignal, pvo, signal, prevPvo As Double
@@ -255,32 +255,32 @@ Public Class TechnicalPVO
 
         ' This lookup depends on the signal field having been created under the name
         ' PVO_SIGNAL_STRING.
-        field2 = et3.Result.GetField(PVO_SIGNAL_STRING)
+        signalField = et3.Result.GetField(PVO_SIGNAL_STRING)
 
 
         If CalculateMode = Technical.CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(histFieldName) Then
-            field1 = CalculateFields(histFieldName)
-            If recordNo <> field1.Items.Count Then
-                field1.Items.Add(Technical.NULL_VALUE)
+            histField = CalculateFields(histFieldName)
+            If recordNo <> histField.Items.Count Then
+                histField.Items.Add(Technical.NULL_VALUE)
             End If
             firstIndex = iFirstIndex
         Else
-            field1 = New Field(histFieldName, recordNo)
+            histField = New Field(histFieldName, recordNo)
         End If
 
         ' Example: PVO 20 and signal 15 give a histogram value of 5. A NULL_VALUE on either
         ' side gives NULL_VALUE.
         For idx = firstIndex To iFirstIndex
             Dim pvohist As Double
-            If (field.GetValue(idx) <> NULL_VALUE) AndAlso (field2.GetValue(idx) <> NULL_VALUE) Then
-                pvohist = field.GetValue(idx) - field2.GetValue(idx)
+            If (field.GetValue(idx) <> NULL_VALUE) AndAlso (signalField.GetValue(idx) <> NULL_VALUE) Then
+                pvohist = field.GetValue(idx) - signalField.GetValue(idx)
             Else
                 pvohist = Technical.NULL_VALUE
             End If
             If Not Me.IsNotNullResult AndAlso pvohist <> NULL_VALUE Then
                 Me.IsNotNullResult = True
             End If
-            field1.SetValue(idx, pvohist)
+            histField.SetValue(idx, pvohist)
         Next
 
         prevBuyFlag = False
@@ -344,9 +344,9 @@ Public Class TechnicalPVO
         If Me.Simulation Then
             For idx = iBuySignalIndex To recordNo - 1
                 pvo = field.GetValue(idx)
-                signal = field2.GetValue(idx)
+                signal = signalField.GetValue(idx)
                 prevPvo = field.GetValue(idx - 1)
-                prevSignal = field2.GetValue(idx - 1)
+                prevSignal = signalField.GetValue(idx - 1)
 
                 ' An index is skipped when either line is NULL_VALUE at that index or at the
                 ' previous one.
@@ -387,11 +387,11 @@ Public Class TechnicalPVO
         Dim atResult As New Recordset
         ' Fields are added in LineSeries order: PVO, Signal, Hist, then Buy and Sell below.
         atResult.AddField(field)
-        atResult.AddField(field2)
-        atResult.AddField(field1)
+        atResult.AddField(signalField)
+        atResult.AddField(histField)
 
         Me.UpdateFiledInfo(field)
-        Me.UpdateFiledInfo(field2)
+        Me.UpdateFiledInfo(signalField)
         If Me.CalculateFields.ContainsKey(fieldResults) Then
             Me.CalculateFields(fieldResults) = field
         Else
