@@ -538,7 +538,7 @@ Public Class BidOfferVol
             Dim strTypeSymbol As String = ""
             If wcBidOfferVol1 IsNot Nothing AndAlso wcBidOfferVol1.SymbolList = "" Then
                 ' A type value of 0 selects the SET caption, and any other value selects TFEX.
-                If wcBidOfferVol1.BidOfferVolType = 0 Then
+                If wcBidOfferVol1.BidOfferVolType = prjBidOfferVol.enumBidOfferVolType.en_BidOfferVol_SET Then
                     strTypeSymbol = "SET"
                     Controller.Caption = My.Resources.resWindow.TEXT_WND_BIDOFFER_PVOL
                 Else
@@ -547,7 +547,7 @@ Public Class BidOfferVol
                 End If
                 LoadComplete("", strTypeSymbol)
             ElseIf wcBidOfferVol1 IsNot Nothing AndAlso wcBidOfferVol1.SymbolList <> "" Then
-                If wcBidOfferVol1.BidOfferVolType = 0 Then
+                If wcBidOfferVol1.BidOfferVolType = prjBidOfferVol.enumBidOfferVolType.en_BidOfferVol_SET Then
                     strTypeSymbol = "SET"
                     Controller.Caption = My.Resources.resWindow.TEXT_WND_BIDOFFER_PVOL
                 Else
