@@ -688,7 +688,7 @@ Public Class wcLastOddLot
         If (IsNumeric(txtPage.Text)) Then
           Dim strCompare As String
           strCompare = Split(txtPage.Text, ".")(1)
-          If (strCompare = "") Then strCompare = CInt(0)
+          If (strCompare = "") Then strCompare = 0
           If (IsNumeric(strCompare)) Then
             If (CDbl(strCompare) = 0) Then
               bIsRightPage = True

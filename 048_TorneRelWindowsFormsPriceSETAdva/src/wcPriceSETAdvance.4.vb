@@ -378,9 +378,9 @@ Partial Public Class wcPriceSETAdvance
                 If strSortTypeValue.Trim = "Descending" Then
                     ' strSortTypeValue is a String, so it ends up holding "1" for Descending and
                     ' "0" for Ascending. Any other text reaches CurrentSortType as given.
-                    strSortTypeValue = CInt(1)
+                    strSortTypeValue = 1
                 ElseIf strSortTypeValue.Trim = "Ascending" Then
-                    strSortTypeValue = CInt(0)
+                    strSortTypeValue = 0
                 End If
                 CurrentSortType = strSortTypeValue
             End If
@@ -439,9 +439,9 @@ Partial Public Class wcPriceSETAdvance
                     Else
                         CurrentSortColumn = strCurrentSortColumn
                         If StrSortType.Trim = "Descending" Then
-                            StrSortType = CInt(1)
+                            StrSortType = 1
                         ElseIf StrSortType.Trim = "Ascending" Then
-                            StrSortType = CInt(0)
+                            StrSortType = 0
                         End If
                         CurrentSortType = StrSortType
                     End If

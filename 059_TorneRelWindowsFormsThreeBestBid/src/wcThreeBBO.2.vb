@@ -94,7 +94,7 @@ Partial Public Class wcThreeBBO
                 If i = 1 Then
                     For j = 1 To 4
                         oGridList.TextMatrix(i, j) = arrColTName(j)
-                        oGridList.TextAlignMatrix(i, j) = CInt(1)
+                        oGridList.TextAlignMatrix(i, j) = StockGridList.TextAlign.Center
                         oGridList.ForeColorMatrix(i, j) = m_FontHeaderColor
                         oGridList.BackColorMatrix(i, j) = m_HeaderBgColor
                         oGridList.FontBoldMatrix(i, j) = True
@@ -102,7 +102,7 @@ Partial Public Class wcThreeBBO
                 ElseIf i = 17 Then
                     For j = 1 To 4
                         oGridList.TextMatrix(i, j) = arrColTNameBid(j)
-                        oGridList.TextAlignMatrix(i, j) = CInt(1)
+                        oGridList.TextAlignMatrix(i, j) = StockGridList.TextAlign.Center
                         oGridList.ForeColorMatrix(i, j) = m_FontHeaderColor
                         oGridList.BackColorMatrix(i, j) = m_HeaderBgColor
                         oGridList.FontBoldMatrix(i, j) = True
@@ -112,10 +112,10 @@ Partial Public Class wcThreeBBO
 
 
             oGridList.ForeColorMatrix(2, 1) = m_NoChgColor
-            oGridList.TextAlignMatrix(2, 1) = CInt(1)
+            oGridList.TextAlignMatrix(2, 1) = StockGridList.TextAlign.Center
 
-            oGridList.TextAlignMatrix(5, 1) = CInt(1)
-            oGridList.TextAlignMatrix(5, 2) = CInt(1)
+            oGridList.TextAlignMatrix(5, 1) = StockGridList.TextAlign.Center
+            oGridList.TextAlignMatrix(5, 2) = StockGridList.TextAlign.Center
 
 
             ' Row 2, column 1 shows the current symbol, or the "Enter" prompt when none is set.
@@ -319,7 +319,7 @@ Partial Public Class wcThreeBBO
             For i = 1 To 4
                 oGridList.BackColorMatrix(7, i) = m_SubHeaderBgColor
                 oGridList.FontBoldMatrix(7, i) = True
-                oGridList.TextAlignMatrix(7, i) = CInt(1)
+                oGridList.TextAlignMatrix(7, i) = StockGridList.TextAlign.Center
             Next
             oGridList.ForeColorMatrix(7, 3) = m_BuyColor
             oGridList.ForeColorMatrix(9, 3) = m_BuyColor
@@ -332,15 +332,15 @@ Partial Public Class wcThreeBBO
             For i = 1 To 4
                 oGridList.BackColorMatrix(9, i) = m_SubHeaderBgColor
                 oGridList.FontBoldMatrix(9, i) = True
-                oGridList.TextAlignMatrix(9, i) = CInt(1)
+                oGridList.TextAlignMatrix(9, i) = StockGridList.TextAlign.Center
 
                 oGridList.BackColorMatrix(11, i) = m_SubHeaderBgColor
                 oGridList.FontBoldMatrix(11, i) = True
-                oGridList.TextAlignMatrix(11, i) = CInt(1)
+                oGridList.TextAlignMatrix(11, i) = StockGridList.TextAlign.Center
 
                 oGridList.BackColorMatrix(13, i) = m_SubHeaderBgColor
                 oGridList.FontBoldMatrix(13, i) = True
-                oGridList.TextAlignMatrix(13, i) = CInt(1)
+                oGridList.TextAlignMatrix(13, i) = StockGridList.TextAlign.Center
             Next
             oGridList.TextMatrix(9, 1) = "Time"
             oGridList.ForeColorMatrix(9, 1) = m_DateTimeColor
@@ -359,29 +359,29 @@ Partial Public Class wcThreeBBO
 
             oGridList.TextMatrix(15, 1) = "Underlying"
             oGridList.FontBoldMatrix(15, 1) = True
-            oGridList.TextAlignMatrix(15, 1) = CInt(1)
+            oGridList.TextAlignMatrix(15, 1) = StockGridList.TextAlign.Center
             oGridList.BackColorMatrix(15, 1) = m_SubHeaderBgColor
             oGridList.ForeColorMatrix(15, 1) = m_FontHeaderColor
 
-            oGridList.TextAlignMatrix(16, 1) = CInt(0)
+            oGridList.TextAlignMatrix(16, 1) = StockGridList.TextAlign.Left
 
             oGridList.MergeColumnMatrix(15, 2) = 2
             oGridList.TextMatrix(15, 2) = "Exchange"
             oGridList.FontBoldMatrix(15, 2) = True
-            oGridList.TextAlignMatrix(15, 2) = CInt(1)
+            oGridList.TextAlignMatrix(15, 2) = StockGridList.TextAlign.Center
             oGridList.BackColorMatrix(15, 2) = m_SubHeaderBgColor
             oGridList.ForeColorMatrix(15, 2) = m_FontHeaderColor
 
             oGridList.MergeColumnMatrix(16, 2) = 2
-            oGridList.TextAlignMatrix(16, 2) = CInt(0)
+            oGridList.TextAlignMatrix(16, 2) = StockGridList.TextAlign.Left
 
             oGridList.TextMatrix(15, 4) = "Conversion Ratio"
             oGridList.FontBoldMatrix(15, 4) = True
-            oGridList.TextAlignMatrix(15, 4) = CInt(1)
+            oGridList.TextAlignMatrix(15, 4) = StockGridList.TextAlign.Center
             oGridList.BackColorMatrix(15, 4) = m_SubHeaderBgColor
             oGridList.ForeColorMatrix(15, 4) = m_FontHeaderColor
 
-            oGridList.TextAlignMatrix(16, 4) = CInt(0)
+            oGridList.TextAlignMatrix(16, 4) = StockGridList.TextAlign.Left
 
             ' POVol is shown only when displaying it is enabled and the POVol style is chosen.
             ' Otherwise the label is AccVol.
@@ -402,7 +402,7 @@ Partial Public Class wcThreeBBO
                 For i = 1 To 4
                     oGridList.BackColorMatrix(3, i) = m_SubHeaderBgColor
                     oGridList.FontBoldMatrix(3, i) = True
-                    oGridList.TextAlignMatrix(3, i) = CInt(1)
+                    oGridList.TextAlignMatrix(3, i) = StockGridList.TextAlign.Center
                 Next
                 oGridList.TextMatrix(3, 3) = "Flag"
                 oGridList.ForeColorMatrix(3, 3) = m_NormalColor
