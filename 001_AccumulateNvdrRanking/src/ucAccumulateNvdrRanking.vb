@@ -551,6 +551,9 @@ Public Class ucAccumulateNvdrRanking
             Next
         Catch ex As Exception
             DetectErrorMsg(MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex)
+        Finally
+            gr.Dispose()
+            MyFont.Dispose()
         End Try
 
     End Sub
@@ -948,7 +951,7 @@ Public Class ucAccumulateNvdrRanking
             End If
             ' The sort is always on the AccVal entry (index 6). CanSortByColumn is off, so the
             ' user cannot change it.
-            oGridlist.CurrentColumnSort = oGridlist.GetColumnByName(arrColumnName(6))
+            oGridlist.CurrentColumnSort = oGridlist.GetColumnByName("Col " & 6)
 
         Catch ex As Exception
             DetectErrorMsg(MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex)
@@ -1072,6 +1075,8 @@ Public Class ucAccumulateNvdrRanking
 
         Catch ex As Exception
             DetectErrorMsg(MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex)
+            bGetWs = False
+            pnlTopMenu.Enabled = True
         Finally
             PictureBox1.Refresh()
             RaiseEvent EnableLoading()
