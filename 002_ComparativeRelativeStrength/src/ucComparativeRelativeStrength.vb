@@ -753,7 +753,7 @@ Public Class ucComparativeRelativeStrength
                 If (CDbl(lstringArr(j)) Mod 30 = 0) Then
                     showPeriodStr = showPeriodStr & CStr(CDbl(lstringArr(j)) / 30) & " Month(s)"
                 Else
-                    showPeriodStr = showPeriodStr & CStr(CDbl(lstringArr(j)) Mod 30) & " Day(s)"
+                    showPeriodStr = showPeriodStr & CStr(CDbl(lstringArr(j))) & " Day(s)"
                 End If
                 ' periodTimeList is indexed in step with the comboBoxPeriod items, so both lists
                 ' are filled together here.
@@ -918,6 +918,7 @@ Public Class ucComparativeRelativeStrength
     ''' one numbered circle per shown stock, with symbol and full name on alternating sides.
     ''' </summary>
     Private Sub drawingRanking(ByVal e As System.Drawing.Graphics)
+        Dim disposables As New List(Of IDisposable)
         Try
             ' Only the first paint moves the splitter to HeightPlRanking; later paints follow the
             ' splitter where the user leaves it.
@@ -940,6 +941,7 @@ Public Class ucComparativeRelativeStrength
             myPenCircle.StartCap = LineCap.RoundAnchor
             Dim penLine As New Pen(selectedColor, 3)
             penLine.EndCap = LineCap.RoundAnchor
+            disposables.AddRange(New IDisposable() {myPen, myPenCircle, myPenEllipse, penLine})
 
             Dim g As System.Drawing.Graphics = e
 
@@ -962,6 +964,7 @@ Public Class ucComparativeRelativeStrength
 
             ' create a color text 
             Dim mySolidTextBrush As New SolidBrush(selectedColorText)
+            disposables.AddRange(New IDisposable() {myBorderBetweenSymbolPen, mySolidTextBrush})
             g.SmoothingMode = SmoothingMode.HighQuality
             g.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit
             g.CompositingQuality = Drawing2D.CompositingQuality.HighQuality
@@ -972,6 +975,7 @@ Public Class ucComparativeRelativeStrength
             Dim selectedColorRanking As Color = CType(colorConverterRanking.ConvertFromString(strColorRanking), Color)
 
             Dim myHatchBrushRanking As New System.Drawing.Drawing2D.HatchBrush(System.Drawing.Drawing2D.HatchStyle.WideUpwardDiagonal, selectedColorRanking)
+            disposables.Add(myHatchBrushRanking)
             g.FillRectangle(myHatchBrushRanking, New Rectangle(0, 0, Me.PictureBoxRanking.Width, Me.PictureBoxRanking.Height))
 
             ' Rows drawn are the shown outperformers or underperformers, capped by RowRanking.
@@ -981,27 +985,30 @@ Public Class ucComparativeRelativeStrength
             Else
                 intRow = Me.RowRanking
             End If
+            Dim rowDivisor As Integer = If(intRow > 0, intRow, 1)
 
             ' Height per row. With a 200-pixel box and 5 rows: (200 - 5) / 5 = 39. This first
             ' value only sizes the fonts; it is computed again below once the title height is
             ' known.
-            Dim colWidthPerCell As Integer = Math.Round((Me.PictureBoxRanking.Height - 5) / intRow)
+            Dim colWidthPerCell As Integer = Math.Round((Me.PictureBoxRanking.Height - 5) / rowDivisor)
 
             Dim fontSymbolRegular = calFontSize(New Font(Me.FontName, Me.FontSize + 5, FontStyle.Regular), colWidthPerCell, g)
             Dim fontSymbolBold = calFontSize(New Font(Me.FontName, Me.FontSize + 5, FontStyle.Bold), colWidthPerCell, g)
             Dim fontSymbolDetail = calFontSize(New Font(Me.FontName, Me.FontSize + 3, FontStyle.Regular), colWidthPerCell, g)
             Dim initColWithPerCell = colWidthPerCell
+            disposables.AddRange(New IDisposable() {CType(fontSymbolRegular, IDisposable), CType(fontSymbolBold, IDisposable), CType(fontSymbolDetail, IDisposable)})
 
             Dim sizeTitle As SizeF
             sizeTitle = g.MeasureString("Comparative Relative Strength", fontSymbolBold)
             Dim mySolidTitleBrush As New SolidBrush(selectedColor)
+            disposables.Add(mySolidTitleBrush)
 
 
             g.DrawString("Comparative Relative Strength", fontSymbolBold, mySolidTitleBrush, New System.Drawing.PointF(CSng(Math.Round(Me.PictureBoxRanking.Width / 2) - Math.Round(sizeTitle.Width / 2)), 0))
 
             ' A 20-pixel title in the same box gives (200 - 5 - 20) / 5 = 35.
             ' marginWidthLineFor2Symbol is then 35 - 17.5 = 17.5, stored as 18.
-            colWidthPerCell = Math.Round((Me.PictureBoxRanking.Height - 5 - sizeTitle.Height) / intRow)
+            colWidthPerCell = Math.Round((Me.PictureBoxRanking.Height - 5 - sizeTitle.Height) / rowDivisor)
             Dim marginWidthLineFor2Symbol As Integer = colWidthPerCell - (colWidthPerCell * 0.5)
 
             g.DrawLine(myBorderBetweenSymbolPen, CSng(Math.Round(Me.PictureBoxRanking.Width / 2)), CSng(Math.Round(sizeTitle.Height)), CSng(Math.Round(Me.PictureBoxRanking.Width / 2)), Me.PictureBoxRanking.Height)
@@ -1057,6 +1064,9 @@ Public Class ucComparativeRelativeStrength
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
         Finally
+            For Each d As IDisposable In disposables
+                d.Dispose()
+            Next
             ' Runs after every paint, so HeightPlRanking follows the current panel height, and
             ' splitMove tells the host to store it.
             Me.HeightPlRanking = Me.PictureBoxRanking.Height
@@ -1080,7 +1090,9 @@ Public Class ucComparativeRelativeStrength
                 If ObjStr.Height < heightPic / 2 Then
                     Exit For
                 Else
+                    Dim oldFont As Font = font
                     font = New Font(font.FontFamily, font.Size - 1, font.Style)
+                    oldFont.Dispose()
                 End If
             Next
         Catch ex As Exception
@@ -1965,6 +1977,10 @@ Public Class ucComparativeRelativeStrength
                     G.DrawLine(myUpColorPen, Rect.X + CInt(Rect.Width / 2), Rect.Y + Rect.Height - 2, Rect.X + CInt(Rect.Width / 2), Rect.Y + 2)
                 End If
             End If
+            myDownColorBrush.Dispose()
+            myUpColorBrush.Dispose()
+            myDownColorPen.Dispose()
+            myUpColorPen.Dispose()
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
         End Try
@@ -2116,13 +2132,14 @@ Public Class ucComparativeRelativeStrength
         Dim memStream As New MemoryStream
         Try
 
-            Dim pps As Point = Me.PointToScreen(Me.Location)
+            Dim pps As Point = Me.PointToScreen(Point.Empty)
             Dim _g As Graphics = Graphics.FromImage(_img)
 
             _g.CopyFromScreen(New Point(pps.X, pps.Y), Point.Empty, Me.Bounds.Size)
             _g.InterpolationMode = Drawing2D.InterpolationMode.Default
             _g.SmoothingMode = Drawing2D.SmoothingMode.Default
             _g.TextRenderingHint = Drawing.Text.TextRenderingHint.SystemDefault
+            _g.Dispose()
 
             _img.Save(memStream, Imaging.ImageFormat.Png)
             Dim byte_ As Byte() = memStream.ToArray()
