@@ -35,8 +35,11 @@ Public Class SerializeProvider
             Dim VL_file As New FileInfo(VL_tempFileName)
             If VL_file.Exists Then VL_file.Delete()
             VL_stream = New FileStream(VL_tempFileName, FileMode.Create)
-            Save(VL_stream)
-            VL_stream.Close()
+            Try
+                Save(VL_stream)
+            Finally
+                VL_stream.Close()
+            End Try
             VL_file.CopyTo(filename, True)
             VL_file.Delete()
 
