@@ -672,7 +672,7 @@ Public Class AlertSettingsControl
 
             Try
                 If strTime = "" Then
-                    strTime = Format(Now.ToString, "HH:mm:ss")
+                    strTime = Format(Now, "HH:mm:ss")
                 Else
                     strTime = Format(CDate(strTime), "HH:mm:ss")
                 End If
@@ -730,13 +730,15 @@ Public Class AlertSettingsControl
                             If IsNumeric(strPrice) Then strPrice = Format(CDec(strPrice), "#,##0.00")
                         End If
 
-                        If IsNumeric(strValue) Then strValue = CDec(strValue) / 1000
+                        Dim strAlertValue As String = strValue
+                        Dim strAlertVolume As String = strVolume
+                        If IsNumeric(strAlertValue) Then strAlertValue = CDec(strAlertValue) / 1000
 
-                        If strMsgType = "LE" AndAlso DisplayVolume = False AndAlso IsNumeric(strVolume) Then
-                            strVolume = CDec(strVolume) / CDec(strBoardLot)
+                        If strMsgType = "LE" AndAlso DisplayVolume = False AndAlso IsNumeric(strAlertVolume) Then
+                            strAlertVolume = CDec(strAlertVolume) / CDec(strBoardLot)
                         End If
                         strExp = cond.Expression
-                        RaiseEvent OnAlert(Replace(cond.Tag.Trim, """", ""), DisplayValueKBaht(strExp), cond.Memo, strPrice, strPChang, strChang, strValue, strVolume, strTime, strBuySell, strTitleNews, strNewsID, cond.Frequency.ToString)
+                        RaiseEvent OnAlert(Replace(cond.Tag.Trim, """", ""), DisplayValueKBaht(strExp), cond.Memo, strPrice, strPChang, strChang, strAlertValue, strAlertVolume, strTime, strBuySell, strTitleNews, strNewsID, cond.Frequency.ToString)
                     End If
                 Next
 
