@@ -660,6 +660,7 @@ Public Class ucPriceFundMultiPage
     ''' Get DC from MainPanel box of grid list control.
     ''' </summary>
     Public Sub GetDC()
+        If gDC IsNot Nothing Then gDC.Dispose()
         gDC = Graphics.FromHwnd(PictureBox1.Handle)
         oGridList.gDC = gDC
     End Sub
@@ -1799,14 +1800,14 @@ Public Class ucPriceFundMultiPage
     Private intClearNumber As Integer = 0
     ''' <summary>
     ''' Clears the same row again on each tick of a new 50 ms timer, ten times (about half a
-    ''' second), after the caller's own ClearGridList call. The row number travels in the timer's
-    ''' Tag. intClearNumber is one field shared by all such timers and is reset to 0 on each start.
+    ''' second), after the caller's own ClearGridList call. The row number and the page travel in
+    ''' the timer's Tag. intClearNumber is one field shared by all such timers and is reset to 0 on each start.
     ''' </summary>
     Private Sub ConfirmClearAgian(ByVal intTempCurIdx As Integer)
         Try
             Dim tmConfirmClearAgian As New Timer()
             AddHandler tmConfirmClearAgian.Tick, AddressOf tmConfirmClearAgian_Tick
-            tmConfirmClearAgian.Tag = intTempCurIdx
+            tmConfirmClearAgian.Tag = New Object() {intTempCurIdx, oPages.ActivePage}
             tmConfirmClearAgian.Interval = 50
             intClearNumber = 0
             tmConfirmClearAgian.Start()
@@ -1816,15 +1817,23 @@ Public Class ucPriceFundMultiPage
     End Sub
     Private Sub tmConfirmClearAgian_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim intTempCurIdx As Integer = 0
+        Dim oSavedSymbol As clsSymbol
         Try
             intClearNumber += 1
-            intTempCurIdx = CInt(CType(sender, Timer).Tag)
+            Dim arrTag() As Object = CType(CType(sender, Timer).Tag, Object())
+            intTempCurIdx = CInt(arrTag(0))
+            If arrTag(1) IsNot oPages.ActivePage Then
+                CType(sender, Timer).Stop()
+                Exit Sub
+            End If
             ' The tenth tick stops the timer, and ClearGridList still runs on that tick.
             If intClearNumber >= 10 Then
                 CType(sender, Timer).Stop()
                 sender = Nothing
             End If
+            oSavedSymbol = oPages.ActiveSymbol
             ClearGridList(intTempCurIdx)
+            oPages.ActiveSymbol = oSavedSymbol
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
