@@ -98,7 +98,7 @@ Public Class TradeLineOrders
     Public orders As New List(Of TradeLineOrderItem)
 
     Public Sub Save(strPath As String)
-        Dim oStreamWriter As IO.StreamWriter
+        Dim oStreamWriter As IO.StreamWriter = Nothing
         Dim oXmlSerializer As Xml.Serialization.XmlSerializer
         Try
             ' Dir returns "" when the folder does not exist. The folder is created first so that
@@ -124,6 +124,7 @@ Public Class TradeLineOrders
             ' Errors go to DetectErrorMsg and are not rethrown. The caller gets no signal that the
             ' file was not written.
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex)
+            If oStreamWriter IsNot Nothing Then oStreamWriter.Close()
         End Try
     End Sub
 
@@ -133,7 +134,7 @@ Public Class TradeLineOrdersLogs
     Public orders As New List(Of TradeLineOrderItem)
 
     Public Sub Save(strPath As String)
-        Dim oStreamWriter As IO.StreamWriter
+        Dim oStreamWriter As IO.StreamWriter = Nothing
         Dim oXmlSerializer As Xml.Serialization.XmlSerializer
         Try
             If Dir(strPath, FileAttribute.Directory) = "" Then
@@ -155,6 +156,7 @@ Public Class TradeLineOrdersLogs
         Catch ex As Exception
             ' Failures are reported and swallowed, as in TradeLineOrders.Save.
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex)
+            If oStreamWriter IsNot Nothing Then oStreamWriter.Close()
         End Try
     End Sub
 
