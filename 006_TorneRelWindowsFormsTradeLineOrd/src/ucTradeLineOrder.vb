@@ -61,7 +61,7 @@ Public Class ucTradeLineOrder
     Private _MyProxy As System.Net.WebProxy = Nothing
     Private _SetMyTimeOut As Integer
     Private bSetMyKeepAlive As Boolean = False
-    Private bSetMySoapVersion As Boolean = False
+    Private bSetMySoapVersion As System.Web.Services.Protocols.SoapProtocolVersion = System.Web.Services.Protocols.SoapProtocolVersion.Default
     Private bSetMyHttpVersion As Version
 
 #End Region
@@ -1023,16 +1023,19 @@ Public Class ucTradeLineOrder
         Dim oRet As clsSaveUserAcceptTermsAndConditionsResult = Nothing
         Dim bRet As Boolean = False
         Dim intRequestNumber As Integer = 0
+        Dim exResult As Exception = Nothing
 
         Try
 
             Try
 
                 ' Reading Result rethrows the error of a failed or cancelled async call. The error
-                ' is swallowed here, so that case ends up as an empty reply.
+                ' is kept and handled below like a reply that cannot be read.
                 strRet = e.Result()
 
             Catch ex As Exception
+
+                exResult = ex
 
             End Try
             ' The count is read before the reply is parsed, so a failed attempt can add one to the
@@ -1044,16 +1047,18 @@ Public Class ucTradeLineOrder
 
             strRet = strRet.Trim()
 
-            ' An empty reply takes no branch, including one where reading Result threw. There is
-            ' no retry and no warning, and the service stays in
-            ' dictSaveUserAcceptTermsAndConditions.
-            If strRet <> "" Then
+            ' An empty reply from a call that did not fail counts as done: its service is released
+            ' and dropped from dictSaveUserAcceptTermsAndConditions without a retry.
+            If strRet <> "" OrElse (exResult Is Nothing) = False Then
 
                 Try
+
+                    If (exResult Is Nothing) = False Then : Throw exResult : End If
 
                     ' The reply is uncompressed with UserId as the passphrase. With an empty
                     ' UserId, UnCompressData falls back to KeyAuth.
                     strRet = UnCompressData(strRet, UserId)
+                    If strRet = "" Then : Throw New Exception("UnCompressData returned no data") : End If
                     oRet = Newtonsoft.Json.JsonConvert.DeserializeObject(Of clsSaveUserAcceptTermsAndConditionsResult)(strRet)
                     bRet = True
 
@@ -1064,8 +1069,8 @@ Public Class ucTradeLineOrder
 
                 Catch ex As Exception
 
-                    ' Retries happen only when a non-empty reply fails to uncompress or
-                    ' deserialize. The count lives on this service's dictionary entry. With a cap
+                    ' Retries happen when the call fails or a non-empty reply fails to uncompress
+                    ' or deserialize. The count lives on this service's dictionary entry. With a cap
                     ' of 15, a reply that keeps failing means the request goes out 16 times in
                     ' all: the first call plus 15 retries. After that the warning box is shown.
                     intRequestNumber += 1
@@ -1079,13 +1084,26 @@ Public Class ucTradeLineOrder
 
                     Else
 
+                        Dim wsDone As TorneRel.Libraries.WebService.wsRef.Service = DirectCast(sender, TorneRel.Libraries.WebService.wsRef.Service)
+
                         dictSaveUserAcceptTermsAndConditions.Remove(sender)
+                        RemoveHandler wsDone.ReturnValueCompleted, AddressOf wsUserAcceptTermsAndConditions_ReturnValueCompleted
+                        wsDone.Dispose()
                         DisplayErrorMsg()
                         Exit Sub
 
                     End If
 
                 End Try
+
+            Else
+
+                Dim wsEmpty As TorneRel.Libraries.WebService.wsRef.Service = DirectCast(sender, TorneRel.Libraries.WebService.wsRef.Service)
+
+                dictSaveUserAcceptTermsAndConditions.Remove(sender)
+                RemoveHandler wsEmpty.ReturnValueCompleted, AddressOf wsUserAcceptTermsAndConditions_ReturnValueCompleted
+                wsEmpty.Dispose()
+
             End If
         Catch ex As Exception
 
@@ -2017,6 +2035,7 @@ Public Class ucTradeLineOrder
 
                 img = My.Resources.New_DeleteHS_Red
                 e.Graphics.DrawImage(img, e.CellBounds.Left + 21, e.CellBounds.Top + 5, 13, 13)
+                img.Dispose()
 
                 e.Handled = True
             End If
