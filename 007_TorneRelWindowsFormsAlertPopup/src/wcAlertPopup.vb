@@ -87,6 +87,8 @@ Public Class wcAlertPopup
     Dim m_ToolTip As Boolean = True
     Dim oBuyColor As System.Drawing.Color
     Dim oSellColor As System.Drawing.Color
+    Private oFontBold As System.Drawing.Font = Nothing
+    Private oFontNormal As System.Drawing.Font = Nothing
 
     Public Property SellColor() As System.Drawing.Color
         Get
@@ -449,8 +451,8 @@ Public Class wcAlertPopup
         Try
             ' Both fonts are built from rdbWaterfallMode's font, so the buttons keep the same face
             ' and size; only the active mode is bold.
-            Dim oFontBold As New System.Drawing.Font(rdbWaterfallMode.Font.Name, rdbWaterfallMode.Font.Size, FontStyle.Bold)
-            Dim oFontNormal As New System.Drawing.Font(rdbWaterfallMode.Font.Name, rdbWaterfallMode.Font.Size, FontStyle.Regular)
+            If oFontBold Is Nothing Then oFontBold = New System.Drawing.Font(rdbWaterfallMode.Font.Name, rdbWaterfallMode.Font.Size, FontStyle.Bold)
+            If oFontNormal Is Nothing Then oFontNormal = New System.Drawing.Font(rdbWaterfallMode.Font.Name, rdbWaterfallMode.Font.Size, FontStyle.Regular)
             If DisplayMode = enumDisplayMode.Replace Then
                 rdbReplaceMode.Font = oFontBold
                 rdbWaterfallMode.Font = oFontNormal
@@ -736,7 +738,7 @@ Public Class wcAlertPopup
                         If oAlertPopupSize.ListAlertGraphCol.Count <> oGridListSimGraph.Cols Then
                             Dim oAlertCol As New clsAlertColumn
                             oAlertCol.ColIndex = col
-                            oAlertCol.ColWidth = arrColWidth(col)
+                            oAlertCol.ColWidth = arrMinWidthColumn2(col)
                             oAlertPopupSize.ListAlertGraphCol.Add(oAlertCol)
                             oAlertCol = Nothing
                         End If
@@ -1046,7 +1048,7 @@ Public Class wcAlertPopup
 
     Public Sub SwapPageIdx(ByVal intIdx As Integer)
         Try
-            Me.TabControl1.SelectedIndex = 0
+            Me.TabControl1.SelectedIndex = intIdx
         Catch exSwapPageIdx As Exception
             RaiseEvent SendErrorMsg("Sub SwapPageIdx", exSwapPageIdx.Message)
         End Try
@@ -1179,7 +1181,6 @@ Public Class wcAlertPopup
                 oGridListSimGraph.TextMatrix(row + 1, col) = oGridListSimGraph.TextMatrix(row, col)
                 oGridListSimGraph.TextMatrix(row, col) = ""
             Next
-            SetRowColor(row + 1)
         Next
 
     End Sub
@@ -1453,7 +1454,7 @@ Public Class wcAlertPopup
             Dim row As Integer
             Dim col As Integer
             Dim strNewID As String
-            If oGridList IsNot Nothing Then
+            If sender Is PictureBox1 AndAlso oGridList IsNot Nothing Then
                 If oGridList.OnMouseDown(e.X, e.Y) Then
                     row = oGridList.RowSel
                     col = oGridList.ColSel
