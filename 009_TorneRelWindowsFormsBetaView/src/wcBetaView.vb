@@ -1062,15 +1062,15 @@ Public Class wcBetaView
                     PainValueToGrid(RowBetaGrid, strCategory, strBeta, strAlpha, strCorr, strCoef)
                 Else
                     If arrData(i) = "0" Then
-                        RowClear = 3
+                        RowClear = 8
                     ElseIf arrData(i) = "6" Then
-                        RowClear = 4
+                        RowClear = 9
                     ElseIf arrData(i) = "30" Then
-                        RowClear = 5
+                        RowClear = 10
                     ElseIf arrData(i) = "90" Then
-                        RowClear = 6
+                        RowClear = 11
                     End If
-                    ClearData(RowClear, 6)
+                    ClearData(RowClear, 11)
                     Exit Sub
                 End If
 
@@ -1135,15 +1135,15 @@ Public Class wcBetaView
                     PainValueToGrid(RowBetaGrid, strCategory, strBeta, strAlpha, strCorr, strCoef)
                 Else
                     If arrData(i) = "0" Then
-                        RowClear = 3
+                        RowClear = 13
                     ElseIf arrData(i) = "6" Then
-                        RowClear = 4
+                        RowClear = 14
                     ElseIf arrData(i) = "30" Then
-                        RowClear = 5
+                        RowClear = 15
                     ElseIf arrData(i) = "90" Then
-                        RowClear = 6
+                        RowClear = 16
                     End If
-                    ClearData(RowClear, 6)
+                    ClearData(RowClear, 16)
                     Exit Sub
                 End If
 
@@ -1821,8 +1821,8 @@ Public Class wcBetaView
 
                 .ForeColorMatrix(2, 1) = m_FontHeaderColor
 
-                .ForeColorMatrix(2, 7) = m_FontHeaderColor
-                .ForeColorMatrix(2, 12) = m_FontHeaderColor
+                .ForeColorMatrix(7, 1) = m_FontHeaderColor
+                .ForeColorMatrix(12, 1) = m_FontHeaderColor
 
             End With
         Catch ex As Exception
@@ -1911,8 +1911,9 @@ Public Class wcBetaView
     Private Sub GetDC()
         Try
             ' Graphics from the picture box handle, used for measuring text.
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
-            oGridlist.gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
+            oGridlist.gDC = gDC
         Catch ex As exception
             RaiseEvent SendErrorMsg("Sub GetDC", ex.Message)
         End Try
