@@ -206,7 +206,7 @@ Public Class wcNewsBCS
 
         Try
             ' FlagGetWS lets only one news request be outstanding at a time. It is set False in
-            ' Finally below and set back to True only in the Finally of ws_ReturnValueCompleted.
+            ' Finally below and set back to True in ws_ReturnValueCompleted.
             If FlagGetWS = False Then Exit Sub
             If Not oListAccountId Is Nothing Then
                 If oListAccountId.Count > 0 Then
@@ -420,7 +420,7 @@ Public Class wcNewsBCS
                 mystring = Split(strTemp, "|")
 
                 For i = 0 To UBound(mystring)
-                    If Trim(mystring(0)) <> "" Then
+                    If Trim(mystring(i)) <> "" Then
                         mystring2 = Split(mystring(i), ";")
 
                         'บาง record ของ B จะ 7 ค่า ของ T จะ 12 ค่า
@@ -451,6 +451,7 @@ Public Class wcNewsBCS
                                     strTempTime = CDate(mystring2(2)).ToString("HH:mm")
                                 End If
                             Catch ex As Exception
+                                If Not IsDate(mystring2(2)) Then Continue For
                                 strTempTime = CDate(mystring2(2)).ToString("HH:mm")
                             End Try
 
@@ -478,8 +479,9 @@ Public Class wcNewsBCS
                             ' Only news records are kept in oListOfMsgs. Trade-line rows from this
                             ' load are shown but not stored, so a rebuild from oListOfMsgs does
                             ' not bring them back.
+                            oListOfMsgs.RemoveAll(Function(m As NewsBarTradeLineItem) m.id = oNewsItem.id)
                             oListOfMsgs.Add(oNewsItem)
-                        ElseIf mystring2.Length >= 17 Then
+                        ElseIf mystring2.Length >= 18 Then
                             Dim oitem As New NewsBarTradeLineItem
                             Dim kk As Integer = -1
                             Dim strTimestamp2 As String
@@ -559,10 +561,14 @@ Public Class wcNewsBCS
                     End If
 
                 Catch ex As Exception
-                    strTempTime = CDate(oitem.timestamp).ToString("HH:mm")
+                    If IsDate(oitem.timestamp) Then strTempTime = CDate(oitem.timestamp).ToString("HH:mm")
                 End Try
 
-                oListView.ListViewMakeRowBCS(ListViewNews, k, "TRADE_LINE_ORDER_" & oitem.id & ";", New String() {oitem.title}).Tag = oitem
+                If String.IsNullOrEmpty(oitem.service_id) Then
+                    oListView.ListViewMakeRowBCS(ListViewNews, k, "TRADE_LINE_ORDER_" & oitem.id & ";", New String() {oitem.title}).Tag = oitem
+                Else
+                    oListView.ListViewMakeRowBCS(ListViewNews, k, oitem.id & ";" & oitem.timestamp & ";" & oitem.lang, New String() {oitem.title}).Tag = oitem
+                End If
             Next
 
             ListViewNews.ResumeLayout(False)
@@ -917,7 +923,8 @@ Public Class wcNewsBCS
 
     ''' <summary>
     ''' An empty path returns early and leaves oListOfReadMsg as Nothing. The read-marking code then
-    ''' throws on it and logs the error. Any failure while loading is swallowed.
+    ''' throws on it and logs the error. Any failure while loading is logged, and an empty read
+    ''' list is used.
     ''' </summary>
     Private Sub DeserializeBCSConfig()
         Try
@@ -933,12 +940,13 @@ Public Class wcNewsBCS
             If Dir(strXMLPath + "\" + "BCSMsg.xml", FileAttribute.Normal) <> "" Then
 
                 Dim deserializer As New XmlSerializer(GetType(clsNewsIDList))
-                Dim reader As New StreamReader(strXMLPath + "\" + "BCSMsg.xml")
+                Using reader As New StreamReader(strXMLPath + "\" + "BCSMsg.xml")
                 Dim oTmpListOfReadMsg As clsNewsIDList = Nothing
                 oTmpListOfReadMsg = CType(deserializer.Deserialize(reader), clsNewsIDList)
                 oListOfReadMsg = New clsNewsIDList()
                 oListOfReadMsg = oTmpListOfReadMsg
                 reader.Close()
+                End Using
             Else
                 oListOfReadMsg = New clsNewsIDList()
 
@@ -946,6 +954,8 @@ Public Class wcNewsBCS
             End If
 
         Catch ex As Exception
+            Call mdlMain.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString, ex)
+            If oListOfReadMsg Is Nothing Then oListOfReadMsg = New clsNewsIDList()
         End Try
     End Sub
 
@@ -1054,6 +1064,7 @@ Public Class wcNewsBCS
                 ' reset in this class, so the cap covers the whole lifetime of the control.
                 intGetWebServiceBrokerNewsNumber = intGetWebServiceBrokerNewsNumber + 1
                 If intGetWebServiceBrokerNewsNumber <= 15 Then
+                    FlagGetWS = True
                     GetWebService()
                 Else
                     Exit Sub
@@ -1152,7 +1163,9 @@ Public Class wcNewsBCS
             e.DrawDefault = False
             e.DrawBackground()
             If (ListViewNews.Focused AndAlso e.Item.Selected) Then
-                e.Graphics.FillRectangle(New SolidBrush(HighLightColor), e.SubItem.Bounds)
+                Using oHighLightBrush As New SolidBrush(HighLightColor)
+                    e.Graphics.FillRectangle(oHighLightBrush, e.SubItem.Bounds)
+                End Using
             End If
             If e.Item.SubItems(0).Tag Is Nothing OrElse (TypeOf e.Item.SubItems(0).Tag Is String AndAlso e.Item.SubItems(0).Tag.ToString() = "0") Then
                 e.Graphics.DrawImage(ImageList1.Images(11), e.SubItem.Bounds.Location)
@@ -1160,7 +1173,9 @@ Public Class wcNewsBCS
                 e.Graphics.DrawImage(ImageList1.Images(10), e.SubItem.Bounds.Location)
             End If
 
-            e.Graphics.DrawString(e.SubItem.Text, e.SubItem.Font, New SolidBrush(e.SubItem.ForeColor), CSng(e.SubItem.Bounds.Location.X + ImageList1.Images(10).Width), e.SubItem.Bounds.Location.Y)
+            Using oTextBrush As New SolidBrush(e.SubItem.ForeColor)
+                e.Graphics.DrawString(e.SubItem.Text, e.SubItem.Font, oTextBrush, CSng(e.SubItem.Bounds.Location.X + ImageList1.Images(10).Width), e.SubItem.Bounds.Location.Y)
+            End Using
         Else
             e.DrawDefault = True
         End If
