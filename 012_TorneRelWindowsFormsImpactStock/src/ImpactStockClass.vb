@@ -48,7 +48,8 @@ Public Class clsFlashActive
                 sender.stop()
             End If
         Catch ex As Exception
-            Throw New Exception
+            If TypeOf sender Is System.Timers.Timer Then DirectCast(sender, System.Timers.Timer).Stop()
+            Throw New Exception(ex.Message, ex)
         End Try
 
     End Sub
