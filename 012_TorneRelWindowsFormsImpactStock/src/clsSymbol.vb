@@ -390,7 +390,7 @@ Public Class clsSymbol
                         If Prev = 0 AndAlso IPO = 0 Then
                             .oGridList.TextMatrix(Row, 4) = "N/A"
                         Else
-                            .oGridList.TextMatrix(Row, 4) = Format(CDbl(Chg), "#,##0.00")
+                            .oGridList.TextMatrix(Row, 4) = Chg
                         End If
 
 
@@ -535,7 +535,7 @@ Public Class clsSymbol
                         If Prev = 0 AndAlso IPO = 0 Then
                             .RefreshTextMatrix(Row, 4, "N/A")
                         Else
-                            .RefreshTextMatrix(Row, 4, Format(CDbl(Chg), "#,##0.00"))
+                            .RefreshTextMatrix(Row, 4, Chg)
                         End If
 
 
