@@ -606,7 +606,7 @@ Public Class wcImpactStock
                                         ' thread, because no SynchronizingObject is set. The
                                         ' handler must marshal any UI work itself.
                                         Dim tmFlash As New Timers.Timer
-                                        Dim oFlash As New clsFlashActive(Me, oSymbol, oSymbol.Row, 3, gDC)
+                                        Dim oFlash As New clsFlashActive(Me, oSymbol, oSymbol.Row, 3, Nothing)
                                         tmFlash.Enabled = True
                                         tmFlash.Interval = 1000
                                         AddHandler tmFlash.Elapsed, AddressOf oFlash.FlashActive
@@ -633,7 +633,7 @@ Public Class wcImpactStock
                             ' The first three characters are dropped before splitting on ';'.
                             ' Field 27 must exist, at least 28 fields, and read "RESET" ignoring
                             ' case and spaces.
-                            strText = strText.Substring(3, strText.Length - 3)
+                            strText = Text.Substring(3, Text.Length - 3)
                             arrText = Split(strText, ";", -1, CompareMethod.Text)
                             Dim oSymbol As clsSymbol = eachPage.dictSymbols(sSymbol)
                             If arrText.Length >= 28 Then
@@ -735,13 +735,13 @@ Public Class wcImpactStock
                     End If
                 End If
             Next
+            RaiseEvent StartGetWs("", "SET")
+            ' Further input is blocked until load_ws_ReturnValueCompleted runs.
+            FlagGetWs = False
             load_ws.ReturnValueAsync(m_KeyAuth, "014", strSymbolList)
         Catch oErr As Exception
             RaiseEvent SendErrorMsg("Sub LoadSymbolList ", oErr.Message)
         Finally
-            RaiseEvent StartGetWs("", "SET")
-            ' Further input is blocked until load_ws_ReturnValueCompleted runs.
-            FlagGetWs = False
             ComboBox_AutoComplete.Visible = False
         End Try
     End Sub
@@ -850,6 +850,7 @@ Public Class wcImpactStock
     Public Sub GetDC()
         Try
             ' This Graphics is tied to the current handle and size. Resize calls it again.
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
             oGridList.gDC = gDC
         Catch oErr As Exception
@@ -1101,7 +1102,11 @@ Public Class wcImpactStock
                 oPages.ActiveSymbol = oPages.ActivePage.Symbols(idx + 1)
             End If
             Dim oDrawFont As Font = New Font(m_FontName, m_FontSize)
-            ComboBox_AutoComplete.Font = oDrawFont
+            If ComboBox_AutoComplete.Font.Equals(oDrawFont) Then
+                oDrawFont.Dispose()
+            Else
+                ComboBox_AutoComplete.Font = oDrawFont
+            End If
             ComboBox_AutoComplete.SelectedText = ""
             ComboBox_AutoComplete.Text = oGridList.TextMatrix(oPages.ActiveSymbol.Row, 1)
             ComboBox_AutoComplete.Left = oGridList.GetCellLeft(oPages.ActiveSymbol.Row, 1)
@@ -1328,6 +1333,7 @@ Public Class wcImpactStock
                 SetFont()
                 SetBgColor()
                 SetGridColor()
+                SetArrTextColWidth()
                 SetMinColumnWidth()
                 ' The header must be added first so it becomes grid row 1. The rows added by
                 ' DrawRow then start at 2.
