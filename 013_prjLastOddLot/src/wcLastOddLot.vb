@@ -510,13 +510,14 @@ Public Class wcLastOddLot
   Private Sub SetMinColumnWidth()
     Try
       Dim size As New SizeF
-      Dim m_Font As New Font(m_FontName, m_FontSize)
+      Using m_Font As New Font(m_FontName, m_FontSize)
 
       For i As Integer = 1 To arrTextColumn.Length - 1
         ' Each column's minimum width is the measured width of its caption in the current font.
         size = gDC.MeasureString(arrTextColumn(i), m_Font)
         arrMinWidthColumn(i) = Math.Round(size.Width)
       Next
+      End Using
     Catch ex As Exception
       RaiseEvent SendErrorMsg("Sub SetMinColumnWidth", ex.Message)
     End Try
@@ -739,9 +740,9 @@ Public Class wcLastOddLot
       Dim dPercentWidth As Double = 0
       For i As Integer = 1 To arrColWidth.Length - 1
         dPercentWidth = Math.Round((arrColWidth(i) * PictureBox1.Width) / 100)
-        ' Column i is compared with the minimum stored at i - 1.
-        If (dPercentWidth < arrMinWidthColumn(i - 1)) Then
-          dPercentWidth = arrMinWidthColumn(i - 1)
+        ' Column i is compared with the minimum stored at i.
+        If (dPercentWidth < arrMinWidthColumn(i)) Then
+          dPercentWidth = arrMinWidthColumn(i)
         End If
         oGridlist.ColumnWidth(i) = (CInt(dPercentWidth))
       Next
@@ -838,9 +839,9 @@ Public Class wcLastOddLot
       ' Any reply that contains "error", in any letter case, counts as a failed connection. The
       ' list stays empty and the grid paints "No Information".
       If (InStr(strReturnData.ToLower, "error") <= 0) Then
-        ' InStr is 1-based, so "> 1" needs both "|" and ":" to appear after the first character. A
-        ' reply with no "|" at all, such as a single record, leaves the list empty.
-        If strReturnData <> "" AndAlso InStr(strReturnData, "|") > 1 AndAlso InStr(strReturnData, ":") > 1 AndAlso InStr(strReturnData.ToLower, "error") <= 0 Then
+        ' InStr is 1-based, so "> 1" needs both ";" and ":" to appear after the first character. A
+        ' reply with no ";" at all leaves the list empty.
+        If strReturnData <> "" AndAlso InStr(strReturnData, ";") > 1 AndAlso InStr(strReturnData, ":") > 1 AndAlso InStr(strReturnData.ToLower, "error") <= 0 Then
           ' Records are separated by "|" and fields by ";". Each record needs seven fields. A
           ' shorter record throws, so the outer handler reports it and skips paging and painting.
           arrReturnData = strReturnData.Split("|")
