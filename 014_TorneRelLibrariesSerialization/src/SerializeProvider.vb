@@ -36,9 +36,12 @@ Public Class SerializeProvider
                 fileTemporary.Delete()
             End If
             Dim stream As New FileStream(strTempFilename, FileMode.Create)
-            Save(stream)
-            ' Close before copying so the data is flushed and the temporary file is released.
-            stream.Close()
+            Try
+                Save(stream)
+            Finally
+                ' Close before copying so the data is flushed and the temporary file is released.
+                stream.Close()
+            End Try
             ' The target is only overwritten after serialization succeeds, so a failed write
             ' leaves the previous file in place.
             fileTemporary.CopyTo(filename, True)
