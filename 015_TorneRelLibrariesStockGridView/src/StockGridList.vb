@@ -202,7 +202,7 @@ Partial Public Class StockGridList
     Public Property CustomDrawMatrix(Row As Integer, Col As Integer) As Boolean
         Get
             If (Row - StepFirstRow) < 0 Then
-                Return Columns(Col).CustomDraw
+                Return Columns(Col - StepFirstCol).CustomDraw
             Else
                 Return Columns(Col - StepFirstCol).Items(Row - StepFirstRow).CustomDraw
             End If
@@ -220,7 +220,7 @@ Partial Public Class StockGridList
     Public Property FontBoldMatrix(Row As Integer, Col As Integer) As Boolean
         Get
             If (Row - StepFirstRow) < 0 Then
-                Return Columns(Col).FontBoldMatrix
+                Return Columns(Col - StepFirstCol).FontBoldMatrix
             Else
                 Return Columns(Col - StepFirstCol).Items(Row - StepFirstRow).FontBoldMatrix
             End If
@@ -248,7 +248,7 @@ Partial Public Class StockGridList
     Public Property MergeColumnMatrix(Row As Integer, Col As Integer) As Integer
         Get
             If (Row - StepFirstRow) < 0 Then
-                Return Columns(Col).ColSpan
+                Return Columns(Col - StepFirstCol).ColSpan
             Else
                 Return Columns(Col - StepFirstCol).Items(Row - StepFirstRow).ColSpan
             End If
@@ -280,7 +280,7 @@ Partial Public Class StockGridList
     Public Property MergeRowMatrix(Row As Integer, Col As Integer) As Integer
         Get
             If (Row - StepFirstRow) < 0 Then
-                Return Columns(Col).RowSpan
+                Return Columns(Col - StepFirstCol).RowSpan
             Else
                 Return Columns(Col - StepFirstCol).Items(Row - StepFirstRow).RowSpan
             End If
@@ -336,7 +336,7 @@ Partial Public Class StockGridList
     Public Property TextUnderlineMatrix(Row As Integer, Col As Integer) As Boolean
         Get
             If (Row - StepFirstRow) < 0 Then
-                Return Columns(Col).TextUnderlineMatrix
+                Return Columns(Col - StepFirstCol).TextUnderlineMatrix
             Else
                 Return Columns(Col - StepFirstCol).Items(Row - StepFirstRow).TextUnderlineMatrix
             End If
@@ -372,6 +372,7 @@ Partial Public Class StockGridList
         Get
             ' The height comes from a new Font built from FontName and FontSize on each call, not
             ' from the value given to the setter.
+            If FontString IsNot Nothing Then FontString.Dispose()
             FontString = New Font(FontName, FontSize)
             Return FontString.Height
         End Get
@@ -384,7 +385,7 @@ Partial Public Class StockGridList
     Public Property FormatStringMatrix(Row As Integer, Col As Integer) As String
         Get
             If (Row - StepFirstRow) < 0 Then
-                Return Columns(Col).FormatStringMatrix
+                Return Columns(Col - StepFirstCol).FormatStringMatrix
             Else
                 Return Columns(Col - StepFirstCol).Items(Row - StepFirstRow).FormatStringMatrix
 
@@ -434,14 +435,17 @@ Partial Public Class StockGridList
     End Property
 
     ''' <summary>
-    ''' row uses StepFirstRow. ItemsSort loses the entry at the same position, so its count keeps
-    ''' matching the item count.
+    ''' row uses StepFirstRow. ItemsSort loses the entry holding the removed index and higher
+    ''' indexes shift down by one, so it keeps matching the items.
     ''' </summary>
     Public Sub RemoveItem(ByVal row As Integer)
         For Each _clsColumn As clsColumn In Columns
             _clsColumn.Items.RemoveAt(row - StepFirstRow)
         Next
-        ItemsSort.RemoveAt(row - StepFirstRow)
+        ItemsSort.Remove(row - StepFirstRow)
+        For i As Integer = 0 To ItemsSort.Count - 1
+            If ItemsSort(i) > row - StepFirstRow Then ItemsSort(i) -= 1
+        Next
     End Sub
 
     Public Sub RemoveAllItem()
@@ -701,13 +705,13 @@ Partial Public Class StockGridList
     Function DrawCell(Row As Integer, Col As Integer, G As Graphics) As Boolean
         If (Row - StepFirstRow) < 0 Then
             If PictureBox.InvokeRequired Then
-                PictureBox.Invoke(New PictureBoxInvalidateItem(AddressOf DrawCellCallBack), Columns(Col - StepFirstCol).RectTemp)
+                PictureBox.Invoke(New Action(Of Rectangle)(AddressOf PictureBox.Invalidate), Columns(Col - StepFirstCol).RectTemp)
             Else
                 PictureBox.Invalidate(Columns(Col - StepFirstCol).RectTemp)
             End If
         Else
             If PictureBox.InvokeRequired Then
-                PictureBox.Invoke(New PictureBoxInvalidateItem(AddressOf DrawCellCallBack), Columns(Col - StepFirstCol).Items(Row - StepFirstRow).RectTemp)
+                PictureBox.Invoke(New PictureBoxInvalidateItem(AddressOf DrawCellCallBack), Columns(Col - StepFirstCol).Items(Row - StepFirstRow))
             Else
                 PictureBox.Invalidate(Columns(Col - StepFirstCol).Items(Row - StepFirstRow).RectTemp)
             End If
@@ -794,6 +798,7 @@ Partial Public Class StockGridList
     Function AddColumn(NameColumn As String, Width As Integer, Height As Integer, AlignFont As TextAlign)
         Dim _clsColumn As New clsColumn
         _clsColumn.Name = NameColumn
+        _clsColumn.FontAlign = AlignFont
         _clsColumn.Width = Width
         Columns.Add(_clsColumn)
         Dim TempItem As clsItem
@@ -1932,16 +1937,20 @@ Partial Public Class StockGridList
                     New Point(sizeManualW - 15, topPosition), _
                     New Point(sizeManualW - 10, topPosition + 15)}
                 G.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-                G.DrawPolygon(New Pen(BorderColor), points)
-                G.FillPolygon(New SolidBrush(PolygonColor), points)
+                Using oPen As New Pen(BorderColor), oBrush As New SolidBrush(PolygonColor)
+                    G.DrawPolygon(oPen, points)
+                    G.FillPolygon(oBrush, points)
+                End Using
             Else
                 Dim points() As System.Drawing.Point = { _
                     New Point(sizeManualW - 10, topPosition), _
                     New Point(sizeManualW - 5, topPosition + 15), _
                     New Point(sizeManualW - 15, topPosition + 15)}
                 G.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-                G.DrawPolygon(New Pen(BorderColor), points)
-                G.FillPolygon(New SolidBrush(PolygonColor), points)
+                Using oPen As New Pen(BorderColor), oBrush As New SolidBrush(PolygonColor)
+                    G.DrawPolygon(oPen, points)
+                    G.FillPolygon(oBrush, points)
+                End Using
             End If
         Catch ex As Exception
 
@@ -1957,16 +1966,20 @@ Partial Public Class StockGridList
                     New Point(sizeManualW - 15, topPosition), _
                     New Point(sizeManualW - 10, topPosition + 15)}
                 G.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-                G.DrawPolygon(New Pen(BorderColor), points)
-                G.FillPolygon(New SolidBrush(ColorArrow), points)
+                Using oPen As New Pen(BorderColor), oBrush As New SolidBrush(ColorArrow)
+                    G.DrawPolygon(oPen, points)
+                    G.FillPolygon(oBrush, points)
+                End Using
             Else
                 Dim points() As System.Drawing.Point = { _
                     New Point(sizeManualW - 10, topPosition), _
                     New Point(sizeManualW - 5, topPosition + 15), _
                     New Point(sizeManualW - 15, topPosition + 15)}
                 G.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-                G.DrawPolygon(New Pen(BorderColor), points)
-                G.FillPolygon(New SolidBrush(ColorArrow), points)
+                Using oPen As New Pen(BorderColor), oBrush As New SolidBrush(ColorArrow)
+                    G.DrawPolygon(oPen, points)
+                    G.FillPolygon(oBrush, points)
+                End Using
             End If
         Catch ex As Exception
 
@@ -2111,7 +2124,7 @@ Partial Public Class StockGridList
                     HScorllBar.Width = PictureBox.Width
                 End If
 
-                HScorllBar.Left = PictureBox.Left
+                HScorllBar.Left = 0
                 HScorllBar.Top = PictureBox.Height - HScorllBar.Height
                 If HScorllBar.Visible = False Then HScorllBar.Visible = True
 
