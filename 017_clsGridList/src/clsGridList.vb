@@ -745,6 +745,7 @@ Partial Public Class clsGridList
             Font = GetFont()
             Dim dHeight As SizeF
             dHeight = gDC.MeasureString("H", Font)
+            Font.Dispose()
             m_RowHeight = Math.Round(dHeight.Height * 1.2)
             Return CLng(Math.Round(m_RowHeight))
         End Get
@@ -759,7 +760,7 @@ Partial Public Class clsGridList
 
     Public ReadOnly Property Cols() As Integer
         Get
-            Return UBound(Columns) + 1
+            Return UBound(Columns)
         End Get
     End Property
 
@@ -1211,6 +1212,7 @@ Partial Public Class clsGridList
                     End If
                     Rect = New Rectangle(X, Y, Width, RowHeight - 1)
                     TempY = Y + 1
+                    gBrush.Dispose()
                     gBrush = New SolidBrush(Columns(Col).BackColor)
 
                     ' Columns covered by a span draw nothing, because the spanning header's wider
@@ -1240,7 +1242,9 @@ Partial Public Class clsGridList
                         ' Clipping keeps long header text inside its own cell.
                         gDraw.SetClip(Rect)
 
+                        gBrush.Dispose()
                         gBrush = New SolidBrush(Columns(Col).ForeColor)
+                        gFont.Dispose()
                         gFont = GetFont(Columns(Col).FontBold, Columns(Col).FontUnderline)
 
                         ' Centred text is anchored at the cell midpoint. Right-aligned text ends 2
@@ -1263,7 +1267,7 @@ Partial Public Class clsGridList
                     ' own positions.
                     X += Columns(Col).Width
 
-                    TotalWidth += Width
+                    TotalWidth += Columns(Col).Width
 
                 End If
 
@@ -1277,6 +1281,7 @@ Partial Public Class clsGridList
             gFont.Dispose()
             gBrush.Dispose()
             stringFormat.Dispose()
+            gPen.Dispose()
 
             Return True
 
@@ -1357,6 +1362,8 @@ Partial Public Class clsGridList
 
             gFont.Dispose()
             gBrush.Dispose()
+            gPen.Dispose()
+            stringFormat.Dispose()
 
 
             Return True
@@ -1450,6 +1457,7 @@ Partial Public Class clsGridList
                         gFont = GetFont()
                         dHeight = m_GDC.MeasureString("H", gFont)
 
+                        gFont.Dispose()
                         gFont = GetFont(Cells(vCell).FontBold, False)
                         RowHeight = Math.Round(dHeight.Height * 1.2)
                         m_RowHeight = RowHeight
@@ -1469,7 +1477,7 @@ Partial Public Class clsGridList
                             End If
 
                             If Cells(vCell).MergeBottom Then
-                                If vCell + Cells(vCell).RowMergeDistance <= m_Rows Then
+                                If Cells(vCell).Row + Cells(vCell).RowMergeDistance <= m_Rows Then
                                     Height = RowHeight * (Cells(vCell).RowMergeDistance + 1)
                                 Else
                                     Height = RowHeight * (m_Rows - Cells(vCell).Row + 1)
@@ -1525,7 +1533,7 @@ Partial Public Class clsGridList
             For I = 1 To UBound(Columns)
 
                 If x >= Columns(I).Left And x <= Columns(I).Right Then
-                    Col = Cells(I).Col
+                    Col = I
                     Exit For
                 End If
             Next
@@ -1576,7 +1584,7 @@ Partial Public Class clsGridList
                 If x >= Columns(I).Left And x <= Columns(I).Right Then
 
 
-                    m_ColSel = Cells(I).Col
+                    m_ColSel = I
 
                     Exit For
 
@@ -1620,7 +1628,7 @@ Partial Public Class clsGridList
 
         Dim I As Integer
         For I = 1 To UBound(Cells)
-            If Cells(I).Col = 1 AndAlso Text = Cells(I).Text Then
+            If Cells(I).Row = 1 AndAlso Text = Cells(I).Text Then
                 Return Cells(I).Col
             End If
 
@@ -1790,7 +1798,7 @@ Partial Public Class clsGridList
                         ' the cells to the right only while cells are stored row by row.
                         For j As Long = I + 1 To I + PropertyValue
 
-                            If Cells(j).Col >= Cells(I).Col And j <= UBound(Cells) Then
+                            If j <= UBound(Cells) AndAlso Cells(j).Col >= Cells(I).Col Then
                                 Cells(j).MergeLeft = True
                             End If
 
@@ -1820,7 +1828,9 @@ Partial Public Class clsGridList
                             For j As Long = 1 To UBound(Cells)
 
                                 If Cells(j).Col <= Cells(I).Col + Cells(I).ColumnMergeDistance _
+                                   And Cells(j).Col >= Cells(I).Col _
                                    And Cells(j).Row <= Cells(I).Row + Cells(I).RowMergeDistance _
+                                   And Cells(j).Row >= Cells(I).Row _
                                    And j <> I _
                                    And j <= UBound(Cells) Then
 
