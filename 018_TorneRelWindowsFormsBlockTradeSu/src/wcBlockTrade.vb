@@ -429,9 +429,9 @@ Public Class wcBlockTrade
         Dim ir As Integer
         Dim ic As Integer
         Try
-            ' Starts at row 2 and recolours columns 1 and 2 only. Any exception is swallowed
+            ' Starts at row 1 and recolours columns 1 and 2 only. Any exception is swallowed
             ' without raising SendErrorMsg.
-            For ir = 2 To oGridSum.Rows
+            For ir = 1 To oGridSum.Rows
                 For ic = 1 To 2
                     oGridSum.ForeColorMatrix(ir, ic) = m_PrevColor
                 Next
@@ -842,6 +842,7 @@ Public Class wcBlockTrade
         Dim iSize As SizeF
         ' gDC is assigned only here. RefreshFontColor and RefreshBgColor draw with it, so they
         ' depend on this having run, which happens when the font name or size changes after load.
+        If gDC IsNot Nothing Then gDC.Dispose()
         gDC = Graphics.FromHwnd(PictureBox1.Handle)
         Dim oFont As Font
         Try
