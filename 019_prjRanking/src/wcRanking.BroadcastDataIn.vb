@@ -219,10 +219,12 @@ Partial Public Class wcRanking
                         ' the add, the sort and the redraw; the Finally still runs.
                         If Me.m_RankingType = enumRankingType.ImpactGainer Then
                             If CDbl(oImpact.Chg) < 0 Then
+                                Me.FlagNewObj = False
                                 Exit Sub
                             End If
                         ElseIf Me.m_RankingType = enumRankingType.ImpactLoser Then
                             If CDbl(oImpact.Chg) > 0 Then
+                                Me.FlagNewObj = False
                                 Exit Sub
                             End If
                         End If
@@ -239,6 +241,7 @@ Partial Public Class wcRanking
                         oList.ListImpact.Sort(AddressOf SortListImpact)
 
                     Catch ex As Exception
+                        RaiseEvent SendErrorMsg("DataIn Impact : ", ex.Message & " ## " & data)
                     End Try
 
 
@@ -2158,7 +2161,7 @@ Partial Public Class wcRanking
                                         Try
                                             If arrTfex(0) = "3X" Then
 
-                                                oTfex = oList.GetTfex(sym_code)
+                                                oTfex = oList.GetTfexOption(sym_code)
 
                                                 If Not oTfex Is Nothing Then
                                                     Dim _TopOrder As Double = 99999
@@ -2363,7 +2366,7 @@ Partial Public Class wcRanking
                                     Try
                                         If arrTfex(0) = "3X" Then
 
-                                            oTfex = oList.GetTfex(sym_code)
+                                            oTfex = oList.GetTfexSingleStk(sym_code)
 
                                             If Not oTfex Is Nothing Then
                                                 Dim _TopOrder As Double = 99999
