@@ -347,6 +347,7 @@ Partial Public Class wcRanking
 
     Private Sub GetDC()
         Try
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString, ex)
