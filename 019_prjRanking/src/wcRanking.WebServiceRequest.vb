@@ -335,8 +335,8 @@ Partial Public Class wcRanking
             ' This Finally also runs after the early exit when FlagGetWS is off and after a logged
             ' error, so every call clears the flag; a caller must set FlagGetWS again before each
             ' new fetch.
-            Me.FlagGetWS = False
             SetChgPChgImpactToDefault()
+            Me.FlagGetWS = False
         End Try
     End Sub
 #End Region
