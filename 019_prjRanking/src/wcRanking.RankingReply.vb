@@ -244,7 +244,7 @@ Partial Public Class wcRanking
                                             If .Floor = 0 Then .Floor = -1
                                             .BoardLot = ChkVal(resValue1(13))
                                             If m_RankingType = enumRankingType.DerivativeGainer OrElse m_RankingType = enumRankingType.DerivativeLoser Then
-                                                If .Prev > 0 AndAlso .Last <> CDbl(.Chg) Then
+                                                If .Prev > 0 AndAlso .Chg <> "-" AndAlso .Last <> CDbl(.Chg) Then
                                                     oList.ListDerivative.Add(oDerivative)
                                                 End If
                                             Else
