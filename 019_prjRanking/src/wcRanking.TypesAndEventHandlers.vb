@@ -544,7 +544,7 @@ Partial Public Class wcRanking
             End Try
 
             'Chk Completed Result 
-            If CompleteResult.ToLower.IndexOf("exception") > 0 OrElse CompleteResult.ToLower.IndexOf("error") > 0 Then
+            If ErrMsg <> "" OrElse CompleteResult.ToLower.IndexOf("exception") >= 0 OrElse CompleteResult.ToLower.IndexOf("error") >= 0 Then
                 Error_Flag = True
                 If ErrMsg = "" Then ErrMsg = CompleteResult
                 CompleteResult = ""
@@ -584,6 +584,7 @@ Partial Public Class wcRanking
             End If
 
         Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
         Finally
             If Error_Flag = False Then
                 FlagGetWsHistoricalDay = False
