@@ -85,6 +85,8 @@ Partial Public Class wcRanking
                                 Prev = ChkVal(oMB.Prev.ToString)
                                 Floor = ChkVal(oMB.Floor.ToString)
                                 Ceiling = ChkVal(oMB.Ceiling.ToString)
+                            Else
+                                Prev = "0"
                             End If
                             ' The prices are strings, so comparing with 0 converts them to
                             ' numbers, and a non-numeric Prev throws and ends the pass. Without a
@@ -197,6 +199,8 @@ Partial Public Class wcRanking
                                     End If
                                     PChg = ChkVal(oIm.PChg.ToString)
 
+                                Else
+                                    Prev = "0"
                                 End If
 
                                 If Prev > 0 Then
@@ -228,7 +232,7 @@ Partial Public Class wcRanking
                                             RefreshFontColor(i, 4, m_NormalColor)
                                         End If
                                     Else
-                                        If IsNumeric(Chg) Then
+                                        If IsNumeric(PChg) Then
                                             RefreshFontColor(i, 4, GetCompareColor(0, PChg))
                                         Else
                                             RefreshFontColor(i, 4, m_NormalColor)
@@ -333,6 +337,15 @@ Partial Public Class wcRanking
                                 Floor = ChkVal(oTfex.Floor.ToString)
                                 Ceiling = ChkVal(oTfex.Ceiling.ToString)
 
+                            Else
+                                Last = "0"
+                                Chg = "0"
+                                Open = "0"
+                                High = "0"
+                                Low = "0"
+                                Prev = "0"
+                                Floor = "0"
+                                Ceiling = "0"
                             End If
 
                             'Last
