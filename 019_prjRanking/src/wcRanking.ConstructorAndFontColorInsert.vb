@@ -180,6 +180,9 @@ Partial Public Class wcRanking
                                     ' them back as 1234.5 for the equality checks below.
                                     strFloor = ChkVal(oMainboard.Floor.ToString("#,##0.00"))
                                     strCeiling = ChkVal(oMainboard.Ceiling.ToString("#,##0.00"))
+                                Else
+                                    strFloor = "0"
+                                    strCeiling = "0"
                                 End If
 
                                 ' strPrev is a String compared with a number, so it is converted
@@ -285,6 +288,9 @@ Partial Public Class wcRanking
                                 If Not oImpact Is Nothing Then
                                     strFloor = ChkVal(oImpact.Floor.ToString("#,##0.00"))
                                     strCeiling = ChkVal(oImpact.Ceiling.ToString("#,##0.00"))
+                                Else
+                                    strFloor = "0"
+                                    strCeiling = "0"
                                 End If
 
                                 If strPrev > 0 Then
@@ -386,6 +392,15 @@ Partial Public Class wcRanking
                                 strPrev = ChkVal(oTfex.Prev.ToString)
                                 strFloor = ChkVal(oTfex.Floor.ToString)
                                 strCeiling = ChkVal(oTfex.Ceiling.ToString)
+                            Else
+                                strLast = "0"
+                                strChg = "0"
+                                strOpen = "0"
+                                strHigh = "0"
+                                strLow = "0"
+                                strPrev = "0"
+                                strFloor = "0"
+                                strCeiling = "0"
                             End If
 
                             ' There is no previous-close guard here. Each cell is coloured even
