@@ -93,9 +93,10 @@ Partial Public Class wcRanking
                             Exit For
                         End If
                     End If
-                    ' Resets the price header before each later entry is checked. If nothing
-                    ' matches, it stays "PO".
+                    ' Resets the price and volume headers before each later entry is checked. If
+                    ' nothing matches, they stay "PO" and "POVol".
                     RefreshTextMatrix(1, 2, "PO")
+                    RefreshTextMatrix(1, 7, "PO" & "Vol")
                 Next
                 PictureBox1.Refresh()
             End If
