@@ -108,6 +108,10 @@ Public Class wcMostActiveByPeriod
     ''' rebuilds or recolours the grids sets it False before the work and True after it.
     ''' </summary>
     Private FlagDo As Boolean = True
+    ''' <summary>
+    ''' Guards the symbol lists and grid cells shared by the feed, the timer thread and painting.
+    ''' </summary>
+    Private oDataLock As New Object
 
     ''' <summary>
     ''' Reads and writes mdlMain.dictSymbolShareType directly; the control keeps no copy of its own.
@@ -743,16 +747,17 @@ Public Class wcMostActiveByPeriod
 
                     ' Stops once the list holds more symbols than the grid has rows. Symbols
                     ' beyond that are ranked but not shown.
-                    If iGridRow > oGL.Rows Then
+                    If iGridRow >= oGL.Rows Then
                         Exit For
                     End If
 
                 Next
             Next
 
-            FlagDo = True
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
+        Finally
+            FlagDo = True
         End Try
 
     End Sub
@@ -802,13 +807,15 @@ Public Class wcMostActiveByPeriod
             Dim oGridList As clsGridList.clsGridList = Nothing
             Dim i As Integer
             oGridList = oListsOfGridList.oGrids(k)
-            For i = m_Row + 1 To 2 Step -1
-                oGridList.TextMatrix(i, 1) = ""
-                oGridList.TextMatrix(i, 2) = ""
-                oGridList.TextMatrix(i, 3) = ""
-            Next
-            oListofSymbols(k).Symbols.Clear()
-            oListofSymbols(k).dictSymbols.Clear()
+            SyncLock oDataLock
+                For i = m_Row + 1 To 2 Step -1
+                    oGridList.TextMatrix(i, 1) = ""
+                    oGridList.TextMatrix(i, 2) = ""
+                    oGridList.TextMatrix(i, 3) = ""
+                Next
+                oListofSymbols(k).Symbols.Clear()
+                oListofSymbols(k).dictSymbols.Clear()
+            End SyncLock
 
             If bLoaded = True Then
                 Me.Invoke(New ClearAtColHandler(AddressOf ClearAtColProcess))
@@ -905,7 +912,7 @@ Public Class wcMostActiveByPeriod
                 oGL = oListsOfGridList.oGrids(i)
                 oHead = oListsOfGridList.oHeads(i)
                 oGL.FontName = m_FontName
-                oHead.FontName = 10
+                oHead.FontName = m_FontName
             Next
             ' The period boxes and labels use a fixed 8-point bold font in the chosen face,
             ' independent of FontSize.
@@ -985,6 +992,7 @@ Public Class wcMostActiveByPeriod
                 oGL = oListsOfGridList.oGrids(k)
             End If
 
+            SyncLock oDataLock
             ' The header text is the state: "Last" means the price is showing now, so a click
             ' switches to the measure.
             If oGL.TextMatrix(1, 2) = "Last" Then
@@ -1064,6 +1072,7 @@ Public Class wcMostActiveByPeriod
                     Exit For
                 End If
             Next
+            End SyncLock
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
@@ -1223,15 +1232,17 @@ Public Class wcMostActiveByPeriod
         Dim oHead As clsGridList.clsGridList = Nothing
         Dim i As Byte
         Try
-            For i = 0 To 3
-                oGL = oListsOfGridList.oGrids(i)
-                oHead = oListsOfGridList.oHeads(i)
-                oGL.DrawColumns(e.Graphics)
-                oGL.DrawRows(e.Graphics)
+            SyncLock oDataLock
+                For i = 0 To 3
+                    oGL = oListsOfGridList.oGrids(i)
+                    oHead = oListsOfGridList.oHeads(i)
+                    oGL.DrawColumns(e.Graphics)
+                    oGL.DrawRows(e.Graphics)
 
-                oHead.DrawColumns(e.Graphics)
-                oHead.DrawRows(e.Graphics)
-            Next
+                    oHead.DrawColumns(e.Graphics)
+                    oHead.DrawRows(e.Graphics)
+                Next
+            End SyncLock
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
         Finally
@@ -1340,6 +1351,9 @@ Public Class wcMostActiveByPeriod
     Private Sub GetDC()
         Dim i As Integer
         Try
+            If gDC IsNot Nothing Then
+                gDC.Dispose()
+            End If
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
             For i = 0 To oListsOfGridList.oGrids.Count - 1
                 oListsOfGridList.oHeads(i).gDC = gDC
@@ -1804,9 +1818,11 @@ Public Class wcMostActiveByPeriod
             ' ignore the feed from then on.
             FlagDo = False
             Dim i As Byte
-            For i = 0 To oListsOfGridList.oGrids.Count - 1
-                SortData(Text, i)
-            Next
+            SyncLock oDataLock
+                For i = 0 To oListsOfGridList.oGrids.Count - 1
+                    SortData(Text, i)
+                Next
+            End SyncLock
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
         Finally
@@ -2364,6 +2380,7 @@ Public Class wcMostActiveByPeriod
             tbSetTime2.Height = tbSetTime1.Height
             tbSetTime3.Height = tbSetTime1.Height
             tbSetTime4.Height = tbSetTime1.Height
+            objFont.Dispose()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
         End Try
@@ -2385,6 +2402,8 @@ Public Class wcMostActiveByPeriod
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
+        Finally
+            oFont.Dispose()
         End Try
     End Sub
 #End Region
@@ -2587,9 +2606,9 @@ Public Class wcMostActiveByPeriod
             dHour = ((intMinute * 60) / 60) / 60
             ' A fractional quotient means there are leftover minutes; the text before the decimal
             ' point is the whole hours.
-            If InStr(CStr(dHour), ".", CompareMethod.Text) > 0 Then
+            If InStr(dHour.ToString(CultureInfo.InvariantCulture), ".", CompareMethod.Text) > 0 Then
                 Dim strHour() As String
-                strHour = CStr(dHour).Split(".")
+                strHour = dHour.ToString(CultureInfo.InvariantCulture).Split(".")
                 dHour = CDbl(strHour(0))
                 sMinute = CStr(intMinute - (dHour * 60))
                 sHour = CStr(dHour)
@@ -2844,7 +2863,7 @@ Public Class wcMostActiveByPeriod
         Dim bkColor As System.Drawing.Color
         Try
             RaiseEvent MouseLeaveColumn(False)
-            If ToolTip1.Active = False Then
+            If ToolTip1.Active = False AndAlso Not (Row = 1 AndAlso Col = 2) Then
                 Exit Sub
             End If
             oGL = oListsOfGridList.oGrids(0)
@@ -2966,7 +2985,7 @@ Public Class wcMostActiveByPeriod
         Dim bkColor As System.Drawing.Color
         Try
             RaiseEvent MouseLeaveColumn(False)
-            If ToolTip1.Active = False Then
+            If ToolTip1.Active = False AndAlso Not (Row = 1 AndAlso Col = 2) Then
                 Exit Sub
             End If
 
@@ -3085,7 +3104,7 @@ Public Class wcMostActiveByPeriod
         Dim bkColor As System.Drawing.Color
         Try
             RaiseEvent MouseLeaveColumn(False)
-            If ToolTip1.Active = False Then
+            If ToolTip1.Active = False AndAlso Not (Row = 1 AndAlso Col = 2) Then
                 Exit Sub
             End If
 
@@ -3204,7 +3223,7 @@ Public Class wcMostActiveByPeriod
         Dim bkColor As System.Drawing.Color
         Try
             RaiseEvent MouseLeaveColumn(False)
-            If ToolTip1.Active = False Then
+            If ToolTip1.Active = False AndAlso Not (Row = 1 AndAlso Col = 2) Then
                 Exit Sub
             End If
 
