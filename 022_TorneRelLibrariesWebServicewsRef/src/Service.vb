@@ -186,17 +186,17 @@ Public Class Service
                         ' several flags, for example "3840".
                         Net.ServicePointManager.SecurityProtocol = CType(tmpAry(0), Net.SecurityProtocolType)
                     Else
-                        ' Reached for more than ten entries or any blank entry. It applies the
-                        ' same fixed flag value as the Catch block.
+                        ' Reached for more than ten entries or any blank entry. It applies a
+                        ' fixed set of TLS flags, without SSL3.
                         strSecurityProtocalDescription = "Case : Else - " & SecurityProtocol.Trim
-                        Net.ServicePointManager.SecurityProtocol = CType(16368, Net.SecurityProtocolType)
+                        Net.ServicePointManager.SecurityProtocol = CType(16368 And Not 48, Net.SecurityProtocolType)
                     End If
                 End If
             Catch ex As Exception
                 ' A conversion failure still leaves a fixed protocol set rather than
                 ' SystemDefault. Only the exception message is kept in the description.
                 strSecurityProtocalDescription = "Case : Exception : " & ex.Message
-                Net.ServicePointManager.SecurityProtocol = CType(16368, Net.SecurityProtocolType)
+                Net.ServicePointManager.SecurityProtocol = CType(16368 And Not 48, Net.SecurityProtocolType)
 
             End Try
         End Set
