@@ -404,6 +404,7 @@ Public Class wcCombinationSeries
     ''' </summary>
     Private Sub GetDC()
         Try
+            If Not gDC Is Nothing Then gDC.Dispose()
             gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
             oGridList.gDC = gDC
         Catch ex As Exception
