@@ -726,7 +726,7 @@ Public Class clsBidOfferVol
                                 oNewFontBid = New Font(.lblBid1.Font.Name, .lblBid1.Font.Size)
                             End If
 
-                            .lblBid1.Font = oNewFontBid
+                            SetLabelFont(wcPBidVol, .lblBid1, oNewFontBid)
 
                             If dblOff <> 0 AndAlso Me.Last <> 0 Then
                                 If Me.Last = dblOff Then
@@ -738,7 +738,7 @@ Public Class clsBidOfferVol
                                 oNewFontOff = New Font(.lblOff1.Font.Name, .lblOff1.Font.Size)
                             End If
 
-                            .lblOff1.Font = oNewFontOff
+                            SetLabelFont(wcPBidVol, .lblOff1, oNewFontOff)
                         End If
 
                     Next
@@ -759,6 +759,17 @@ Public Class clsBidOfferVol
             ' SetUnderLineTextMatrix " followed by the first message.
             Throw (New Exception("clsBidOfferVol Sub SetUnderLineTextMatrix " & ex.Message))
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' Gives the label a new font and disposes the one it replaces, unless that one is shared with
+    ''' the parent, is the default font, or is still on another price label (the control's bold
+    ''' font sits on lblOffer too, and ClearData puts one font on both lblBid1 and lblOff1).
+    ''' </summary>
+    Private Sub SetLabelFont(ByVal wcPBidVol As wcBidOfferVol, ByVal oLabel As System.Windows.Forms.Control, ByVal oNewFont As Font)
+        Dim oOldFont As Font = oLabel.Font
+        oLabel.Font = oNewFont
+        If oOldFont IsNot wcPBidVol.lblOffer.Font AndAlso oOldFont IsNot wcPBidVol.lblBid1.Font AndAlso oOldFont IsNot wcPBidVol.lblOff1.Font AndAlso oOldFont IsNot System.Windows.Forms.Control.DefaultFont AndAlso (oLabel.Parent Is Nothing OrElse oOldFont IsNot oLabel.Parent.Font) Then oOldFont.Dispose()
     End Sub
 
     ''' <summary>
@@ -1087,13 +1098,12 @@ Public Class clsBidOfferVol
                     intBoardLot1 = Me.BoardLot
                 End If
 
-                ' Unlike LoadTextMatrix, a missing reference price (Prev and IPO both 0) gives
-                ' NoChgColor before Ceiling and Floor are checked. A Last at a limit is therefore
-                ' not limit-coloured without a reference.
+                ' As in LoadTextMatrix, a Last equal to Ceiling or Floor keeps the limit colour
+                ' even without a reference price.
                 Dim oColor As Drawing.Color
 
                 '<----Last
-                If Me.Last = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
+                If Me.Last = 0 Then
                     oColor = .NoChgColor
                 ElseIf Me.Last = Me.Ceiling Then
                     oColor = .CeilingColor
