@@ -11,6 +11,8 @@ Partial Public Class wcBidOfferVol
     Inherits System.Windows.Forms.UserControl
 
     Private WithEvents tmRefreshPictureBox As Timers.Timer
+    Private fntComboOwned As Font
+    Private fntBoldOwned As Font
 
     'declare variable to make property
 
@@ -684,7 +686,10 @@ Partial Public Class wcBidOfferVol
         gGridlist.FontName = m_FontName
         ' The combo box uses the regular face and the labels use bold. Both grids get the same
         ' font name.
-        ComboBox_AutoComplete.Font = New Font(m_FontName, m_FontSize)
+        Dim fCombo As New Font(m_FontName, m_FontSize)
+        ComboBox_AutoComplete.Font = fCombo
+        If fntComboOwned IsNot Nothing Then fntComboOwned.Dispose()
+        fntComboOwned = fCombo
 
         fontBold = New Font(m_FontName, m_FontSize, FontStyle.Bold)
         lblFullName.Font = fontBold
@@ -692,6 +697,8 @@ Partial Public Class wcBidOfferVol
         lblOffer.Font = fontBold
         lblOff1.Font = fontBold
         lblBid1.Font = fontBold
+        If fntBoldOwned IsNot Nothing Then fntBoldOwned.Dispose()
+        fntBoldOwned = fontBold
     End Sub
     ''' <summary>
     ''' Set the Grid color based on the color that has been assigned
@@ -737,6 +744,8 @@ Partial Public Class wcBidOfferVol
         oGridList.FontSize = m_FontSize
         gGridlist.FontSize = m_FontSize
         ComboBox_AutoComplete.Font = fNew
+        If fntComboOwned IsNot Nothing Then fntComboOwned.Dispose()
+        fntComboOwned = fNew
 
         fontBold = New Font(m_FontName, m_FontSize, FontStyle.Bold)
         lblFullName.Font = fontBold
@@ -744,6 +753,8 @@ Partial Public Class wcBidOfferVol
         lblOffer.Font = fontBold
         lblOff1.Font = fontBold
         lblBid1.Font = fontBold
+        If fntBoldOwned IsNot Nothing Then fntBoldOwned.Dispose()
+        fntBoldOwned = fontBold
     End Sub
     ''' <summary>
     ''' Refresh the underline I the form based on the parameters that was assigned
@@ -900,6 +911,8 @@ Partial Public Class wcBidOfferVol
             Next
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString, ex, "")
+        Finally
+            If objSmallFont IsNot Nothing Then objSmallFont.Dispose()
         End Try
     End Sub
 End Class
