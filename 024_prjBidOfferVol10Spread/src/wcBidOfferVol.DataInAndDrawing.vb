@@ -195,6 +195,8 @@ Partial Public Class wcBidOfferVol
             Return m_BidOffVolUpColor
         ElseIf CDbl(InputValue) < CDbl(CompareValue) Then
             Return m_BidOffVolDownColor
+        Else
+            Return m_NoChgColor
         End If
     End Function
 
@@ -220,6 +222,9 @@ Partial Public Class wcBidOfferVol
     End Function
 
     Private Sub GetDC()
+        If gDC IsNot Nothing Then gDC.Dispose()
+        If oGridList.gDC IsNot Nothing Then oGridList.gDC.Dispose()
+        If gGridlist.gDC IsNot Nothing Then gGridlist.gDC.Dispose()
         gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
         oGridList.gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
         gGridlist.gDC = System.Drawing.Graphics.FromHwnd(PictureBox2.Handle)
@@ -257,7 +262,7 @@ Partial Public Class wcBidOfferVol
             lblOffer.Left = (pnlOff.Width / 2) - (lblOffer.Width / 2)
 
             GetDC()
-            pnlBid1.Left = oGridList.LeftPos + oGridList.LeftPos
+            pnlBid1.Left = oGridList.LeftPos
             pnlBid1.Top = (oGridList.RowHeight * 2) + 1
             pnlBid1.Width = oGridList.ColumnWidth(1) + oGridList.ColumnWidth(2)
             pnlBid1.Height = (oGridList.RowHeight * 2) - 1
