@@ -610,9 +610,10 @@ Partial Public Class wcBidOfferVol
         Try
             arrData = Split(strRet, "|")
             For i = 0 To UBound(arrData)
+                If arrData(i).Trim = "" Then Continue For
                 oItem = New clsItemATOATCMP
-                ' An entry with fewer than three parts, including an empty strRet, throws. Earlier
-                ' items stay added, and the flag and the check below are skipped.
+                ' Blank entries are skipped. A non-blank entry with fewer than three parts throws.
+                ' Earlier items stay added, and the flag and the check below are skipped.
                 oItem.StartTime = arrData(i).Split(";"c)(0)
                 oItem.EndTime = arrData(i).Split(";"c)(1)
                 oItem.NameTime = arrData(i).Split(";"c)(2)
