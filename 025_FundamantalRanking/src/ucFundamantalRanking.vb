@@ -145,7 +145,7 @@ Public Class ucFundamantalRanking
                             Dim resultOneGroup As String = arrGGroup(l)
                             oValue = resultOneGroup.Split(",")
 
-                            If Not dictGroup.ContainsKey(oValue(1)) Then
+                            If Not dictGroup.ContainsKey(oValue(1).Trim) Then
                                 dictGroup.Add(oValue(1).Trim, oValue(0))
                                 cmdSelectGroupType.Items.Add("     " & oValue(1))
                             End If
@@ -207,6 +207,7 @@ Public Class ucFundamantalRanking
                 strFontName = value
                 If bLoaded Then
                     SetFont()
+                    SetMinColumnWidth()
                     ResizePictureBox()
                     Me.PictureBoxRanking.Refresh()
                     Me.PictureBox1.Refresh()
@@ -225,6 +226,7 @@ Public Class ucFundamantalRanking
 
                 If bLoaded Then
                     SetFont()
+                    SetMinColumnWidth()
                     ResizePictureBox()
                     Me.PictureBoxRanking.Refresh()
                     Me.PictureBox1.Refresh()
@@ -1340,6 +1342,7 @@ Public Class ucFundamantalRanking
     ''' Call it before measuring.
     ''' </summary>
     Public Sub GetDC()
+        If Not gDC Is Nothing Then gDC.Dispose()
         gDC = System.Drawing.Graphics.FromHwnd(Me.PictureBox1.Handle)
     End Sub
     ''' <summary>
@@ -1356,6 +1359,8 @@ Public Class ucFundamantalRanking
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex)
+        Finally
+            oFont.Dispose()
         End Try
     End Sub
     Private Sub ToolStripButton1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripButton1.Click
@@ -1456,7 +1461,10 @@ Public Class ucFundamantalRanking
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             RowRanking = dataListSymbol.Count
             ' With no top symbols, only the hatch background is drawn.
-            If RowRanking = 0 Then Exit Sub
+            If RowRanking = 0 Then
+                DisposeAll(penCircle3, penCircle2, brushFillColor, pnBorderLine, brushBackFont, brushBackRect, patternBrush)
+                Exit Sub
+            End If
             Dim heightRactangle As Integer
             ' heightRactangle is an Integer, so the division result is rounded on assignment.
             heightRactangle = (PictureBoxRanking.Height - 5) / RowRanking
@@ -1539,6 +1547,7 @@ Public Class ucFundamantalRanking
                 oGraphic.DrawString(FollowingFont, beforeFontSize, Brushes.White, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFollowingFont.Width / 2), Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) - Math.Round(sizeFollowingFont.Height / 2)) + sizeFundamental.Height + sizeRanking.Height))
 nextIndex:
             Next
+            DisposeAll(penCircle3, penCircle2, brushFillColor, pnBorderLine, brushBackFont, brushBackRect, patternBrush, beforeFontSize, topSymbolFontSize, bottomFontSize, valueNumeberFont)
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -1549,6 +1558,13 @@ nextIndex:
             RaiseEvent ItemChange()
         End Try
 
+    End Sub
+
+    Private Sub DisposeAll(ByVal ParamArray items() As Object)
+        For Each item As Object In items
+            Dim d As IDisposable = TryCast(item, IDisposable)
+            If Not d Is Nothing Then d.Dispose()
+        Next
     End Sub
 
     Private Sub PictureBoxRanking_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBoxRanking.MouseDown
@@ -1581,7 +1597,9 @@ nextIndex:
             For i As Single = 1 To (font.Size - 1)
                 sizeF = g.MeasureString("####", font)
                 If sizeF.Height >= heightPic / 2 Then
-                    font = New Font(font.FontFamily, font.Size - 1, font.Style)
+                    Dim smaller As New Font(font.Name, font.Size - 1, font.Style)
+                    font.Dispose()
+                    font = smaller
                 Else
                     Exit For
                 End If
@@ -1643,9 +1661,9 @@ nextIndex:
         Dim StrBase64 As String = ""
         Dim bmp As New Bitmap(Me.PictureBoxRanking.Width, Me.PictureBoxRanking.Height + ToolStrip1.Height)
         Dim ms As New MemoryStream
+        Dim g As Graphics = Nothing
         Try
-            Dim g As Graphics
-            Dim p As Point = Me.PointToScreen(Me.Location)
+            Dim p As Point = Me.PointToScreen(Point.Empty)
             g = Graphics.FromImage(bmp)
             g.CopyFromScreen(New Point(p.X, p.Y), Point.Empty, Me.Bounds.Size)
 
@@ -1659,6 +1677,7 @@ nextIndex:
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex)
         Finally
+            If Not g Is Nothing Then g.Dispose()
             bmp.Dispose()
             ms.Close()
             ms.Dispose()
