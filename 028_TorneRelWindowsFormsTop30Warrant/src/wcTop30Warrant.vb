@@ -740,6 +740,7 @@ Public Class wcTop30Warrant
             Dim oText As SizeF
             oText = New SizeF
             oText = System.Windows.Forms.TextRenderer.MeasureText(strName, iFont)
+            iFont.Dispose()
             W = oText.Width
             Select Case strName
                 Case WarrantColumn.Symbol.ToString
@@ -1207,8 +1208,9 @@ Public Class wcTop30Warrant
     Private Sub GetWebServices()
         Try
             ' bGetWs is False while a request is in flight. It is cleared here before the
-            ' async call and set back only in the Finally block of ws_ReturnValueCompleted, so
-            ' a second click during loading does nothing.
+            ' async call and set back in the Finally block of ws_ReturnValueCompleted, or in
+            ' the Catch below if starting the call fails, so a second click during loading
+            ' does nothing.
             If bGetWs Then
                 bGetWs = False
                 SetEnableControl(False)
@@ -1225,6 +1227,8 @@ Public Class wcTop30Warrant
                 RaiseEvent EnabledLoading()
             End If
         Catch ex As Exception
+            bGetWs = True
+            SetEnableControl(True)
             RaiseEvent SendErrorMsg("Sub GetWebServices ", ex.Message)
         End Try
     End Sub
