@@ -553,6 +553,9 @@ Public Class wcXDRanking
         Try
             Me.tsMain.BackColor = Me.oToolStripBgColor
             tstxtAvgVal5.BackColor() = Me.oTextBoxBgColor
+            If Not Me.oToolStripRenderMode = System.Windows.Forms.ToolStripRenderMode.Custom Then
+                Me.tsMain.RenderMode = Me.oToolStripRenderMode
+            End If
 
             ' The text box border follows the strip's current render mode: a flat single border
             ' for the professional renderers, a 3D border otherwise.
@@ -592,6 +595,7 @@ Public Class wcXDRanking
             For i As Integer = 1 To oGridList.Cols
                 Me.oGridList.BackColorMatrix(1, i) = Me.oHeaderBgColor
             Next
+            If bGetSmartWS Then Me.oGridList.BackColorMatrix(1, 4) = Me.oSortBgColor
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetHeaderBgColor", ex.Message)
@@ -701,8 +705,8 @@ Public Class wcXDRanking
     End Sub
     Private Sub SetMinColWidth()
 
-        Dim g As Graphics
-        Dim f1 As Font
+        Dim g As Graphics = Nothing
+        Dim f1 As Font = Nothing
         Dim strText As String
         Dim MySizeF As SizeF
 
@@ -718,13 +722,16 @@ Public Class wcXDRanking
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColWidth", ex.Message)
+        Finally
+            If Not f1 Is Nothing Then f1.Dispose()
+            If Not g Is Nothing Then g.Dispose()
         End Try
 
     End Sub
     Private Sub CalHeadTableColWidth()
 
-        Dim g As Graphics
-        Dim f1 As Font
+        Dim g As Graphics = Nothing
+        Dim f1 As Font = Nothing
 
         Try
             g = Graphics.FromHwnd(Me.PictureBox1.Handle)
@@ -753,6 +760,9 @@ Public Class wcXDRanking
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub CalHeadTableColWidth", ex.Message)
+        Finally
+            If Not f1 Is Nothing Then f1.Dispose()
+            If Not g Is Nothing Then g.Dispose()
         End Try
 
     End Sub
@@ -1032,6 +1042,11 @@ Public Class wcXDRanking
                 ' blank.
                 strResult = e.Result
             Catch ex As Exception
+                If Not e.Error Is Nothing Then
+                    RaiseEvent SendErrorMsg("Sub ws_ReturnValueCompleted", e.Error.Message)
+                Else
+                    RaiseEvent SendErrorMsg("Sub ws_ReturnValueCompleted", ex.Message)
+                End If
                 strResult = ""
             End Try
 
@@ -1060,9 +1075,9 @@ Public Class wcXDRanking
                                 osymbol.PDividend = arr(3)
                                 osymbol.XDDate = arr(4)
                                 osymbol.AvgVal5 = arr(5)
-                                ' The row comes from the record's index in the response: record 0
-                                ' goes to row 2, record 3 to row 5.
-                                osymbol.Row = i + 2
+                                ' The row comes from the number of symbols kept so far: the first
+                                ' kept record goes to row 2, the fourth to row 5.
+                                osymbol.Row = mdlMains.oSymbols.Count + 2
                                 mdlMains.oSymbols.Add(osymbol.Symbol, osymbol)
                             End If
 
@@ -1134,7 +1149,7 @@ Public Class wcXDRanking
                         RaiseEvent OpenWith("")
                     End If
 
-                Else
+                ElseIf e.Button = System.Windows.Forms.MouseButtons.Right Then
                     RaiseEvent OpenWith("")
                 End If
 
