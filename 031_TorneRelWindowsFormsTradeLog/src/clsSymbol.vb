@@ -486,11 +486,11 @@ Public Class clsSymbol
             With wcTrade
                 For i As Integer = DicPage(.CurrentPage).StartData To DicPage(.CurrentPage).EndData
 
-                    If _Symbols(i).Volume <> "" Then
+                    If i < _TempSymbol.Count AndAlso _TempSymbol(i).Volume <> "" Then
                         If wcTrade.DisplayVolume Then
-                            .oGridlist.TextMatrix(PageNum + 1, 2) = CInt(_Symbols(i).Volume).ToString("##,##0")
+                            .oGridlist.TextMatrix(PageNum + 1, 2) = CInt(_TempSymbol(i).Volume).ToString("##,##0")
                         Else
-                            .oGridlist.TextMatrix(PageNum + 1, 2) = (CInt(_Symbols(i).Volume) * _BoardLot).ToString("##,##0")
+                            .oGridlist.TextMatrix(PageNum + 1, 2) = (CInt(_TempSymbol(i).Volume) * _BoardLot).ToString("##,##0")
                         End If
                     End If
 
