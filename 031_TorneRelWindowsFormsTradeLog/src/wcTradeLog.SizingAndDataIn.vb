@@ -73,6 +73,7 @@ Partial Public Class wcTradeLog
                 ArrMinWidthColumnData(intCol - 1) = Math.Round(sizeText.Width)
             Next
 
+            g.Dispose()
             Font.Dispose()
         Catch ex As Exception
             RaiseEvent SendErrorMsg(System.Reflection.MethodBase.GetCurrentMethod.ToString, ex.Message & ", " & GetErrorLineNumber(ex))
@@ -308,9 +309,13 @@ Partial Public Class wcTradeLog
                     ' 3N and 3X carry no trade fields. They only update the ceiling and floor.
                     oSymbol.Ceiling = mdlTradeLogs.ChkVal(oMsg.GetValue(Message.TFEX_3N.Chartist))
                     oSymbol.Floor = mdlTradeLogs.ChkVal(oMsg.GetValue(Message.TFEX_3N.Chartose))
+                    RefreshPictureBoxAll()
+                    Exit Sub
                 ElseIf oMsg.MsgType = "3X" Then
                     oSymbol.Ceiling = mdlTradeLogs.ChkVal(oMsg.GetValue(Message.TFEX_3X.Chartist))
                     oSymbol.Floor = mdlTradeLogs.ChkVal(oMsg.GetValue(Message.TFEX_3X.Chartose))
+                    RefreshPictureBoxAll()
+                    Exit Sub
                 End If
 
                 ' Symbols keeps every trade, newest first. TempSymbol keeps only trades inside
@@ -398,6 +403,7 @@ Partial Public Class wcTradeLog
             ' The start picker is placed after the measured width of the bold "Period" text. The
             ' controls after it are chained left to right with 5 px gaps.
             sizeText = gDC1.MeasureString("Period", Font)
+            Font.Dispose()
 
 
             Me.ComboBox_AutoComplete.Top = 0
