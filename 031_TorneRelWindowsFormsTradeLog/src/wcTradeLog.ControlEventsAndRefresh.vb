@@ -69,6 +69,8 @@ Partial Public Class wcTradeLog
                                 blnValidate = True
                                 If txtSearchPage.Text <= .ActiveSymbol.DicPage.Count AndAlso txtSearchPage.Text > 0 Then
                                     Me.CurrentPage = CInt(txtSearchPage.Text)
+                                    .ActiveSymbol.AddDataToTemp()
+                                    .ActiveSymbol.ShowData()
                                 Else
                                     ' Only the integer part is shown, so "12.0" is reported as
                                     ' page 12.
