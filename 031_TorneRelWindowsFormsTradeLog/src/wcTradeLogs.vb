@@ -496,12 +496,16 @@ Partial Public Class wcTradeLog
         End Try
     End Sub
 
+    Private Sub ComboBox_AutoComplete_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox_AutoComplete.DropDown
+        bMouseWheel = False
+    End Sub
+
     Private Sub ComboBox_AutoComplete_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox_AutoComplete.SelectedValueChanged
         Dim str As String
         Try
             If m_AutoComplete Then
                 ' Changes caused by the wheel on a closed list are ignored. bMouseWheel is cleared
-                ' again by Enter in KeyDown or KeyPress.
+                ' again by Enter in KeyDown or KeyPress, or by opening the list.
                 If Not bMouseWheel Then
                     ' Setting bKeyDown here makes the Enter KeyDown that follows a selection skip
                     ' its own handling once, so the symbol is not applied twice.
