@@ -885,7 +885,7 @@ Public Class wcTop30Active
     Private Sub SetMinColumnWidth()
         Dim sz As SizeF
         Dim g As Graphics = Graphics.FromHwnd(PictureBox1.Handle)
-        Dim oFont As Font
+        Dim oFont As Font = Nothing
         Dim i As Integer
         Try
             oFont = New Font(m_FontName, m_FontSize)
@@ -897,6 +897,9 @@ Public Class wcTop30Active
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("SetMinColumnWidth", ex.Message)
+        Finally
+            If oFont IsNot Nothing Then oFont.Dispose()
+            g.Dispose()
         End Try
     End Sub
 
@@ -1016,13 +1019,17 @@ Public Class wcTop30Active
     Private Sub SetPositionControl()
         Dim sz As SizeF = New SizeF()
         Dim g As Graphics = Graphics.FromHwnd(PictureBox1.Handle)
-        Dim oFont As Font
-        Dim oFont2 As Font
+        Dim oFont As Font = Nothing
+        Dim oFont2 As Font = Nothing
         Try
             oFont = New Font(m_FontName, m_FontSize, FontStyle.Bold)
             oFont2 = New Font("Ms Sans Serif", 8, FontStyle.Bold)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetPositionCombo", ex.Message)
+        Finally
+            If oFont IsNot Nothing Then oFont.Dispose()
+            If oFont2 IsNot Nothing Then oFont2.Dispose()
+            g.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -1363,13 +1370,13 @@ Public Class wcTop30Active
                 Call InitialComboSymbolType()
                 Call SetRadioBoardType()
                 Call LoadPermissionSetting()
+                Call SetArrTextColumn()
+                Call SetMinColumnWidth()
                 Call DrawHeadGrid()
                 Call DrawRow()
                 Call SetPositionControl()
                 Call SetFontSize()
                 Call SetFontName()
-                Call SetArrTextColumn()
-                Call SetMinColumnWidth()
                 Call SetBgColor()
                 Call SetBorderColor()
                 Call SetSortHeaderBgColor()
