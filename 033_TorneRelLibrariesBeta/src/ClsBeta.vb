@@ -70,9 +70,9 @@ Public Class ClsBeta
         Dim intCount As Integer = 0
         Try
             intCount = arrXY.Length - 1
-            ' The loop runs Period + 1 times, summing backward from the last element, so only the
+            ' The loop runs Period times, summing backward from the last element, so only the
             ' most recent returns are counted.
-            For i As Integer = 0 To CInt(m_Period)
+            For i As Integer = 0 To CInt(m_Period) - 1
                 Sum = arrXY(intCount) + Sum
                 intCount = intCount - 1
             Next
@@ -91,7 +91,7 @@ Public Class ClsBeta
         Dim intCount As Integer = 0
         Try
             intCount = arrRetX.Length - 1
-            For i As Integer = 0 To CInt(m_Period)
+            For i As Integer = 0 To CInt(m_Period) - 1
                 Sum = arrRetX(intCount) + Sum
                 intCount = intCount - 1
             Next
@@ -108,7 +108,7 @@ Public Class ClsBeta
         Dim intCount As Integer = 0
         Try
             intCount = arrRetY.Length - 1
-            For i As Integer = 0 To CInt(m_Period)
+            For i As Integer = 0 To CInt(m_Period) - 1
                 Sum = arrRetY(intCount) + Sum
                 intCount = intCount - 1
             Next
@@ -125,7 +125,7 @@ Public Class ClsBeta
         Dim intCount As Integer = 0
         Try
             intCount = arrX2.Length - 1
-            For i As Integer = 0 To CInt(m_Period)
+            For i As Integer = 0 To CInt(m_Period) - 1
                 Sum = arrX2(intCount) + Sum
                 intCount = intCount - 1
             Next
@@ -142,7 +142,7 @@ Public Class ClsBeta
         Dim intCount As Integer = 0
         Try
             intCount = arrY2.Length - 1
-            For i As Integer = 0 To CInt(m_Period)
+            For i As Integer = 0 To CInt(m_Period) - 1
                 Sum = arrY2(intCount) + Sum
                 intCount = intCount - 1
             Next
@@ -177,9 +177,9 @@ Public Class ClsBeta
         Try
             n = CInt(m_Period)
 
-            ' Needs at least Period prices and a nonzero Period. Otherwise the event reports four
+            ' Needs at least Period + 1 prices and a nonzero Period. Otherwise the event reports four
             ' empty strings.
-            If (arrInput1.Length - n >= 0 And n <> 0) Then
+            If (arrInput1.Length - n >= 1 And n <> 0) Then
                 dblSxy = SumarrXY()
                 dblSrx = SumarrRetX()
                 dblSry = SumarrRetY()
@@ -190,7 +190,8 @@ Public Class ClsBeta
                 'calculate slope value
                 If ((n * dblSXX - Math.Pow(dblSrx, 2)) <> 0) Then
                     Beta = ((n * dblSxy - dblSrx * dblSry) / (n * dblSXX - Math.Pow(dblSrx, 2)))
-
+                Else
+                    Beta = 0
                 End If
 
                 'calculate  alpha_jensen value
@@ -332,7 +333,7 @@ Public Class ClsBeta
             Next
 
         Catch ex As Exception
-
+            arrInput1 = New String() {}
         End Try
 
 
