@@ -37,9 +37,10 @@ Public Class Beta
 
             For XY As Integer = 0 To Comp2.Count - 1
                 If XY = Comp2.Count - 1 Then Exit For
-                ' Pairs the two return series by index, so Comp1 must hold at least as many prices
-                ' as Comp2. Otherwise the exception is swallowed and listX2 and listY2 stay empty.
-                listXY.Add((CDbl(listRetX(XY)) * CDbl(listRetY(XY))).ToString("#,##0.00000"))
+                ' Pairs the two return series aligned at their newest entries, so Comp1 must hold at
+                ' least as many prices as Comp2. Otherwise the exception is swallowed and listX2 and
+                ' listY2 stay empty.
+                listXY.Add((CDbl(listRetX(XY + listRetX.Count - listRetY.Count)) * CDbl(listRetY(XY))).ToString("#,##0.00000"))
 
             Next
 
@@ -64,10 +65,10 @@ Public Class Beta
         Dim intPeriod2 As Integer = 0
 
         Try
-            ' Takes intPeriod + 1 entries from the end of the list, or all of them if there are
-            ' fewer. For example, period 2 over 1, 2, 3, 4 sums 2 + 3 + 4 = 9. An empty list gives
+            ' Takes intPeriod entries from the end of the list, or all of them if there are
+            ' fewer. For example, period 2 over 1, 2, 3, 4 sums 3 + 4 = 7. An empty list gives
             ' 0.
-            intPeriod2 = intPeriod + 1
+            intPeriod2 = intPeriod
             For i As Integer = listSum.Count - 1 To 0 Step -1
                 intCount += 1
                 decValue += CDbl(listSum.Item(i))
