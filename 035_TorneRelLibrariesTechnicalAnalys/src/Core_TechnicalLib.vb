@@ -85,6 +85,7 @@ Public Class TechnicalSIMSSTO
 			TmpTechnical.Calculate()
 
 			If Me.CalculateTechnicals.ContainsKey("STO") Then
+				If Me.CalculateTechnicals.Item("STO") IsNot Nothing Then Me.CalculateTechnicals.Item("STO").Dispose()
 				Me.CalculateTechnicals.Item("STO") = T
 			Else
 				Me.CalculateTechnicals.Add("STO", T)
@@ -215,7 +216,7 @@ Public Class TechnicalSIMSSTO
 			Me.Result = ResultRs
 		End With
 
-		T.Dispose()
+		If Not Me.CalculateTechnicals.ContainsKey("STO") Then T.Dispose()
 	End Sub
 End Class
 
@@ -458,6 +459,7 @@ Public Class TechnicalSIMWILLR
 			TmpTechnical.Calculate()
 
 			If Me.CalculateTechnicals.ContainsKey("TWILLR") Then
+				If Me.CalculateTechnicals.Item("TWILLR") IsNot Nothing Then Me.CalculateTechnicals.Item("TWILLR").Dispose()
 				Me.CalculateTechnicals.Item("TWILLR") = Tw
 			Else
 				Me.CalculateTechnicals.Add("TWILLR", Tw)
@@ -567,7 +569,7 @@ Public Class TechnicalSIMWILLR
 		End If
 
 		Me.Result = ResultRs
-		Tw.Dispose()
+		If Not Me.CalculateTechnicals.ContainsKey("TWILLR") Then Tw.Dispose()
 
 		Return
 ErrHandling:
