@@ -9,7 +9,7 @@ Module GlobalFunctions
     ''' second are identical.
     ''' </summary>
     Public Function GenerateKeyByPrefix(ByVal Prefix As String) As Object
-        Return String.Format("{0}-{1}", Prefix, Date.Now.ToString("yyyyMMddhhmmss"))
+        Return String.Format("{0}-{1}", Prefix, Date.Now.ToString("yyyyMMddHHmmss"))
     End Function
 
     Public Function GetStringShortSource(ByVal strTemp As String) As String
