@@ -192,14 +192,14 @@ Public Class TechnicalII
             fldIi = New Field(fieldname, lngCount)
         End If
 
-        ' Every record's flow is recomputed here in both modes.
-        For lngI = 0 To lngCount - 1
+        ' Every record's flow from the start record is recomputed here in both modes.
+        For lngI = lngStartRecord To lngCount - 1
             Dim dblHigh As Double = fldHigh.GetValue(lngI)
             Dim dblLow As Double = fldLow.GetValue(lngI)
             Dim dblClose As Double = fldClose.GetValue(lngI)
-            ' Volume is held as an Integer. A volume beyond the Integer range throws, which
+            ' Volume is held as a Long. A volume beyond the Long range throws, which
             ' ends in error 1105.
-            Dim lngVolume As Integer = fldVolume.GetValue(lngI)
+            Dim lngVolume As Long = fldVolume.GetValue(lngI)
             Dim dblNum As Double = 0
             Dim dblDen As Double = 0
             ' When high equals low, the divisor becomes 1 to avoid dividing by zero. The
@@ -219,7 +219,7 @@ Public Class TechnicalII
         Dim dblIi As Double
         ' Each window ends at lngI + Periods - 1; with Periods 3, record 2 holds the sum of
         ' records 0 to 2. With fewer records than Periods the loop does not run.
-        For lngI = 0 To (lngCount - intPeriods)
+        For lngI = lngStartRecord To (lngCount - intPeriods)
             Dim j As Integer
             For j = 0 To intPeriods - 1
                 dblIi = dblIi + fldIsNum.GetValue(lngI + j)
@@ -840,6 +840,12 @@ Public Class TechnicalPERF
         ' The base is always the start record's price, even in partial mode, so a new record
         ' stays comparable with earlier ones.
         Dim fldFirst As Double = fldPrice.GetValue(lngIStart)
+        For lngK As Integer = lngJ - 1 To lngIStart Step -1
+            If fldPrice.GetValue(lngK) <> Technical.NULL_VALUE Then
+                fldNum = fldPrice.GetValue(lngK)
+                Exit For
+            End If
+        Next
 
 
         For lngJ = lngJ To lngCount - 1
