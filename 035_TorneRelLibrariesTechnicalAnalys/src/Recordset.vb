@@ -225,18 +225,18 @@ Public Class Recordset
             Fields(33).Items.Add(CStr(CostAvgLocalInvestor))
             Fields(34).Items.Add(CStr(CostAvgProprietary))
             Fields(35).Items.Add(CStr(CostAvgInstitutions))
-            Fields(36).Items.Add(CStr(RealizedForeign))
-            Fields(37).Items.Add(CStr(RealizedInvestor))
-            Fields(38).Items.Add(CStr(RealizedProprietary))
-            Fields(39).Items.Add(CStr(RealizedInstitutions))
-            Fields(40).Items.Add(CStr(UnRealizedForeign))
-            Fields(41).Items.Add(CStr(UnRealizedInvestor))
-            Fields(42).Items.Add(CStr(UnRealizedProprietary))
-            Fields(43).Items.Add(CStr(UnRealizedInstitutions))
-            Fields(44).Items.Add(CStr(APForeign))
-            Fields(45).Items.Add(CStr(APInvestor))
-            Fields(46).Items.Add(CStr(APProprietary))
-            Fields(47).Items.Add(CStr(APInstitutions))
+            Fields(40).Items.Add(CStr(RealizedForeign))
+            Fields(41).Items.Add(CStr(RealizedInvestor))
+            Fields(42).Items.Add(CStr(RealizedProprietary))
+            Fields(43).Items.Add(CStr(RealizedInstitutions))
+            Fields(44).Items.Add(CStr(UnRealizedForeign))
+            Fields(45).Items.Add(CStr(UnRealizedInvestor))
+            Fields(46).Items.Add(CStr(UnRealizedProprietary))
+            Fields(47).Items.Add(CStr(UnRealizedInstitutions))
+            Fields(36).Items.Add(CStr(APForeign))
+            Fields(37).Items.Add(CStr(APInvestor))
+            Fields(38).Items.Add(CStr(APProprietary))
+            Fields(39).Items.Add(CStr(APInstitutions))
 
             Fields(48).Items.Add(CStr(CostAvgTXIUF))
             Fields(49).Items.Add(CStr(CostAvgTXIUC))
@@ -294,7 +294,7 @@ Public Class Recordset
     End Sub
 
     ''' <summary>
-    ''' If row RowIndex already has a nonzero Avg, it is recomputed and overwritten in place.
+    ''' If row RowIndex already has an Avg, it is recomputed and overwritten in place.
     ''' Otherwise a new Avg value is appended, so that path expects RowIndex to be the next row
     ''' without an Avg.
     ''' </summary>
@@ -302,8 +302,8 @@ Public Class Recordset
         Try
             Dim m_Avg As Decimal
             m_Avg = 0
-            ' AndAlso reads Items(RowIndex) only after the count check confirms the row exists.
-            If Me.GetField("Avg").Items.Count > RowIndex AndAlso CDbl(Me.GetField("Avg").Items(RowIndex)) <> 0 Then
+            ' The count check confirms the row already has an Avg entry.
+            If Me.GetField("Avg").Items.Count > RowIndex Then
                 ' Unlike AddNewRecord, zero volume falls back to Close here, not to the Low/High
                 ' midpoint.
                 If CDbl(Me.GetField("Volume").Items(RowIndex)) <> 0 Then
@@ -397,7 +397,12 @@ Public Class Recordset
         Try
             Dim TempField As Field = Nothing
             If FieldsOptimize.ContainsKey(FieldName.ToUpper) Then
-                Fields.RemoveAt(FieldsOptimize.Item(FieldName.ToUpper))
+                Dim RemovedIndex As Integer = FieldsOptimize.Item(FieldName.ToUpper)
+                Fields.RemoveAt(RemovedIndex)
+                FieldsOptimize.Remove(FieldName.ToUpper)
+                For Each Key As String In New List(Of String)(FieldsOptimize.Keys)
+                    If FieldsOptimize(Key) > RemovedIndex Then FieldsOptimize(Key) -= 1
+                Next
                 Return
             End If
             For Each TempField In Fields
