@@ -27,7 +27,7 @@ Public Class SerializeProvider
     End Property
 
     Public Overridable Sub Save()
-        If (FileName.Length > 0) Then Me.Save(FileName)
+        If Not String.IsNullOrEmpty(FileName) Then Me.Save(FileName)
     End Sub
 
     Public Overridable Sub Save(ByVal fileName As String)
@@ -44,7 +44,13 @@ Public Class SerializeProvider
             If chleckfile.Exists Then chleckfile.Delete()
 
             stream = New FileStream(tempfile, FileMode.Create)
-            Me.Save(stream)
+            Try
+                Me.Save(stream)
+            Catch
+                stream.Close()
+                chleckfile.Delete()
+                Throw
+            End Try
             stream.Close()
 
             ' The target is overwritten only after serialization has finished, so a failed Save
