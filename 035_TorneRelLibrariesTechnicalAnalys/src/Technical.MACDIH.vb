@@ -212,7 +212,7 @@ Public Class TechnicalMACDIH
             tnLongMA.CalculateMode = CalculationModes.PartialRecords
             tnLongMA.CustomFieldSource = fldClose
             If Me.SupportRealtimePortalCalculation Then
-                tnShortMA.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                tnLongMA.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             tnLongMA.Calculate()
         Else
@@ -264,7 +264,7 @@ Public Class TechnicalMACDIH
             tnDEA.CalculateMode = CalculationModes.PartialRecords
             tnDEA.CustomFieldSource = fldDIFF
             If Me.SupportRealtimePortalCalculation Then
-                tnShortMA.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                tnDEA.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             tnDEA.Calculate()
             intStart = n - 1
@@ -371,7 +371,7 @@ Public Class TechnicalMACDIH
 
             ' Starts at Long Cycle + Signal Periods, 35 with the defaults, so that i - 1 (34) is
             ' past the signal warm-up of 33.
-            For i = sglLongCycle + sglSignalPeriod To n
+            For i = sglLongCycle + sglSignalPeriod To n - 1
 
                 curMACD = fldDIFF.GetValue(i)
                 curSignal = fldDEA.GetValue(i)
