@@ -234,7 +234,7 @@ Public Class TechnicalMACDO
         If Me.Simulation Then
 
             ' With the defaults the loop starts at 35, so i - 1 is past the warm-up of 33.
-            For i = sglShortCycle + sglSignalPeriods To n
+            For i = Math.Max(sglShortCycle + sglSignalPeriods, nStart) To n - 1
 
                 curMACD = rsMACD.GetField("MACD").GetValue(i)
                 curSignal = rsMACD.GetField(MACD_SIGNAL_STRING).GetValue(i)
