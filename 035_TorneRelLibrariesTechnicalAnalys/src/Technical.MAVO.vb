@@ -117,7 +117,7 @@ Public Class TechnicalMAVO
             tn2.CalculateMode = CalculationModes.PartialRecords
             tn2.Db = Db
             If Me.SupportRealtimePortalCalculation Then
-                tn1.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                tn2.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             tn2.CustomFieldSource = fldValue
             tn2.Calculate()
@@ -199,7 +199,6 @@ Public Class TechnicalMAVO
             CalculateFields.Add(MAVOName, fldMAVO)
         End If
 
-        rsMA1.Dispose()
         rsMA1.Dispose()
 
         Me.Result = rsResult
