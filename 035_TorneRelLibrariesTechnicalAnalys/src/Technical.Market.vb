@@ -598,14 +598,15 @@ Public Class TechnicalEP_PE_BAND
                 IsNotNullResult = True
             End If
 
-            If Element_PE = NULL_VALUE Then
+            If Element_PE = NULL_VALUE OrElse Element_VALUE = NULL_VALUE Then
                 Element_PE = NULL_VALUE
+                EP_value = 0
             Else
                 EP_value = Element_PE * Element_VALUE
             End If
 
             If Not IsNotNullResult Then
-            ElseIf Element_STD <> NULL_VALUE AndAlso Element_PE <> NULL_VALUE Then
+            ElseIf Element_STD <> NULL_VALUE AndAlso Element_PE <> NULL_VALUE AndAlso Element_VALUE <> NULL_VALUE Then
                 Field_PE_Top1.SetValue(ii, EP_value + (1 * PE_MUL * Element_STD))
                 Field_PE_Top2.SetValue(ii, EP_value + (2 * PE_MUL * Element_STD))
                 Field_PE_Bot1.SetValue(ii, EP_value - (1 * PE_MUL * Element_STD))
