@@ -1211,7 +1211,7 @@ Public MustInherit Class Technical
             ' Walks upward so each slot i + |Shifts| is read before the loop reaches and
             ' overwrites it. With Shifts = -2, index 0 gets the old value at 2.
             For i As Integer = 0 To Count - 1
-                If i + Shifts <= Count Then
+                If i - Shifts < Count Then
                     Value = fieldData.GetValue(i + (-1 * Shifts))
                 Else
                     Value = Technical.NULL_VALUE
@@ -1333,7 +1333,7 @@ Public MustInherit Class Technical
 
         End If
 
-        objRecord = objMA.Result
+        If objMA IsNot Nothing Then objRecord = objMA.Result
 
         Return objRecord
     End Function
