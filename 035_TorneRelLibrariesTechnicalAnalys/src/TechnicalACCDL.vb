@@ -101,7 +101,7 @@ Public Class TechnicalACCDL
         Dim Low As Double
         Dim Close As Double
 
-        Dim Volume As Integer
+        Dim Volume As Long
         Dim dvResult As Integer
 
 
@@ -110,9 +110,9 @@ Public Class TechnicalACCDL
             Low = fldLow.GetValue(n)
             Close = fldSource.GetValue(n)
 
-            ' CInt rounds fractional volume to the nearest whole number, and a volume beyond
-            ' the Integer range raises an overflow.
-            Volume = CInt(fldVolume.GetValue(n))
+            ' CLng rounds fractional volume to the nearest whole number, and a volume beyond
+            ' the Long range raises an overflow.
+            Volume = CLng(fldVolume.GetValue(n))
 
             'true range
             Dim k As Double = 0
