@@ -82,10 +82,10 @@ Public Class TechnicalACCS
 
         ' Now, it is the number of the record after the last one in which
         ' we encountered an error
-        Dim start As Integer = startPos + 1
+        Dim start As Integer = startPos
 
         ' The total is seeded with the swing index of record 1, and accumulation begins at
-        ' record 3.
+        ' record 2.
         Dim accswi As Double = Convert.ToDouble(rstechSWG.GetValue("SI", 1))
 
         Dim accswIField As Field = Nothing
