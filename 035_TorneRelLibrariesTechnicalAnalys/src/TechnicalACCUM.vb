@@ -77,10 +77,14 @@ Public Class TechnicalACCUM
         If Not Me.CalculateMode = Technical.CalculationModes.PartialRecords OrElse Not Me.CalculateFields.ContainsKey(strAccum) OrElse Me.CalculateFields(strAccum) Is Nothing Then
             fieldAccum = New Field(strAccum, rec_count)
         Else
-            fieldAccum = Me.CalculateFields(strAccum)
-            ' PrevValue holds the total at the record before the last, so the last record can be
-            ' recomputed without rereading the history.
-            PreviousValue = Me.CalculateValues("PrevValue")
+            Dim fieldPrev As Field = Me.CalculateFields(strAccum)
+            ' The cached totals are copied into a field sized for the current record count, and
+            ' the last record is recomputed from the total at the record before it.
+            fieldAccum = New Field(strAccum, rec_count)
+            For position = 0 To rec_count - 2
+                fieldAccum.SetValue(position, fieldPrev.GetValue(position))
+            Next
+            PreviousValue = fieldPrev.GetValue(rec_count - 2)
             startPosition = rec_count - 1
         End If
 
