@@ -66,9 +66,9 @@ Public Class TechnicalADLINEV
             adv = rs.GetField("AdvValue").GetValue(i)
             dec = rs.GetField("DecValue").GetValue(i)
             If adv <> NULL_VALUE AndAlso dec <> NULL_VALUE Then
-                ' Both sides must be present and nonzero; otherwise the bar gets NULL_VALUE.
+                ' Both sides must be present and at least one nonzero; otherwise the bar gets NULL_VALUE.
                 ' Example: 5,000,000 and 3,000,000 give 2,000,000.
-                If adv <> 0 AndAlso dec <> 0 Then
+                If adv <> 0 OrElse dec <> 0 Then
                     calculateValue = adv - dec
                 Else
                     calculateValue = NULL_VALUE
