@@ -124,13 +124,13 @@ Public Class TechnicalALG
                 LipsTech.CalculateMode = Technical.CalculationModes.PartialRecords
                 LipsTech.Db = Me.Db
                 LipsTech.Parameters(0).Value = 5
-                LipsTech.Parameters(1).Value = 2
+                LipsTech.Parameters(1).Value = 3
                 LipsTech.CustomFieldSource = f1
                 LipsTech.Calculate()
             Else
-                ' Lips uses period 5 and a last argument of 2. These are the same values the
+                ' Lips uses period 5 and a last argument of 3. These are the same values the
                 ' partial branch writes into Parameters(0) and Parameters(1).
-                LipsTech = Technical.GetMovingTechnical(Me.MAType, Me.Db, AverageField, 5, 0.65, New Field(LIPS_FIELD), Decimal.Zero, Me.CalculateMode, False, False, 2)
+                LipsTech = Technical.GetMovingTechnical(Me.MAType, Me.Db, AverageField, 5, 0.65, New Field(LIPS_FIELD), Decimal.Zero, Me.CalculateMode, False, False, 3)
                 If Me.CalculateTechnicals.ContainsKey(LIPS_FIELD) Then
                     Me.CalculateTechnicals(LIPS_FIELD) = LipsTech
                 Else
