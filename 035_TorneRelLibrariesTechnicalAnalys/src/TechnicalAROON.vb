@@ -74,7 +74,7 @@ Public Class TechnicalAROON
         If Me.FieldResult Is Nothing Then
             aroonDownFldResult = TechnicalAROON.AROON_DOWN_STRING
         Else
-            aroonDownFldResult = Me.FieldResult.Fieldname
+            aroonDownFldResult = Me.FieldResult.Fieldname & "_" & TechnicalAROON.AROON_DOWN_STRING
         End If
 
         currentDb = Me.Db
@@ -96,7 +96,7 @@ Public Class TechnicalAROON
             If totalRecords <> highField.Items.Count Then
                 highField.Items.Add(Technical.NULL_VALUE)
             End If
-            startRecIdx = totalRecords - 1
+            startRecIdx = Math.Max(totalRecords - 1, aroonPeriods - 1)
         Else
             highField = New Field("High", totalRecords)
         End If
@@ -134,7 +134,7 @@ Public Class TechnicalAROON
             If totalRecords <> lowField.Items.Count Then
                 lowField.Items.Add(Technical.NULL_VALUE)
             End If
-            startRecIdx = totalRecords - 1
+            startRecIdx = Math.Max(totalRecords - 1, aroonPeriods - 1)
         Else
             lowField = New Field("Low", totalRecords)
         End If
@@ -175,7 +175,7 @@ Public Class TechnicalAROON
             If totalRecords <> aroonDnField.Items.Count Then
                 aroonDnField.Items.Add(Technical.NULL_VALUE)
             End If
-            startRecIdx = totalRecords - 1
+            startRecIdx = Math.Max(totalRecords - 1, aroonPeriods - 1)
         Else
             aroonUpField = New Field(aroonUpFldResult, totalRecords)
             aroonDnField = New Field(aroonDownFldResult, totalRecords)
