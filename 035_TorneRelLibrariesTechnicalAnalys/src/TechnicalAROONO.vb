@@ -98,7 +98,7 @@ Public Class TechnicalAROONO
                 FieldHigh.Items.Add(CType(Technical.NULL_VALUE, String))
             End If
 
-            StartRecord = Recordcount - 1
+            StartRecord = Math.Max(Recordcount - 1, StartRecord)
         Else
             FieldHigh = New Field("High", Recordcount)
         End If
@@ -152,7 +152,7 @@ Public Class TechnicalAROONO
                 FieldLow.Items.Add(CType(Technical.NULL_VALUE, String))
             End If
 
-            StartRecord = Recordcount - 1
+            StartRecord = Math.Max(Recordcount - 1, StartRecord)
         Else
             FieldLow = New Field("Low", Recordcount)
         End If
@@ -198,7 +198,7 @@ Public Class TechnicalAROONO
                 FieldResult.Items.Add(CType(Technical.NULL_VALUE, String))
             End If
 
-            StartRecord = Recordcount - 1
+            StartRecord = Math.Max(Recordcount - 1, StartRecord)
         Else
             FieldResult = New Field(AROON_UP_STRING, Recordcount)
         End If
