@@ -169,8 +169,7 @@ Public Class TechnicalATR
                     MAtrValue = ((PMAtrValue * (PeriodInDay - 1)) + _
                                 (TR.Result.GetField("TR").GetValue(Entry))) / PeriodInDay
                 Else
-                    MAtrValue = ((PMAtrValue * (PeriodInDay - 1)) + _
-                                            (TR.Result.GetField("TR").GetValue(Entry))) / PeriodInDay
+                    MAtrValue = Technical.NULL_VALUE
                 End If
             End If
 
@@ -214,7 +213,9 @@ Public Class TechnicalATR
 
         Result = DbOut
 
-        TR.Dispose()
+        If Not CalculateTechnicals.ContainsKey("TR") OrElse CalculateTechnicals("TR") IsNot TR Then
+            TR.Dispose()
+        End If
 
         Exit Sub
 ' Any runtime error surfaces as error 1105 with a generic message.
