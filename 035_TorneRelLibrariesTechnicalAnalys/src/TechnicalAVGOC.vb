@@ -64,8 +64,12 @@ Public Class TechnicalAVGOC
 
             op = rs.GetField("Open").GetValue(i)
             cl = rs.GetField("Close").GetValue(i)
-            ' Inputs are not checked for NULL_VALUE. Example: Open 20 and Close 21 give 20.5.
-            value = (op + cl) / 2
+            ' A NULL_VALUE input gives NULL_VALUE. Example: Open 20 and Close 21 give 20.5.
+            If op = NULL_VALUE OrElse cl = NULL_VALUE Then
+                value = NULL_VALUE
+            Else
+                value = (op + cl) / 2
+            End If
 
             If MyBase.IsNotNullResult = False AndAlso value <> NULL_VALUE Then
                 MyBase.IsNotNullResult = True
