@@ -68,9 +68,9 @@ Public Class TechnicalAVGOHLC
             lo = rs.GetField("Low").GetValue(i)
             cl = rs.GetField("Close").GetValue(i)
             op = rs.GetField("Open").GetValue(i)
-            ' Inputs are not checked for NULL_VALUE. Example: High 12, Low 9, Close 11 and Open 10
+            ' A bar with any input at NULL_VALUE gives NULL_VALUE. Example: High 12, Low 9, Close 11 and Open 10
             ' give 42 / 4 = 10.5.
-            value = (hi + lo + cl + op) / 4
+            value = If(hi = NULL_VALUE OrElse lo = NULL_VALUE OrElse cl = NULL_VALUE OrElse op = NULL_VALUE, NULL_VALUE, (hi + lo + cl + op) / 4)
 
             If MyBase.IsNotNullResult = False AndAlso value <> NULL_VALUE Then
                 MyBase.IsNotNullResult = True
