@@ -58,9 +58,9 @@ Public Class TechnicalAVGPrice
             If Avg_Price = 0 OrElse Avg_Price = -900000000.0 Then
                 ' For example, Value 5000 and Volume 100 give 5000 * 10 / 100 = 500. Volume 0
                 ' gives Infinity, which the range check below replaces, or NaN when Value is also
-                ' 0, which passes the check.
+                ' 0, which the check also replaces.
                 Avg_Price = Rs.GetField("Value").GetValue(I) * 10 / Rs.GetField("Volume").GetValue(I)
-                If Avg_Price < Rs.GetField("Low").GetValue(I) OrElse Avg_Price > Rs.GetField("High").GetValue(I) Then
+                If Not (Avg_Price >= Rs.GetField("Low").GetValue(I) AndAlso Avg_Price <= Rs.GetField("High").GetValue(I)) Then
                     ' A result outside the bar's range falls back to the midpoint. For example,
                     ' Low 10 and High 12 give 11.
                     Avg_Price = (Rs.GetField("Low").GetValue(I) + Rs.GetField("High").GetValue(I)) / 2
