@@ -62,8 +62,7 @@ Public Class TechnicalActivity
         'Get Virtual DB
         On Error GoTo ERR_Renamed
 
-        ' Errors from here on end the method without raising, because the ERR_Renamed label has no
-        ' handler code.
+        ' Errors from here on are passed on to the caller by the ERR_Renamed handler.
         dbLocal = Db
 
         'Get Price
@@ -127,6 +126,7 @@ Public Class TechnicalActivity
         Exit Sub
 
 ERR_Renamed:
+        Throw Err.GetException()
     End Sub
 
 End Class
