@@ -110,9 +110,11 @@ Public Class TechnicalACC
             If Me.CalculateFields.ContainsKey(SThisResultFieldName) AndAlso Not Me.CalculateFields(SThisResultFieldName) Is Nothing Then
                 resultfield = Me.CalculateFields(SThisResultFieldName)
                 ' The new slot starts as a copy of the previous value, and the loop then
-                ' overwrites index iCount - 1. This append happens on every partial run,
-                ' without the record-count check the other indicators use.
-                resultfield.Items.Add(resultfield.Items(resultfield.Items.Count - 1))
+                ' overwrites index iCount - 1. The append happens only when the record
+                ' count grew, as in the other indicators.
+                If iCount <> resultfield.Items.Count Then
+                    resultfield.Items.Add(resultfield.Items(resultfield.Items.Count - 1))
+                End If
                 iStartIndex = iCount - 1
             Else
                 resultfield = New Field(SThisResultFieldName, iCount)
@@ -205,7 +207,7 @@ Public Class TechnicalAC
         If Me.FieldResult Is Nothing Then
             sThisResultField_AO = TechnicalAC.AO_STRING
         Else
-            sThisResultField_AO = Me.FieldResult.Fieldname
+            sThisResultField_AO = Me.FieldResult.Fieldname & "_" & TechnicalAC.AO_STRING
         End If
 
         Dim objDb As Database = Db
