@@ -174,7 +174,7 @@ Public Class TechnicalBBW
                 End If
             Next
             MAField = MaFld
-            BBWField = New Field(BBW_STRING, rCount)
+            If BBWField Is Nothing Then BBWField = New Field(BBW_STRING, rCount)
             ' Example: top 104, bottom 96 and average 100 give a width of 8 / 100 = 0.08.
             For count = BollStartPos To rCount - 1
                 'get the value of the ma
@@ -186,13 +186,18 @@ Public Class TechnicalBBW
                 If bwMa = Technical.NULL_VALUE Then bwMa = 0
                 If bwTop = Technical.NULL_VALUE Then bwTop = 0
                 If bwBottom = Technical.NULL_VALUE Then bwBottom = 0
-                BBWField.SetValue(count, (bwTop - bwBottom) / bwMa)
+                If bwMa = 0 Then
+                    BBWField.SetValue(count, Technical.NULL_VALUE)
+                Else
+                    BBWField.SetValue(count, (bwTop - bwBottom) / bwMa)
+                End If
             Next
         End If
         ' The previous Result is disposed before it is replaced.
         If Result IsNot Nothing Then Result.Dispose()
         Dim rst As New Recordset
 
+        If Disabled = False Then
         rst.AddField(BBWField)
         UpdateFiledInfo(TopField)
         UpdateFiledInfo(MAField)
@@ -213,6 +218,7 @@ Public Class TechnicalBBW
         If CalculateFields.ContainsKey(BBW_STRING) Then
             CalculateFields(BBW_STRING) = BBWField
         Else : CalculateFields.Add(BBW_STRING, BBWField)
+        End If
         End If
         ' SetPosition moved the database cursor, so it is returned to the first record.
         Db.MoveFirst()
