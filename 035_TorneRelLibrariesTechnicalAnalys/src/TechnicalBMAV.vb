@@ -135,7 +135,7 @@ Public Class TechnicalBMAV
 
             Dim lastCalcRecord As Integer
             If LastSignalPrice <> 0 AndAlso SignalPriceMode = Technical.SignalPriceModes.FutureMode Then
-                lastCalcRecord = recordCount
+                lastCalcRecord = recordCount - 1
             Else
                 lastCalcRecord = recordCount - 1
             End If
@@ -295,11 +295,8 @@ Public Class TechnicalBMAV
             End If
 
             Dim newFieldMAv As Field = resultField
-            ' ReplaceShift is applied here only to the average field. The band fields are
-            ' added as they are.
-            If Parameter2Value <> 0 Then
-                ReplaceShift(newFieldMAv, Parameter2Value)
-            End If
+            ' The average already carries the shift from GetMovingTechnical, and the band
+            ' fields are built from it, so all fields are added as they are.
 
             ' The previous result is disposed before it is replaced.
             If Result IsNot Nothing Then
