@@ -55,14 +55,14 @@ Public Class TechnicalBVS
         mlStartCalcIdx = 0
 
         resultField = Nothing
-        ' Partial mode reuses the cached field, adds one slot when a record was appended, and
+        ' Partial mode reuses the cached field, adds one slot for each appended record, and
         ' recomputes only the last record.
         If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(fieldCode) Then
             resultField = CalculateFields.Item(fieldCode)
 
-            If Not mlRecCount = resultField.Items.Count Then
+            While resultField.Items.Count < mlRecCount
                 resultField.Items.Add(NULL_VALUE)
-            End If
+            End While
 
             mlStartCalcIdx = mlRecCount - 1
         Else
