@@ -118,7 +118,7 @@ Public Class TechnicalBasis
 
             Result = Rst
         Catch ex As Exception
-
+            Result = Nothing
         End Try
     End Sub
 
