@@ -121,7 +121,7 @@ Public Class TechnicalBuySellVolume
             If Not Me.IsNotNullResult AndAlso (dataVal <> NULL_VALUE) Then Me.IsNotNullResult = True
             ' If the chart does not show board lots, counts are scaled to shares. For example, 25
             ' with BoardLot 100 becomes 2500.
-            If Not Me.DisplayAsBoardLot Then dataVal *= Me.BoardLot
+            If Not Me.DisplayAsBoardLot AndAlso dataVal <> NULL_VALUE Then dataVal *= Me.BoardLot
             dataField.SetValue(i, dataVal)
         Next
         ' end volume
