@@ -103,11 +103,11 @@ Public Class TechnicalCMF
                 volSum += Convert.ToDouble(rsSource.GetValue("Volume", i - j))
             Next
 
-            ' If the window's total volume is zero, the value is 1.
+            ' If the window's total volume is zero, the value is 0.
             If volSum <> 0 Then
                 cmfValue = mfvSum / volSum
             Else
-                cmfValue = 1
+                cmfValue = 0
             End If
 
             If Me.IsNotNullResult = False AndAlso cmfValue <> NULL_VALUE Then
