@@ -112,9 +112,12 @@ Public Class TechnicalCMO
 
             Next
             Db.MovePrevious()
-            ' If every close in the window is equal, both sums are 0 and the Double division gives
-            ' NaN instead of raising.
-            CMO = 100 * (UpSum - DownSum) / (UpSum + DownSum)
+            ' If every close in the window is equal, both sums are 0 and the result is null.
+            If UpSum + DownSum = 0 Then
+                CMO = Technical.NULL_VALUE
+            Else
+                CMO = 100 * (UpSum - DownSum) / (UpSum + DownSum)
+            End If
 
             If Not IsNotNullResult AndAlso CMO <> Technical.NULL_VALUE Then
                 IsNotNullResult = True
