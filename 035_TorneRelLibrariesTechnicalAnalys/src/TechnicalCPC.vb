@@ -261,10 +261,10 @@ Public Class TechnicalCPC
 
         ' save any last minute changes made to the fields
         If Me.CalculateFields.ContainsKey(FieldResult.Fieldname) Then
-            ' The cache entry under the result name is replaced with the smoothed field.
-            Me.CalculateFields(FieldResult.Fieldname) = RsMo3.GetField("MA")
+            ' The cache entry under the result name keeps the raw combined field.
+            Me.CalculateFields(FieldResult.Fieldname) = FieldResult
         Else
-            Me.CalculateFields.Add(FieldResult.Fieldname, RsMo3.GetField("MA"))
+            Me.CalculateFields.Add(FieldResult.Fieldname, FieldResult)
         End If
         Result = RsResult
     End Sub
