@@ -156,7 +156,7 @@ Public Class TechnicalCVO
                 ' When either average is 0 the formula is skipped. CVO then keeps its value from
                 ' the previous record (0 on the first), which is still written below.
                 If MAhlPrev <> 0 AndAlso MAhlCurr <> 0 Then
-                    CVO = ((MAhlPrev / (MAhlPrev - MAhlCurr)) - 1) * 100
+                    CVO = ((MAhlCurr - MAhlPrev) / MAhlPrev) * 100
                 End If
 
                 If Not IsNotNullResult AndAlso CVO <> Technical.NULL_VALUE Then
