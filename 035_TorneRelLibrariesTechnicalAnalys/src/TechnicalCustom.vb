@@ -120,8 +120,9 @@ Public Class TechnicalCustom
 
                             ' The type is applied only when it parses as 0, 1 or 2. Any other
                             ' value keeps Line without an error.
-                            If arrTempSerie.GetUpperBound(0) >= 2 AndAlso arrTempSerie(2) <> "" AndAlso IsNumeric(arrTempSerie(2)) AndAlso Integer.Parse(arrTempSerie(2)) >= 0 AndAlso Integer.Parse(arrTempSerie(2)) <= 2 Then
-                                SerieType = CType(Integer.Parse(arrTempSerie(2)), LineSerie.LineSerieTypes)
+                            Dim nSerieType As Integer
+                            If arrTempSerie.GetUpperBound(0) >= 2 AndAlso arrTempSerie(2) <> "" AndAlso IsNumeric(arrTempSerie(2)) AndAlso Integer.TryParse(arrTempSerie(2), nSerieType) AndAlso nSerieType >= 0 AndAlso nSerieType <= 2 Then
+                                SerieType = CType(nSerieType, LineSerie.LineSerieTypes)
                             End If
 
                             If arrTempSerie.GetUpperBound(0) >= 3 AndAlso arrTempSerie(3) <> "" Then
@@ -191,12 +192,12 @@ Public Class TechnicalCustom
                             Dim strCompileVariables As String()
 
                             ' An assignment splits at the first "=", so the expression may
-                            ' contain further "=" signs. The name part is not trimmed.
+                            ' contain further "=" signs. The name part is trimmed.
                             If strScriptLine.IndexOf("=") <> -1 Then
                                 Dim CharPosition As Integer = strScriptLine.IndexOf("=")
 
                                 strCompileVariables = New String(1) {"", ""}
-                                strCompileVariables(0) = strScriptLine.Substring(0, CharPosition) 'Variable
+                                strCompileVariables(0) = strScriptLine.Substring(0, CharPosition).Trim 'Variable
                                 strCompileVariables(1) = strScriptLine.Substring(CharPosition + 1, strScriptLine.Length - CharPosition - 1) 'value
 
                                 ' Variables are never cleared between records. A variable read
