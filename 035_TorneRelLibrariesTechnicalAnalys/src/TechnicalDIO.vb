@@ -92,6 +92,11 @@ Public Class TechnicalDIO
             TDX.Calculate()
 
             If Me.CalculateTechnicals.ContainsKey("TDX") Then
+                ' Release the DX calculation being replaced
+                Dim OldDX As Technical = Me.CalculateTechnicals("TDX")
+                OldDX.CalculateTechnicals("TDIP").Dispose()
+                OldDX.CalculateTechnicals("TDIN").Dispose()
+                OldDX.Dispose()
                 Me.CalculateTechnicals("TDX") = TDX
             Else
                 Me.CalculateTechnicals.Add("TDX", TDX)
@@ -146,11 +151,6 @@ Public Class TechnicalDIO
         Else
             Me.CalculateFields.Add(DIO_STRING, D)
         End If
-
-        'clean up
-        TDIP.Dispose()
-        TDIN.Dispose()
-        TDX.Dispose()
 
         ' Return calculation
         Me.Result = Rs1
