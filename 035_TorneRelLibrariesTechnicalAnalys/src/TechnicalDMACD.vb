@@ -89,14 +89,14 @@ Public Class TechnicalDMACD
         Dim _MacdString1 As String
         Dim _MacdString2 As String
 
-        ' When FieldResult is set, both MACD fields take its name. The signal and histogram fields
-        ' always keep their constant names.
+        ' When FieldResult is set, the first MACD field takes its name. The second MACD, signal and
+        ' histogram fields always keep their constant names.
         If Me.FieldResult Is Nothing Then
             _MacdString1 = TechnicalDMACD.MACD1_STRING
             _MacdString2 = TechnicalDMACD.MACD2_STRING
         Else
             _MacdString1 = Me.FieldResult.Fieldname
-            _MacdString2 = Me.FieldResult.Fieldname
+            _MacdString2 = TechnicalDMACD.MACD2_STRING
         End If
         Dim _db As Database
         Dim _rs As Recordset
