@@ -91,15 +91,14 @@ Public Class TechnicalDPO
             If recordCount <> _field.Items.Count Then
                 _field.Items.Add(Technical.NULL_VALUE)
             End If
-            ' In partial mode the loop starts at recordCount - 2, so the last two records are
-            ' recomputed.
-            centre = recordCount - 1
+            ' In partial mode the loop starts at the first record whose shifted average has just
+            ' become available.
+            centre = Max(centre, centre + recordCount - periods)
         Else
             _field = New Field(_sourceString, recordCount)
         End If
         Dim _value, _check As Double
-        ' Any exception outside the inner Try ends the loop silently. Records after that point
-        ' keep their earlier values.
+        ' Any exception outside the inner Try ends the loop and is passed on to the caller.
         Try
             For i = centre - 1 To recordCount - 1
                 Try
@@ -129,7 +128,7 @@ Public Class TechnicalDPO
                 End If
             Next i
         Catch ex1 As Exception
-
+            Throw
         End Try
 
         ' The previous result is disposed before it is replaced.
