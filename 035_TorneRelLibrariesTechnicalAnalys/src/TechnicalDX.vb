@@ -80,7 +80,7 @@ Public Class TechnicalDX
 
         _moving_dip = _tempTechnical.Result
 
-        If Me.CalculateMode = Technical.CalculationModes.PartialRecords AndAlso Me.CalculateTechnicals.ContainsKey("TDIP") Then
+        If Me.CalculateMode = Technical.CalculationModes.PartialRecords AndAlso Me.CalculateTechnicals.ContainsKey("TDIN") Then
             _tempTechnical = Me.CalculateTechnicals.Item("TDIN")
             _tempTechnical.CalculateMode = Technical.CalculationModes.PartialRecords
             _tempTechnical.Db = Me.Db
