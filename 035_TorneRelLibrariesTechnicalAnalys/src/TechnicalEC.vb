@@ -159,7 +159,7 @@ Public Class TechnicalEC
                             Dim arrDate As String() = Split(arrItem(0).Trim, " ", -1, CompareMethod.Text)
                             Dim arrSource As String() = Split(arrDate(0), "/", -1, CompareMethod.Text)
                             Dim _sDate As String = ""
-                            If InStr(fd.Items(I), ":") > 0 Then
+                            If arrDate.Length > 1 Then
                                 Dim _sHH As String = "", _sMM As String = "", _sDD As String = ""
                                 If arrSource(2).Length = 2 Then
                                     _sHH = "20" & arrSource(2)
@@ -236,11 +236,11 @@ Public Class TechnicalEC
                             ' The first trade on a date wins, and later ones with the same
                             ' side are ignored. Sides other than LONG or SHORT are dropped. An
                             ' exception on a line skips only that line.
-                            If arrItem(1).ToUpper = "LONG" Then
+                            If arrItem(1).Trim.ToUpper = "LONG" Then
                                 If Not dictItemBuy.ContainsKey(_sDate) Then
                                     dictItemBuy.Add(_sDate, arrItem(2))
                                 End If
-                            ElseIf arrItem(1).ToUpper = "SHORT" Then
+                            ElseIf arrItem(1).Trim.ToUpper = "SHORT" Then
                                 If Not dictItemSell.ContainsKey(_sDate) Then
                                     dictItemSell.Add(_sDate, arrItem(2))
                                 End If
