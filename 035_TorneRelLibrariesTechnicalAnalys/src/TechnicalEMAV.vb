@@ -78,7 +78,6 @@ Public Class TechnicalEMAV
 
         startRecord = GetStartRecord(sourceField)
 
-        currentDb.SetPosition(startCalc)
         Dim lastCalcRecord As Integer
         If LastSignalPrice <> 0 AndAlso SignalPriceMode = Technical.SignalPriceModes.FutureMode Then
             lastCalcRecord = recordCount
@@ -104,6 +103,8 @@ Public Class TechnicalEMAV
         Else
             resultField = New Field(FieldResultname, recordCount)
         End If
+
+        currentDb.SetPosition(startCalc)
 
         Dim smaTechnical As Technical = Nothing
 
