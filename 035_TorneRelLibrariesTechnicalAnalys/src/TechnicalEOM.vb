@@ -90,7 +90,11 @@ Public Class TechnicalEOM
                 ' 52 and low 50 gives 200 / 2 = 100; a midpoint move of 1 then gives an EOM of
                 ' 0.01.
                 _Box_ratio = CType(_rs.GetValue("Volume", i) * 100 / 1000000 / _Difference, Double)
-                _Eom = _Distance_Move / _Box_ratio
+                If _Box_ratio <> 0 Then
+                    _Eom = _Distance_Move / _Box_ratio
+                Else
+                    _Eom = 0
+                End If
             Else
                 _Box_ratio = 0
                 _Eom = 0
