@@ -101,15 +101,15 @@ Public Class TechnicalEP_PBV_BAND
         '//EPPE
         field_Pe = Nothing
         ' Partial mode expects all four band fields to be cached under their names from an earlier
-        ' full run. Whether to pad is decided by field_Pe's count alone.
-        If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(fieldCode_Pe) Then
-            field_Pe = CalculateFields.Item(fieldCode_Pe)
+        ' full run. Whether to pad is decided by field_Top2's count alone.
+        If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(EP_PE_STRING_TOP2) Then
+            field_Pe = New Field(fieldCode_Pe)
 
             field_Top2 = CalculateFields.Item(EP_PE_STRING_TOP2)
             field_Top1 = CalculateFields.Item(EP_PE_STRING_TOP1)
             field_Bot1 = CalculateFields.Item(EP_PE_STRING_BOT1)
             field_Bot2 = CalculateFields.Item(EP_PE_STRING_BOT2)
-            If Not mlRecCount = field_Pe.Items.Count Then
+            If Not mlRecCount = field_Top2.Items.Count Then
                 field_Pe.Items.Add(NULL_VALUE)
                 field_Top2.Items.Add(NULL_VALUE)
                 field_Top1.Items.Add(NULL_VALUE)
@@ -202,8 +202,9 @@ Public Class TechnicalEP_PBV_BAND
                 Me.IsNotNullResult = True
             End If
 
-            If currentValue = NULL_VALUE Then
+            If currentValue = NULL_VALUE OrElse currentValue_Bvs = NULL_VALUE Then
                 currentValue = NULL_VALUE
+                mltemp = 0
             Else
                 ' Example: an average PBV of 1.8 and a BVS of 20 give 36.
                 mltemp = currentValue * currentValue_Bvs
@@ -212,12 +213,12 @@ Public Class TechnicalEP_PBV_BAND
             ' Until a non-null average is seen, the band fields keep their NULL_VALUE items.
             If Me.IsNotNullResult = False Then
             ElseIf Not (fieldNeo.GetValue(i) = NULL_VALUE OrElse currentValue = NULL_VALUE) Then
-                ' Example: a centre of 36, a Multiple of 1 and a deviation of 0.5 give 36.5, 37,
-                ' 35.5 and 35.
-                field_Top1.SetValue(i, mltemp + (1 * mlmultipleToMultiple * fieldNeo.GetValue(i)))
-                field_Top2.SetValue(i, mltemp + (2 * mlmultipleToMultiple * fieldNeo.GetValue(i)))
-                field_Bot1.SetValue(i, mltemp - (1 * mlmultipleToMultiple * fieldNeo.GetValue(i)))
-                field_Bot2.SetValue(i, mltemp - (2 * mlmultipleToMultiple * fieldNeo.GetValue(i)))
+                ' Example: a centre of 36, a Multiple of 1, a deviation of 0.5 and a BVS of 20 give
+                ' 46, 56, 26 and 16.
+                field_Top1.SetValue(i, mltemp + (1 * mlmultipleToMultiple * fieldNeo.GetValue(i) * currentValue_Bvs))
+                field_Top2.SetValue(i, mltemp + (2 * mlmultipleToMultiple * fieldNeo.GetValue(i) * currentValue_Bvs))
+                field_Bot1.SetValue(i, mltemp - (1 * mlmultipleToMultiple * fieldNeo.GetValue(i) * currentValue_Bvs))
+                field_Bot2.SetValue(i, mltemp - (2 * mlmultipleToMultiple * fieldNeo.GetValue(i) * currentValue_Bvs))
             End If
             ' A centre of 0 is stored as NULL_VALUE.
             If mltemp = 0 Then
