@@ -121,10 +121,9 @@ Public Class TechnicalFISHER
         hhv = methodhhv.Result.GetField("HHV")
         llv = methodllv.Result.GetField("LLV")
 
-        ' Both recursions start from 1, so the first computed bar is pulled toward the positive
-        ' side.
-        Dim _preFisher As Double = 1 'initialization
-        Dim _preSignal As Double = 1 'initialization
+        ' Both recursions start from 0, so the first computed bar carries no bias.
+        Dim _preFisher As Double = 0 'initialization
+        Dim _preSignal As Double = 0 'initialization
         Dim i As Integer
         For i = _startRecord To _recordcount - 1
             Dim _high As Double, _low As Double, _mp As Double
@@ -143,10 +142,9 @@ Public Class TechnicalFISHER
 
             If _maxhigh = NULL_VALUE OrElse _minlow = NULL_VALUE Then
                 fisher_field.SetValue(i, NULL_VALUE)
-                ' The value computed at bar i is also written one slot earlier in the signal
-                ' field, so signal(i-1) equals fisher(i). The last signal slot is not written by
-                ' this loop.
-                signal_field.SetValue(i - 1, NULL_VALUE)
+                ' The signal at bar i holds the value written for bar i-1, so signal(i) equals
+                ' fisher(i-1).
+                signal_field.SetValue(i, NULL_VALUE)
             Else
                 ' A flat window would divide by zero. The value becomes 0, and `_preFisher` keeps
                 ' its previous value.
@@ -155,8 +153,7 @@ Public Class TechnicalFISHER
                 Else
                     ' Each bar's value is 0.66 times the midpoint's position in the range
                     ' (centered on zero), plus 0.67 times the previous value. With the midpoint at
-                    ' the top of the range and the seed of 1: 0.66*0.5 + 0.67*1 = 1.0, which the
-                    ' clamp below cuts to 0.9999.
+                    ' the top of the range and the seed of 0: 0.66*0.5 + 0.67*0 = 0.33.
                     _value = (0.66 * ((_mp - _minlow) / (_maxhigh - _minlow) - 0.5)) + (0.67 * _preFisher)
                     _preFisher = _value
                 End If
@@ -179,10 +176,10 @@ Public Class TechnicalFISHER
 
                 If (_signal <> NULL_VALUE) Then
                     fisher_field.SetValue(i, _signal)
-                    signal_field.SetValue(i - 1, _signal)
+                    signal_field.SetValue(i, fisher_field.GetValue(i - 1))
                 Else
                     fisher_field.SetValue(i, 0.0)
-                    signal_field.SetValue(i - 1, 0.0)
+                    signal_field.SetValue(i, fisher_field.GetValue(i - 1))
                 End If
 
             End If
