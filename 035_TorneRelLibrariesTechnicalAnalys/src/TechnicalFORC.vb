@@ -128,9 +128,8 @@ Public Class TechnicalFORC
                 sum5 += arrData(n) * n
             Next n
 
-            ' The intercept is the window mean minus CInt(n / 2) slopes, and the forecast adds n
-            ' slopes to it. CInt rounds halves to even, so n = 5 subtracts 2 slopes and n = 7
-            ' subtracts 4.
+            ' The intercept is the window mean minus (n + 1) / 2 slopes, the mean of x = 1..n, and
+            ' the forecast adds n + 1 slopes to it, one step past the window.
             n = H * 1
 
             ' c and b are the centred cross and x sums over x = 1..n. For n = 14, sum1 = 105, sum3
@@ -144,10 +143,10 @@ Public Class TechnicalFORC
             If b = 0 Then R = 1 Else R = c / b
 
             'Intercept (B or C)
-            Intercept = 1 / n * sum2 - CInt(n / 2) * R
+            Intercept = 1 / n * sum2 - sum1 / n * R
 
             'Forecast (next period)
-            Forecast = n * R + Intercept
+            Forecast = (n + 1) * R + Intercept
 
             If o >= Periods - 1 Then
                 If Not IsNotNullResult AndAlso Forecast <> NULL_VALUE Then IsNotNullResult = True
