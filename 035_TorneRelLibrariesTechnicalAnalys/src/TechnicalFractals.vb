@@ -59,9 +59,9 @@ Public Class TechnicalFractals
         Me.LineSeries(2).DisplayName = $".{MARKDOWN_STRING} {getOptionalString()}"
 
         Dim RowCount As Integer = db.GetRecordCount
-        ' The loop reads back to i - 4, so the start must be at least 4. Starting at 6, the first
-        ' centre bar checked is bar 4, and bars 0 to 3 are never marked.
-        Dim startIndex As Integer = 6
+        ' The loop reads back to i - 4, so the start must be at least 4. Starting at 4, the first
+        ' centre bar checked is bar 2, and bars 0 and 1 are never marked.
+        Dim startIndex As Integer = 4
 
         Dim calculateField As Field = Nothing
         Dim calculateFieldMarkUp As Field = Nothing
