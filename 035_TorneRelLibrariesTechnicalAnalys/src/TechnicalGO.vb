@@ -108,7 +108,7 @@ Public Class TechnicalGO
                 With method_lips
                     .CalculateMode = CalculationModes.PartialRecords
                     .Db = MyBase.Db
-                    .CustomFieldSource = _field
+                    .CustomFieldSource = _avg_field
                     .Calculate()
                 End With
             Else
@@ -130,7 +130,7 @@ Public Class TechnicalGO
                 With method_jew
                     .CalculateMode = CalculationModes.PartialRecords
                     .Db = MyBase.Db
-                    .CustomFieldSource = _field
+                    .CustomFieldSource = _avg_field
                     .Calculate()
                 End With
             Else
@@ -151,7 +151,7 @@ Public Class TechnicalGO
                 With method_teeth
                     .CalculateMode = CalculationModes.PartialRecords
                     .Db = MyBase.Db
-                    .CustomFieldSource = _field
+                    .CustomFieldSource = _avg_field
                     .Calculate()
                 End With
             Else
