@@ -51,9 +51,16 @@ Public Class TechnicalHHP
             If e <> FieldHHPs.Items.Count Then
                 FieldHHPs.Items.Add(Technical.NULL_VALUE)
             End If
-            ' Partial mode compares only the newest record against the maximum stored by the
-            ' previous call.
-            tmpPos = e - 1
+            ' Partial mode rescans the last Period records, because the maximum stored by the
+            ' previous call may come from a record that is no longer in that range.
+            If e - 1 - Period < 0 Then
+                tmpPos = 0
+            Else
+                tmpPos = e - 1 - (Period - 1)
+            End If
+            If Me.CalculateValues.ContainsKey("MAX") Then
+                Me.CalculateValues.Clear()
+            End If
         Else
             FieldHHPs = New Field(tmpReturnName, e)
             ' Full mode scans only the last Period records. Example: e = 100 and Period = 14
@@ -89,7 +96,7 @@ Public Class TechnicalHHP
         For i = 0 To e - 1
             FieldHHPs.SetValue(i, tmpMaxValue)
         Next
-        ' Kept for the next partial call, which reads it back as its seed.
+        ' Kept as the maximum found by this call.
         If Not Me.CalculateValues.ContainsKey("MAX") Then
             Me.CalculateValues.Add("MAX", tmpMaxValue)
         Else
