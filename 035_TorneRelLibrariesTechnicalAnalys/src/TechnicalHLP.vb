@@ -51,9 +51,16 @@ Public Class TechnicalHLP
             If e <> FieldHLPs.Items.Count Then
                 FieldHLPs.Items.Add(Technical.NULL_VALUE)
             End If
-            ' Partial mode compares only the newest record against the minimum stored by the
-            ' previous call.
-            tmpPos = e - 1
+            ' Partial mode rescans the last Period records, because an old low may have left
+            ' the window since the previous call.
+            If e - 1 - Period < 0 Then
+                tmpPos = 0
+            Else
+                tmpPos = e - 1 - (Period - 1)
+            End If
+            If Me.CalculateValues.ContainsKey("MIN") Then
+                Me.CalculateValues.Clear()
+            End If
         Else
             FieldHLPs = New Field(tmpReturnName, e)
             ' Full mode scans only the last Period records. Example: e = 100 and Period = 14
@@ -89,7 +96,7 @@ Public Class TechnicalHLP
         For i = 0 To e - 1
             FieldHLPs.SetValue(i, tmpMinValue)
         Next
-        ' Kept for the next partial call, which reads it back as its seed.
+        ' Kept as the minimum of the last calculation.
         If Not Me.CalculateValues.ContainsKey("MIN") Then
             Me.CalculateValues.Add("MIN", tmpMinValue)
         Else
