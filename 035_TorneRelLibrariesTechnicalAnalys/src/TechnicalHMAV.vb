@@ -211,9 +211,8 @@ Public Class TechnicalHMAV
         'Calculate Hull Source
         tPeriods = Math.Sqrt(tPeriods)
         For i = tEndRecord To tRecordCount - 1
-            ' Records where WMAV is null at i or at Round(i / 2) keep a null HULLSOURCE. Round
-            ' uses banker's rounding, so 2.5 gives 2 and 3.5 gives 4.
-            If tFieldWMAV.GetValue(Math.Round(i / 2)) <> NULL_VALUE AndAlso _
+            ' Records where WMAV or WMAV_2 is null at i keep a null HULLSOURCE.
+            If tFieldWMAV2.GetValue(i) <> NULL_VALUE AndAlso _
                 tFieldWMAV.GetValue(i) <> NULL_VALUE Then
                 tWMAVValue = tFieldWMAV2.GetValue(i)
                 tHullSourceValue = tFieldWMAV.GetValue(i)
