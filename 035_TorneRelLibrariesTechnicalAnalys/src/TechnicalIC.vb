@@ -74,6 +74,7 @@ Public Class TechnicalIC
                     Dim lsColor As String = "#F0EDC8"
                     Dim sName As String = strIndicatorDisplayName
                     Dim udtLS As New LineSerie(sName, ColorTranslator.FromHtml(lsColor))
+                    LineSeries.Clear()
                     LineSeries.Add(udtLS)
                     intRecordCount = db.GetRecordCount
                     udtField = New Field("NONE", intRecordCount)
@@ -303,13 +304,12 @@ Public Class TechnicalIC
                                     For x = intRecordCount - 2 To 0 Step -1
                                         If udtSignalFields.Items(x) <> NULL_VALUE Then
                                             udtSignalFields.Items(intRecordCount - 1) = NULL_VALUE
-                                            ' Exit Sub leaves Calculate entirely. The remaining
-                                            ' columns, the AddField for this field, firstStep and
-                                            ' the Result assignment are all skipped on this path.
-                                            Exit Sub
+                                            ' Exit For ends only the scan. The AddField for this
+                                            ' field and the remaining columns still follow.
+                                            Exit For
                                         ElseIf udtField.Items(x) <> NULL_VALUE Then
                                             udtField.Items(intRecordCount - 1) = NULL_VALUE
-                                            Exit Sub
+                                            Exit For
                                         End If
 
                                     Next
