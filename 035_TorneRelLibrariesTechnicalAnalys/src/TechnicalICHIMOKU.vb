@@ -188,7 +188,7 @@ Public Class TechnicalICHIMOKU
                     CalculateTechnicals.Add("HHV26", technicalHHV2)
                 End If
             End If
-            fHHV26 = technicalHHV2.Result.GetField("HHV26")
+            fHHV26 = technicalHHV2.Result.GetField("HHV")
             Dim technicalLLV2 As Technical = Nothing
             Dim fLLV26 As Field = Nothing
             If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateTechnicals.ContainsKey("LLV26") Then
@@ -214,7 +214,7 @@ Public Class TechnicalICHIMOKU
                     CalculateTechnicals.Add("LLV26", technicalLLV2)
                 End If
             End If
-            fLLV26 = technicalLLV2.Result.GetField("LLV26")
+            fLLV26 = technicalLLV2.Result.GetField("LLV")
             ' Third pair, over P2, feeding Senkou B.
             Dim technicalHHV3 As Technical = Nothing
             Dim fHHV52 As Field = Nothing
@@ -241,7 +241,7 @@ Public Class TechnicalICHIMOKU
                     CalculateTechnicals.Add("HHV52", technicalHHV3)
                 End If
             End If
-            fHHV52 = technicalHHV3.Result.GetField("HHV52")
+            fHHV52 = technicalHHV3.Result.GetField("HHV")
             Dim technicalLLV3 As Technical = Nothing
             Dim fLLV52 As Field = Nothing
             If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateTechnicals.ContainsKey("LLV52") Then
@@ -267,7 +267,7 @@ Public Class TechnicalICHIMOKU
                     CalculateTechnicals.Add("LLV52", technicalLLV3)
                 End If
             End If
-            fLLV52 = technicalLLV3.Result.GetField("LLV52")
+            fLLV52 = technicalLLV3.Result.GetField("LLV")
 
             ' 転換 (9 period)
             iRecord = 1
