@@ -124,8 +124,8 @@ Public Class TechnicalITCP
                 sum5 += arrData(n) * n
             Next n
 
-            ' The intercept is the window mean minus CInt(n / 2) slopes. CInt rounds halves to
-            ' even, so n = 5 gives 2 and n = 7 gives 4.
+            ' The intercept is the window mean minus (n + 1) / 2 slopes, where (n + 1) / 2 is the
+            ' mean of x = 1..n.
             n = H * 1
 
             c = sum5 - sum1 * sum2 / n
@@ -137,7 +137,7 @@ Public Class TechnicalITCP
             R = c / b
 
             'Intercept (B or C)
-            Intercept = 1 / n * sum2 - CInt(n / 2) * R
+            Intercept = 1 / n * sum2 - ((n + 1) / 2) * R
 
             'Display
             If o >= Periods - 1 Then
