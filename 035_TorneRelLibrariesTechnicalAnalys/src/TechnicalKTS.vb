@@ -88,6 +88,8 @@ Public Class TechnicalKTS : Inherits Technical
             Result = oRecordset
 
         Catch ex As Exception
+            Result = Nothing
+            Throw
         End Try
 
     End Sub
