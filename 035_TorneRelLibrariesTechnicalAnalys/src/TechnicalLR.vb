@@ -86,7 +86,7 @@ Public Class TechnicalLR
         Db.SetPosition(GetStartRecord(FieldValue))
 
         ' The window for record o covers records o - Periods + 1 through o.
-        For o = Year To Records
+        For o = Year To Records - 1
 
             '-----------------------------------------------------
             '--- Name    : Linear regression.
@@ -120,8 +120,8 @@ Public Class TechnicalLR
                 sum4 += arrData(n) * arrData(n)
                 sum5 += arrData(n) * n
             Next n
-            ' The intercept is the window mean minus CInt(n / 2) slopes, and the forecast adds n
-            ' slopes to it. CInt rounds halves to even, so n = 5 gives 2.
+            ' The intercept is the window mean minus (n + 1) / 2 slopes, and the forecast adds n
+            ' slopes to it.
             n = H
             'calculation
             c = sum5 - sum1 * sum2 / n
@@ -134,20 +134,20 @@ Public Class TechnicalLR
             Slope = c / b
 
             'Forecast (next period)
-            Forecast = (n * 1) * Slope + (1 / n * sum2 - CInt(n / 2) * Slope)
+            Forecast = (n * 1) * Slope + (1 / n * sum2 - (n + 1) / 2 * Slope)
 
             'Intercept
-            Intercept = 1 / n * sum2 - CInt(n / 2) * Slope
+            Intercept = 1 / n * sum2 - (n + 1) / 2 * Slope
 
             'R squared
             stdRes = b * d
             If stdRes <> 0 Then R2 = c * c / stdRes Else R2 = 0
 
-            If o >= Periods Then
+            If o >= Periods - 1 Then
 
-                LinField.SetValue(o, CDbl(Forecast))
+                LinField.SetValue(o, CDbl(Slope))
                 IntField.SetValue(o, CDbl(Intercept))
-                ForField.SetValue(o, CDbl(Slope))
+                ForField.SetValue(o, CDbl(Forecast))
                 RsqField.SetValue(o, CDbl(R2))
 
             End If
