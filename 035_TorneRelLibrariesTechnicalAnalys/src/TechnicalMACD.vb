@@ -126,7 +126,7 @@ Public Class TechnicalMACD
             ma2.CalculateMode = CalculationModes.PartialRecords
             ma2.Db = Db
             If SupportRealtimePortalCalculation Then
-                ma1.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                ma2.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             ma2.Source = Source
             ma2.CustomFieldSource = FSource
@@ -200,7 +200,7 @@ Public Class TechnicalMACD
             ma3.CalculateMode = CalculationModes.PartialRecords
             ma3.Db = Db
             If SupportRealtimePortalCalculation Then
-                ma1.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                ma3.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             ma3.CustomFieldSource = FMACD
             ma3.Calculate()
