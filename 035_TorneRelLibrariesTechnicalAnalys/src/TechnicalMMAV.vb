@@ -59,6 +59,7 @@ Public Class TechnicalMMAV
         Dim tResultReset As Recordset
         Dim tIndex As Integer
         Dim tFieldnameCalculate As String
+        Dim tPartialRun As Boolean
 
         If Me.FieldResult Is Nothing Then
             tFieldnameCalculate = MMAV_STRING
@@ -84,6 +85,7 @@ Public Class TechnicalMMAV
            CalculateFields.ContainsKey(tFieldnameCalculate) Then
 
             tFieldResult = CalculateFields(tFieldnameCalculate)
+            tPartialRun = True
             ' On a new record, LastMMA seeds the step and is promoted to PrevMMA. On a repeat of
             ' the last record, work restarts from PrevMMA so the same bar is not applied twice.
             If Not tRecordCount = tFieldResult.Items.Count Then
@@ -100,10 +102,10 @@ Public Class TechnicalMMAV
         tDB.SetPosition(tEndRecord)
         For i As Integer = tEndRecord To tRecordCount - 1
 
-            ' The seed is used only for the first record of a full run that is not the final
-            ' record. Null source values add nothing but the sum is still divided by the full
+            ' The seed is used only for the first record of a full run. Null source values add
+            ' nothing but the sum is still divided by the full
             ' Periods.
-            If i = tEndRecord AndAlso i <> tRecordCount - 1 Then
+            If i = tEndRecord AndAlso Not tPartialRun Then
                 tTotalMMAV = 0
                 For j = 0 To tPeriods - 1
                     tDB.SetPosition(i - j)
