@@ -146,16 +146,15 @@ Public Class TechnicalPB
         Dim loopD As Int32 = 0
 
 
-        ' Any exception ends the loop silently. Records not yet reached keep their previous
-        ' values, and the result is still published below.
+        ' Any exception is passed on to the caller, so a partially filled result is not
+        ' published.
         Try
 
             For i = startRecord To totalRecords - 1
 
-                ' The slopes are rounded to two decimals through FormatNumber, so the projection
-                ' uses the rounded slope.
-                highLeft = CDbl(FormatNumber(lsHigh.Result.GetValue("linear_regression_slope_high", (i)), 2))
-                lowLeft = CDbl(FormatNumber(lsLow.Result.GetValue("linear_regression_slope_low", (i)), 2))
+                ' The slopes are used at full precision, so the projection uses the exact slope.
+                highLeft = CDbl(lsHigh.Result.GetValue("linear_regression_slope_high", (i)))
+                lowLeft = CDbl(lsLow.Result.GetValue("linear_regression_slope_low", (i)))
 
 
                 loopD = 0
@@ -188,7 +187,7 @@ Public Class TechnicalPB
             Next
 
         Catch ex As Exception
-
+            Throw
         End Try
 
 
