@@ -57,6 +57,14 @@ Public Class TechnicalPCHG
         ' Double division yield Infinity or NaN rather than raise an error.
         firstvalue = CDbl(currentRs.GetValue("Close", 0))
 
+        ' On partial updates, start from the last non-null close before the first recalculated record.
+        For i = startCalc - 1 To 0 Step -1
+            If CDbl(currentRs.GetValue("Close", i)) <> NULL_VALUE Then
+                value = CDbl(currentRs.GetValue("Close", i))
+                Exit For
+            End If
+        Next
+
         For i = startCalc To recordCount - 1
             ' Within one call, a null close repeats the previous record's value, so the line stays
             ' flat across gaps.
