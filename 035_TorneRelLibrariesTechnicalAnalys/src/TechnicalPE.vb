@@ -81,10 +81,6 @@ Public Class TechnicalPE
         For t = item To n - 1
             Dim resultValue As Double = peField.GetValue(t)
 
-            If Me.IsNotNullResult = False Then
-                If resultValue <> NULL_VALUE Then Me.IsNotNullResult = True
-            End If
-
             'if last PE value is not exist then find lastest PE value calculate by ESP and last price
             If (t = n - 1) Then
                 ' The fallback applies only to the last record. Earlier missing PE values stay
@@ -99,6 +95,10 @@ Public Class TechnicalPE
                         End If
                     End If
                 End If
+            End If
+
+            If Me.IsNotNullResult = False Then
+                If resultValue <> NULL_VALUE Then Me.IsNotNullResult = True
             End If
 
             'set current value
