@@ -82,7 +82,11 @@ Public Class TechnicalPFLUCT
             tmpLow = Rs.GetField("Low").Items(i)
             ' All operands are Double, so an average of 0 gives Infinity or NaN rather than an
             ' error.
-            tmpValue = (tmpHigh - tmpLow) * 100 / tmpAVGPrice
+            If tmpAVGPrice = Technical.NULL_VALUE OrElse tmpHigh = Technical.NULL_VALUE OrElse tmpLow = Technical.NULL_VALUE Then
+                tmpValue = Technical.NULL_VALUE
+            Else
+                tmpValue = (tmpHigh - tmpLow) * 100 / tmpAVGPrice
+            End If
 
             If Not Me.IsNotNullResult AndAlso tmpValue <> Technical.NULL_VALUE Then
                 Me.IsNotNullResult = True
