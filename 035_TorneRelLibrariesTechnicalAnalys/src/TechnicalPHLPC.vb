@@ -58,7 +58,7 @@ Public Class TechnicalPHLPC
         If Me.FieldResult Is Nothing Then
             strFd2 = PLPC_STRING
         Else
-            strFd2 = Me.FieldResult.Fieldname
+            strFd2 = Me.FieldResult.Fieldname & "_" & PLPC_STRING
         End If
 
         ' Any error is re-raised as error 1105 with a generic message, so the original error's
