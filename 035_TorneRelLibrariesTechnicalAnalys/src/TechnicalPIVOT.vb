@@ -124,7 +124,7 @@ Public Class TechnicalPIVOT
         resistance1 = 0
         resistance2 = 0
 
-        For I = SI To iRecordCount
+        For I = SI To iRecordCount - 1
             'Get from dataset
             _pivot = f.GetValue(I)
             curHigh = fDayHigh.GetValue(I)
