@@ -49,8 +49,8 @@ Public Class TechnicalPPO
 
         Me.LineSize = LineSizes.Thin
         Me.SupportSimulation = True
-        Me.BuyFieldIndex = 2
-        Me.SellFieldIndex = 3
+        Me.BuyFieldIndex = 3
+        Me.SellFieldIndex = 4
         Me.CreateOnDefaultPanel = False
 
         Me.Description = "The Percentage Price Oscillator (PPO) is a momentum oscillator that measures the difference between two moving averages as a percentage of the larger moving average. As with its cousin, MACD, the Percentage Price Oscillator is shown with a signal line, a histogram and a centerline. Signals are generated with signal line crossovers, centerline crossovers and divergences. Because these signals are no different than those associated with MACD, this article will focus on a few differences between the two. First, PPO readings are not subject to the price level of the security. Second, PPO readings for different securities can be compared, even when there are large differences in the price."
@@ -152,7 +152,7 @@ Public Class TechnicalPPO
             fEma2.CalculateMode = CalculationModes.PartialRecords
             fEma2.Db = Me.Db
             If SupportRealtimePortalCalculation Then
-                fEma1.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                fEma2.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             fEma2.CustomFieldSource = lowField
             fEma2.Calculate()
@@ -182,7 +182,7 @@ Public Class TechnicalPPO
 
 
         If LastSignalPrice <> 0D Then
-            fLength = lngTotal
+            fLength = lngTotal - 1
         Else
             fLength = lngTotal - 1
         End If
@@ -232,7 +232,7 @@ Public Class TechnicalPPO
             fEmaSignal.CalculateMode = CalculationModes.PartialRecords
             fEmaSignal.Db = Me.Db
             If SupportRealtimePortalCalculation Then
-                fEma1.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
+                fEmaSignal.EnabledRealtimePortalCalculation = EnabledRealtimePortalCalculation
             End If
             fEmaSignal.CustomFieldSource = fldPPO
             fEmaSignal.Calculate()
@@ -392,6 +392,12 @@ Public Class TechnicalPPO
             Me.CalculateFields.Item(symbolName) = fldPPO
         Else
             Me.CalculateFields.Add(symbolName, fldPPO)
+        End If
+
+        If Me.CalculateFields.ContainsKey(histoName) Then
+            Me.CalculateFields.Item(histoName) = fldHisto
+        Else
+            Me.CalculateFields.Add(histoName, fldHisto)
         End If
 
         If CalculateFields.ContainsKey(buyName) Then
