@@ -89,6 +89,7 @@ Public Class TechnicalPR : Inherits Technical
             Result = oRecordset
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
