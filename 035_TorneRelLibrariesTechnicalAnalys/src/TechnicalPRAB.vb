@@ -146,7 +146,7 @@ Public Class TechnicalPRAB
             ' Walks forward while bars keep making a new high or a new low. firstRec stops new
             ' highs from counting once a low drops under the previous high, and secondRec does
             ' the same for lows above the previous low. The loop ends at the first bar that
-            ' extends neither, or after lngTotal + 1 passes.
+            ' extends neither, or when no bars remain.
             Do
                 If fldHigh.GetValue(i) <> NULL_VALUE AndAlso fldLow.GetValue(i) <> NULL_VALUE Then
                     If (fldHigh.GetValue(i) > max AndAlso firstRec = True) OrElse (fldLow.GetValue(i) < min AndAlso secondRec = True) Then
@@ -168,13 +168,16 @@ Public Class TechnicalPRAB
                     Else
                         doneTake = True
                     End If
+                Else
+                    i = i + 1
                 End If
                 j = j + 1
-            Loop While j <= lngTotal AndAlso Not doneTake
+            Loop While j <= lngTotal AndAlso i < lngTotal AndAlso Not doneTake
 
             ' If the last accepted high exceeds the stopping bar's high, the trend starts down
             ' with the SAR at the highest high. Otherwise it starts up with the SAR at the
             ' last accepted low. The extreme starts at the stopping bar's low or high.
+            If i > lngTotal - 1 Then i = lngTotal - 1
             If prHigh > fldHigh.GetValue(i) Then
                 status = 1
                 preValue = max
