@@ -47,9 +47,9 @@ Public Class TechnicalPREV
             If recordCount <> resultField.Items.Count Then
                 resultField.Items.Add(NULL_VALUE)
             End If
-            ' A partial update writes only the newest slot, so earlier slots keep the level they
-            ' were given before.
-            startCalc = recordCount - 1
+            ' A partial update rewrites every slot, because the level moves whenever a record
+            ' is appended.
+            startCalc = 0
         Else
             resultField = New Field(FieldResultname, recordCount)
         End If
