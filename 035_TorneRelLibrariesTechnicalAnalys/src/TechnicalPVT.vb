@@ -92,9 +92,9 @@ Public Class TechnicalPVT
                 If IsNotNullResult = False AndAlso PVTValue <> NULL_VALUE Then
                     IsNotNullResult = True
                 End If
-            End If
 
-            FPVT.SetValue(oDb.GetPosition(), PVTValue)
+                FPVT.SetValue(oDb.GetPosition(), PVTValue)
+            End If
             oDb.MoveNext()
         Next
 
