@@ -74,7 +74,7 @@ Public Class TechnicalRainbow
     End Sub
     'http://www.mtrends.com/stocks2/indicators.htm
     Public Overrides Sub Calculate()
-        ' An exception from any step is caught and dropped. Result is then left as it was when the
+        ' An exception from any step is passed on to the caller. Result is then left as it was when the
         ' exception happened: the old recordset, or Nothing if disposal had already run.
         Try
             Dim strFieldnameRBO1 As String
@@ -460,7 +460,7 @@ Public Class TechnicalRainbow
             ' so Result is never left holding a partly built set by this assignment.
             Me.Result = resultRecordset
         Catch exp As Exception
-
+            Throw
         End Try
     End Sub
 
