@@ -38,7 +38,7 @@ Public Class TechnicalExclusive
 
     Public Overrides Sub Calculate()
         ' MyBase.Calculate runs before On Error is set, so its exceptions reach the caller.
-        ' Any later error jumps to ErrHandler and ends the sub silently.
+        ' Any later error jumps to ErrHandler, which raises it to the caller.
         MyBase.Calculate()
         Dim sResultName As String = EXCLUSIVE_STRING
         If sResultName = "" Then sResultName = EXCLUSIVE_STRING
@@ -89,8 +89,9 @@ Public Class TechnicalExclusive
         End If
         Me.Result = objResult
         Exit Sub
-' Errors raised after On Error land here and leave the sub without raising.
+' Errors raised after On Error land here and are raised again to the caller.
 ErrHandler:
+        Throw Err.GetException()
 
     End Sub
 End Class
@@ -186,8 +187,9 @@ Public Class TechnicalHotnews
         End If
         Me.Result = objResult
         Exit Sub
-' Errors land here and end the sub without raising.
+' Errors land here and are raised again to the caller.
 ErrHandler:
+        Throw Err.GetException()
 
     End Sub
 End Class
@@ -288,8 +290,9 @@ Public Class TechnicalNEWS
         End If
         Me.Result = objResult
         Exit Sub
-' Errors land here and end the sub without raising.
+' Errors land here and are raised again to the caller.
 ErrHandler:
+        Throw Err.GetException()
 
     End Sub
 End Class
