@@ -89,6 +89,8 @@ Public Class TechnicalSD : Inherits Technical
             Result = oRecordset
 
         Catch ex As Exception
+            Result = Nothing
+            Throw
         End Try
 
     End Sub
