@@ -89,6 +89,7 @@ Public Class TechnicalSHR : Inherits Technical
             Result = oRecordset
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
