@@ -381,6 +381,8 @@ DONT_CALCULATE:
         ' Calculate Simulate Result
         Me.FindPriceCount += 1
         If Me.FindPriceCount > 50 Then
+            TechnicalEMABuy.Dispose()
+            TechnicalEMASell.Dispose()
             Exit Sub
         End If
         With TechnicalEMABuy
@@ -417,9 +419,9 @@ DONT_CALCULATE:
             EMA2Value = fieldEMASell.GetValue(i)
             If EMA1Value <> NULL_VALUE AndAlso EMA2Value <> NULL_VALUE Then
                 'determine pricestep by difference of first value and last value (with parameters)
-                If Math.Abs(EMA1Value - EMA2Value) > 10 Then
+                If Math.Abs(EMA1Value - EMA2Value) > 100 Then
                     PriceStep = 100
-                ElseIf Math.Abs(EMA1Value - EMA2Value) > 5 Then
+                ElseIf Math.Abs(EMA1Value - EMA2Value) > 50 Then
                     PriceStep = 50
                 ElseIf Math.Abs(EMA1Value - EMA2Value) > 10 Then
                     PriceStep = 10
@@ -445,6 +447,10 @@ DONT_CALCULATE:
             End If
 
         Next
+
+        ' Free memory
+        TechnicalEMABuy.Dispose()
+        TechnicalEMASell.Dispose()
 
         Me.IsNotNullResult = True
         ' Zero means no crossing at this price. The next probe moves by PriceStep plus one cent:
