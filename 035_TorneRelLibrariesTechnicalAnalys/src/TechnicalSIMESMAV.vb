@@ -423,9 +423,9 @@ DONT_CALCULATE:
             SMA2Value = fieldSMA2.GetValue(i)
             If EMA1Value <> NULL_VALUE AndAlso SMA2Value <> NULL_VALUE Then
                 'determine pricestep by difference of first value and last value (with parameters)
-                If Math.Abs(EMA1Value - SMA2Value) > 10 Then
+                If Math.Abs(EMA1Value - SMA2Value) > 100 Then
                     PriceStep = 100
-                ElseIf Math.Abs(EMA1Value - SMA2Value) > 5 Then
+                ElseIf Math.Abs(EMA1Value - SMA2Value) > 50 Then
                     PriceStep = 50
                 ElseIf Math.Abs(EMA1Value - SMA2Value) > 10 Then
                     PriceStep = 10
