@@ -209,6 +209,5 @@ CREATE_RESULT:
             End If
             Me.Result = resultRs
         End With
-        STO.Dispose()
     End Sub
 End Class
