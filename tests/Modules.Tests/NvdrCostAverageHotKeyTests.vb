@@ -17,7 +17,7 @@ Public Class NvdrCostAverageHotKeyTests
 
     <Fact>
     Public Sub NvdrCostAverageAnswersSpaceAndEsc()
-        Dim oControl As New ucNVDRCostAvgAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .SymbolData = "PTT"}
+        Dim oControl As New ucNVDRCostAvgAnalysis With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .SymbolData = "PTT", .StartDate = "2026/12/01", .EndDate = "2026/12/11"}
         oControl.ComboBoxAutoComplete.Items.AddRange({"PTT", "KBANK"})
         Host(oControl)
         Dim bLoaded As Boolean = False
