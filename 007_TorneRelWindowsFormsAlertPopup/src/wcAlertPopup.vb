@@ -665,7 +665,7 @@ Public Class wcAlertPopup
                         If oAlertPopupSize.ListAlertCol.Count <> oGridList.Cols Then
                             Dim oAlertCol As New clsAlertColumn
                             oAlertCol.ColIndex = col
-                            oAlertCol.ColWidth = arrColWidth(col)
+                            oAlertCol.ColWidth = arrMinWidthColumn(col)
                             oAlertPopupSize.ListAlertCol.Add(oAlertCol)
                             oAlertCol = Nothing
                         End If
