@@ -66,4 +66,13 @@ Public Class Part001Tests
         Assert.Equal("", strRemark)
     End Sub
 
+    <Fact>
+    Public Sub AnEmptyPeriodListLeavesTheToolbarUsable()
+        Dim oControl As New ucAccumulateNvdrRanking With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl, .FontName = "Tahoma", .FontSize = 9}
+        Host(oControl)
+        oControl.RankingPeriods = ""
+        oControl.LoadControl()
+        Assert.True(oControl.Controls.Find("pnlTopMenu", True)(0).Enabled)
+    End Sub
+
 End Class
