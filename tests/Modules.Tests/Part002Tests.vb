@@ -66,4 +66,10 @@ Public Class Part002Tests
         Assert.True(oControl.comboBoxMarketReturn.Owner.Enabled)
     End Sub
 
+    <Fact>
+    Public Sub AFortyFiveDayPeriodIsListedAsFortyFiveDays()
+        Dim oControl As New ucComparativeRelativeStrength With {.PeriodTime = "30;45"}
+        Assert.Equal({"1 Month(s)", "45 Day(s)"}, CType(FieldOf(oControl, "comboBoxPeriod"), ToolStripComboBox).Items.Cast(Of String)())
+    End Sub
+
 End Class
