@@ -60,4 +60,19 @@ Public Class Part004Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TwoRulesMetByOneTradeShowTheSameValueAndVolume()
+        Using oForm As New Form With {.Width = 900, .Height = 600}
+            Dim wc = ShownEditor(oForm)
+            Application.DoEvents()
+            wc.AddCondition("PTT", Condition.ConditionModes.Normal, Condition.AlertTypes.Price, ">=", "35", "Take profit")
+            wc.AddCondition("PTT", Condition.ConditionModes.Normal, Condition.AlertTypes.Price, ">=", "30", "Watch")
+            Dim lstFired As New List(Of String)
+            AddHandler wc.OnAlert, Sub(sym, exp, memo, price, pchg, chg, value, vol, time, bs, title, id, freq) lstFired.Add(value & " " & vol)
+            wc.DataIn(LeLine("PTT", "35.25", "10"))
+            ' 10 lots of 100 shares at 35.25 are worth 35.25 K each time, and stay 10 lots.
+            Assert.Equal({"35.25 10", "35.25 10"}, lstFired)
+        End Using
+    End Sub
+
 End Class
