@@ -46,4 +46,21 @@ Public Class Part005Tests
         Assert.Equal("-", oBoard.oGridList.TextMatrix(3, idx.FactSheet))
     End Sub
 
+    <Fact>
+    Public Sub ClearingARowAndTurningThePageLeavesTheNewPageAlone()
+        Dim oBoard As ucPriceFundMultiPage = NewBoard()
+        oBoard.InnitialPages(2, 4)
+        oBoard.LoadSymbolList("KFSDIV;;;", 1)
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(2, 1) = "KFSDIV"))
+        oBoard.LoadSymbolList("SCBSET;;;", 0)
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(2, 1) = "SCBSET"))
+        ' Enter on the empty editor of the first row clears it; the next page is shown at once.
+        CType(FieldOf(oBoard, "ComboBox_Autocomplete"), ComboBox).Visible = True
+        oBoard.GetType().GetMethod("ComboBox_Autocomplete_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(oBoard, New Object() {Nothing, New KeyEventArgs(Keys.Return)})
+        oBoard.SetPageIndex(1)
+        PumpUntil(Function() False, 1000)
+        Assert.Equal("KFSDIV", oBoard.oGridList.TextMatrix(2, 1))
+    End Sub
+
 End Class
