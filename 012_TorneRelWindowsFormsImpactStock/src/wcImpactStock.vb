@@ -920,6 +920,7 @@ Public Class wcImpactStock
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", oErr.Message)
         Finally
             oSizeF = Nothing
+            oDrawFont.Dispose()
         End Try
     End Sub
 
@@ -1374,12 +1375,11 @@ Public Class wcImpactStock
                     oPages.ActivePage.dictSymbols.Add(arrSymbol(i), oPages.ActivePage.Symbols(i))
                 End If
             Next
+            RaiseEvent StartGetWs("", "SET")
+            FlagGetWs = False
             load_ws.ReturnValueAsync(m_KeyAuth, "014", strSymbolList)
         Catch oErr As Exception
             RaiseEvent SendErrorMsg("Sub GetLoadSymbolList ", oErr.Message)
-        Finally
-            RaiseEvent StartGetWs("", "SET")
-            FlagGetWs = False
         End Try
     End Sub
 
