@@ -36,9 +36,10 @@ Public Class clsNewsIDList
             ' element.
             Dim xmlSerial As New XmlSerializer(GetType(clsNewsIDList))
             ' The file name is always BCSMsg.xml, and any earlier copy is overwritten.
-            Dim objStreamWriter As New StreamWriter(strXmlPath & "\BCSMsg.xml")
+            Using objStreamWriter As New StreamWriter(strXmlPath & "\BCSMsg.xml")
             xmlSerial.Serialize(objStreamWriter, Me)
             objStreamWriter.Close()
+            End Using
         Catch ex As Exception
             Throw New Exception("clsListOfReadMsg Sub Save " & ex.Message)
         End Try
