@@ -21,6 +21,7 @@ Partial Public Class StockGridList
             Dim intBottom As Integer = PictureBox.Height
 
             G.Clear(BackColor)
+            If FontString IsNot Nothing Then FontString.Dispose()
             FontString = New Font(FontName, FontSize)
             FontHeight = G.MeasureString("H", FontString)
             ' Two pixels above and below the text.
