@@ -1834,8 +1834,8 @@ Public Class wcBetaView
         Try
             With oGridlist
                 .TextAlignMatrix(2, 1) = Global.clsGridList.TextAlign.Left
-                .TextAlignMatrix(2, 7) = Global.clsGridList.TextAlign.Left
-                .TextAlignMatrix(2, 12) = Global.clsGridList.TextAlign.Left
+                .TextAlignMatrix(7, 1) = Global.clsGridList.TextAlign.Left
+                .TextAlignMatrix(12, 1) = Global.clsGridList.TextAlign.Left
 
                 For i As Integer = 3 To 16
 
