@@ -83,6 +83,17 @@ Public Class Part015Tests
     End Sub
 
     <Fact>
+    Public Sub RemovingARowKeepsTheOtherRowsPaintedAndHit()
+        Using oBox As New PictureBox
+            Dim oGrid As StockGridList = NewGrid(oBox)
+            oGrid.RemoveItem(1)
+            PaintGrid(oBox).Dispose()
+            Assert.Equal("BBB", SymbolAtScreenRow(oGrid, 0))
+            Assert.Equal("CCC", SymbolAtScreenRow(oGrid, 1))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MergedCustomCellIsDrawnByTheHostAndHitAsOneCell()
         Using oBox As New PictureBox
             Dim oGrid As StockGridList = NewGrid(oBox)
