@@ -71,6 +71,15 @@ Public Class Part012Tests
         Assert.Equal("PTT", oGrid.TextMatrix(3, 1))
     End Sub
 
+    <Fact>
+    Public Sub AListLongerThanThePageStillLetsTradesThrough()
+        ' The page has 5 slots, so a sixth symbol makes the load fail; trades must still show.
+        Dim oControl As wcImpactStock = LoadImpactStock("PTT")
+        oControl.LoadSymbolList("PTT;AOT;KBANK;SCB;CPALL;BE8", 0)
+        oControl.DataIn(LeLine("PTT", "35.00", "0.75", "34.25", "8.1134"))
+        Assert.Equal(35.0, CDbl(oControl.oGridList.TextMatrix(2, 3)))
+    End Sub
+
     ''' <summary>An LE line as the real-time feed sends it (38 fields, then the tail fields).</summary>
     Friend Shared Function LeLine(ByVal strSymbol As String, ByVal strLast As String, ByVal strChg As String, ByVal strPrev As String, ByVal strImpact As String) As String
         Dim f(44) As String
