@@ -68,4 +68,16 @@ Public Class Part011Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnEmptyOrUndatedRecordDropsOnlyItself()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            Dim lv As ListView = Nothing
+            Dim wc = LoadedList(oForm, lv)
+            Dim strToday = Date.Today.ToString("yyyy-MM-dd")
+            wc.AsignDataToListView("7101;First;" & strToday & " 10:00:00;;E;N;S01||7102;Second;no date;;E;N;S01|7103;Third;" & strToday & " 11:00:00;;E;N;S01")
+            Assert.Equal(2, lv.Items.Count)
+            Assert.Contains("11:00 [ Research ] Third", RowText(lv.Items(1)))
+        End Using
+    End Sub
+
 End Class
