@@ -51,4 +51,18 @@ Public Class Part013Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AReplyOfASingleTradeIsListed()
+        Using oForm As New Form With {.Width = 800, .Height = 400}
+            Dim wc = LoadedControl(oForm)
+            Dim oGrid = CType(FieldOf(wc, "oGridlist"), StockGridList)
+            ' One record, so the reply has no "|".
+            Dim strReply = "500001;" & New TorneRel.Libraries.EncryptCharacter.EncryptCharacter().Encode("PTT") & ";34.50;10;345.00;R1;" & Date.Today.ToString("dd/MM/yyyy") & " 09:55:00"
+            Dim oArgs = Activator.CreateInstance(GetType(TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {New Object() {strReply}, Nothing, False, Nothing}, Nothing)
+            wc.GetType().GetMethod("ws_ReturnValueCompleted", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(wc, {Nothing, oArgs})
+            Assert.Equal("500001", oGrid.TextMatrix(2, 1))
+            Assert.Equal("PTT", oGrid.TextMatrix(2, 2))
+        End Using
+    End Sub
+
 End Class
