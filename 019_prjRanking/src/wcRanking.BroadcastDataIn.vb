@@ -241,6 +241,7 @@ Partial Public Class wcRanking
                         oList.ListImpact.Sort(AddressOf SortListImpact)
 
                     Catch ex As Exception
+                        Me.FlagNewObj = False
                         RaiseEvent SendErrorMsg("DataIn Impact : ", ex.Message & " ## " & data)
                     End Try
 
