@@ -49,4 +49,25 @@ Public Class Part017Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ARowMergeOnAColumnMergedCellHidesOnlyTheCellsOfItsBlock()
+        Using oBitmap As New Bitmap(200, 300), g As Graphics = Graphics.FromImage(oBitmap)
+            Dim oGrid As New clsGridList.clsGridList(g)
+            For Each strCol As String In {"Symbol", "Last", "Chg"}
+                oGrid.AddColumn(strCol, 50)
+            Next
+            For i As Integer = 1 To 5
+                oGrid.AddItem("r" & i)
+            Next
+            ' Cell (3, 2) spans one column and one row: it covers (3, 3), (4, 2) and (4, 3).
+            oGrid.MergeColumnMatrix(3, 2) = 1
+            oGrid.MergeRowMatrix(3, 2) = 1
+            oGrid.DrawColumns(g)
+            oGrid.DrawRows(g)
+            Assert.Equal(oGrid.RowHeight, CLng(oGrid.GetCellTop(1, 1)))
+            Assert.NotEqual(-1.0F, oGrid.GetCellTop(2, 2))
+            Assert.Equal(-1.0F, oGrid.GetCellTop(4, 3))
+        End Using
+    End Sub
+
 End Class
