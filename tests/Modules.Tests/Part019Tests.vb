@@ -54,6 +54,15 @@ Public Class Part019Tests
     End Sub
 
     <Fact>
+    Public Sub AnImpactTradeDroppedForItsFallbackChangeListsNoSymbolTwice()
+        Dim oControl As wcRanking = LoadGainers(wcRanking.enumRankingType.ImpactGainer)
+        ' CPALL comes without Prev; against the fallback 35.00 its 30.00 is a fall, so it is dropped.
+        oControl.DataIn(Part012Tests.LeLine("CPALL", "30.00", "0", "0", "0.50"))
+        oControl.DataIn(Part012Tests.LeLine("PTT", "34.75", "0.50", "34.25", "1.20"))
+        Assert.Equal(1, Symbols(oControl, oControl.oGridList.Rows - 1).Count(Function(s) s = "PTT"))
+    End Sub
+
+    <Fact>
     Public Sub ListsTheProjectedOpenGainers()
         ' The first trades of trades.txt against the Prev closes of symbols.txt: DELTA +0.78%,
         ' PTT +0.73%, ADVANC +0.43%, AOT +0.41%, KBANK +0.34%; CPALL and SCC open lower.
