@@ -292,7 +292,7 @@ Partial Public Class wcRanking
                                             If .Floor = 0 Then .Floor = -1
                                             .BoardLot = ChkVal(resValue1(13))
                                             If m_RankingType = enumRankingType.DRGainer OrElse m_RankingType = enumRankingType.DRLoser Then
-                                                If .Prev > 0 AndAlso .Last <> CDbl(.Chg) Then
+                                                If .Prev > 0 AndAlso .Chg <> "-" AndAlso .Last <> CDbl(.Chg) Then
                                                     oList.ListDR.Add(oDR)
                                                 End If
                                             Else
@@ -338,7 +338,7 @@ Partial Public Class wcRanking
                                             If .Floor = 0 Then .Floor = -1
                                             .BoardLot = ChkVal(resValue1(13))
                                             If m_RankingType = enumRankingType.ETFGainer OrElse m_RankingType = enumRankingType.ETFLoser Then
-                                                If .Prev > 0 AndAlso .Last <> CDbl(.Chg) Then
+                                                If .Prev > 0 AndAlso .Chg <> "-" AndAlso .Last <> CDbl(.Chg) Then
                                                     oList.ListETF.Add(oETF)
                                                 End If
                                             Else
