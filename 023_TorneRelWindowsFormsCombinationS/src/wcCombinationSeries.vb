@@ -574,6 +574,7 @@ Public Class wcCombinationSeries
                 intValue = gDC.MeasureString(arrTextColumn(i), oFont)
                 arrMinWidthColumn(i) = Math.Round(intValue.Width)
             Next
+            oFont.Dispose()
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth", ex.Message)
