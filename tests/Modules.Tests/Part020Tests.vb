@@ -46,6 +46,19 @@ Public Class Part020Tests
         Assert.Equal("AOT", oControl.oListsOfGridList.oGrids(0).TextMatrix(2, 1))
     End Sub
 
+    <Fact>
+    Public Sub APeriodOfNinetyMinutesShowsOneHourThirtyWhereTheDecimalSeparatorIsAComma()
+        Dim oControl As wcMostActiveByPeriod = LoadMostActive()
+        Dim oCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            oControl.PeriodValue1 = 90
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = oCulture
+        End Try
+        Assert.Equal("Min(s) - 01:30:00 Min(s)", CType(FieldOf(oControl, "lbMin1"), Label).Text)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         oControl.Dispose()
     End Sub
