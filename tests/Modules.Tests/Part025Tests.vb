@@ -46,4 +46,13 @@ Public Class Part025Tests
         Assert.Equal("No Data", oGrid.TextMatrix(2, 1))
     End Sub
 
+    <Fact>
+    Public Sub AGroupNameListedTwiceWithSpacesStillFillsTheRestOfTheGroupCombo()
+        Using oControl As New ucFundamantalRanking
+            oControl.ParamGroup = "Sector#BANK, Banking;FIN, Banking;ENERG, Energy"
+            Dim cmbGroup As ToolStripComboBox = FieldOf(oControl, "cmdSelectGroupType")
+            Assert.Equal({"-------- Sector --------", "Banking", "Energy"}, cmbGroup.Items.Cast(Of String).Select(Function(s) s.Trim).ToArray())
+        End Using
+    End Sub
+
 End Class
