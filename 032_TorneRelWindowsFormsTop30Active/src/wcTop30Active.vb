@@ -1391,7 +1391,7 @@ Public Class wcTop30Active
         Try
             ' bGetWs is False while a request is in flight. The timer, the Go button and mouse
             ' handling all check it, so at most one ReturnValueAsync runs at a time. It is reset
-            ' only in ReturnValueCompleted.
+            ' in ReturnValueCompleted, or in the Catch below if starting the call fails.
             If bGetWs Then
                 ' A failed check exits before bGetWs is cleared, so the next tick or click can try
                 ' again.
@@ -1420,6 +1420,8 @@ Public Class wcTop30Active
                 RaiseEvent StartGetWs("", "SET")
             End If
         Catch ex As Exception
+            bGetWs = True
+            Call SetEnableControl(True)
             RaiseEvent SendErrorMsg("GetWebServices", ex.Message)
         Finally
             Call SetChgHeaderSwing()
