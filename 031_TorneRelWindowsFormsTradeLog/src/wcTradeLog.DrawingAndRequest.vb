@@ -360,7 +360,7 @@ Partial Public Class wcTradeLog
 
         Try
             ' bGetWs allows only one request in flight. It is cleared here and set back in
-            ' WebServices_ReturnValueCompleted.
+            ' WebServices_ReturnValueCompleted, or in the Catch below if starting the call fails.
             If bGetWs = True Then
                 bGetWs = False
                 Call SetEnableControl(False)
@@ -451,6 +451,8 @@ Partial Public Class wcTradeLog
 
             End If
         Catch ex As Exception
+            bGetWs = True
+            Call SetEnableControl(True)
             RaiseEvent SendErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().ToString, ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
