@@ -802,9 +802,6 @@ Public Class wcXDRanking
             ' blank AvgVal5 is sent as the empty string.
             ws.ReturnValueAsync(Me.KeyAuth, "0037", Me.AvgVal5)
 
-        Catch ex As Exception
-            RaiseEvent SendErrorMsg("Sub GetWebService", ex.Message)
-        Finally
             ' The toolbar stays disabled until the completion handler enables it again, so Go
             ' cannot send a second request while one is pending.
             Me.tsMain.Enabled = False
@@ -812,6 +809,9 @@ Public Class wcXDRanking
 
             RaiseEvent StartGetWs("", "")
             RaiseEvent EnableLoading()
+        Catch ex As Exception
+            RaiseEvent SendErrorMsg("Sub GetWebService", ex.Message)
+        Finally
             If bLoaded Then PictureBox1.Refresh()
         End Try
     End Sub
