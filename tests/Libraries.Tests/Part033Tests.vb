@@ -20,6 +20,18 @@ Public Class Part033Tests
         Assert.Equal(1.0, CDbl(arrResult(3)))
     End Sub
 
+    ' Market +10, +10, -10 %; stock 0, +10, -10 %. Period 2 takes the last 2 returns, where the
+    ' stock moves one to one with the market: beta 1, alpha 0, r 1.
+    <Fact>
+    Public Sub PeriodCountsOnlyThatManyReturns()
+        Dim oBeta As New ClsBeta
+        Dim arrResult() As String = Nothing
+        AddHandler oBeta.CalculateCompleted, Sub(b, a, r, r2) arrResult = {b, a, r, r2}
+        oBeta.InputData("2", "100;110;121;108.9", "100;100;110;99")
+        oBeta.Calculate()
+        Assert.Equal({1.0, 0.0, 1.0}, {CDbl(arrResult(0)), CDbl(arrResult(1)), CDbl(arrResult(2))})
+    End Sub
+
     <Fact>
     Public Sub PeriodZeroReportsEmptyValues()
         Dim oBeta As New ClsBeta
