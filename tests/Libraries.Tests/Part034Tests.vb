@@ -16,4 +16,14 @@ Public Class Part034Tests
         Assert.Equal(1D, CDec(oBeta.GetValueCoeffDeter(2)))
     End Sub
 
+    ' Same series as Part033Tests.PeriodCountsOnlyThatManyReturns: over the last 2 returns the
+    ' stock moves one to one with the market.
+    <Fact>
+    Public Sub PeriodCountsOnlyThatManyReturns()
+        Dim oBeta As New Beta
+        oBeta.InitialBeta(New List(Of String) From {"100", "110", "121", "108.9"},
+                          New List(Of String) From {"100", "100", "110", "99"})
+        Assert.Equal({1D, 0D, 1D}, {CDec(oBeta.GetValueBeta(2)), CDec(oBeta.GetValueAlpha(2)), CDec(oBeta.GetValueCorrCoeff(2))})
+    End Sub
+
 End Class
