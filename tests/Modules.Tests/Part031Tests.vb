@@ -39,6 +39,21 @@ Public Class Part031Tests
     End Sub
 
     <Fact>
+    Public Sub SwitchingVolumeAndSharesKeepsTheVolumesOfTheTradesShown()
+        Using oForm As New Form With {.Width = 500, .Height = 700}
+            Dim wc = LoadedLog(oForm, "PTT")
+            ' Up to 10:03:00 only: 10:01:40 (60000) is on row 1, 10:05:30 (200000) is left out.
+            CType(FieldOf(wc, "dtpEnd"), DateTimePicker).Value = Date.Today.Add(New TimeSpan(10, 3, 0))
+            CType(FieldOf(wc, "btnDone"), Button).PerformClick()
+            Assert.StartsWith("10:01:40", wc.oGridlist.TextMatrix(1, 1))
+            Dim strVolume As String = wc.oGridlist.TextMatrix(1, 2)
+            wc.DisplayVolume = Not wc.DisplayVolume
+            wc.DisplayVolume = Not wc.DisplayVolume
+            Assert.Equal(strVolume, wc.oGridlist.TextMatrix(1, 2))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownSymbolLeavesTheListEmpty()
         Using oForm As New Form With {.Width = 500, .Height = 700}
             Dim wc = LoadedLog(oForm, "NOPE")
