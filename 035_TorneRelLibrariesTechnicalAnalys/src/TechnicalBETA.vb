@@ -39,7 +39,7 @@ Public Class TechnicalBETA
   End Sub
 
   Public Overrides Sub Calculate()
-    ' Any exception ends the run silently, and no error reaches the caller.
+    ' Any exception ends the run and is passed on to the caller.
     Try
       MyBase.Calculate()
 
@@ -105,6 +105,7 @@ Public Class TechnicalBETA
       Result = resultRecs
 
     Catch ex As Exception
+      Throw
 
     End Try
   End Sub
