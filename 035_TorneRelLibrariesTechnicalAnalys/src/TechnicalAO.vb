@@ -51,7 +51,7 @@ Public Class TechnicalAO
         If Me.FieldResult Is Nothing Then
             resultSMA5Fld = TechnicalAO.AO_SMA_STRING
         Else
-            resultSMA5Fld = Me.FieldResult.Fieldname
+            resultSMA5Fld = Me.FieldResult.Fieldname & "_" & TechnicalAO.AO_SMA_STRING
         End If
 
         If Me.FieldResult Is Nothing Then
