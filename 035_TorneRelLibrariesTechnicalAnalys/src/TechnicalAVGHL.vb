@@ -64,8 +64,8 @@ Public Class TechnicalAVGHL
 
             hi = rs.GetField("High").GetValue(i)
             lo = rs.GetField("Low").GetValue(i)
-            ' Inputs are not checked for NULL_VALUE. Example: High 12 and Low 10 give 11.
-            value = (hi + lo) / 2
+            ' A NULL_VALUE input gives NULL_VALUE. Example: High 12 and Low 10 give 11.
+            value = If(hi = NULL_VALUE OrElse lo = NULL_VALUE, NULL_VALUE, (hi + lo) / 2)
 
             If MyBase.IsNotNullResult = False AndAlso value <> NULL_VALUE Then
                 MyBase.IsNotNullResult = True
