@@ -88,6 +88,15 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub AccumulativeSwingAddsEverySwingFromRecordOne()
+        Dim bars() As String = {"10;11;9;10", "10;12;10;11.5", "11.5;12;10.5;11", "11;13;11;12.5"}
+        Dim swing As Field = Run("SWG", Prices(bars), 3).Fields(0)
+        Dim total As Field = Run("ACCS", Prices(bars), 3).Fields(0)
+        Assert.Equal(swing.GetValue(1) + swing.GetValue(2), total.GetValue(2), 6)
+        Assert.Equal(swing.GetValue(1) + swing.GetValue(2) + swing.GetValue(3), total.GetValue(3), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
