@@ -97,6 +97,19 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub AccumulateBuildsANewBarOnTheLastTotal()
+        ' Changes +2, -1, +4 give totals 2, 1, 5; a new bar at 14 gives 5 - 1 = 4.
+        Dim technical As Technical = GlobalTechnical.GetTechnical("ACCUM")
+        technical.Db = Closes(10, 12, 11, 15)
+        technical.Calculate()
+        technical.Db = Closes(10, 12, 11, 15, 14)
+        technical.CalculateMode = Technical.CalculationModes.PartialRecords
+        technical.Calculate()
+        Assert.Equal(5.0, technical.Result.Fields(0).GetValue(3), 6)
+        Assert.Equal(4.0, technical.Result.Fields(0).GetValue(4), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
