@@ -110,6 +110,20 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub BandWidthKeepsEarlierWidthsOnANewBar()
+        Dim technical As Technical = GlobalTechnical.GetTechnical("BBW")
+        technical.Parameters(0).Value = 3
+        technical.Db = Closes(10, 12, 14, 13)
+        technical.Calculate()
+        Dim width As Double = technical.Result.Fields(0).GetValue(2)
+        Assert.NotEqual(Technical.NULL_VALUE, width)
+        technical.Db = Closes(10, 12, 14, 13, 15)
+        technical.CalculateMode = Technical.CalculationModes.PartialRecords
+        technical.Calculate()
+        Assert.Equal(width, technical.Result.Fields(0).GetValue(2), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
