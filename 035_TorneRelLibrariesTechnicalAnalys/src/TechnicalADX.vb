@@ -320,11 +320,6 @@ Public Class TechnicalADX
             Me.CalculateFields.Add(sellSignal, sellFld)
         End If
 
-        'To alleviate memory problems associated with this indicator
-        dipTechnical.Dispose()
-        dinTechnical.Dispose()
-        dxTechnical.Dispose()
-
         ' Result is assigned only after every field is built and cached.
         Me.Result = rs
     End Sub
