@@ -57,7 +57,7 @@ Public Class TechnicalLLV
             End If
             ' Partial mode recomputes only the newest record. The earlier values come from the
             ' field kept in CalculateFields.
-            tmpStartPosition = e - 1
+            tmpStartPosition = Math.Max(e - 1, CInt(Period - 1))
         Else
             FieldLLVs = New Field(tmpReturnName, e)
         End If
