@@ -124,6 +124,13 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub IchimokuKijunIsTheMidpointOfItsPeriod()
+        ' Periods 2, 3, 4: at bar 3 the last three bars span 12 to 16.
+        Dim result As Recordset = Run("ICHIMOKU", Closes(10, 12, 14, 16), 2, 3, 4)
+        Assert.Equal(14.0, result.GetField("Kijun").GetValue(3), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
