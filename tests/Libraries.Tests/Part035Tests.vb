@@ -131,6 +131,13 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub ChaikinVolatilityIsTheChangeOfTheAverageRange()
+        ' Periods 1 keeps each range as it is; the range grows from 2 to 4, so +100%.
+        Dim result As Recordset = Run("CVO", Prices("10;11;9;10", "10;12;8;10"), 1, 1)
+        Assert.Equal(100.0, result.Fields(0).GetValue(1), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
