@@ -138,6 +138,13 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub LinearRegressionForecastIsOneStepPastTheWindow()
+        ' A straight line 1, 2, 3, 4: the window 2, 3, 4 forecasts 5.
+        Dim field As Field = Run("FORC", Closes(1, 2, 3, 4), 3).Fields(0)
+        Assert.Equal(5.0, field.GetValue(3), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
