@@ -145,6 +145,13 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub FractalMarksTheFiveBarHighOnItsCentreBar()
+        ' Highs 10, 11, 14, 12, 9: bar 2 is a high fractal.
+        Dim field As Field = Run("FRACTALS", Closes(10, 11, 14, 12, 9)).GetField("FRACTALS")
+        Assert.Equal(14.0, field.GetValue(2))
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
