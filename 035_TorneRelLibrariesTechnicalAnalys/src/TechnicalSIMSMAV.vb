@@ -400,12 +400,12 @@ nxtClean:
 
             If Not sma1Value = Technical.NULL_VALUE AndAlso _
             Not sma2Value = Technical.NULL_VALUE Then
-                ' The step widens with the gap between the averages. A gap of 12 gives 100, a gap
-                ' of 7 gives 50, a gap of 3 gives 1, and a gap of 0.8 gives 0.5. At 0.5 or less
+                ' The step widens with the gap between the averages. A gap of 12 gives 10, a gap
+                ' of 7 gives 5, a gap of 3 gives 1, and a gap of 0.8 gives 0.5. At 0.5 or less
                 ' PriceStep keeps its current value.
-                If (Math.Abs(sma1Value - sma2Value)) > 10 Then
+                If (Math.Abs(sma1Value - sma2Value)) > 100 Then
                     Me.PriceStep = 100
-                ElseIf (Math.Abs(sma1Value - sma2Value)) > 5 Then
+                ElseIf (Math.Abs(sma1Value - sma2Value)) > 50 Then
                     Me.PriceStep = 50
                 ElseIf (Math.Abs(sma1Value - sma2Value)) > 10 Then
                     Me.PriceStep = 10
