@@ -159,7 +159,7 @@ Public Class TechnicalMACD
         ' MACD
         Dim FMACD, FSignalEMA As Field
         If LastSignalPrice <> 0 Then
-            RecordTo = nRecord
+            RecordTo = nRecord - 1
         Else
             RecordTo = nRecord - 1
         End If
