@@ -152,6 +152,12 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub LinearRegressionInterceptIsTheMeanLessTheMeanPositionTimesTheSlope()
+        ' Window 10, 14 at x = 1, 2: slope 4, so the line meets x = 0 at 6.
+        Assert.Equal(6.0, Run("ITCP", Closes(10, 14), 2).Fields(0).GetValue(1), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
