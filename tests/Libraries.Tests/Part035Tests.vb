@@ -158,6 +158,18 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub LinearRegressionKeepsSlopeAndForecastInTheirOwnFields()
+        Dim lr As New TechnicalLR
+        lr.Db = Closes(10, 14, 18)
+        lr.Parameters(0).Value = 2
+        lr.Calculate()
+        Assert.Equal(4.0, lr.Result.GetField("SLOP").GetValue(1), 6)
+        Assert.Equal(14.0, lr.Result.GetField("FORC").GetValue(1), 6)
+        Assert.Equal(18.0, lr.Result.GetField("FORC").GetValue(2), 6)
+        Assert.Equal(3, lr.Result.GetField("FORC").GetRecordCount())
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
