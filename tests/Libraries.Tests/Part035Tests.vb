@@ -170,6 +170,11 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub ModifiedMovingAverageSeedsWithTheMeanWhenTheFirstWindowEndsOnTheLastRecord()
+        Assert.Equal(12.0, Run("MMAV", Closes(10, 12, 14), 3, 0).Fields(0).GetValue(2), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
