@@ -175,6 +175,19 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub PpoHistogramKeepsEarlierValuesOnAPartialRun()
+        Dim ppo As Technical = GlobalTechnical.GetTechnical("PPO")
+        ppo.Db = Closes(10, 11, 13, 12, 15, 14)
+        ppo.Parameters(0).Value = 3 : ppo.Parameters(1).Value = 2 : ppo.Parameters(2).Value = 2
+        ppo.Calculate()
+        Dim histogram As Double = ppo.Result.GetField("Hist").GetValue(4)
+        Assert.NotEqual(Technical.NULL_VALUE, histogram)
+        ppo.CalculateMode = Technical.CalculationModes.PartialRecords
+        ppo.Calculate()
+        Assert.Equal(histogram, ppo.Result.GetField("Hist").GetValue(4), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
