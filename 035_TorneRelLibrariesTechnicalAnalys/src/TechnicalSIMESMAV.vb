@@ -330,10 +330,6 @@ DONT_CALCULATE:
         ' Reflect the changes at Result object
         Me.Result = tmpRs
 
-        ' Free memory
-        TechnicalEMABuy.Dispose()
-        TechnicalSMASell.Dispose()
-
     End Sub
 
     ' Find Signal price when nextflag is BUY
