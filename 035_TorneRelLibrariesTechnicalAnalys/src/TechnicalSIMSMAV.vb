@@ -330,8 +330,6 @@ nxtClean:
         End If
 
         Me.Result = Returns
-        SMABuy.Dispose()
-        SMASell.Dispose()
 
     End Sub
 
