@@ -256,9 +256,6 @@ Public Class TechnicalSIMRSISMAV
             Me.CalculateFields.Add(RSI_SellName, RSI_SELL_Array)
         End If
 
-        cacheTRSI.Dispose()
-        cachedSMABuy.Dispose()
-
         Me.Result = Returns
 
         Exit Sub
