@@ -293,14 +293,6 @@ Public Class TechnicalSIMADX
 
         Result = lResult
 
-        With tDIP
-            .Dispose()
-        End With
-
-        With tDIN
-            .Dispose()
-        End With
-
     End Sub
 
 #End Region
