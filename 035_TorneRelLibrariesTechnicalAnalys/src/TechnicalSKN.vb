@@ -88,6 +88,7 @@ Public Class TechnicalSKN : Inherits Technical
             Result = oRecordset
 
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
