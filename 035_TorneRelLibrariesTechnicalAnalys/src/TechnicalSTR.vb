@@ -96,7 +96,7 @@ Public Class TechnicalSTR
                 End With
             End With
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
