@@ -35,7 +35,7 @@ Public Class TechnicalUCAP
     End Sub
 
     ''' <summary>
-    ''' Every exception is swallowed, so a failed run gives the caller no error.
+    ''' Every exception is passed on to the caller.
     ''' </summary>
     Public Overrides Sub Calculate()
         Try
@@ -100,6 +100,7 @@ Public Class TechnicalUCAP
             End If
             Me.Result = objResult
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
