@@ -32,7 +32,7 @@ Public Class TechnicalVAR
     End Sub
 
     ''' <summary>
-    ''' Any exception is swallowed, so the caller is never told a run failed.
+    ''' Any exception is passed on to the caller.
     ''' </summary>
     Public Overrides Sub Calculate()
         Try
@@ -96,6 +96,7 @@ Public Class TechnicalVAR
             End If
             Me.Result = objResult
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
