@@ -77,7 +77,7 @@ Public Module mdlGlobal
     ''' Two calls within the same second return the same key.
     ''' </summary>
     Public Function GenerateKeyByPrefix(ByVal Prefix As String) As String
-        Return String.Format("{0}-{1}", Prefix, DateTime.Now.ToString("yyyyMMddhhmmss"))
+        Return String.Format("{0}-{1}", Prefix, DateTime.Now.ToString("yyyyMMddHHmmss"))
     End Function
 
     ''' <summary>
