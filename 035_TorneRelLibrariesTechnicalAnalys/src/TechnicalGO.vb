@@ -114,7 +114,7 @@ Public Class TechnicalGO
             Else
                 ' The first build uses the median-price field as its source, not FieldSource. Each
                 ' average is cached under its own name for later partial runs.
-                method_lips = Technical.GetMovingTechnical(MyBase.MAType, MyBase.Db, _avg_field, 5, 0.65, New Field(LIPS_STRING), 0, MyBase.CalculateMode, False, False, 2)
+                method_lips = Technical.GetMovingTechnical(MyBase.MAType, MyBase.Db, _avg_field, 5, 0.65, New Field(LIPS_STRING), 0, MyBase.CalculateMode, False, False, 3)
                 If (MyBase.CalculateTechnicals.ContainsKey(LIPS_STRING)) Then
                     MyBase.CalculateTechnicals.Item(LIPS_STRING) = method_lips
                 Else
