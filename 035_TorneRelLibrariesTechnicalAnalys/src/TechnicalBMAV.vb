@@ -134,11 +134,7 @@ Public Class TechnicalBMAV
             Dim valueMA As Double = 0
 
             Dim lastCalcRecord As Integer
-            If LastSignalPrice <> 0 AndAlso SignalPriceMode = Technical.SignalPriceModes.FutureMode Then
-                lastCalcRecord = recordCount - 1
-            Else
-                lastCalcRecord = recordCount - 1
-            End If
+            lastCalcRecord = recordCount - 1
 
             Dim resultField As Field = Nothing
             Dim fieldTop1 As Field = Nothing

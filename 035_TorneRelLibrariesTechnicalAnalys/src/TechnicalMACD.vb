@@ -158,11 +158,7 @@ Public Class TechnicalMACD
 
         ' MACD
         Dim FMACD, FSignalEMA As Field
-        If LastSignalPrice <> 0 Then
-            RecordTo = nRecord - 1
-        Else
-            RecordTo = nRecord - 1
-        End If
+        RecordTo = nRecord - 1
 
         If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(MACDstring) Then
             FMACD = CalculateFields(MACDstring)

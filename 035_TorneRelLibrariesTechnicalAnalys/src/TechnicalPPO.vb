@@ -181,11 +181,7 @@ Public Class TechnicalPPO
         db.SetPosition(startIndex)
 
 
-        If LastSignalPrice <> 0D Then
-            fLength = lngTotal - 1
-        Else
-            fLength = lngTotal - 1
-        End If
+        fLength = lngTotal - 1
 
 
         'Check if PPO field contains in CalculateFields variable (Use for realtime calculation or partial records calculation)
