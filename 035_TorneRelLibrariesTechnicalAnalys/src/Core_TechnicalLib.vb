@@ -216,7 +216,6 @@ Public Class TechnicalSIMSSTO
 			Me.Result = ResultRs
 		End With
 
-		If Not Me.CalculateTechnicals.ContainsKey("STO") Then T.Dispose()
 	End Sub
 End Class
 
@@ -569,7 +568,6 @@ Public Class TechnicalSIMWILLR
 		End If
 
 		Me.Result = ResultRs
-		If Not Me.CalculateTechnicals.ContainsKey("TWILLR") Then Tw.Dispose()
 
 		Return
 ErrHandling:

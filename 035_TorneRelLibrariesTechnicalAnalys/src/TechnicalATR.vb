@@ -213,10 +213,6 @@ Public Class TechnicalATR
 
         Result = DbOut
 
-        If Not CalculateTechnicals.ContainsKey("TR") OrElse CalculateTechnicals("TR") IsNot TR Then
-            TR.Dispose()
-        End If
-
         Exit Sub
 ' Any runtime error surfaces as error 1105 with a generic message.
 Err_Handler:
