@@ -51,39 +51,25 @@ Public Class TechnicalHHP
             If e <> FieldHHPs.Items.Count Then
                 FieldHHPs.Items.Add(Technical.NULL_VALUE)
             End If
-            ' Partial mode rescans the last Period records, because the maximum stored by the
-            ' previous call may come from a record that is no longer in that range.
-            If e - 1 - Period < 0 Then
-                tmpPos = 0
-            Else
-                tmpPos = e - 1 - (Period - 1)
-            End If
-            If Me.CalculateValues.ContainsKey("MAX") Then
-                Me.CalculateValues.Clear()
-            End If
         Else
             FieldHHPs = New Field(tmpReturnName, e)
-            ' Full mode scans only the last Period records. Example: e = 100 and Period = 14
-            ' give tmpPos = 86, so indices 99 down to 86 are scanned. With fewer records than
-            ' that, the scan starts at 0.
-            If e - 1 - Period < 0 Then
-                tmpPos = 0
-            Else
-                tmpPos = e - 1 - (Period - 1)
-            End If
-            ' A full recalculation must not be seeded by a maximum kept from an earlier run,
-            ' so the stored values are dropped.
-            If Me.CalculateValues.ContainsKey("MAX") Then
-                Me.CalculateValues.Clear()
-            End If
         End If
-        If Me.CalculateValues.ContainsKey("MAX") Then
-            tmpMaxValue = Me.CalculateValues.Item("MAX")
+        ' Both modes scan only the last Period records. Example: e = 100 and Period = 14
+        ' give tmpPos = 86, so indices 99 down to 86 are scanned. With fewer records than
+        ' that, the scan starts at 0. A partial run rescans them too, because the maximum of the
+        ' previous call may come from a record that is no longer in that range.
+        If e - 1 - Period < 0 Then
+            tmpPos = 0
         Else
-            ' This seed sits below any expected price, so the first compared value replaces
-            ' it.
-            tmpMaxValue = -99999999
+            tmpPos = e - 1 - (Period - 1)
         End If
+        ' No run is seeded by a maximum kept from an earlier one, so the stored values are
+        ' dropped.
+        If Me.CalculateValues.ContainsKey("MAX") Then
+            Me.CalculateValues.Clear()
+        End If
+        ' This seed sits below any expected price, so the first compared value replaces it.
+        tmpMaxValue = -99999999
         For i = e - 1 To tmpPos Step -1
             If FCeil.GetValue(i) > tmpMaxValue Then
                 tmpMaxValue = FCeil.GetValue(i)

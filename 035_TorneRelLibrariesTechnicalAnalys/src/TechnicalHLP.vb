@@ -51,39 +51,25 @@ Public Class TechnicalHLP
             If e <> FieldHLPs.Items.Count Then
                 FieldHLPs.Items.Add(Technical.NULL_VALUE)
             End If
-            ' Partial mode rescans the last Period records, because an old low may have left
-            ' the window since the previous call.
-            If e - 1 - Period < 0 Then
-                tmpPos = 0
-            Else
-                tmpPos = e - 1 - (Period - 1)
-            End If
-            If Me.CalculateValues.ContainsKey("MIN") Then
-                Me.CalculateValues.Clear()
-            End If
         Else
             FieldHLPs = New Field(tmpReturnName, e)
-            ' Full mode scans only the last Period records. Example: e = 100 and Period = 14
-            ' give tmpPos = 86, so indices 99 down to 86 are scanned. With fewer records than
-            ' that, the scan starts at 0.
-            If e - 1 - Period < 0 Then
-                tmpPos = 0
-            Else
-                tmpPos = e - 1 - (Period - 1)
-            End If
-            ' A full recalculation must not be seeded by a minimum kept from an earlier run,
-            ' so the stored values are dropped.
-            If Me.CalculateValues.ContainsKey("MIN") Then
-                Me.CalculateValues.Clear()
-            End If
         End If
-        If Me.CalculateValues.ContainsKey("MIN") Then
-            tmpMinValue = Me.CalculateValues.Item("MIN")
+        ' Both modes scan only the last Period records. Example: e = 100 and Period = 14
+        ' give tmpPos = 86, so indices 99 down to 86 are scanned. With fewer records than
+        ' that, the scan starts at 0. A partial run rescans them too, because the minimum of the
+        ' previous call may come from a record that is no longer in that range.
+        If e - 1 - Period < 0 Then
+            tmpPos = 0
         Else
-            ' This seed sits above any expected price, so the first compared value replaces
-            ' it.
-            tmpMinValue = 9999999999
+            tmpPos = e - 1 - (Period - 1)
         End If
+        ' No run is seeded by a minimum kept from an earlier one, so the stored values are
+        ' dropped.
+        If Me.CalculateValues.ContainsKey("MIN") Then
+            Me.CalculateValues.Clear()
+        End If
+        ' This seed sits above any expected price, so the first compared value replaces it.
+        tmpMinValue = 9999999999
         For i = e - 1 To tmpPos Step -1
             If FCeil.GetValue(i) < tmpMinValue Then
                 tmpMinValue = FCeil.GetValue(i)
