@@ -1062,10 +1062,7 @@ Public Class ucTradeLineOrder
                     oRet = Newtonsoft.Json.JsonConvert.DeserializeObject(Of clsSaveUserAcceptTermsAndConditionsResult)(strRet)
                     bRet = True
 
-                    ' The entry is removed before Dispose, so the dictionary never holds a
-                    ' disposed service.
-                    dictSaveUserAcceptTermsAndConditions.Remove(sender)
-                    DirectCast(sender, TorneRel.Libraries.WebService.wsRef.Service).Dispose()
+                    ReleaseUserAcceptTermsAndConditionsService(sender)
 
                 Catch ex As Exception
 
@@ -1084,11 +1081,7 @@ Public Class ucTradeLineOrder
 
                     Else
 
-                        Dim wsDone As TorneRel.Libraries.WebService.wsRef.Service = DirectCast(sender, TorneRel.Libraries.WebService.wsRef.Service)
-
-                        dictSaveUserAcceptTermsAndConditions.Remove(sender)
-                        RemoveHandler wsDone.ReturnValueCompleted, AddressOf wsUserAcceptTermsAndConditions_ReturnValueCompleted
-                        wsDone.Dispose()
+                        ReleaseUserAcceptTermsAndConditionsService(sender)
                         DisplayErrorMsg()
                         Exit Sub
 
@@ -1098,11 +1091,7 @@ Public Class ucTradeLineOrder
 
             Else
 
-                Dim wsEmpty As TorneRel.Libraries.WebService.wsRef.Service = DirectCast(sender, TorneRel.Libraries.WebService.wsRef.Service)
-
-                dictSaveUserAcceptTermsAndConditions.Remove(sender)
-                RemoveHandler wsEmpty.ReturnValueCompleted, AddressOf wsUserAcceptTermsAndConditions_ReturnValueCompleted
-                wsEmpty.Dispose()
+                ReleaseUserAcceptTermsAndConditionsService(sender)
 
             End If
         Catch ex As Exception
@@ -1110,6 +1099,17 @@ Public Class ucTradeLineOrder
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString(), ex)
 
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' The entry is removed before Dispose, so the dictionary never holds a disposed service.
+    ''' </summary>
+    Private Sub ReleaseUserAcceptTermsAndConditionsService(ByVal sender As Object)
+        Dim wsDone As TorneRel.Libraries.WebService.wsRef.Service = DirectCast(sender, TorneRel.Libraries.WebService.wsRef.Service)
+
+        dictSaveUserAcceptTermsAndConditions.Remove(sender)
+        RemoveHandler wsDone.ReturnValueCompleted, AddressOf wsUserAcceptTermsAndConditions_ReturnValueCompleted
+        wsDone.Dispose()
     End Sub
 
     Private Sub DisplayErrorMsg()
