@@ -124,14 +124,17 @@ Public Class TechnicalSIMROP
                 ' A new record was added: resume from the state after the previous last row, and
                 ' keep that as the state before the new last row.
                 fdBuy = CalculateValues("LastBuyFlag") <> 0
+                fdSell = CalculateValues("LastSellFlag") <> 0
 
                 CalculateValues("PrevBuyFlag") = CalculateValues("LastBuyFlag")
+                CalculateValues("PrevSellFlag") = CalculateValues("LastSellFlag")
 
             Else
 
                 ' The same record count means the last bar was updated. Restore the state from
                 ' before it and clear its old signal so it is re-evaluated.
                 fdBuy = CalculateValues("PrevBuyFlag") <> 0
+                fdSell = CalculateValues("PrevSellFlag") <> 0
 
 
                 fdResultBuy.Items(iLen - 1) = Technical.NULL_VALUE
@@ -199,6 +202,11 @@ Public Class TechnicalSIMROP
                     CalculateValues.Add("PrevBuyFlag", CType(fdBuy, Integer))
 
                 End If
+                If CalculateValues.ContainsKey("PrevSellFlag") Then
+                    CalculateValues("PrevSellFlag") = CType(fdSell, Integer)
+                Else
+                    CalculateValues.Add("PrevSellFlag", CType(fdSell, Integer))
+                End If
             Else
                 'save 
                 If CalculateValues.ContainsKey("LastBuyFlag") Then
@@ -206,6 +214,11 @@ Public Class TechnicalSIMROP
                 Else
                     CalculateValues.Add("LastBuyFlag", CType(fdBuy, Integer))
 
+                End If
+                If CalculateValues.ContainsKey("LastSellFlag") Then
+                    CalculateValues("LastSellFlag") = CType(fdSell, Integer)
+                Else
+                    CalculateValues.Add("LastSellFlag", CType(fdSell, Integer))
                 End If
 
             End If
