@@ -192,7 +192,7 @@ Public Class TechnicalSIMRSISMAV
             RSI_SELL_Array = New Field(RSI_SellName, nCount)
         End If
 
-        For i = 0 To nCount - 1
+        For i = iStart To nCount - 1
             ' During warm-up either value is NULL. No signal is produced, but the stored flags are
             ' still updated below.
             If CachedRSIFld.GetValue(i) = Technical.NULL_VALUE OrElse _
