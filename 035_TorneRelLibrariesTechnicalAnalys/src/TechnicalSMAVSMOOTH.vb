@@ -100,7 +100,7 @@ Public Class TechnicalSMAVSMOOTH
 
             Dim t_selisih As Integer
             If LastSignalPrice <> 0 AndAlso Me.SignalPriceMode = SignalPriceModes.FutureMode Then
-                t_selisih = tRecordCount
+                t_selisih = tRecordCount - 1
             Else
                 t_selisih = tRecordCount - 1
             End If
@@ -197,10 +197,19 @@ Public Class TechnicalSMAVSMOOTH
                     ptValue = tFieldSource.GetValue(z)
                 Else
                     ' The sum at z - 1 comes from the first-pass field. The current value is read
-                    ' directly from the source, so LastSignalPrice is not used in this pass.
+                    ' from the source, or is LastSignalPrice at the final record; a null value
+                    ' takes the previous average.
                     sum_ptValueSmooth = tFieldResultSmooth.Items(z - 1)
                     tResultSmoothNilai = sum_ptValueSmooth / tPeriods
-                    tSMAV = ((sum_ptValueSmooth - tResultSmoothNilai) + tFieldSource.GetValue(z)) / tPeriods
+                    If LastSignalPrice <> 0 AndAlso z = t_selisih Then
+                        ptValue = Convert.ToDouble(LastSignalPrice)
+                    Else
+                        ptValue = tFieldSource.GetValue(z)
+                    End If
+                    If ptValue = NULL_VALUE Then
+                        ptValue = tResultSmoothNilai
+                    End If
+                    tSMAV = ((sum_ptValueSmooth - tResultSmoothNilai) + ptValue) / tPeriods
 
                     If CalculateValues.ContainsKey("Recordcount") Then
                         CalculateValues("Recordcount") = tRecordCount
@@ -243,6 +252,7 @@ Public Class TechnicalSMAVSMOOTH
             UpdateFiledInfo(tFieldResultSmooth)
             Result = tResult
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 End Class
