@@ -130,7 +130,7 @@ Public Class TechnicalSMOOTH : Inherits Technical
             ' start is the last index written; in future mode it is the extra projected slot.
             If Me.LastSignalPrice <> 0 AndAlso _
             Me.SignalPriceMode = SignalPriceModes.FutureMode Then
-                start = aCount
+                start = aCount - 1
             Else
                 start = aCount - 1
             End If
@@ -278,10 +278,11 @@ Public Class TechnicalSMOOTH : Inherits Technical
                 rsMovingAverange2 = New Field(S2, aCount)
 
             End If
-            ' This window pass starts at period as an absolute index, not offset from
-            ' StartDate, and sums the second field.
-            db.SetPosition(period)
-            For item = period To start
+            ' This window pass starts one past PeriodCount, offset from StartDate, and sums
+            ' the second field.
+            movAverage1 = 0
+            db.SetPosition(PeriodCount + 1)
+            For item = PeriodCount + 1 To start
                 data = 0
                 If rsMovingAverange1.GetValue(item) = NULL_VALUE AndAlso _
                 item = start AndAlso _
@@ -343,10 +344,10 @@ Public Class TechnicalSMOOTH : Inherits Technical
             End If
             tmp = 0
             movAverage2 = 0
-            db.SetPosition(period)
+            db.SetPosition(PeriodCount + 1)
             ' This pass combines the previous value of the third field with the raw source
             ' price, using the same formula as the second pass.
-            For item = period + 2 To start
+            For item = PeriodCount + 3 To start
                 data = 0
                 If FieldSource.GetValue(item) = NULL_VALUE AndAlso _
                 item = start AndAlso _
