@@ -84,7 +84,7 @@ Public Class TechnicalSQAR
             If Not Records = LinearRegressionField.Items.Count Then
                 LinearRegressionField.Items.Add(MyBase.NULL_VALUE)
             End If
-            Year = Records - 1
+            Year = Math.Max(Year, Records - 1)
         Else
             LinearRegressionField = New Field(FieldName, Records)
         End If
