@@ -492,8 +492,6 @@ Public Class TechnicalSTOM
         End If
 
         Result = m
-        oResultHHV.Dispose()
-        oResultLLV.Dispose()
         Exit Sub
 
         '<<<<<<<<<<<<<<<<<<<
