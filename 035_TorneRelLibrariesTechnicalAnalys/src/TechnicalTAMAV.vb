@@ -84,9 +84,9 @@ Public Class TechnicalTAMAV : Inherits Technical
             time1 = CInt(period / 2)
             time2 = time1 + 1
         Else
-            ' Math.Round rounds halves to even: period 15 gives 8 and 8, period 13 gives 6 and
-            ' 6, and period 1 gives 0, which is raised to 1 below.
-            time1 = Math.Round(period / 2)
+            ' Halves round away from zero: period 15 gives 8 and 8, period 13 gives 7 and
+            ' 7, and period 1 gives 1.
+            time1 = Math.Round(period / 2, MidpointRounding.AwayFromZero)
             time2 = time1
         End If
 
