@@ -301,6 +301,7 @@ Public Class TechnicalTD
             ComboCountSell = 0
             comboBarSell = 0
 
+            If startValue < 13 Then startValue = 13
             ' Keys added to the dictionaries are bar indexes, and i only increases, so
             ' Dictionary.Add never meets a duplicate key.
             For i = startValue To mRecordSize - 1
