@@ -65,7 +65,11 @@ Public Class TechnicalTYP
             dLow = rs.GetField("Low").GetValue(i)
             Close = rs.GetField("Close").GetValue(i)
             ' Example: high 12, low 9, close 10.5 gives 31.5 / 3 = 10.5.
-            dtotal = (dHigh + dLow + Close) / 3
+            If dHigh = Technical.NULL_VALUE OrElse dLow = Technical.NULL_VALUE OrElse Close = Technical.NULL_VALUE Then
+                dtotal = Technical.NULL_VALUE
+            Else
+                dtotal = (dHigh + dLow + Close) / 3
+            End If
             ' IsNotNullResult is only ever set here, never cleared.
             If (Not Me.IsNotNullResult AndAlso dtotal <> Technical.NULL_VALUE) Then
                 Me.IsNotNullResult = True
