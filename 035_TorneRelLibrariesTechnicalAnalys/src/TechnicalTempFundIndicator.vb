@@ -117,10 +117,11 @@ Public Class TechnicalTempFundIndicator
 			' set it.
 			If Period <> 1 AndAlso recordcountPI <> 0 Then
 				' The helpers read the lists by record number i. Each pass adds exactly one
-				' entry to listPChg and listPChgBm, so list positions match i when Start is 0.
+				' entry to listPChg and listPChgBm, and the loop starts at record 0 even when
+				' Start is not 0, so list positions match i and the returned field has every record.
 				' BenchmarkIdx is read at the same index as Close, so the two fields must line
 				' up record for record.
-				For i = Start To db.GetField("Close").GetRecordCount - 1
+				For i = 0 To db.GetField("Close").GetRecordCount - 1
 
 					'PChg
 					Close_Price = db.GetField("Close").GetValue(i)
@@ -480,10 +481,10 @@ Public Class TechnicalTempFundIndicator
 
 			Penyebut = Math.Sqrt(SumOfY * SumOfX)
 
-			' The ratio is the correlation coefficient, between -1 and 1, and it is returned
-			' times 100. A window with no variation in either series makes Penyebut 0, the
+			' The ratio is the correlation coefficient, between -1 and 1, and its square is
+			' returned times 100. A window with no variation in either series makes Penyebut 0, the
 			' division throws, and 0 is returned.
-			R_Squared = CDec(Pembilang / Penyebut)
+			R_Squared = CDec((Pembilang / Penyebut) ^ 2)
 
 		Catch ex As Exception
 		End Try
@@ -511,13 +512,13 @@ Public Class TechnicalTempFundIndicator
 				SumOfPChg += Chg
 				SumOfPChgBm += Bm
 
-				SumOfX2 += (Chg ^ 2)
+				SumOfX2 += (Bm ^ 2)
 				SumOfXY += Chg * Bm
 			Next
 
 			Pembilang = (Period * SumOfXY) - (SumOfPChg * SumOfPChgBm)
 
-			Penyebut = (Period * SumOfX2) - (SumOfPChg ^ 2)
+			Penyebut = (Period * SumOfX2) - (SumOfPChgBm ^ 2)
 
 			beta_value = Pembilang / Penyebut
 
@@ -525,8 +526,8 @@ Public Class TechnicalTempFundIndicator
 			s = ex.Message
 		End Try
 
-		' Alpha takes this scaled value as is, so changing the scaling here also changes
-		' Alpha.
+		' Alpha divides this scaled value by 100 before use, so changing the scaling here
+		' also changes Alpha.
 		Return beta_value * 100
 	End Function
 	Private Function Alpha(ByVal listOfPChg As List(Of Decimal), ByVal listOfPChgBm As List(Of Decimal), ByVal Record As Integer, ByVal Period As Integer) As Decimal
@@ -548,7 +549,7 @@ Public Class TechnicalTempFundIndicator
 				SumOfPChg += Chg
 				SumOfPChgBm += bm
 			Next
-			betaValue = Beta(listOfPChg, listOfPChgBm, Record, Period)
+			betaValue = Beta(listOfPChg, listOfPChgBm, Record, Period) / 100
 
 			ret_value = (SumOfPChg - (betaValue * SumOfPChgBm)) / Period
 		Catch ex As Exception
@@ -682,7 +683,7 @@ Public Class TechnicalTempFundIndicator
 			' is 0.
 			Select Case Case_Period
 				Case ""
-					ret_value = (Mean_ / Downside_Deviation)
+					ret_value = ((Mean_ * 100) / Downside_Deviation)
 				Case CasePeriod.day.ToString
 					ret_value = ((Mean_) / ((Downside_Deviation) * Math.Sqrt(CasePeriod.day)))
 				Case CasePeriod.week.ToString
@@ -793,9 +794,9 @@ Public Class TechnicalTempFundIndicator
 			' The z value passed in is adjusted by the window's skewness and kurtosis before
 			' being applied to the deviation.
 			Value1 = medium_value + ((((medium_value ^ 2) - 1) / 6) * SkewnessVal)
-			Value2 = (((medium_value ^ 3) - 3) / 24) * (KurtosisVal - 3)
+			Value2 = (((medium_value ^ 3) - (3 * medium_value)) / 24) * (KurtosisVal - 3)
 			Value3 = ((2 * (medium_value ^ 3)) - (5 * medium_value)) / 36 * (SkewnessVal ^ 2)
-			ZValue = Value1 + Value2 + Value3
+			ZValue = Value1 + Value2 - Value3
 			FinalValue = Mean + (ZValue * deviation)
 		Catch ex As Exception
 		End Try
@@ -816,7 +817,7 @@ Public Class TechnicalTempFundIndicator
 		Dim ret_value As Decimal = 0
 		Try
 
-			MeanOfStandard = Mean(Rolling(listOfPChg, Record, Period), Period, "")
+			MeanOfStandard = Mean(Rolling(listOfDiff, Record, Period), Period, "")
 
 			Excess_ret = ExcessReturn(listOfPChg, listOfPChgBm, Record, Period, Case_Period)
 
@@ -880,7 +881,7 @@ Public Class TechnicalTempFundIndicator
 			'         = record 1 + record 2 + record 5													((1+0.1)*(1+0.2)*(1+0.7)), compare compare amount value to their benchmark(11 = 1+0.1, 1.32 = 1*1.2*1.1, 1.716= 1*1.2*1.1+0.7*1.32
 			'				geo= 1*1.716*11 = 1.8876 
 			'to get the more value, i use the second formula				
-			temp_start = Record - (Period)
+			temp_start = Record - (Period) + 1
 
 			For i As Integer = temp_start To up.Count - 1
 				Chg = up(i)
