@@ -92,7 +92,7 @@ Public Class TechnicalTheZone
             field2 = TechnicalTheZone.AO_STRING
         Else
             field1 = Me.FieldResult.Fieldname
-            field2 = Me.FieldResult.Fieldname
+            field2 = Me.FieldResult.Fieldname & "_" & TechnicalTheZone.AO_STRING
 
         End If
 
@@ -119,8 +119,8 @@ Public Class TechnicalTheZone
                                                      )
 
         recordCount = Db.GetRecordCount
-        ' In a full run values start at index SMA1 - 1; with 5 that is index 4.
-        Dim startPosition As Integer = CInt(parmValue - 1)
+        ' In a full run values are computed from the first bar, index 0.
+        Dim startPosition As Integer = 0
 
         varPriceMed = Nothing
         If Me.CalculateMode = Technical.CalculationModes.PartialRecords AndAlso Me.CalculateFields.ContainsKey(field1) AndAlso _
@@ -322,9 +322,9 @@ Public Class TechnicalTheZone
             varAreaN = New Field(TechnicalTheZone.AREA_N_STRING, recordCount)
         End If
 
-        ' Each bar is compared with the one before it, so the loop starts one past
-        ' startPosition.
-        For i = startPosition + 1 To recordCount - 1
+        ' Each bar is compared with the one before it, so the loop starts no earlier
+        ' than the second bar.
+        For i = Math.Max(startPosition, 1) To recordCount - 1
             ' If AO or AC is missing at this bar or the previous one, all three areas are
             ' cleared for the bar.
             If minusSma5_34_AC.GetValue(i) <> NULL_VALUE AndAlso minusSma5_34.GetValue(i) <> NULL_VALUE AndAlso
