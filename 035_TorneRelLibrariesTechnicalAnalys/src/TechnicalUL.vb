@@ -159,9 +159,9 @@ Public Class TechnicalUL
 
         'Calculate daily drawdown % and its square.
         For iÌndex = lastIndex To LastRecordAvaible - 1
-            ' Drawdown is a percentage of the current price and is never positive. Example: price
-            ' 90 and highest 100 give (90 - 100) / 90 * 100 = -11.11, stored squared as 123.46.
-            Drawdown = ((fieldPriceSource.GetValue(iÌndex) - fieldHighest.GetValue(iÌndex)) / fieldPriceSource.GetValue(iÌndex)) * 100
+            ' Drawdown is a percentage of the rolling highest price and is never positive. Example: price
+            ' 90 and highest 100 give (90 - 100) / 100 * 100 = -10, stored squared as 100.
+            Drawdown = ((fieldPriceSource.GetValue(iÌndex) - fieldHighest.GetValue(iÌndex)) / fieldHighest.GetValue(iÌndex)) * 100
             'Not Null?
             If IsNotNullResult = False AndAlso CBool(Drawdown <> NULL_VALUE) Then
                 IsNotNullResult = True
