@@ -152,7 +152,7 @@ Public Class TechnicalVMAV : Inherits Technical
 
 
         For data = start To siz - 1
-            If rscmo.GetValue(CMO, db.GetPosition()) <> NULL_VALUE Then
+            If rscmo.GetValue(CMO, data) <> NULL_VALUE Then
 
                 alpha = CDbl(rscmo.GetValue(CMO, data) / 100)
                 priceValue = FieldSource.GetValue(data)
