@@ -95,7 +95,7 @@ Public Class TechnicalWMAV
 
     objDb.SetPosition(startRecord)
 
-    For intCounter = startRecord To totalRecords - 1
+    For intCounter = Math.Max(startRecord, intPeriods) To totalRecords - 1
       r = 0
       ' NULL source values add nothing, but the divisor stays the full weight total.
       For intShift = 0 To period - 1
