@@ -85,7 +85,8 @@ Public Class TechnicalWWS
     ' Partial mode recomputes only the newest record. On a new record, last run's final value
     ' becomes PrevValue and the new record smooths from it. On the same count, it smooths again
     ' from the stored PrevValue, so repeated updates of one bar do not compound.
-    If (CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(fieldResultName)) Then
+    ' Until the last record is past the seed record no value is stored yet, so the run is full.
+    If (CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(fieldResultName) AndAlso totalRecords - 1 > intPeriods) Then
       MAField = CalculateFields.Item(fieldResultName)
       If totalRecords <> MAField.Items.Count Then
         MAField.Items.Add(TechnicalAnalysis.Technical.NULL_VALUE)
@@ -95,14 +96,16 @@ Public Class TechnicalWWS
         r = CalculateValues("PrevValue")
       End If
       startRecord = totalRecords - 1
+      pv = r
     Else
       MAField = New Field(fieldResultName, totalRecords)
+      startRecord = intPeriods
     End If
 
     For intCounter = startRecord To totalRecords - 1
-      ' The first record of a full run takes the seed unchanged. In partial mode startRecord is
-      ' the last record, so it is always smoothed.
-      If intCounter = startRecord AndAlso intCounter <> totalRecords - 1 Then
+      ' The record that ends the seed window takes the seed unchanged. A partial run starts past
+      ' it, so its last record is always smoothed.
+      If intCounter = intPeriods Then
         pv = r
       Else
         ' A NULL source value leaves pv at the previous result.
