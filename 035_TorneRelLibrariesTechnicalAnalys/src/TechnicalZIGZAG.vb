@@ -83,6 +83,11 @@ Public Class TechnicalZIGZAG
                 aField.Items.Add(CStr(Technical.NULL_VALUE))
             End If
 
+            ' The rescan below rewrites every pivot, so earlier pivot records are cleared first.
+            For i = 1 To iLength - 1
+                aField.SetValue(i, Technical.NULL_VALUE)
+            Next i
+
             iStartRecord = iLength - 1
         Else
             aField = New Field(sFName, iLength)
