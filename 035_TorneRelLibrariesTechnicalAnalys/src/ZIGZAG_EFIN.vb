@@ -70,13 +70,14 @@ Public Class TechnicalZIGZAGEFIN
 
         'Initialize Default
         resultField = Nothing
-        ' In partial mode the cached field is reused and gets one more slot for the new record.
+        ' In partial mode the cached field is reused and reset to NULL_VALUE for every record.
         ' The loop below still walks every record from 1.
         If Me.CalculateMode = CalculationModes.PartialRecords AndAlso Me.CalculateFields.ContainsKey(fieldName) AndAlso Me.CalculateFields.Item(fieldName) IsNot Nothing Then
             resultField = Me.CalculateFields.Item(fieldName)
             If Not Length = resultField.Items.Count Then
                 resultField.Items.Add(NULL_VALUE)
             End If
+            resultField.Initialize(Length)
             start_point = Length - 1
         Else
             resultField = New Field(fieldName, Length)
