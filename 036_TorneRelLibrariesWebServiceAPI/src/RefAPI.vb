@@ -200,7 +200,9 @@ Public Class RefAPI
                 .Timeout = tsTimeout
             }
 
+            Dim oOldClient As RestClient = oClient
             oClient = New RestClient(options)
+            If oOldClient IsNot Nothing Then oOldClient.Dispose()
 
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)
@@ -224,7 +226,7 @@ Public Class RefAPI
             oCts = Me.oCts
         End SyncLock
 
-        Call Me.CreateRestClient(Nothing)
+        Call Me.CreateRestClient(Me.oProxy)
         If oClient Is Nothing Then Throw New InvalidOperationException("oClient RestClient is nothing")
 
         If String.IsNullOrEmpty(strTempUrl) AndAlso Not String.IsNullOrEmpty(Me.Url) Then
@@ -319,7 +321,7 @@ Public Class RefAPI
                 oCts = Me.oCts
             End SyncLock
 
-            Call Me.CreateRestClient(Nothing)
+            Call Me.CreateRestClient(Me.oProxy)
             If oClient Is Nothing Then Throw New InvalidOperationException("oClient RestClient is nothing")
 
             If String.IsNullOrEmpty(strTempUrl) AndAlso Not String.IsNullOrEmpty(Me.Url) Then
