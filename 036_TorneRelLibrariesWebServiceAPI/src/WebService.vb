@@ -32,6 +32,9 @@ Public Class RefAPI
         oClientOptions.Proxy = Proxy
 
 
+        If oClient IsNot Nothing Then
+            oClient.Dispose()
+        End If
         oClient = New RestClient(oClientOptions)
 
         Return cookiesContainer
@@ -41,7 +44,7 @@ Public Class RefAPI
 
     'SET Credentials  ======================================================================
     Public Authenticator As Authenticators.IAuthenticator
-    Public Proxy As IWebProxy = System.Net.CredentialCache.DefaultNetworkCredentials() 'Optional
+    Public Proxy As IWebProxy = Nothing 'Optional
 
     Public DefaultHeader As RestSharp.Parameter = Nothing
 
@@ -250,7 +253,7 @@ Public Class RefAPI
 
     End Sub
 
-    Public AcceptHeader As String = "application/xml; charset=utf-8"
+    Public AcceptHeader As String = "application/json; charset=utf-8"
     Public RestContentType As String = DataFormat.Json
 
     Public BearerToken As String 'access_token
