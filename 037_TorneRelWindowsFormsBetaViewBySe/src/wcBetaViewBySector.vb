@@ -524,6 +524,7 @@ Public Class wcBetaViewBySector
                 arrMinWidthColumn(strColumn - 1) = Math.Round(szString.Width)
             Next
             fo.Dispose()
+            g.Dispose()
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth", ex.Message)
         End Try
@@ -866,8 +867,8 @@ Public Class wcBetaViewBySector
             If tempResult <> "" Then
                 Dim i As Integer
                 Dim objSymbol As clsSymbol
-                ' strLastPrice is declared outside the per-symbol loop, so its value carries over
-                ' from one symbol to the next.
+                ' strLastPrice is declared outside the per-symbol loop and is cleared for each
+                ' symbol.
                 Dim strLastPrice As String = ""
 
                 '-------------------------------------Cut data & Insert record to List DefineData--------------------------------------------
@@ -884,6 +885,7 @@ Public Class wcBetaViewBySector
                 If arrSplit(1).Split("|")(1) <> "" Then
                     For i = 2 To UBound(arrSplit)
                         objSymbol = New clsSymbol
+                        strLastPrice = ""
                         objSymbol.NameSymbol = arrSplit(i).Split("|")(0)
                         objSymbol.DictSymbol = SetValueToDict(arrSplit(i).Split("|")(1))
 
@@ -1025,6 +1027,7 @@ Public Class wcBetaViewBySector
     Private Sub SetFontName()
         Try
             Dim font As New Font(m_FontName, m_FontSize)
+            font.Dispose()
             oGridlist.FontName = m_FontName
         Catch ex As Exception
             RaiseEvent SendErrorMsg("SetFontName", ex.Message)
@@ -1522,6 +1525,11 @@ Public Class wcBetaViewBySector
         Else
             bMouseWheel = True
         End If
+    End Sub
+
+    Private Sub ComboBox_Sector_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles ComboBox_Sector.DropDown
+        ' Opening the list lets a selection from it start a request again.
+        bMouseWheel = False
     End Sub
 
     ''' <summary>
