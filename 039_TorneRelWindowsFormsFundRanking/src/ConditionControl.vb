@@ -37,7 +37,7 @@ Public Class ConditionControl
 
     Public Property Checked() As Boolean
         Get
-            Return _Checked
+            Return CheckBox.Checked
         End Get
         Set(ByVal value As Boolean)
             _Checked = value
@@ -115,10 +115,13 @@ Public Class ConditionControl
 
     Public Property ValueCondition2() As String
         Get
+            If tstxtConditionValue2 IsNot Nothing AndAlso tstxtConditionValue2.Text <> _ValueCondition2 Then
+                _ValueCondition2 = tstxtConditionValue2.Text
+            End If
             Return _ValueCondition2
         End Get
         Set(ByVal value As String)
-            If value <> _ValueCondition2 Then
+            If value <> ValueCondition2 Then
                 _ValueCondition2 = value
                 SetValueCondition2()
             End If
@@ -131,10 +134,13 @@ Public Class ConditionControl
 
     Public Property ValueCondition1() As String
         Get
+            If tstxtConditionValue1 IsNot Nothing AndAlso ControlType <> enumControlType.DropDown AndAlso tstxtConditionValue1.Text <> _ValueCondition1 Then
+                _ValueCondition1 = tstxtConditionValue1.Text
+            End If
             Return _ValueCondition1
         End Get
         Set(ByVal value As String)
-            If value <> _ValueCondition1 Then
+            If value <> ValueCondition1 Then
                 _ValueCondition1 = value
                 SetValueCondition1()
             End If
@@ -169,6 +175,7 @@ Public Class ConditionControl
     End Property
 
     Private Sub SetConditionList()
+        tscmbConditionList.Items.Clear()
         ' True for any non-empty string. Text with no comma becomes a single item. Items are not
         ' trimmed, so "a, b" adds " b".
         If InStr(_ConditionList, ",", CompareMethod.Text) > 0 OrElse _ConditionList <> "" Then
@@ -184,6 +191,7 @@ Public Class ConditionControl
     End Sub
 
     Private Sub SetValueList()
+        tscboDropDown.Items.Clear()
 
         If InStr(_ValueList, ",", CompareMethod.Text) > 0 OrElse _ValueList <> "" Then
             Dim arrStr() As String = Nothing
@@ -227,7 +235,7 @@ Public Class ConditionControl
     End Property
 
     ''' <summary>
-    ''' Buttons, checkbox host and value dropdown are reset first, then each type hides its own
+    ''' Buttons, checkbox, value boxes, sort items and value dropdown are reset first, then each type hides its own
     ''' items. Fixed (the Else branch) shows the pins disabled, so they never raise click events.
     ''' Ordering shows enabled arrows and no checkbox. Showed keeps the checkbox and drops the
     ''' buttons.
@@ -237,6 +245,12 @@ Public Class ConditionControl
         tsSeparatButton.Visible = True
         tsbtnImg2.Visible = True
         CheckBoxHost.Visible = True
+        CheckBox.Visible = True
+        tsSeparatValue1.Visible = True
+        tstxtConditionValue1.Visible = True
+        tsSeparatValue2.Visible = True
+        tstxtConditionValue2.Visible = True
+        tsSeparatSortType.Visible = True
         tsSeparatDropDown.Visible = False
         tscboDropDown.Visible = False
         If _ControlType = enumControlType.Showed Then
@@ -273,6 +287,7 @@ Public Class ConditionControl
         End If
         ' Reapplied here because the HideCol setter does not call it.
         Me.CheckHideColumn()
+        Me.SetSortable()
 
     End Sub
 
@@ -533,6 +548,9 @@ Public Class ConditionControl
 
 
     Private Sub tscmbConditionList_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tscmbConditionList.SelectedIndexChanged
+        If tscmbConditionList.SelectedItem IsNot Nothing Then
+            _ComparisionName = tscmbConditionList.SelectedItem.ToString
+        End If
         RaiseEvent ComboBox_SelectedIndexChanged(Me)
     End Sub
 
