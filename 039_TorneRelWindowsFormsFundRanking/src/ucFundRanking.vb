@@ -788,10 +788,11 @@ Public Class ucFundRanking
                     If (i < oSymbols.Symbols.Count) Then
                         oSymbol = oSymbols.Symbols(i)
                         With oSymbol
+                            oColor = GetCompareColor(.PreNav, .Nav)
                             RefreshFontColor(iRow, 1, oColor)
                             RefreshFontColor(iRow, 2, oColor)
-                            RefreshFontColor(iRow, 3, oColor)
-                            RefreshFontColor(iRow, 4, oColor)
+                            RefreshFontColor(iRow, 3, GetCompareColor(0, .chg))
+                            RefreshFontColor(iRow, 4, GetCompareColor(0, .ReturnPerCent))
                             iRow += 1
                         End With
                     End If
@@ -826,6 +827,7 @@ Public Class ucFundRanking
                     If dblColWidth < arrMinColWidth(i) Then
                         dblColWidth = arrMinColWidth(i)
                     End If
+                    oGridlist.ColumnWidth(i) = dblColWidth
                 Next
             End If
 
@@ -971,6 +973,10 @@ Public Class ucFundRanking
             End If
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodInfo.GetCurrentMethod().ToString, ex)
+        Finally
+            If oFont IsNot Nothing Then
+                oFont.Dispose()
+            End If
         End Try
         Return oRetWidth
 
@@ -1708,7 +1714,7 @@ Public Class ucFundRanking
         RaiseEvent Activated()
         If frmConditionSetting Is Nothing Then
             frmConditionSetting = New frmConditionScan(Me)
-            InitialIndicatorProcess()
+            frmConditionSetting.InitialIndicatorProcess()
         End If
         If bCheckScreener Then
             InitialConditions(Condition, True)
@@ -1825,6 +1831,11 @@ Public Class ucFundRanking
                     ' the JSON body posted to /GetFundRanking.
                     ws2.ClearParameters()
                     ws2.SetRawBody(strParam, "application/json")
+                    ' bIsGetWs and the toolbar stay off until the completion handler restores them,
+                    ' so they are cleared before the call, which may already raise it. Until then
+                    ' the Screener button and grid clicks are ignored.
+                    bIsGetWs = False
+                    tsTopMenu.Enabled = False
                     ws2.GetDataValueAsync("", "/GetFundRanking", Method.Post)
                 End If
                 RaiseEvent EnableLoading()
@@ -1840,11 +1851,7 @@ Public Class ucFundRanking
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodInfo.GetCurrentMethod().ToString, ex)
         Finally
-            ' bIsGetWs and the toolbar stay off until a completion handler restores them. Until
-            ' then the Screener button and grid clicks are ignored.
-            bIsGetWs = False
             intCurPageIdx = 0
-            tsTopMenu.Enabled = False
         End Try
     End Sub
     Private Sub SetHeaderCondition()
@@ -2791,6 +2798,9 @@ Public Class ucFundRanking
                     bReturn = True
                     ToolTip1.SetToolTip(PictureBox1, "") 'Clear Text
                     ToolTip1.Active = False
+                    If oGridlist.TextMatrix(Row, Col) <> "" AndAlso Not IsNumeric(oGridlist.TextMatrix(Row, Col)) Then
+                        RaiseEvent MouseOverColumn(Trim(oGridlist.TextMatrix(Row, Col)))
+                    End If
                     Exit Sub
                 End If
                 If (Row >= 1 AndAlso Col = 3) OrElse (Col = 2 AndAlso oGridlist.TextMatrix(Row, 1) <> "") Then
