@@ -167,6 +167,9 @@ Public Class Condition
 
                 Select Case oParam.compare_type
                     Case enumCompareTypes.value
+                        If Me.operator Is Nothing Then
+                            ret = display_name
+                        Else
                         Select Case Me.operator.sign
                             Case enumOperators.between, enumOperators.not_between
                                 ' If either value is not numeric, the whole description stays
@@ -181,6 +184,7 @@ Public Class Condition
                                     ret = display_name & " " & sign & " " & CDec(Me.value01)
                                 End If
                         End Select
+                        End If
 
                     ' Other compare types show only the name; the operator and values are ignored.
                     Case Else
