@@ -264,7 +264,7 @@ Partial Public Class frmConditionSetting
                         Me.frmMainApp.SaveCriteriaName = "Select Criteria"
                         Exit Sub
                     ElseIf Not (Me.frmMainApp.FundTypeId.Trim = String.Empty) AndAlso (InStr(Me.frmMainApp.FundTypeId.ToLower, "-", CompareMethod.Text) > 0) Then
-                        If (Me.frmMainApp.FundTypeId.Trim.ToLower <> strFixFundOther.Trim.ToLower OrElse Me.frmMainApp.FundTypeId.Trim.ToLower <> strFixFundTaxAllowance.Trim.ToLower) Then
+                        If (Me.frmMainApp.FundTypeId.Trim.ToLower <> oCriteria.fund_type_id.Trim.ToLower) Then
                             Me.frmMainApp.SaveCriteriaName = "Select Criteria"
                             Exit Sub
                         End If
@@ -301,7 +301,7 @@ Partial Public Class frmConditionSetting
                     If TypeOf oControl Is CheckBox AndAlso CType(oControl, CheckBox).Tag IsNot Nothing Then
 
                         oTempCondition = GetSpecialConditionByKeyCode(CType(CType(oControl, CheckBox).Tag, Param).id, oSpecialConditions)
-                        If CType(oControl, CheckBox).Checked <> oTempCondition.active Then
+                        If CType(oControl, CheckBox).Checked <> (oTempCondition IsNot Nothing AndAlso oTempCondition.active) Then
                             blnResult = False
                             Exit For
                         End If
