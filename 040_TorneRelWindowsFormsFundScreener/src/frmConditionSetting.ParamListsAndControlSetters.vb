@@ -113,11 +113,10 @@ Partial Public Class frmConditionSetting
             For Each obroker As clsFundBrokerItem In Me.frmMainApp.dictFundBroker.Values
                 Me.cmbBroker.Items.Add(obroker)
             Next
-            If strLastBrokerId = "" Then
+            If strLastBrokerId = "" OrElse Not Me.frmMainApp.dictFundBroker.ContainsKey(strLastBrokerId) Then
                 Me.cmbBroker.SelectedIndex = 0
             Else
-                ' If the id is missing from dictFundBroker, any failure of the lookup is caught
-                ' and reported. The list stays filled, but the selection is not restored.
+                ' The id is present in dictFundBroker here, so the previous choice is restored.
                 Me.cmbBroker.SelectedItem = Me.frmMainApp.dictFundBroker(strLastBrokerId)
             End If
         Catch ex As Exception
