@@ -214,6 +214,7 @@ Partial Public Class frmConditionSetting
                 ' Draws the 13x13 delete icon 11 px from the left and 5 px from the top of the
                 ' cell.
                 e.Graphics.DrawImage(oImage, e.CellBounds.Left + 11, e.CellBounds.Top + 5, 13, 13)
+                oImage.Dispose()
                 e.Handled = True
             ElseIf e.ColumnIndex = 2 AndAlso e.RowIndex >= 0 Then
                 e.Paint(e.CellBounds, DataGridViewPaintParts.All)
@@ -222,6 +223,7 @@ Partial Public Class frmConditionSetting
                 ' The edit icon sits 7 px in from the left, so the two icon columns can have
                 ' different widths.
                 e.Graphics.DrawImage(oImage, e.CellBounds.Left + 7, e.CellBounds.Top + 5, 13, 13)
+                oImage.Dispose()
                 e.Handled = True
             End If
         Catch ex As Exception
