@@ -103,18 +103,17 @@ Partial Public Class frmConditionSetting
     Private Sub btnClear_Click(sender As Object, e As EventArgs) Handles btnClear.Click
         Try
             If dgvConditions.Rows.Count > 0 OrElse CheckSpecialConditionHasChecked() Then
-                If MsgBox("Do you want to clear all conditions?", vbQuestion + vbYesNo + vbCritical, "Confirm") = MsgBoxResult.Yes Then
+                If MsgBox("Do you want to clear all conditions?", vbQuestion + vbYesNo, "Confirm") = MsgBoxResult.Yes Then
                     ' Both the grid rows and the main form's condition list are cleared, so they
                     ' stay in step.
                     dgvConditions.Rows.Clear()
                     frmMainApp.Conditions.Clear()
+                    dictProblemsCondition.Clear()
                     SetDefaultControls()
                     SetDoneEditCondition()
                 End If
             End If
-            ' Problem markers and the tooltip are cleared even when the user declines or there was
-            ' nothing to clear.
-            dictProblemsCondition.Clear()
+            ' The tooltip is refreshed even when the user declines or there was nothing to clear.
             SetToolTip()
             CheckForTextBoxFocus()
             CheckCanPressScanButton()
