@@ -1101,12 +1101,14 @@ NoMatchValue:
         Dim Output As Double
         Try
             'Create a graphics object from the PictureBox
-            Dim pictureBoxGraphics As Graphics = Graphics.FromHwnd(PictureBox1.Handle)
+            Using pictureBoxGraphics As Graphics = Graphics.FromHwnd(PictureBox1.Handle)
 
-            'Create a font that will be drawn into the PictureBox
-            Dim fontTBL As New Font(m_FontName, m_FontSize)
-            Dim stringSize As SizeF = pictureBoxGraphics.MeasureString("XX" & strNameColumn & "X", fontTBL)
-            Output = Math.Round(stringSize.Width).ToString("#,###.00")
+                'Create a font that will be drawn into the PictureBox
+                Using fontTBL As New Font(m_FontName, m_FontSize)
+                    Dim stringSize As SizeF = pictureBoxGraphics.MeasureString("XX" & strNameColumn & "X", fontTBL)
+                    Output = Math.Round(stringSize.Width).ToString("#,###.00")
+                End Using
+            End Using
         Catch ex As Exception
             RaiseEvent SendErrorMsg(Reflection.MethodBase.GetCurrentMethod.ToString, ex.Message)
         End Try
@@ -1239,7 +1241,7 @@ NoMatchValue:
                 oPages.ActivePage.ListUnderlyInPage.Remove(oPages.ActiveSymbol.Underly)
                 oPages.ActivePage.DictSymbolInPage.Remove(oPages.ActiveSymbol.Symbol)
                 oPages.ActivePage.DictSymbolSET50.Remove(oPages.ActiveSymbol.Symbol)
-                oPages.ActivePage.DictSymbolSingle.Remove(oPages.ActiveSymbol.Symbol)
+                If oPages.ActiveSymbol.Underly IsNot Nothing AndAlso oPages.ActivePage.DictSymbolSingle.ContainsKey(oPages.ActiveSymbol.Underly) AndAlso oPages.ActivePage.DictSymbolSingle(oPages.ActiveSymbol.Underly) Is oPages.ActiveSymbol Then oPages.ActivePage.DictSymbolSingle.Remove(oPages.ActiveSymbol.Underly)
                 Dim j As Integer
                 For j = 1 To 11
                     oGridlist.TextMatrix(Row, j) = ""
@@ -1285,7 +1287,7 @@ NoMatchValue:
 
     ''' <summary>
     ''' Returns True when the symbol is already on the active page; in that case it alerts and steps
-    ''' the active row back, with row 1 moving to row Rows - 1. Returns False if anything fails.
+    ''' the active row back, with row 1 moving to the last row. Returns False if anything fails.
     ''' </summary>
     Private Function ChkSymbolInPage(ByVal nSymbol As String) As Boolean
         Dim bStatus As Boolean
@@ -1295,7 +1297,7 @@ NoMatchValue:
                 '---change forcus
                 Dim iActiveRow As Byte = oPages.ActiveSymbol.Row
                 Select Case iActiveRow
-                    Case 1 : oPages.ActiveSymbol = oPages.ActivePage.Symbols(oGridlist.Rows - 1)
+                    Case 1 : oPages.ActiveSymbol = oPages.ActivePage.Symbols(oGridlist.Rows)
                     Case Else
                         oPages.ActiveSymbol = oPages.ActivePage.Symbols(iActiveRow - 1)
                 End Select
@@ -1370,6 +1372,13 @@ NoMatchValue:
                 ' Fewer than 12 fields throws and the row is left half filled.
                 strArrString2 = text.Split(";")
                 With oPages.ActiveSymbol
+                    ' Lookups of the symbol this row held before no longer point at this slot.
+                    If .Symbol IsNot Nothing AndAlso .Symbol <> "" Then
+                        oPages.ActivePage.ListUnderlyInPage.Remove(.Underly)
+                        oPages.ActivePage.DictSymbolInPage.Remove(.Symbol)
+                        oPages.ActivePage.DictSymbolSET50.Remove(.Symbol)
+                        If .Underly IsNot Nothing AndAlso oPages.ActivePage.DictSymbolSingle.ContainsKey(.Underly) AndAlso oPages.ActivePage.DictSymbolSingle(.Underly) Is oPages.ActiveSymbol Then oPages.ActivePage.DictSymbolSingle.Remove(.Underly)
+                    End If
                     .Symbol = strArrString2(0)
                     .Last = ChkVal(strArrString2(1))
                     .SetFormatValueLast(.Last)
@@ -1501,10 +1510,11 @@ NoMatchValue:
     ''' when the reply arrives.
     ''' </summary>
     Private Sub load_ws_ReturnValueCompleted(ByVal sender As System.Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles load_ws.ReturnValueCompleted
-        Dim strTemp As String = e.Result
+        Dim strTemp As String = ""
         Dim strArrSymbol() As String = Nothing
         Dim strArrString() As String = Nothing
         Try
+            strTemp = e.Result
             ' A reply containing "error" or "exception" in any case is ignored as a whole; no row
             ' is touched.
             If InStr(strTemp.ToLower, "error") <= 0 AndAlso InStr(strTemp.ToLower, "exception") <= 0 Then
