@@ -169,6 +169,11 @@ Public Class frmDialogHotkey
 
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex)
+        Finally
+            If PressGraphics IsNot Nothing Then
+                PressGraphics.Dispose()
+                PressGraphics = Nothing
+            End If
         End Try
     End Sub
 
@@ -482,13 +487,16 @@ Public Class frmDialogHotkey
             brushCell.Dispose()
             brushPushCell.Dispose()
             brushText.Dispose()
+            Font.Dispose()
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex)
         End Try
     End Sub
 
+    Private PressGraphics As Graphics = Nothing
     Private Function GetGraphics() As Graphics
-        Return Graphics.FromHwnd(PictureBox1.Handle)
+        If PressGraphics Is Nothing Then PressGraphics = Graphics.FromHwnd(PictureBox1.Handle)
+        Return PressGraphics
     End Function
 
     ''' <summary>
