@@ -60,7 +60,7 @@ Public Class SymbolSET
 
     Public Property AccValue() As String
         Get
-            Return Format(CSng(m_AccValue), "#,##0.00")
+            Return Format(CDec(m_AccValue), "#,##0.00")
         End Get
         Set(ByVal value As String)
             m_AccValue = value
