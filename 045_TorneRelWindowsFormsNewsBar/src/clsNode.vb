@@ -281,8 +281,8 @@ Public Class clsNode
     'Error Condition:
     '
     Public Sub CheckStartValueProperty(ByRef treeview As TreeView, ByVal strTemp As String)
-        ' strTemp is expected in the NodeCheckOK format. An ID counts as present when its text
-        ' appears anywhere in strTemp, since InStr tests containment rather than equality.
+        ' strTemp is expected in the NodeCheckOK format. An ID counts as present when its quoted
+        ' text, e.g. "'100'", appears in strTemp.
         Dim Structures As Data
         Try
             'check ว่าค่าที่ส่งเข้ามาเป็นค่าว่างหรือเปล่าถ้าสตริงที่ส่งเข้ามานั้นไม่เป็นค่าว่าง
@@ -293,7 +293,7 @@ Public Class clsNode
                         Structures = CType(mArray.Item(intCount), Data)
                         'check treenode ว่าตัว parent ของ group ใน filed
                         If Structures.StringIDParent = "" Then
-                            If InStr(strTemp, Structures.StringID) > 0 Then
+                            If InStr(strTemp, "'" & Structures.StringID & "'") > 0 Then
                                 treeview.Nodes(Structures.StringID).Checked = True
                                 Structures.Selected = True
                             Else
@@ -301,7 +301,7 @@ Public Class clsNode
                                 Structures.Selected = False
                             End If
                         Else
-                            If InStr(strTemp, Structures.StringID) > 0 Then
+                            If InStr(strTemp, "'" & Structures.StringID & "'") > 0 Then
                                 treeview.Nodes(Structures.StringIDParent).Nodes(Structures.StringID).Checked = True
                                 Structures.Selected = True
                             Else
