@@ -750,7 +750,7 @@ Public Class wcNewsBar
                                             Case "4"
                                                 Select Case Me.m_MultimediaType
                                                     Case enumMultimedia.Without_Multimedia  'Filter out (TV news)
-                                                        Return
+                                                        Continue For
                                                     Case Else
                                                         strSubType = 7
                                                 End Select
@@ -799,8 +799,9 @@ Public Class wcNewsBar
                                     Me.oListView.ListViewMakeRow(arrySubText(5), Me.ListViewNews, _
                                                                  strSubType, arrySubText(3) & ";" & arryTimeStr(0) & ";" & arrySubText(7), _
                                                                  strSector & ";" & strSource & ";" & strNewsidVer & ";" & tmpstrPatchnoEng & ";" & tmpstrMultiMedia, strItemPrev)
+                                    bHotNewsColored = False
                                     If strSubType = 3 Then
-                                        Me.oListView.ListViewMakeForeColor(Me.ListViewNews, i, m_HotNewsColor)
+                                        Me.oListView.ListViewMakeForeColor(Me.ListViewNews, Me.ListViewNews.Items.Count - 1, m_HotNewsColor)
                                         bHotNewsColored = True
                                     End If
                                     ' '' set newstype color
@@ -810,7 +811,7 @@ Public Class wcNewsBar
 
                                             If InStr(strInputColorType, temp, CompareMethod.Text) > 0 Then
                                                 Dim rtnColor As Drawing.Color = Drawing.ColorTranslator.FromHtml(dictNewsTypeColor(temp))
-                                                Me.oListView.ListViewMakeForeColor(Me.ListViewNews, i, rtnColor)
+                                                Me.oListView.ListViewMakeForeColor(Me.ListViewNews, Me.ListViewNews.Items.Count - 1, rtnColor)
                                                 Exit For
                                             End If
                                         Next
@@ -1056,6 +1057,7 @@ Public Class wcNewsBar
                         If nSubType = 3 Then
                             ' Index 0 is passed, so the first row of the list gets the hot colour.
                             Me.oListView.ListViewMakeForeColor(Me.ListViewNews, 0, m_HotNewsColor)
+                            bHotNewsColored = True
                         End If
 
                         '' set newstype color
@@ -1305,7 +1307,7 @@ Public Class wcNewsBar
                     Dim strtitle As String = ListViewNews.SelectedItems(0).SubItems(1).Text
                     Dim strCategory As String = ListViewNews.SelectedItems(0).SubItems(2).Text
                     If Not strCategory = "" Then
-                        If InStr(strtitle, "(" & mdlMain.strFixCanNotReadNews & ")", CompareMethod.Text) > 0 Then 'Fix can not read news
+                        If InStr(strCategory, "(" & mdlMain.strFixCanNotReadNews & ")", CompareMethod.Text) > 0 Then 'Fix can not read news
                             bCanReadNews = False
                         End If
                     End If
