@@ -655,9 +655,9 @@ Public Class clsPages
         Dim aryGroup As New ArrayList
         Try
             For Each obj As clsMain In _ListOfMains.Mains
-                ' The duplicate check uses the trimmed symbol, and the row matching in CalAvgCost
+                ' The duplicate check uses the stored symbol, and the row matching in CalAvgCost
                 ' compares Symbol exactly.
-                If aryGroup.Contains(Trim(obj.Symbol)) = False AndAlso Trim(obj.Symbol) <> "" _
+                If aryGroup.Contains(obj.Symbol) = False AndAlso Trim(obj.Symbol) <> "" _
                     AndAlso obj.StatusOffSet = False AndAlso obj.Contract <> 0 Then
                     aryGroup.Add(obj.Symbol)
                 End If
