@@ -37,6 +37,7 @@ Partial Public Class wcPortfolioTFEX
     Private m_FontName As String = "Arial"
     Private m_FontSize As Integer = 10
     Private m_Flash As Boolean = True
+    Private m_CashBalanceFont As Font
 
     Private Sub SetFontColor()
         Try
@@ -75,12 +76,11 @@ Partial Public Class wcPortfolioTFEX
                     End If
 
                     ' Ceiling is tested before floor, so when both are the same the ceiling colour
-                    ' wins. Example: Last blank becomes 0 and Ceiling "$" becomes 0, so 0 = 0 and
-                    ' the row gets the ceiling colour.
-                    If CDbl(oMain.Last) = CDbl(oMain.Ceiling) Then
+                    ' wins. A Last of 0 (no trade yet) never takes the ceiling or floor colour.
+                    If CDbl(oMain.Last) <> 0 AndAlso CDbl(oMain.Last) = CDbl(oMain.Ceiling) Then
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = m_CeilingColor
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = m_CeilingColor
-                    ElseIf CDbl(oMain.Last) = CDbl(oMain.Floor) Then
+                    ElseIf CDbl(oMain.Last) <> 0 AndAlso CDbl(oMain.Last) = CDbl(oMain.Floor) Then
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = m_FloorColor
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = m_FloorColor
                     Else
@@ -130,6 +130,7 @@ Partial Public Class wcPortfolioTFEX
 
             For C = 0 To oPages.ActivePage.InitGroup.Count - 1
                 StrContract = CStr(oPages.ActivePage.InitGroup.Item(C))
+                DataChg = 0
                 For Each oMain As clsMain In oPages.ActivePage.ListOfMains.Mains
                     If oMain.Symbol <> "" Then
                         If oMain.Symbol = StrContract Then
@@ -137,8 +138,8 @@ Partial Public Class wcPortfolioTFEX
                                 If oMain.Chg = "" Then
                                     oMain.Chg = 0
                                 End If
-                                ' DataChg is not reset for each contract. If no main row matches
-                                ' this contract, the previous contract's value is used.
+                                ' DataChg is reset for each contract. If no main row matches
+                                ' this contract, it stays 0.
                                 DataChg = oMain.Chg
                                 If oMain.Last = "" Then
                                     oMain.Last = 0
@@ -161,14 +162,13 @@ Partial Public Class wcPortfolioTFEX
 
             For j = 3 To oGridAvgCost.Rows - 1
                 If oGridAvgCost.TextMatrix(j, 1) <> "" Then
-                    If oGridAvgCost.TextMatrix(j, 3) <> "" Then
-                        ' Every symbol in average-cost column 1 must be a key in dicLast. If one
-                        ' is missing, the lookup throws and the Catch skips every later row, so
-                        ' those rows keep their old colours.
+                    If oGridAvgCost.TextMatrix(j, 3) <> "" AndAlso dicLast.ContainsKey(oGridAvgCost.TextMatrix(j, 1)) Then
+                        ' A symbol in average-cost column 1 that is not a key in dicLast has its
+                        ' price cells left uncoloured, and later rows are still processed.
                         oGridAvgCost.ForeColorMatrix(j, 3) = GetCompareColor(dicLast(oGridAvgCost.TextMatrix(j, 1)), oGridAvgCost.TextMatrix(j, 3))
                     End If
 
-                    If oGridAvgCost.TextMatrix(j, 5) <> "" Then
+                    If oGridAvgCost.TextMatrix(j, 5) <> "" AndAlso dicLast.ContainsKey(oGridAvgCost.TextMatrix(j, 1)) Then
                         oGridAvgCost.ForeColorMatrix(j, 5) = GetCompareColor(dicLast(oGridAvgCost.TextMatrix(j, 1)), oGridAvgCost.TextMatrix(j, 5))
                     End If
 
@@ -381,6 +381,8 @@ Partial Public Class wcPortfolioTFEX
                 ' Twice the grid row height.
                 TextBox_CashBalance.Height = oGridHead.RowHeight * 2
                 TextBox_CashBalance.Font = oFont
+                If m_CashBalanceFont IsNot Nothing Then m_CashBalanceFont.Dispose()
+                m_CashBalanceFont = oFont
 
                 Dim First As String = ""
                 First = oGridHead.TextMatrix(_row, 1)
