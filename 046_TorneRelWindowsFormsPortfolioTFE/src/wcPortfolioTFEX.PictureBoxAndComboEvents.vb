@@ -442,9 +442,9 @@ Partial Public Class wcPortfolioTFEX
                         oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).DateTime = CDate(dateMain).ToString("yyyy-MM-dd")
                         oGridOffSet.TextMatrix(oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).Row, 6) = CDate(dateMain).ToString("dd/MM/yy")
                     End If
-                    ' Raised whenever the row has an offset date, carrying the opening date as its
+                    ' Raised whenever the row has an offset date, carrying the offset date as its
                     ' value.
-                    RaiseEvent ItemChanged(oPages.ListOfPages.IndexOf(oPages.ActivePage), oPages.ActivePage.ActiveMain.Row - 2, "DateOffSetList", oPages.ActivePage.ActiveMain.DateTime)
+                    RaiseEvent ItemChanged(oPages.ListOfPages.IndexOf(oPages.ActivePage), oPages.ActivePage.ActiveMain.Row - 2, "DateOffSetList", oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).DateTime)
                 End If
                 RaiseEvent ItemChanged(oPages.ListOfPages.IndexOf(oPages.ActivePage), oPages.ActivePage.ActiveMain.Row - 2, "DateList", oPages.ActivePage.ActiveMain.DateTime)
                 PictureBox1.Refresh()
@@ -473,7 +473,7 @@ Partial Public Class wcPortfolioTFEX
                         oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).DateTime = CDate(dateOffSet).ToString("yyyy-MM-dd")
                         oGridOffSet.TextMatrix(oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).Row, 6) = CDate(dateOffSet).ToString("dd/MM/yy")
                     End If
-                    RaiseEvent ItemChanged(oPages.ListOfPages.IndexOf(oPages.ActivePage), oPages.ActivePage.ActiveMain.Row - 2, "DateOffSetList", oPages.ActivePage.ActiveMain.DateTime)
+                    RaiseEvent ItemChanged(oPages.ListOfPages.IndexOf(oPages.ActivePage), oPages.ActivePage.ActiveMain.Row - 2, "DateOffSetList", oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).DateTime)
                 End If
                 RaiseEvent ItemChanged(oPages.ListOfPages.IndexOf(oPages.ActivePage), oPages.ActivePage.ActiveMain.Row - 2, "DateList", oPages.ActivePage.ActiveMain.DateTime)
             ElseIf dtpMain.Visible = True Then
