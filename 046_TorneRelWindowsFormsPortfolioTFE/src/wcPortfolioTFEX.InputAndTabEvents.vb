@@ -88,7 +88,7 @@ Partial Public Class wcPortfolioTFEX
                             RefreshTextMatrix(oPages.ActivePage.ActiveMain.Row, 5, "")
                         End If
                     Else
-                        oGridMain.TextMatrix(oPages.ActivePage.ActiveMain.Row, 5) = TextBox_Contract.Text 'ตัดทศนิยม
+                        oGridMain.TextMatrix(oPages.ActivePage.ActiveMain.Row, 5) = CType(TextBox_Contract.Text, Double).ToString("#,##0") 'ตัดทศนิยม
                         ' The model reads the value back from the grid cell, so it holds exactly
                         ' what the grid shows.
                         oPages.ActivePage.ActiveMain.Contract = oGridMain.TextMatrix(oPages.ActivePage.ActiveMain.Row, 5)
@@ -383,12 +383,11 @@ Partial Public Class wcPortfolioTFEX
     Private Sub DateTimePicker2_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtpOffSet.VisibleChanged
         Try
             If Loaded Then
-                If dtpOffSet.Visible Then
                     Dim MainDate As String = oPages.ActivePage.ActiveMain.DateTime
                     Dim OffSetDate As String = dtpOffSet.Value.ToString("yyyy-MM-dd")
 
                     If DateDiff(DateInterval.Day, CType(MainDate, DateTime), CType(OffSetDate, DateTime)) >= 0 Then
-                        If Not dtpOffSet.Visible And oGridOffSet.TextMatrix(CType(dtpOffSet.Tag, Long), 6) = "" Then
+                        If Not dtpOffSet.Visible And oGridOffSet.TextMatrix(CType(dtpOffSet.Tag, Long), 6) = "" AndAlso CType(dtpOffSet.Tag, Long) = oPages.ActivePage.ActiveOffSet.Row Then
                             RefreshTextMatrixOffSet(dtpOffSet.Tag, 6, dtpOffSet.Value.ToString("dd/MM/yy"))
                             oPages.ActivePage.ActiveOffSet.DateTime = dtpOffSet.Value.ToString("yyyy-MM-dd")
 
@@ -414,7 +413,6 @@ Partial Public Class wcPortfolioTFEX
                         End If
 
                     End If
-                End If
 
 
             End If
