@@ -223,6 +223,7 @@ Partial Public Class wcPortfolioTFEX
             RaiseEvent UpdateVate(m_Vate)
             RaiseEvent UpdateNETIM(m_NETIM)
             RaiseEvent UpdateNETMM(m_NETMM)
+            RaiseEvent UpdateCashBalance(m_CashBalance)
             RaiseEvent UpdateCommissionCollection()
         End Try
     End Sub
