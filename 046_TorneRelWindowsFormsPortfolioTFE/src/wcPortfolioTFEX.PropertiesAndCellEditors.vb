@@ -629,15 +629,23 @@ Partial Class wcPortfolioTFEX
     ''' </summary>
     Public Sub GetDC()
         Try
+            If gDCHead IsNot Nothing Then gDCHead.Dispose()
             gDCHead = Graphics.FromHwnd(PictureBox1.Handle)
+            If oGridHead.gDC IsNot Nothing Then oGridHead.gDC.Dispose()
             oGridHead.gDC = Graphics.FromHwnd(PictureBox1.Handle)
 
+            If gDCMain IsNot Nothing Then gDCMain.Dispose()
             gDCMain = Graphics.FromHwnd(PictureBox2.Handle)
+            If oGridMain.gDC IsNot Nothing Then oGridMain.gDC.Dispose()
             oGridMain.gDC = Graphics.FromHwnd(PictureBox2.Handle)
 
+            If gDCOffSet IsNot Nothing Then gDCOffSet.Dispose()
             gDCOffSet = Graphics.FromHwnd(PictureBox3.Handle)
+            If oGridOffSet.gDC IsNot Nothing Then oGridOffSet.gDC.Dispose()
             oGridOffSet.gDC = Graphics.FromHwnd(PictureBox3.Handle)
+            If gDCAvgCost IsNot Nothing Then gDCAvgCost.Dispose()
             gDCAvgCost = Graphics.FromHwnd(PictureBox4.Handle)
+            If oGridAvgCost.gDC IsNot Nothing Then oGridAvgCost.gDC.Dispose()
             oGridAvgCost.gDC = Graphics.FromHwnd(PictureBox4.Handle)
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString, ex)
@@ -752,7 +760,11 @@ Partial Class wcPortfolioTFEX
             _objControl.Focus()
             ' The width always comes from oGridMain's column, whichever grid is passed in.
             _objControl.Width = oGridMain.ColumnWidth(_col)
-            _objControl.Font = oFont
+            If _objControl.Font.Equals(oFont) Then
+                oFont.Dispose()
+            Else
+                _objControl.Font = oFont
+            End If
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString, ex)
         End Try
@@ -774,13 +786,13 @@ Partial Class wcPortfolioTFEX
             Else
                 Dim strDateTime As String = ""
                 ' The picker value comes from the row's clsMain.DateTime, not the grid text; the
-                ' grid cell is only checked for being empty. If no clsMain has this row, the
-                ' string is "" and CDate throws, which is reported by DetectErrorMsg.
+                ' grid cell is only checked for being empty. If no clsMain has this row, or its
+                ' date does not parse, the picker is reset.
                 strDateTime = GetDateTimeMainByRow(_row)
                 If IsDate(strDateTime) Then
                     dtpMain.Value = CDate(strDateTime)
                 Else
-                    dtpMain.Value = CDate(strDateTime)
+                    dtpMain.ResetText()
                 End If
             End If
         Catch ex As Exception
