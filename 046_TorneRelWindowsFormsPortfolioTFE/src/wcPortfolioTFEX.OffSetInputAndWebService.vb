@@ -64,9 +64,8 @@ Partial Public Class wcPortfolioTFEX
                         dtpOffSet.ResetText()
 
                     Else
-                        ' Formatting to "dd/MM/yy" and parsing back drops the time part. The parse
-                        ' follows the current culture's date order.
-                        dtpOffSet.Value = CDate(CDate(_MainDateTime).ToString("dd/MM/yy"))
+                        ' Taking the date part drops the time part.
+                        dtpOffSet.Value = CDate(_MainDateTime).Date
 
                     End If
                 Else
@@ -156,7 +155,7 @@ Partial Public Class wcPortfolioTFEX
                 oPages.ActivePage.ListOfOffSets.OffSet(oPages.ActivePage.ActiveMain.Row - 2).Symbol = Symbol
 
                 'Call webservices
-                WebServices.ReturnValueAsync(KeyAuth, "047", Symbol)
+                WebServices.ReturnValueAsync(KeyAuth, "047", Symbol, oPages.ActivePage.ActiveMain)
                 ' Set PrepareChart
                 RaiseEvent StartGetWs(oPages.ActivePage.ActiveMain.Symbol, "TFEX")
 
@@ -169,7 +168,7 @@ Partial Public Class wcPortfolioTFEX
     End Sub
 
     ''' <summary>
-    ''' Applies a quote reply to the row that is active when the reply arrives. The reply is
+    ''' Applies a quote reply to the active row; a reply requested for another row is skipped. The reply is
     ''' ';'-separated: last, change, multiplier, ceiling, floor. The Finally block runs even after
     ''' the early Exit Sub lines, so FlagGetWs is always set back and LoadComplete always fires.
     ''' </summary>
@@ -179,6 +178,10 @@ Partial Public Class wcPortfolioTFEX
         Dim sResult As String = ""
         Dim strArray() As String = Nothing
         Try
+            If e.UserState IsNot Nothing AndAlso e.UserState IsNot oPages.ActivePage.ActiveMain Then
+                Exit Sub
+            End If
+
             sResult = e.Result
 
             If sResult = "" Then
