@@ -27,7 +27,7 @@ Partial Public Class wcPortfolioTFEX
             FlagGetWs = False
             FlagLoadDefault = False
             strReturn = WebServicesDefault.ReturnValue(KeyAuth, "049", "")
-            If ((InStr(strReturn, "ERROR", CompareMethod.Binary) > 0) AndAlso (InStr(strReturn, "Error", CompareMethod.Binary) > 0)) Then
+            If ((InStr(strReturn, "ERROR", CompareMethod.Binary) > 0) OrElse (InStr(strReturn, "Error", CompareMethod.Binary) > 0)) Then
 
             Else
 
