@@ -169,7 +169,7 @@ Partial Public Class wcPortfolioTFEX
                 Exit Sub
             End If
 
-            If Not InStr(ResultString, "ERROR") > 0 Or Not InStr(ResultString, "Error") > 0 Then
+            If Not InStr(ResultString, "ERROR") > 0 AndAlso Not InStr(ResultString, "Error") > 0 Then
                 ArrResult = Split(ResultString, "|")
 
                 ' Reply records are separated by "|" and fields by ";". Record i updates row i, so
