@@ -278,7 +278,7 @@ Partial Public Class ucPriceFundAdvance
             Dim Strbiz As String
 
             ' bGetWs stays False from here. It is set back to True here only when there is nothing
-            ' to request.
+            ' to request or the request could not be sent.
             bGetWs = False
             oGridList.SetDefaultScrollBar()
             oGridList.UnSorted()
@@ -300,6 +300,7 @@ Partial Public Class ucPriceFundAdvance
                 bGetWs = True
             End If
         Catch ex As Exception
+            bGetWs = True
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
@@ -400,8 +401,11 @@ Partial Public Class ucPriceFundAdvance
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         Finally
-            ' This runs even when the guard fails. The reported row is zero-based.
-            RaiseEvent ItemChange(oPages.ListOfSymbols.IndexOf(oPages.ActivePage), oPages.ActiveSymbol.Symbol, oPages.ActiveSymbol.Row - 1)
+            ' This runs even when the guard fails, as long as a symbol is active. The reported row
+            ' is zero-based.
+            If oPages.ActiveSymbol IsNot Nothing Then
+                RaiseEvent ItemChange(oPages.ListOfSymbols.IndexOf(oPages.ActivePage), oPages.ActiveSymbol.Symbol, oPages.ActiveSymbol.Row - 1)
+            End If
         End Try
     End Sub
 
