@@ -266,6 +266,9 @@ Partial Public Class ucPriceFundAdvance
                     objResult = Newtonsoft.Json.JsonConvert.DeserializeObject(Of List(Of PriceFundAdvanceItem))(sResult)
                 Catch exx As Exception
                     Console.WriteLine(exx.Message)
+                    bStatus = False
+                    RaiseEvent SetLoadPageStatus(bStatus)
+                    Throw
                 End Try
                 ' Results are matched to rows by position only. Item iRow goes to row iRow + 1 of
                 ' the active page, whatever symbol it names.
