@@ -262,7 +262,11 @@ Partial Public Class ucPriceFundAdvance
                     oPages.ActiveSymbol = oPages.ActivePage.FindIndexOf(oPages.ActiveSymbol.Row + 1)
                 End If
                 Dim oFont As New Font(m_FontName, m_FontSize)
-                ComboBox_Autocomplete.Font = oFont
+                If ComboBox_Autocomplete.Font.Equals(oFont) Then
+                    oFont.Dispose()
+                Else
+                    ComboBox_Autocomplete.Font = oFont
+                End If
                 ComboBox_Autocomplete.SelectedText = ""
                 ' The editor takes the row's current text from column 1. It is then laid over that
                 ' cell, matching its position, the row height and the column width.
