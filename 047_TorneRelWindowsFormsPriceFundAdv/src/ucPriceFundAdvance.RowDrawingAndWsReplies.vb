@@ -28,13 +28,13 @@ Partial Public Class ucPriceFundAdvance
 #Region "Function"
 
     ''' <summary>
-    ''' The clear timer runs only when dictDisplayATOATC is empty and bAction is True. In every
+    ''' The clear timer runs only when dictDisplayATOATC is non-empty and bAction is True. In every
     ''' other case an existing timer is stopped. The timer is created once and reused, firing every
     ''' 5000 ms.
     ''' </summary>
     Private Sub InitialTimerClearPoBgColor(ByRef bAction As Boolean)
         Try
-            If dictDisplayATOATC.Count <= 0 Then
+            If dictDisplayATOATC.Count > 0 Then
 
                 If bAction Then
                     If tmClearPoBgColor Is Nothing Then
