@@ -308,12 +308,13 @@ Partial Public Class ucPriceFundAdvance
     ''' values.
     ''' </summary>
     Private Sub SetMinColumnWidth()
+        Dim gr As Graphics = Nothing
+        Dim f As Font = Nothing
         Try
             Dim SizeIn100 As New SizeF()
             ' Reading Handle creates the picture box's window if it does not exist yet. The
             ' measurement then uses that device's resolution, so widths follow the screen's DPI.
-            Dim gr As Graphics = Graphics.FromHwnd(Me.PictureBox1.Handle)
-            Dim f As Font = Nothing
+            gr = Graphics.FromHwnd(Me.PictureBox1.Handle)
 
             ' The measuring font comes from these fields, not from the control's own Font. The
             ' widths only fit the grid if the grid draws with the same name and size.
@@ -330,10 +331,12 @@ Partial Public Class ucPriceFundAdvance
                 Me.arrMinWidthColumn(i) = Math.Round(SizeIn100.Width)
             Next
 
-            ' Remember to dispose of objects that are IDisposable
-            f.Dispose()
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex, "")
+        Finally
+            ' Remember to dispose of objects that are IDisposable
+            If f IsNot Nothing Then f.Dispose()
+            If gr IsNot Nothing Then gr.Dispose()
         End Try
     End Sub
 #End Region
