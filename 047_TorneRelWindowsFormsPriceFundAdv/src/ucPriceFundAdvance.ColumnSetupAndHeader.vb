@@ -274,9 +274,10 @@ Partial Public Class ucPriceFundAdvance
     Public Function GetWidthColumnByString(ByVal InputWidth As String) As Double
         GetWidthColumnByString = 0
         Try
-            Dim fntOfPage As New Font(FontName, FontSize)
             Dim sizeMax As New SizeF()
-            sizeMax = TextRenderer.MeasureText(InputWidth, fntOfPage)
+            Using fntOfPage As New Font(FontName, FontSize)
+                sizeMax = TextRenderer.MeasureText(InputWidth, fntOfPage)
+            End Using
 
             ' Names are compared trimmed and upper-cased, so "nav " gets the NAV padding.
             If (InputWidth).Trim.ToUpper = ("PO").Trim.ToUpper OrElse (InputWidth).Trim.ToUpper = ("PC").Trim.ToUpper Then
