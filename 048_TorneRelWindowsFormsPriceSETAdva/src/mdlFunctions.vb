@@ -214,7 +214,7 @@ Module mdlFunctions
             'start time compare
             Return x.StartTime.CompareTo(y.StartTime)
         Catch ex As Exception
-
+            Throw New Exception("[Sort]" & ex.Message, ex)
         End Try
     End Function
 
