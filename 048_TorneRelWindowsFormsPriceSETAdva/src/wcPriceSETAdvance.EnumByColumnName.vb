@@ -197,9 +197,9 @@ Partial Public Class wcPriceSETAdvance
     ''' Errors are only raised through SendErrorMsg, so a failure can leave some widths unmeasured.
     ''' </summary>
     Private Sub SetMinColumnWidth()
+        Dim g As Graphics = Nothing
         Try
             Dim tSize As New System.Drawing.SizeF
-            Dim g As Graphics
 
             ' Measuring against the PictureBox handle uses that window's device settings, so
             ' widths follow the screen the control is shown on.
@@ -221,6 +221,8 @@ Partial Public Class wcPriceSETAdvance
             ft.Dispose()
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth", ex.Message)
+        Finally
+            If g IsNot Nothing Then g.Dispose()
         End Try
     End Sub
 
