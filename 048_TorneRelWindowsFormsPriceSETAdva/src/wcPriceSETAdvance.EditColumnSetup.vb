@@ -312,11 +312,9 @@ Partial Public Class wcPriceSETAdvance
 
                     oColumn.Visible = True
 
-                    ' An empty SaveColumn means no favourite is active, so default widths apply.
-                    ' Otherwise the favourite's widths apply.
-                    If SaveColumn = "" Then
-                        oColumn.Width = GetWidthColumnByString(oColumn.Name)
-                    Else
+                    ' An empty SaveColumn means no favourite is active, so the widths set by the
+                    ' Init methods stay. Otherwise the favourite's widths apply.
+                    If SaveColumn <> "" Then
                         oColumn.Width = GetFavoritesColumnWidth(oColumn.Name)
                     End If
 
