@@ -67,9 +67,10 @@ Partial Public Class wcPriceSETAdvance
     Public Function GetWidthColumnByString(ByVal InputWidth As String) As Double
         Dim dblWidthResult As Double = 0
         Try
-            Dim fontText As New Font(FontName, FontSize)
             Dim textSize As New SizeF()
-            textSize = CType(TextRenderer.MeasureText(InputWidth, fontText), SizeF)
+            Using fontText As New Font(FontName, FontSize)
+                textSize = CType(TextRenderer.MeasureText(InputWidth, fontText), SizeF)
+            End Using
             If InputWidth = "PO" OrElse InputWidth = "PC" OrElse InputWidth = "Chg" OrElse InputWidth = "%Chg" Then
                 dblWidthResult = textSize.Width + 23
             ElseIf InputWidth = ParamPriceSETAdvance.Time.ToString Then
