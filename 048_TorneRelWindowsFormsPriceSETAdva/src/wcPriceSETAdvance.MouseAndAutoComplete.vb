@@ -105,7 +105,7 @@ Partial Public Class wcPriceSETAdvance
                     oPages.ActiveSymbol.Row = iRow
                 End If
                 'SET: Send-Order-bid-Offer
-                If iRow > 0 AndAlso oGridList.TextMatrix(iRow, 1) <> "" AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
+                If iRow > 0 AndAlso oGridList.TextMatrix(iRow, 1) <> "" AndAlso e.Button = System.Windows.Forms.MouseButtons.Left AndAlso e.Clicks = 1 Then
                     ' A single left press sends a quick order with the cell text as price. 25-27
                     ' and 114-120 send OFF, 19-21 and 107-113 send BID. Nothing is sent unless
                     ' bTradingSet is True.
