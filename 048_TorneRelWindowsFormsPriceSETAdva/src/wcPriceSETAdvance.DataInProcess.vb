@@ -1056,6 +1056,7 @@ Partial Public Class wcPriceSETAdvance
                         Next
                     Catch ex As Exception
                         strMsgType = "Case LE " & ex.Message
+                        RaiseEvent SendErrorMsg("Sub DataIn " & strMsgType, ex.Message)
                     End Try
                 Case "TP"
                     Try
