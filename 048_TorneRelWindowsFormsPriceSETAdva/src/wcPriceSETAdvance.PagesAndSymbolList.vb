@@ -116,8 +116,8 @@ Partial Public Class wcPriceSETAdvance
             RaiseEvent SendErrorMsg("Sub ClearGridList ", ex.Message)
         Finally
             ' Finally also runs after the early Exit Sub, so ItemChange fires even when nothing
-            ' was cleared. The row is passed zero-based.
-            RaiseEvent ItemChange(oPages.ListOfSymbols.IndexOf(oPages.ActivePage), oPages.ActiveSymbol.Symbol, oPages.ActiveSymbol.Row - 1)
+            ' was cleared, as long as an active symbol exists. The row is passed zero-based.
+            If oPages.ActiveSymbol IsNot Nothing Then RaiseEvent ItemChange(oPages.ListOfSymbols.IndexOf(oPages.ActivePage), oPages.ActiveSymbol.Symbol, oPages.ActiveSymbol.Row - 1)
         End Try
     End Sub
     Public Sub SetPageIndex(ByVal Page As Integer)
