@@ -497,9 +497,11 @@ Partial Public Class wcPriceSETAdvance
                 oPages.ActiveSymbol = oPages.ActivePage.FindIndexOf(nRow + 1)
             End If
 
-            Dim oFont As New Font(m_FontName, m_FontSize)
+            If ComboBox_Autocomplete.Font.OriginalFontName <> m_FontName OrElse ComboBox_Autocomplete.Font.Size <> m_FontSize Then
+                Dim oFont As New Font(m_FontName, m_FontSize)
 
-            ComboBox_Autocomplete.Font = oFont
+                ComboBox_Autocomplete.Font = oFont
+            End If
             ComboBox_Autocomplete.SelectedText = ""
 
             ' The editor is laid over the symbol cell in column 1 of the active row, at its exact
