@@ -53,6 +53,7 @@ Partial Public Class wcPriceSETAdvance
                 ws.ReturnValueAsync(m_KeyAuth, "#092_C", strSymbol)
             End If
         Catch ex As Exception
+            bGetWs = True
             RaiseEvent SendErrorMsg("Sub GetWebService ", ex.Message)
         Finally
             ' EnableLoading is raised on every call, even when no request was sent.
@@ -124,8 +125,8 @@ Partial Public Class wcPriceSETAdvance
         Finally
 
             ' The host gets Row - 1, so row 1 is reported as 0.
-            RaiseEvent ItemChange(oPages.ListOfSymbols.IndexOf(oPages.ActivePage), oPages.ActiveSymbol.Symbol, oPages.ActiveSymbol.Row - 1)
             If Not oPages Is Nothing AndAlso Not oPages.ActiveSymbol Is Nothing Then
+                RaiseEvent ItemChange(oPages.ListOfSymbols.IndexOf(oPages.ActivePage), oPages.ActiveSymbol.Symbol, oPages.ActiveSymbol.Row - 1)
                 RaiseEvent LoadComplete(oPages.ActiveSymbol.Symbol, "SET")
             Else
                 RaiseEvent LoadComplete("", "SET")
