@@ -217,6 +217,8 @@ Partial Public Class wcPriceMultiPage
             Next
         Catch ex As Exception
             DetectErrorMsg(MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & MethodBase.GetCurrentMethod().ToString, ex, "")
+        Finally
+            oFont.Dispose()
         End Try
 
     End Sub
