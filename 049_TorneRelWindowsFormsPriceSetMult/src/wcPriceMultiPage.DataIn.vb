@@ -465,8 +465,8 @@ Partial Public Class wcPriceMultiPage
                             _arrData = Split(strRet, ",", , CompareMethod.Text)
                             ' The first three characters are dropped before splitting on ';'.
                             ' Indices 22 and 27 below count from that point.
-                            strRet = strRet.Substring(3, strRet.Length - 3)
-                            _arrData = Split(strRet, ";", , CompareMethod.Text)
+                            Dim strBody As String = strRet.Substring(3, strRet.Length - 3)
+                            _arrData = Split(strBody, ";", , CompareMethod.Text)
                             ' With at least 26 fields the order book state is stored. A state
                             ' configured with ClearPOPC resets PO to "N/A" and POVol to 0, but
                             ' only when bSupportOrderBookState is on.
