@@ -293,6 +293,7 @@ Partial Public Class wcPriceMultiPage
                         Next
                     End If
                 Case enumPoAvg.PO
+                    If oGridList.TextMatrix(1, 4) = enumPoAvg.AVG.ToString Then oGridList.TextMatrix(1, 4) = enumPoAvg.PO.ToString
                     oGridList.TextUnderlineMatrix(1, 4) = True
                     If bLoaded And FlagGetWs Then
                         For Each oSymbol In oPages.ActivePage.Symbols
@@ -382,6 +383,7 @@ Partial Public Class wcPriceMultiPage
                                 Else
                                     oGridList.TextMatrix(oSymbol.Row, 3) = Format(CDbl(oSymbol.Chg), "#,##0.00")
                                 End If
+                                RefreshFontColor(oSymbol.Row, 3, foreColor)
                                 foreColor = Nothing
                             End If
                         Next
@@ -406,6 +408,7 @@ Partial Public Class wcPriceMultiPage
                                 Else
                                     oGridList.TextMatrix(oSymbol.Row, 3) = Format(CDbl(oSymbol.PChg), "#,##0.00")
                                 End If
+                                RefreshFontColor(oSymbol.Row, 3, foreColor)
                                 foreColor = Nothing
                             End If
                         Next
