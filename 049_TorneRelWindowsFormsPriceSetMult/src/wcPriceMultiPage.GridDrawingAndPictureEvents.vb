@@ -25,8 +25,10 @@ Partial Public Class wcPriceMultiPage
 
             ' The font is applied before the text and bounds are set, so the box shows at grid
             ' size.
-            TempFont = New Font(strFontName, intFontSize)
-            ComboBox_Autocomplete.Font = TempFont
+            If ComboBox_Autocomplete.Font Is Nothing OrElse ComboBox_Autocomplete.Font.Name <> strFontName OrElse ComboBox_Autocomplete.Font.Size <> intFontSize Then
+                TempFont = New Font(strFontName, intFontSize)
+                ComboBox_Autocomplete.Font = TempFont
+            End If
             ComboBox_Autocomplete.SelectedText = ""
 
             ' The box is placed over column 1 of the active row, with the cell's own size.
