@@ -224,7 +224,7 @@ Partial Public Class wcPriceMultiPage
             ' The incoming value is compared before it is normalised, so " open " against a stored
             ' "OPEN" counts as a change and is stored again as "OPEN".
             If strCurMarketStatus <> value Then
-                strCurMarketStatus = value.Trim().ToUpper()
+                strCurMarketStatus = If(value, "").Trim().ToUpper()
             End If
         End Set
     End Property
