@@ -964,7 +964,7 @@ Public Class wcPriceTfexMultiPages
                 If Item.Symbol <> "" Then
                     Item.AddDataToGrid(Me)
                 Else
-                    For i As Integer = 1 To arrColName.Length
+                    For i As Integer = 1 To arrColName.Length - 1
                         oGridList.TextMatrix(Item.Row, i) = ""
                     Next
                 End If
@@ -984,7 +984,7 @@ Public Class wcPriceTfexMultiPages
             For i As Integer = 0 To oPages.ActivePage.Symbols.Count - 1
                 oPages.ActiveSymbol = oPages.ActivePage.Symbols.Item(i)
                 If oGridList.TextMatrix(i + 2, 1) <> "" Then
-                    For j As Integer = 1 To arrColName.Length
+                    For j As Integer = 1 To arrColName.Length - 1
                         oGridList.TextMatrix(i + 2, j) = ""
                     Next
                 End If
@@ -1134,6 +1134,7 @@ Public Class wcPriceTfexMultiPages
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
         Finally
             sReq = Nothing
+            font.Dispose()
         End Try
     End Sub
 
@@ -1503,6 +1504,7 @@ Public Class wcPriceTfexMultiPages
                                             oItem.RefreshTextData(Me)
                                         End If
                                     End If
+                                    oItem.CurMarketStatus = strMarketStatus
                                     oItem = Nothing
                                 End If
                                 ' Reset for every slot, so one symbol's status never carries over
@@ -1903,6 +1905,8 @@ Public Class wcPriceTfexMultiPages
             Dim arrSymbolList As String()
             Dim arrSymbols() As String
             Dim strFullSymbols As String = ""
+            RaiseEvent StartGetWs("", "TFEX")
+            bIsGetWs = False
             oPages.ActivePage = oPages.ListOfSymbols(nPageIndex)
             If InStr(strSymbolList, "#") > 0 Then
                 arrSymbols = strSymbolList.Split("#")
@@ -1920,9 +1924,8 @@ Public Class wcPriceTfexMultiPages
             load_ws.ReturnValueAsync(m_KeyAuth, "038", strFullSymbols)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub GetLoadSymbolList ", ex.Message)
-        Finally
-            RaiseEvent StartGetWs("", "TFEX")
-            bIsGetWs = False
+            RaiseEvent LoadComplete("", "TFEX")
+            bIsGetWs = True
         End Try
     End Sub
 
@@ -1973,7 +1976,7 @@ Public Class wcPriceTfexMultiPages
                     oPages.ActivePage.dictSymbols.Remove(oPages.ActivePage.Symbols(Row - 2).Symbol)
                 End If
             End If
-            For i As Integer = 1 To arrColName.Length
+            For i As Integer = 1 To arrColName.Length - 1
                 RefreshTextMatrix(Row, i, "")
             Next
             oPages.ActiveSymbol = oPages.ActivePage.Symbols(Row - 2)
