@@ -562,6 +562,9 @@ Public Class ProbabilityAnalysis
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth", ex.Message)
+        Finally
+            If oFont IsNot Nothing Then oFont.Dispose()
+            objGraphics.Dispose()
         End Try
 
     End Sub
@@ -647,7 +650,7 @@ Public Class ProbabilityAnalysis
     Private Sub SetVolumeColor()
         Try
             If oGridList.TextMatrix(3, 1) <> "No Data." Then
-                For i As Byte = 3 To oGridList.Rows
+                For i As Integer = 3 To oGridList.Rows
                     oGridList.ForeColorMatrix(i, 11) = oVolumeColor
                     oGridList.ForeColorMatrix(i, 12) = oVolumeColor
                 Next
@@ -670,7 +673,7 @@ Public Class ProbabilityAnalysis
             Dim dblValue As Double
             Dim oColor As Color
             If oGridList.TextMatrix(3, 1) <> "No Data." Then
-                For i As Byte = 3 To oGridList.Rows
+                For i As Integer = 3 To oGridList.Rows
                     oGridList.ForeColorMatrix(i, 1) = oNoChgColor
                     oGridList.ForeColorMatrix(i, 4) = oUpColor
                     oGridList.ForeColorMatrix(i, 5) = oNoChgColor
@@ -696,11 +699,11 @@ Public Class ProbabilityAnalysis
                     End If
                     oGridList.ForeColorMatrix(i, 8) = oColor
                 Next
-
-                oGridList.BackColorMatrix(2, 4) = oUpColor
-                oGridList.BackColorMatrix(2, 5) = oNoChgColor
-                oGridList.BackColorMatrix(2, 6) = oDownColor
             End If
+
+            oGridList.BackColorMatrix(2, 4) = oUpColor
+            oGridList.BackColorMatrix(2, 5) = oNoChgColor
+            oGridList.BackColorMatrix(2, 6) = oDownColor
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetFontColor", ex.Message)
@@ -710,7 +713,7 @@ Public Class ProbabilityAnalysis
     Private Sub SetValueColor()
         Try
             If oGridList.TextMatrix(3, 1) <> "No Data." Then
-                For i As Byte = 3 To oGridList.Rows
+                For i As Integer = 3 To oGridList.Rows
                     oGridList.ForeColorMatrix(i, 2) = oValueColor
                     oGridList.ForeColorMatrix(i, 3) = oValueColor
                     oGridList.ForeColorMatrix(i, 9) = oValueColor
@@ -795,7 +798,7 @@ Public Class ProbabilityAnalysis
             Dim oBgColor1 As System.Drawing.Color
             Dim oDisplay As clsDisplay
             If oGridList.Rows > 2 AndAlso oGridList.TextMatrix(3, 1) <> "No Data." Then
-                For i As Byte = 3 To oGridList.Rows
+                For i As Integer = 3 To oGridList.Rows
                     oDisplay = oDisplays.GetDisplayByName(CheckTypeByName(CStr(oGridList.TextMatrix(i, 1))))
                     If oDisplay Is Nothing = False Then
                         oBgColor1 = ColorTranslator.FromHtml(oDisplay.Color)
@@ -895,6 +898,8 @@ Public Class ProbabilityAnalysis
             Dim objGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
             Dim oFont1 As New Font(strFontName, intFontSize)
             Dim objSize As SizeF = objGraphics.MeasureString(strSelectedFilterBy & "XXx".Trim(), oFont1)
+            objGraphics.Dispose()
+            oFont1.Dispose()
             ' Column 0 is sized from the filter label, because the label can be wider than the
             ' measured header text. Grid Columns are 0-based while TextMatrix columns are 1-based,
             ' so Columns(0) is text column 1.
@@ -1159,7 +1164,7 @@ Public Class ProbabilityAnalysis
             SetHeaderBgColor()
             SetFontHeaderColor()
             Dim arrTemp() As String
-            Dim i As Integer, j As Byte, k As Byte, oColor As Color, oBgColor As Color
+            Dim i As Integer, j As Integer, k As Byte, oColor As Color, oBgColor As Color
             Dim oDisplay As clsDisplay
             Dim oSymbol As clsSymbol
             For i = 0 To arrRet.Length - 1
@@ -1184,9 +1189,8 @@ Public Class ProbabilityAnalysis
 
                 End Try
 
-                ' AddItem appends, so the new row is the last one. j is a Byte: once the row
-                ' number passes 255 the assignment throws, the outer Catch reports it, and the
-                ' remaining rows are not added.
+                ' AddItem appends, so the new row is the last one. j is an Integer, so every row
+                ' number fits.
                 j = oGridList.Rows
                 oDisplay = oDisplays.GetDisplayByName(CheckTypeByName(oSymbol.Symbol))
                 If oDisplay Is Nothing = False Then
@@ -1546,7 +1550,7 @@ Public Class ProbabilityAnalysis
 
     Private Sub PictureBox1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDoubleClick
         Try
-            Dim iRow, iCol As Byte
+            Dim iRow As Integer, iCol As Byte
 
             RaiseEvent Activated()
             If bLoaded Then
@@ -1575,7 +1579,7 @@ Public Class ProbabilityAnalysis
     Private Sub PictureBox1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseDown
         Try
             RaiseEvent Activated()
-            Dim iRow As Byte
+            Dim iRow As Integer
             PictureBox1.Focus()
             If bIsGetWs Then
                 If oGridList Is Nothing = False AndAlso oGridList.OnMouseDown(e.X, e.Y) Then
