@@ -347,6 +347,9 @@ Public Class QuickBar
         Static MOverEventCount As Integer
         If Buttons.Count > 0 Then
             Dim TeGanaste As Boolean = False
+            For Each previo As Button In Buttons
+                previo.ResetHit()
+            Next
             For Each actual As Button In Buttons
                 ' Buttons are widened to the current control width so that hit areas follow a
                 ' resize.
@@ -418,12 +421,21 @@ Public Class QuickBar
             For Each actual As Button In Buttons
                 actual.OnPaint(e.Graphics)
             Next
+            UpdateScrollRange()
         End If
     End Sub
 
+    Private Sub UpdateScrollRange()
+        If Buttons.Count = 0 Then Return
+        Dim last As Button = Buttons(Buttons.Count - 1)
+        Dim content As Integer = last.Rect.Y + last.Rect.Height
+        VScrollBar1.Maximum = Math.Max(0, content - 1)
+        VScrollBar1.LargeChange = Math.Max(1, Me.Height)
+    End Sub
+
     Private Sub QuickBar_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        ' The scroll range follows the control height, not the height of the buttons.
-        VScrollBar1.Maximum = Me.Height
+        ' The scroll range follows the total height of the buttons, one page at a time.
+        UpdateScrollRange()
         Me.Invalidate()
     End Sub
 
