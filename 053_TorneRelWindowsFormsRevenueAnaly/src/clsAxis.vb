@@ -102,6 +102,7 @@ Public Class clsAxis
         strText = ""
         Dim intMinValue As Single = 0.0
         Dim y0 As Single = 0.0
+        Dim ScaleRange As Double = 0.0
 
         Dim intSpaceLeft As Integer
         Dim i As Byte
@@ -185,7 +186,12 @@ Public Class clsAxis
             ' CalculateMaxScale(600). Since 100 < 2.5 steps, y0 sits 3 steps above the bottom,
             ' leaving room for the small negative part. Otherwise the zero line is at mid-height.
             If intMaxValue > Math.Abs(intMinValue) Then
-                intScaleValue = CalculateMaxScale(Math.Abs(intMinValue) + intMaxValue)
+                ScaleRange = Math.Abs(intMinValue) + intMaxValue
+                intScaleValue = CalculateMaxScale(ScaleRange)
+                If intMinValue < 0 AndAlso Math.Abs(intMinValue) < intScaleValue * 2.5 AndAlso intMaxValue > intScaleValue * (ScaleNum / 2 + 2) Then
+                    ScaleRange = intMaxValue * ScaleNum / (ScaleNum / 2 + 2)
+                    intScaleValue = CalculateMaxScale(ScaleRange)
+                End If
                 If Math.Abs(intMinValue) < intScaleValue * 2.5 Then
                     y0 = oRectangle.Height - (OneScalValue * (ScaleNum / 2) - OneScalValue * 2) + intRectTop
                 Else
@@ -195,7 +201,8 @@ Public Class clsAxis
                 ' When negatives dominate, 10% of |min| is added as headroom. The zero line goes 7
                 ' steps above the bottom when max < 2.5 steps, and at the very top when nothing is
                 ' positive.
-                intScaleValue = CalculateMaxScale(Math.Abs(intMinValue) + intMaxValue + Math.Abs(intMinValue) * 0.1)
+                ScaleRange = Math.Abs(intMinValue) + intMaxValue + Math.Abs(intMinValue) * 0.1
+                intScaleValue = CalculateMaxScale(ScaleRange)
                 If intMaxValue = 0 Then
                     y0 = intRectTop
                 ElseIf intMaxValue < intScaleValue * 2.5 Then
@@ -318,7 +325,7 @@ Public Class clsAxis
                     If ListGroup.Count > 0 Then
                         If intLabelHeight < OneScalValue Then
                             g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight > OneScalValue AndAlso intLabelHeight < OneScalValue * 2 AndAlso z0 Mod 2 = 0 Then
+                        ElseIf intLabelHeight >= OneScalValue AndAlso intLabelHeight < OneScalValue * 2 AndAlso z0 Mod 2 = 0 Then
                             g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
                         ElseIf intLabelHeight > OneScalValue * 2 AndAlso z0 Mod 3 = 0 Then
                             g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
@@ -358,7 +365,7 @@ Public Class clsAxis
                             .Height = Math.Round(intRectTop + oRectangle.Height - iGroupTop)
                         Else
                             If clsGro(Type) >= 0 Then
-                                intValue2 = Math.Round(clsGro(Type) / intScaleValue * OneScalValue)
+                                intValue2 = Math.Round(clsGro(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
                                 If intValue2 <= 0 Then iGroupTop = Math.Round(y0) Else iGroupTop = Math.Round(y0 - intValue2)
                                 ' The +1 / -1 leaves a one-pixel gap between the bar and the zero
                                 ' line, which is drawn after all bars. Negative bars below start
@@ -366,7 +373,7 @@ Public Class clsAxis
                                 .Top = iGroupTop + 1
                                 .Height = Math.Round(y0 - iGroupTop) - 1
                             Else
-                                intValue2 = Math.Round(clsGro(Type) / intScaleValue * OneScalValue)
+                                intValue2 = Math.Round(clsGro(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
                                 iGroupTop = Math.Round(y0 - intValue2)
                                 .Top = y0 + 1
                                 .Height = Math.Round(iGroupTop - y0) - 1
@@ -460,6 +467,8 @@ Public Class clsAxis
 
                 PenScale.Dispose()
                 PenGrid.Dispose()
+                PenLineMain.Dispose()
+                SolidBr.Dispose()
                 myformatcenter.Dispose()
                 myformatright.Dispose()
                 oRectangle = Nothing
@@ -504,14 +513,14 @@ Public Class clsAxis
                         clsSer.Top = BarTop
                         clsSer.Height = Math.Round(intRectTop + oRectangle.Height - BarTop)
                     ElseIf clsSer(Type) >= 0 Then
-                        BarHeight = Math.Round(clsSer(Type) / intScaleValue * OneScalValue)
+                        BarHeight = Math.Round(clsSer(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
                         If BarHeight <= 0 Then BarTop = Math.Round(y0) Else BarTop = Math.Round(y0 - BarHeight)
                         clsSer.Top = BarTop + 1
                         ' Quarterly bars lose one pixel more than yearly ones, leaving an extra
                         ' pixel between bars and the zero line.
                         clsSer.Height = Math.Round(y0 - BarTop) - 1 - 1
                     Else
-                        BarHeight = Math.Round(clsSer(Type) / intScaleValue * OneScalValue)
+                        BarHeight = Math.Round(clsSer(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
                         BarTop = Math.Round(y0 - BarHeight)
                         clsSer.Top = y0 + 1
                         clsSer.Height = Math.Round(BarTop - y0) - 1 - 1
@@ -604,6 +613,8 @@ Public Class clsAxis
                     gText.Graphics.TranslateTransform(-CInt(oRectangle.Height + intRectTop + (wR + 5)), CInt(BarLeft + BarWidth / 2 - hR / 3))
                     gText.Graphics.RotateTransform(-90, MatrixOrder.Append)
                     gText.Graphics.DrawString(strY, fontQy, SolidBr, rectangle2, formatqy)
+                    fontQy.Dispose()
+                    formatqy.Dispose()
                     ' Resetting the transform keeps the rotation from reaching any later drawing
                     ' on this surface.
                     gText.Graphics.ResetTransform()
@@ -619,6 +630,7 @@ Public Class clsAxis
                         ' If the label is taller than the bar is wide, it is measured again in
                         ' Arial 8 so it better fits the bar.
                         If hDouble > clsSer.Width Then
+                            fontQ.Dispose()
                             fontQ = New Font("Arial", 8, FontStyle.Regular)
                             Widthfont1 = g.MeasureString(strScaleName, fontQ)
                             wDouble = Math.Round(Widthfont1.Width)
@@ -641,6 +653,8 @@ Public Class clsAxis
                         End If
                         gText.Graphics.RotateTransform(-90, MatrixOrder.Append)
                         gText.Graphics.DrawString(strScaleName, fontQ, SolidBr, rectangle1, FontFormat)
+                        fontQ.Dispose()
+                        FontFormat.Dispose()
                         gText.Graphics.ResetTransform()
                     End If
                 Next
@@ -665,6 +679,8 @@ Public Class clsAxis
 
             PenScale.Dispose()
             PenGrid.Dispose()
+            PenLineMain.Dispose()
+            SolidBr.Dispose()
             myformatcenter.Dispose()
             myformatright.Dispose()
             oRectangle = Nothing
@@ -800,7 +816,7 @@ Public Class clsAxis
                     Case 450 To 980
                         MaxSclaValueTemp = 1000 / ScaleTemp
                 End Select
-            ElseIf Val < 45001 Then 'Scale 1,000 - 45,000
+            ElseIf Val <= 45000 Then 'Scale 1,000 - 45,000
                 Select Case Val
                     Case 980 To 2700
                         MaxSclaValueTemp = 3000 / ScaleTemp
@@ -829,7 +845,7 @@ Public Class clsAxis
                         MaxSclaValueTemp = 300000 / ScaleTemp
                     Case 290000 To 490000
                         MaxSclaValueTemp = 500000 / ScaleTemp
-                    Case 490000 To 999999
+                    Case 490000 To 1000000
                         MaxSclaValueTemp = 1000000 / ScaleTemp
                     Case Else
                         MaxSclaValueTemp = 100 / ScaleTemp
