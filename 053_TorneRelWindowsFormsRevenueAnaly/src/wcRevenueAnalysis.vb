@@ -1749,7 +1749,7 @@ Public Class wcRevenueAnalysis
             ' answer arrives.
             If value = "" AndAlso ChkErrorNewSmartWS = False Then
                 Me.ChkErrorNewSmartWS = True
-                ws.ReturnValueAsync(m_KeyAuth, "0089", SymbolList & "|" & cboFromYear.Text & "|" & cboToYear.Text)
+                ws.ReturnValueAsync(m_KeyAuth, "0089", SymbolList & "|" & CompareToYearAD(cboFromYear.Text) & "|" & CompareToYearAD(cboToYear.Text))
                 'Ket qua nhan duoc rong(do server bi loi) thi chay lai 1 lan nua.
                 Exit Sub
             End If
@@ -1762,10 +1762,6 @@ Public Class wcRevenueAnalysis
                 ' The "No Data" row counts as one row, so SetNormalColor still colours it.
                 RowData = 1
                 FlagGetWS = True
-
-                RaiseEvent LoadComplete(SymbolList, "SET")
-
-                RaiseEvent Disableloading()
                 Exit Sub
             End If
             ' Only the parts on either side of the first "#" are used. The part before it is the
@@ -2037,7 +2033,8 @@ Public Class wcRevenueAnalysis
 
     Private Sub GetDC()
         ' Graphics for PictureBox1, used to measure text and to draw single cells; a new one is
-        ' made on every call.
+        ' made on every call and the previous one is released.
+        If Not gDC Is Nothing Then gDC.Dispose()
         gDC = Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
 
