@@ -912,6 +912,7 @@ Public Class wcScanBuySellTrend
 
         Dim strTextVolume As String = ""
         Dim strVolume As String = ""
+        Dim bPrevGetWs As Boolean = bGetWs
         Try
             bGetWs = False
             If Not oList.ListSymbols Is Nothing Then
@@ -937,10 +938,10 @@ Public Class wcScanBuySellTrend
                     txtAccVol.Text = (CDbl(strTextVolume) * DefaultBoardLot)
                     AccVol = txtAccVol.Text
                 Else
-                    AccVol = CDbl(ChkVal(strVolume)) / DefaultBoardLot
+                    AccVol = CDbl(ChkVal(strVolume)) * DefaultBoardLot
                 End If
             End If
-            bGetWs = True
+            bGetWs = bPrevGetWs
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetDisplayVolume ", ex.Message)
         End Try
@@ -1191,8 +1192,8 @@ Public Class wcScanBuySellTrend
                             intIndexRow = oList.GetRowSymbol(oSymbol.Symbol)
                             ' Flashes only when flashing is on, the last price differs from
                             ' oList.OldLast, and the row is a visible data row. Row 1 is the
-                            ' header, so with DefaultRow = 10 the rows that can flash are 2 to 10.
-                            If bFlash AndAlso oList.OldLast <> oSymbol.Last AndAlso intIndexRow > 1 AndAlso intIndexRow < DefaultRow + 1 Then
+                            ' header, so with DefaultRow = 10 the rows that can flash are 2 to 11.
+                            If bFlash AndAlso oList.OldLast <> oSymbol.Last AndAlso intIndexRow > 1 AndAlso intIndexRow <= DefaultRow + 1 Then
                                 ' Each flash gets its own 1000 ms System.Timers.Timer. Its Elapsed
                                 ' event runs on a thread-pool thread, not the UI thread, and the
                                 ' handler is clsFlash.ActiveFlash on column 2, the Last column.
@@ -2113,6 +2114,7 @@ Public Class wcScanBuySellTrend
 
     Private Sub ws_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles ws.ReturnValueCompleted
         Dim strText As String = ""
+        Dim bRetry As Boolean = False
         Try
 
             ' On a proxy generated from System.Web.Services, reading Result throws when the call
@@ -2127,6 +2129,7 @@ Public Class wcScanBuySellTrend
                     bytCountGetWs += 1
                     bGetWs = True
                     GetWebService()
+                    bRetry = (bGetWs = False)
                     Exit Sub
                 End If
             End If
@@ -2189,10 +2192,12 @@ Public Class wcScanBuySellTrend
             RaiseEvent SendErrorMsg("Sub ws_ReturnValueCompleted ", ex.Message)
         Finally
             RaiseEvent LoadComplete("", "")
-            SetEnableControl(True)
-            ' Always reopens live updates and user actions, whether the reply was parsed, failed
-            ' or raised an exception.
-            bGetWs = True
+            ' Reopens live updates and user actions, whether the reply was parsed, failed or
+            ' raised an exception, unless a retry request is still in flight.
+            If Not bRetry Then
+                SetEnableControl(True)
+                bGetWs = True
+            End If
         End Try
 
     End Sub
@@ -2318,7 +2323,7 @@ Public Class wcScanBuySellTrend
                 intCol = oGridList.ColSel
 
                 intRow = oGridList.RowSel
-                If oGridList Is Nothing = False AndAlso oGridList.TextMatrix(intRow, 1) <> "" Then
+                If oGridList Is Nothing = False AndAlso intRow > 1 AndAlso oGridList.TextMatrix(intRow, 1) <> "" Then
                     ' A right double-click on a row with a symbol raises OpenWith even while a
                     ' request is in flight.
                     If e.Button = System.Windows.Forms.MouseButtons.Right Then
