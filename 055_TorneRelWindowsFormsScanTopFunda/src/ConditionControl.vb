@@ -40,7 +40,7 @@ Public Class ConditionControl
     End Property
 
     ''' <summary>
-    ''' Returns the value last assigned here. Clicks on the box are not read back into it.
+    ''' Returns the value last assigned here or last set by a click on the box.
     ''' </summary>
     Public Property [Checked]() As [Boolean]
         Get
@@ -127,10 +127,9 @@ Public Class ConditionControl
     Private Sub SetValueCondition1()
 
         If ControlType = enumControlType.DropDown Then
-            ' A ValueCondition1 that is not numeric makes CInt throw InvalidCastException to the
-            ' caller. Set ControlType to DropDown first, or the value goes to the text box
+            ' Set ControlType to DropDown first, or the value goes to the text box
             ' instead.
-            If Me.tscboDropDown.Items.Count > 0 Then Me.tscboDropDown.SelectedItem = CStr(CInt(_ValueCondition1))
+            If Me.tscboDropDown.Items.Count > 0 Then Me.tscboDropDown.SelectedItem = _ValueCondition1
         Else
             Me.tstxtConditionValue1.Text = _ValueCondition1
         End If
@@ -151,8 +150,9 @@ Public Class ConditionControl
     Private Sub SetConditionList()
 
         ' The InStr test is already covered by the non-empty test. Split keeps empty entries, so
-        ' "a,,b" adds three items, the middle one empty. Items are added to whatever the list
-        ' already holds.
+        ' "a,,b" adds three items, the middle one empty. The list is cleared before the new
+        ' items are added.
+        Me.tscmbConditionList.Items.Clear()
         If InStr(_ConditionList, ",") > 0 OrElse _ConditionList <> "" Then
             Dim strItem() As String = Nothing
             strItem = _ConditionList.Split(","c)
@@ -166,6 +166,7 @@ Public Class ConditionControl
     End Sub
     Private Sub SetValueList()
 
+        Me.tscboDropDown.Items.Clear()
         If InStr(_ValueList, ",") > 0 OrElse _ValueList <> "" Then
             Dim strItem() As String = Nothing
             strItem = _ValueList.Split(","c)
@@ -219,6 +220,13 @@ Public Class ConditionControl
         Me.tsSeparatButton.Visible = True
         Me.tsbtnImg2.Visible = True
         Me.CheckBoxHost.Visible = True
+        Me.CheckBox.Visible = True
+        Me.tsSeparatValue1.Visible = True
+        Me.tstxtConditionValue1.Visible = True
+        Me.tsSeparatValue2.Visible = True
+        Me.tstxtConditionValue2.Visible = True
+        Me.tsSeparatSortType.Visible = True
+        SetSortable()
         Me.tsSeparatDropDown.Visible = False
         Me.tscboDropDown.Visible = False
 
@@ -554,13 +562,13 @@ Public Class ConditionControl
     End Sub
 
     Private Sub tstxtConditionVal1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tstxtConditionValue1.TextChanged
-
+        _ValueCondition1 = Me.tstxtConditionValue1.Text
     End Sub
     Private Sub tstxtConditionVal2_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tstxtConditionValue2.TextChanged
-
+        _ValueCondition2 = Me.tstxtConditionValue2.Text
     End Sub
     Private Sub CheckBox_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox.CheckedChanged
-
+        _Checked = CheckBox.Checked
     End Sub
 
 
