@@ -680,7 +680,7 @@ Public Class frmConditionScan
                     ' Between and NotBetween need both bounds numeric, with the lower one not
                     ' above the upper one. For example, 10 and 5 is rejected, while 5 and 5
                     ' passes.
-                    If ((oControl.tscmbConditionList.SelectedItem = enumComparisons.Between.ToString) OrElse (oControl.tscmbConditionList.SelectedItem = enumComparisons.NotBetween.ToString)) Then
+                    If ((oControl.tscmbConditionList.SelectedItem = enumComparisons.Between.ToString) OrElse (oControl.tscmbConditionList.SelectedItem = GetComparisionString(enumComparisons.NotBetween))) Then
                         If Not IsNumeric(oControl.tstxtConditionValue1.Text) Then
                             bIsValid = False
                             oControl.tstxtConditionValue1.Focus()
@@ -1408,6 +1408,7 @@ NOTSHOW:
                     Case strDW
                         wcScanTop.SymbolType = enumSymbolType.TypeDerivativeWarrant
                 End Select
+                SetSymbolType()
 
             End If
         End If
