@@ -831,9 +831,10 @@ Public Class wcScanTopFundamental
     Private Function GetWidthColumnByString(ByVal InputWidth As String) As Decimal
         Dim oReturn As Decimal = 0
         Try
-            Dim font As New Font(FontName, FontSize)
             Dim stringSize As New SizeF
-            stringSize = TextRenderer.MeasureText(InputWidth, font)
+            Using font As New Font(FontName, FontSize)
+                stringSize = TextRenderer.MeasureText(InputWidth, font)
+            End Using
             ' The width is the measured text plus 60 pixels, so a 40-pixel caption gives a
             ' 100-pixel column. It returns 0 if measuring fails.
             oReturn = CDec(stringSize.Width + 60)
@@ -2254,6 +2255,7 @@ Public Class wcScanTopFundamental
     ''' </summary>
     Public Sub GetWebService()
         Dim strMsgOut As String
+        Dim bRequestSent As Boolean = False
         Try
             If Not oConditions Is Nothing AndAlso oConditions.Conditions.Count > 0 AndAlso bIsGetWs Then
                 strMsgOut = ""
@@ -2278,6 +2280,7 @@ Public Class wcScanTopFundamental
                     DateResult = ""
                     ' The call returns at once, and the result arrives in ws_ReturnValueCompleted.
                     ws.ReturnValueAsync(KeyAuth, "0026", strMsgOut)
+                    bRequestSent = True
                 End If
                 RaiseEvent EnableLoading()
                 RaiseEvent StartGetWs("", "SET")
@@ -2295,10 +2298,14 @@ Public Class wcScanTopFundamental
             tslblSymbolDesc.ToolTipText = tslblSymbolDesc.Text
             ' While this flag is False, DataIn, grid clicks, page buttons and the Scan button do
             ' nothing.
-            bIsGetWs = False
+            If bRequestSent Then
+                bIsGetWs = False
+            End If
 
             intCurPageIdx = 0
-            tsTopMenu.Enabled = False
+            If bRequestSent Then
+                tsTopMenu.Enabled = False
+            End If
         End Try
     End Sub
 
