@@ -213,11 +213,11 @@ Public Class BestCaseSimulate
                             ''percentReturn
                             Dim percentReturn As Decimal = 0
                             If NW + NN <> 0 Then
-                                ' Win rate times average win, minus loss rate times average
+                                ' Win rate times average win, plus loss rate times average
                                 ' loss. For example, NW 3, NN 1, an average win of 4 and an
-                                ' average loss of -2 give 75*4 - 25*(-2) = 350. Because the
-                                ' average loss is negative, subtracting it adds to the result.
-                                percentReturn = (((NW * 100) / (NW + NN)) * NWP_NNP) - (((NN * 100) / (NW + NN)) * NWPT_NNPT)
+                                ' average loss of -2 give 75*4 + 25*(-2) = 250. Because the
+                                ' average loss is negative, adding it lowers the result.
+                                percentReturn = (((NW * 100) / (NW + NN)) * NWP_NNP) + (((NN * 100) / (NW + NN)) * NWPT_NNPT)
                             End If
                             'SIGNAL RESULT>>>>>>>>
                             SIMTMP.NumWin = CInt(NW)
@@ -246,7 +246,7 @@ Public Class BestCaseSimulate
                     Next
                 Next
             Else
-                cnt = (MaxPeriods * MaxPeriods)
+                cnt = MaxPeriods
                 For j = 1 To MaxPeriods
                     cntProgress += 1
 
@@ -364,7 +364,7 @@ Public Class BestCaseSimulate
                         ''percentReturn
                         Dim percentReturn As Decimal = 0
                         If NW + NN <> 0 Then
-                            percentReturn = (((NW * 100) / (NW + NN)) * NWP_NNP) - (((NN * 100) / (NW + NN)) * NWPT_NNPT)
+                            percentReturn = (((NW * 100) / (NW + NN)) * NWP_NNP) + (((NN * 100) / (NW + NN)) * NWPT_NNPT)
                         End If
                         'SIGNAL RESULT>>>>>>>>
                         SIMTMP.NumWin = CInt(NW)
@@ -383,6 +383,7 @@ Public Class BestCaseSimulate
 
                     RaiseEvent ProgressChanged("Progess " & Format(cntProgress / cnt, "##0%") & " (" & cntProgress & " of " & cnt & ")")
                     Me.ExecuteTime = (Now.Ticks - Me.StartTicks) / 10000000
+                    Ind.Dispose()
                 Next
 
             End If
