@@ -479,7 +479,7 @@ Public Class ToolConfig
             vs.Add(200)
             vs.Add(238.2)
             vs.Add(261.8)
-            vs.Add(300.8)
+            vs.Add(300)
 
             Dim ss = New ToolConfigItem
             With ss
@@ -520,7 +520,7 @@ Public Class ToolConfig
             vs.Add(200)
             vs.Add(238.2)
             vs.Add(261.8)
-            vs.Add(300.8)
+            vs.Add(300)
 
             Dim ss = New ToolConfigItem
             With ss
