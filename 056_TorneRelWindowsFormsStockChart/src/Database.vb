@@ -159,6 +159,7 @@ Public Class Database
                 End If
 
                 prev_delimiter = InStr(row, Delimiter)
+                If prev_delimiter = 0 And Len(row) > 0 Then prev_delimiter = Len(row) + 1
                 If prev_delimiter Then
                     Dim strSettle As String
 
