@@ -87,8 +87,13 @@ Heaven: Err.Raise(1105, "Field.getStrValue.ArrayOutOfBounds", "An unexpected out
     ''' Numbers and strings share one count, so each add of either kind moves to a new row.
     ''' </summary>
     Public Sub addValue(ByVal newValue As Double)
+        Dim oldTop As Integer = If(dblData Is Nothing, -1, dblData.GetUpperBound(0))
         m_RecordCount += 1
         ReDim Preserve dblData(m_RecordCount + 1)
+        Dim i As Integer
+        For i = oldTop + 1 To dblData.GetUpperBound(0)
+            dblData(i) = Technical.NULL_VALUE
+        Next
         dblData(m_RecordCount) = newValue
     End Sub
 
