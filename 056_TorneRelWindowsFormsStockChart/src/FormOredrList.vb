@@ -861,12 +861,12 @@ Public Class FormOredrList
                 ' becomes 1.23.
                 _PriceCur = Math.Round(CDbl(_PriceCur), 2)
             ElseIf _PriceCur >= 2 AndAlso _PriceCur < 5 Then
-                ' Ticks of 0.02. After rounding, an odd second decimal raises the whole two-digit
-                ' fraction by one, e.g. 3.47 becomes "3." & 48 = 3.48. This needs two digits after
+                ' Ticks of 0.02. After rounding, an odd second decimal raises the price by 0.01,
+                ' e.g. 3.47 becomes 3.48 and 3.99 becomes 4.00. This needs two digits after
                 ' the point in the rounded text.
                 Dim vaz() = Split(CStr(Math.Round(CDbl(_PriceCur), 2)), ".", -1, CompareMethod.Text)
                 If CInt(vaz(1).Substring(1, 1)) = 1 OrElse CInt(vaz(1).Substring(1, 1)) = 3 OrElse CInt(vaz(1).Substring(1, 1)) = 5 OrElse CInt(vaz(1).Substring(1, 1)) = 7 OrElse CInt(vaz(1).Substring(1, 1)) = 9 Then
-                    _PriceCur = vaz(0) & "." & CDbl(vaz(1)) + 1
+                    _PriceCur = Math.Round(CDbl(vaz(0) & "." & vaz(1)) + 0.01, 2)
                 End If
                 _PriceCur = Math.Round(CDbl(_PriceCur), 2)
             ElseIf _PriceCur >= 5 AndAlso _PriceCur < 10 Then
@@ -879,7 +879,7 @@ Public Class FormOredrList
                 ElseIf vaz(1).Substring(1, 1) <= 3 Then
                     _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) & "0"
                 ElseIf vaz(1).Substring(1, 1) >= 7 Then
-                    _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) + 1 & "0"
+                    _PriceCur = Math.Round(CDbl(vaz(0) & "." & vaz(1).Substring(0, 1)) + 0.1, 2)
                 Else
                     _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) & "0"
                 End If
@@ -984,7 +984,7 @@ Public Class FormOredrList
                     dblSpread = 2
                 End If
             Else
-                If dblPrice < 2 Then
+                If dblPrice <= 2 Then
                     dblSpread = 0.01
                 ElseIf (dblPrice > 2 AndAlso dblPrice <= 5) Then
                     dblSpread = 0.02
@@ -1151,9 +1151,8 @@ Public Class FormOredrList
                 ' A budget not above the price gives volume 0.
                 If CDec(mystrTxt) > CDec(Me.TextBoxPrice.Text) Then
 
-                    ' Example: 10,000 / 33.25 = 300.75, which Convert.ToInt32 rounds to 301 before
-                    ' Math.Floor sees it.
-                    strTempBudget = Convert.ToInt32(Math.Floor(Convert.ToInt32(CDec(mystrTxt) / CDec(Me.TextBoxPrice.Text.Trim)))).ToString("#,##0")
+                    ' Example: 10,000 / 33.25 = 300.75, which is floored to 300.
+                    strTempBudget = Convert.ToInt32(Math.Floor(CDec(mystrTxt) / CDec(Me.TextBoxPrice.Text.Trim))).ToString("#,##0")
                 Else
                     strTempBudget = 0
                 End If
@@ -1313,10 +1312,10 @@ Public Class FormOredrList
                 End If
                 decTempVolume = Nothing
                 If strSide = "B" Then
-                    ' Buy example: a budget of 12,500 at price 33.25 gives 375.94, which rounds to
-                    ' 376 and is cut to 300. A budget not above the price gives volume 0.
+                    ' Buy example: a budget of 12,500 at price 33.25 gives 375.94, which is floored
+                    ' to 375 and is cut to 300. A budget not above the price gives volume 0.
                     If decBudget > CDec(Me.TextBoxPrice.Text) Then
-                        decTempVolume = Math.Floor(Convert.ToInt32(CDec(strTempVolume) / CDec(Me.TextBoxPrice.Text))).ToString("#,##0")
+                        decTempVolume = Math.Floor(CDec(strTempVolume) / CDec(Me.TextBoxPrice.Text)).ToString("#,##0")
 
                     Else
                         decTempVolume = 0
@@ -1401,8 +1400,8 @@ Public Class FormOredrList
 
     Private Sub SetAccountInfoAfterGetCreditBalanceProcess()
         Try
-            SetButtonPercentToDefault()
             SetTradeLineOrderTypeInfo()
+            SetButtonPercentToDefault()
         Catch ex As Exception
             RaiseEvent SendErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString, ex.Message)
         End Try
