@@ -10,7 +10,7 @@ Public Class General
 	Public Const PROC_STRING As String = "PROC($)"
 	Public Const STD_STRING As String = "STD($1,$2)"
 	Public Const TYP_STRING As String = "TYP"
-	Public Const VROC_STRING As String = "PROC($)"
+	Public Const VROC_STRING As String = "VROC($)"
 	Public Const WC_STRING As String = "WC"
 	Public Function HHV(ByVal Data As Database, ByVal High As Field, ByVal Periods As Integer, Optional ByVal AliasStr As String = "") As Recordset
 		Dim i As Integer
@@ -167,7 +167,7 @@ L0:
 		Dim r As New Recordset
 		Dim f As New Field
 		Dim p As Integer
-		Dim ss As String = Replace(PROC_STRING, "$", "periods")
+		Dim ss As String = Replace(VROC_STRING, "$", Periods)
 		On Error GoTo L0
 		If AliasStr = "" Then AliasStr = ss
 		w = Data.getRecordCount
