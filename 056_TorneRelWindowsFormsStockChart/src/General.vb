@@ -131,7 +131,7 @@ Public Class TechnicalAVGPrice
 
             ' Any quotient outside Low to High is replaced by the bar midpoint. E.g. Value 10500
             ' over Volume 100 is 105; with Low 100 and High 104 it becomes 102.
-            If AveragePrice < TempRs.getField("Low").getValue(n) OrElse AveragePrice > TempRs.getField("High").getValue(n) Then
+            If Double.IsNaN(AveragePrice) OrElse AveragePrice < TempRs.getField("Low").getValue(n) OrElse AveragePrice > TempRs.getField("High").getValue(n) Then
                 AveragePrice = (TempRs.getField("Low").getValue(n) + TempRs.getField("High").getValue(n)) / 2
             End If
 
