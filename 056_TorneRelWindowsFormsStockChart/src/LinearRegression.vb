@@ -102,8 +102,8 @@ Public Class LinearRegression
             ' slope is 20 / 10 = 2. With Periods = 1 both parts are 0 and the Double division
             ' gives NaN rather than raising an error, so ParseError is not reached.
             slopSum = sumxy / sumx
-            ' CInt uses banker's rounding, so i / 2 of 2.5 gives 2 and 3.5 gives 4.
-            itcp = 1 / i * sumy - CInt(i / 2) * slopSum
+            ' sumy now holds a centered sum, so the mean of y is taken from sumxsumy and sumxy.
+            itcp = (sumxsumy - sumxy) * 2 / (i * (i + 1)) - (i + 1) / 2 * slopSum
             ' Evaluates the line at x = Periods, the last row of the window.
             forc = (i * slopSum) + itcp
 
@@ -205,7 +205,7 @@ ParseError:
             sumx = sumx2 - sumx * sumx / i
             sumy = sumy2 - sumy * sumy / i
             slopSum = sumxy / sumx
-            itcp = 1 / i * sumy - CInt(i / 2) * slopSum
+            itcp = (sumxsumy - sumxy) * 2 / (i * (i + 1)) - (i + 1) / 2 * slopSum
             forc = (i * slopSum) + itcp
 
             denom = sumx * sumy
@@ -299,7 +299,7 @@ ParseError:
             sumx = sumx2 - sumx * sumx / i
             sumy = sumy2 - sumy * sumy / i
             slopSum = sumxy / sumx
-            itcp = 1 / i * sumy - CInt(i / 2) * slopSum
+            itcp = (sumxsumy - sumxy) * 2 / (i * (i + 1)) - (i + 1) / 2 * slopSum
             forc = (i * slopSum) + itcp
 
             denom = sumx * sumy
