@@ -237,7 +237,7 @@ Public Class Navigator
                                     Else
                                         AxStockChart.FirstVisibleRecord = 1
                                         If ScrollState = ScrollStates.ScrollMove Then
-                                            AxStockChart.LastVisibleRecord = RecSpan
+                                            AxStockChart.LastVisibleRecord = RecSpan + 1
                                         End If
                                     End If
 
@@ -308,6 +308,9 @@ Public Class Navigator
                                 NewBLock = AxStockChart.LastVisibleRecord + recDiff - AxStockChart.LastVisibleRecord
 
                                 If ScrollState = ScrollStates.ScrollMoveLeft Then
+                                    If AxStockChart.FirstVisibleRecord + NewBLock + 1 >= AxStockChart.LastVisibleRecord Then
+                                        Return
+                                    End If
                                     AxStockChart.FirstVisibleRecord = AxStockChart.FirstVisibleRecord + NewBLock
                                 Else
                                     AxStockChart.LastVisibleRecord = AxStockChart.LastVisibleRecord + NewBLock
@@ -559,9 +562,10 @@ Public Class Navigator
                         gDC.DrawString(StartPosAxis, fontDate, Brushes.OrangeRed, RectButtonMoveLeft.Left + 10, 4)
                         gDC.DrawString(EndPosAxis, fontDate, Brushes.OrangeRed, RectButtonMoveRight.Left - gDC.MeasureString(EndPosAxis, fontDate).Width - 5, 4)
                     ElseIf gDC.MeasureString(EndPosAxis, fontDate).Width + 5 < RectButtonScroll.Width Then
+                        fontDate.Dispose()
                         fontDate = New Font("TAHOMA", 6, FontStyle.Bold)
                         gDC.DrawString(StartPosAxis, fontDate, Brushes.OrangeRed, RectButtonMoveLeft.Left + 10, 2)
-                        gDC.DrawString(EndPosAxis, fontDate, Brushes.OrangeRed, RectButtonMoveRight.Left - gDC.MeasureString(EndPosAxis, fontDate).Width - 5, PictureBoxRef.Bottom - 10)
+                        gDC.DrawString(EndPosAxis, fontDate, Brushes.OrangeRed, RectButtonMoveRight.Left - gDC.MeasureString(EndPosAxis, fontDate).Width - 5, PictureBoxRef.Height - 10)
                     End If
 
                     fontDate.Dispose()
