@@ -534,10 +534,10 @@ L0:
         Data.setPosition(fPeriod)
         For i = fPeriod To iCount + 1
             hpeval = 0.0
-            ' The low starts from the value at bar i, one past the window, and the high starts
+            ' The low starts from the value at the first bar of the window, and the high starts
             ' from 0. Because of the ElseIf, a value that sets a new low is not also checked as a
             ' high.
-            lpeval = Source.getValue(Data.getPosition())
+            lpeval = Source.getValue(i - Periods)
             Data.setPosition(i - Periods)
             For t = 1 To Periods
                 If (Source.getValue(Data.getPosition()) < lpeval) Then
@@ -598,8 +598,8 @@ L0:
         Data.setPosition(fPeriod)
         For i = fPeriod To iCount + 1
             HH = 0.0
-            ' LL starts from the low of bar i, one past the window, and HH starts from 0.
-            LL = OHLCV.getField("Low").getValue(Data.getPosition())
+            ' LL starts from the low of the first bar of the window, and HH starts from 0.
+            LL = OHLCV.getField("Low").getValue(i - Periods)
             Data.setPosition(i - Periods)
             For t = 1 To Periods
                 If (OHLCV.getField("High").getValue(Data.getPosition()) > HH) Then HH = OHLCV.getField("High").getValue(Data.getPosition())
@@ -690,11 +690,11 @@ L0:
         Dim vo As New Recordset
         Dim sAlias As String
 
-        sAlias = Replace(ULO_STRING, "$1", ShortTerm, 1, -1, CompareMethod.Binary)
+        sAlias = Replace(VOLO_STRING, "$1", ShortTerm, 1, -1, CompareMethod.Binary)
         sAlias = Replace(sAlias, "$2", LongTerm, 1, -1, CompareMethod.Binary)
         sAlias = Replace(sAlias, "$3", PointsOrPercent, 1, -1, CompareMethod.Binary)
         On Error GoTo L0
-        If (AliasStr = "") Then AliasStr = "VolumeOscillator"
+        If (AliasStr = "") Then AliasStr = sAlias
         iCount = Data.getRecordCount()
         VOLO.initialize(iCount, AliasStr)
         ' MAType codes: 1 simple, 2 exponential, 3 time series, 4 variable, 5 triangular, 6
@@ -1039,8 +1039,8 @@ L0:
     ''' <summary>
     ''' Returns the line, signal and histogram columns. The line is EMA(EMAPeriods2) minus
     ''' EMA(EMAPeriods1), so 101 and 100 give 1. The signal is the EMA of the line over
-    ''' SignalPeriods, and the histogram is line minus signal. Negative averages are clamped to 0
-    ''' before use.
+    ''' SignalPeriods, and the histogram is line minus signal. Negative price averages are clamped
+    ''' to 0 before use.
     ''' </summary>
     Public Function MACD(ByVal Data As Database, ByVal OHLCV As Recordset, ByVal EMAPeriods1 As Integer, ByVal EMAPeriods2 As Integer, ByVal SignalPeriods As Integer, Optional ByVal AliasStr As String = "") As Recordset
         Dim deal_fast As Recordset
@@ -1067,7 +1067,7 @@ L0:
         On Error GoTo L0
         If (AliasStr = "") Then AliasStr = yaheiAlias
         iCount = Data.getRecordCount()
-        yahei.initialize(iCount, yaheiAlias)
+        yahei.initialize(iCount, AliasStr)
         Signal.initialize(iCount, SignalAlias)
         Diff.initialize(iCount, DiffAlias)
         deal_fast = MAvg.ExponentialMovingAverage(Data, OHLCV.getField("Close"), EMAPeriods1, 0, "EMA", True)
@@ -1096,7 +1096,7 @@ L0:
         ' and histogram are built.
         deal_fast = MAvg.ExponentialMovingAverage(Data, yahei, SignalPeriods, 0, "EMA", True)
         For i = 0 To iCount
-            If deal_fast.getValue("EMA", i) < 0 Then deal_fast.setValue("EMA", i, 0)
+            If deal_fast.getValue("EMA", i) = NULL_VALUE Then deal_fast.setValue("EMA", i, 0)
         Next
 
         Signal = deal_fast.getField("EMA")
@@ -1567,7 +1567,7 @@ L0:
     End Function
     ''' <summary>
     ''' Acceleration as momentum of momentum: Periods1 first, then Periods2 on that result. Slots up
-    ''' to the larger period become NULL_VALUE.
+    ''' to the sum of the two periods become NULL_VALUE.
     ''' </summary>
     Public Function Accerelation(ByVal Data As Database, ByVal Source As Field, ByVal Periods1 As Integer, ByVal Periods2 As Integer, Optional ByVal AliasStr As String = "") As Recordset
         Dim acc_f As New Field
@@ -1603,7 +1603,7 @@ L0:
         Else
             maxPeriod = Periods2
         End If
-        For i = 0 To maxPeriod
+        For i = 0 To Math.Min(Periods1 + Periods2, iCount)
             acc_f.setValue(i, NULL_VALUE)
         Next i
 
