@@ -103,7 +103,7 @@ Partial Public Class StockChart
                 ' Removing a symbol is offered only in compare mode, when more than one symbol is
                 ' loaded.
                 If ActiveChart.Symbols.Count > 1 Then
-                    If (e.name.IndexOf(".close") <> -1 OrElse e.name.IndexOf(".open") <> 0 OrElse e.name.IndexOf(".high") <> 0 OrElse e.name.IndexOf(".low") <> 0) Then
+                    If (e.name.IndexOf(".close") <> -1 OrElse e.name.IndexOf(".open") <> -1 OrElse e.name.IndexOf(".high") <> -1 OrElse e.name.IndexOf(".low") <> -1) Then
                         ContextChart_RemoveSymbol.Enabled = True
                         ContextChart_RemoveSymbol.Visible = True
                         Dim sym() As String
@@ -158,6 +158,7 @@ Partial Public Class StockChart
                 UpdatePanel(False)
                 Exit Try
             Catch ex As Exception
+                AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
             End Try
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
@@ -424,6 +425,7 @@ Partial Public Class StockChart
             End If
 
         Catch ex As Exception
+            usingKeyUpDown = False
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
     End Sub
@@ -464,6 +466,7 @@ Partial Public Class StockChart
             End If
             usingKeyUpDown = False
         Catch ex As Exception
+            usingKeyUpDown = False
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
     End Sub
