@@ -330,15 +330,16 @@ Partial Public Class StockChart
                                                     ' year, month, day, hour, minute and second.
                                                     julianDate = .ToJulianDate(CDate(datetime).ToString("yyyy"), CDate(datetime).ToString("MM"), CDate(datetime).ToString("dd"), CInt(CDate(datetime).ToString("HH")), CInt(CDate(datetime).ToString("mm")), CInt(CDate(datetime).ToString("ss")), 1)
                                                     Try
-                                                        ' Volume is converted to Int32, so a volume above
-                                                        ' Int32.MaxValue throws. That exception is
-                                                        ' swallowed, which skips this bar for both the
-                                                        ' script output and the backtest. If the output
-                                                        ' append throws, the backtest append is skipped as
-                                                        ' well.
-                                                        TS_OUTPUT.AppendRecord(julianDate, Convert.ToDouble(RS.GetValue("Open", L)), Convert.ToDouble(RS.GetValue("High", L)), Convert.ToDouble(RS.GetValue("Low", L)), Convert.ToDouble(RS.GetValue("Close", L)), Convert.ToInt32(RS.GetValue("Volume", L)))
-                                                        If Me.SupportBackTest Then TS_Backtest.AppendRecord(julianDate, Convert.ToDouble(RS.GetValue("Open", L)), Convert.ToDouble(RS.GetValue("High", L)), Convert.ToDouble(RS.GetValue("Low", L)), Convert.ToDouble(RS.GetValue("Close", L)), Convert.ToInt32(RS.GetValue("Volume", L)))
+                                                        ' Volume is passed as Int32, so a volume above
+                                                        ' Int32.MaxValue is capped at that value. Any
+                                                        ' other failure is logged, and this bar is skipped
+                                                        ' for both the script output and the backtest. If
+                                                        ' the output append throws, the backtest append is
+                                                        ' skipped as well.
+                                                        TS_OUTPUT.AppendRecord(julianDate, Convert.ToDouble(RS.GetValue("Open", L)), Convert.ToDouble(RS.GetValue("High", L)), Convert.ToDouble(RS.GetValue("Low", L)), Convert.ToDouble(RS.GetValue("Close", L)), CInt(Math.Min(Convert.ToInt64(RS.GetValue("Volume", L)), Integer.MaxValue)))
+                                                        If Me.SupportBackTest Then TS_Backtest.AppendRecord(julianDate, Convert.ToDouble(RS.GetValue("Open", L)), Convert.ToDouble(RS.GetValue("High", L)), Convert.ToDouble(RS.GetValue("Low", L)), Convert.ToDouble(RS.GetValue("Close", L)), CInt(Math.Min(Convert.ToInt64(RS.GetValue("Volume", L)), Integer.MaxValue)))
                                                     Catch ex As Exception
+                                                        mdlGlobal.AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
 
                                                     End Try
                                                 End With
@@ -469,10 +470,10 @@ Partial Public Class StockChart
                                             End If
 
                                             prPrevologclose = Convert.ToDouble(RS.GetValue("Close", L))
-                                            .EditValueByRecord(ActiveChart.ActiveSymbol & ".open", AxStockChartX1.RecordCount, prOpen)
-                                            .EditValueByRecord(ActiveChart.ActiveSymbol & ".high", AxStockChartX1.RecordCount, prHigh)
-                                            .EditValueByRecord(ActiveChart.ActiveSymbol & ".low", AxStockChartX1.RecordCount, prLow)
-                                            .EditValueByRecord(ActiveChart.ActiveSymbol & ".close", AxStockChartX1.RecordCount, prPrevologclose)
+                                            .EditValueByRecord(symbolName & "Open", AxStockChartX1.RecordCount, prOpen)
+                                            .EditValueByRecord(symbolName & "High", AxStockChartX1.RecordCount, prHigh)
+                                            .EditValueByRecord(symbolName & "Low", AxStockChartX1.RecordCount, prLow)
+                                            .EditValueByRecord(symbolName & "Close", AxStockChartX1.RecordCount, prPrevologclose)
 
                                             If ActiveChart.AutoPointlineToLastRecord Then
                                                 ActiveChart.PointlineRecord = AxStockChartX1.RecordCount
