@@ -120,7 +120,7 @@ Partial Public Class StockChart
                 ' the time parts are zero. Unparseable input yields an empty string.
                 If (Date.TryParseExact(strTempDate, strFormat, CultureInfo.InvariantCulture, DateTimeStyles.None, dtmDate) = True) Then
 
-                    strRetDate = CStr(TS_OUTPUT.ToJulianDate(CInt(dtmDate.ToString("yyyy")), CInt(dtmDate.ToString("MM")), CInt(dtmDate.ToString("dd")), CInt(CDbl(dtmDate.ToString("HH"))), CInt(CDbl(dtmDate.ToString("mm"))), CInt(CDbl(dtmDate.ToString("ss"))), 1))
+                    strRetDate = CStr(TS_OUTPUT.ToJulianDate(dtmDate.Year, dtmDate.Month, dtmDate.Day, dtmDate.Hour, dtmDate.Minute, dtmDate.Second, 1))
 
                 End If
             End If
