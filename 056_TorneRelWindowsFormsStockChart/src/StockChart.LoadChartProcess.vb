@@ -32,6 +32,7 @@ Partial Public Class StockChart
 
 #Region "LoadChartProcess"
     Private Sub LoadChartProcess()
+        Dim bChartPending As Boolean = False
         Try
             Try
                 If Me.doRefreshTocom Then
@@ -129,6 +130,7 @@ Partial Public Class StockChart
                     ' ChartLoading stays True until after the load events below. VISIBLED keeps
                     ' the control hidden until near the end.
                     .ChartLoading = True
+                    bChartPending = True
 
 
                     ' Series and drawings are cleared before the symbols are re-added in
@@ -251,9 +253,9 @@ Partial Public Class StockChart
                                 Try
                                     ' Simulation mode hides the newest bars. Walking back from the
                                     ' last row, each row moves into RS_SIM while the counter is
-                                    ' within TextBoxSimCount, newest first, as
+                                    ' below TextBoxSimCount, newest first, as
                                     ' "date;f1;f2;f3;f4;f5", and its Date item is removed. A count
-                                    ' of 5 on 100 rows moves rows 99 to 94, six rows in all. Only
+                                    ' of 5 on 100 rows moves rows 99 to 95, five rows in all. Only
                                     ' the Date field shrinks, so the Date-count check at the top
                                     ' of the bar loop is what skips those rows. Non-numeric text
                                     ' makes CDbl throw on the first row; the catch logs it and
@@ -262,7 +264,7 @@ Partial Public Class StockChart
                                         Me.RS_SIM = New List(Of String)
                                         Dim intSimCount As Integer = 0
                                         For intIndex As Integer = Me.RS.Fields(0).Items.Count - 1 To 0 Step -1
-                                            If CDbl(Me.TextBoxSimCount.Text) >= intSimCount Then
+                                            If CDbl(Me.TextBoxSimCount.Text) > intSimCount Then
                                                 RS_SIM.Add(Me.RS.Fields(0).Items(intIndex) & ";" & Me.RS.Fields(1).Items(intIndex) & ";" & Me.RS.Fields(2).Items(intIndex) & ";" & Me.RS.Fields(3).Items(intIndex) & ";" & Me.RS.Fields(4).Items(intIndex) & ";" & Me.RS.Fields(5).Items(intIndex))
                                                 Me.RS.Fields(0).Items.RemoveAt(intIndex)
                                             End If
@@ -335,20 +337,21 @@ Partial Public Class StockChart
                                                 nAccRowName = RS.GetValue("Low", CInt(r))
                                                 nAccValue = RS.GetValue("Close", CInt(r))
                                                 ' Volume goes through Int64 and then CInt for the
-                                                ' script engine. A volume above 2,147,483,647
-                                                ' throws, and the empty catch drops this bar from
-                                                ' TS_OUTPUT and TS_Backtest only, so the script data
-                                                ' and the chart can differ in length. Script values
-                                                ' are passed as read, without the missing-value
-                                                ' substitution used for the chart.
-                                                nAccVolumeIndy = CType(RS.GetValue("Volume", CInt(r)), Int64)
+                                                ' script engine. A volume above 2,147,483,647 is
+                                                ' capped at that value. Any other failure is logged
+                                                ' and drops this bar from TS_OUTPUT and TS_Backtest
+                                                ' only, so the script data and the chart can differ
+                                                ' in length. Script values are passed as read,
+                                                ' without the missing-value substitution used for
+                                                ' the chart.
+                                                nAccVolumeIndy = Math.Min(CType(RS.GetValue("Volume", CInt(r)), Int64), CLng(Integer.MaxValue))
 
                                                 TS_OUTPUT.AppendRecord(CDbl(nAccDateIndy), CDbl(nAccOpen), CDbl(nAccRowDate), CDbl(nAccRowName), CDbl(nAccValue), CInt(nAccVolumeIndy))
                                                 If Me.SupportBackTest Then
                                                     TS_Backtest.AppendRecord(CDbl(nAccDateIndy), CDbl(nAccOpen), CDbl(nAccRowDate), CDbl(nAccRowName), CDbl(nAccValue), CInt(nAccVolumeIndy))
                                                 End If
                                             Catch ex As Exception
-
+                                                AddErrorToLog(MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod.ToString & "-000004", ex)
                                             End Try
                                         End If
 
@@ -535,6 +538,7 @@ Partial Public Class StockChart
                 '#3716 Add Feature Mark All
                 '#4182 Add Paste
                 For Each oPanel As Panel In ActiveChart.Panels
+                    Dim lstPanelTools As New List(Of Tool)(oPanel.Tools)
 
                     Try
 
@@ -587,7 +591,7 @@ ZZZ00:
                                     If tSymbol.Split(CChar(":"))(0) = ActiveChart.Symbols(0) Then
                                         For Each tSymbolKey As String In dictToolsSymbol(tSymbol).Keys
                                             Try
-                                                If ActiveChart.Panels.IndexOf(oPanel) = dictToolsSymbol(tSymbol)(tSymbolKey).PanelIndex AndAlso tSymbolKey <> sSym Then
+                                                If ActiveChart.Panels.IndexOf(oPanel) = dictToolsSymbol(tSymbol)(tSymbolKey).PanelIndex AndAlso tSymbol <> sSym Then
                                                     For index As Integer = 0 To oPanel.Tools.Count - 1
                                                         If oPanel.Tools(index).ToolName = dictToolsSymbol(tSymbol)(tSymbolKey).ToolName Then
                                                             GoTo ZZZ1
@@ -711,9 +715,10 @@ ZZZ2:
 
                     Catch ex As Exception
 
-                        ' Any failure in the merge above empties this panel's tool list before
-                        ' logging, so nothing is drawn from it in this load.
+                        ' Any failure in the merge above resets this panel's tool list to the
+                        ' tools it held before the merge, before logging.
                         oPanel.Tools.Clear()
+                        oPanel.Tools.AddRange(lstPanelTools)
                         AddErrorToLog(MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod.ToString & "-000011", ex)
                     End Try
 
@@ -1070,6 +1075,7 @@ ZZZ2:
                 End If
 
                 AxStockChartX1.SetControlProp("VISIBLED", True, 0, 0, "")
+                bChartPending = False
 
                 If nCount > 0 Then
                     AxStockChartX1.SetControlProp("UPDATE_TOOL_POSITION", False, 0, 0, "")
@@ -1194,6 +1200,10 @@ ZZZ2:
             ' exceptions. The control state, load flags, StartLoadRecord and the timescale flag
             ' are therefore always reset here.
             Try
+                If bChartPending Then
+                    AxStockChartX1.ChartLoading = False
+                    AxStockChartX1.SetControlProp("VISIBLED", True, 0, 0, "")
+                End If
                 ' These price styles are reapplied after the normal flow. The control is shown or
                 ' hidden to match Me.Visible, zoom is reset, and the automatic parameters are
                 ' recomputed when enabled. Then panel 0 bounds are resent and the style is applied
