@@ -3358,12 +3358,16 @@ Partial Public Class StockChart
                             If abort = False Then
                                 ActiveChart.ChartState = Chart.ChartStateType.CreatingChart
                                 Try
-                                    ' CancelAsync only requests cancellation. If the worker is
-                                    ' still running when RunWorkerAsync is called, that call
-                                    ' throws InvalidOperationException. The exception is logged
+                                    ' CancelAsync only requests cancellation, so messages are
+                                    ' pumped until the running load has finished. RunWorkerAsync
+                                    ' is then free to start the new one. Any exception is logged
                                     ' below and followed by another cancel request.
                                     If Worker.IsBusy Then
                                         Worker.CancelAsync()
+                                        Do While Worker.IsBusy
+                                            Application.DoEvents()
+                                            System.Threading.Thread.Sleep(10)
+                                        Loop
                                     End If
                                     If Debugging = True Then
                                         ' Ticks are 100-nanosecond units, so dividing by
