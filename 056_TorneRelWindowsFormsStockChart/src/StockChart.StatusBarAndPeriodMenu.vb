@@ -369,17 +369,18 @@ Partial Public Class StockChart
 
     Private Sub CustomToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CustomToolStripMenuItem.Click, ToolStripMenuItem16.Click
         Try
-            Dim f As New TorneRel.Windows.Forms.StockChart.frmCustomInput
-            f.Text = "Custom period"
-            ' The form is given the 1-500 range, and the title tells the user the same range.
-            f.MinValidValue = 1
-            f.MaxValidValue = 500
-            f.Title = "Please enter valid period (1-500)."
-            ' Only OK issues a command. True marks it as a custom period, unlike the presets.
-            If f.ShowDialog = DialogResult.OK Then
-                EnterCommand(CStr(f.InputValue), True)
-                f.Close()
-            End If
+            Using f As New TorneRel.Windows.Forms.StockChart.frmCustomInput
+                f.Text = "Custom period"
+                ' The form is given the 1-500 range, and the title tells the user the same range.
+                f.MinValidValue = 1
+                f.MaxValidValue = 500
+                f.Title = "Please enter valid period (1-500)."
+                ' Only OK issues a command. True marks it as a custom period, unlike the presets.
+                If f.ShowDialog = DialogResult.OK Then
+                    EnterCommand(CStr(f.InputValue), True)
+                    f.Close()
+                End If
+            End Using
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
