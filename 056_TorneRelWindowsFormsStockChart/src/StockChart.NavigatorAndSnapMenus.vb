@@ -131,7 +131,9 @@ Partial Public Class StockChart
 
     Private Sub pbBottom_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbBottom.MouseMove
         Try
-            ActiveNavigator.OnMouseMove(e)
+            If ActiveNavigator IsNot Nothing Then
+                ActiveNavigator.OnMouseMove(e)
+            End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
