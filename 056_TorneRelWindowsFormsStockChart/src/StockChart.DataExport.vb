@@ -13,7 +13,7 @@ Partial Public Class StockChart
 
     ''' <summary>
     ''' Writes a fixed-width text file: one header line, then one line per bar of the first symbol.
-    ''' Returns False only when the lock check fails. Errors while writing are logged.
+    ''' Returns False when the lock check fails or an error occurs while writing. Errors while writing are logged.
     ''' </summary>
     Private Function ExportDataToTextFile(ByVal Filename As String) As Boolean
         Dim FI As System.IO.FileInfo
@@ -35,15 +35,16 @@ Partial Public Class StockChart
             Return False
         End Try
 
+        Dim SW As System.IO.StreamWriter = Nothing
         Try
-            Dim SW As System.IO.StreamWriter
             SW = New System.IO.StreamWriter(Filename)
 
             Dim FileBuffer As String
             FileBuffer = ""
-            ' Timestamp and price columns are 15 characters wide and indicator columns 20. Row
-            ' fields use the same widths so values line up under their headers.
-            FileBuffer += NormalizeExportField("Timestamp", TextAlignments.Left, 15)
+            ' Timestamp and price columns are 15 characters wide and indicator columns 20; a
+            ' timestamp with the time of day (Minute and Intraday) takes 20. Row fields use the
+            ' same widths so values line up under their headers.
+            FileBuffer += NormalizeExportField("Timestamp", TextAlignments.Left, If(ActiveChart.PeriodType = Chart.Period.Minute OrElse ActiveChart.PeriodType = Chart.Period.Intraday, 20, 15))
             For i As Integer = 0 To ActiveChart.Symbols.Count - 1
                 ' Each symbol contributes four columns in the order Open, High, Low, Close. The
                 ' row loop must write them in the same order.
@@ -110,9 +111,9 @@ Partial Public Class StockChart
                     Try
                         If Not BudistTimestampFlag Then
                             DisplayFormat = "dd/MM/yyyy HH:mm:ss"
-                            FileBuffer += NormalizeExportField(Format(CDate(TimeStampz), DisplayFormat), TextAlignments.Left, 15)
+                            FileBuffer += NormalizeExportField(Format(CDate(TimeStampz), DisplayFormat), TextAlignments.Left, 20)
                         Else
-                            FileBuffer += NormalizeExportField(TimeStampz, TextAlignments.Left, 15)
+                            FileBuffer += NormalizeExportField(TimeStampz, TextAlignments.Left, 20)
                         End If
                     Catch ex As System.Exception
                         AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString + "-001, " + System.Reflection.MethodInfo.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex), Nothing)
@@ -187,7 +188,9 @@ Partial Public Class StockChart
             SW.Close()
 
         Catch ex As System.Exception
+            If SW IsNot Nothing Then SW.Close()
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString + ", " + System.Reflection.MethodInfo.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex), Nothing)
+            Return False
         End Try
 
         Return True
