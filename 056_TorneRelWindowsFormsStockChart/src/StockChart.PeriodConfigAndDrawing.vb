@@ -387,7 +387,7 @@ Partial Public Class StockChart
     Private Sub BackgroundDrawing_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BGWorkScroll.DoWork
         Try
             If Me.InvokeRequired Then
-                UpdateAX()
+                Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf UpdateAX))
             End If
 
         Catch ex As Exception
