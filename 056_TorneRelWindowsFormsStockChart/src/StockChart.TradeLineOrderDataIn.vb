@@ -36,9 +36,9 @@ Partial Public Class StockChart
             ' from the IPO price, replacing the message values. Example: IPO 10, last 12 gives
             ' change 2 and 20%.
             If Me.PrevPrice = 0 AndAlso Me.IPOPrice <> 0 Then
-                ' This tests the stored LastPrice, not the incoming one, so both values are zero
-                ' until a price has been stored.
-                If Me.LastPrice <> 0 Then
+                ' This tests the incoming last price, so both values are zero when the message
+                ' carries no price.
+                If nLP <> 0 Then
                     nChg = nLP - Me.IPOPrice
                     If nChg <> 0 Then
                         nPChg = (nChg * 100) / Me.IPOPrice
