@@ -767,7 +767,8 @@ Partial Public Class StockChart
                             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-GB")
                         End If
 
-                        If DatePart(DateInterval.WeekOfYear, CDate(RecordTimestamp)) < DatePart(DateInterval.WeekOfYear, CDate(tmpTimestamp)) Then  'New Week
+                        If Year(CDate(RecordTimestamp)) < Year(CDate(tmpTimestamp)) OrElse _
+                            DatePart(DateInterval.WeekOfYear, CDate(RecordTimestamp)) < DatePart(DateInterval.WeekOfYear, CDate(tmpTimestamp)) Then  'New Week
                             dobNewRecord = True
                             tmpAccVolumeOffer = tmpAccVolumeBid
                         Else
