@@ -206,7 +206,7 @@ Partial Public Class StockChart
                     ' Each property below is sent by name through SetControlProp, and colours go
                     ' through ColorTranslator.ToOle because the ActiveX control takes OLE colour
                     ' values.
-                    AxStockChartX1.SetControlProp("AUTOSIZE_CANDLE", ActiveChart.useAutoSizeCandle)
+                    .SetControlProp("AUTOSIZE_CANDLE", ActiveChart.useAutoSizeCandle)
 
                     ' A failure setting these options is swallowed so the remaining properties are
                     ' still applied.
@@ -214,63 +214,63 @@ Partial Public Class StockChart
                         ' Auto-snap follows the chart's OHLC snap setting only when CanAutoSnap is
                         ' set; otherwise it is forced off.
                         If CanAutoSnap Then
-                            AxStockChartX1.SetControlProp("TOOLAUTOSNAP", ActiveChart.useAutoSnapOHLC)
+                            .SetControlProp("TOOLAUTOSNAP", ActiveChart.useAutoSnapOHLC)
                         Else
-                            AxStockChartX1.SetControlProp("TOOLAUTOSNAP", False)
+                            .SetControlProp("TOOLAUTOSNAP", False)
                         End If
-                        AxStockChartX1.SetControlProp("CAN_SLIDE_FIBO", CanSlideFibo)
+                        .SetControlProp("CAN_SLIDE_FIBO", CanSlideFibo)
                     Catch ex As Exception
                     End Try
 
                     Try
-                        AxStockChartX1.SetControlProp("AUTO_MOVE_BOX", Me.autoMoveBoxValue)
+                        .SetControlProp("AUTO_MOVE_BOX", Me.autoMoveBoxValue)
                     Catch ex As Exception
                     End Try
 
                     Try
-                        Me.AxStockChartX1.SetControlProp("DRAW_MODE", Me.DrawMode)
+                        .SetControlProp("DRAW_MODE", Me.DrawMode)
                     Catch ex As Exception
                     End Try
 
                     Try
-                        AxStockChartX1.SetControlProp("CAL_FIBO_LOG", Me.ActiveChart.calculateFiboLogscale)
-                        AxStockChartX1.SetControlProp("SHOW_PL_TL", Me.ActiveChart.showPLTrendline)
-                        AxStockChartX1.SetControlProp("SHOW_PL_HL", Me.ActiveChart.showPLHorlizontal)
-                        AxStockChartX1.SetControlProp("SHOW_PL_FIBO_PRO", Me.ActiveChart.showPLFibonacciPro)
-                        AxStockChartX1.SetControlProp("SHOW_PL_FIBO_RET", Me.ActiveChart.showPLFibonacciRet)
+                        .SetControlProp("CAL_FIBO_LOG", Me.ActiveChart.calculateFiboLogscale)
+                        .SetControlProp("SHOW_PL_TL", Me.ActiveChart.showPLTrendline)
+                        .SetControlProp("SHOW_PL_HL", Me.ActiveChart.showPLHorlizontal)
+                        .SetControlProp("SHOW_PL_FIBO_PRO", Me.ActiveChart.showPLFibonacciPro)
+                        .SetControlProp("SHOW_PL_FIBO_RET", Me.ActiveChart.showPLFibonacciRet)
                     Catch ex As Exception
                     End Try
-                    AxStockChartX1.SetControlProp("FONT_BOLD", ActiveChart.FontScaleBold)
-                    AxStockChartX1.SetControlProp("FONT_NAME", , , , ActiveChart.FontName)
-                    AxStockChartX1.SetControlProp("FONT_SIZE", , , ActiveChart.FontNormalSize)
+                    .SetControlProp("FONT_BOLD", ActiveChart.FontScaleBold)
+                    .SetControlProp("FONT_NAME", , , , ActiveChart.FontName)
+                    .SetControlProp("FONT_SIZE", , , ActiveChart.FontNormalSize)
 
-                    AxStockChartX1.SetControlProp("SYMBOL_TYPE", , , ActiveChart.ActiveSymbolType)
+                    .SetControlProp("SYMBOL_TYPE", , , ActiveChart.ActiveSymbolType)
 
-                    AxStockChartX1.SetControlProp("FIXED_XGRID_SIZE", , , ActiveChart.FixedXGridSize)
+                    .SetControlProp("FIXED_XGRID_SIZE", , , ActiveChart.FixedXGridSize)
 
-                    AxStockChartX1.SetControlProp("DISPLAY_RIGHT", ActiveChart.DisplayAsRight)
+                    .SetControlProp("DISPLAY_RIGHT", ActiveChart.DisplayAsRight)
 
-                    AxStockChartX1.SetControlProp("XGRID_TYPE", , , Me.ActiveChart.XGRID_TYPE)
-                    AxStockChartX1.SetControlProp("YGRID_TYPE", , , Me.ActiveChart.YGRID_TYPE)
-                    AxStockChartX1.SetControlProp("POINTLINE_BACKGROUND", , , ColorTranslator.ToOle(Me.ActiveChart.BgPointlineBox))
-                    AxStockChartX1.SetControlProp("POINTLINE_TIMESTAMP_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BgDateTimePointlineBox))
-                    AxStockChartX1.SetControlProp("POINTLINE_OHLC_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BgOHLC))
-                    AxStockChartX1.SetControlProp("YGRID_FONT_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.YScaleColor))
-                    AxStockChartX1.SetControlProp("XGRID_FONT_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.XScaleColor))
-                    AxStockChartX1.SetControlProp("PANEL_TITLE_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.PanelTitleColor))
-                    AxStockChartX1.SetControlProp("POINTLINE_GRID_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BorderPointlineBox))
-                    AxStockChartX1.SetControlProp("POINTLINE_GRIDACTIVE_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.ActivePointlineBox))
-                    AxStockChartX1.SetControlProp("TICK_BG_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BGLastTickColor))
-                    AxStockChartX1.SetControlProp("TICK_FONT_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.ForeLastTickColor))
+                    .SetControlProp("XGRID_TYPE", , , Me.ActiveChart.XGRID_TYPE)
+                    .SetControlProp("YGRID_TYPE", , , Me.ActiveChart.YGRID_TYPE)
+                    .SetControlProp("POINTLINE_BACKGROUND", , , ColorTranslator.ToOle(Me.ActiveChart.BgPointlineBox))
+                    .SetControlProp("POINTLINE_TIMESTAMP_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BgDateTimePointlineBox))
+                    .SetControlProp("POINTLINE_OHLC_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BgOHLC))
+                    .SetControlProp("YGRID_FONT_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.YScaleColor))
+                    .SetControlProp("XGRID_FONT_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.XScaleColor))
+                    .SetControlProp("PANEL_TITLE_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.PanelTitleColor))
+                    .SetControlProp("POINTLINE_GRID_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BorderPointlineBox))
+                    .SetControlProp("POINTLINE_GRIDACTIVE_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.ActivePointlineBox))
+                    .SetControlProp("TICK_BG_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.BGLastTickColor))
+                    .SetControlProp("TICK_FONT_COLOR", , , ColorTranslator.ToOle(Me.ActiveChart.ForeLastTickColor))
 
                     ' The full calendar is shown only for the FullDate X-scale type.
                     If Me.ActiveChart.DateTypeXScale = Chart.DateType.FullDate Then
-                        AxStockChartX1.SetControlProp("FULL_CALENDAR", True)
+                        .SetControlProp("FULL_CALENDAR", True)
                     Else
-                        AxStockChartX1.SetControlProp("FULL_CALENDAR", False)
+                        .SetControlProp("FULL_CALENDAR", False)
                     End If
 
-                    AxStockChartX1.SetControlProp("USE_CROSSHAIR", Me.UseCrosshair)
+                    .SetControlProp("USE_CROSSHAIR", Me.UseCrosshair)
                     ' Loading is marked finished before a theme is applied, so the theme works on
                     ' a chart that is already fully set up.
                     .ChartLoading = False
@@ -484,14 +484,6 @@ Partial Public Class StockChart
                         End If
                     Next
                 End If
-                ' The cache file is written only when user caching is on and Save is set.
-                If enableUserCaching Then
-                    ActiveProxy.Version = "2.0"
-                    If Save Then
-                        ActiveProxy.Save(CacheFilename)
-                    End If
-                End If
-            End If
             With ActiveProxy
                 If Save Then
                     .Title = ActiveChart.Title
@@ -512,6 +504,14 @@ Partial Public Class StockChart
                     .EndDate = ActiveProxy.GetLastItemArray(0)
                 End If
             End With
+                ' The cache file is written only when user caching is on and Save is set.
+                If enableUserCaching Then
+                    ActiveProxy.Version = "2.0"
+                    If Save Then
+                        ActiveProxy.Save(CacheFilename)
+                    End If
+                End If
+            End If
             ' The status message is cleared only when everything above succeeds.
             ActiveStatus.Message = ""
         Catch ex As Exception
