@@ -456,9 +456,9 @@ Partial Public Class StockChart
                                     lngDate = 0
                                 End Try
 
-                                ' NaN is detected through its string form and replaced by
+                                ' NaN is detected with Double.IsNaN and replaced by
                                 ' Technical.NULL_VALUE.
-                                If varData.ToString.ToUpper = "NAN" Then
+                                If Double.IsNaN(varData) Then
                                     varData = Technical.NULL_VALUE
                                 End If
                                 ' A disabled indicator still appends every date but with
