@@ -281,6 +281,8 @@ Partial Public Class StockChart
                                 Dim dNewValue As Double
                                 For RecordIndex As Integer = CurrentIndex To Seri.Data.GetRecordCount
                                     dNewValue = Technical.NULL_VALUE
+                                    Dim dPos As Integer = dFrom + If(NewRecord, 1, 0) - (Seri.Data.GetRecordCount - RecordIndex)
+                                    If RefreshFromRealtime AndAlso RecordIndex < Seri.Data.GetRecordCount AndAlso dPos < 1 Then Continue For
                                     If ObjIndProp.Disabled Then 'Neu indicator bi disabled thi add vao gia tri NULL
                                         dNewValue = Technical.NULL_VALUE
                                     Else
@@ -290,14 +292,16 @@ Partial Public Class StockChart
                                     ' value.
                                     If dNewValue.ToString.ToUpper = "NAN" Then dNewValue = Technical.NULL_VALUE
                                     If dNewValue <> Technical.NULL_VALUE Then
-                                        ' A realtime write goes to position dFrom as read above. A
-                                        ' new record is appended there, and any other tick edits
-                                        ' that position in place.
+                                        ' A realtime write puts the last result record at position
+                                        ' dFrom as read above (after it when that record is new), and
+                                        ' earlier records just before it. A new last record is
+                                        ' appended at dFrom, and any other write edits its position
+                                        ' in place.
                                         If RefreshFromRealtime Then
-                                            If NewRecord Then
+                                            If NewRecord AndAlso RecordIndex = Seri.Data.GetRecordCount Then
                                                 .AppendValue(Seri.Name, dFrom, dNewValue)
                                             Else
-                                                .EditValueByRecord(Seri.Name, dFrom, dNewValue)
+                                                .EditValueByRecord(Seri.Name, dPos, dNewValue)
                                             End If
                                             ' Alerts fire only for the last record of a realtime
                                             ' refresh, and only when the indicator's Alert flag
@@ -324,10 +328,10 @@ Partial Public Class StockChart
                                         End If
                                     Else
                                         If RefreshFromRealtime Then
-                                            If NewRecord Then
+                                            If NewRecord AndAlso RecordIndex = Seri.Data.GetRecordCount Then
                                                 .AppendValue(Seri.Name, dFrom, Technical.NULL_VALUE)
                                             Else
-                                                .EditValueByRecord(Seri.Name, dFrom, Technical.NULL_VALUE)
+                                                .EditValueByRecord(Seri.Name, dPos, Technical.NULL_VALUE)
                                             End If
                                         Else
                                             .EditValueByRecord(Seri.Name, (RecordIndex - (CurrentIndex - 1)), Technical.NULL_VALUE)
@@ -350,7 +354,7 @@ Partial Public Class StockChart
             End If
 
             rs = Nothing
-            If Not tmpRs Is Nothing Then
+            If Not tmpRs Is Nothing AndAlso Not tmpRs Is ObjIndProp.Result Then
                 tmpRs.Dispose()
                 tmpRs = Nothing
             End If
