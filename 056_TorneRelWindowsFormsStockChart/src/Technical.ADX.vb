@@ -110,7 +110,7 @@ Public Class TechnicalADX
         MinusDMI = ADX_DIN_STRING
         PlusDMI = ADX_DIP_STRING
         DX_DX = ADX_DX_STRING
-        ' The ADX series is written under ADX_STRING, and the extra copy goes under the ADXR name.
+        ' The ADX series is written under the result name, and the extra copy goes under the ADXR name.
         DX_UpDMI = ADX_STRING
         DX_DnDMI = ADX_ADXR_STRING
 
@@ -135,7 +135,7 @@ Public Class TechnicalADX
         fldP_DMI.initialize(numRows, MinusDMI)
         fldN_DMI.initialize(numRows, PlusDMI)
         fldDX_DX.initialize(numRows, DX_DX)
-        fld.initialize(numRows, DX_UpDMI)
+        fld.initialize(numRows, resultName)
         rsAdx.addField(fld)
         fldADX.initialize(numRows, DX_DnDMI)
 
@@ -241,7 +241,7 @@ Public Class TechnicalADX
             fldP_DMI.setValue(i + 2, System.Math.Round(MovDO, 2))
 
             If DMInpresent = 0 And DMIpresent = 0 Then
-                DX = 100
+                DX = 0
             Else
                 ' vSum cancels out, leaving |DI+ - DI-| / (DI+ + DI-) * 100. Values of 30 and 10
                 ' give 50.
@@ -250,7 +250,7 @@ Public Class TechnicalADX
 
             ' ADX is Wilder-smoothed from zero, so it rises from 0 during the first bars.
             ADX = (((ADX * (periodi - 1)) + DX) / periodi)
-            rsAdx.setValue(DX_UpDMI, i + 2, System.Math.Round(ADX, 2))
+            rsAdx.setValue(resultName, i + 2, System.Math.Round(ADX, 2))
 
             fldADX.setValue(i + 2, System.Math.Round(ADX, 2))
         Next i
