@@ -39,7 +39,7 @@ Public Class TechnicalCVO
             ' Params
             lp = New Parameter("Periods", 12, 65500, 1, 1)
             Parameters.Add(lp)
-            lp = New Parameter("Rate of Change", 2, 1, 65500, 1)
+            lp = New Parameter("Rate of Change", 2, 65500, 1, 1)
             Parameters.Add(lp)
 
             ' Lines
