@@ -95,9 +95,9 @@ Public Class TechnicalWWS
         lngStartRecord = GetStartRecord(fldSource)
 
         lngStartCalculation = 0
-        ' The first smoothed value falls on the last bar of the seeding window. With start record
-        ' 1 and 14 periods, that is record 14.
-        lngStartCalculation = lngStartRecord + Period1 - 1
+        ' The seed average is written on the last bar of the seeding window and the first smoothed
+        ' value falls on the bar after it. With start record 1 and 14 periods, that is record 15.
+        lngStartCalculation = lngStartRecord + Period1
 
         'Find initialization value
         '-------------------------
@@ -106,6 +106,7 @@ Public Class TechnicalWWS
             vSMA = vSMA + fldSource.getValue(shift)
         Next shift
         vSMA = vSMA / Period1
+        If lngStartCalculation - 1 >= 1 And lngStartCalculation - 1 <= period Then fld.setValue(lngStartCalculation - 1, vSMA)
 
         'Welles Wilder's Smoothing (WWS)
         '-------------------------------
