@@ -68,6 +68,11 @@ Public Class TechnicalCRS
 
         fieldCRS.initialize(records, fieldNameCRS)
 
+        dbMain.MoveFirst()
+        For i = dbMain.getPosition() + 1 To startPosition
+            dbMain.MoveNext()
+        Next
+
         ' Values are read and written at the database cursor, which MoveNext advances once per
         ' pass. The variable i only counts passes from startPosition to records.
         For i = startPosition To records
