@@ -134,10 +134,6 @@ Public Class TechnicalMACD
             iRsLong = .Result
         End With
 
-        For iPosition = 0 To iCount
-            If iRsLong.getValue("EMA", iPosition) < 0 Then iRsLong.setValue("EMA", iPosition, 0)
-        Next iPosition
-
         iFieldSignal = iRsLong.getField("EMA")
         iFieldSignal.setName(iFieldNameResultSignal)
 
