@@ -62,9 +62,9 @@ Public Class TechnicalNEGV
         ' exists.
         startPositionNeg = startPosition + 1
         dbMain.setPosition(startPositionNeg)
-        ' Seeds record 1 with 1. The chain reads the previous output, so this seed is its base
-        ' only when the source starts at record 1.
-        fieldNEGV.setValue(1, 1)
+        ' Seeds the source's first valid record with 1. The chain reads the previous output, so
+        ' this seed is its base.
+        fieldNEGV.setValue(startPosition, 1)
         For i = startPositionNeg To records
             ' Reads and writes at the cursor. The variable i only counts passes.
             If currentVol.getValue(dbMain.getPosition) < currentVol.getValue(dbMain.getPosition - 1) Then
