@@ -67,9 +67,9 @@ Public Class TechnicalOBV
 
         For i = valueposition To records
 
-            ' A previous output of 0 is replaced by the previous record's volume before it is
-            ' used.
-            If fieldOBV.getValue(dbMain.getPosition - 1) = 0 Then
+            ' On the first pass, a previous output of 0 is replaced by the previous record's
+            ' volume before it is used.
+            If i = valueposition AndAlso fieldOBV.getValue(dbMain.getPosition - 1) = 0 Then
                 fieldOBV.setValue(dbMain.getPosition - 1, currentVol.getValue(dbMain.getPosition - 1))
 
             End If
