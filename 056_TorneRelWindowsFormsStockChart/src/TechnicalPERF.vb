@@ -1,7 +1,7 @@
 Imports System.Math
 
 ''' <summary>
-''' Percentage change of the source from its value at record 1.
+''' Percentage change of the source from its value at the source's first valid record.
 ''' </summary>
 Public Class TechnicalPERF
     Inherits Technical
@@ -61,8 +61,8 @@ Public Class TechnicalPERF
         valueposition = PRstart + 1
         dbMain.setPosition(valueposition)
 
-        ' The base is always record 1, whatever the source's start record.
-        initialValue = currentPosition.getValue(1)
+        ' The base is the source's first valid record.
+        initialValue = currentPosition.getValue(PRstart)
 
         For i = valueposition To records
             ' Example: base 50 and value 55 give (55 - 50) / 50 × 100 = 10.
