@@ -64,9 +64,9 @@ Public Class TechnicalPOST
         ' exists.
         startPositionPos = startPosition + 1
         dbMain.setPosition(startPositionPos)
-        ' Seeds record 1 with 1. The chain reads the previous output, so this seed is its base
-        ' only when the source starts at record 1.
-        fieldPOST.setValue(1, 1)
+        ' Seeds the source's first valid record with 1. The chain reads the previous output, so
+        ' this seed is its base.
+        fieldPOST.setValue(startPosition, 1)
         For i = startPositionPos To records
             ' Reads and writes at the cursor. The variable i only counts passes.
             If currentvolumeas1.getValue(dbMain.getPosition) > currentvolumeas1.getValue(dbMain.getPosition - 1) Then
