@@ -94,7 +94,7 @@ Public Class TechnicalPRAB
 
             ' Walks forward while each bar keeps setting a new high or a new low. The first bar
             ' that does neither ends the search and fixes the starting direction.
-            Do
+            Do Until iSwitchPts = True Or iPositionDb >= iCount
                 If iFieldLong.getValue(iPositionDb) > iStartUpMax And iEPSwitchL2S _
                     Or iFieldShort.getValue(iPositionDb) < iStartDownMax And iEPSwitchS2L Then
 
@@ -110,7 +110,7 @@ Public Class TechnicalPRAB
                 Else
                     iSwitchPts = True
                 End If
-            Loop Until iSwitchPts = True
+            Loop
 
             ' A high below the last high starts in state 1, with the stop at the run's high and
             ' that bar's low as the extreme point. Otherwise state 2 starts at the run's low, with
