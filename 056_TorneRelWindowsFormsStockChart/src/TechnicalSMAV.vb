@@ -89,11 +89,11 @@ Public Class TechnicalSMAV
                     prevV = fld.getValue(Db.getPosition)
 
                     sum = sum + fld.getValue(Db.getPosition)
-                    ' Once the walk reaches StartRecord the cursor stays there, so no record
-                    ' before the first valid one is read.
-                    If (Db.getPosition > StartRecord) Then
-                        Db.MovePrevious()
-                    End If
+                End If
+                ' Once the walk reaches StartRecord the cursor stays there, so no record
+                ' before the first valid one is read.
+                If (Db.getPosition > StartRecord) Then
+                    Db.MovePrevious()
                 End If
             Next
 
