@@ -73,7 +73,7 @@ Public Class TechnicalSTO
         iRs = Me.Rs
         iPeriodK = CType(Me.Parameters(0), Parameter).Value
         iSlowingK = CType(Me.Parameters(1), Parameter).Value
-        iPeriodD = CType(Me.Parameters(1), Parameter).Value
+        iPeriodD = CType(Me.Parameters(2), Parameter).Value
         iFieldSource = Me.FieldSource
 
         iCount = iDb.getRecordCount
