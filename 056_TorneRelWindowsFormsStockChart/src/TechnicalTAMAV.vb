@@ -86,9 +86,9 @@ Public Class TechnicalTAMAV
             CN = 0
             If Periods Mod 2 = 0 Then
                 counter = 2
-                ' The window starts one record before currpos and runs back Periods records, so
-                ' currpos itself is not included.
-                Db.setPosition(currpos - 1)
+                ' The window starts at currpos and runs back Periods records, so
+                ' currpos itself is included.
+                Db.setPosition(currpos)
                 For CNG1 = 1 To TMA1
                     SUMA = SUMA + (CNG1 * fld.getValue(Db.getPosition))
                     counter = 21
@@ -112,7 +112,7 @@ Public Class TechnicalTAMAV
             Else
 
                 counter = 5
-                Db.setPosition(currpos - 1)
+                Db.setPosition(currpos)
                 counter = 6
                 For CNG1 = 1 To TMA2
 
