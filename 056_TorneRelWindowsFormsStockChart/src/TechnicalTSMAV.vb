@@ -93,8 +93,8 @@ Public Class TechnicalTSMAV
 
             TSMA = Output.getValue(nforc, Db.getPosition)
 
-            If (Db.getPosition >= 1) And (Db.getPosition <= i) Then
-                fldRes.setValue(Db.getPosition, TSMA)
+            If (Db.getPosition + CInt(Shifts) >= 1) And (Db.getPosition + CInt(Shifts) <= i) Then
+                fldRes.setValue(Db.getPosition + CInt(Shifts), TSMA)
             End If
 
 
