@@ -90,8 +90,8 @@ Public Class TechnicalVMAV
 
         Db.setPosition(Paso)
 
-        ' The seed average is taken over record indices 1 to Periods.
-        For counter = 1 To Periods
+        ' The seed average is taken over the Periods records starting at StartRecord.
+        For counter = StartRecord To CInt(StartRecord + Periods - 1)
             totalw = totalw + fld.getValue(counter)
 
         Next
