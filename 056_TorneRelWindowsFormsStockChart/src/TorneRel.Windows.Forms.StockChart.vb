@@ -517,9 +517,9 @@ Public Class clsTechnicalSTOM
 
         tempCalc = Nothing
 
-        ' Only this block creates the moving-average instance. Every later smoothing pass
-        ' reuses it, so those passes depend on kEMAOne > 1, and all of them use the type
-        ' chosen from MAType.
+        ' This block creates the moving-average instance from MAType. The second smoothing
+        ' pass creates its own from MAType and the %D pass from MAType2. The high-low passes
+        ' reuse the latest instance.
         If CBool(kEMAOne > 1) Then
             Select Case MAType
             Case MATypes.Simple
@@ -554,18 +554,26 @@ Public Class clsTechnicalSTOM
         If CBool(kEMATwo > 1) Then
             Select Case MAType
             Case MATypes.Simple
+                tempCalc = New TechnicalSMAV
             Case MATypes.Exponential
+                tempCalc = New TechnicalEMAV
             Case MATypes.TimeSeries
+                tempCalc = New TechnicalTSMAV
             Case MATypes.Triangular
+                tempCalc = New TechnicalTAMAV
             Case MATypes.Variable
+                tempCalc = New TechnicalVMAV
             Case MATypes.Weighted
+                tempCalc = New TechnicalWMAV
             Case MATypes.VIDYA
+                tempCalc = New TechnicalVIDYA
             Case MATypes.Modified
-
+                tempCalc = New TechnicalMMAV
             End Select
 
-            ' FieldNameResult is still "CHHLL" from the first pass, and the getField below
-            ' relies on that.
+            ' The getField below relies on the "CHHLL" result name.
+            tempCalc.Db = Db
+            tempCalc.FieldNameResult = "CHHLL"
             tempCalc.CustomFieldSource = CHLL
             tempCalc.Parameters.Item(0).Value = kEMATwo
             tempCalc.Calculate()
@@ -644,22 +652,35 @@ Public Class clsTechnicalSTOM
         If CBool(dPeriods > 1) Then
             Select Case MAType2
             Case MATypes.Simple
+                tempCalc = New TechnicalSMAV
             Case MATypes.Exponential
+                tempCalc = New TechnicalEMAV
             Case MATypes.TimeSeries
+                tempCalc = New TechnicalTSMAV
             Case MATypes.Triangular
+                tempCalc = New TechnicalTAMAV
             Case MATypes.Variable
+                tempCalc = New TechnicalVMAV
             Case MATypes.Weighted
+                tempCalc = New TechnicalWMAV
             Case MATypes.VIDYA
+                tempCalc = New TechnicalVIDYA
             Case MATypes.Modified
-
+                tempCalc = New TechnicalMMAV
             End Select
 
+            tempCalc.Db = Db
             tempCalc.CustomFieldSource = myFieldResult
             tempCalc.Parameters.Item(0).Value = dPeriods
             tempCalc.FieldNameResult = stom_DName
             tempCalc.Calculate()
             tempRs = tempCalc.Result
             stom_d = tempRs.getField(stom_DName)
+        Else
+            stom_d.initialize(n, stom_DName)
+            For pos = 1 To n
+                stom_d.setValue(pos, myFieldResult.getValue(pos))
+            Next
         End If
 
         'Remove unnecessary values
