@@ -83,9 +83,9 @@ Public Class DrawingItem
             ' An empty rectangle means the item is not placed yet, so nothing is drawn.
             If Not Rect.IsEmpty Then
                 Using myPen As New Pen(BorderColor)
-                    Using format As New StringFormat()
+                    Using format As New StringFormat(), backBrush As New SolidBrush(BackColor), textBrush As New SolidBrush(ForeColor)
 
-                        gDC.FillRectangle(New SolidBrush(BackColor), Rect)
+                        gDC.FillRectangle(backBrush, Rect)
                         gDC.DrawRectangle(myPen, Rect)
 
                         ' Draw the 3D border after the flat one so it lies on top of the same
@@ -98,8 +98,8 @@ Public Class DrawingItem
                         Dim HW As SizeF = gDC.MeasureString(Text, FontOfText, Rect.Width)
                         ' If FontOfText is Nothing, measuring throws, and the error is logged
                         ' instead of the text being drawn.
-                        gDC.DrawString(Text, FontOfText, New SolidBrush(ForeColor), CSng(Rect.Left + Rect.Width / 2 - HW.Width / 2), _
-                                                         CSng(Rect.Top + Rect.Height / 2 - HW.Height / 2), format)
+                        gDC.DrawString(Text, FontOfText, textBrush, New RectangleF(CSng(Rect.Left + Rect.Width / 2 - HW.Width / 2), _
+                                                         CSng(Rect.Top + Rect.Height / 2 - HW.Height / 2), HW.Width, HW.Height), format)
                     End Using
                 End Using
             End If
