@@ -98,6 +98,7 @@ Public Class clsTechnicalADX
         Else
             FieldName = FieldNameResult
         End If
+        ADX_ADX = FieldName
 
         Dim Db As Database = Me.Db
         Dim Rs As Recordset = Me.Rs
@@ -260,9 +261,9 @@ Public Class clsTechnicalADX
             PdiF.setValue(j + 2, Math.Round(Ndi, 2))
 
             ' When both sums are zero there is no directional movement, and DX is then taken
-            ' as 100.
+            ' as 0.
             If NdiC = 0 And PdiC = 0 Then
-                Idx = 100
+                Idx = 0
             Else
                 ' The DxC terms cancel, leaving |P - N| / (P + N) * 100. E.g. sums 30 and 10
                 ' give 50.
