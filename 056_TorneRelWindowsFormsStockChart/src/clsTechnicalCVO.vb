@@ -28,7 +28,7 @@ Public Class clsTechnicalCVO
         prm = New Parameter("Periods", 12, 65500, 1, 1)
         Parameters.Add(prm)
 
-        prm = New Parameter("Rate of Change", 12, 1, 65500, 1)
+        prm = New Parameter("Rate of Change", 12, 65500, 1, 1)
         Parameters.Add(prm)
 
         ' Create all LineSeries for this technical
@@ -131,9 +131,9 @@ Public Class clsTechnicalCVO
         HlRs = tch.Result
         Dim CNF As Integer
 
-        ' Output starts one record past the averaging window. E.g. Periods 12 starts at record
-        ' 13.
-        CNF = Periods + 1
+        ' Output starts once the earlier compared average is one record past the averaging
+        ' window. E.g. Periods 12 and Rate of Change 12 start at record 25.
+        CNF = Periods + RC + 1
         Db.setPosition(CNF)
 
         For I = CNF To RecordCount
@@ -152,13 +152,15 @@ Public Class clsTechnicalCVO
                 ' This is the percent change of the current average against the earlier one.
                 ' E.g. 2.0 then 2.5 gives (2.0 - 2.5) / 2.0 * -100 = 25.
                 CvoCal = (Cvo2 * -100)
+            Else
+                CvoCal = 0
             End If
             CvoF.setValue(I, CvoCal)
             Db.MoveNext()
         Next
 
         '** Empty the periods of data
-        For AFC = 0 To Periods
+        For AFC = 0 To CNF - 1
             CvoF.setValue(AFC, Technical.NULL_VALUE)
         Next
 
