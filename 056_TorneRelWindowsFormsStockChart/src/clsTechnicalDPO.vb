@@ -109,7 +109,7 @@ Public Class clsTechnicalDPO
 
         Dim CNF As Integer
 
-        CNF = Periods + 1
+        CNF = Periods + Math.Ceiling(Periods / 2) + 1
         Db.setPosition(CNF)
 
         ' Negative averages are clamped to 0, so at those records the DPO equals the source
@@ -120,18 +120,18 @@ Public Class clsTechnicalDPO
             End If
         Next
 
-        ' Output starts one record past the window, so with Periods 14 the first write is at
-        ' record 15.
+        ' Output starts once the looked-back average is valid, so with Periods 14 the first
+        ' write is at record 22.
         For I = CNF To RecordCount
             ' Subtracts the average from Periods / 2 + 1 records earlier. E.g. with Periods
-            ' 14, record 20 uses the average at record 12, and record 15 uses record 7.
+            ' 14, record 22 uses the average at record 14, and record 30 uses record 22.
             DpF.setValue(Db.getPosition, fSrc.getValue(Db.getPosition) - MaRs.getValue("MA", _
                 (Db.getPosition - ((Periods / 2) + 1))))
             Db.MoveNext()
         Next
 
-        ' Positions 0 to Periods are blanked whatever they hold.
-        For AFC = 0 To Periods
+        ' Positions 0 to CNF - 1 are blanked whatever they hold.
+        For AFC = 0 To CNF - 1
             DpF.setValue(AFC, Technical.NULL_VALUE)
         Next
 
