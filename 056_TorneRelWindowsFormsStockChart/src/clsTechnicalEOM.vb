@@ -87,7 +87,7 @@ Public Class clsTechnicalEOM
             ' A zero High - Low range gives 0 instead of dividing by zero.
             If TempR <> 0 Then
                 BoxR = RS.getValue("Volume", Db.getPosition) / TempR
-                Eom1 = TempHghLw / BoxR
+                If BoxR <> 0 Then Eom1 = TempHghLw / BoxR Else Eom1 = 0
             Else
                 BoxR = 0
                 Eom1 = 0
