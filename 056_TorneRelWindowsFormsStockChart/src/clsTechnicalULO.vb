@@ -190,9 +190,9 @@ Public Class clsTechnicalULO : Inherits Technical
             db.MoveNext()
         Next
 
-        ' Blanks positions 0 through Cycle3. With the defaults, Cycle3 is the longest cycle,
+        ' Blanks positions 0 through the longest cycle, whichever parameter holds it,
         ' so this covers every bar before the first value.
-        For i = 0 To C3
+        For i = 0 To Periods
             nField.setValue(i, Technical.NULL_VALUE)
         Next
         db.MoveFirst()
