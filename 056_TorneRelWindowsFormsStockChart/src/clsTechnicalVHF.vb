@@ -68,9 +68,9 @@ Public Class clsTechnicalVHF : Inherits Technical
         db.setPosition(Start)
         For i = Start To NumPeriods + 1
 
-            LowestClose = 0
-            HighestClose = fSource.getValue(db.getPosition)
             db.setPosition(i - Periods)
+            HighestClose = fSource.getValue(db.getPosition)
+            LowestClose = HighestClose
             For j = 1 To CInt(Periods)
 
                 If fSource.getValue(db.getPosition) < HighestClose Then
