@@ -146,6 +146,8 @@ Public Class clsTechnicalVOLO : Inherits Technical
                     ' The positive check above keeps this from dividing by a zero or negative
                     ' long average.
                     Value = (rssShort.getField("MA1").getValue(db.getPosition) - rssLong.getField("MA2").getValue(db.getPosition)) / rssLong.getField("MA2").getValue(db.getPosition) * 100
+                Else
+                    Value = 0
                 End If
             End If
             ' Reads come from db.getPosition but the write goes to i. The two stay in step
