@@ -65,7 +65,7 @@ Public Class clsTechnicalWILLR : Inherits Technical
 
             ' Starting at 0 relies on highs being positive.
             HighestHigh = 0
-            LowestLow = recPrice.getField("Low").getValue(db.getPosition)
+            LowestLow = recPrice.getField("Low").getValue(i - Periods)
             ' The window covers bars i-Periods through i-1, and the value is written at i-1
             ' after MovePrevious.
             db.setPosition(i - Periods)
