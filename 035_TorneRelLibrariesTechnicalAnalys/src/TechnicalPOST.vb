@@ -107,7 +107,7 @@ Public Class TechnicalPOST
         Else
             FPOST = New Field(CurrentFieldName, iRecordCount)
             ' Seed value for the index; every later value compounds from it.
-            FPOST.SetValue(0, 1000.0F)
+            FPOST.SetValue(iStartPeriod, 1000.0F)
         End If
 
         ' The loop indexes by oDb.GetPosition() rather than x, so the position must start at SI
