@@ -188,6 +188,14 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub PositiveVolumeIndexStartsAt1000OnTheFirstClose()
+        ' No close on the first bar. Volume rises as the close goes from 50 to 51: 1000 * 51 / 50.
+        Dim db As New Database
+        db.OpenDatabase("2024-01-01;;;;;100;0|2024-01-02;50;50;50;50;100;0|2024-01-03;51;51;51;51;200;0", ";")
+        Assert.Equal(1020.0, Run("POST", db).Fields(0).GetValue(2), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
