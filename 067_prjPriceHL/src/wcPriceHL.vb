@@ -1473,7 +1473,7 @@ SkipCalculate:
                     For Each tmpListSymbol As clsListOfSymbols In oPages.ListOfSymbols
                         If tmpListSymbol.dictSymbols.ContainsKey(strSectionNumber) Then
                             tmpSectionNumber = Split(oriText, ",", -1, CompareMethod.Text)
-                            oriText = oriText.Substring(3, oriText.Length - 3)
+                            oriText = Text.Substring(3, Text.Length - 3)
                             tmpSectionNumber = Split(oriText, ";", -1, CompareMethod.Text)
                             Dim tmpSymbol2 As clsSymbol = tmpListSymbol.dictSymbols.Item(strSectionNumber)
                             If tmpSectionNumber.Length >= 28 AndAlso tmpSectionNumber(27).Trim <> "" AndAlso tmpSectionNumber(27).Trim.ToUpper = "RESET" Then
