@@ -11,7 +11,7 @@ Public Class Part049Tests
     End Sub
 
     ''' <summary>Created and loaded as 069 PriceSET does: one page holding the symbol list.</summary>
-    Private Function LoadPriceSet(ByVal strSymbolList As String) As wcPriceMultiPage
+    Private Function LoadPriceSet(ByVal strSymbolList As String, Optional ByVal intPages As Integer = 1) As wcPriceMultiPage
         Dim oControl As New wcPriceMultiPage With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl}
         Dim bDone As Boolean
         AddHandler oControl.LoadComplete, Sub(s, t) bDone = True
@@ -22,7 +22,7 @@ Public Class Part049Tests
         oControl.BgColor = Color.Black
         oControl.GridColor = Color.DimGray
         oControl.FlashColor = Color.Yellow
-        oControl.InnitialPages(1, 5)
+        oControl.InnitialPages(intPages, 5)
         oControl.nPageIndex = 0
         oControl.SymbolList = strSymbolList
         oControl.LoadControl()
@@ -68,6 +68,26 @@ Public Class Part049Tests
         Dim oGrid As clsGridList.clsGridList = LoadPriceSet("NOSUCH;KBANK").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))
         Assert.Equal("KBANK", oGrid.TextMatrix(3, 1))
+    End Sub
+
+    <Fact>
+    Public Sub AResetReachesTheSymbolOnEveryPage()
+        ' KBANK (secnum 1103) on three pages; the SS line of its reset carries new limits.
+        Dim oControl As wcPriceMultiPage = LoadPriceSet("KBANK", 3)
+        For intPage As Integer = 1 To 2
+            Dim oPage As clsListOfSymbols = oControl.oPages.ListOfSymbols(intPage)
+            oPage.Symbols(0).Symbol = "KBANK"
+            oPage.ListOfSymbol.Add("KBANK", oPage.Symbols(0))
+        Next
+        oControl.dictSymbolSecnum("1103") = "KBANK"
+        Try
+            Dim arrFields As String() = Enumerable.Repeat("", 28).ToArray()
+            arrFields(0) = "1103" : arrFields(1) = "1" : arrFields(2) = "2" : arrFields(10) = "190.50" : arrFields(11) = "103.50" : arrFields(27) = "RESET"
+            oControl.DataIn("SS," & String.Join(";", arrFields))
+            Assert.Equal({190.5, 190.5, 190.5}, oControl.oPages.ListOfSymbols.Select(Function(p) p.ListOfSymbol("KBANK").Ceiling).ToArray())
+        Finally
+            oControl.dictSymbolSecnum.Remove("1103")
+        End Try
     End Sub
 
 End Class

@@ -84,4 +84,22 @@ Public Class Part053Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub ABarBesideASmallLossStaysInsideThePlot()
+        ' The control is the one the chart reads its era from and reports to.
+        Using oControl As New wcRevenueAnalysis()
+            Dim oAxis As New clsAxis With {.Width = 600, .Height = 600}
+            oAxis.ListGroup.Add(New clsGroup With {.Name = "2024", .ValueCons = 900})
+            oAxis.ListGroup.Add(New clsGroup With {.Name = "2025", .ValueCons = -10})
+            Using oBitmap As New Bitmap(600, 600)
+                Dim g As Graphics = Graphics.FromImage(oBitmap)
+                oAxis.DrawAxis(g, DisplayValue.Cons, CompareBy.Year, False, 1, False, "", New PaintEventArgs(g, New Rectangle(0, 0, 600, 600)))
+                ' The plot starts a label's height and 10 px down, under the "M Baht" line.
+                Dim sngPlotTop As Single = CSng(Math.Round(g.MeasureString("I", New Font("ARIAL", 8)).Height) + 10)
+                Assert.InRange(oAxis.ListGroup(0).Top, sngPlotTop, 600.0F)
+                g.Dispose()
+            End Using
+        End Using
+    End Sub
+
 End Class
