@@ -50,7 +50,7 @@ Public Class TechnicalSMOOTH : Inherits Technical
 
     'Calculate the smoothed moving average
     Public Overrides Sub Calculate()
-        ' Any exception ends the calculation silently. A failure before the old result is
+        ' Any exception is passed on to the caller. A failure before the old result is
         ' disposed leaves that result in place.
         Try
             Dim smooth As Double
@@ -240,9 +240,13 @@ Public Class TechnicalSMOOTH : Inherits Technical
                 Else
                     movAverage2 = rsItem1.Items(item - 1)
                     tmp = movAverage2 / period
+                    ' The signal price stands for the last slot, and a null value takes tmp.
+                    tmpValue = FieldSource.GetValue(item)
+                    If Me.LastSignalPrice <> 0 AndAlso item = start Then tmpValue = CDbl(Me.LastSignalPrice)
+                    If tmpValue = NULL_VALUE Then tmpValue = tmp
                     ' For example, a previous sum of 140 with period 14 gives tmp 10; with a
                     ' price of 15 the result is (140 - 10 + 15) / 14, about 10.36.
-                    smooth = (movAverage2 - tmp + FieldSource.GetValue(item)) / period
+                    smooth = (movAverage2 - tmp + tmpValue) / period
                     If CalculateValues.ContainsKey("Recordcount") Then
                         CalculateValues("Recordcount") = CDbl(aCount)
                     Else
@@ -356,7 +360,10 @@ Public Class TechnicalSMOOTH : Inherits Technical
                 Else
                     movAverage2 = rsMovingAverange2.Items(item - 1)
                     tmp = movAverage2 / period
-                    smooth = (movAverage2 - tmp + FieldSource.GetValue(item)) / period
+                    tmpValue = FieldSource.GetValue(item)
+                    If Me.LastSignalPrice <> 0 AndAlso item = start Then tmpValue = CDbl(Me.LastSignalPrice)
+                    If tmpValue = NULL_VALUE Then tmpValue = tmp
+                    smooth = (movAverage2 - tmp + tmpValue) / period
                     If CalculateValues.ContainsKey("Recordcount") Then
                         CalculateValues("Recordcount") = CDbl(aCount)
                     Else
@@ -405,7 +412,7 @@ Public Class TechnicalSMOOTH : Inherits Technical
             UpdateFiledInfo(rsItem)
             Me.Result = rs
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Sub
