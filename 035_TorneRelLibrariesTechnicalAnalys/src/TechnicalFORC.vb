@@ -88,7 +88,7 @@ Public Class TechnicalFORC
             If Not Records = LinearRegressionField.Items.Count Then
                 LinearRegressionField.Items.Add(NULL_VALUE)
             End If
-            Year = Records - 1
+            Year = Math.Max(Year, Records - 1)
         Else
             LinearRegressionField = New Field(FieldName, Records)
         End If
