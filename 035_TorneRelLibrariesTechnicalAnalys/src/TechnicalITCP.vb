@@ -81,7 +81,7 @@ Public Class TechnicalITCP
             If Not Records = FieldIntercept.Items.Count Then
                 FieldIntercept.Items.Add(MyBase.NULL_VALUE)
             End If
-            Year = Records - 1
+            Year = Math.Max(Year, Records - 1)
         Else
             FieldIntercept = New Field(FieldName, Records)
         End If
