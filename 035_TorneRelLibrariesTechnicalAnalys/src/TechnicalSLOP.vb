@@ -84,7 +84,7 @@ Public Class TechnicalSLOP
             If Not Records = LinField.Items.Count Then
                 LinField.Items.Add(MyBase.NULL_VALUE)
             End If
-            Year = Records - 1
+            Year = Math.Max(Year, Records - 1)
         Else
             LinField = New Field(FieldName, Records) 'Create the field object and give it the name of the LinField.
         End If
