@@ -71,7 +71,7 @@ Public Class TechnicalPHPC
                 fdResult.Items.Add(Technical.NULL_VALUE.ToString)
             End If
 
-            fdInd = iLen - 1
+            fdInd = Math.Max(1, iLen - 1)
         Else
             'new field value
             fdResult = New Field(sLineName, iLen)
