@@ -72,7 +72,7 @@ Public Class TechnicalPLPC
                 fdResult.Items.Add(Technical.NULL_VALUE.ToString)
             End If
 
-            fdInd = iLen - 1
+            fdInd = Math.Max(1, iLen - 1)
         Else
             'new field value
             fdResult = New Field(sLineName, iLen)
