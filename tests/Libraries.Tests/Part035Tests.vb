@@ -196,6 +196,51 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub TriangularAverageOfAnOddPeriodSpansThatPeriod()
+        ' Period 5 chains two 3-bar averages: the first value is at bar 4, the middle of 1..5.
+        Dim field As Field = Run("TAMAV", Closes(1, 2, 3, 4, 5, 6), 5, 0).Fields(0)
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(3))
+        Assert.Equal(3.0, field.GetValue(4), 6)
+    End Sub
+
+    <Fact>
+    Public Sub SimulateRopSellsOnABarAddedByAPartialRun()
+        ' ROP +1, -1 (clears the starting bought state), +1 buys, then a new bar at -1 sells.
+        Dim bars = Function(rop() As Double) Prices(rop.Select(Function(r) "10;10;10;10" & String.Concat(Enumerable.Repeat(";0", 14)) & ";" & r).ToArray())
+        Dim technical As Technical = GlobalTechnical.GetTechnical("SIM_ROP")
+        technical.Parameters(0).Value = 1
+        technical.Db = bars({1, -1, 1})
+        technical.Calculate()
+        technical.Db = bars({1, -1, 1, -1})
+        technical.CalculateMode = Technical.CalculationModes.PartialRecords
+        technical.Calculate()
+        Assert.Equal(10.0, technical.Result.Fields(1).GetValue(3))
+    End Sub
+
+    <Fact>
+    Public Sub SimulateRsiSmavPartialRunOnTheSameBarsKeepsTheSignals()
+        Dim technical As Technical = GlobalTechnical.GetTechnical("SIM_RSISMAV")
+        technical.Parameters(0).Value = 2 : technical.Parameters(1).Value = 2
+        technical.Db = Closes(10, 12, 11, 13, 12, 11, 13, 14, 12, 11, 12, 14, 13)
+        technical.Calculate()
+        Dim sells As New List(Of String)(technical.Result.Fields(1).Items)
+        technical.CalculateMode = Technical.CalculationModes.PartialRecords
+        technical.Calculate()
+        Assert.Equal(sells, technical.Result.Fields(1).Items)
+    End Sub
+
+    <Fact>
+    Public Sub TdSequentialTakesANewBarOnAShortHistory()
+        Dim technical As Technical = GlobalTechnical.GetTechnical("TD")
+        technical.Db = Closes(1, 2, 3, 4, 5, 6, 7, 8, 9)
+        technical.Calculate()
+        technical.Db = Closes(1, 2, 3, 4, 5, 6, 7, 8, 9, 10)
+        technical.CalculateMode = Technical.CalculationModes.PartialRecords
+        technical.Calculate()
+        Assert.Equal(10, technical.Result.Fields(0).GetRecordCount())
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
