@@ -74,7 +74,11 @@ Public Class TechnicalWC
             dLow = rs.GetField("Low").GetValue(i)
             Close = rs.GetField("Close").GetValue(i)
             ' Example: high 12, low 9, close 10 gives (12 + 9 + 20) / 4 = 10.25.
-            dtotal = (dHigh + dLow + (Close * 2)) / 4
+            If dHigh = Technical.NULL_VALUE OrElse dLow = Technical.NULL_VALUE OrElse Close = Technical.NULL_VALUE Then
+                dtotal = Technical.NULL_VALUE
+            Else
+                dtotal = (dHigh + dLow + (Close * 2)) / 4
+            End If
             ' IsNotNullResult is only ever set here, never cleared.
             If (Not Me.IsNotNullResult AndAlso dtotal <> Technical.NULL_VALUE) Then
                 Me.IsNotNullResult = True
