@@ -52,7 +52,7 @@ Public Class TechnicalMDP
             tmpHigh = Rs.GetField("High").GetValue(i)
             tmpLow = Rs.GetField("Low").GetValue(i)
 
-            tmpCurrValue = (tmpHigh + tmpLow) / 2.0
+            tmpCurrValue = If(tmpHigh = Technical.NULL_VALUE OrElse tmpLow = Technical.NULL_VALUE, Technical.NULL_VALUE, (tmpHigh + tmpLow) / 2.0)
             If Not Me.IsNotNullResult AndAlso tmpCurrValue <> Technical.NULL_VALUE Then
                 Me.IsNotNullResult = True
             End If
