@@ -134,6 +134,7 @@ Public Class TechnicalPIVOT
             fClose = f.GetValue(I - 1)
             fHigh = fDayHigh.GetValue(I - 1)
             fLow = fDayLow.GetValue(I - 1)
+            If fClose = NULL_VALUE OrElse fHigh = NULL_VALUE OrElse fLow = NULL_VALUE Then Continue For
 
             'Pivot points: 
             Pivot = (fClose + fHigh + fLow) / 3
