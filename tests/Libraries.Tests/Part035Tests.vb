@@ -241,6 +241,102 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub TypicalPriceOfABarWithANullPriceIsNull()
+        ' -12345 is loaded as the null marker.
+        Dim field As Field = Run("TYP", Prices("10;12;9;10.5", "10;-12345;9;10")).Fields(0)
+        Assert.Equal(10.5, field.GetValue(0), 6)
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(1))
+    End Sub
+
+    <Fact>
+    Public Sub UlcerIndexMeasuresDrawdownFromTheHighest()
+        ' Periods 2: drawdowns -10% (90 under 100) and 0%, so sqrt((100 + 0) / 2).
+        Assert.Equal(Math.Sqrt(50), Run("UL", Closes(100, 90, 90), 2).Fields(0).GetValue(2), 6)
+    End Sub
+
+    ' Fund and benchmark closes as the fund indicators read them.
+    Private Shared Function Fund(closes() As Double, benchmark() As Double) As Recordset
+        Dim rs As New Recordset
+        rs.AddField(New Field("Close"))
+        rs.AddField(New Field("BenchmarkIdx"))
+        For i As Integer = 0 To closes.Length - 1
+            rs.GetField("Close").SetValue(i, closes(i))
+            rs.GetField("BenchmarkIdx").SetValue(i, benchmark(i))
+        Next
+        Return rs
+    End Function
+
+    <Fact>
+    Public Sub FundBetaIsCovarianceOverTheBenchmarkVariance()
+        ' The fund moves +50%, -40%, +50% while the benchmark moves +25%, -20%, +25%: beta 2, shown as 200.
+        Dim rs As Recordset = Fund({100, 150, 90, 135}, {100, 125, 100, 125})
+        Assert.Equal(200.0, New TechnicalTempFundIndicator().Calculate(rs, 0, 4, 3, "BETA", "Beta.", "").GetValue(3), 6)
+    End Sub
+
+    <Fact>
+    Public Sub FundIndicatorGivesTheSameLastValueOnAPartialRun()
+        Dim rs As Recordset = Fund({100, 150, 90, 135}, {100, 125, 100, 125})
+        Dim full As Double = New TechnicalTempFundIndicator().Calculate(rs, 0, 4, 3, "SD", "SD.", "").GetValue(3)
+        Assert.NotEqual(Technical.NULL_VALUE, full)
+        Assert.Equal(full, New TechnicalTempFundIndicator().Calculate(rs, 3, 4, 3, "SD", "SD.", "").GetValue(3), 6)
+    End Sub
+
+    <Fact>
+    Public Sub TheZoneMarksTheUpdatedLastBarOnAPartialRun()
+        ' Periods 1, 2, 2 on closes doubling each bar: AO and AC both keep rising, so each bar is a buy at its close.
+        Dim zone As Technical = GlobalTechnical.GetTechnical("THEZONE")
+        zone.Parameters(0).Value = 1 : zone.Parameters(1).Value = 2 : zone.Parameters(2).Value = 2
+        zone.Db = Closes(1, 2, 4, 8, 16)
+        zone.Calculate()
+        Assert.Equal(16.0, zone.Result.GetField("AREA_B").GetValue(4), 6)
+        zone.Db = Closes(1, 2, 4, 8, 32)
+        zone.CalculateMode = Technical.CalculationModes.PartialRecords
+        zone.Calculate()
+        Assert.Equal(32.0, zone.Result.GetField("AREA_B").GetValue(4), 6)
+    End Sub
+
+    <Fact>
+    Public Sub VariableMovingAverageWithAShortPeriodHasValues()
+        ' Period 3 starts before the CMO(9) has its first value.
+        Dim field As Field = Run("VMAV", Closes(10, 8, 6, 9, 12, 14, 11, 7, 5, 8, 12, 15), 3, 0).Fields(0)
+        Assert.NotEqual(Technical.NULL_VALUE, field.GetValue(11))
+    End Sub
+
+    <Fact>
+    Public Sub WeightedMovingAverageStartsAtTheFirstFullWindow()
+        Dim field As Field = Run("WMAV", Closes(10, 20, 30), 2, 0).Fields(0)
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(0))
+        Assert.Equal((20 * 2 + 10) / 3.0, field.GetValue(1), 6)
+    End Sub
+
+    <Fact>
+    Public Sub WellesWilderSmoothingSeedsOnTheLastRecordOfTheFirstWindow()
+        ' Two bars are too few for period 3; the third bar then gets the seed, the mean 4.
+        Dim wws As Technical = GlobalTechnical.GetTechnical("WWS")
+        wws.Parameters(0).Value = 3
+        wws.Db = Closes(2, 4)
+        wws.Calculate()
+        wws.Db = Closes(2, 4, 6)
+        wws.CalculateMode = Technical.CalculationModes.PartialRecords
+        wws.Calculate()
+        Assert.Equal(Technical.NULL_VALUE, wws.Result.Fields(0).GetValue(0))
+        Assert.Equal(4.0, wws.Result.Fields(0).GetValue(2), 6)
+    End Sub
+
+    <Fact>
+    Public Sub ZigZagDropsTheOldCandidateWhenANewBarExtendsTheLeg()
+        ' 100 -> 120 starts an up leg at bar 1; bar 2 at 130 moves its top there.
+        Dim zigzag As Technical = GlobalTechnical.GetTechnical("ZIGZAG")
+        zigzag.Db = Closes(100, 120)
+        zigzag.Calculate()
+        zigzag.Db = Closes(100, 120, 130)
+        zigzag.CalculateMode = Technical.CalculationModes.PartialRecords
+        zigzag.Calculate()
+        Assert.Equal(Technical.NULL_VALUE, zigzag.Result.Fields(0).GetValue(1))
+        Assert.Equal(130.0, zigzag.Result.Fields(0).GetValue(2), 6)
+    End Sub
+
+    <Fact>
     Public Sub UnknownCodeBuildsNothing()
         Assert.Null(GlobalTechnical.GetTechnical("NO_SUCH_INDICATOR"))
     End Sub
