@@ -118,10 +118,9 @@ Public Class TechnicalVMAV : Inherits Technical
 
         db.SetPosition(start)
         Dim SUM As Double = 0
-        ' The seed average reads records 0 to period - 1, not from StartDate. Nulls add
-        ' nothing but still count in the divisor; for example, 10, null and 14 with period 3
-        ' give 8.
-        For data = 0 To period - 1
+        ' The seed average reads the period records from StartDate. Nulls add nothing but
+        ' still count in the divisor; for example, 10, null and 14 with period 3 give 8.
+        For data = StartDate To StartDate + period - 1
             If FieldSource.GetValue(data) <> NULL_VALUE Then
                 SUM = SUM + FieldSource.GetValue(data)
             End If
