@@ -157,9 +157,9 @@ Partial Public Class wcPortfolioTFEX
                     ' Last is compared with Ceiling and Floor as strings, not as numbers, so "10"
                     ' and "10.0" do not match. Ceiling is tested first, so if Last equals both,
                     ' the ceiling colour wins.
-                    If oMain.Last = oMain.Ceiling Then
+                    If CDbl(oMain.Last) <> 0 AndAlso oMain.Last = oMain.Ceiling Then
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = m_CeilingColor
-                    ElseIf oMain.Last = oMain.Floor Then
+                    ElseIf CDbl(oMain.Last) <> 0 AndAlso oMain.Last = oMain.Floor Then
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = m_FloorColor
                     Else
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = GetCompareColor(0, CDbl(oMain.Chg))
@@ -169,9 +169,9 @@ Partial Public Class wcPortfolioTFEX
                     oGridMain.ForeColorMatrix(oMain.Row, 3) = m_DateTimeColor
                     oGridMain.ForeColorMatrix(oMain.Row, 4) = m_NormalColor
                     oGridMain.ForeColorMatrix(oMain.Row, 5) = m_NormalColor
-                    If oMain.Last = oMain.Ceiling Then
+                    If CDbl(oMain.Last) <> 0 AndAlso oMain.Last = oMain.Ceiling Then
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = m_CeilingColor
-                    ElseIf oMain.Last = oMain.Floor Then
+                    ElseIf CDbl(oMain.Last) <> 0 AndAlso oMain.Last = oMain.Floor Then
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = m_FloorColor
                     Else
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = GetCompareColor(0, CDbl(oMain.Chg))
