@@ -471,7 +471,7 @@ Partial Public Class wcPortfolioTFEX
                     ' the ceiling is marked. Only columns 1 (Symbol) and 6 (Last) are recoloured.
                     ' Any other text CDbl cannot parse throws, and the Catch ends the loop,
                     ' leaving later rows unchecked.
-                    If (CDbl(oMain.Last) = CDbl(oMain.Ceiling)) Then
+                    If (CDbl(oMain.Last) <> 0 AndAlso CDbl(oMain.Last) = CDbl(oMain.Ceiling)) Then
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = m_CeilingColor
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = m_CeilingColor
                     End If
@@ -503,7 +503,7 @@ Partial Public Class wcPortfolioTFEX
                         oMain.Floor = 0
                     End If
 
-                    If (CDbl(oMain.Last) = CDbl(oMain.Floor)) Then
+                    If (CDbl(oMain.Last) <> 0 AndAlso CDbl(oMain.Last) = CDbl(oMain.Floor)) Then
                         oGridMain.ForeColorMatrix(oMain.Row, 1) = m_FloorColor
                         oGridMain.ForeColorMatrix(oMain.Row, 6) = m_FloorColor
                     End If
