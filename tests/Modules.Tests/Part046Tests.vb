@@ -11,12 +11,13 @@ Public Class Part046Tests
     End Sub
 
     ''' <summary>The control set up as 069 PortfolioTFEX does: one page of five rows, positions loaded, then LoadControl.</summary>
-    Private Function NewControl(ByVal strSymbols As String, ByVal strLs As String, ByVal strPrices As String, ByVal strContracts As String) As wcPortfolioTFEX
+    Private Function NewControl(ByVal strSymbols As String, ByVal strLs As String, ByVal strPrices As String, ByVal strContracts As String,
+                                Optional ByVal strOffSetPrices As String = ";", Optional ByVal strOffSetDates As String = ";") As wcPortfolioTFEX
         Dim oControl As New wcPortfolioTFEX With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .User = "USER",
             .strConfigPath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName}
         Host(oControl)
         oControl.InnitialPages(1, 5)
-        oControl.LoadPortTFEX(strSymbols, strLs, "2026-12-01;2026-12-01", strPrices, strContracts, ";", ";", 0)
+        oControl.LoadPortTFEX(strSymbols, strLs, "2026-12-01;2026-12-01", strPrices, strContracts, strOffSetPrices, strOffSetDates, 0)
         oControl.LoadControl()
         Return oControl
     End Function
@@ -86,6 +87,40 @@ Public Class Part046Tests
         ' The unknown row keeps no price; the row after it is still priced.
         Assert.Equal("0.00", oGrid.TextMatrix(2, 6))
         Assert.Equal(863.8, CDbl(oGrid.TextMatrix(3, 6)))
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub AnUntradedSeriesTakesNeitherTheCeilingNorTheFloorColour()
+        Dim oControl As wcPortfolioTFEX = NewControl("NOSUCH;S50Z26", "L;L", "850;850", "1;1")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(3, 6) <> ""))
+        ' No last price and no limits: every colouring pass gives the row the no-change colour.
+        Assert.Equal(oControl.NoChgColor, oGrid.ForeColorMatrix(2, 6))
+        oControl.CeilingColor = Color.Magenta
+        oControl.FloorColor = Color.Cyan
+        Assert.Equal(oControl.NoChgColor, oGrid.ForeColorMatrix(2, 6))
+        oControl.NoChgColor = Color.Orange
+        Assert.Equal(Color.Orange, oGrid.ForeColorMatrix(2, 6))
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub ANewOpeningDateKeepsTheStoredOffsetDate()
+        Dim oControl As wcPortfolioTFEX = NewControl("S50Z26", "L", "850", "2", "900", "2026-12-10")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> ""))
+        Dim strStored As String = Nothing
+        AddHandler oControl.ItemChanged, Sub(p, r, n, v) If n = "DateOffSetList" Then strStored = v
+
+        ' A press on the opening date opens its picker; 5 December is chosen with Enter.
+        Dim oFlags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        GetType(wcPortfolioTFEX).GetMethod("PictureBox2_MouseDown", oFlags).Invoke(oControl, {Nothing, New MouseEventArgs(MouseButtons.Left, 1, CInt(oGrid.GetCellLeft(2, 3)) + 4, CInt(oGrid.GetCellTop(2, 3)) + 4, 0)})
+        Dim dtpMain As DateTimePicker = CType(FieldOf(oControl, "dtpMain"), DateTimePicker)
+        Assert.True(dtpMain.Visible)
+        dtpMain.Value = New Date(2026, 12, 5)
+        GetType(wcPortfolioTFEX).GetMethod("dtpMain_KeyDown", oFlags).Invoke(oControl, {dtpMain, New KeyEventArgs(Keys.Enter)})
+        Assert.Equal("2026-12-10", strStored)
         oControl.FindForm().Close()
     End Sub
 
