@@ -157,6 +157,7 @@ Partial Public Class ucPriceFundAdvance
             load_ws2.GetDataValueAsync("", "/GetPriceFundAdvance", RestSharp.Method.Post)
             RaiseEvent EnableLoading()
         Catch ex As Exception
+            bGetWs = True
             DetectErrorMsg(MethodBase.GetCurrentMethod.DeclaringType.ToString + ", " + MethodBase.GetCurrentMethod.ToString, ex, "")
         End Try
 
@@ -221,6 +222,7 @@ Partial Public Class ucPriceFundAdvance
                     load_ws2.GetDataValueAsync("", "/GetPriceFundAdvance", RestSharp.Method.Post)
                 End If
             Catch ex As Exception
+                bGetWs = True
                 DetectErrorMsg(MethodBase.GetCurrentMethod.DeclaringType.ToString + ", " + MethodBase.GetCurrentMethod.ToString, ex, "")
             End Try
         Finally
