@@ -375,6 +375,7 @@ Partial Public Class ucPriceFundAdvance
 
             End If
         Catch ex As Exception
+            bGetWs = True
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex, "")
         Finally
             ' Raised on every path through the Try, including when bGetWs was false or a step
