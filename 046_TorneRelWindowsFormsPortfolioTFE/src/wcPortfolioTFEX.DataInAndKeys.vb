@@ -279,7 +279,11 @@ Partial Public Class wcPortfolioTFEX
 
                 Dim fFont As Font = New Font(m_FontName, m_FontSize)
 
-                ComboBox_AutoComplete.Font = fFont
+                If ComboBox_AutoComplete.Font.Equals(fFont) Then
+                    fFont.Dispose()
+                Else
+                    ComboBox_AutoComplete.Font = fFont
+                End If
                 ComboBox_AutoComplete.Text = (oGridMain.TextMatrix(rrow_, 1))
                 ComboBox_AutoComplete.Left = oGridMain.GetCellLeft(rrow_, 1)
                 ComboBox_AutoComplete.Top = oGridMain.GetCellTop(rrow_, 1)
