@@ -61,4 +61,15 @@ Public Class Part039Tests
         oRanking.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub OpeningTheConditionDialogKeepsTheIndicatorList()
+        Dim oRanking As ucFundRanking = Screen(Periods & "2;Return (%) YTD;4;5;;1;Y;1;1;Y;;;Return (%) YTD;Y|3;Return (%) 1Y;0;;;0;Y;1;1;Y;;;Return (%) 1Y;Y|")
+        Dim tscmbIndicator As ToolStripComboBox = CType(FieldOf(oRanking, "tscmbIndicator"), ToolStripComboBox)
+        Dim intCount As Integer = tscmbIndicator.Items.Count
+        Assert.True(intCount > 1)
+        CloseNextMessageBox(Sub() CType(FieldOf(oRanking, "tsbtnSetCondition"), ToolStripButton).PerformClick())
+        Assert.Equal(intCount, tscmbIndicator.Items.Count)
+        oRanking.FindForm().Close()
+    End Sub
+
 End Class

@@ -11,10 +11,11 @@ Public Class Part045Tests
     End Sub
 
     ''' <summary>The news bar set up as 069 NewsBar.vb does it; showing it loads the headlines.</summary>
-    Private Function ShownBar(ByVal oForm As Form, ByVal strFilterSymbol As String) As ListView
+    Private Function ShownBar(ByVal oForm As Form, ByVal strFilterSymbol As String, Optional ByVal strSource As String = "0200",
+                              Optional ByVal eMultimedia As enumMultimedia = enumMultimedia.With_Multimedia) As ListView
         Dim wc As New wcNewsBar With {.StartDate = Date.Today.ToString("yyyy-MM-dd"), .EndDate = Date.Today.ToString("yyyy-MM-dd"),
                                       .CurrentDate = Date.Today.ToString("yyyy-MM-dd"), .KeyAuth = "USER", .URL = oFixture.ServiceUrl,
-                                      .NewsNumber = 10, .FilterSymbol = strFilterSymbol, .Dock = DockStyle.Fill}
+                                      .NewsNumber = 10, .FilterSymbol = strFilterSymbol, .Source = strSource, .MultimediaType = eMultimedia, .Dock = DockStyle.Fill}
         oForm.Controls.Add(wc)
         oForm.Show()
         Dim lv = CType(wc.Controls.Find("ListViewNews", True)(0), ListView)
@@ -56,6 +57,17 @@ Public Class Part045Tests
             Dim lv = ShownBar(oForm, "SCC")
             Assert.Equal(1, lv.Items.Count)
             Assert.Equal("Not Found...", lv.Items(0).SubItems(1).Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ATvHeadlineLeftOutLeavesTheOthersListed()
+        Using oForm As New Form With {.Width = 700, .Height = 400}
+            ' data/news.txt, source 0500 newest first: N1007 (TV news), N1005, N1003 (hot news, 6700).
+            Dim lv = ShownBar(oForm, "", "0500", enumMultimedia.Without_Multimedia)
+            Assert.Equal(2, lv.Items.Count)
+            Assert.EndsWith("CPALL opens new stores in the north", lv.Items(0).SubItems(1).Text)
+            Assert.Equal(CType(lv.Parent, wcNewsBar).HotNewsColor, lv.Items(1).ForeColor)
         End Using
     End Sub
 
