@@ -151,7 +151,8 @@ Partial Public Class frmConditionSetting
                     SetControlEnabled(cmbOperator, False)
                     Exit Sub
                 Case Else
-                    Select Case oCondition.operator.sign
+                    ' A condition saved without an operator is edited as a one-value condition.
+                    Select Case If(oCondition.operator Is Nothing, enumOperators.grater_than, oCondition.operator.sign)
                         ' Between and not-between need two bounds, so both boxes are filled and
                         ' enabled. Every other operator uses value01 only.
                         Case enumOperators.between, enumOperators.not_between
