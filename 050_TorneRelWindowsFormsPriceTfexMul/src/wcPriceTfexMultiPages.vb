@@ -2282,7 +2282,7 @@ Public Class wcPriceTfexMultiPages
                         Select Case Col
                             Case 5, 6
                                 '6 of,5 bid
-                                If bTradingTfex Then
+                                If bTradingTfex AndAlso e.Clicks = 1 Then
                                     If Col = 6 Then
                                         ' Sends the cell text as displayed, which may be a status
                                         ' word from CompareMP rather than a price.
