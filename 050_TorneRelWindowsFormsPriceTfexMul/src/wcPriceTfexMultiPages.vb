@@ -2026,6 +2026,8 @@ Public Class wcPriceTfexMultiPages
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub LoadSymbolList ", ex.Message)
+            RaiseEvent LoadComplete("", "TFEX")
+            bIsGetWs = True
         End Try
     End Sub
 
