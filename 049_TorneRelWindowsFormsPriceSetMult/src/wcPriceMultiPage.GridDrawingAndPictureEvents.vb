@@ -543,7 +543,7 @@ Partial Public Class wcPriceMultiPage
                             If Not _Price = "" Then
                                 Select Case _iCol
                                     Case 6, 7 'click column Bid, Offer
-                                        If Not _Price = "" Then
+                                        If Not _Price = "" AndAlso e.Clicks = 1 Then
                                             '22/10/2012 add
                                             If _iCol = 7 Then
                                                 RaiseEvent SendBidOff(_Price, oGridList.TextMatrix(_iRow, 7), TradeType.OFF.ToString.ToUpper)
