@@ -92,7 +92,7 @@ Partial Public Class wcBidOfferVol
 
                                 '-----041211 : Add Send Bid Off-----'
 
-                                If SymbolList <> "" Then
+                                If SymbolList <> "" AndAlso e.Clicks = 1 Then
                                     If oCol = 2 Then
                                         RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(oRow, oCol), TradeType.BID.ToString.ToUpper)
                                     Else
