@@ -536,7 +536,7 @@ Partial Public Class wcThreeBBO
                             ' Row 3 also carries a price level. Column 6 sends the clicked bid
                             ' price and column 7 the offer price, as cell text.
                             Case 6, 7
-                                If Not o3BBO Is Nothing AndAlso o3BBO.Symbol <> "" Then
+                                If Not o3BBO Is Nothing AndAlso o3BBO.Symbol <> "" AndAlso e.Clicks = 1 Then
                                     If iCol = 6 Then
                                         RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(iRow, 6), TradeType.BID.ToString().ToUpper())
                                     Else
@@ -547,7 +547,7 @@ Partial Public Class wcThreeBBO
                     Case 2, 4, 5, 6
                         Select Case iCol
                             Case 6, 7
-                                If Not o3BBO Is Nothing AndAlso o3BBO.Symbol <> "" Then
+                                If Not o3BBO Is Nothing AndAlso o3BBO.Symbol <> "" AndAlso e.Clicks = 1 Then
                                     If iCol = 6 Then
                                         RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(iRow, 6), TradeType.BID.ToString().ToUpper())
                                     Else
