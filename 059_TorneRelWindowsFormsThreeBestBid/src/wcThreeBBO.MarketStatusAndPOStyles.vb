@@ -37,7 +37,7 @@ Partial Public Class wcThreeBBO
         ElseIf oGridList.RowSel = 16 AndAlso oGridList.ColSel = 1 AndAlso oGridList.TextMatrix(16, 1).Trim() <> "N/A" AndAlso o3BBO.UrlOfSecurity <> "" AndAlso bDisplayRowUnderlyingExchange Then
             RaiseEvent ClickOpenLinkUrl(o3BBO.UrlOfSecurity)
         End If
-        If oGridList.RowSel >= 18 AndAlso oGridList.RowSel <= 27 Then
+        If oGridList.RowSel >= 18 AndAlso oGridList.RowSel <= 27 AndAlso e.Clicks = 1 Then
             If oGridList.ColSel = 2 Then
                 RaiseEvent SendBidOff(m_SymbolList, oGridList.TextMatrix(oGridList.RowSel, 2), TradeType.BID.ToString().ToUpper())
             ElseIf oGridList.ColSel = 3 Then
