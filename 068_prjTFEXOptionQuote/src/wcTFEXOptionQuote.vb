@@ -3072,7 +3072,7 @@ Public Class wcTFEXOptionQuote
                                     WhatSend = m_Series & "C" & strText
                                 End If
                                 If WhatSend = "" Then Exit Select
-                                If bTradingTfex Then
+                                If bTradingTfex AndAlso e.Clicks = 1 Then
                                     If ColId = 2 Then
                                         RaiseEvent SendBidOff(WhatSend, oGridList.TextMatrix(RowId, ColId), "BID")
                                     Else
@@ -3094,7 +3094,7 @@ Public Class wcTFEXOptionQuote
                                     WhatSend = m_Series & "P" & strText
                                 End If
                                 If Not WhatSend = "" Then
-                                    If bTradingTfex Then
+                                    If bTradingTfex AndAlso e.Clicks = 1 Then
                                         If ColId = 10 Then
                                             RaiseEvent SendBidOff(WhatSend, oGridList.TextMatrix(RowId, ColId), "BID")
                                         Else
