@@ -92,11 +92,15 @@ Partial Public Class wcPriceMultiPage
             load_ws.ReturnValueAsync(strKeyAuth, "004", strSymbolList)
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + Reflection.MethodBase.GetCurrentMethod.ToString, ex, "")
+            RaiseEvent LoadComplete("", "SET")
+            Me.FlagGetWs = True
         End Try
     End Sub
     Private Sub GetLoadSymbolList(ByVal strSymbolList As String)
         Try
             VisibleComboBox()
+            RaiseEvent StartGetWs("", "SET")
+            Me.FlagGetWs = False
             oPages.ActivePage = oPages.ListOfSymbols(nPageIndex)
             Dim arrSymbolList() As String = strSymbolList.Split(";")
             oPages.ActivePage.ListOfSymbol.Clear()
@@ -109,10 +113,8 @@ Partial Public Class wcPriceMultiPage
             load_ws.ReturnValueAsync(strKeyAuth, "004", strSymbolList)
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + Reflection.MethodBase.GetCurrentMethod.ToString, ex, "")
-        Finally
-            ' Runs in Finally, so the event fires and the flag clears even when the load fails.
-            RaiseEvent StartGetWs("", "SET")
-            Me.FlagGetWs = False
+            RaiseEvent LoadComplete("", "SET")
+            Me.FlagGetWs = True
         End Try
     End Sub
     Public Sub AddPage()
