@@ -902,16 +902,19 @@ Public Class ucPriceFundMultiPage
             load_ws.GetDataValueAsync("", "/GetPriceFundNormal", RestSharp.Method.POST)
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
+            RaiseEvent LoadComplete("", "FUND")
+            FlagGetWs = True
         End Try
     End Sub
     ''' <summary>
     ''' Same as LoadSymbolList but for page nPageIndex; LoadControl uses it for the SymbolList
-    ''' property. Here StartGetWs and FlagGetWs = False come in Finally, after the request has been
-    ''' sent.
+    ''' property.
     ''' </summary>
     Private Sub GetLoadSymbolList(ByVal strSymbolList As String)
         Try
             VisibleComboBox()
+            RaiseEvent StartGetWs("", "FUND")
+            FlagGetWs = False
             oPages.ActivePage = oPages.ListOfSymbols(nPageIndex)
             Dim arrSymbol() As String = strSymbolList.Split(";"c)
             Dim i As Byte, oParams As String
@@ -928,9 +931,8 @@ Public Class ucPriceFundMultiPage
             load_ws.GetDataValueAsync("", "/GetPriceFundNormal", RestSharp.Method.POST)
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
-        Finally
-            RaiseEvent StartGetWs("", "FUND")
-            FlagGetWs = False
+            RaiseEvent LoadComplete("", "FUND")
+            FlagGetWs = True
         End Try
     End Sub
     ''' <summary>
