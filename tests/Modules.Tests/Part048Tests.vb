@@ -11,11 +11,11 @@ Public Class Part048Tests
     End Sub
 
     ''' <summary>Created and loaded as 069 PriceSETAdvance does for a user with the SET board.</summary>
-    Private Function NewBoard() As wcPriceSETAdvance
+    Private Function NewBoard(Optional ByVal strSaveColumn As String = "Symbol;80#Last;60#Prev;60#Ceiling;60#Floor;60#BoardLot;60") As wcPriceSETAdvance
         Dim oBoard As New wcPriceSETAdvance With {.KeyAuth = "USER", .URL = oFixture.ServiceUrl, .IsPermissionSET = True, .IsPermissionTFEX = False,
                                                   .SymbolSetAndMai = New List(Of String) From {"PTT", "AOT", "KBANK", "BE8"}, .SymbolTfex = New List(Of String)}
         ' The user's column profile, as the window hands on the saved template: name;width#...
-        oBoard.SaveColumn = "Symbol;80#Last;60#Prev;60#Ceiling;60#Floor;60#BoardLot;60"
+        oBoard.SaveColumn = strSaveColumn
         Host(oBoard)
         oBoard.InnitialPages(1, 5)
         oBoard.LoadControl()
@@ -60,6 +60,24 @@ Public Class Part048Tests
         Assert.Equal({"Symbol", "Last", "High"}, oBoard.oGridList.ListColumnName.Select(Function(c) c.Name).ToArray())
         Assert.True(PumpUntil(Function() Val(oBoard.oGridList.TextMatrix(1, idx.High)) <> 0))
         Assert.Equal(34.75, CDbl(oBoard.oGridList.TextMatrix(1, idx.High)))
+    End Sub
+
+    <Fact>
+    Public Sub ADoubleClickOnABidPricePrefillsOneOrder()
+        Dim oBoard As wcPriceSETAdvance = NewBoard("Symbol;80#Last;60#Bid1;60")
+        oBoard.TradingSet = True
+        oBoard.LoadSymbolList("PTT", 0)
+        Assert.True(PumpUntil(Function() oBoard.oGridList.TextMatrix(1, idx.Bid1) <> "" AndAlso CBool(FieldOf(oBoard, "bGetWs"))))
+        oBoard.PictureBox.Refresh()
+        Dim lstOrders As New List(Of String)
+        AddHandler oBoard.SendBidOff, Sub(strSymbol, strPrice, strType) lstOrders.Add(strSymbol & " " & strType & " " & strPrice)
+        ' As the mouse gives a double-click: a press, then a second press that counts two clicks.
+        For intClicks As Integer = 1 To 2
+            Dim oPress As New MouseEventArgs(MouseButtons.Left, intClicks, oBoard.oGridList.GetCellLeft(1, idx.Bid1) + 5, oBoard.oGridList.GetCellTop(1, idx.Bid1) + 5, 0)
+            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oBoard.PictureBox, {oPress})
+        Next
+        ' data/orderbook.txt: PTT's best bid is 34.50.
+        Assert.Equal({"PTT BID 34.50"}, lstOrders)
     End Sub
 
 End Class

@@ -72,4 +72,12 @@ Public Class Part050Tests
         Assert.Equal("S50Z26", oGrid.TextMatrix(3, 1))
     End Sub
 
+    <Fact>
+    Public Sub ALongerListThanThePageStillLetsTradesIn()
+        ' Six series for five rows: the page is not loaded, but the board must not stay busy.
+        Dim oControl As wcPriceTfexMultiPages = LoadPriceTfex("S50Z26;GOZ26;S50H27;S50M27;GOH27;S50U27")
+        oControl.DataIn("3S,S50Z26;10:40:00;863.5;864.5;863.0;864.50;10;1729000;355;61330800;2.20;B;0;0;0;0;0;862.3;1120.99;603.61")
+        Assert.Equal(864.5, Val(oControl.oGridList.TextMatrix(2, 2)))
+    End Sub
+
 End Class
