@@ -777,13 +777,12 @@ Public Class wcPriceTfexMultiPages
                 oPages.ActiveSymbol.Symbol = strSymbol
                 ws.ReturnValueAsync(m_KeyAuth, "038", strSymbol)
             End If
-        Catch ex As Exception
-            RaiseEvent SendErrorMsg("Sub GetWebService ", ex.Message)
-        Finally
             ' Leaves the control in the loading state until ws_ReturnValueCompleted sets bIsGetWs
             ' back.
             bIsGetWs = False
             RaiseEvent StartGetWs(strSymbol, "TFEX")
+        Catch ex As Exception
+            RaiseEvent SendErrorMsg("Sub GetWebService ", ex.Message)
         End Try
     End Sub
 
