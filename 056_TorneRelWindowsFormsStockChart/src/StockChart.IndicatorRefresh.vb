@@ -290,7 +290,7 @@ Partial Public Class StockChart
                                     End If
                                     ' NaN results are drawn as NULL_VALUE, like any other missing
                                     ' value.
-                                    If dNewValue.ToString.ToUpper = "NAN" Then dNewValue = Technical.NULL_VALUE
+                                    If Double.IsNaN(dNewValue) Then dNewValue = Technical.NULL_VALUE
                                     If dNewValue <> Technical.NULL_VALUE Then
                                         ' A realtime write puts the last result record at position
                                         ' dFrom as read above (after it when that record is new), and
