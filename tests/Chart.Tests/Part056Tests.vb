@@ -156,6 +156,40 @@ Public Class Part056Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub OrderPriceSnapsToItsTickAndStepsDownFromTwo()
+        Using control As StockChart = LoadedControl()
+            Dim price As Func(Of Form, String) = Function(f) f.Controls.Find("TextBoxPrice", True).Single().Text
+            ' 3.99 is on no 0.02 tick and 7.97 on no 0.05 tick: both go up to the next whole baht.
+            For Each pair As String() In {New String() {"3.99", "4.00"}, New String() {"7.97", "8.00"}}
+                Using f As New FormOredrList("ACC1", pair(0), control, "0", CDbl(pair(0)), "B")
+                    f.Show()
+                    Assert.Equal(pair(1), price(f))
+                End Using
+            Next
+            ' From 2.00 the down button takes the 0.01 tick of the band below.
+            Using f As New FormOredrList("ACC1", "2.00", control, "0", 2, "B")
+                f.Show()
+                CType(f.Controls.Find("btnDownPrice", True).Single(), Button).PerformClick()
+                Assert.Equal("1.99", price(f))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BestCaseReturnIsLoweredByTheLosses()
+        Dim prices() As Integer = {10, 11, 12, 11, 10, 9, 10, 12, 13, 12, 10, 9, 8, 9, 11, 12, 11, 9, 8, 7, 8, 10, 11, 10, 9, 8, 9, 10, 12, 11}
+        Dim simulate As New BestCaseSimulate With {.db = Records(prices.Select(Function(p) String.Join(",", p, p, p, p)).ToArray()), .MaxPeriods = 6, .IndSymbol = "SIM_SMAV"}
+        simulate.SimulateBest()
+        Dim mixed = simulate.SimulateResults.Where(Function(r) r.NumWin > 0 AndAlso r.NumLoss > 0).ToList()
+        Assert.NotEmpty(mixed)
+        ' Win rate times the average win plus loss rate times the (negative) average loss.
+        For Each r As SimulateAnalysisItem In mixed
+            Dim n As Double = r.NumWin + r.NumLoss
+            Assert.Equal(r.NumWin * 100 / n * r.AvgProfit + r.NumLoss * 100 / n * r.AvgLoss, r.PReturn, 4)
+        Next
+    End Sub
+
     ' The control as the chart window sets it up (KeyAuth, Url at the stand-in, a cache folder),
     ' hosted on a shown form; Open enters a command and pumps events until the load ends.
     Private Function ServerControl() As StockChart
@@ -263,6 +297,24 @@ Public Class Part056Tests
     End Sub
 
     <Fact>
+    Public Sub NewMinuteBarRedrawsTheHighestHighLineOnEveryRecord()
+        Using control As StockChart = MinuteControl()
+            control.CommandString &= "|.HHP;IND_HHP"
+            control.EnterCommand(".HHP")
+            Dim serie As String = control.ActiveChart.Indicators(0).Series(0).Name
+            Dim last As String() = PttTrades().Last()
+            Dim price As Double = CDbl(last(2)) + 5
+            Dim f As String() = Enumerable.Repeat("0", 45).ToArray()
+            f(0) = "PTT" : f(1) = price.ToString("0.00") : f(5) = "10" : f(6) = TimeSpan.Parse(last(0)).Add(TimeSpan.FromMinutes(1)).ToString("hh\:mm\:ss")
+            control.DataIn("LE," & String.Join(";", f))
+            ' The new high lifts the line on every record, the new one included, and adds no other.
+            Dim count As Integer = control.AxStockChart.RecordCount
+            Assert.Equal(count, CInt(control.AxStockChart.GetObjectProp(9999, serie)))
+            Assert.All(Enumerable.Range(1, count), Sub(r) Assert.Equal(price, control.AxStockChart.GetValue(serie, r), 4))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ReopeningASymbolMergesTheServersRecordsWithItsCache()
         Using control As StockChart = ServerControl()
             Open(control, "PTT", Function() HasBars(control))
@@ -273,6 +325,18 @@ Public Class Part056Tests
             Assert.Equal(pttClose, Closes(Bars(control)).Last())
             Assert.True(File.Exists(control.CacheFilename & "_EFIN"))
             Assert.Equal(count, CInt(Bars(control).GetRecordCount))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SymbolEnteredWhileTheLastLoadRunsIsLoaded()
+        Using control As StockChart = ServerControl()
+            Dim aotClose As Double = SmartWS.Quotes.SetDay()("AOT").Last
+            ' PTT's load is still running (its worker's end not yet handled) when AOT is entered.
+            control.EnterCommand("PTT")
+            Threading.Thread.Sleep(500)
+            Open(control, "AOT", Function() HasBars(control) AndAlso Closes(Bars(control)).Last() = aotClose)
+            Assert.Equal(aotClose, Closes(Bars(control)).Last(), 4)
         End Using
     End Sub
 
