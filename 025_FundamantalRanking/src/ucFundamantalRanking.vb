@@ -1106,7 +1106,7 @@ Public Class ucFundamantalRanking
     End Sub
     ''' <summary>
     ''' Rows are added in list order, so the grid row count keeps pace with rowIndex. A zero value
-    ''' displays "N/A", as does one that formats as "NaN". "#,##0.#0" shows 1234.5 as "1,234.50".
+    ''' displays "N/A", as does NaN. "#,##0.#0" shows 1234.5 as "1,234.50".
     ''' </summary>
     Private Sub SetDataInTable()
         Try
@@ -1135,7 +1135,7 @@ Public Class ucFundamantalRanking
 
                 If oSymbol.NetProfitFirst = 0 Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 3) = "N/A"
-                ElseIf oSymbol.NetProfitFirst.ToString("#,##0.#0") = "NaN" Then
+                ElseIf Double.IsNaN(oSymbol.NetProfitFirst) Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 3) = "N/A"
                 Else
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 3) = oSymbol.NetProfitFirst.ToString("#,##0.#0")
@@ -1144,7 +1144,7 @@ Public Class ucFundamantalRanking
 
                 If oSymbol.NetProfitLast = 0 Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 4) = "N/A"
-                ElseIf oSymbol.NetProfitLast.ToString("##,##0.#0") = "NaN" Then
+                ElseIf Double.IsNaN(oSymbol.NetProfitLast) Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 4) = "N/A"
                 Else
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 4) = oSymbol.NetProfitLast.ToString("##,##0.#0")
@@ -1153,7 +1153,7 @@ Public Class ucFundamantalRanking
 
                 If oSymbol.PerChg = 0 Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = "N/A"
-                ElseIf oSymbol.PerChg.ToString("#,##0.#0") = "NaN" Then
+                ElseIf Double.IsNaN(oSymbol.PerChg) Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = "N/A"
                 Else
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = oSymbol.PerChg.ToString("#,##0.#0")
@@ -1162,7 +1162,7 @@ Public Class ucFundamantalRanking
 
                 Me.oGridList.TextMatrix(oSymbol.rowIndex, 6) = oSymbol.DateOf
 
-                If Not oSymbol.NetProfitFirst = 0 And Not oSymbol.NetProfitLast = 0 And Not oSymbol.PerChg.ToString("#,##0.#0") = "NaN" Then
+                If Not oSymbol.NetProfitFirst = 0 And Not oSymbol.NetProfitLast = 0 And Not Double.IsNaN(oSymbol.PerChg) Then
                     Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = oSymbol.PerChg.ToString("#,##0.#0")
                 End If
                 Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 1) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignCenter
