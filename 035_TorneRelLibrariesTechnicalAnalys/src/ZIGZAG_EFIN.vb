@@ -306,7 +306,7 @@ Public Class Field : Implements IDisposable
             End If
             ' A NaN at any index but 0 repeats the previous item instead, so the column gets no
             ' gap there. At index 0 the NaN is stored as it is.
-            If Index > 0 AndAlso Value.ToString().ToUpper() = "NAN" Then
+            If Index > 0 AndAlso Double.IsNaN(Value) Then
                 'set last value to current value
                 Items(Index) = Items(Index - 1)
             Else
