@@ -63,11 +63,6 @@ Public Class TechnicalHHP
         Else
             tmpPos = e - 1 - (Period - 1)
         End If
-        ' No run is seeded by a maximum kept from an earlier one, so the stored values are
-        ' dropped.
-        If Me.CalculateValues.ContainsKey("MAX") Then
-            Me.CalculateValues.Clear()
-        End If
         ' This seed sits below any expected price, so the first compared value replaces it.
         tmpMaxValue = -99999999
         For i = e - 1 To tmpPos Step -1

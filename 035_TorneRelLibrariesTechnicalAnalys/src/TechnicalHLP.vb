@@ -63,11 +63,6 @@ Public Class TechnicalHLP
         Else
             tmpPos = e - 1 - (Period - 1)
         End If
-        ' No run is seeded by a minimum kept from an earlier one, so the stored values are
-        ' dropped.
-        If Me.CalculateValues.ContainsKey("MIN") Then
-            Me.CalculateValues.Clear()
-        End If
         ' This seed sits above any expected price, so the first compared value replaces it.
         tmpMinValue = 9999999999
         For i = e - 1 To tmpPos Step -1
