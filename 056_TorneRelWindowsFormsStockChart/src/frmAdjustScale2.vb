@@ -173,6 +173,13 @@ Public Class frmAdjustScale2
     ''' equal to min is accepted. Minor and major ticks must be above zero.
     ''' </summary>
     Private Sub UpdateScaleValue(ByVal Sender As TextBox)
+        Dim nOther As Decimal
+        ' The callers pass a numeric sender. Another box left with text that is not a number
+        ' takes back its last accepted value: max and min from Tag, the ticks from the chart.
+        If Not Decimal.TryParse(txtMax.Text, nOther) Then txtMax.Text = txtMax.Tag
+        If Not Decimal.TryParse(txtMin.Text, nOther) Then txtMin.Text = txtMin.Tag
+        If Not IsNumeric(txtInc.Text) Then txtInc.Text = MainChart.GetChartPanelTick(Me.ListBoxPanel.SelectedIndex).ToString()
+        If Not IsNumeric(txtIncMajor.Text) Then txtIncMajor.Text = MainChart.GetChartPanelMajorTick(Me.ListBoxPanel.SelectedIndex).ToString()
         ' The minimum value cannot exceed the maximum value; greater (or equal) min cannot be change more than maximum value.
         If Sender Is txtMax Then
             If Decimal.Parse(txtMax.Text) < Decimal.Parse(txtMin.Text) Then
@@ -194,7 +201,7 @@ Public Class frmAdjustScale2
             If Decimal.Parse(txtInc.Text) <= 0 Then
                 ' Negative or zero value are not allowed.
                 MsgBox("Invalid minor tick value.", MsgBoxStyle.Exclamation, "Warning")
-                Sender.Text = Sender.Tag
+                Sender.Text = MainChart.GetChartPanelTick(Me.ListBoxPanel.SelectedIndex).ToString()
                 FocusTextBox(Sender)
                 Exit Sub ' Break the operator.
             End If
@@ -203,7 +210,7 @@ Public Class frmAdjustScale2
             If Decimal.Parse(txtIncMajor.Text) <= 0 Then
                 ' Negative or zero value are not allowed.
                 MsgBox("Invalid major tick value.", MsgBoxStyle.Exclamation, "Warning")
-                Sender.Text = Sender.Tag
+                Sender.Text = MainChart.GetChartPanelMajorTick(Me.ListBoxPanel.SelectedIndex).ToString()
                 FocusTextBox(Sender)
                 Exit Sub ' Break the operator.
             End If
@@ -246,9 +253,9 @@ Public Class frmAdjustScale2
         Dim nVal As Double = 0
         ' Empty or non-numeric text leaves the value unchanged.
         If Sender.Text = "" OrElse Not IsNumeric(Sender.Text) Then Exit Sub
-        ' The step for max and min is the major tick. When that box is empty, the step is 5% of
-        ' the current value, so 200 steps by 10.
-        If Not Me.txtIncMajor.Text = "" Then
+        ' The step for max and min is the major tick. When that box is empty or not numeric, the
+        ' step is 5% of the current value, so 200 steps by 10.
+        If IsNumeric(Me.txtIncMajor.Text) Then
             nVal = CDbl(txtIncMajor.Text)
         Else
             nVal = CDbl(Sender.Text) * 5 / 100
