@@ -67,9 +67,16 @@ Public Class frmBestCase
         newBaseCase.MaxPeriods = CInt(Me.nmMax.Value)
         newBaseCase.IndSymbol = Me.IndSymbol
 
-        ' Progress and completion come back through the newBaseCase events, not through the
-        ' worker's own events.
+        ' Progress and completion come back through the newBaseCase events; only an error is
+        ' handled through the worker's own RunWorkerCompleted event.
         newBaseCase.SimulateBest()
+    End Sub
+
+    Private Sub ExecuteWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles ExecuteWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(e.Error.Message, "Best Case Simulation", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            ResetControl()
+        End If
     End Sub
 
     ''' <summary>
