@@ -177,5 +177,9 @@ Public Class frmDataPointWindow
         ' Setting Checked raises CheckedChanged, which writes the same TopMost value back.
         chkAlwayTop.Checked = Me.TopMost
     End Sub
+    Private Sub frmDataPointWindow_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        fontDisplay.Dispose()
+        fontTitle.Dispose()
+    End Sub
 #End Region
 End Class
