@@ -68,10 +68,11 @@ Public Class frmDownloadManagerOverlay
             RaiseEvent SendLog("Send Log Completed, " & LogText)
 
             DataProcess(ResultString)
-            ' The loading flag is cleared only when the code gets this far without an exception.
+            ' The loading flag is cleared here, or in the Catch below when an exception occurs.
             frmMainApp.IsWsLoading = False
 
         Catch ex As Exception
+            frmMainApp.IsWsLoading = False
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
 
@@ -164,6 +165,7 @@ Public Class frmDownloadManagerOverlay
                     End If
 
                     If arrString.GetUpperBound(0) >= 8 AndAlso arrString(8) <> "" Then
+                        ActiveProxy.LastEventTimestamp = arrString(8)
                         If ActiveProxy.LastEventTimestamp <> "" Then
 
                             ' This drops the last three characters of the timestamp, so the
