@@ -93,11 +93,15 @@ Public Class frmExpertConsult
                 If MsgBox("Do you want to copy BackTest : " & listviewItemSelect.Text & " ?", _
                           MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm !") = MsgBoxResult.Yes Then
                     ' CopyFile does not overwrite, so copying the same script twice fails at this
-                    ' line. The Catch then skips the refresh and the event.
+                    ' line. A message is then shown before the list is refreshed.
+                    Try
                     My.Computer.FileSystem.CopyFile(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".ini", mainchart.pathBackTest & "\" & listviewItemSelect.Text & "_Copy.ini")
                     If My.Computer.FileSystem.FileExists(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".txt") Then
                         My.Computer.FileSystem.CopyFile(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".txt", mainchart.pathBackTest & "\" & listviewItemSelect.Text & "_Copy.txt")
                     End If
+                    Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Warning")
+                    End Try
                     RefreshList()
                     RaiseEvent ChangeList()
                 End If
@@ -163,6 +167,7 @@ Public Class frmExpertConsult
 
                 ' Rename is a copy followed by a delete. If the copy fails, for example because
                 ' the target name exists, the original files stay as they were.
+                Try
                 My.Computer.FileSystem.CopyFile(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".ini", _
                                                 mainchart.pathBackTest & "\" & newname & ".ini")
 
@@ -176,7 +181,7 @@ Public Class frmExpertConsult
                 '=========copy 
                 If My.Computer.FileSystem.FileExists(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".txt") Then
                     My.Computer.FileSystem.CopyFile(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".txt", _
-                                     mainchart.pathBackTest & "\" & newname & ".txt")
+                                     mainchart.pathBackTest & "\" & newname & ".txt", True)
 
                     My.Computer.FileSystem.DeleteFile(mainchart.pathBackTest & "\" & listviewItemSelect.Text & ".txt", _
                                                           FileIO.UIOption.OnlyErrorDialogs, _
@@ -184,6 +189,9 @@ Public Class frmExpertConsult
                     RaiseEvent DeleateFileTS("BackTest", listviewItemSelect.Text & ".txt")
 
                 End If
+                Catch ex As Exception
+                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Warning")
+                End Try
 
                 RefreshList()
 
@@ -215,6 +223,7 @@ Public Class frmExpertConsult
         Try
             ' A new WebBrowser is made per click. Passing True to Navigate opens the help page in
             ' its own window.
+            If web IsNot Nothing Then web.Dispose()
             web = New WebBrowser
             web.Navigate(mainchart.PathHelpBackTest, True)
         Catch ex As Exception
