@@ -433,7 +433,7 @@ Partial Public Class frmFunctionIndicatorDialog
         Dim txt As TextBox = CType(sender, TextBox)
         If txt.Text.Length > 0 Then
             txt.SelectionStart = 0
-            txt.SelectionLength = txtParam1.Text.Length + 1
+            txt.SelectionLength = txt.Text.Length + 1
         End If
     End Sub
     Private Sub OnClickClose(ByVal sender As Object, ByVal e As EventArgs)
