@@ -81,13 +81,13 @@ Partial Public Class frmIndicatorDialog
 
             If objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.line OrElse objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.dot OrElse objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.dash Then
 
-                ' Me. reaches the form's own cmbLineType1 field, not the parameter of the same
-                ' name.
-                Me.cmbLineType1.Visible = True
+                ' cmbLineType1 here is the parameter, the passed row's combo, not the form's own
+                ' field of the same name.
+                cmbLineType1.Visible = True
                 ' For line, dot and dash the enum value is used directly as the combo index. The
                 ' other display types below use fixed indexes: dashdot 3, columndot 4, signaldown
                 ' 5, signalup 6, triangleup 7.
-                Me.cmbLineType1.SelectedIndex = objProp.LineSeries.Item(i_index).DisplayType
+                cmbLineType1.SelectedIndex = objProp.LineSeries.Item(i_index).DisplayType
                 ' A LineSize of -99 means the series has no size of its own, so the indicator's
                 ' LineSize is used. The combo index is size minus one, so size 3 selects index 2.
                 If objProp.LineSeries.Item(i_index).LineSize <> -99 Then
@@ -104,8 +104,8 @@ Partial Public Class frmIndicatorDialog
             ' This is a separate If from the line/dot/dash check above, so those three types match
             ' neither branch here.
             If objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.columndot Then
-                Me.cmbLineType1.Visible = True
-                Me.cmbLineType1.SelectedIndex = 4
+                cmbLineType1.Visible = True
+                cmbLineType1.SelectedIndex = 4
                 If objProp.LineSeries.Item(i_index).LineSize <> -99 Then
                     cmbLineSizeObj.SelectedIndex = objProp.LineSeries.Item(i_index).LineSize - 1
                     cmbLineSizeObj.Visible = True
@@ -116,8 +116,8 @@ Partial Public Class frmIndicatorDialog
                     lblLineSize.Visible = True
                 End If
             ElseIf objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.dashdot Then
-                Me.cmbLineType1.Visible = True
-                Me.cmbLineType1.SelectedIndex = 3
+                cmbLineType1.Visible = True
+                cmbLineType1.SelectedIndex = 3
                 If objProp.LineSeries.Item(i_index).LineSize <> -99 Then
                     cmbLineSizeObj.SelectedIndex = objProp.LineSeries.Item(i_index).LineSize - 1
                     cmbLineSizeObj.Visible = True
@@ -128,8 +128,8 @@ Partial Public Class frmIndicatorDialog
                     lblLineSize.Visible = True
                 End If
             ElseIf objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.signalup Then
-                Me.cmbLineType1.Visible = True
-                Me.cmbLineType1.SelectedIndex = 6
+                cmbLineType1.Visible = True
+                cmbLineType1.SelectedIndex = 6
                 If objProp.LineSeries.Item(i_index).LineSize <> -99 Then
                     cmbLineSizeObj.SelectedIndex = objProp.LineSeries.Item(i_index).LineSize - 1
                     cmbLineSizeObj.Visible = True
@@ -140,8 +140,8 @@ Partial Public Class frmIndicatorDialog
                     lblLineSize.Visible = True
                 End If
             ElseIf objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.signaldown Then
-                Me.cmbLineType1.Visible = True
-                Me.cmbLineType1.SelectedIndex = 5
+                cmbLineType1.Visible = True
+                cmbLineType1.SelectedIndex = 5
                 If objProp.LineSeries.Item(i_index).LineSize <> -99 Then
                     cmbLineSizeObj.SelectedIndex = objProp.LineSeries.Item(i_index).LineSize - 1
                     cmbLineSizeObj.Visible = True
@@ -152,8 +152,8 @@ Partial Public Class frmIndicatorDialog
                     lblLineSize.Visible = True
                 End If
             ElseIf objProp.LineSeries.Item(i_index).DisplayType = LineSerie.LineSerieTypes.triangleup Then
-                Me.cmbLineType1.Visible = True
-                Me.cmbLineType1.SelectedIndex = 7
+                cmbLineType1.Visible = True
+                cmbLineType1.SelectedIndex = 7
                 If objProp.LineSeries.Item(i_index).LineSize <> -99 Then
                     cmbLineSizeObj.SelectedIndex = objProp.LineSeries.Item(i_index).LineSize - 1
                     cmbLineSizeObj.Visible = True
@@ -178,7 +178,7 @@ Partial Public Class frmIndicatorDialog
             ' When i_index is past the last series, the row is hidden. btnColor1 is hidden
             ' whatever row was asked for.
             btnColor1.Visible = False
-            Me.cmbLineType1.Visible = False
+            cmbLineType1.Visible = False
             cmbLineSizeObj.Visible = False
             lblLineSize.Visible = False
         End If
