@@ -464,7 +464,15 @@ Partial Public Class frmIndicatorDialog
 
                 End Try
 
+                ' CreateIndicator logs its own errors and then adds nothing, so the last indicator
+                ' below would be an older one; that failure is told here instead.
+                Dim nIndicators As Integer = MainChart.ActiveChart.Indicators.Count
                 MainChart.CreateIndicator(objProp, Nothing)
+                If MainChart.ActiveChart.Indicators.Count = nIndicators Then
+                    Submitted = False
+                    MessageBox.Show("The indicator could not be created.", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Exit Sub
+                End If
 
                 Try
                     ' After creation, the matching reference lines are added for the symbol. A
