@@ -345,9 +345,8 @@ Partial Public Class frmIndicatorDialog
 
                     If Not isExists Then
                         Try
-                            ' -5: "@SMA_1."
-                            ' 5: length of @SMA_1.
-                            Serie1.DisplayName = Mid(Serie1.Name, 5 + 1, Serie1.Name.Length - 5)
+                            ' Drops the prefix up to the first dot, e.g. "@SMA_1."
+                            Serie1.DisplayName = Mid(Serie1.Name, InStr(Serie1.Name, ".") + 1)
                             cmbSource.Items.Add(Serie1)
                             cmbSource2.Items.Add(Serie1)
                         Catch ex As Exception
@@ -569,8 +568,8 @@ Partial Public Class frmIndicatorDialog
                                 DirectCast(objProp, TechnicalIC).TS_OUTPUT = MainChart.TS_OUTPUT
                                 objProp.strBIName = arr(1)
                                 ' The formula file is named after the second path segment. If
-                                ' reading it or Calculate fails, the inner Catch drops the error
-                                ' and the dialog continues with the object built so far.
+                                ' reading it or Calculate fails, the inner Catch reports the error
+                                ' and stops before the properties are shown.
                                 Dim formula As String = My.Computer.FileSystem.ReadAllText(MainChart.pathTrdescript & "\" & arr(1) & ".ini")
                                 objProp.strBIFormular = formula
                                 objProp.Db = MainChart.GetDataIndicatorByScale(MainChart.ActiveChart.Panels(0).ScaleType)
@@ -579,7 +578,10 @@ Partial Public Class frmIndicatorDialog
                             End If
                         End If
                     Catch ex As Exception
-
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
+                        btnAdd.Enabled = False
+                        btnAddNew.Enabled = False
+                        Return
                     End Try
                     LoadSourceType()
                     ShowProperties()
@@ -639,7 +641,10 @@ Partial Public Class frmIndicatorDialog
 
                         End If
                     Catch ex As Exception
-
+                        MsgBox(ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning")
+                        btnAdd.Enabled = False
+                        btnAddNew.Enabled = False
+                        Return
                     End Try
 
                     LoadSourceType()
