@@ -21,8 +21,8 @@ Partial Public Class frmIndicatorDialog
                     If n.Tag = "" Then
                         Name = n.FullPath
                         If InStr(Name, "\") > 0 Then
-                            ' A missing .ini file or a failed calculation is swallowed here. The
-                            ' property controls below are still refreshed from objProp.
+                            ' A missing .ini file or a failed calculation is reported here, and
+                            ' the indicator cannot then be added.
                             Try
                                 ' The node path is split on "\": element 0 is the top-level group
                                 ' and element 1 the indicator name. For example, "Indicator
@@ -41,7 +41,10 @@ Partial Public Class frmIndicatorDialog
                                     CType(objProp, TechnicalIC).Calculate()
                                 End If
                             Catch ex As Exception
-
+                                btnAdd.Enabled = False
+                                btnAddNew.Enabled = False
+                                MessageBox.Show(ex.Message)
+                                Exit Sub
                             End Try
                             LoadSourceType()
                             ShowProperties()
