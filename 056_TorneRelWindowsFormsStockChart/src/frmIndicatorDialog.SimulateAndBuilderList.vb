@@ -205,6 +205,7 @@ Partial Public Class frmIndicatorDialog
             ' ShowDialog blocks until the editor closes, and the tree is then reloaded so
             ' indicators added or removed there appear.
             frmIndyBuilderList.ShowDialog()
+            frmIndyBuilderList.Dispose()
             Me.LoadCustomTreeview()
         Catch ex As Exception
 
@@ -218,6 +219,7 @@ Partial Public Class frmIndicatorDialog
             frmIndyExpert.formDialog = True
             ' The expert tree is likewise reloaded only after the modal editor closes.
             frmIndyExpert.ShowDialog()
+            frmIndyExpert.Dispose()
             Me.LoadExpertTreeview()
         Catch ex As Exception
 
