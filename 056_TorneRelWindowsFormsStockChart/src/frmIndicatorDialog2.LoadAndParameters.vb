@@ -378,7 +378,7 @@ Partial Public Class frmIndicatorDialog2
                 ' keeps the same color and no change is applied.
                 ColorDialog1.Color = idColor.BackColor
                 ColorDialog1.ShowDialog()
-                If ColorDialog1.Color <> objProp.LineSeries(i).LineColor AndAlso i <= objProp.LineSeries.Count - 1 Then
+                If i <= objProp.LineSeries.Count - 1 AndAlso ColorDialog1.Color <> objProp.LineSeries(i).LineColor Then
                     idColor.BackColor = ColorDialog1.Color
                     objProp.LineSeries(i).LineColor = idColor.BackColor
                     objProp.PropertyChanged = True
