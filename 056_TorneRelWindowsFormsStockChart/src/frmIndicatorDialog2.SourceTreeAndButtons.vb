@@ -109,7 +109,7 @@ Partial Public Class frmIndicatorDialog2
             ' Symbols ("AAA", "BBB"), "{1}.close" becomes "BBB.close". Anything other than a whole
             ' number there makes CType throw.
             cSerie = CType(Mid(srcName, stPos + 1, endPos - stPos - 1), Int32)
-            sRet = String.Format(srcName, MainChart.ActiveChart.Symbols.Item(cSerie))
+            sRet = srcName.Replace(Mid(srcName, stPos, endPos - stPos + 1), MainChart.ActiveChart.Symbols.Item(cSerie))
         Else
             ' Outside the placeholder form, any name other than the first symbol is replaced by
             ' the first symbol, unless it starts with "@". An empty name reaches Substring(0, 1)
