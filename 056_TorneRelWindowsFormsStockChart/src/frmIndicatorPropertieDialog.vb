@@ -10,9 +10,11 @@ Public Class frmIndicatorPropertieDialog
         MainChart.RefreshActiveIndicator()
         MainChart.AdjustVolumeSeries()
 
-        ' Assumes a row is selected and matches SelectedIndicatorIndex, which ListBox1_Click keeps
-        ' in step.
-        Me.ListBox1.Items.Item(Me.ListBox1.SelectedIndex) = MainChart.ActiveChart.Indicators(MainChart.ActiveChart.SelectedIndicatorIndex).ObjProperty.namestring
+        ' Updates the selected row, which matches SelectedIndicatorIndex as ListBox1_Click keeps
+        ' it in step; does nothing when no row or indicator is selected.
+        If Me.ListBox1.SelectedIndex >= 0 AndAlso MainChart.ActiveChart.SelectedIndicatorIndex >= 0 Then
+            Me.ListBox1.Items.Item(Me.ListBox1.SelectedIndex) = MainChart.ActiveChart.Indicators(MainChart.ActiveChart.SelectedIndicatorIndex).ObjProperty.namestring
+        End If
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
@@ -42,7 +44,7 @@ Public Class frmIndicatorPropertieDialog
 
     End Sub
 
-    Private Sub ListBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.Click
+    Private Sub ListBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ListBox1.Click, ListBox1.SelectedIndexChanged
 
         ' SelectedIndex is -1 when the click selects no row.
         If Me.ListBox1.SelectedIndex <> -1 Then
