@@ -1,7 +1,6 @@
 Public Class frmPrintPreview
     Private Sub frmPrintPreview_Load(sender As Object, e As EventArgs) Handles Me.Load
-        ' This is Nothing when the clipboard holds no image, and PrintPage reads this image's
-        ' size.
+        ' This is Nothing when the clipboard holds no image, and PrintPage then draws nothing.
         PictureBox1.Image = Clipboard.GetImage()
     End Sub
 
@@ -68,6 +67,10 @@ Public Class frmPrintPreview
 
         ' get the bitmap from the picture box
         Dim totalBmap As Drawing.Image = PictureBox1.Image
+        ' Printed without the preview shown (StockChart.PrintChart), the form has no image yet and
+        ' prints the chart the caller has just copied to the clipboard; with none, nothing is drawn.
+        If totalBmap Is Nothing Then totalBmap = Clipboard.GetImage()
+        If totalBmap Is Nothing Then Return
         ' and get its size
         imgTotalSize = totalBmap.Size
         Dim x As Int32
@@ -99,6 +102,8 @@ Public Class frmPrintPreview
             New Drawing.Rectangle(CInt(ripOldImageBounds.X), CInt(ripOldImageBounds.Y), _
                 CInt(imgTotalSize.Width), CInt(imgTotalSize.Height)), _
             Drawing.GraphicsUnit.Pixel)
+        tmpGraphics.Dispose()
+        newImage.Dispose()
         ' set x to arbitary number
         Dim xx As Integer = 0
         Dim yy As Integer = 0
