@@ -208,6 +208,7 @@ Public Class frmSimulatePanel
                 Dim p As Integer
                 Dim strArrRow As String()
                 Dim strDate As String
+                Dim iRow As Integer = 0
 
 
                 ' String.Split here receives vbCrLf where a Char array is expected, so only its
@@ -230,6 +231,7 @@ Public Class frmSimulatePanel
                     strArrRow = Split(strArr1(p), ":", -1, CompareMethod.Text)
                     If strArrRow.Length = 2 Then
                         StockGridList.AddItem("")
+                        iRow += 1
                         strDate = strArrRow(0).Trim
                         Try
                             ' If the key parses as a date it is shown as yyyy-MM-dd HH:mm:ss.
@@ -238,27 +240,28 @@ Public Class frmSimulatePanel
 
                         Catch ex As Exception
                         End Try
-                        StockGridList.TextMatrix(p, 1) = strDate
-                        StockGridList.BackColorMatrix(p, 1) = Color.DarkBlue
-                        StockGridList.ForeColorMatrix(p, 1) = Color.White
+                        StockGridList.TextMatrix(iRow, 1) = strDate
+                        StockGridList.BackColorMatrix(iRow, 1) = Color.DarkBlue
+                        StockGridList.ForeColorMatrix(iRow, 1) = Color.White
                         ' Positive values are green and negative values red. Zero or non-numeric
                         ' text is yellow.
                         If IsNumeric(strArrRow(1)) AndAlso CDbl(strArrRow(1)) > 0 Then
-                            StockGridList.ForeColorMatrix(p, 2) = Color.LawnGreen
+                            StockGridList.ForeColorMatrix(iRow, 2) = Color.LawnGreen
                         ElseIf IsNumeric(strArrRow(1)) AndAlso CDbl(strArrRow(1)) < 0 Then
-                            StockGridList.ForeColorMatrix(p, 2) = Color.Red
+                            StockGridList.ForeColorMatrix(iRow, 2) = Color.Red
                         Else
-                            StockGridList.ForeColorMatrix(p, 2) = Color.Yellow
+                            StockGridList.ForeColorMatrix(iRow, 2) = Color.Yellow
                         End If
-                        StockGridList.TextMatrix(p, 2) = strArrRow(1)
+                        StockGridList.TextMatrix(iRow, 2) = strArrRow(1)
                     End If
                 Next
 
                 'Trade log calculator
                 strArr1 = CType(ind.ObjProperty, TechnicalEC).strTradeLog.Split(vbCrLf)
 
-                ' Trade-log lines start at index 0, so row p + 1 keeps the same row numbering as
-                ' the result loop, whose first row is 1.
+                ' Trade-log lines start at index 0. iRow counts the rows added, so the first row
+                ' is 1, the same row numbering as the result loop.
+                iRow = 0
                 For p = 0 To strArr1.Length - 1
                     strArrRow = Split(strArr1(p), ",", -1, CompareMethod.Text)
 
@@ -268,24 +271,25 @@ Public Class frmSimulatePanel
                         Try
 
                             StockGridListTradeLog.AddItem("")
+                            iRow += 1
 
-                            StockGridListTradeLog.TextMatrix(p + 1, 1) = strArrRow(0).Trim
-                            StockGridListTradeLog.ForeColorMatrix(p + 1, 1) = Color.Yellow
+                            StockGridListTradeLog.TextMatrix(iRow, 1) = strArrRow(0).Trim
+                            StockGridListTradeLog.ForeColorMatrix(iRow, 1) = Color.Yellow
 
                             ' The side is compared after Trim and ToUpper, so "long" and "Long"
                             ' both become BUY. Any side other than LONG or SHORT leaves the Action
                             ' cell blank.
                             If strArrRow(1).Trim.ToUpper = "LONG" Then
-                                StockGridListTradeLog.TextMatrix(p + 1, 2) = "BUY"
-                                StockGridListTradeLog.ForeColorMatrix(p + 1, 2) = ColorTranslator.FromHtml("#FAA500")
+                                StockGridListTradeLog.TextMatrix(iRow, 2) = "BUY"
+                                StockGridListTradeLog.ForeColorMatrix(iRow, 2) = ColorTranslator.FromHtml("#FAA500")
                             ElseIf strArrRow(1).Trim.ToUpper = "SHORT" Then
-                                StockGridListTradeLog.TextMatrix(p + 1, 2) = "SELL"
-                                StockGridListTradeLog.ForeColorMatrix(p + 1, 2) = ColorTranslator.FromHtml("#A48BE1")
+                                StockGridListTradeLog.TextMatrix(iRow, 2) = "SELL"
+                                StockGridListTradeLog.ForeColorMatrix(iRow, 2) = ColorTranslator.FromHtml("#A48BE1")
                             End If
 
                             ' Price
-                            StockGridListTradeLog.TextMatrix(p + 1, 3) = strArrRow(2).Trim
-                            StockGridListTradeLog.ForeColorMatrix(p + 1, 3) = Color.White
+                            StockGridListTradeLog.TextMatrix(iRow, 3) = strArrRow(2).Trim
+                            StockGridListTradeLog.ForeColorMatrix(iRow, 3) = Color.White
                         Catch ex As Exception
                         End Try
 
@@ -297,8 +301,8 @@ Public Class frmSimulatePanel
                                 ' "1" gives 50.5, and "-1" gives 49.5. If either value is not
                                 ' numeric the Slippage cell stays empty.
                                 Dim strSlippage As String = CStr(CDbl(strArrRow(2)) + CDbl(strArrRow(2)) * CDbl(Me.TextBox1.Text) / 100)
-                                StockGridListTradeLog.TextMatrix(p + 1, 4) = strSlippage
-                                StockGridListTradeLog.ForeColorMatrix(p + 1, 4) = Color.White
+                                StockGridListTradeLog.TextMatrix(iRow, 4) = strSlippage
+                                StockGridListTradeLog.ForeColorMatrix(iRow, 4) = Color.White
                             Catch ex As Exception
                             End Try
                         End If
@@ -809,7 +813,6 @@ Public Class frmSimulatePanel
                 sb.Append(NormalizeExportField("Avg Loss (%)", frmSimulatePanel.TextAlign.Center, 23)).Append(vbTab)
                 sb.Append(NormalizeExportField("P/L (%)", frmSimulatePanel.TextAlign.Center, 23)).Append(vbTab)
                 sb.Append(NormalizeExportField("Avg P/L (%)", frmSimulatePanel.TextAlign.Center, 23)).Append(vbTab)
-                sb.Append(NormalizeExportField("Avg Loss (%)", frmSimulatePanel.TextAlign.Center, 23)).Append(vbTab)
                 sb.AppendLine()
 
                 ' Add value of row
@@ -898,6 +901,7 @@ Public Class frmSimulatePanel
             End If
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Export Excel File")
         End Try
     End Sub
 
