@@ -117,14 +117,12 @@ Public Class frmToolPropertiesDialog
             chkDisplayStartValue.Visible = True
             chkDisplayStartValue.Checked = tl.DisplayValue
         End If
-        ' Any exception here skips the rest of the block silently. For example, a FontSize outside
-        ' the 5 to 30 range of NumericUpDown1 throws and leaves the display-value box as set
-        ' above.
+        ' The font colour and font size are read in their own blocks, so a bad value there does
+        ' not skip the other fields. A FontSize outside the 5 to 30 range of NumericUpDown1 is
+        ' held to that range.
         Try
             chkDisplayPLValue.Checked = tl.Display_PL_Value
             chkDisplayAlignRight.Checked = tl.Display_TEXT_Right
-            PanelFontColor.BackColor = ColorTranslator.FromHtml(tl.FontColor)
-            NumericUpDown1.Value = tl.FontSize
             ' This overrides the checkbox value from above. Here Horizontal reads
             ' DisplayStartValue and every other type reads DisplayValue, whatever
             ' AllowDisplayStartValue says.
@@ -137,11 +135,23 @@ Public Class frmToolPropertiesDialog
         Catch ex As Exception
 
         End Try
+        Try
+            PanelFontColor.BackColor = ColorTranslator.FromHtml(tl.FontColor)
+        Catch ex As Exception
+
+        End Try
+        Try
+            NumericUpDown1.Value = Math.Max(NumericUpDown1.Minimum, Math.Min(NumericUpDown1.Maximum, CDec(tl.FontSize)))
+        Catch ex As Exception
+
+        End Try
         If tl.ToolType = LineStudy.TrendLine Then
             chkDisplayAlignRight.Visible = False
         Else
             chkDisplayAlignRight.Visible = True
         End If
+        GroupBox1.Visible = True
+        btnColor.Visible = True
         If tl.ToolType = LineStudy.TironLevels _
             OrElse tl.ToolType = LineStudy.RaffRegress _
             OrElse tl.ToolType = LineStudy.FiboArc _
@@ -230,7 +240,9 @@ Public Class frmToolPropertiesDialog
 
         ' This keeps a reference to the Options page so it can be added back after RemoveAt drops
         ' it.
-        tpParam = TabControl1.TabPages(1)
+        If TabControl1.TabPages.Count > 1 Then
+            tpParam = TabControl1.TabPages(1)
+        End If
 
         ' The Options page is shown only when the tool has a method choice or parameter levels.
         If Not tl.AllowMethod AndAlso tl.Params.Count = 0 Then
@@ -239,7 +251,9 @@ Public Class frmToolPropertiesDialog
             cmbMethod.Visible = False
 
             pnlParam.Visible = False
-            TabControl1.TabPages.RemoveAt(1)
+            If TabControl1.TabPages.Count > 1 Then
+                TabControl1.TabPages.RemoveAt(1)
+            End If
         Else
             ' This adds the Options page back when an earlier refresh removed it for a tool
             ' without options.
@@ -281,6 +295,10 @@ Public Class frmToolPropertiesDialog
             txtstrText.Visible = True
             txtstrText.Text = tl.strText
         Else
+            cmbSize.Visible = True
+            cmbStyle.Visible = True
+            Label6.Visible = True
+            Label11.Visible = True
             lbstrText.Visible = False
             txtstrText.Visible = False
         End If
@@ -336,8 +354,8 @@ Public Class frmToolPropertiesDialog
                     IsAllow = False
                 End If
             End If
-            If tl.AllowAdjustStartEndValue AndAlso IsValidNumeric(txtStartValue) _
-                AndAlso IsValidNumeric(txtEndValue) Then
+            If tl.AllowAdjustStartEndValue AndAlso IsNumeric(txtStartValue.Text) _
+                AndAlso IsNumeric(txtEndValue.Text) Then
                 If Not tl.AllowSnap Then
                     IsAllow = True
                 End If
@@ -656,6 +674,7 @@ Public Class frmToolPropertiesDialog
             ' the default item. The tool on the chart changes only when Apply is pressed.
             If Not ToolCustomItem Is Nothing Then
                 _MainChart.ToolConfigurations.CustomConfig.Remove(ToolCustomItem)
+                ToolCustomItem = Nothing
             End If
             btnColor.BackColor = ColorTranslator.FromHtml(ToolDefaultItem.LineColor)
             cmbStyle.SelectedIndex = ToolDefaultItem.LineStyle
@@ -714,6 +733,13 @@ Public Class frmToolPropertiesDialog
                     lbParam.Items.Add(ToolDefaultItem.Params(i))
                 Next
             End If
+            SortValues.Clear()
+            For Each d As Double In lbParam.Items
+                If Not SortValues.ContainsKey(d) Then
+                    SortValues.Add(d, d)
+                End If
+            Next
+            RefreshListParam()
 
             If tl.AllowMethod Then
                 cmbMethod.SelectedIndex = ToolDefaultItem.MethodType
