@@ -101,8 +101,10 @@ Public Class TechnicalSTOM
 		' Initialize Close minus avg. Highest and Lowest
 		For i = 1 To lastpos
 			' Example: high 110, low 90 and close 105 give 105 - 100 = 5.
-			temp = Rs.getValue("Close", i) - 0.5 * (HighestHigh.getValue(i) + LowestLow.getValue(i))
-			ClmH.setValue(i, temp)
+			If HighestHigh.getValue(i) <> Technical.NULL_VALUE And LowestLow.getValue(i) <> Technical.NULL_VALUE Then
+				temp = Rs.getValue("Close", i) - 0.5 * (HighestHigh.getValue(i) + LowestLow.getValue(i))
+				ClmH.setValue(i, temp)
+			End If
 		Next i
 
 		Dim TechImpl As Technical = Nothing
@@ -125,8 +127,8 @@ Public Class TechnicalSTOM
 				Case MATypes.Modified
 					TechImpl = New TechnicalMMAV
 			End Select
-			' This object is reused by every later smoothing pass, and each pass swaps in a
-			' new source and period.
+			' This object is reused by the later smoothing passes of the distance and the range,
+			' and each pass swaps in a new source and period.
 			TechImpl.Db = Me.Db
 			' Smooth close minus midpoint values by SmtK to get smoothed version of CHHLL
 			TechImpl.CustomFieldSource = ClmH
@@ -149,10 +151,15 @@ Public Class TechnicalSTOM
 				Case MATypes.VIDYA
 				Case MATypes.Modified
 			End Select
+			If TechImpl Is Nothing Then
+				TechImpl = NewMovingAverage(MAType)
+				TechImpl.Db = Me.Db
+				TechImpl.FieldNameResult = "CHHLL"
+			End If
 			TechImpl.CustomFieldSource = ClmH
 			TechImpl.Parameters(0).Value = SmtDouble
-			' FieldNameResult is still CHHLL from the first pass, which is why the result is
-			' looked up under that name.
+			' FieldNameResult is CHHLL, from the first pass or as set above, which is why the
+			' result is looked up under that name.
 			TechImpl.Calculate()
 			lc = TechImpl.Result
 			ClmH = lc.getField("CHHLL")
@@ -226,6 +233,8 @@ Public Class TechnicalSTOM
 				Case MATypes.VIDYA
 				Case MATypes.Modified
 			End Select
+			TechImpl = NewMovingAverage(MAType2)
+			TechImpl.Db = Me.Db
 
 			' %D is the %K line smoothed over %D Periods and stored under STOM.%D.
 			TechImpl.CustomFieldSource = PER_K
@@ -248,6 +257,28 @@ Public Class TechnicalSTOM
 ErrorHandler:
 		Err.Raise(1105, "Index.StochasticMomentumIndex.UnexpectedError", "An unexpected error has occured")
 	End Sub
+
+	Private Function NewMovingAverage(ByVal kind As MATypes) As Technical
+		Select Case kind
+			Case MATypes.Simple
+				Return New TechnicalSMAV
+			Case MATypes.Exponential
+				Return New TechnicalEMAV
+			Case MATypes.TimeSeries
+				Return New TechnicalTSMAV
+			Case MATypes.Triangular
+				Return New TechnicalTAMAV
+			Case MATypes.Variable
+				Return New TechnicalVMAV
+			Case MATypes.Weighted
+				Return New TechnicalWMAV
+			Case MATypes.VIDYA
+				Return New TechnicalVIDYA
+			Case MATypes.Modified
+				Return New TechnicalMMAV
+		End Select
+		Return Nothing
+	End Function
 End Class
 
 ''' <summary>
