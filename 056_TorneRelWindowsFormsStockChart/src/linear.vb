@@ -99,11 +99,11 @@ Public Class TechnicalLR
 			' With one period sx2 - sx*sx/k is 0, and Double division then gives NaN or
 			' infinity rather than an error.
 			Slope = (sxy - (sx * sy) / k) / (sx2 - (sx * sx) / k)
-			' CInt rounds half to even, so k / 2 becomes 7 for 14 periods, 2 for 5 and 4 for
+			' The x mean of 1 to k is (k + 1) / 2, so 7.5 for 14 periods, 3 for 5 and 4 for
 			' 7.
-			Intercept = ((1 / k) * sy) - (CInt(k / 2) * Slope)
+			Intercept = ((1 / k) * sy) - (((k + 1) / 2) * Slope)
 			' This evaluates the line at x = k, the newest bar. For 14 periods it is the
-			' window mean plus 7 times the slope.
+			' window mean plus 6.5 times the slope.
 			y_forecast = (k * Slope) + Intercept
 			' r-squared is Sxy squared over Sxx times Syy. A flat window, with all values
 			' equal, makes Syy zero, so 0 is stored instead of dividing.
@@ -114,9 +114,9 @@ Public Class TechnicalLR
 			End If
 			' Results are written only when at least nPeriods records lie at or before r.
 			If r >= nPeriods Then
-				RField_SLOP.setValue(r, y_forecast)
+				RField_SLOP.setValue(r, Slope)
 				RField_ITCP.setValue(r, Intercept)
-				RField_FORC.setValue(r, Slope)
+				RField_FORC.setValue(r, y_forecast)
 				RField_SQAR.setValue(r, Sqar)
 			End If
 			Db.MoveNext()
@@ -230,7 +230,7 @@ Public Class TechnicalFORC
 			k = n
 
 			Slope = (sxy - (sx * sy) / k) / (sx2 - (sx * sx) / k)
-			Intercept = ((1.0# / k) * sy) - (CInt(k / 2) * Slope)
+			Intercept = ((1.0# / k) * sy) - (((k + 1) / 2) * Slope)
 			y_forecast = (k * Slope) + Intercept
 
 			If ((sx2 - (sx * sx) / k) * (sy2 - (sy * sy) / k)) = 0 Then
@@ -346,7 +346,7 @@ Public Class TechnicalITCP
 
 			k = n
 			Slope = (sxy - (sx * sy) / k) / (sx2 - (sx * sx) / k)
-			Intercept = ((1.0# / k) * sy) - (CInt(k / 2) * Slope)
+			Intercept = ((1.0# / k) * sy) - (((k + 1) / 2) * Slope)
 			y_forecast = (k * Slope) + Intercept
 			If ((sx2 - (sx * sx) / k) * (sy2 - (sy * sy) / k)) = 0 Then
 				Sqar = 0
