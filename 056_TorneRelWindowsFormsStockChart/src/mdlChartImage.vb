@@ -12,10 +12,10 @@ Module mdlChartImage
         ' Any failure, such as a missing source or unwritable output path, returns False rather
         ' than throwing.
         Try
-            Dim img As New System.Drawing.Bitmap(BMPFullPath)
-            img.Save(OutPutFullPath, imgFormat)
-            ' Releases the lock GDI+ holds on the source file.
-            img.Dispose()
+            Using img As New System.Drawing.Bitmap(BMPFullPath)
+                img.Save(OutPutFullPath, imgFormat)
+                ' Releases the lock GDI+ holds on the source file.
+            End Using
             Return True
         Catch
             Return False
