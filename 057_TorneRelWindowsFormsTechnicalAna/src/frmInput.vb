@@ -11,8 +11,8 @@ Public Class frmInput
         If txtInput.Text = "" Then
             MessageBox.Show("Enter your criteria name", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             txtInput.Focus()
-        ElseIf InStr(txtInput.Text, "@") > 0 Then
-            MessageBox.Show("Not allow to use '@' in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+        ElseIf txtInput.Text.IndexOfAny(New Char() {"@"c, "\"c, "/"c, ":"c, "*"c, "?"c, Chr(34), "<"c, ">"c, "|"c}) >= 0 Then
+            MessageBox.Show("Not allow to use any of @ \ / : * ? "" < > | in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             txtInput.Focus()
         ElseIf dictFileCriteriaXML.ContainsKey(txtInput.Text) = True Then
             MessageBox.Show("Criteria name '" & txtInput.Text & "' was already exist!", "Confirm", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
