@@ -186,6 +186,9 @@ Partial Public Class wcThreeBBO
 
                         If listSymbol.Length >= 84 Then
                             .IsOpenStatus = listSymbol(83)
+                        End If
+
+                        If listSymbol.Length >= 87 Then
                             .Open0 = ChkVal(listSymbol(84))
                             .Open1 = ChkVal(listSymbol(85))
                             .Open2 = ChkVal(listSymbol(86))
@@ -201,11 +204,14 @@ Partial Public Class wcThreeBBO
                             oGridListOpenPrice.TextMatrix(2, 1) = "Open2"
                         End If
 
-                        If (listSymbol.Length >= 88) Then
+                        If (listSymbol.Length >= 90) Then
 
                             .OpenVol0 = ChkVal(listSymbol(87))
                             .OpenVol1 = ChkVal(listSymbol(88))
                             .OpenVol2 = ChkVal(listSymbol(89))
+                        End If
+
+                        If (listSymbol.Length >= 94) Then
                             .ConversionExchangeRatio = listSymbol(90)
                             .UnderlyingDescription = listSymbol(91)
                             .UnderlyingExchange = listSymbol(92)
