@@ -98,7 +98,7 @@ Partial Public Class wcThreeBBO
     ''' </summary>
     Private Sub oGridList_CustomDraw(ByVal Row As Integer, ByVal Col As Integer, ByVal Rect As Rectangle, ByRef G As Graphics) Handles oGridList.CustomDraw
         Dim UpVol As Double
-        Dim fft As Font
+        Dim fft As Font = Nothing
         Dim POVol As Double
         Dim sSize As SizeF
         Dim strVol As String
@@ -145,18 +145,21 @@ Partial Public Class wcThreeBBO
                 G.FillRectangle(brUpColor, New Rectangle(Rect.X, y, UpVol * Rect.Width / 100, yRect)) ' draw Color Up
                 strVol = Format(UpVol, "#,##0.00") & "%"
 
+                fft.Dispose()
                 fft = New Font(FontName, FontSize - 2)
                 sSize = G.MeasureString(strVol, fft)
                 POText = Format(POVol, "#,##0.00") & "%"
                 ' The percentage text sits on the line between the header and the bar, with the
                 ' offer share on the right and the bid share on the left.
-                G.DrawString(POText, fft, brFontHeadColor, Rect.Left + Rect.Width - sSize.Width, CSng(initH))
+                G.DrawString(POText, fft, brFontHeadColor, Rect.Left + Rect.Width - G.MeasureString(POText, fft).Width, CSng(initH))
 
                 G.DrawString(strVol, fft, brFontHeadColor, CSng(Rect.Left + 2), CSng(initH))
 
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex)
+        Finally
+            If Not fft Is Nothing Then fft.Dispose()
         End Try
 
     End Sub
@@ -176,9 +179,9 @@ Partial Public Class wcThreeBBO
             End If
 
 
-            ' Highlights are restored only when tooltips are active and the lookup lists have
-            ' finished loading, which mirrors the conditions MouseOver uses to set them.
-            If ToolTip1.Active AndAlso FlagGetWs Then
+            ' Highlights are restored only when tooltips are active, which MouseOver always
+            ' leaves set after it runs.
+            If ToolTip1.Active Then
                 bgColor = m_BgColor
                 If Not o3BBO Is Nothing AndAlso Row = 4 AndAlso Col = 3 AndAlso m_SymbolList <> "" AndAlso o3BBO.Flag <> "" AndAlso CheckCursorFlag(o3BBO.Flag) Then
                     flagDrawBg = True
