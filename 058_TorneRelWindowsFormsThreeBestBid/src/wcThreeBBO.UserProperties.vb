@@ -329,6 +329,7 @@ Partial Public Class wcThreeBBO
                 m_FontHeaderColor = value
                 ' The header brush is rebuilt on every change, even before load, so it always
                 ' matches the stored colour. The same holds for the up and down brushes.
+                If Me.brFontHeadColor IsNot Nothing Then Me.brFontHeadColor.Dispose()
                 Me.brFontHeadColor = New SolidBrush(Me.m_FontHeaderColor)
                 If bLoaded Then SetFontHeaderColor()
             End If
@@ -544,6 +545,7 @@ Partial Public Class wcThreeBBO
         Set(ByVal value As Color)
             If m_UpColor <> value Then
                 m_UpColor = value
+                If Me.brUpColor IsNot Nothing Then Me.brUpColor.Dispose()
                 Me.brUpColor = New SolidBrush(Me.m_UpColor)
                 If bLoaded Then SetFontColor()
             End If
@@ -573,6 +575,7 @@ Partial Public Class wcThreeBBO
         Set(ByVal value As Color)
             If m_DownColor <> value Then
                 m_DownColor = value
+                If Me.brDownColor IsNot Nothing Then Me.brDownColor.Dispose()
                 Me.brDownColor = New SolidBrush(Me.m_DownColor)
                 If bLoaded Then SetFontColor()
             End If
@@ -786,7 +789,7 @@ Partial Public Class wcThreeBBO
                     End If
                 End If
             Else
-                If ChkVal(strValue) = 0 AndAlso dblVol > 0 Then
+                If ChkVal(strValue) = 0 AndAlso dblVol > 0 AndAlso Not o3BBO Is Nothing Then
                     Dim strMPClass As String = ""
                     If Me.o3BBO.InstrumentClassId <> "" AndAlso dictClassId.ContainsKey(Me.o3BBO.InstrumentClassId) Then
                         strMPClass = dictClassId.Item(Me.o3BBO.InstrumentClassId)
