@@ -663,6 +663,9 @@ Partial Public Class wcThreeBBO
 
     Public Sub GetDC()
         ' Reading Handle creates the picture box window if it does not exist yet.
+        If gDC IsNot Nothing Then
+            gDC.Dispose()
+        End If
         gDC = Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
 
@@ -715,6 +718,8 @@ Partial Public Class wcThreeBBO
             Return m_BidOffVolUpColor
         ElseIf (CDbl(InputValue) < CDbl(CompareValue)) Then
             Return m_BidOffVolDownColor
+        Else
+            Return m_NoChgColor
         End If
     End Function
 
