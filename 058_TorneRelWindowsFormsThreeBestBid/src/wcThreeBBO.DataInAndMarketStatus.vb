@@ -23,7 +23,9 @@ Partial Public Class wcThreeBBO
             ComboBox_AutoComplete.Text = m_SymbolList
             LeftCell = Me.oGridList.GetCellLeft(2, 1)
             TopCell = Me.oGridList.GetCellTop(2, 1)
+            Dim oldFont As Font = ComboBox_AutoComplete.Font
             ComboBox_AutoComplete.Font = myFont
+            If ComboBox_AutoComplete.Parent IsNot Nothing AndAlso oldFont IsNot ComboBox_AutoComplete.Parent.Font Then oldFont.Dispose()
             ComboBox_AutoComplete.Top = CInt(TopCell)
             ComboBox_AutoComplete.Left = CInt(LeftCell)
             ComboBox_AutoComplete.Width = oGridList.ColumnWidth(1)
