@@ -860,21 +860,23 @@ Chg:
                         If dictDisplayATOATC.Count <= 0 Then SetActivePOTime(True)
                         SetDisplayPOPC()
 
-                        Dim mColor As Color = NoChgColor
-                        ' OrElse stops CDbl from being applied to a non-numeric price such as
-                        ' "N/A". Exact ceiling and floor matches take their own colours before the
-                        ' comparison with the base price.
-                        If Not IsNumeric(o3BBO.PO) OrElse CDbl(o3BBO.BasePrice) = 0 OrElse CDbl(o3BBO.PO) = 0 Then
-                            mColor = NoChgColor
-                        ElseIf CDbl(o3BBO.PO) = o3BBO.Ceiling Then
-                            mColor = CeilingColor
-                        ElseIf CDbl(o3BBO.PO) = o3BBO.Floor Then
-                            mColor = FloorColor
-                        Else
-                            mColor = GetCompareColor(o3BBO.BasePrice, o3BBO.PO)
+                        If Not o3BBO Is Nothing Then
+                            Dim mColor As Color = NoChgColor
+                            ' OrElse stops CDbl from being applied to a non-numeric price such as
+                            ' "N/A". Exact ceiling and floor matches take their own colours before the
+                            ' comparison with the base price.
+                            If Not IsNumeric(o3BBO.PO) OrElse CDbl(o3BBO.BasePrice) = 0 OrElse CDbl(o3BBO.PO) = 0 Then
+                                mColor = NoChgColor
+                            ElseIf CDbl(o3BBO.PO) = o3BBO.Ceiling Then
+                                mColor = CeilingColor
+                            ElseIf CDbl(o3BBO.PO) = o3BBO.Floor Then
+                                mColor = FloorColor
+                            Else
+                                mColor = GetCompareColor(o3BBO.BasePrice, o3BBO.PO)
+                            End If
+                            RefreshFontColor(3, 4, mColor)
+                            RefreshFontColor(4, 4, mColor)
                         End If
-                        RefreshFontColor(3, 4, mColor)
-                        RefreshFontColor(4, 4, mColor)
 
                         If Not o3BBO Is Nothing AndAlso o3BBO.Symbol <> "" Then
                             If IsNumeric(o3BBO.PO) Then
