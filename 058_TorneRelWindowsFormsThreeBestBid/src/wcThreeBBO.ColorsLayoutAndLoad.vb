@@ -269,7 +269,7 @@ Partial Public Class wcThreeBBO
                     RefreshFontColor(4, 7, GetCheckColorComplete(.Off3)) ''Off 
                     RefreshFontColor(4, 6, GetCheckColorComplete(.Bid3)) ''Bid 
                 End If
-                If Parameter > 4 Then
+                If Parameter >= 4 Then
                     RefreshFontColor(5, 6, GetCheckColorComplete(.Bid4)) ''Bid 
                     RefreshFontColor(5, 7, GetCheckColorComplete(.Off4)) ''Off 
                 End If
@@ -516,6 +516,8 @@ Partial Public Class wcThreeBBO
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
+        Finally
+            objFont.Dispose()
         End Try
 
     End Sub
