@@ -86,9 +86,9 @@ Partial Public Class wcThreeBBO
             Do
                 Try
                     i += 1
-                    strRet = Me.ws.ReturnValue(KeyAuth, "0150", "")
+                    strRet = ws.ReturnValue(KeyAuth, "0150", "")
                 Catch ex As Exception
-
+                    mdlFunction.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex)
                 End Try
 
                 ' A reply is parsed only when its lowercased text holds both "success" and "true".
