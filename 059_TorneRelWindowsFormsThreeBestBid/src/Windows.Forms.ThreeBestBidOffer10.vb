@@ -24,6 +24,7 @@ Partial Public Class wcThreeBBO
             Select Case oMsg.MsgType
                 'ExchageMarket;IS;Segment;StrikeYear;Call/Put;ExcerciseStyle;UnderlyingSymbol;ContractNumber;ContractSize;UnderlyingContractMultiplier;TypeOfContract;Status;LastMaturitiesOfProduct;LastStockPrice
                 Case "IS"
+                    Try
                     sSymbol = "SET50"
                     If (Not o3BBO Is Nothing) AndAlso (o3BBO.Symbol <> "") Then
                         ' Stock price is taken only for the SET50 underlying, with status "A" and
@@ -37,6 +38,9 @@ Partial Public Class wcThreeBBO
                             Call o3BBO.RefreshTextMatrix(Me)
                         End If
                     End If
+                    Catch ex As Exception
+                        Call mdlFunction.AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
+                    End Try
 
                 'Derivative Net Asset Value
                 Case "NV"
