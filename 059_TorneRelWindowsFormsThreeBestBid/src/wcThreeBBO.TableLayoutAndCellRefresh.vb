@@ -504,6 +504,7 @@ Partial Public Class wcThreeBBO
     Public Sub GetDC()
         ' Gives a new Graphics for PictureBox1's current handle. It is stored in gDC, which
         ' DrawCell uses.
+        If gDC IsNot Nothing Then gDC.Dispose()
         gDC = Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
 
