@@ -478,6 +478,8 @@ Partial Public Class wcThreeBBO
             Next
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
+        Finally
+            font1.Dispose()
         End Try
     End Sub
 
