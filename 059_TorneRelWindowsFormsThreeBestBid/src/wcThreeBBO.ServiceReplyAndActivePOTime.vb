@@ -230,6 +230,8 @@ Set_Next:
                         End If
                         If arrSymbol.Length >= 84 Then
                             .IsOpenStatus = arrSymbol(83)
+                        End If
+                        If arrSymbol.Length >= 87 Then
                             .Open0 = ChkVal(arrSymbol(84))
                             .Open1 = ChkVal(arrSymbol(85))
                             .Open2 = ChkVal(arrSymbol(86))
@@ -244,10 +246,12 @@ Set_Next:
                             oGridListOpenPrice.TextMatrix(1, 1) = "Open1"
                             oGridListOpenPrice.TextMatrix(2, 1) = "Open2"
                         End If
-                        If arrSymbol.Length >= 88 Then
+                        If arrSymbol.Length >= 90 Then
                             .OpenVol0 = ChkVal(arrSymbol(87))
                             .OpenVol1 = ChkVal(arrSymbol(88))
                             .OpenVol2 = ChkVal(arrSymbol(89))
+                        End If
+                        If arrSymbol.Length >= 94 Then
                             .ConversionExchangeRatio = arrSymbol(90)
                             .UnderlyingDescription = arrSymbol(91)
                             .UnderlyingExchange = arrSymbol(92)
