@@ -171,10 +171,12 @@ SET_POPC_LABEL:
 
                 Dim strPBidVol As String = Format(PBidVol, fmt1) & "%"
 
+                ft.Dispose()
                 ft = New Font(FontName, FontSize - 2)
-                ftDimension = G.MeasureString(strPBidVol, ft)
+                ftDimension = G.MeasureString(Format(POffVol, fmt1) & "%", ft)
                 G.DrawString(Format(POffVol, fmt1) & "%", ft, brFontHeadColor, Rect.Left + Rect.Width - ftDimension.Width, y1)
                 G.DrawString(strPBidVol, ft, brFontHeadColor, Rect.Left + 2, y1)
+                ft.Dispose()
 
             End If
         Catch ex As Exception
@@ -192,7 +194,7 @@ SET_POPC_LABEL:
             If o3BBO IsNot Nothing AndAlso o3BBO.Symbol <> "" Then
 
                 Select Case Row
-                    Case 16 To 25
+                    Case 16 To 27
                         Select Case Col
                             Case 1, 2, 3, 4
                                 PictureBox1.Cursor = Cursors.Default
