@@ -369,6 +369,7 @@ Partial Public Class wcThreeBBO
         Set(ByVal value As Color)
             If m_FontHeaderColor <> value Then
                 m_FontHeaderColor = value
+                If brFontHeadColor IsNot Nothing Then brFontHeadColor.Dispose()
                 brFontHeadColor = New SolidBrush(m_FontHeaderColor)
                 If bLoaded Then
                     SetFontHeaderColor()
@@ -573,6 +574,7 @@ Partial Public Class wcThreeBBO
             If m_UpColor <> value Then
                 m_UpColor = value
                 ' The brush is rebuilt even before loading, so brUpColor always matches UpColor.
+                If brUpColor IsNot Nothing Then brUpColor.Dispose()
                 brUpColor = New SolidBrush(m_UpColor)
                 If bLoaded Then
                     SetFontColor()
@@ -604,6 +606,7 @@ Partial Public Class wcThreeBBO
                 m_DownColor = value
                 ' The brush is rebuilt even before loading, so brDownColor always matches
                 ' DownColor.
+                If brDownColor IsNot Nothing Then brDownColor.Dispose()
                 brDownColor = New SolidBrush(m_DownColor)
                 If bLoaded Then
                     SetFontColor()
