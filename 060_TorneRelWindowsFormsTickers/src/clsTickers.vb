@@ -213,6 +213,9 @@ Public Class clsTickers
     ''' list.
     ''' </summary>
     Private Sub GetDC()
+        If gDC IsNot Nothing Then
+            gDC.Dispose()
+        End If
         gDC = Graphics.FromHwnd(Picturebox.Handle)
         oGridList.gDC = gDC
     End Sub
@@ -947,6 +950,9 @@ Skip3:
                     Dim decVal As Decimal = CDec(ChkVal(oMsg.GetValue(Message.TFEX_3S.Accu_Value)))
                     .Val = decVal
                     strBuySell = strBuySell.Trim.ToUpper
+                    If strBuySell = "L" Then
+                        strBuySell = "B"
+                    End If
                     If strBuySell = "B" Then
                         ValBuy = decVal
                         VolBuy = CDec(.Vol)
@@ -1024,12 +1030,13 @@ Skip3:
                     ' Example: volumes 100, 200 and 300 at the same time show as 600.
                     Dim intVol As Integer = CInt(LastItem.Vol) + CInt(objSymbolTicker.Vol)
                     objSymbolTicker.Vol = intVol
+                    objSymbolTicker.Val = CDbl(LastItem.Val) + CDbl(objSymbolTicker.Val)
                 End If
 
                 ' Only SET trades are kept as merge candidates. A TFEX message clears LastItem, so
                 ' TFEX trades never merge, and a TFEX trade arriving between two SET trades ends
                 ' the run.
-                If oMsg.MsgType = "LE" Then
+                If Trim(oMsg.MsgType) = "LE" Then
                     LastItem = objSymbolTicker
                 Else
                     LastItem = Nothing
@@ -1298,8 +1305,9 @@ Skip2:
                         oProperty.ColumnExpand = 1
                     End If
                     ' The cursor advanced after the previous trade was written, so the merged
-                    ' volume is rewritten one row above RowExpand in the current block.
-                    RefreshTextMatrix(RowExpand - 1, 4 + (ColExpand * 9), objSymbolTicker.Vol)
+                    ' volume and value are rewritten at that trade's saved position.
+                    RefreshTextMatrix(ORowExpand, 4 + OColExpand, objSymbolTicker.Vol)
+                    RefreshTextMatrix(ORowExpand, 5 + OColExpand, objSymbolTicker.Val)
                 End If
             End If
         Catch ex As Exception
