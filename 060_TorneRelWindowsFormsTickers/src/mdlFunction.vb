@@ -21,7 +21,7 @@ Module mdlFunction
         Try
             ' Drops empty entries, e.g. "A;;B;" becomes "A;B"; Nothing gives "".
             Dim strArray As String() = Split(strString, ";")
-            For pCount As Byte = 0 To strArray.Length - 1
+            For pCount As Integer = 0 To strArray.Length - 1
                 If strArray(pCount) <> "" Then
                     strStringValue = strStringValue & strArray(pCount) & ";"
                 End If
