@@ -1240,13 +1240,14 @@ Public Class wcTickers
     ''' </summary>
     Private Sub SetMinColumnWidth()
         Try
-            Dim oFont As New Font(m_FontName, m_FontSize)
-            Dim StringSize As New SizeF
-            For I As Byte = 1 To 9
-                StringSize = gDC.MeasureString(arrTextCol(I - 1), oFont)
-                ArrMinWidthColumn(I - 1) = Math.Round(StringSize.Width)
-                StringSize = Nothing
-            Next
+            Using oFont As New Font(m_FontName, m_FontSize)
+                Dim StringSize As New SizeF
+                For I As Byte = 1 To 9
+                    StringSize = gDC.MeasureString(arrTextCol(I - 1), oFont)
+                    ArrMinWidthColumn(I - 1) = Math.Round(StringSize.Width)
+                    StringSize = Nothing
+                Next
+            End Using
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString, ex)
         End Try
@@ -1596,8 +1597,10 @@ Public Class wcTickers
     ''' </summary>
     Private Sub GetDC()
         Try
+            Dim oldDC As Graphics = gDC
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
             oGridlist.gDC = gDC
+            If oldDC IsNot Nothing Then oldDC.Dispose()
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString, ex)
         End Try
