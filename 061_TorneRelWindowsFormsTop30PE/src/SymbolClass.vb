@@ -190,7 +190,7 @@ Public Class clsSymbol
                     ' "#,##0" rounds to whole units with thousands separators, e.g. 1234567.6
                     ' shows 1,234,568.
                     .RefreshTextMatrix(Row, 5, Format(AccVal, "#,##0"))
-                    .oGridList.TextMatrix(Row, 2) = Format(Last, "#,##0.00")
+                    .RefreshTextMatrix(Row, 2, Format(Last, "#,##0.00"))
                     ' Without a previous close there is no base for the change, so N/A is shown.
                     ' Its colour still comes from Chg.
                     If Prev <> 0 Then
