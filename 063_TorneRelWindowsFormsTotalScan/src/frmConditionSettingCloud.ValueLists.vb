@@ -28,7 +28,7 @@ Partial Public Class frmConditionSettingCloud
                 ' "active;condition".
                 sRetCriteria = Split(sConditions, "|", -1, CompareMethod.Text)
                 ' The preset name is assumed to match first, and every later check can only reset
-                ' it. An exception partway through is logged and leaves the name in place.
+                ' it. An exception partway through is logged and resets it to "Select Criteria".
                 Me.RefTotalScan.SaveCriteria = Me.cmbDefaultCriteria.Text
 
                 ' A different number of entries and rows counts as a mismatch straight away. Rows
@@ -43,7 +43,7 @@ Partial Public Class frmConditionSettingCloud
                             'Active Check, Condition Check
                             arrSelectedCriteria = Split(sRetCriteria(Index), ";", -1, CompareMethod.Text)
                             ' CBool throws on a first field that is not a boolean. The Catch below
-                            ' then logs it and leaves SaveCriteria set to the preset name.
+                            ' then logs it and sets SaveCriteria to "Select Criteria".
                             bSelectedCriteriaActive = CBool(arrSelectedCriteria(0))
 
                             bSelectedActive = oCon.Active
@@ -100,6 +100,7 @@ LineExit:
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex)
+            If Me.RefTotalScan IsNot Nothing Then Me.RefTotalScan.SaveCriteria = "Select Criteria"
         End Try
     End Sub
 
