@@ -69,12 +69,11 @@ Partial Public Class frmConditionSetting
     Private Sub SetActiveConditions()
         Try
             For Each row As DataGridViewRow In dgvConditions.Rows
-                ' Assumes grid rows are in the same order as RefTotalScan.oConditions.Conditions.
-                ' RefreshConditons adds them in list order, so row.Index picks the matching
-                ' condition.
+                ' Each row's Tag holds its condition, so the tick is written to that condition
+                ' whatever order the grid rows are in.
                 If RefTotalScan.oConditions.Conditions.Contains(CType(row.Tag, clsCondition)) Then
                     If TypeOf row.Cells(0) Is DataGridViewCheckBoxCell Then
-                        RefTotalScan.oConditions.Conditions.Item(row.Index).Active = CType(row.Cells(0).Value, Boolean)
+                        CType(row.Tag, clsCondition).Active = CType(row.Cells(0).Value, Boolean)
                     End If
                 End If
             Next
