@@ -288,6 +288,8 @@ Partial Public Class frmConditionSetting
                             Case enumCompareMode.INDICATORONLY
                                 If Me.cmbIndicatorDisplayPeriods3.SelectedItem Is Nothing Then
                                     bResult = False
+                                    MsgBox("Invalid condition value.", MsgBoxStyle.Exclamation, "Alert Warning")
+                                    cmbIndicatorDisplayPeriods3.Focus()
                                 End If
 
                             Case enumCompareMode.VALUEONLY
@@ -359,7 +361,7 @@ Partial Public Class frmConditionSetting
                 End If
             Case enumConditionType.VALUATION
 
-                sSqlCom1 = cmbIndicatorVal.Text
+                sSqlCom1 = cmbValuationValue.Text
 
                 If rdbValue2.Checked = False Then
                     sSqlCom2 = cmbIndicatorDisplayPeriods3.Text
@@ -646,7 +648,8 @@ Partial Public Class frmConditionSetting
 
                             ' A Period from cmbPeriod2 is attached only when the right side is an
                             ' indicator that IsTypeOf accepts; otherwise Period stays unset.
-                            If (Me.cmbIndicatorDisplayPeriods3.SelectedItem Is Nothing) = False _
+                            If rdbValue2.Checked = False _
+                                AndAlso (Me.cmbIndicatorDisplayPeriods3.SelectedItem Is Nothing) = False _
                                 AndAlso TypeOf Me.cmbIndicatorDisplayPeriods3.SelectedItem Is clsConfiguration Then
                                 Dim cfgIndi As clsConfiguration = Me.cmbIndicatorDisplayPeriods3.SelectedItem
                                 If IsTypeOf(cfgIndi.Name, RefTotalScan.oConfigurations) = True Then
