@@ -119,7 +119,7 @@ Partial Public Class frmConditionSetting
                             ' and named by its Display text.
                             groupName = drDecParent.Display
 
-                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfGrowthSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfGrowthSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfGrowthSubGroupAnalysis(groupName)
@@ -174,7 +174,7 @@ Partial Public Class frmConditionSetting
                         Else
                             groupName = drDecParent.Display
 
-                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfDecreaseSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfDecreaseSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfDecreaseSubGroupAnalysis(groupName)
@@ -247,7 +247,7 @@ Partial Public Class frmConditionSetting
                             End If
                         Else
                             groupName = drDecParent.Display
-                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfGrowthSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfGrowthSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfGrowthSubGroupAnalysis(groupName)
@@ -295,7 +295,7 @@ Partial Public Class frmConditionSetting
                         Else
                             groupName = drDecParent.Display
 
-                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfDecreaseSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfDecreaseSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfDecreaseSubGroupAnalysis(groupName)
@@ -347,7 +347,7 @@ Partial Public Class frmConditionSetting
                         Else
                             groupName = drDecParent.Display
 
-                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfGrowthSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfGrowthSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfGrowthSubGroupAnalysis(groupName)
@@ -394,7 +394,7 @@ Partial Public Class frmConditionSetting
                             groupName = drDecParent.Display
 
 
-                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfDecreaseSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfDecreaseSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfDecreaseSubGroupAnalysis(groupName)
@@ -442,7 +442,7 @@ Partial Public Class frmConditionSetting
                             groupName = drDecParent.Display
 
 
-                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfGrowthSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfGrowthSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfGrowthSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfGrowthSubGroupAnalysis(groupName)
@@ -484,7 +484,7 @@ Partial Public Class frmConditionSetting
                         Else
                             groupName = drDecParent.Display
 
-                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(drDecParent.Name) Then
+                            If Not dictListOfDecreaseSubGroupAnalysis.ContainsKey(groupName) Then
                                 dictListOfDecreaseSubGroupAnalysis.Add(groupName, New clsPricePatternDisplay())
                                 dictListOfDecreaseSubGroupAnalysis(groupName).dictListOfPatterns.Add(drDecParent.Name, drDecParent)
                                 drDecParent.MyParentOthers = dictListOfDecreaseSubGroupAnalysis(groupName)
