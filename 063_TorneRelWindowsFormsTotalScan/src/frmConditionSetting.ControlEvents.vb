@@ -594,8 +594,8 @@ Partial Public Class frmConditionSetting
             If CType(sender, RadioButton).Checked Then
                 cmbFieldsFundamentalCompareValue.Enabled = True
                 cmbFieldsFundamentalCompareValue.BackColor = txtEnabled.BackColor
-                ' Here the operator resets only while bActionEdit is set.
-                If bActionEdit Then
+                ' Here too the operator resets only when not editing.
+                If bActionEdit = False Then
                     cmbOperatorFund.SelectedIndex = 0
                 End If
                 ' The value boxes are disabled only when rdbValueFund is enabled.
@@ -700,12 +700,14 @@ Partial Public Class frmConditionSetting
                 Dim imgDelete As Image = Nothing
                 imgDelete = My.Resources.DeleteHS
                 e.Graphics.DrawImage(imgDelete, e.CellBounds.Left + 11, e.CellBounds.Top + 5, 13, 13)
+                imgDelete.Dispose()
                 e.Handled = True
             ElseIf e.ColumnIndex = 2 AndAlso e.RowIndex >= 0 Then
                 e.Paint(e.CellBounds, DataGridViewPaintParts.All) ' this fix the highlight of selected row
                 Dim imgEdit As Image = Nothing
                 imgEdit = My.Resources.edit
                 e.Graphics.DrawImage(imgEdit, e.CellBounds.Left + 7, e.CellBounds.Top + 5, 13, 13)
+                imgEdit.Dispose()
                 e.Handled = True
             End If
         Catch ex As Exception
