@@ -78,9 +78,12 @@ Partial Public Class frmConditionSettingCloud
                 Select Case oConfig.Mode
                     Case enumCompareMode.BOTH
                         ' BOTH mode: an empty value is rejected only when the value radio is
-                        ' checked. Otherwise empty or numeric text passes, and non-numeric text
-                        ' always fails.
+                        ' checked, and an empty second indicator only when it is not. Otherwise
+                        ' empty or numeric text passes, and non-numeric text always fails.
                         If rdbValue1.Checked = True AndAlso txtValueIndicator.Text = "" Then
+                            bResult = False
+                            Exit Try
+                        ElseIf rdbValue1.Checked = False AndAlso cmbIndicatorTechnicalPeriods2.Text = "" Then
                             bResult = False
                             Exit Try
                         ElseIf txtValueIndicator.Text = "" OrElse IsNumeric(txtValueIndicator.Text) Then
@@ -184,6 +187,8 @@ Partial Public Class frmConditionSettingCloud
                         Case enumCompareMode.INDICATORONLY
                             If cmbIndicatorDisplayPeriods3.SelectedItem Is Nothing Then
                                 bResult = False
+                                MsgBox("Invalid condition value.", MsgBoxStyle.Exclamation, "Alert Warning")
+                                cmbIndicatorDisplayPeriods3.Focus()
                                 Exit Try
                             End If
                         Case enumCompareMode.VALUEONLY
@@ -250,7 +255,7 @@ Partial Public Class frmConditionSettingCloud
                     sValue2 = txtValueIndicator.Text
                 End If
             Case enumConditionType.VALUATION
-                sValue1 = cmbIndicatorVal.Text
+                sValue1 = cmbValuationValue.Text
                 If rdbValue2.Checked = False Then
                     sValue2 = cmbIndicatorDisplayPeriods3.Text
                 Else
