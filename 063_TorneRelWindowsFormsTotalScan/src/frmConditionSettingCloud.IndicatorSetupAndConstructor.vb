@@ -94,7 +94,7 @@ Partial Public Class frmConditionSettingCloud
                             ' An ungrouped entry's Display text is both the dictionary key and the
                             ' DisplayName of its own display item.
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplay.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplay(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplay(strGroupName)
@@ -143,7 +143,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplayDown.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplayDown(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplayDown(strGroupName)
@@ -207,7 +207,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplay.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplay(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplay(strGroupName)
@@ -247,7 +247,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplayDown.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplayDown(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplayDown(strGroupName)
@@ -295,7 +295,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplay.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplay(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplay(strGroupName)
@@ -336,7 +336,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplayDown.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplayDown(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplayDown(strGroupName)
@@ -382,7 +382,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplay.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplay.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplay(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplay(strGroupName)
@@ -423,7 +423,7 @@ Partial Public Class frmConditionSettingCloud
                             End If
                         Else
                             strGroupName = eParamOthers.Display
-                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(eParamOthers.Name) Then
+                            If Not dictOtherListOtherPricePatternDisplayDown.ContainsKey(strGroupName) Then
                                 dictOtherListOtherPricePatternDisplayDown.Add(strGroupName, New clsPricePatternDisplay)
                                 dictOtherListOtherPricePatternDisplayDown(strGroupName).dictListOfPatterns.Add(eParamOthers.Name, eParamOthers)
                                 eParamOthers.MyParentOthers = dictOtherListOtherPricePatternDisplayDown(strGroupName)
