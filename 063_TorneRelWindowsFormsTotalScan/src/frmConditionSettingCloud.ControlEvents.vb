@@ -406,8 +406,8 @@ Partial Public Class frmConditionSettingCloud
                 Me.cmbPeriod2.Enabled = False
                 Me.txtFields1.Enabled = True
                 Me.txtFields2.Enabled = False
-                Me.txtFields2.BackColor = Me.txtEnabled.BackColor
-                Me.txtFields1.BackColor = Me.txtDisabled.BackColor
+                Me.txtFields2.BackColor = Me.txtDisabled.BackColor
+                Me.txtFields1.BackColor = Me.txtEnabled.BackColor
                 Me.cmbValueVal.Enabled = False
                 Me.cmbValueVal.BackColor = Me.txtDisabled.BackColor
                 Me.cmbIndicatorDisplayPeriods3.Enabled = False
@@ -527,7 +527,7 @@ Partial Public Class frmConditionSettingCloud
 
                 Me.cmbFieldsFundamentalCompareValue.Enabled = True
                 Me.cmbFieldsFundamentalCompareValue.BackColor = Me.txtEnabled.BackColor
-                If Me.bActionEdit Then
+                If Me.bActionEdit = False Then
                     Me.cmbOperatorFund.SelectedIndex = 0
                 End If
                 ' The fixed-value boxes are only disabled while the value radio button is itself
@@ -584,6 +584,7 @@ Partial Public Class frmConditionSettingCloud
                 Dim btnImage As Image = Nothing
                 btnImage = My.Resources.DeleteHS
                 e.Graphics.DrawImage(btnImage, e.CellBounds.Left + 23, e.CellBounds.Top + 5, 13, 13)
+                btnImage.Dispose()
 
                 e.Handled = True
                 ' The delete cell is finished, so the edit-column check is skipped.
@@ -595,6 +596,7 @@ Partial Public Class frmConditionSettingCloud
                 Dim btnImage As Image = Nothing
                 btnImage = My.Resources.edit
                 e.Graphics.DrawImage(btnImage, e.CellBounds.Left + 11, e.CellBounds.Top + 5, 13, 13)
+                btnImage.Dispose()
 
                 e.Handled = True
             End If
