@@ -412,6 +412,10 @@ Partial Public Class wcTotalScan
                                                         oDisplays.Add(Trim(arr(i)))
                                                     End If
                                                 End If
+                                            Else
+                                                If oDisplays.Contains(arr(i).Trim()) = False Then
+                                                    oDisplays.Add(Trim(arr(i)))
+                                                End If
                                             End If
                                         End If
                                     End If
@@ -615,7 +619,9 @@ Partial Public Class wcTotalScan
                     End If
                 Next
                 oFontSize = Nothing
+                oGraphics.Dispose()
                 oGraphics = Nothing
+                oFont.Dispose()
                 oFont = Nothing
 
             End If
