@@ -271,8 +271,8 @@ Partial Public Class wcTotalScan
                                                     dictIndicatorGroups.Add(.Display, New clsDisplayIndicator)
                                                     dictIndicatorGroups(.Display).DisplayName = .Display
                                                     dictIndicatorGroups(.Display).Name = .Name
-                                                    oConfig.MyParentIndicator = dictIndicatorGroups(.Display)
                                                 End If
+                                                oConfig.MyParentIndicator = dictIndicatorGroups(.Display)
                                             End If
                                         End With
                                     End If
