@@ -59,9 +59,8 @@ Partial Public Class wcTotalScan
                 For Each strKeyCriteria In Criteria.Keys
                     oCriteria = Criteria(strKeyCriteria)
                     If oCriteria.IsStandard Then
-                        ' Standard criteria are deduplicated by No only. Two with different No but
-                        ' the same name make the name dictionary's Add throw, and the method ends
-                        ' in the catch with the list half-filled.
+                        ' Standard criteria are deduplicated by No. Criteria is keyed by name, so
+                        ' the name dictionary never gets a name twice.
                         If Not dictSaveCriteriaStandard.ContainsKey(oCriteria.No) Then
                             dictSaveCriteriaStandard.Add(oCriteria.No, oCriteria)
                             dictSaveCriteriaNameStandard.Add(oCriteria.Criteria, oCriteria)
@@ -570,13 +569,16 @@ Partial Public Class wcTotalScan
         Dim strResult As String = ""
         Dim chCode As String = ""
         Dim chKey As String = "@"
+        Dim bFailed As Boolean = False
         Try
             strResult = ""
             Try
-                ' Result throws when the call failed or was cancelled. That is treated as an empty
-                ' reply.
+                ' Result throws when the call failed or was cancelled. That is logged and treated
+                ' as an empty reply, and the groups may be requested again later.
                 strResult = e.Result
             Catch ex As Exception
+                bFailed = True
+                AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString(), ex)
             End Try
             strResult = strResult.Trim
             dictElementSymbolGroup.Clear()
@@ -596,8 +598,10 @@ Partial Public Class wcTotalScan
                     End If
                 Next
             End If
-            ' Set even after an empty reply, so the groups are not requested again.
-            bGetWebServiceSpecialSymbolGroup = True
+            ' Set after any reply that arrived, even an empty one, so the groups are not requested again.
+            If Not bFailed Then
+                bGetWebServiceSpecialSymbolGroup = True
+            End If
 
             RaiseEvent LoadComplete("", "SET")
             RaiseEvent Disableloading()
