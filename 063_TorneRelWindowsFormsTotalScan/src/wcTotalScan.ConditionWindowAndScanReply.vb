@@ -62,11 +62,16 @@ Partial Public Class wcTotalScan
             dblMinWidthCol = Math.Round(oSize.Width)
 
             '-- [Clear] --
+            gr.Dispose()
             gr = Nothing
+            fnt.Dispose()
             fnt = Nothing
             oSize = Nothing
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
+        Finally
+            If fnt IsNot Nothing Then fnt.Dispose()
+            If gr IsNot Nothing Then gr.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -471,7 +476,7 @@ Partial Public Class wcTotalScan
     End Sub
     Private Sub InitialResizeColumnWidthProcess(ByVal oListOfColumnText As List(Of String))
         Dim oSize As New SizeF, oTextSize As New SizeF
-        Dim oGraphic As Graphics, oFont As Font = Nothing
+        Dim oGraphic As Graphics = Nothing, oFont As Font = Nothing
         Dim strColText As String = "", strGridText As String = ""
         ' The 26-pixel margin is added to both the header and the longest cell text, and the wider
         ' of the two wins. For example, a header of 40 and text of 80 give a width of 106. This
@@ -511,6 +516,9 @@ Partial Public Class wcTotalScan
             oGridlist.TypeSorting = StockGridList.TypeSort.Default
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
+        Finally
+            If oGraphic IsNot Nothing Then oGraphic.Dispose()
+            If oFont IsNot Nothing Then oFont.Dispose()
         End Try
     End Sub
 
