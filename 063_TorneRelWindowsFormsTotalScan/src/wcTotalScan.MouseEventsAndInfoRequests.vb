@@ -412,13 +412,14 @@ Partial Public Class wcTotalScan
         Dim bIsException As Boolean = False
         Try
             ' Reading Result rethrows the error of a failed or cancelled async call; it is
-            ' swallowed so the checks below see an empty string.
+            ' logged and counted as a failure so the retry below runs.
             Try
                 strReturnValue = e.Result
             Catch ex2 As Exception
-
+                AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex2)
+                bIsException = True
             End Try
-            ' An empty result, including one left empty because Result threw, is not treated as an
+            ' An empty result returned by the service is not treated as an
             ' error and goes through the normal completion path. Any non-empty text containing
             ' "exception" or "error", in any case, counts as a failure.
             If strReturnValue <> "" AndAlso InStr(strReturnValue.ToLower, "exception", CompareMethod.Text) <= 0 AndAlso InStr(strReturnValue.ToLower, "error", CompareMethod.Text) <= 0 Then
