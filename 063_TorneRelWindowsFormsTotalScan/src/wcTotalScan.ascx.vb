@@ -13,11 +13,12 @@ Partial Public Class wcTotalScan
         Dim bError As Boolean = False
         Try
             ' Reading e.Result can throw if the call itself failed. In that case strRet stays
-            ' empty and is treated like an empty reply.
+            ' empty, the error is logged and the call is treated as an error reply.
             Try
                 strRet = e.Result
             Catch ex As Exception
-                'do nothing
+                AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString, ex)
+                bError = True
             End Try
 
             ' An empty reply never counts as an error. It is not retried: loading ends and no
@@ -149,7 +150,8 @@ Partial Public Class wcTotalScan
                 strRet = e.Result
 
             Catch ex As Exception
-                'do nothing
+                AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString, ex)
+                bError = True
             End Try
 
             If Not strRet = "" Then
