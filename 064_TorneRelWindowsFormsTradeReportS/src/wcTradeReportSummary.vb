@@ -817,18 +817,21 @@ Public Class wcTradeReportSummary
                             dblValue = dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Value - decValueDC
 
                             oForeignItem = Nothing
-                            For Each oForeignItem In dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).ListOfTrade
+                            For Each oTradeItem As clsItem In dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).ListOfTrade
                                 ' The trade to remove is matched by confirmation number, ignoring
                                 ' case.
-                                If oForeignItem.ConfirmNo.ToUpper = strConfirmNoDC.ToUpper Then
+                                If oTradeItem.ConfirmNo.ToUpper = strConfirmNoDC.ToUpper Then
+                                    oForeignItem = oTradeItem
                                     Exit For
                                 End If
                             Next
-                            dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).ListOfTrade.Remove(oForeignItem)
-                            dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Transaction = intMode
-                            dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Volume = dblVolume
-                            dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Value = dblValue
-                            dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).CalculateAvgPrice()
+                            If oForeignItem IsNot Nothing Then
+                                dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).ListOfTrade.Remove(oForeignItem)
+                                dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Transaction = intMode
+                                dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Volume = dblVolume
+                                dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).Value = dblValue
+                                dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).CalculateAvgPrice()
+                            End If
                         End If
                         If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived AndAlso (strSymbolKeyDC = SymbolKeyDetail) Then
                             If dictListTrade.Item(m_TradeType).ContainsKey(strSymbolKeyDC) Then
@@ -857,7 +860,7 @@ Public Class wcTradeReportSummary
                         ' When the symbol has no trades left, the detail dialog is switched to its
                         ' "no information" state instead of being closed.
                         If dictListTrade.Item(m_TradeType).ContainsKey(strSymbolKeyDC) = False OrElse dictListTrade.Item(m_TradeType).Item(strSymbolKeyDC).ListOfTrade.Count <= 0 Then
-                            If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived Then
+                            If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived AndAlso (strSymbolKeyDC = SymbolKeyDetail) Then
                                 frmTransactionSymbol.AddNoInformation()
                             End If
 
@@ -1019,8 +1022,9 @@ Public Class wcTradeReportSummary
     Private dictListTrade As Dictionary(Of String, Dictionary(Of String, clsListOfItem)) = Nothing
     Private Sub GetWebservice()
         Try
-            ' bGetWs doubles as the "no request pending" flag; it is set back to True only in the
-            ' Finally of ws_ReturnValueCompleted, so a second click while loading does nothing.
+            ' bGetWs doubles as the "no request pending" flag; it is set back to True in the
+            ' Finally of ws_ReturnValueCompleted (or below when sending fails), so a second click
+            ' while loading does nothing.
             If bGetWs Then
                 bGetWs = False
                 ' The toolbar stays disabled until the reply arrives, so the trade type and period
@@ -1045,6 +1049,8 @@ Public Class wcTradeReportSummary
             End If
 
         Catch ex As Exception
+            bGetWs = True
+            SetControlEnabled(tsTopMenu, True)
             RaiseEvent SendErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().ToString, ex.Message)
         End Try
     End Sub
