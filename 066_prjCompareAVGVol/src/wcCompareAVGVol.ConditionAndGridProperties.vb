@@ -938,6 +938,8 @@ Partial Public Class wcCompareAVGVol
         Catch ex As Exception
             ioException = ex
             Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ioException, "")
+        Finally
+            If oFont IsNot Nothing Then oFont.Dispose()
         End Try
     End Sub
 
