@@ -406,7 +406,7 @@ Partial Public Class wcCompareAVGVol
                      ' takes indexes 15 to 29 on the same rows, so horizontal mode colours at most
                      ' 30 symbols.
                      For index As Byte = 0 To 14
-                        If (index < (oListOfSymbol.Symbols.Count - 1)) Then
+                        If (index < oListOfSymbol.Symbols.Count) Then
                            oSymbol = oListOfSymbol.Symbols(index)
                            LastSymbolColor = GetColorLastSymbol(oSymbol)
                            ChgColor = GetCompareColor(0, oSymbol.Chg)
@@ -430,7 +430,7 @@ Partial Public Class wcCompareAVGVol
                      type = "R"
                      intRow = 2
                      For index As Byte = 15 To 29
-                        If (index < (oListOfSymbol.Symbols.Count - 1) AndAlso oListOfSymbol.Symbols.Count > 15) Then
+                        If (index < oListOfSymbol.Symbols.Count AndAlso oListOfSymbol.Symbols.Count > 15) Then
                            oSymbol = oListOfSymbol.Symbols(index)
                            LastSymbolColor = GetColorLastSymbol(oSymbol)
                            ChgColor = GetCompareColor(0, oSymbol.Chg)
@@ -463,8 +463,8 @@ Partial Public Class wcCompareAVGVol
    Private Function CheckIsInCondition(ByVal oSymbol As clsSymbol) As Boolean
       Try
          Dim IsValid As Boolean
-         ' With every filter box blank, every symbol passes.
-         If AvgVal5 = "" AndAlso PCMPR = "" AndAlso PBuyVol = "" AndAlso PSellVol = "" AndAlso PChg = "" Then
+         ' With the AvgVal5 box blank, every symbol passes that filter.
+         If AvgVal5 = "" Then
             IsValid = True
          End If
          If AvgVal5 <> "" AndAlso IsNumeric(AvgVal5) Then
