@@ -182,7 +182,7 @@ Partial Public Class wcCompareAVGVol
             Dim i As Byte, RowIdex As Byte
             '-----------------------------------------------------
             Dim UpdateColorChg As System.Drawing.Color
-            Dim Symbol As String = oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.SYMBOL)
+            Dim Symbol As String = oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.SET_LE.SYMBOL).Trim
             If oListOfSymbol.dictSymbols.ContainsKey(Symbol) = False Then
                 Exit Sub
             End If
