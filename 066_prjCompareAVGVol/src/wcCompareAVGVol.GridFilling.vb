@@ -120,10 +120,10 @@ Partial Public Class wcCompareAVGVol
                         If CInt(i) = 0 Then
                             With oGridHorizonLeft
                                 a = 2
-                                ' The left grid takes list indexes 0 to 15, up to 16 rows starting
+                                ' The left grid takes list indexes 0 to 14, up to 15 rows starting
                                 ' at row 2. When the list is shorter, oSymbol is Nothing and the
                                 ' row is skipped but still counted.
-                                For iCol = 0 To 15
+                                For iCol = 0 To 14
                                     If oListOfSymbol.Symbols.Count > iCol Then
                                         oSymbol = oListOfSymbol.Symbols(iCol)
                                     Else
