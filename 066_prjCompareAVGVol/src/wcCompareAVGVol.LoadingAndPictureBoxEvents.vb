@@ -223,8 +223,8 @@ Partial Public Class wcCompareAVGVol
                 RaiseEvent EnableLoading()
                 Call InitialParameter()
 
-                ' Without Useable advance mode, the filter fields are reset here, after
-                ' InitialParameter has already written them to the text boxes.
+                ' Without Useable advance mode, the filter fields and their text boxes are reset
+                ' here, after InitialParameter has filled them.
                 Call RestorePermission()
                 Call SetPermission()
                 Call DisableAdvanceMode()
@@ -305,6 +305,11 @@ Partial Public Class wcCompareAVGVol
                 PBuyVol = ""
                 PSellVol = ""
                 PChg = ""
+                tstxtPChg.Text = PChg
+                tstxtAvgVal5.Text = AvgVal5
+                tstxtPCMPR.Text = PCMPR
+                tstxtPBuyVol.Text = PBuyVol
+                tstxtPSellVol.Text = PSellVol
             End If
         Catch ex As Exception
             Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString, ex) : Exit Sub
