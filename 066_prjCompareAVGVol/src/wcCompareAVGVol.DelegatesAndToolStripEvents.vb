@@ -73,6 +73,8 @@ Partial Public Class wcCompareAVGVol
         End Try
     End Sub
     Private Delegate Sub SetCheckBokStyleHandler(ByVal chk As CheckBox, ByVal bRet As Boolean)
+    Private m_FontBold As Font = Nothing
+    Private m_FontRegular As Font = Nothing
     Private Sub SetCheckBoxStyle(ByVal chk As CheckBox, ByVal bRet As Boolean)
         Try
             ' Invoke re-enters this method on the UI thread, so worker threads may call it.
@@ -83,8 +85,12 @@ Partial Public Class wcCompareAVGVol
                 Dim oStyle As Font = Nothing
                 ' Both fonts copy chkExcludeDW's family and size, so all four boxes match; only
                 ' weight shows the checked state, and the colour stays black either way.
-                Dim FontBlod As New Font(chkExcludeDW.Font.Name, chkExcludeDW.Font.Size, FontStyle.Bold)
-                Dim FontRegular As New Font(chkExcludeDW.Font.Name, chkExcludeDW.Font.Size, FontStyle.Regular)
+                If m_FontBold Is Nothing Then
+                    m_FontBold = New Font(chkExcludeDW.Font.Name, chkExcludeDW.Font.Size, FontStyle.Bold)
+                    m_FontRegular = New Font(chkExcludeDW.Font.Name, chkExcludeDW.Font.Size, FontStyle.Regular)
+                End If
+                Dim FontBlod As Font = m_FontBold
+                Dim FontRegular As Font = m_FontRegular
                 Dim nColor As Color = System.Drawing.Color.Black
                 If bRet = True Then
                     oStyle = FontBlod
