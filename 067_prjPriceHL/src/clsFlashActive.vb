@@ -46,7 +46,8 @@ Public Class clsFlashActive
 
             End If
         Catch ex As Exception
-            Throw New Exception()
+            sender.stop()
+            Throw
         End Try
        
     End Sub
