@@ -486,8 +486,9 @@ Public Class wcTFEXOptionQuote
             ' CheckSeriesLength keeps at most six characters and falls back to the last accepted
             ' series when the value is not in the autocomplete list. It can also write m_Series
             ' itself.
+            Dim strPrevSeries As String = m_Series
             value = CheckSeriesLength(value)
-            If value = m_Series Then Exit Property
+            If value = strPrevSeries Then Exit Property
             If value = "" Then Exit Property
 
             m_Series = UCase(value)
@@ -641,6 +642,7 @@ Public Class wcTFEXOptionQuote
             Dim s As SizeF
             Dim fnt As System.Drawing.Font = Nothing
             fnt = New System.Drawing.Font(m_FontName, m_FontSize)
+            If Not gDC2 Is Nothing Then gDC2.Dispose()
             gDC2 = Graphics.FromHwnd(PictureBox_data.Handle)
             s = gDC2.MeasureString(lb_CallInfo.Text, fnt)
             lb_CallInfo.Width = CInt(Math.Round(s.Width))
@@ -662,9 +664,10 @@ Public Class wcTFEXOptionQuote
             Dim i As Integer
             Dim fnt As System.Drawing.Font = Nothing
             fnt = New System.Drawing.Font(m_FontName, m_FontSize)
+            If Not gDC2 Is Nothing Then gDC2.Dispose()
             gDC2 = Graphics.FromHwnd(PictureBox_data.Handle)
 
-            For i = 0 To UBound(m_ArrTextColumn) - 1
+            For i = 0 To UBound(m_ArrTextColumn)
                 s = gDC2.MeasureString(m_ArrTextColumn(i), fnt)
                 m_ArrMinWidthColumn(i) = CLng(Math.Round(s.Width))
             Next
@@ -1093,11 +1096,13 @@ Public Class wcTFEXOptionQuote
     ''' <summary>
     ''' Handles the quote-board reply, which is split on "|". Field 0 holds the strike rows, 1 the
     ''' expiry date, 2 the ATM strike, 3 the days to expiry, 4 the market code id and 5 the
-    ''' instrument class id. The Finally block always re-enables the title bar, reopens the request
-    ''' gate and raises LoadComplete, including on the early exits below.
+    ''' instrument class id. The Finally block always re-enables the title bar and raises
+    ''' LoadComplete, and reopens the request gate unless a resend is pending, including on the
+    ''' early exits below.
     ''' </summary>
     Private Sub WebService_ReturnValueCompleted(ByVal sender As Object, ByVal e As TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs) Handles WebService.ReturnValueCompleted
         Dim strRet As String = ""
+        Dim bResend As Boolean = False
         ' Cleared before parsing so that a reply without fields 4 and 5 leaves CompareMP no ids
         ' from the previous series.
         MarketCodeId = ""
@@ -1111,19 +1116,23 @@ Public Class wcTFEXOptionQuote
                 strRet = e.Result
                 If strRet = "" Then Exit Sub
                 ' Both sides are lower-cased, so any casing of the phrase counts. Up to four
-                ' resends are made, for GetWS_Count values 1 to 4. GetWS_Count is a Byte that
-                ' nothing here resets, so those four resends are shared by every later request.
-                ' The Finally also sets FlagGetWs back to True while a resend is still pending.
+                ' resends are made, for GetWS_Count values 1 to 4. GetWS_Count goes back to 0
+                ' after the last resend and on any other reply, so each request gets its own.
+                ' The Finally leaves FlagGetWs False while a resend is still pending.
                 If InStr(strRet.Trim.ToLower, "An exception occurred ".Trim.ToLower) > 0 Then
 
                     GetWS_Count += 1
                     If GetWS_Count < 5 Then
                         FlagGetWs = False
                         WebService.ReturnValueAsync(m_KeyAuth, "089", m_Series)
+                        bResend = True
                         RaiseEvent StartGetWS("", "")
+                    Else
+                        GetWS_Count = 0
                     End If
                     Exit Sub
                 End If
+                GetWS_Count = 0
                 ' Any reply containing "error" in any casing is dropped here without touching the
                 ' board.
                 If InStr(strRet.Trim.ToLower, "ERROR".Trim.ToLower) > 0 Then
@@ -1142,6 +1151,7 @@ Public Class wcTFEXOptionQuote
                     End If
 
                     FlagGetWs = True
+                    m_CompleteAddData = False
                     Call AddData()
                     If m_CompleteAddData = True Then
                         ' The order matters. The labels and widths are set first, and tmp_SortList
@@ -1175,7 +1185,7 @@ Public Class wcTFEXOptionQuote
         Finally
             RaiseEvent LoadComplete(m_Series, "TFEX")
             GroupBox_title.Enabled = True
-            FlagGetWs = True
+            If Not bResend Then FlagGetWs = True
         End Try
 
     End Sub
@@ -1350,6 +1360,7 @@ Public Class wcTFEXOptionQuote
                 ' After the tables change, zero-price cells that have volume are redrawn through
                 ' CompareMP so their labels follow the new prefixes. Each row has its own Try, so
                 ' one unreadable row does not stop the others.
+                C_input = True
                 For i As Integer = 0 To tmp_SortList.Count - 1
                     Try
                         sd = tmp_SortList.GetByIndex(i)
@@ -1744,6 +1755,7 @@ Public Class wcTFEXOptionQuote
                                         End If
                                         If Prev = "B" Then
 
+                                            ColumnId = 2
                                             strSpBid = objMSG.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.Time)
                                             ' A valid time is prefixed with today's local date and
                                             ' kept as the server time that CompareMP passes to
@@ -1778,6 +1790,7 @@ Public Class wcTFEXOptionQuote
 
                                         ElseIf Prev = "S" Then
 
+                                            ColumnId = 3
                                             strSpBid = objMSG.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.Time)
                                             If IsDate(strSpBid) Then
                                                 strSpBid = Now.ToString("yyyy-MM-dd") & " " & strSpBid
@@ -1823,6 +1836,7 @@ Public Class wcTFEXOptionQuote
 
                                         If Prev = "B" Then
 
+                                            ColumnId = 10
                                             If CDbl(indexRow.P_bid).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                 indexRow.P_bid = price
                                                 oGridList.TextMatrix(RowId, 10) = price
@@ -1847,6 +1861,7 @@ Public Class wcTFEXOptionQuote
                                             End If
 
                                         ElseIf Prev = "S" Then
+                                            ColumnId = 11
                                             If CDbl(indexRow.P_ask).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                 indexRow.P_ask = price
                                                 oGridList.TextMatrix(RowId, 11) = price
@@ -2476,7 +2491,9 @@ Public Class wcTFEXOptionQuote
     Private Sub DelegateGetDC()
         Try
 
+            If oGridList_Header.gDC IsNot Nothing Then oGridList_Header.gDC.Dispose()
             oGridList_Header.gDC = Graphics.FromHwnd(PictureBox_Header.Handle)
+            If oGridList.gDC IsNot Nothing Then oGridList.gDC.Dispose()
             oGridList.gDC = Graphics.FromHwnd(PictureBox_data.Handle)
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex)
@@ -2539,7 +2556,6 @@ Public Class wcTFEXOptionQuote
                         sd = New SeriesPrice(arrmain(i), "", sproperty)
                         sortList.Add(CDbl(sarr(1)), sd)
 
-                        i = i + 1
                         sproperty = sproperty + 1
 
                     End If
