@@ -498,15 +498,15 @@ Public Class BidOfferSET
             ' list gets no permission set, and Parameter falls back to 5.
             If Symbol <> "" Then
                 If arrSymbolListSet.Contains(Symbol) Then
-                    objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOffer)
+                    If dictPermission.ContainsKey(FeatureType.ThreeBestBidOffer) Then objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOffer)
                 ElseIf arrSymbolListTfex.Contains(Symbol) Then
-                    objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOfferTFEX)
+                    If dictPermission.ContainsKey(FeatureType.ThreeBestBidOfferTFEX) Then objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOfferTFEX)
                 End If
             Else
                 If wcBidOfferSET1.BidOfferType = TorneRel.Windows.Forms.ThreeBestBidOffer.enumBidOfferType.SET Then
-                    objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOffer)
+                    If dictPermission.ContainsKey(FeatureType.ThreeBestBidOffer) Then objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOffer)
                 ElseIf wcBidOfferSET1.BidOfferType = TorneRel.Windows.Forms.ThreeBestBidOffer.enumBidOfferType.TFEX Then
-                    objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOfferTFEX)
+                    If dictPermission.ContainsKey(FeatureType.ThreeBestBidOfferTFEX) Then objFeaturePermission = dictPermission(FeatureType.ThreeBestBidOfferTFEX)
                 End If
             End If
             If objFeaturePermission Is Nothing = False Then
