@@ -443,15 +443,15 @@ Public Class BidOfferTFEX
             If Symbol <> "" Then
                 ' With a symbol, the permission follows the symbol's market. Without one, it
                 ' follows the control's current BidOfferType.
-                If arrSymbolListSet.Contains(Symbol) Then
+                If arrSymbolListSet.Contains(Symbol) AndAlso dictPermission.ContainsKey(FeatureType.ThreeBestBidOffer) Then
                     objPer = dictPermission(FeatureType.ThreeBestBidOffer)
-                ElseIf arrSymbolListTfex.Contains(Symbol) Then
+                ElseIf arrSymbolListTfex.Contains(Symbol) AndAlso dictPermission.ContainsKey(FeatureType.ThreeBestBidOfferTFEX) Then
                     objPer = dictPermission(FeatureType.ThreeBestBidOfferTFEX)
                 End If
             Else
-                If wcBidOfferTFEX1.BidOfferType = enumBidOfferType.SET Then
+                If wcBidOfferTFEX1.BidOfferType = enumBidOfferType.SET AndAlso dictPermission.ContainsKey(FeatureType.ThreeBestBidOffer) Then
                     objPer = dictPermission(FeatureType.ThreeBestBidOffer)
-                ElseIf wcBidOfferTFEX1.BidOfferType = enumBidOfferType.TFEX Then
+                ElseIf wcBidOfferTFEX1.BidOfferType = enumBidOfferType.TFEX AndAlso dictPermission.ContainsKey(FeatureType.ThreeBestBidOfferTFEX) Then
                     objPer = dictPermission(FeatureType.ThreeBestBidOfferTFEX)
                 End If
             End If
