@@ -289,15 +289,15 @@ Public Class BidOfferVol
             Dim IsBBO As Boolean = False
             If Symbol <> "" Then
                 If arrSymbolListSet.Contains(Symbol) Then
-                    oPermission = dictPermission.Item(FeatureType.BidOfferVolume)
+                    If dictPermission.ContainsKey(FeatureType.BidOfferVolume) Then oPermission = dictPermission.Item(FeatureType.BidOfferVolume)
                 ElseIf arrSymbolListTfex.Contains(Symbol) Then
-                    oPermission = dictPermission.Item(FeatureType.BidOfferVolumeTFEX)
+                    If dictPermission.ContainsKey(FeatureType.BidOfferVolumeTFEX) Then oPermission = dictPermission.Item(FeatureType.BidOfferVolumeTFEX)
                 End If
             Else
                 If wcBidOfferVol1.BidOfferVolType = prjBidOfferVol.enumBidOfferVolType.en_BidOfferVol_SET Then
-                    oPermission = dictPermission.Item(FeatureType.BidOfferVolume)
+                    If dictPermission.ContainsKey(FeatureType.BidOfferVolume) Then oPermission = dictPermission.Item(FeatureType.BidOfferVolume)
                 ElseIf wcBidOfferVol1.BidOfferVolType = prjBidOfferVol.enumBidOfferVolType.en_BidOfferVol_TFEX Then
-                    oPermission = dictPermission.Item(FeatureType.BidOfferVolumeTFEX)
+                    If dictPermission.ContainsKey(FeatureType.BidOfferVolumeTFEX) Then oPermission = dictPermission.Item(FeatureType.BidOfferVolumeTFEX)
                 End If
             End If
 
