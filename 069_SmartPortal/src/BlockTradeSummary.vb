@@ -29,6 +29,7 @@ Public Class BlockTradeSummary
                     GetTFEXInterestRateSymbol()
                     wcBlockTrade1.ListOfTFEXInterest = ListOfTFEXInterest
                 Catch ex As Exception
+                    AddErrorToLog(MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                 End Try
                 .RefControl = .wcBlockTrade1
                 MyBase.AddContextMenu()
