@@ -152,7 +152,7 @@ Public Class DividendAnalysis
                 End If
 
             End If
-            If Not IsNumeric(strInterval) Then
+            If IsNumeric(strInterval) Then
                 Controller.SetParameter(My.Resources.resModuleProperty.TEXT_INTERVAL, strInterval)
             End If
             wcDividendAnalysis1.IsBuddhistDate = booBudistDate
