@@ -60,7 +60,6 @@ Public Class DrawingItem
     Public Sub Draw(ByVal gDC As Graphics)
         Try
             Dim CheckBoxRECT As Rectangle
-            Dim CheckBoxPEN As New Pen(Color.Black, 1.6)
 
             If Rect.IsEmpty = False Then
                 'Draw caption
@@ -80,14 +79,18 @@ Public Class DrawingItem
                                 ' cells are drawn whatever Visible holds.
                                 If Visible = False Then Exit Sub
 
-                                gDC.FillRectangle(New SolidBrush(BackColor), Rect)
+                                Using backBrush As New SolidBrush(BackColor)
+                                    gDC.FillRectangle(backBrush, Rect)
+                                End Using
                                 gDC.DrawRectangle(borderColorPen, Rect)
                                 'Display Text (Title)
                                 Dim textSize As SizeF
                                 textSize = gDC.MeasureString(Me.Text, Me.FontOfText)
                                 ' Centred, then shifted 2px right and SpaceRight px left. Left 10,
                                 ' Width 100, SpaceRight 0, text 40 wide gives x = 2+10+50-20 = 42.
-                                gDC.DrawString(Me.Text, Me.FontOfText, New SolidBrush(MainColor.FontRemark), 2 + Me.Rect.Left - Me.SpaceRight + Me.Rect.Width / 2 - textSize.Width / 2, Me.Rect.Top + Me.Rect.Height / 2 - textSize.Height / 2, stringFormat)
+                                Using textBrush As New SolidBrush(MainColor.FontRemark)
+                                    gDC.DrawString(Me.Text, Me.FontOfText, textBrush, 2 + Me.Rect.Left - Me.SpaceRight + Me.Rect.Width / 2 - textSize.Width / 2, Me.Rect.Top + Me.Rect.Height / 2 - textSize.Height / 2, stringFormat)
+                                End Using
                             Else
                                 'Draw isCheckbox
                                 If Visible = False Then Exit Sub
@@ -103,7 +106,9 @@ Public Class DrawingItem
 
 
                                 If IsDisplayIcon = True Then 'is Symbol
-                                    gDC.FillRectangle(New SolidBrush(BackColor), Rect)
+                                    Using backBrush As New SolidBrush(BackColor)
+                                        gDC.FillRectangle(backBrush, Rect)
+                                    End Using
                                     ControlPaint.DrawBorder3D(gDC, Rect, Border3DStyle.RaisedInner)
                                     'add icon
                                     If myIconImage IsNot Nothing Then
@@ -117,25 +122,25 @@ Public Class DrawingItem
                                 ElseIf Enable Then 'is a Checkbox
 
 
-                                    gDC.FillRectangle(New SolidBrush(Color.MidnightBlue), Rect)
+                                    gDC.FillRectangle(Brushes.MidnightBlue, Rect)
 
                                     If Not isTitleText Then
                                         If doChecked Then
                                             ' Checked shows a green square and the Style3D bottom
                                             ' edge. Unchecked shows a pink square and a raised
                                             ' border.
-                                            If (CheckBoxRECT.IsEmpty = False) Then gDC.FillRectangle(New SolidBrush(Color.LimeGreen), CheckBoxRECT)
+                                            If (CheckBoxRECT.IsEmpty = False) Then gDC.FillRectangle(Brushes.LimeGreen, CheckBoxRECT)
                                             ControlPaint.DrawBorder3D(gDC, Rect, Style3D, Border3DSide.Bottom)
                                         Else
-                                            If (CheckBoxRECT.IsEmpty = False) Then gDC.FillRectangle(New SolidBrush(Color.Pink), CheckBoxRECT)
+                                            If (CheckBoxRECT.IsEmpty = False) Then gDC.FillRectangle(Brushes.Pink, CheckBoxRECT)
                                             ControlPaint.DrawBorder3D(gDC, Rect, Border3DStyle.RaisedInner)
                                         End If
                                     End If
                                 Else
                                     ' A disabled checkbox is gray with a pink square, whatever
                                     ' doChecked holds.
-                                    gDC.FillRectangle(New SolidBrush(Color.Gray), Rect)
-                                    gDC.FillRectangle(New SolidBrush(Color.Pink), CheckBoxRECT)
+                                    gDC.FillRectangle(Brushes.Gray, Rect)
+                                    gDC.FillRectangle(Brushes.Pink, CheckBoxRECT)
 
                                     ControlPaint.DrawBorder3D(gDC, Rect, Border3DStyle.RaisedInner)
                                 End If
@@ -148,10 +153,14 @@ Public Class DrawingItem
 
                                 ' Shifted 8px right to clear the square or icon. This uses
                                 ' MainColor.FontHeader; ForeColor is ignored in this layout.
-                                gDC.DrawString(Me.Text, Me.FontOfText, New SolidBrush(MainColor.FontHeader), 8 + Me.Rect.Left - Me.SpaceRight + Me.Rect.Width / 2 - textSize.Width / 2, Me.Rect.Top + Me.Rect.Height / 2 - textSize.Height / 2, stringFormat)
+                                Using textBrush As New SolidBrush(MainColor.FontHeader)
+                                    gDC.DrawString(Me.Text, Me.FontOfText, textBrush, 8 + Me.Rect.Left - Me.SpaceRight + Me.Rect.Width / 2 - textSize.Width / 2, Me.Rect.Top + Me.Rect.Height / 2 - textSize.Height / 2, stringFormat)
+                                End Using
                             End If
                         Else
-                            gDC.FillRectangle(New SolidBrush(BackColor), Rect)
+                            Using backBrush As New SolidBrush(BackColor)
+                                gDC.FillRectangle(backBrush, Rect)
+                            End Using
                             gDC.DrawRectangle(borderColorPen, Rect)
 
 
@@ -163,11 +172,11 @@ Public Class DrawingItem
                             ' border drawn above. Only the raised border drawn after it stays
                             ' visible.
                             If Enable Then
-                                gDC.FillRectangle(New SolidBrush(Color.DarkBlue), Rect)
+                                gDC.FillRectangle(Brushes.DarkBlue, Rect)
                                 ControlPaint.DrawBorder3D(gDC, Rect, Border3DStyle.RaisedInner)
 
                             Else
-                                gDC.FillRectangle(New SolidBrush(Color.Gray), Rect)
+                                gDC.FillRectangle(Brushes.Gray, Rect)
                                 ControlPaint.DrawBorder3D(gDC, Rect, Border3DStyle.RaisedInner)
 
                             End If
@@ -178,7 +187,9 @@ Public Class DrawingItem
                             ' uses the wrapped height.
                             textSize = gDC.MeasureString(Me.Text, Me.FontOfText, Me.Rect.Width)
 
-                            gDC.DrawString(Me.Text, Me.FontOfText, New SolidBrush(Me.ForeColor), Me.Rect.Left + Me.Rect.Width / 2 - textSize.Width / 2, Me.Rect.Top + Me.Rect.Height / 2 - textSize.Height / 2, stringFormat)
+                            Using textBrush As New SolidBrush(Me.ForeColor)
+                                gDC.DrawString(Me.Text, Me.FontOfText, textBrush, Me.Rect.Left + Me.Rect.Width / 2 - textSize.Width / 2, Me.Rect.Top + Me.Rect.Height / 2 - textSize.Height / 2, stringFormat)
+                            End Using
                         End If
 
                     End Using
