@@ -130,7 +130,7 @@ Public Class Foreign
     ''' </summary>
     Private Sub SetForeignType(ByVal strForeignType As String)
 
-        Dim str As String = strForeignType.ToLower()
+        Dim str As String = If(strForeignType, "").ToLower()
         Select Case str
 
             Case "foreignindex"
@@ -423,7 +423,7 @@ Public Class Foreign
     ''' </summary>
     Private Sub wcForeign1_LoadComplete(ByVal Symbol As String, ByVal TypeSymbol As String) Handles wcForeign1.LoadComplete
         Call LoadComplete(Symbol, TypeSymbol)
-        If Trim(CStr(strFeatureType)) <> "" Then
+        If strFeatureType <> FeatureType.None AndAlso Trim(CStr(strFeatureType)) <> "" Then
             Dim str As String = GetWindowCaption(Trim(CStr(strFeatureType)))
             Me.Controller.FeatureTypeId = Me.strFeatureType
             Me.SetTextForm(str)
@@ -464,6 +464,7 @@ Public Class Foreign
             If dictPermission.ContainsKey(FeatureType.ForeignIndex) Then
                 Me.Controller.FeatureTypeId = FeatureType.ForeignIndex
                 Me.FeatureTypeID = FeatureType.ForeignIndex
+                Me.strFeatureType = FeatureType.ForeignIndex
                 Me.pnlAuthorize.Visible = False
                 Call SetForeignIndex()
             Else
@@ -507,6 +508,7 @@ Public Class Foreign
             If dictPermission.ContainsKey(FeatureType.ForeignExchange) Then
                 Me.Controller.FeatureTypeId = FeatureType.ForeignExchange
                 Me.FeatureTypeID = FeatureType.ForeignExchange
+                Me.strFeatureType = FeatureType.ForeignExchange
                 Me.pnlAuthorize.Visible = False
                 Call SetForeignExChange()
             Else
@@ -546,6 +548,7 @@ Public Class Foreign
 
                 Me.Controller.FeatureTypeId = FeatureType.Commodities
                 Me.FeatureTypeID = FeatureType.Commodities
+                Me.strFeatureType = FeatureType.Commodities
                 Me.pnlAuthorize.Visible = False
                 Call SetForeignCommod()
             Else
