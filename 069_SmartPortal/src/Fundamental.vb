@@ -99,6 +99,7 @@ Public Class Fundamental
             End If
 
         Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex))
         End Try
     End Sub
 
