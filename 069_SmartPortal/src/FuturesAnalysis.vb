@@ -346,11 +346,11 @@ Public Class FuturesAnalysis
 
                 Controller.Pages(indexCurPage).TextName = TypeNameGroupTFEX.ToUpper & "(" & indexButton & ")"
                 For indexTempIndex As Integer = 0 To Controller.Pages(0).Matrixs.Count - 1 Step 1
-                    ' After the symbols run out, rows are blanked up to index DefaultR - 1 and the
-                    ' loop stops there.
+                    ' After the symbols run out, the remaining rows of the page are blanked and the
+                    ' loop stops at the last row.
                     If lastIndex >= ArrGroupSymbol.Length Then
                         Controller.SetPageMatrixParameter(indexCurPage, indexTempIndex, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, "")
-                        If Not indexTempIndex = DefaultR - 1 Then ' or need to defined min row
+                        If Not indexTempIndex = Controller.Pages(0).Matrixs.Count - 1 Then ' or need to defined min row
                             Continue For
                         Else
                             Exit For
@@ -552,35 +552,35 @@ Public Class FuturesAnalysis
 
 
             '=========================================================================================================================
+            Dim listRemoveElement As New List(Of String)
             If strRemoveInstrumentType <> "" Then
                 Dim element() As String = strRemoveInstrumentType.Split(";")
-                Dim listRemoveElement As New List(Of String)
                 For i As Integer = 0 To UBound(element)
                     ' Entries are trimmed before they are stored. Groups named in the list are not
                     ' shown.
                     If Not listRemoveElement.Contains(element(i)) Then listRemoveElement.Add(element(i).Trim)
                 Next
+            End If
 
-                ToolStripComboBox1.Items.Add("Select Group")
-                ToolStripComboBox1.DropDownStyle = ComboBoxStyle.DropDownList
+            ToolStripComboBox1.Items.Add("Select Group")
+            ToolStripComboBox1.DropDownStyle = ComboBoxStyle.DropDownList
 
-                Dim listShowElement As New List(Of String)
-                For i As Integer = 0 To UBound(ComboboxListTFEX)
-                    If Not listRemoveElement.Contains(ComboboxListTFEX(i)) Then listShowElement.Add(ComboboxListTFEX(i))
-                Next
+            Dim listShowElement As New List(Of String)
+            For i As Integer = 0 To UBound(ComboboxListTFEX)
+                If Not listRemoveElement.Contains(ComboboxListTFEX(i)) Then listShowElement.Add(ComboboxListTFEX(i))
+            Next
 
 
-                ToolStripComboBox1.Items.AddRange(listShowElement.ToArray)
-                ' After the placeholder at index 0, this removes the first group that would
-                ' otherwise be shown.
-                ToolStripComboBox1.Items.RemoveAt(1)
-                ' An empty Tag means the window was not built from a group, so the placeholder is
-                ' selected. Otherwise the group that built the window is reselected.
-                If ToolStripComboBox1.Tag = "" Then
-                    ToolStripComboBox1.SelectedIndex = 0
-                Else
-                    ToolStripComboBox1.SelectedItem = ToolStripComboBox1.Tag
-                End If
+            ToolStripComboBox1.Items.AddRange(listShowElement.ToArray)
+            ' After the placeholder at index 0, this removes the first group that would
+            ' otherwise be shown.
+            ToolStripComboBox1.Items.RemoveAt(1)
+            ' An empty Tag means the window was not built from a group, so the placeholder is
+            ' selected. Otherwise the group that built the window is reselected.
+            If ToolStripComboBox1.Tag = "" Then
+                ToolStripComboBox1.SelectedIndex = 0
+            Else
+                ToolStripComboBox1.SelectedItem = ToolStripComboBox1.Tag
             End If
             '=========================================================================================================================
 
@@ -1072,6 +1072,7 @@ Public Class FuturesAnalysis
 
         Dim bgWorker As New System.ComponentModel.BackgroundWorker()
         AddHandler bgWorker.DoWork, AddressOf ClearBgWorker_DoWork
+        AddHandler bgWorker.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
         bgWorker.RunWorkerAsync()
     End Sub
 
