@@ -712,6 +712,7 @@ Partial Public Class ImpactStock
             MsgBox("Do you want to clear data of page '" & Controller.Pages(Controller.GetIndexOFPageCollectionByName(curPageName)).TextName & "'?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
             Dim ClearBgWorker As New System.ComponentModel.BackgroundWorker
             AddHandler ClearBgWorker.DoWork, AddressOf Me.ClearBgWorker_DoWork
+            AddHandler ClearBgWorker.RunWorkerCompleted, AddressOf Me.ClearBgWorker_Complate
             ClearBgWorker.RunWorkerAsync()
         End If
 
