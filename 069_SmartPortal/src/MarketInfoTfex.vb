@@ -155,7 +155,7 @@ Public Class MarketInfoTfex
             mdiPortal.OpenGraph(Symbol.Trim & "_CON")
          End If
       Catch ex As Exception
-
+         AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
       End Try
    End Sub
 
