@@ -535,8 +535,8 @@ Public Class ModuleController
                     If Not FormInOut Then
                         ' Converts the real pixel size back into percentages for the template,
                         ' e.g. Form.Width 600 with MaxWidth 1200 stores Width 50.
-                        Left = (Form.Left * 100) / MainVar.MaxWidth
-                        Top = (Form.Top * 100) / MainVar.MaxHeight
+                        Left = ((Form.Left - MainVar.LeftPos) * 100) / MainVar.MaxWidth
+                        Top = ((Form.Top - MainVar.TopPos) * 100) / MainVar.MaxHeight
                         Width = (Form.Width * 100) / MainVar.MaxWidth
                         Height = (Form.Height * 100) / MainVar.MaxHeight
                     Else

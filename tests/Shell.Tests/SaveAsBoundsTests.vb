@@ -8,9 +8,9 @@ Partial Public Class MainWindowJobTests
     Public Sub SaveAsKeepsAMovedAndResizedWindowsBounds()
         Dim oMain As mdiPortal = Start("u68c-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
-            ' The start template's first window moved up and right and narrowed by the user.
+            ' The start template's first window moved down and right and narrowed by the user.
             Dim oForm As Form = TemplateList.ActiveTemplate.Windows(0).Form
-            oForm.Bounds = New Rectangle(oForm.Left + 30, oForm.Top - 40, oForm.Width - 100, oForm.Height)
+            oForm.Bounds = New Rectangle(oForm.Left + 30, oForm.Top + 40, oForm.Width - 100, oForm.Height)
             Dim oMoved As Rectangle = oForm.Bounds
             SaveTemplateAs(oMain, "T68c")
             ' The new template's window (made from the file just saved) stands where the user left it.
