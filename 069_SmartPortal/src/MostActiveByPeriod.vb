@@ -509,6 +509,7 @@ Public Class MostActiveByPeriod
         ' confirmation.
         Dim BgWorker As New System.ComponentModel.BackgroundWorker
         AddHandler BgWorker.DoWork, AddressOf Me.ResetBgWorker_DoWork
+        AddHandler BgWorker.RunWorkerCompleted, AddressOf Me.ResetBgWorker_Complete
         BgWorker.RunWorkerAsync()
     End Sub
 
