@@ -17,6 +17,7 @@ Public Class MyRenderer
                 If e.Item.Selected Then
                     brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), Color.White, MainColor.IndexBar, Drawing2D.LinearGradientMode.Vertical)
                     e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
+                    brTitle.Dispose()
                     ' Width and height are reduced by 1 because DrawRectangle covers one extra
                     ' pixel. A 100x22 item gets a border from 0..99 and 0..21, inside the item.
                     e.Graphics.DrawRectangle(Pens.Blue, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
@@ -31,6 +32,7 @@ Public Class MyRenderer
                 If e.Item.Selected Then
                     brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.IndexBar, MainColor.IndexBar, Drawing2D.LinearGradientMode.Vertical)
                     e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
+                    brTitle.Dispose()
                     Exit Sub
                 End If
             End If
@@ -41,21 +43,30 @@ Public Class MyRenderer
             If e.Item.Text = "Normal Screen" Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.MenuBarHoverColor, MainColor.MenuBarBgColor, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                brTitle.Dispose()
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
                 Exit Sub
             End If
 
             If e.Item.Text = "Home" Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.MenuBarHoverColor, MainColor.MenuBarBgColor, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                brTitle.Dispose()
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
                 Exit Sub
             End If
 
             If e.Item.Text = "Locked" Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.MenuBarHoverColor, MainColor.MenuBarBgColor, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                brTitle.Dispose()
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
                 Exit Sub
             End If
 
@@ -64,7 +75,10 @@ Public Class MyRenderer
             If e.Item.Text = "Graph Tool" AndAlso e.Item.Enabled AndAlso mdiPortal.PanelTop.Visible Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.MenuBarHoverColor, MainColor.MenuBarBgColor, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                brTitle.Dispose()
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
                 Exit Sub
             End If
 
@@ -73,9 +87,12 @@ Public Class MyRenderer
             If InStr(e.Item.Name, "IR") > 0 AndAlso e.Item.Selected = False AndAlso e.Item.Visible Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), Color.DarkGreen, Color.DarkGreen, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
+                brTitle.Dispose()
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
 
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
 
                 Exit Sub
             End If
@@ -83,16 +100,22 @@ Public Class MyRenderer
             If InStr(e.Item.Name, "IR") > 0 AndAlso e.Item.Selected = True Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), Color.DarkGreen, Color.White, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
+                brTitle.Dispose()
                 e.Graphics.DrawRectangle(Pens.Black, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
 
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
                 Exit Sub
             End If
 
             If InStr(e.Item.Name, "ButtonShowStatus") > 0 AndAlso e.Item.Selected = True Then
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.MenuBarHoverColor, MainColor.MenuBarBgColor, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                brTitle.Dispose()
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
 
                 Exit Sub
             End If
@@ -100,14 +123,19 @@ Public Class MyRenderer
             ' An unselected ButtonShowStatus gets only a border. It has no Exit Sub, so the base
             ' renderer below still paints it.
             If InStr(e.Item.Name, "ButtonShowStatus") > 0 AndAlso e.Item.Selected = False Then
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
             ElseIf e.Item.Selected Then
 
                 ' Any other selected item gets the hover gradient and skips the base renderer.
                 brTitle = New Drawing2D.LinearGradientBrush(New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height), MainColor.MenuBarHoverColor, MainColor.MenuBarBgColor, Drawing2D.LinearGradientMode.Vertical)
                 e.Graphics.FillRectangle(brTitle, New Rectangle(0, 0, e.Item.Bounds.Width, e.Item.Bounds.Height))
+                brTitle.Dispose()
 
-                e.Graphics.DrawRectangle(New Pen(MainColor.MenuBarFontColor), New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                Using borderPen As New Pen(MainColor.MenuBarFontColor)
+                    e.Graphics.DrawRectangle(borderPen, New Rectangle(0, 0, e.Item.Bounds.Width - 1, e.Item.Bounds.Height - 1))
+                End Using
 
                 ' Tag must be an ArrayList that already holds at least one entry. Index 1 keeps
                 ' the icon rectangle, which is added only once. On a dropdown 200 wide, that is x
