@@ -138,7 +138,7 @@ Public Class News
 
                                             ' A single leading "/" or "\" is removed from the
                                             ' path, so the stored path is always relative.
-                                            strDriveLetter = strNewseFinColumnTypePath1.Substring(0, 1).Trim()
+                                            strDriveLetter = Mid(strNewseFinColumnTypePath1, 1, 1).Trim()
 
                                             If strDriveLetter = "/" OrElse strDriveLetter = "\" Then
                                                 strNewseFinColumnTypePath1 = strNewseFinColumnTypePath1.Substring(1, strNewseFinColumnTypePath1.Length - 1)
@@ -447,6 +447,7 @@ Public Class News
                             If arrPRPremiumNewsCategoryByte(i).Trim() <> "" Then
                                 strColor = ""
                                 category_id = ""
+                                tempColor = Nothing
 
                                 arrTempTextByte = Split(arrPRPremiumNewsCategoryByte(i).Trim(), ",")
 
@@ -466,8 +467,7 @@ Public Class News
                                 If strColor <> "" Then
                                     Try
                                         ' An invalid HTML color is logged and the category is
-                                        ' still added. The color is then the last one that was
-                                        ' parsed successfully, or Nothing.
+                                        ' still added. The color is then Nothing.
                                         tempColor = ColorTranslator.FromHtml(strColor)
                                     Catch ex As Exception
                                         AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & "-001, " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
