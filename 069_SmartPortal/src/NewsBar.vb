@@ -112,7 +112,7 @@ Partial Public Class NewsBar
                                     End If
                                     ' A leading "/" or "\" is removed, so "/docs/a.htm" is stored
                                     ' as "docs/a.htm".
-                                    strTypeCharFile = strNewsefinColumnFile.Substring(0, 1).Trim()
+                                    strTypeCharFile = If(strNewsefinColumnFile.Length > 0, strNewsefinColumnFile.Substring(0, 1).Trim(), "")
                                     If strTypeCharFile = "/" OrElse strTypeCharFile = "\" Then
                                         strNewsefinColumnFile = strNewsefinColumnFile.Substring(1, strNewsefinColumnFile.Length - 1)
                                     End If
@@ -206,7 +206,7 @@ Partial Public Class NewsBar
             CurrentDragSymbol = Symbol
             frmMainAppRef.Drag(Symbol, Color)
         Catch ex As Exception
-
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
@@ -232,7 +232,7 @@ Partial Public Class NewsBar
             ' source is always given as "EFT".
             mdiPortal.OpenNewsDetail(NewsID, "EFT", "", bCanReadNews, strTempSymbol.Trim, strTempNewsefinColumnId.Trim, strTempNewsefinColumnTypeId.Trim, strTempNewsefinColumnFile.Trim)
         Catch ex As Exception
-
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
@@ -319,6 +319,7 @@ Partial Public Class NewsBar
                     Dim Tempfont As New Font(wcNewBareFin.FontName, wcNewBareFin.FontSize)
                     frmSetFontDialog.FontName = Tempfont.Name
                     frmSetFontDialog.FontSize = CInt(Tempfont.Size)
+                    Tempfont.Dispose()
                     If frmSetFontDialog.ShowDialog = DialogResult.OK Then
                         wcNewBareFin.FontName = frmSetFontDialog.FontName
                         wcNewBareFin.FontSize = frmSetFontDialog.FontSize
@@ -361,7 +362,7 @@ Partial Public Class NewsBar
                     FontColorDialog = Nothing
             End Select
         Catch ex As Exception
-
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
