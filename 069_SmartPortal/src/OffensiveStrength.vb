@@ -195,7 +195,7 @@ Partial Public Class OffensiveStrength
                     ' can then only turn it on, never off.
                     SetControlVisibled(btnRefresh, bDisplayRefreshButton)
 
-                    If MainConfig.UserID.Trim.ToLower = "98-staff02" OrElse MainConfig.UserID.Trim.ToLower = "98-staff01" OrElse MainConfig.UserID.ToLower = "88-staff06" OrElse MainConfig.UserID.Trim.ToLower = "98-staff09" Then
+                    If MainConfig.UserID.Trim.ToLower = "98-staff02" OrElse MainConfig.UserID.Trim.ToLower = "98-staff01" OrElse MainConfig.UserID.Trim.ToLower = "88-staff06" OrElse MainConfig.UserID.Trim.ToLower = "98-staff09" Then
                         .AllowDevToolsEnabled = True
                         SetControlVisibled(btnRefresh, True)
                         SetControlVisibled(pnlWidthHeight, True)
