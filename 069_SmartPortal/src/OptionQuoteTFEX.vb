@@ -129,14 +129,14 @@ Public Class OptionQuoteTFEX
                 strTEXT_ATM_LINE_BG_COLOR = "" OrElse strTEXT_ITMB_BG_COLOR = "" OrElse _
                 strTEXT_OTMB_BG_COLOR = "" OrElse strTEXT_STRICK_PRICE_BG_COLOR = "" OrElse _
                 strTEXT_STRICK_PRICE_FONT_COLOR = "" Then
-                wcTFEXOptionQuote1.NoTradeColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_NO_TRADE_COLOR, Nothing))
-                wcTFEXOptionQuote1.NoTradeColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_NO_TRADE_COLOR, Nothing))
-                wcTFEXOptionQuote1.ATMCellColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_ATM_CELL_BG_COLOR, Nothing))
-                wcTFEXOptionQuote1.ATMLineColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_ATM_LINE_BG_COLOR, Nothing))
-                wcTFEXOptionQuote1.ITMBgColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_ITMB_BG_COLOR, Nothing))
-                wcTFEXOptionQuote1.OTMBgColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_OTMB_BG_COLOR, Nothing))
-                wcTFEXOptionQuote1.StrickPriceBgColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_STRICK_PRICE_BG_COLOR, Nothing))
-                wcTFEXOptionQuote1.StrickPriceFontColor = System.Drawing.ColorTranslator.FromHtml(Controller.GetParameter(resModuleProperty.TEXT_STRICK_PRICE_FONT_COLOR, Nothing))
+                wcTFEXOptionQuote1.NoTradeColor = MainColor.NoTradesColor
+                wcTFEXOptionQuote1.NoTradeColor = MainColor.NoTradesColor
+                wcTFEXOptionQuote1.ATMCellColor = MainColor.ATMCellColor
+                wcTFEXOptionQuote1.ATMLineColor = MainColor.ATMLineColor
+                wcTFEXOptionQuote1.ITMBgColor = MainColor.ITMBColor
+                wcTFEXOptionQuote1.OTMBgColor = MainColor.OTMBColor
+                wcTFEXOptionQuote1.StrickPriceBgColor = MainColor.StrickPriceBackgroundColor
+                wcTFEXOptionQuote1.StrickPriceFontColor = MainColor.StrickPriceFontColor
                 ' These writes store the defaults in the module's parameters, so RefreshProperties
                 ' later reads real values. ToHtml writes named colours by name and others as hex,
                 ' e.g. FromArgb(255, 128, 0) becomes "#FF8000".
