@@ -214,7 +214,7 @@ Partial Class PortfolioTFEX
                 Me.Controller.SetParameter("CashBalance", Me.wcPortTFEX1.CashBalance)
                 Me.Controller.SetParameter("Vate", CStr(Me.wcPortTFEX1.Vate))
                 Me.Controller.SetParameter("NETIM", CStr(Me.wcPortTFEX1.NETIM))
-                Me.Controller.SetParameter("NETMM", CStr(Me.wcPortTFEX1.NETIM))
+                Me.Controller.SetParameter("NETMM", CStr(Me.wcPortTFEX1.NETMM))
                 Me.Controller.SetParameter("NETCM", CStr(Me.wcPortTFEX1.NETIM))
                 ' A new layout always opens on its first page, so name "1" and index 0 must agree.
                 Me.curPageName = "1"
