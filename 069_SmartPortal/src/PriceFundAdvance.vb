@@ -455,13 +455,13 @@ Public Class PriceFundAdvance
             If ToolStripComboBox.Tag = "" Then
                 ToolStripComboBox.SelectedIndex = 0
             Else
-                ToolStripComboBox.SelectedItem = objAsset
+                ToolStripComboBox.SelectedIndex = Pos
             End If
 
             If ToolStripComboBox1.Tag = "" Then
                 ToolStripComboBox1.SelectedIndex = 0
             Else
-                ToolStripComboBox1.SelectedIndex = Pos
+                ToolStripComboBox1.SelectedItem = objAsset
             End If
 
         Catch ex As Exception
@@ -634,7 +634,7 @@ Public Class PriceFundAdvance
                 ' 19.
                 If count >= arrSymbol.Length Then
                     Controller.SetPageMatrixParameter(curPageIndex, i, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, "")
-                    If i <> Controller.Pages(0).Matrixs.Count - 1 Then
+                    If i <> Controller.Pages(curPageIndex).Matrixs.Count - 1 Then
                         Continue For
                     Else
                         Exit For
@@ -717,6 +717,7 @@ Public Class PriceFundAdvance
                 curPageName = button.Name
                 TextBoxName.Name = "txtName"
                 TextBoxName.Size = New System.Drawing.Size(120, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 If btnCurPage Is Nothing Then
                     btnCurPage = button
@@ -1470,6 +1471,7 @@ Public Class PriceFundAdvance
             If MsgBox("Do you want to clear data of page '" & Controller.Pages(Controller.GetIndexOFPageCollectionByName(curPageName)).TextName & "' ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
                 bglear = New BackgroundWorker
                 AddHandler bglear.DoWork, AddressOf ClearBgWorker_DoWork
+                AddHandler bglear.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
                 bglear.RunWorkerAsync()
             End If
         End If
