@@ -693,6 +693,7 @@ Partial Public Class PriceHighLow
                         ' clear itself runs on the UI thread.
                         Dim bgWorker As New System.ComponentModel.BackgroundWorker
                         AddHandler bgWorker.DoWork, AddressOf ClearBgWorker_DoWork
+                        AddHandler bgWorker.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
                         bgWorker.RunWorkerAsync()
                     End If
                 End If
