@@ -1254,6 +1254,7 @@ Public Class PriceSET
             If Result = MsgBoxResult.Yes Then
                 Dim ClearBgWorker As BackgroundWorker = New BackgroundWorker()
                 AddHandler ClearBgWorker.DoWork, AddressOf ClearBgWorker_DoWork
+                AddHandler ClearBgWorker.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
                 ClearBgWorker.RunWorkerAsync()
             End If
         End If
