@@ -212,10 +212,9 @@ Partial Public Class PriceSETAdvance
                 wcPriceSETAdvance1.ClearoPagesList()
                 For i = 0 To Controller.Pages.Count - 1
                     RowPPage = Controller.Pages(i).RowPerPage
-                    ' A page saved with RowPerPage 0 takes the row count of the current page's
-                    ' matrix, not of page i.
+                    ' A page saved with RowPerPage 0 takes the row count of its own matrix.
                     If RowPPage = 0 Then
-                        RowPPage = Controller.Pages(curPageIndex).Matrixs.Count
+                        RowPPage = Controller.Pages(i).Matrixs.Count
                     End If
                     wcPriceSETAdvance1.InnitialPagesSector(RowPPage)
                 Next
