@@ -243,7 +243,13 @@ Partial Public Class PriceSETAdvance
                 ElseIf Me.ToolStripComboBox.Tag.ToString().Trim().ToUpper() = "Derivative Warrant Put" Then
                     Me.ToolStripComboBox.SelectedItem = "     Derivative Warrant Put"
                 Else
-                    Me.ToolStripComboBox.SelectedItem = "     " & Me.ToolStripComboBox.Tag.ToString().Trim()
+                    Dim strTemp As String = "     " & Me.ToolStripComboBox.Tag.ToString().Trim()
+
+                    If Me.ToolStripComboBox.Items.Contains(strTemp) Then
+                        Me.ToolStripComboBox.SelectedItem = strTemp
+                    Else
+                        Me.ToolStripComboBox.SelectedIndex = 0
+                    End If
                 End If
             End If
 
