@@ -99,7 +99,7 @@ Partial Public Class PriceSETAdvance
 
                         obj = TorneRel.Libraries.Serialization.SerializeProvider.Load(MainConfig.LocalTemplateUserSmartRankingPath & "\" & strTemplateID & ".xml", GetType(ModuleController))
                         strProfileName = obj.GetParameter("FavoritesName", Nothing)
-                        strProfileName = strProfileName.Trim
+                        strProfileName = Trim(strProfileName)
                         ' dictAllProfile is keyed by the trimmed FavoritesName. When two files
                         ' carry the same name, the first one read is kept and later ones are
                         ' skipped.
