@@ -324,7 +324,7 @@ Public Class PriceTFEX
             UpdateController()
 
         Catch ex As Exception
-
+            AddErrorToLog(Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
@@ -1049,6 +1049,7 @@ Public Class PriceTFEX
         ' on the control's own thread.
         Dim BgWork As New ComponentModel.BackgroundWorker
         AddHandler BgWork.DoWork, AddressOf ClearBgWorker_DoWork
+        AddHandler BgWork.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
         BgWork.RunWorkerAsync()
     End Sub
 
