@@ -57,10 +57,10 @@ Partial Public Class Ranking
             'add cover warrant symbol to wcRanking
             wcRanking1.DerivativeWarrantSymbols = arrListCoverWarrantSymbol
             'initial exclude option
+            wcRanking1.ExcludeDW = False
             If IsPermissionOfExcludeDW(Controller.FeatureTypeId) Then
-                ' When the feature lacks this permission, this block is skipped and ExcludeDW
-                ' keeps whatever value it already had. ExcludeW and the ETF flags are instead
-                ' reset to False first.
+                ' ExcludeDW is reset to False before the permission check, as ExcludeW and
+                ' the ETF flags are.
                 Dim strExcludeDW As String = Controller.GetParameter("SETExcludeDW", Nothing)
                 wcRanking1.ExcludeDW = False
                 ' A Nothing parameter compares equal to "" in VB, so a missing parameter skips
@@ -358,10 +358,10 @@ Partial Public Class Ranking
 
     Private Sub SetFlagRealtimeETF()
         Try
-            ' Unlike the other SetFlagRealtime methods, this exits when either condition holds.
-            ' FlagStartETF is set only for a non-builtin feature whose parent template is not
-            ' standard.
-            If BuildIn OrElse IsStandardTemplate(Controller.ParentTemplate) Then Exit Sub
+            ' Like the other SetFlagRealtime methods, this exits only when both conditions hold.
+            ' FlagStartETF is set unless the feature is both built in and under a standard
+            ' template.
+            If BuildIn AndAlso IsStandardTemplate(Controller.ParentTemplate) Then Exit Sub
             wcRanking1.FlagStartETF = True
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex))
