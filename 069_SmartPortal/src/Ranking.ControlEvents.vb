@@ -198,7 +198,7 @@ Partial Public Class Ranking
                     bytMostActiveForeign += 1
                 ElseIf InStr(Caption, "MAI", CompareMethod.Text) > 0 Then
                     bytMostActiveMAI += 1
-                ElseIf InStr(Caption, "DERIVATIVE", CompareMethod.Text) > 0 Then
+                ElseIf InStr(Caption, "DW", CompareMethod.Text) > 0 Then
                     bytMostActiveDW += 1
                 ElseIf InStr(Caption, "DR", CompareMethod.Text) > 0 Then
                     bytMostActiveDR += 1
