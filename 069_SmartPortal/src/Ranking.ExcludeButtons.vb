@@ -492,10 +492,11 @@ Partial Public Class Ranking
                         End If
                     End If
                     ' This runs even when history is not allowed, so the buttons are still updated
-                    ' after a step. Errors from here on are swallowed without logging, unlike the
+                    ' after a step. Errors from here on are logged and swallowed, like the
                     ' outer handler.
                     DisableButtonHistoricalRanking()
                 Catch ex As Exception
+                    AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
 
                 End Try
             End If
