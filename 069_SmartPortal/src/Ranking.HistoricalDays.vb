@@ -66,6 +66,8 @@ Partial Public Class Ranking
                     DisableButtonHistoricalRanking()
 
                 Catch ex As Exception
+                    Dim tag As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString() & " : "
+                    AddErrorToLog(tag & ex.Message & ", " & GetErrorLineNumber(ex))
                 End Try
             End If
         Catch ex As Exception
