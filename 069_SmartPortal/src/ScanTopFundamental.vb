@@ -848,14 +848,14 @@ Public Class ScanTopFundamental
                 wcScanTopFundamental1.SymbolType = enumSymbolType.MainSetCompanies
                 wcScanTopFundamental1.Industry = strInitialValue
             Else
-                Select Case "type" & strInitialValue.ToLower
+                Select Case strInitialValue.ToLower
                     Case enumSymbolType.User.ToString.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.User
-                    Case enumSymbolType.AllSymbols.ToString.ToLower
+                    Case NameOf(enumSymbolType.AllSymbols).ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.AllSymbols
-                    Case enumSymbolType.SET.ToString.ToLower
+                    Case NameOf(enumSymbolType.SET).ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.SET
-                    Case enumSymbolType.MAI.ToString.ToLower
+                    Case NameOf(enumSymbolType.MAI).ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.MAI
                     Case enumSymbolType.BACKUP_USER.ToString.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.BACKUP_USER
@@ -865,17 +865,17 @@ Public Class ScanTopFundamental
                         wcScanTopFundamental1.SymbolType = enumSymbolType.NVDR
                     Case enumSymbolType.SDR.ToString.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.SDR
-                    Case enumSymbolType.DR.ToString.ToLower
+                    Case NameOf(enumSymbolType.DR).ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.DR
                     Case enumSymbolType.IPO.ToString.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.IPO
                     Case enumSymbolType.IPO_User.ToString.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.IPO_User
-                    Case enumSymbolType.SETTHSI.ToString.ToLower, strSETTHSIUseName.Trim.ToLower
+                    Case NameOf(enumSymbolType.SETTHSI).ToLower, strSETTHSIUseName.Trim.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.SETTHSI
-                    Case strSET50FFUseName
+                    Case strSET50FFUseName.Trim.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.SET50FF
-                    Case strSET100FFUseName
+                    Case strSET100FFUseName.Trim.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.SET100FF
                     Case enumSymbolType.BIG_LOT.ToString.ToLower
                         wcScanTopFundamental1.SymbolType = enumSymbolType.BIG_LOT
@@ -1200,7 +1200,7 @@ Public Class ScanTopFundamental
                         Else
                             .Text = strRet & ", * Remark : End Of Day [ - ]"
                         End If
-                        .Text = strRet.Trim()
+                        .Text = .Text.Trim()
                         .isCheckbox = True
                         .isTitleText = True
                         .BackColor = Nothing
