@@ -326,6 +326,8 @@ Public Class SpreadPriceAnalysis
                     LinkModuleNumber = 3
                 ElseIf FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
 
                 ' A double-click while the link worker is busy is dropped, not queued. The payload
