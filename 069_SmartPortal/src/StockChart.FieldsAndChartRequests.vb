@@ -52,6 +52,7 @@ Partial Public Class StockChart
                 mdiPortal.ButtonAddXMLGraph_Click(ofdlog, New System.EventArgs)
 
             End If
+            ofdlog.Dispose()
             ofdlog = Nothing
 
         Catch ex As Exception
