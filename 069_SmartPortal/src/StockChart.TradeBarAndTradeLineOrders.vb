@@ -76,7 +76,7 @@ Partial Public Class StockChart
         Dim b64string As String = ""
         Try
             Dim screenPoint As Point = PointToScreen(Location)
-            Dim gr As Graphics = Graphics.FromImage(bmp)
+            Using gr As Graphics = Graphics.FromImage(bmp)
             ' Subtracting Location from PointToScreen(Location) leaves the client origin on
             ' screen, e.g. Location (10,20) mapped to (310,220) gives (300,200); the copy then
             ' takes Bounds.Size from there, so it grabs whatever is on screen at that spot,
@@ -85,6 +85,7 @@ Partial Public Class StockChart
             gr.InterpolationMode = InterpolationMode.Default
             gr.SmoothingMode = SmoothingMode.Default
             gr.TextRenderingHint = TextRenderingHint.SystemDefault
+            End Using
             bmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
             Dim imgBytes() As Byte = ms.ToArray()
             b64string = Convert.ToBase64String(imgBytes)
