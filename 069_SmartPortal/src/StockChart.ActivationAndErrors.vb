@@ -11,7 +11,7 @@ Partial Public Class StockChart
         Try
             If Me.FormColor <> MainColor.ActiveFormColor OrElse MainColor.ActiveFormColor = MainColor.DeActiveFormColor Then
                 If bReadyDrawingTradeLineOrder = True Then
-                    If wcStockChart1.ActiveChart.ToolState <> TorneRel.Windows.Forms.StockChart.Chart.ToolStateType.DrawingTradeLine OrElse wcStockChart1.ActiveChart.ToolState <> TorneRel.Windows.Forms.StockChart.Chart.ToolStateType.DrawingTradeLine2 Then
+                    If wcStockChart1.ActiveChart.ToolState <> TorneRel.Windows.Forms.StockChart.Chart.ToolStateType.DrawingTradeLine AndAlso wcStockChart1.ActiveChart.ToolState <> TorneRel.Windows.Forms.StockChart.Chart.ToolStateType.DrawingTradeLine2 Then
                         ReDrawingTradeLineOrderForUserClickOtherChart()
                     End If
                 End If
