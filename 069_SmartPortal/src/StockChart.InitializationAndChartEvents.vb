@@ -161,6 +161,7 @@ Partial Public Class StockChart
                                         ' example, with 4 lines and bClearAll False, the first is
                                         ' added now and the others at about 1, 2 and 3 seconds.
                                         Dim timer As New Timers.Timer()
+                                        timer.SynchronizingObject = Me
                                         AddHandler timer.Elapsed, New Timers.ElapsedEventHandler(AddressOf tmLoadAddTradeLineOrder_Elapsed)
                                         timer.Interval = 1000
                                         timer.Start()
