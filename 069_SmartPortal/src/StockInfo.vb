@@ -432,13 +432,15 @@ Public Class StockInfo
     Private Sub SetTextTitle(ByVal Symbol As String)
         Try
             If Not Symbol = "" Then
-                If Symbol.ToUpper = "SSET" OrElse Symbol = "SETHD" OrElse Symbol = "SET" OrElse Symbol = "SET50" OrElse Symbol = "SET100" OrElse Symbol = "SETCLMV" OrElse Symbol = "SETTHSI" OrElse Symbol = "SETWB" OrElse Symbol = "MAI" OrElse Symbol = strSETTHSIUseName OrElse Symbol = strSET50FFUseName OrElse Symbol = strSET100FFUseName OrElse dicIndustry.ContainsKey(Symbol) OrElse dicSector.ContainsKey(Symbol) Then
+                If Symbol.ToUpper = "SSET" OrElse Symbol = "SETHD" OrElse Symbol = "SET" OrElse Symbol = "SET50" OrElse Symbol = "SET100" OrElse Symbol = "SETCLMV" OrElse Symbol = "SETTHSI" OrElse Symbol = "SETWB" OrElse Symbol = "MAI" OrElse Symbol = strSETTHSIUseName OrElse Symbol = strSET50FFUseName OrElse Symbol = strSET100FFUseName OrElse dicIndustry.ContainsKey(Symbol) OrElse (dicIndustryMAI IsNot Nothing AndAlso dicIndustryMAI.ContainsKey(Symbol)) OrElse dicSector.ContainsKey(Symbol) Then
                     ' Sectors are checked before industries, so a name present in both shows the
                     ' sector title. Sectors use Title while industries use TitleEng.
                     If dicSector.ContainsKey(Symbol) Then
                         Controller.FullName = dicSector(Symbol).Title
                     ElseIf dicIndustry.ContainsKey(Symbol) Then
                         Controller.FullName = dicIndustry(Symbol).TitleEng
+                    ElseIf dicIndustryMAI IsNot Nothing AndAlso dicIndustryMAI.ContainsKey(Symbol) Then
+                        Controller.FullName = dicIndustryMAI(Symbol).TitleEng
                     Else
                         Controller.FullName = Symbol
                     End If
