@@ -30,7 +30,7 @@ Public Class TechnicalAnalysis
 
                 .wcTechnicalAnalysis1 = New TorneRel.Windows.Forms.TechnicalAnalysis.wcTechnicalAnalysis
 
-                .Name = "wcTechnicalAnalysis1"
+                .wcTechnicalAnalysis1.Name = "wcTechnicalAnalysis1"
                 .wcTechnicalAnalysis1.KeyAuth = MainConfig.UserID
                 .wcTechnicalAnalysis1.IsSupportSET100FF = bIsSupportSET100FF
                 .wcTechnicalAnalysis1.IsSupportSET50FF = bIsSupportSET50FF
@@ -288,7 +288,7 @@ Public Class TechnicalAnalysis
     Private Sub CheckSaveProfileName()
         Try
             Dim strName As String = Controller.GetParameter(My.Resources.resModuleProperty.TEXT_TEMPLATE_NAME)
-            If strName <> "" AndAlso wcTechnicalAnalysis1.ComboBoxProfile.AutoCompleteCustomSource.Contains(strName) Then
+            If strName <> "" AndAlso wcTechnicalAnalysis1.ComboBoxProfile.Items.Contains(strName) Then
                 wcTechnicalAnalysis1.ComboBoxProfile.Text = strName
             Else
                 wcTechnicalAnalysis1.ComboBoxProfile.Text = ""
