@@ -1417,6 +1417,7 @@ Public Class TemplateCollection
     Public Sub SelectNextControl()
 
         Dim index As Integer
+        Dim bWrapped As Boolean = False
 
         Try
             If ActiveTemplate Is Nothing Then Return
@@ -1424,6 +1425,8 @@ Public Class TemplateCollection
 
             For index = ActiveTemplate.Windows.IndexOf(ActiveTemplate.CurrentForm) + 1 To ActiveTemplate.Windows.Count
                 If index > ActiveTemplate.Windows.Count - 1 Then
+                    If bWrapped Then Exit For
+                    bWrapped = True
                     index = 0
                     If ActiveTemplate.Windows.Item(index).Form.Visible = True Then
                         ActiveTemplate.Windows.Item(index).Form.Active()
@@ -1466,11 +1469,12 @@ Public Class TemplateCollection
                 ActiveTemplate = tmpTemplate
                 tmpTemplate.Filename = MainConfig.LocalTemplatePath & "\" & TemplateName & ".xml"
                 tmpTemplate.CreateWindows()
+                For index As Integer = 0 To tmpTemplate.Windows.Count - 1
+                    DisableLinkProcess(tmpTemplate.Windows.Item(index), 0)
+                Next
+            Else
+                tmpTemplate = ActiveTemplate
             End If
-
-            For index As Integer = 0 To tmpTemplate.Windows.Count - 1
-                DisableLinkProcess(tmpTemplate.Windows.Item(index), 0)
-            Next
 
         End If
         tmpTemplate.Filename = MainConfig.LocalTemplatePath & "\" & TemplateName & ".xml"
@@ -1572,8 +1576,11 @@ Public Class TemplateCollection
                 sBuff = .GetTemplateBinaryFile(Name & "|" & System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width & "|" & System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height)
             End With
             out = New System.IO.FileStream(MainConfig.LocalTemplatePath & "\" & Name & ".xml", System.IO.FileMode.Create, System.IO.FileAccess.ReadWrite)
-            out.Write(sBuff, 0, sBuff.Length)
-            out.Close()
+            Try
+                out.Write(sBuff, 0, sBuff.Length)
+            Finally
+                out.Close()
+            End Try
             bResult = True
         Catch ex As Exception
             bResult = False
