@@ -872,6 +872,9 @@ Public Class Ticker
                         .Add(Controller.ParameterBuilder("FILTER_SELL_VAL_NUMBER", wcTickerSET1.FilterSellValNumber))
 
                         .Add(Controller.ParameterBuilder("TEXT_FILTER_DERIVATIVEWARRANT", CStr(wcTickerSET1.FilterDerivativeWarrant)))
+                        .Add(Controller.ParameterBuilder("TEXT_FILTER_DR", CStr(wcTickerSET1.FilterDR)))
+                        .Add(Controller.ParameterBuilder("TEXT_FILTER_ETF", CStr(wcTickerSET1.FilterETF)))
+                        .Add(Controller.ParameterBuilder("TEXT_FILTER_LIETF", CStr(wcTickerSET1.FilterLIETF)))
                         .Add(Controller.ParameterBuilder("TEXT_FILTER_SETHD", CStr(wcTickerSET1.FilterSETHD)))
                         .Add(Controller.ParameterBuilder("BuySellColorStyle", CStr(wcTickerSET1.DisplayBuySellStyle)))
                         .Add(Controller.ParameterBuilder("TEXT_FILTER_SSET", CStr(wcTickerSET1.FiltersSET)))
