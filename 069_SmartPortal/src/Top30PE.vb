@@ -27,7 +27,7 @@ Public Class Top30PE
         Try
             With Me
                 .wcTop30PE1 = New TorneRel.Windows.Forms.Top30PE.wcTop30PE
-                .Name = "wcTop30PE1"
+                .wcTop30PE1.Name = "wcTop30PE1"
                 .wcTop30PE1.KeyAuth = MainConfig.UserID
                 .wcTop30PE1.SetIProxy = MainConfig.Myproxy
                 .wcTop30PE1.SetMyHttpVersion = MainConfig.ProtocalVersion
