@@ -88,6 +88,7 @@ Public Class TopActive
             If dictPermission.ContainsKey(FeatureTypeID) Then
                 Dim clsParam As clsParameters = Nothing
                 For iParamCount As Integer = 0 To dictPermission(FeatureTypeID).ParamList.Count - 1
+                    Try
                     clsParam = dictPermission(FeatureTypeID).ParamList(iParamCount)
                     ' Parameter names match the enum member names without regard to case. Names
                     ' that match no member are ignored.
@@ -95,7 +96,7 @@ Public Class TopActive
                         Case ParameterString.DISPLAY_ADVANCE_MODE.ToString.ToUpper
                             ' A value of 0 disables the feature, 1 enables it, and any other
                             ' number shows it read-only. A non-numeric value throws in CDbl, and
-                            ' the outer Catch then skips every remaining parameter in the list.
+                            ' that parameter alone is logged and skipped.
                             If CDbl(clsParam.Value) = CDbl(0) Then
                                 wcTopActive1.DisplayAdvanceMode = TorneRel.Windows.Forms.Top30Active.enumPermission.Disable
                             ElseIf CDbl(clsParam.Value) = CDbl(1) Then
@@ -134,6 +135,9 @@ Public Class TopActive
                         Case ParameterString.MAX_AVGVAL5.ToString.ToUpper
                             wcTopActive1.MaxAvgVal5 = clsParam.Value
                     End Select
+                    Catch exParam As Exception
+                        AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & exParam.Message & ", " & GetErrorLineNumber(exParam))
+                    End Try
                 Next iParamCount
             End If
         Catch ex As Exception
