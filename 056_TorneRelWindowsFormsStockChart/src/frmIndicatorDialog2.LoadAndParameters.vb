@@ -265,7 +265,15 @@ Partial Public Class frmIndicatorDialog2
                 Catch ex As Exception
 
                 End Try
+                ' CreateIndicator logs its own errors and then adds nothing, so the last indicator
+                ' below would be an older one; that failure is told here instead.
+                Dim nIndicators As Integer = MainChart.ActiveChart.Indicators.Count
                 MainChart.CreateIndicator(objProp, Nothing)
+                If MainChart.ActiveChart.Indicators.Count = nIndicators Then
+                    Submitted = False
+                    MessageBox.Show("The indicator could not be created.", "Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                    Exit Sub
+                End If
 
                 ' Page count minus one equals the number of panel tabs. For example, 3 pages (all,
                 ' Panel 0, Panel 1) with 3 panels adds only "Panel 2".
