@@ -63,9 +63,8 @@ Partial Public Class frmIndicatorDialog2
                     Dim bHistogramCondition As Boolean = False
 
                     If Not bHistogramCondition Then
-                        ' Indicator series names must be at least five characters long. The first
-                        ' five are dropped for display, and a shorter name makes Substring throw.
-                        sser.DisplayName = sser.Name.Substring(5, sser.Name.Length - 5)
+                        ' Drops the prefix up to the first dot, e.g. "@008." or "@PTT."
+                        sser.DisplayName = Mid(sser.Name, InStr(sser.Name, ".") + 1)
                         cmbSource.Items.Add(sser)
                         cmbSource2.Items.Add(sser)
                     End If
