@@ -505,7 +505,7 @@ Partial Public Class frmFunctionIndicatorDialog
                 objbtnColor.Enabled = False
                 ColorDialog1.Color = objbtnColor.BackColor
                 ColorDialog1.ShowDialog()
-                If ColorDialog1.Color <> objProp.LineSeries(Index).LineColor AndAlso Index <= objProp.LineSeries.Count - 1 Then
+                If Index <= objProp.LineSeries.Count - 1 AndAlso ColorDialog1.Color <> objProp.LineSeries(Index).LineColor Then
                     objbtnColor.BackColor = ColorDialog1.Color
                     objProp.LineSeries(Index).LineColor = objbtnColor.BackColor
                     objProp.PropertyChanged = (True)
@@ -772,9 +772,8 @@ Partial Public Class frmFunctionIndicatorDialog
                     objSerie2.Name = oListTempIndy(I).Series(J).Name
                     Dim IsAdd As Boolean = False
                     If Not IsAdd Then
-                        ' Display drops the first five characters of the series name, so names
-                        ' shorter than five characters would throw here.
-                        objSerie2.DisplayName = objSerie2.Name.Substring(5, objSerie2.Name.Length - 5)
+                        ' Drops the prefix up to the first dot, e.g. "@008." or "@PTT."
+                        objSerie2.DisplayName = Mid(objSerie2.Name, InStr(objSerie2.Name, ".") + 1)
                         cmbSource.Items.Add(objSerie2)
                         cmbSource2.Items.Add(objSerie2)
                     End If
@@ -821,7 +820,7 @@ Partial Public Class frmFunctionIndicatorDialog
             ipos = InStr(srcName, "{", CompareMethod.Text)
             iPos2 = InStr(srcName, "}", CompareMethod.Text)
             index = Mid(srcName, ipos + 1, iPos2 - ipos - 1)
-            sname = String.Format(srcName, MainChart.ActiveChart.Symbols(index))
+            sname = srcName.Replace(Mid(srcName, ipos, iPos2 - ipos + 1), MainChart.ActiveChart.Symbols(index))
         Else
             If srcName <> MainChart.ActiveChart.Symbols(0) AndAlso srcName.Substring(0, 1) <> "@" Then
                 srcName = MainChart.ActiveChart.Symbols(0)
