@@ -23,8 +23,8 @@ Partial Public Class frmIndicatorDialog
                 ColorDialog1.Color = btnColor.BackColor
                 ColorDialog1.ShowDialog()
 
-                If ColorDialog1.Color <> objProp.LineSeries(i).LineColor Then
-                    If i <= objProp.LineSeries.Count - 1 Then
+                If i <= objProp.LineSeries.Count - 1 Then
+                    If ColorDialog1.Color <> objProp.LineSeries(i).LineColor Then
                         btnColor.BackColor = ColorDialog1.Color
                         objProp.LineSeries(i).LineColor = btnColor.BackColor
 
@@ -404,7 +404,7 @@ Partial Public Class frmIndicatorDialog
             ' The text between the braces is converted implicitly to Integer, so non-numeric text
             ' throws InvalidCastException.
             symbolIndex = Mid(srcName, startIndex + 1, endIndex - startIndex - 1)
-            Return String.Format(srcName, MainChart.ActiveChart.Symbols(symbolIndex))
+            Return srcName.Replace(Mid(srcName, startIndex, endIndex - startIndex + 1), MainChart.ActiveChart.Symbols(symbolIndex))
         Else
             If srcName <> MainChart.ActiveChart.Symbols(0) Then
                 If srcName.Substring(0, 1) <> "@" Then
