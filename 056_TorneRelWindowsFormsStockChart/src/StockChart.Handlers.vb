@@ -58,6 +58,7 @@ Partial Public Class StockChart
     Private Sub IndicatorBuilderToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles IndicatorBuilderToolStripMenuItem.Click, ScriptOutputToolStripMenuItem.Click
         frmIndyBuilderList = New frmIndicatorCustom(TS_OUTPUT, Me)
         frmIndyBuilderList.ShowDialog()
+        frmIndyBuilderList.Dispose()
     End Sub
 
     Private Sub ContextChart_PriceStyleProperties_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ContextChart_PriceStyleProperties.Click
