@@ -190,6 +190,42 @@ Public Class Part056Tests
         Next
     End Sub
 
+    <Fact>
+    Public Sub ExpertSimulationShowsEveryResultAndTradeOnItsOwnRow()
+        Using control As StockChart = LoadedControl()
+            ' A heading line and a line that is no trade come before the rows the grids show.
+            Dim expert As New TechnicalEC With {
+                .strBackTest = String.Join(vbCrLf, "Back test", "Summary", "Net Profit: 120", "Trades: 2"),
+                .strTradeLog = String.Join(vbCrLf, "Trade log", "2024-01-02,LONG,10", "2024-01-04,SHORT,12")}
+            control.ActiveChart.Indicators.Add(New Indicator With {.ObjProperty = expert})
+            Using f As New frmSimulatePanel With {.MainChart = control}
+                f.Show()
+                Dim grid As Func(Of String, Object) = Function(name) GetType(frmSimulatePanel).GetProperty(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+                Dim cell As Func(Of String, Integer, Integer, String) = Function(name, row, col) CStr(CallByName(grid(name), "TextMatrix", CallType.Get, row, col)).Trim
+                WaitFor(Function() CType(f.Controls.Find("lsbIndicators", True).Single(), ListBox).Items.Count > 0)
+                Assert.Equal({"Net Profit", "120", "Trades", "2"}, {cell("StockGridList", 1, 1), cell("StockGridList", 1, 2), cell("StockGridList", 2, 1), cell("StockGridList", 2, 2)})
+                Assert.Equal({"BUY", "10", "SELL", "12"}, {cell("StockGridListTradeLog", 1, 2), cell("StockGridListTradeLog", 1, 3), cell("StockGridListTradeLog", 2, 2), cell("StockGridListTradeLog", 2, 3)})
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ScaleMaximumStepsUpWhenTheMajorTickBoxHoldsNoNumber()
+        Using control As StockChart = LoadedControl()
+            Using f As New frmAdjustScale2 With {.MainChart = control}
+                f.Show()
+                f.RefreshPanelList()
+                Dim box As Func(Of String, Control) = Function(name) f.Controls.Find(name, True).Single()
+                box("txtMax").Text = "200"
+                box("txtIncMajor").Text = "x"
+                ' The step is then 5% of the maximum.
+                CType(box("btnIncMax"), Button).PerformClick()
+                Assert.Equal("210", box("txtMax").Text)
+                Assert.Equal(control.GetChartPanelMajorTick(0), CDbl(box("txtIncMajor").Text))
+            End Using
+        End Using
+    End Sub
+
     ' The control as the chart window sets it up (KeyAuth, Url at the stand-in, a cache folder),
     ' hosted on a shown form; Open enters a command and pumps events until the load ends.
     Private Function ServerControl() As StockChart
