@@ -203,9 +203,9 @@ SET_POPC_LABEL:
 
             End If
 
-            ' Highlights are undone only while a tooltip is active and the web-service lookups
-            ' have loaded, mirroring the conditions under which MouseOver set them.
-            If ToolTip1.Active AndAlso FlagGetWs Then
+            ' Highlights are undone only while a tooltip is active, which MouseOver always leaves
+            ' set after it runs.
+            If ToolTip1.Active Then
                 Dim bgHighLightColor As Color = m_BgColor
                 If o3BBO IsNot Nothing AndAlso Row = 4 AndAlso Col = 3 AndAlso m_SymbolList <> "" AndAlso o3BBO.Flag <> "" AndAlso CheckCursorFlag(o3BBO.Flag) Then
                     bSetBgColor = True
