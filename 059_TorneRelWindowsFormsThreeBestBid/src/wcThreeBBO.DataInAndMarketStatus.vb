@@ -25,7 +25,9 @@ Partial Public Class wcThreeBBO
             ComboBox_AutoComplete.Text = m_SymbolList
             oleft = oGridList.GetCellLeft(2, 1)
             otop = oGridList.GetCellTop(2, 1)
+            Dim oldFont As Font = ComboBox_AutoComplete.Font
             ComboBox_AutoComplete.Font = ftsymbol
+            If ComboBox_AutoComplete.Parent IsNot Nothing AndAlso oldFont IsNot ComboBox_AutoComplete.Parent.Font Then oldFont.Dispose()
             ComboBox_AutoComplete.Top = CInt(otop)
             ComboBox_AutoComplete.Left = CInt(oleft)
             ComboBox_AutoComplete.Width = oGridList.ColumnWidth(1)
