@@ -1210,7 +1210,7 @@ Partial Public Class wcThreeBBO
 
                         new_color = NoChgColor
 
-                        If IsNumeric(o3BBO.PO) Then
+                        If (Not o3BBO Is Nothing) AndAlso IsNumeric(o3BBO.PO) Then
 
                             If ((o3BBO.BasePrice = 0) OrElse (CDbl(o3BBO.PO) = 0)) Then
                                 new_color = NoChgColor
