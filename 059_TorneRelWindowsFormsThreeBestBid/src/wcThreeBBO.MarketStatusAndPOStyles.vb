@@ -182,6 +182,7 @@ Partial Public Class wcThreeBBO
                     Exit For
                 End If
             Catch ex As Exception
+                mdlFunction.AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString, ex)
             End Try
         Next
     End Sub
