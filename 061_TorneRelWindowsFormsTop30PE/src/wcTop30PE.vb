@@ -749,6 +749,7 @@ Public Class wcTop30PE
 
     Private Sub GetDC()
         Try
+            If gDC IsNot Nothing Then gDC.Dispose()
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
         Catch ex As Exception
 
