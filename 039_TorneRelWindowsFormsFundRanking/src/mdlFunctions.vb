@@ -166,8 +166,8 @@ Module mdlFunctions
     Public Function IsValidCriteriaName(ByVal strName As String) As Boolean
         Dim blnRet As Boolean = False
         Try
-            If InStr(strName, "@", CompareMethod.Text) > 0 Then
-                MessageBox.Show("Invalid criteria name, not allow to use '@' in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+            If strName.IndexOfAny(New Char() {"@"c, "\"c, "/"c, ":"c, "*"c, "?"c, Chr(34), "<"c, ">"c, "|"c}) >= 0 Then
+                MessageBox.Show("Invalid criteria name, not allow to use any of @ \ / : * ? "" < > | in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
                 Exit Function
             End If
 
