@@ -405,8 +405,8 @@ Module mdlFunctions
 
         Try
 
-            If InStr(strName, "@", CompareMethod.Text) > 0 Then
-                MessageBox.Show("Invalid criteria name, not allow to use '@' in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
+            If strName.IndexOfAny(New Char() {"@"c, "\"c, "/"c, ":"c, "*"c, "?"c, Chr(34), "<"c, ">"c, "|"c}) >= 0 Then
+                MessageBox.Show("Invalid criteria name, not allow to use any of @ \ / : * ? "" < > | in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
             ElseIf dictCriteria.ContainsKey(strName) Then
                 ' A taken name gets a different message when the existing entry is a default
                 ' criteria.
