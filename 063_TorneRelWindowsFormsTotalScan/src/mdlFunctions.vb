@@ -736,10 +736,10 @@ Module mdlFunctions
 
     Public Function IsValidCriteriaName(ByVal strName As String) As Boolean
         Try
-            ' A name containing '@', or one already in dictCriteria, shows a warning and returns
-            ' False. True only when both checks pass.
-            If InStr(strName, "@") > 0 Then
-                MessageBox.Show("Not allow to use '@' in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
+            ' A name containing '@' or another character the tooltip names, or one already in
+            ' dictCriteria, shows a warning and returns False. True only when both checks pass.
+            If strName.IndexOfAny(New Char() {"@"c, "\"c, "/"c, ":"c, "*"c, "?"c, Chr(34), "<"c, ">"c, "|"c}) >= 0 Then
+                MessageBox.Show("Not allow to use any of @ \ / : * ? "" < > | in criteria name.", "Alert Warning", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             ElseIf dictCriteria.ContainsKey(strName) Then
                 MessageBox.Show("Criteria name '" & strName & "' was already exist!", "Confirm", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Else
