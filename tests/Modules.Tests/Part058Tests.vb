@@ -65,6 +65,19 @@ Public Class Part058Tests
     End Sub
 
     <Fact>
+    Public Sub AQuoteRecordOf88FieldsIsShown()
+        Using wc As wcThreeBBO = Loaded("PTT", "SET")
+            Dim oGrid As StockGridList = ControlDriver.FieldOf(wc, "oGridList")
+            ' The Cmd 005 reply of AOT as a server without the four trailing underlying fields sends it.
+            Dim arrFields As String() = oFixture.NewService().ReturnValue("USER", "005", "AOT").Split(";"c).Take(88).ToArray()
+            Dim e As Object = Activator.CreateInstance(GetType(TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs),
+                Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, New Object() {New Object() {String.Join(";", arrFields)}, Nothing, False, Nothing}, Nothing)
+            GetType(wcThreeBBO).GetMethod("ws_ReturnValueCompleted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(wc, {Nothing, e})
+            Assert.Equal(Format(CDbl(arrFields(1)), "#,##0.00"), oGrid.TextMatrix(2, 2))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ASymbolOutsideTheListKeepsTheShownQuote()
         Using wc As wcThreeBBO = Loaded("PTT", "SET")
             Dim bRequested As Boolean

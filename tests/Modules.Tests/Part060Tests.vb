@@ -85,4 +85,17 @@ Public Class Part060Tests
         Assert.Equal("", oGrid.TextMatrix(3, 2))
     End Sub
 
+    <Fact>
+    Public Sub ABoardOfMoreThan256SymbolsShowsTheTradesOfItsSymbols()
+        ' A linked board of 300 symbols, as 069 Template hands it over (BoardSymbolList).
+        Dim oControl As wcTickers = LoadTicker()
+        oControl.FilterType = FilType.Board
+        oControl.BoardSymbolList = String.Join(";", Enumerable.Range(1, 299).Select(Function(i) "S" & i)) & ";KBANK"
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridlist"), clsGridList.clsGridList)
+        oControl.DataIn(Part012Tests.LeLine("PTT", "35.00", "0.75", "34.25", "0"))
+        oControl.DataIn(Part012Tests.LeLine("KBANK", "149.00", "1.00", "148.00", "0"))
+        Assert.Equal("KBANK", oGrid.TextMatrix(2, 2))
+        Assert.Equal("", oGrid.TextMatrix(3, 2))
+    End Sub
+
 End Class
