@@ -505,11 +505,12 @@ Partial Public Class wcTotalScan
 
                 mdlMain.dictCriteria.Clear()
 
-                ' Two criteria with different No but the same name make Add throw. The outer
-                ' handler logs it and skips the remaining steps, so bInitialCombobox stays
-                ' unchanged.
+                ' Of two criteria with different No but the same name, the one with the lower No
+                ' keeps the name and the other is skipped.
                 For Each oCriteria In oSortListOfCriteria.Values
-                    mdlMain.dictCriteria.Add(oCriteria.Criteria, oCriteria)
+                    If Not mdlMain.dictCriteria.ContainsKey(oCriteria.Criteria) Then
+                        mdlMain.dictCriteria.Add(oCriteria.Criteria, oCriteria)
+                    End If
 
                 Next
                 ' With no default record, the first name enumerated from dictCriteria becomes the
