@@ -278,6 +278,7 @@ Partial Public Class frmConditionSetting
             End If
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod.DeclaringType.ToString, ex)
+            If RefTotalScan IsNot Nothing Then RefTotalScan.SaveCriteria = "Select Criteria"
         End Try
     End Sub
     ''' <summary>
