@@ -55,10 +55,9 @@ Partial Public Class frmConditionSettingCloud
             For Each row As DataGridViewRow In dgvConditions.Rows
                 If RefTotalScan.oConditions.Conditions.Contains(CType(row.Tag, clsCondition)) Then
                     If TypeOf row.Cells(0) Is DataGridViewCheckBoxCell Then
-                        ' Writes by row position, not by the condition found in Tag, so grid rows
-                        ' must stay in the same order as oConditions.Conditions, as a full
-                        ' RefreshConditons rebuild leaves them.
-                        RefTotalScan.oConditions.Conditions.Item(row.Index).Active = CBool(row.Cells(0).Value)
+                        ' Each row's Tag holds its condition, so the tick is written to that
+                        ' condition whatever order the grid rows are in.
+                        CType(row.Tag, clsCondition).Active = CBool(row.Cells(0).Value)
                     End If
                 End If
             Next row
