@@ -507,7 +507,7 @@ Partial Public Class frmConditionSettingCloud
                                     .Condition = cmbValuationValue.Text & " " & cmbOperatorVal.Text & " " & cmbIndicatorDisplayPeriods3.Text
                                 End If
 
-                                If cmbIndicatorDisplayPeriods3.SelectedItem IsNot Nothing AndAlso TypeOf cmbIndicatorDisplayPeriods3.SelectedItem Is clsConfiguration Then
+                                If Not rdbValue2.Checked AndAlso cmbIndicatorDisplayPeriods3.SelectedItem IsNot Nothing AndAlso TypeOf cmbIndicatorDisplayPeriods3.SelectedItem Is clsConfiguration Then
 
                                     ' A period is stored only when the compared indicator's name
                                     ' passes IsTypeOf against the configurations. Otherwise Period
