@@ -194,10 +194,12 @@ Partial Public Class frmConditionSetting
                 Select Case cfg.Mode
 
                     ' In BOTH mode the text box must be filled when the value radio is checked,
-                    ' and any text entered must be numeric even when comparing against an
-                    ' indicator.
+                    ' the second indicator when it is not, and any text entered must be numeric
+                    ' even when comparing against an indicator.
                     Case enumCompareMode.BOTH
                         If rdbValue1.Checked = True AndAlso txtValueIndicator.Text = "" Then
+                            bResult = False
+                        ElseIf rdbValue1.Checked = False AndAlso Me.cmbIndicatorTechnicalPeriods2.Text = "" Then
                             bResult = False
                         ElseIf txtValueIndicator.Text <> "" AndAlso Not IsNumeric(txtValueIndicator.Text) Then
                             bResult = False
