@@ -54,4 +54,16 @@ Public Class Part064Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ADcLineForATradeNotListedLeavesTheSymbolsTotals()
+        Using oForm As New Form With {.Width = 800, .Height = 400}
+            ' Today, all boards: PTT's big lots 900301 and 900303 (2,500,000 shares); 900999 is none of them.
+            Dim oGrid = LoadedReport(oForm, "ALL", Nothing)
+            CType(oForm.Controls(0), wcTradeReportSummary).DataIn("DC,900999;1101;500000;35.00;B;15:00:00;34.25;100;PTT")
+            Dim intRow = RowOf(oGrid, "PTT")
+            Assert.Equal(2, CInt(oGrid.TextMatrix(intRow, idx.Transaction)))
+            Assert.Equal(2500000, CDbl(oGrid.TextMatrix(intRow, idx.Volume)))
+        End Using
+    End Sub
+
 End Class
