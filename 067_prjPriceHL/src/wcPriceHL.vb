@@ -813,6 +813,8 @@ Public Class wcPriceHL
             load_ws.ReturnValueAsync(m_KeyAuth, "019", strSymbolList)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub LoadSymbolList ", ex.Message)
+            FlagGetWs = True
+            RaiseEvent LoadComplete("", "")
         End Try
     End Sub
 
@@ -854,11 +856,13 @@ Public Class wcPriceHL
     End Sub
 
     ''' <summary>
-    ''' Loads the list into page nPageIndex. StartGetWs is raised and FlagGetWs cleared in Finally,
-    ''' so both happen even if the request fails.
+    ''' Loads the list into page nPageIndex. StartGetWs is raised and FlagGetWs cleared first; if the
+    ''' request cannot be sent, FlagGetWs is set again and LoadComplete raised.
     ''' </summary>
     Private Sub GetLoadSymbolList(ByVal strSymbolList As String)
         Try
+            RaiseEvent StartGetWs("", "")
+            FlagGetWs = False
             oPages.ActivePage = oPages.ListOfSymbols(nPageIndex)
             Me.ComboBox_AutoComplete.Visible = False
 
@@ -877,9 +881,8 @@ Public Class wcPriceHL
             load_ws.ReturnValueAsync(m_KeyAuth, "019", strSymbolList)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub GetLoadSymbolList ", ex.Message)
-        Finally
-            RaiseEvent StartGetWs("", "")
-            FlagGetWs = False
+            FlagGetWs = True
+            RaiseEvent LoadComplete("", "")
         End Try
     End Sub
 
@@ -1543,7 +1546,9 @@ SkipCalculate:
                 CType(sender, Timer).Stop()
                 sender = Nothing
             End If
+            Dim tmpActiveSymbol As clsSymbol = oPages.ActiveSymbol
             ClearDataAtRow(intTempCurIdx)
+            oPages.ActiveSymbol = tmpActiveSymbol
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub tmConfirmClearAgian_Tick ", ex.Message)
@@ -2008,6 +2013,7 @@ SkipCalculate:
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Resize
         If Loaded = True Then
             Me.ComboBox_AutoComplete.Visible = False
+            gDC = Nothing
             Call ResizePictureBox()
             Call GetDC()
             Me.PictureBox1.Refresh()
@@ -2015,12 +2021,18 @@ SkipCalculate:
     End Sub
 
     ''' <summary>
-    ''' A new Graphics for the picture box handle is created on each call and shared with the grid
-    ''' for cell-level drawing.
+    ''' A Graphics for the picture box handle is created on first use and after a resize or a new
+    ''' handle, and shared with the grid for cell-level drawing.
     ''' </summary>
     Private Sub GetDC()
-        gDC = Graphics.FromHwnd(Me.PictureBox1.Handle)
+        If gDC Is Nothing Then
+            gDC = Graphics.FromHwnd(Me.PictureBox1.Handle)
+        End If
         oGridList.gDC = gDC
+    End Sub
+
+    Private Sub PictureBox1_HandleCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.HandleCreated
+        If gDC IsNot Nothing Then gDC = Graphics.FromHwnd(Me.PictureBox1.Handle)
     End Sub
 
     ''' <summary>
