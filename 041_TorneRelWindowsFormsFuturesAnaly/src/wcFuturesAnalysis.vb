@@ -1462,6 +1462,8 @@ NoMatchValue:
             load_ws.ReturnValueAsync(m_KeyAuth, "097", strValue)
         Catch ex As Exception
             RaiseEvent SendErrorMsg(Reflection.MethodBase.GetCurrentMethod.ToString, ex.Message)
+            RaiseEvent LoadComplete("", "TFEX")
+            bGetWs = True
         Finally
             PictureBox1.Refresh()
         End Try
@@ -1499,6 +1501,8 @@ NoMatchValue:
             load_ws.ReturnValueAsync(m_KeyAuth, "097", strValue)
         Catch ex As Exception
             RaiseEvent SendErrorMsg(Reflection.MethodBase.GetCurrentMethod.ToString, ex.Message)
+            RaiseEvent LoadComplete("", "TFEX")
+            bGetWs = True
         Finally
             PictureBox1.Refresh()
         End Try
