@@ -84,6 +84,7 @@ Public Class clsFlashActive
                 End If
             Next
         Catch ex As Exception
+            sender.stop()
             Throw New Exception("Sub FlashBgActive(" & ex.Message)
         Finally
             ' Runs even when an exception is rethrown, so the data-in flag is always cleared after
@@ -144,7 +145,8 @@ Public Class clsFlashActive
                 End If
             Next
         Catch ex As Exception
-            Throw New Exception
+            sender.stop()
+            Throw
         End Try
 
     End Sub
