@@ -28,6 +28,7 @@ Public Class clsFlashActive
                 sender.Stop()
             End If
         Catch ex As Exception
+            sender.Stop()
             Throw New Exception("clsFlash Sub ActiveFlash " & ex.Message)
         End Try
     End Sub
