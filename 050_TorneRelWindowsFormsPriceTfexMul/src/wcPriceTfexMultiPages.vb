@@ -1091,12 +1091,17 @@ Public Class wcPriceTfexMultiPages
     End Sub
 
     ''' <summary>
-    ''' Each direct draw takes a new Graphics for PictureBox1's window and shares it with oGridList.
-    ''' Flash helpers get gDC as it is at the moment they are created.
+    ''' A Graphics for PictureBox1's window is taken on first use and after a resize or a new
+    ''' handle, and shared with oGridList. Flash helpers get gDC as it is at the moment they are
+    ''' created.
     ''' </summary>
     Private Sub GetDC()
-        gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
+        If gDC Is Nothing Then gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
         oGridList.gDC = gDC
+    End Sub
+
+    Private Sub PictureBox1_HandleCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.HandleCreated
+        If gDC IsNot Nothing Then gDC = System.Drawing.Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
 
     ''' <summary>
@@ -2382,6 +2387,7 @@ Public Class wcPriceTfexMultiPages
     ''' </summary>
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Resize
         If bLoaded Then
+            gDC = Nothing
             VisibleComboBox()
             ResizePictureBox()
             GetDC()
