@@ -1846,17 +1846,20 @@ Public Class wcScanBuySellTrend
 
     End Sub
     ''' <summary>
-    ''' Creates a new Graphics on the picture box each call and hands it to the grid. Single-cell
-    ''' redraws use it outside Paint.
+    ''' Creates a Graphics on the picture box on first use and after a resize or a new handle, and
+    ''' hands it to the grid. Single-cell redraws use it outside Paint.
     ''' </summary>
     Private Sub GetDC()
 
         Try
-            gDC = Graphics.FromHwnd(PictureBox1.Handle)
+            If gDC Is Nothing Then gDC = Graphics.FromHwnd(PictureBox1.Handle)
             oGridList.gDC = gDC
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub GetDC ", ex.Message)
         End Try
+    End Sub
+    Private Sub PictureBox1_HandleCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.HandleCreated
+        If gDC IsNot Nothing Then gDC = Graphics.FromHwnd(PictureBox1.Handle)
     End Sub
     Private Sub SetEnableControl(ByVal bEnable As Boolean)
         Try
@@ -2407,6 +2410,7 @@ Public Class wcScanBuySellTrend
     ''' </summary>
     Private Sub PictureBox1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.Resize
         Try
+            If gDC IsNot Nothing Then gDC = Graphics.FromHwnd(PictureBox1.Handle)
             ResizePicturebox()
             PictureBox1.Refresh()
         Catch ex As Exception
