@@ -734,6 +734,8 @@ Public Class ucComparativeRelativeStrength
             Next
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
+        Finally
+            oFont.Dispose()
         End Try
     End Sub
 
