@@ -679,6 +679,8 @@ Public Class ucPriceFundMultiPage
             Next
         Catch ex As Exception
             DetectErrorMsg(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
+        Finally
+            gFont.Dispose()
         End Try
     End Sub
     ''' <summary>
