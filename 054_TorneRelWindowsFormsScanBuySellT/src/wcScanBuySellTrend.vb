@@ -242,6 +242,8 @@ Public Class wcScanBuySellTrend
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColWidth ", ex.Message)
+        Finally
+            If F IsNot Nothing Then F.Dispose()
         End Try
     End Sub
 
