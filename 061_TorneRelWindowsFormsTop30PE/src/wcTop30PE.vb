@@ -1091,6 +1091,8 @@ Public Class wcTop30PE
 
             RaiseEvent SendErrorMsg("Sub SetMinColWidth ", ex.Message)
 
+        Finally
+            If FontGrid IsNot Nothing Then FontGrid.Dispose()
         End Try
     End Sub
 
