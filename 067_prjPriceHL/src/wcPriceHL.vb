@@ -569,6 +569,8 @@ Public Class wcPriceHL
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetMinColumnWidth ", ex.Message)
+        Finally
+            TextFont.Dispose()
         End Try
     End Sub
 
