@@ -143,6 +143,7 @@ Partial Public Class wcPortfolioTFEX
         Dim ResultString As String = ""
         Dim ArrResult() As String = Nothing
         Dim ArrValue() As String = Nothing
+        Dim bResend As Boolean = False
 
 
         Try
@@ -154,20 +155,23 @@ Partial Public Class wcPortfolioTFEX
             End If
 
             ' A failed call is resent while the count stays below 5: the first call plus four
-            ' retries. GetWS_Count is a Byte and is only incremented here.
+            ' retries. GetWS_Count goes back to 0 after the last resend and on any other reply.
             If InStr(ResultString, "An exception occurred ") > 0 Then
                 GetWS_Count += 1
                 If GetWS_Count < 5 Then
                     FlagGetWs = False
                     SetVisible()
                     LoadWebService.ReturnValueAsync(CStr(KeyAuth), "047", Trim(_SymbolList))
+                    bResend = True
                     RaiseEvent StartGetWs("", "")
                     ' Exit Sub still runs the Finally block. Each failed attempt therefore also
-                    ' paints the grids, raises LoadComplete and sets FlagGetWs back to True.
+                    ' paints the grids and raises LoadComplete, but FlagGetWs stays False.
                     Exit Sub
                 End If
+                GetWS_Count = 0
                 Exit Sub
             End If
+            GetWS_Count = 0
 
             If Not InStr(ResultString, "ERROR") > 0 AndAlso Not InStr(ResultString, "Error") > 0 Then
                 ArrResult = Split(ResultString, "|")
@@ -382,7 +386,7 @@ Partial Public Class wcPortfolioTFEX
             PictureBox3.Refresh()
             PictureBox4.Refresh()
             RaiseEvent LoadComplete("", "")
-            FlagGetWs = True
+            If Not bResend Then FlagGetWs = True
             btnSetting.Enabled = True
         End Try
     End Sub
