@@ -189,15 +189,18 @@ Partial Public Class wcPortfolioTFEX
             End If
 
             ' A service exception is retried through GetWebServicesDefault only while GetWS_Count
-            ' stays under 5, so only the first four failures are retried. Nothing in this handler
-            ' resets the count.
+            ' stays under 5, so four failures in a row are retried. The count goes back to 0 after
+            ' the last retry and on any other reply.
             If InStr(sResult, "An exception occurred ") > 0 Then
                 GetWS_Count += 1
                 If GetWS_Count < 5 Then
                     GetWebServicesDefault()
+                Else
+                    GetWS_Count = 0
                 End If
                 Exit Sub
             End If
+            GetWS_Count = 0
 
             '10/06/2009
             If InStr(sResult, "ERROR") > 0 OrElse InStr(sResult, "Error") > 0 Then
