@@ -56,7 +56,8 @@ Partial Public Class wcRanking
             End If
             If IsError Then
                 ' The retry count goes up by one per failed response. Failures 1 to 4 start
-                ' another request, and the fifth reports the error through SendErrorMsg.
+                ' another request, and the fifth reports the error through SendErrorMsg and sets
+                ' the count back to 0, as a good response does.
                 GetWS_Count += 1
                 If GetWS_Count < 5 Then
                     FlagGetWS = True
@@ -69,7 +70,10 @@ Partial Public Class wcRanking
                     ' had finished. While a retry is still pending, IsError stays True and Finally
                     ' skips all of that.
                     IsError = False
+                    GetWS_Count = 0
                 End If
+            Else
+                GetWS_Count = 0
             End If
             ' Project-open responses raise GetDateTimeServer on every reply, failed ones included,
             ' before any parsing.
