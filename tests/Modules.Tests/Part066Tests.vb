@@ -66,6 +66,22 @@ Public Class Part066Tests
     End Sub
 
     <Fact>
+    Public Sub AVolumeFilterWithTheAverageBoxBlankKeepsALiveSymbolThatPasses()
+        Dim intRequests As Integer
+        Dim oControl As wcCompareAVGVol = LoadCompareAvgVol(intRequests)
+        ' No AvgVal5 bound, %CMPR of 10 or more: AOT's trade at 20.54 % passes and leads.
+        oControl.AvgVal5 = ""
+        oControl.PCMPR = "10"
+        Dim f(44) As String
+        For i As Integer = 0 To 44 : f(i) = "" : Next
+        f(0) = "AOT" : f(1) = "61.75" : f(2) = "2100" : f(9) = "61.50" : f(10) = "0.25" : f(11) = "0.41" : f(14) = "20.54" : f(15) = "10224"
+        f(17) = "62600" : f(19) = "1200" : f(20) = "900" : f(38) = "42.00" : f(40) = "100" : f(41) = "A" : f(42) = "79.75" : f(43) = "43.25"
+        oControl.DataIn("LE," & String.Join(";", f))
+        oControl.DataIn("LE," & String.Join(";", f))
+        Assert.Equal({"AOT", "PTT", "DELTA", "CPALL", "KBANK"}, Column(oControl, idx.Symbol))
+    End Sub
+
+    <Fact>
     Public Sub NextOnTodaysPageAsksForNothing()
         Dim intRequests As Integer
         Dim oControl As wcCompareAVGVol = LoadCompareAvgVol(intRequests)

@@ -63,6 +63,15 @@ Public Class Part067Tests
     End Sub
 
     <Fact>
+    Public Sub AListLongerThanThePageLeavesTheBoardFollowingTrades()
+        ' Six symbols for the page's five rows: the list is not loaded, and AOT's row still follows the feed.
+        Dim oControl As wcPriceHL = LoadPriceHL("AOT")
+        oControl.LoadSymbolList("AOT;SET;PTT;CPALL;KBANK;DELTA", 0)
+        oControl.DataIn(Part012Tests.LeLine("AOT", "62.00", "0.50", "61.50", "0"))
+        Assert.Equal(62.0, CDbl(oControl.oGridList.TextMatrix(2, 6)))
+    End Sub
+
+    <Fact>
     Public Sub LeavesTheRowOfAnUnknownSymbolBlank()
         Dim oGrid As clsGridList.clsGridList = LoadPriceHL("NOSUCH;AOT").oGridList
         Assert.Equal("", oGrid.TextMatrix(2, 1))
