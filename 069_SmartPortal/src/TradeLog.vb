@@ -41,13 +41,13 @@ Public Class TradeLog
                 .TradeLog1.Dock = DockStyle.Fill
                 .AddControl(.TradeLog1)
                 ' The interest-rate lookup can fail without stopping the setup below. That failure
-                ' is discarded silently, and the currency list is then left unset.
+                ' is logged, and the currency list is then left unset.
                 Try
                     SetDefaultStartEndTime()
                     GetTFEXInterestRateSymbol()
                     TradeLog1.ListOfInteratesRateCurrency = ListOfTFEXInterest
                 Catch ex As Exception
-
+                    AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                 End Try
 
 
@@ -235,24 +235,24 @@ Public Class TradeLog
 
     ''' <summary>
     ''' Picks the permission set from the symbol's market list, or from the current TradeLogType
-    ''' when no symbol is given. A missing permission key makes Item throw before DisplayBuySell is
-    ''' reset, so the previous setting stays after the error is logged.
+    ''' when no symbol is given. A market whose permission the user lacks gets none, so buy/sell is
+    ''' hidden.
     ''' </summary>
     Private Sub AssignParameter(Optional ByVal Symbol As String = "")
         Try
             Dim OBJPermission As clsPermission = Nothing
 
             If Symbol <> "" Then
-                If arrSymbolListSET.Contains(Symbol) Then
+                If arrSymbolListSET.Contains(Symbol) AndAlso dictPermission.ContainsKey(FeatureType.TradeLog) Then
                     OBJPermission = dictPermission.Item(FeatureType.TradeLog)
-                ElseIf arrSymbolListTFEX.Contains(Symbol) Then
+                ElseIf arrSymbolListTFEX.Contains(Symbol) AndAlso dictPermission.ContainsKey(FeatureType.TradLogTFEX) Then
                     OBJPermission = dictPermission.Item(FeatureType.TradLogTFEX)
                 End If
             Else
                 'ถ้าชื่อหุ้นยังว่าง
-                If TradeLog1.TradeLogType = TorneRel.Windows.Forms.TradeLog.enumTradeLogType.SET Then
+                If TradeLog1.TradeLogType = TorneRel.Windows.Forms.TradeLog.enumTradeLogType.SET AndAlso dictPermission.ContainsKey(FeatureType.TradeLog) Then
                     OBJPermission = dictPermission.Item(FeatureType.TradeLog)
-                ElseIf TradeLog1.TradeLogType = TorneRel.Windows.Forms.TradeLog.enumTradeLogType.TFEX Then
+                ElseIf TradeLog1.TradeLogType = TorneRel.Windows.Forms.TradeLog.enumTradeLogType.TFEX AndAlso dictPermission.ContainsKey(FeatureType.TradLogTFEX) Then
                     OBJPermission = dictPermission.Item(FeatureType.TradLogTFEX)
                 End If
             End If
