@@ -95,7 +95,7 @@ Partial Public Class Forecast
                 Next
             End If
         Catch ex As Exception
-
+            Call AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
