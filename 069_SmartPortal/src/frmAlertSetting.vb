@@ -56,13 +56,13 @@ Public Class frmAlertSetting
 
         ' Add any initialization after the InitializeComponent() call.
         wcAlertSetting = New TorneRel.Windows.Forms.AlertSettings.AlertSettingsControl
-        ' A failure while loading the TFEX interest-rate symbols is swallowed. The form is still
+        ' A failure while loading the TFEX interest-rate symbols is logged. The form is still
         ' built without them.
         Try
             GetTFEXInterestRateSymbol()
             wcAlertSetting.ListOfTFEXInterest = ListOfTFEXInterest
         Catch ex As Exception
-
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
         InitialPopup()
         UseQueue()
