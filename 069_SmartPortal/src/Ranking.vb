@@ -82,16 +82,16 @@ Partial Public Class Ranking
 
             wcRanking1.Dock = DockStyle.Fill
 
-            ' Interest-rate loading has its own empty catch. A failure there is dropped without a
-            ' log entry, and the rest of setup (RefControl, context menu, UseQueue) still runs. In
-            ' that case ListOfTFEXInterest on the control is not assigned.
+            ' Interest-rate loading has its own catch. A failure there is logged, and the rest of
+            ' setup (RefControl, context menu, UseQueue) still runs. In that case
+            ' ListOfTFEXInterest on the control is not assigned.
             Try
 
                 mdlFunctions.GetTFEXInterestRateSymbol()
                 wcRanking1.ListOfTFEXInterest = mdlMain.ListOfTFEXInterest
 
             Catch ex As Exception
-
+                AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
             End Try
 
 
