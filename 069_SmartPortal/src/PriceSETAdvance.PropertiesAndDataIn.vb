@@ -321,13 +321,13 @@ Partial Public Class PriceSETAdvance
                 .wcPriceSETAdvance1.SupportOrderBookState = mdlFunctions.GetFlagSupportOrderBookState
 
 
-                ' If the TFEX interest-rate lookup fails, the error is ignored so the control is
+                ' If the TFEX interest-rate lookup fails, the error is logged and the control is
                 ' still built. In that case ListOfTFEXInterest is not handed to the control.
                 Try
                     mdlFunctions.GetTFEXInterestRateSymbol()
                     wcPriceSETAdvance1.ListOfTFEXInterest = ListOfTFEXInterest
                 Catch ex As Exception
-
+                    mdlFunctions.AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                 End Try
 
 
