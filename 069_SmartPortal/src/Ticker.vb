@@ -50,12 +50,13 @@ Public Class Ticker
                 Me.wcTickerSET1.ContextMenuStrip = Me.ContextMenuStrip1
 
                 .AddControl(Me.wcTickerSET1)
-                ' Each lookup has its own empty Catch, so a failed load leaves the control without
+                ' Each lookup has its own Catch, so a failed load leaves the control without
                 ' that list but the rest of the setup still runs.
                 Try
                     GetTFEXInterestRateSymbol()
                     Me.wcTickerSET1.ListOfTFEXInterest = ListOfTFEXInterest
                 Catch ex As Exception
+                    AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                 End Try
                 Try
                     GetSupportSymbolPrefixSector()
