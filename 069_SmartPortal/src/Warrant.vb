@@ -755,6 +755,7 @@ RECV_TEXT:
                 ' marshals the clear back.
                 Dim bgWorker As New System.ComponentModel.BackgroundWorker()
                 AddHandler bgWorker.DoWork, AddressOf ClearBgWorker_DoWork
+                AddHandler bgWorker.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
                 bgWorker.RunWorkerAsync()
             End If
         Catch ex As Exception
