@@ -285,6 +285,7 @@ Partial Public Class PriceSETAdvance
         If wcPriceSETAdvance1.bGetWs AndAlso MsgBox("Do you want to clear data of page '" & pageName & "' ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
             Dim thClean As New System.ComponentModel.BackgroundWorker
             AddHandler thClean.DoWork, AddressOf ClearBgWorker_DoWork
+            AddHandler thClean.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
             thClean.RunWorkerAsync()
         End If
     End Sub
