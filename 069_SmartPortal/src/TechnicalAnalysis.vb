@@ -568,6 +568,7 @@ Public Class TechnicalAnalysis
                     Dim LoadSaveProfileBgWorker As System.ComponentModel.BackgroundWorker
                     LoadSaveProfileBgWorker = New System.ComponentModel.BackgroundWorker
                     AddHandler LoadSaveProfileBgWorker.DoWork, AddressOf LoadSaveProfileBgWorker_DoWork
+                    AddHandler LoadSaveProfileBgWorker.RunWorkerCompleted, AddressOf LoadSaveProfileBgWorker_Complate
                     LoadSaveProfileBgWorker.RunWorkerAsync()
                 End If
             End If
