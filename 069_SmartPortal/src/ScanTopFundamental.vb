@@ -495,10 +495,9 @@ Public Class ScanTopFundamental
 
     Public Sub InitialProfile()
         Try
-            ' This worker has no completion handler, so unlike the other two workers it is not
-            ' disposed here.
             Dim bgWorkerInitialProfile As New System.ComponentModel.BackgroundWorker
             AddHandler bgWorkerInitialProfile.DoWork, AddressOf InitialProfileBgWorker_DoWork
+            AddHandler bgWorkerInitialProfile.RunWorkerCompleted, AddressOf InitialProfileBgWorker_Complate
             bgWorkerInitialProfile.RunWorkerAsync()
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
