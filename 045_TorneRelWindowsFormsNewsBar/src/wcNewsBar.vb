@@ -1138,6 +1138,7 @@ Public Class wcNewsBar
                     ' first request below can start before AssignValueToVariable has finished.
                     Dim oAddNoOptions As New BackgroundWorker
                     AddHandler oAddNoOptions.DoWork, AddressOf BgWorkerSetOptions_DoWork
+                    AddHandler oAddNoOptions.RunWorkerCompleted, AddressOf BgWorkerSetOptions_Complete
                     oAddNoOptions.RunWorkerAsync(m_NewsOptions)
                 End If
 
