@@ -198,6 +198,18 @@ Public Class ModuleWindowTests
         Assert.IsType(Of TradeLog)(oOpened.Form)
     End Sub
 
+    <Fact>
+    Public Sub ForeignWindowStaysOnTheBoardChosenOnItsToolbar()
+        dictPermission(FeatureType.ForeignExchange) = New clsPermission With {.FeaturesType = FeatureType.ForeignExchange}
+        Dim oWindow As ModuleController = Open(FeatureType.ForeignIndex, "")
+        Dim oForeign As Foreign = oWindow.Form
+        Assert.True(PumpUntil(Function() oForeign.wcForeign1.oGridIndex.Rows > 0), Logs())
+        oForeign.ToolStripButtonForeign2.PerformClick()
+        Assert.True(PumpUntil(Function() oForeign.wcForeign1.oGridExChg.Rows > 0), Logs())
+        Assert.Equal(FeatureType.ForeignExchange, oWindow.FeatureTypeId)
+        Assert.EndsWith(GetWindowCaption(FeatureType.ForeignExchange), oForeign.Text)
+    End Sub
+
     Friend Shared Function FieldOf(ByVal obj As Object, ByVal strName As String) As Object
         Const Flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.IgnoreCase
         Dim oField As Reflection.FieldInfo = obj.GetType().GetField(strName, Flags)

@@ -66,4 +66,21 @@ Public Class Part069Tests
         Assert.Null(oModule.Form.RefControl)
     End Sub
 
+    <Fact>
+    Public Sub AWindowKeepsItsPlaceInTheMainAreaWhenItOpens()
+        ' The main area lies right of the side panels and below the bars.
+        Dim oMainVar As MyVariable = MainVar
+        MainVar.MaxWidth = 1000 : MainVar.MaxHeight = 800 : MainVar.LeftPos = 100 : MainVar.TopPos = 60
+        Try
+            dictPermission(FeatureType.LastOddLot) = New clsPermission With {.FeaturesType = FeatureType.LastOddLot}
+            Dim oModule As New ModuleController With {.FeatureTypeId = FeatureType.LastOddLot, .Left = 20, .Top = 10, .Width = 50, .Height = 50}
+            oModule.CreateNewForm()
+
+            Assert.Equal(20.0F, oModule.Left)
+            Assert.Equal(10.0F, oModule.Top)
+        Finally
+            MainVar = oMainVar
+        End Try
+    End Sub
+
 End Class
