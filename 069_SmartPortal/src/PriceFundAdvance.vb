@@ -263,10 +263,10 @@ Public Class PriceFundAdvance
                 wcPriceFundAdvance.ClearoPagesList()
                 For i As Integer = 0 To Controller.Pages.Count - 1
                     RowPPage = Controller.Pages(i).RowPerPage
-                    ' A RowPerPage of 0 means unset. Such a page takes the row count of the
-                    ' current page.
+                    ' A RowPerPage of 0 means unset. Such a page takes the row count of its own
+                    ' matrix.
                     If RowPPage = 0 Then
-                        RowPPage = Controller.Pages(curPageIndex).Matrixs.Count
+                        RowPPage = Controller.Pages(i).Matrixs.Count
                     End If
                     wcPriceFundAdvance.InnitialPagesSector(RowPPage)
                 Next
