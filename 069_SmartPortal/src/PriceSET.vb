@@ -746,6 +746,7 @@ Public Class PriceSET
                 curPageName = Button.Name
                 TextBoxName.Name = "txtName"
                 TextBoxName.Size = New System.Drawing.Size(40, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
             End If
             Button.DoubleClickEnabled = True
