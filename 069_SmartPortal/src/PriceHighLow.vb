@@ -372,6 +372,7 @@ Partial Public Class PriceHighLow
                 curPageName = PageButton.Name
                 TextBoxName.Name = "txtName"
                 TextBoxName.Size = New Size(40, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
             End If
 
