@@ -296,6 +296,7 @@ Partial Class PortfolioTFEX
                 Me.curPageName = mButton.Name
                 Me.TextBoxName.Name = "txtName"
                 Me.TextBoxName.Size = New System.Drawing.Size(40, 20)
+                RemoveHandler Me.TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler Me.TextBoxName.KeyDown, AddressOf TxtKeyDown
             End If
             mButton.DoubleClickEnabled = True
