@@ -471,6 +471,7 @@ RECV_TEXT:
             curPageName = Button.Name
             TextBoxName.Name = "txtName"
             TextBoxName.Size = New System.Drawing.Size(40, 20)
+            RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
             AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
         End If
         Button.DoubleClickEnabled = True
