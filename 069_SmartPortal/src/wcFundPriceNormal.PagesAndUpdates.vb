@@ -158,6 +158,7 @@ Partial Public Class wcFundPriceNormal
                 curPageName = btnPageName.Name
                 TextBoxName.Name = "txtName"
                 TextBoxName.Size = New Size(40, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
             End If
             btnPageName.DoubleClickEnabled = True
