@@ -104,6 +104,7 @@ Partial Public Class PriceSETAdvance
                 curPageName = btn.Name
                 Me.TextBoxName.Name = "txtName"
                 Me.TextBoxName.Size = New System.Drawing.Size(120, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 ' The first current-page button created is kept. Later calls do not replace it.
                 If btnCurPage Is Nothing Then
