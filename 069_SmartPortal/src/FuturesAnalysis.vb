@@ -506,6 +506,7 @@ Public Class FuturesAnalysis
 
                 TextBoxName.Name = "txtName"
                 TextBoxName.Size = New System.Drawing.Size(40, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
 
             End If
