@@ -210,6 +210,7 @@ Partial Public Class ImpactStock
                 curPageName = newButton.Name
                 TextBoxName.Name = "txtName"
                 TextBoxName.Size = New System.Drawing.Size(40, 20)
+                RemoveHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
                 AddHandler TextBoxName.KeyDown, AddressOf TxtKeyDown
             End If
 
