@@ -377,7 +377,7 @@ Public Class FuturesAnalysis
 
             Exit Sub
         Catch ex As Exception
-
+            AddErrorToLog(GetCurrentMethod.DeclaringType.ToString & ", " & GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
 
 
