@@ -149,7 +149,7 @@ Public Class frmStandardTemplateNewF
 
                     ' Developer tools stay off except for ids containing "98-" in any case, or the
                     ' ids listed here.
-                    If InStr(MainConfig.UserID, "98-", vbTextCompare) > 0 OrElse MainConfig.UserID.ToLower = "88-tester01" OrElse MainConfig.UserID.ToLower = "01-tester02" OrElse MainConfig.UserID.Trim.ToLower = "15-tester03" Then
+                    If InStr(MainConfig.UserID, "98-", vbTextCompare) > 0 OrElse MainConfig.UserID.Trim.ToLower = "88-tester01" OrElse MainConfig.UserID.Trim.ToLower = "01-tester02" OrElse MainConfig.UserID.Trim.ToLower = "15-tester03" Then
                         .webBrowserTemplate.AllowDevToolsEnabled = True
                     End If
 
