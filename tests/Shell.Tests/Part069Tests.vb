@@ -83,4 +83,18 @@ Public Class Part069Tests
         End Try
     End Sub
 
+    ''' <summary>News bar: a column type given without its file ("7;") still leaves the bar set up, with its menu.</summary>
+    <Fact>
+    Public Sub NewsBarIsSetUpWhenAColumnTypeHasNoFile()
+        Dim oPermission As New clsPermission With {.FeaturesType = FeatureType.News}
+        oPermission.ParamList.Add(New clsParameters With {.Name = "TEXT_EFIN_COLUMN_TYPE_PATH", .Value = Encode("7;|8;/docs/a.htm")})
+        dictPermission(FeatureType.News) = oPermission
+        Using oBar As New NewsBar
+            oBar.CreateNewsControl()
+            Assert.Same(oBar.wcNewBareFin, oBar.RefControl)
+            Assert.Same(oBar.ContextMenuStrip1, oBar.wcNewBareFin.ContextMenuStrip)
+            Assert.Equal("docs/a.htm;;", dictNewseFinColumnTypePath("8"))
+        End Using
+    End Sub
+
 End Class
