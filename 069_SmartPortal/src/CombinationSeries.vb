@@ -19,7 +19,7 @@ Public Class CombinationSeries : Inherits frmMainModule
         Try
             With Me
                 .wcCombinationSeries1 = New wcCombinationSeries
-                .Name = "wcCombinationSeries1"
+                .wcCombinationSeries1.Name = "wcCombinationSeries1"
                 .wcCombinationSeries1.KeyAuth = MainConfig.UserID
                 .wcCombinationSeries1.SetIProxy() = MainConfig.Myproxy
                 .wcCombinationSeries1.SetMyHttpVersion() = MainConfig.ProtocalVersion
