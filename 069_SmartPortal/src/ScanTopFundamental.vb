@@ -386,7 +386,7 @@ Public Class ScanTopFundamental
         Try
             With Me
                 .wcScanTopFundamental1 = New TorneRel.Windows.Forms.ScanTopFundamental.wcScanTopFundamental
-                .Name = "wcScanTopFundamental1"
+                .wcScanTopFundamental1.Name = "wcScanTopFundamental1"
                 .wcScanTopFundamental1.IsSupportSETTHSIChangeName = bIsSupportSETTHSIChangeName
                 .wcScanTopFundamental1.IsSupportSET50FF = bIsSupportSET50FF
                 .wcScanTopFundamental1.IsSupportSET100FF = bIsSupportSET100FF
