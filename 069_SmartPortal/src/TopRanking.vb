@@ -12,7 +12,7 @@ Public Class TopRanking
         Try
             With Me
                 .wcTopRanking1 = New TorneRel.Windows.Forms.TopRanking.wcTopRanking()
-                .Name = "wcTopRanking1"
+                .wcTopRanking1.Name = "wcTopRanking1"
                 .wcTopRanking1.SetIProxy = MainConfig.Myproxy
                 .wcTopRanking1.SetMyHttpVersion = MainConfig.ProtocalVersion
                 .wcTopRanking1.SetMyKeepAlive = MainConfig.KeepAlive
