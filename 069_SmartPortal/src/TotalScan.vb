@@ -107,7 +107,7 @@ Partial Public Class TotalScan
 
             With Me
                 Me.wcTotalScan1 = New wcTotalScan
-                .Name = "wcTotalScan1"
+                Me.wcTotalScan1.Name = "wcTotalScan1"
                 Me.wcTotalScan1.KeyAuth = MainConfig.UserID
                 Me.wcTotalScan1.IsSupportSET100FF = mdlMain.bIsSupportSET100FF
                 Me.wcTotalScan1.IsSupportSET50FF = mdlMain.bIsSupportSET50FF
