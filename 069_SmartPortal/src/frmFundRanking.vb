@@ -323,7 +323,7 @@ Public Class frmFundRanking
                 ' wcFundRanking1 is WithEvents, so assigning the new instance connects every
                 ' Handles wcFundRanking1 handler in this class to it.
                 .wcFundRanking1 = New TorneRel.Windows.Forms.FundRanking.ucFundRanking
-                .Name = "wcFundRanking1"
+                .wcFundRanking1.Name = "wcFundRanking1"
 
                 .wcFundRanking1.KeyAuth = MainConfig.UserID
                 .wcFundRanking1.SetIProxy = MainConfig.Myproxy
