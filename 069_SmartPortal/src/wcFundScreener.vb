@@ -52,7 +52,7 @@ Public Class wcFundScreener
         Try
             With Me
                 .wcFundScreener1 = New TorneRel.Windows.Forms.FundScreener.wcFundScreener
-                .Name = "wcFundScreener1"
+                .wcFundScreener1.Name = "wcFundScreener1"
                 .wcFundScreener1.KeyAuth = MainConfig.UserID
                 .wcFundScreener1.SetIProxy = MainConfig.Myproxy
                 .wcFundScreener1.SetMyHttpVersion = MainConfig.ProtocalVersion
