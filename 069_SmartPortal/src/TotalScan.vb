@@ -158,7 +158,7 @@ Partial Public Class TotalScan
                         Me.wcTotalScan1.SymbolType = enumSymbolType.SET50
                     Case enumSymbolType.SET100.ToString
                         Me.wcTotalScan1.SymbolType = enumSymbolType.SET100
-                    Case enumSymbolType.TFEX.ToString
+                    Case NameOf(enumSymbolType.TFEX)
                         Me.wcTotalScan1.SymbolType = enumSymbolType.TFEX
                     Case "SSET"
                         Me.wcTotalScan1.SymbolType = enumSymbolType.SSET
