@@ -97,4 +97,34 @@ Public Class Part069Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ATfexTickerKeepsItsStockBoardFiltersOffThroughASavedTemplate()
+        dictPermission(FeatureType.TickerTFEXExpand) = New clsPermission With {.FeaturesType = FeatureType.TickerTFEXExpand}
+        Dim oTemplate As New Template With {.Name = "Shell test"}
+        Dim oModule As New ModuleController With {.FeatureTypeId = FeatureType.TickerTFEXExpand, .Width = 50, .Height = 50}
+        oTemplate.Windows.Add(oModule)
+        oModule.CreateNewForm()
+
+        Dim oLoaded As ModuleController = SaveAndLoad(oTemplate).Windows(0)
+        oLoaded.CreateNewForm()
+
+        With CType(oLoaded.Form, Ticker).wcTickerSET1
+            Assert.Equal(TorneRel.Windows.Forms.Tickers.YesNo.No, .FilterDR)
+            Assert.Equal(TorneRel.Windows.Forms.Tickers.YesNo.No, .FilterETF)
+            Assert.Equal(TorneRel.Windows.Forms.Tickers.YesNo.No, .FilterLIETF)
+        End With
+    End Sub
+
+    ''' <summary>SET shares its value with another name of the scan's enum (TypeSet), which its text may give.</summary>
+    <Theory>
+    <InlineData("NVDR", TorneRel.Windows.Forms.ScanTopFundamental.enumSymbolType.NVDR)>
+    <InlineData("SET", TorneRel.Windows.Forms.ScanTopFundamental.enumSymbolType.SET)>
+    Public Sub AFundamentalScanOpenedWithASymbolGroupScansThatGroup(ByVal strGroup As String, ByVal eExpected As TorneRel.Windows.Forms.ScanTopFundamental.enumSymbolType)
+        dictPermission(FeatureType.ScanTopFundamental) = New clsPermission With {.FeaturesType = FeatureType.ScanTopFundamental}
+        Dim oModule As New ModuleController With {.FeatureTypeId = FeatureType.ScanTopFundamental, .Width = 50, .Height = 50, .InitialValue = strGroup}
+        oModule.CreateNewForm()
+
+        Assert.Equal(eExpected, CType(oModule.Form, ScanTopFundamental).wcScanTopFundamental1.SymbolType)
+    End Sub
+
 End Class
