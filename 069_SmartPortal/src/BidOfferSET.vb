@@ -661,7 +661,7 @@ Public Class BidOfferSET
             mdiPortal.OpenGraph(Symbol)
         ElseIf Symbol <> "" AndAlso Col = 3 AndAlso Row = 2 Then '' Open 3BBO
             ' The first enabled link wins, in the order 1 to 4. If none is enabled,
-            ' LinkModuleNumber keeps its existing value. A value of -1 means no link.
+            ' LinkModuleNumber is -1, which means no link.
             If Me.FormLink Then
                 LinkModuleNumber = 1
             ElseIf Me.FormLink2 Then
@@ -670,6 +670,8 @@ Public Class BidOfferSET
                 LinkModuleNumber = 3
             ElseIf Me.FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             If LinkModuleNumber <> -1 Then
                 Dim strSymbolType As String = ""
