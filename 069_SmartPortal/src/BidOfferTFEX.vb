@@ -625,7 +625,7 @@ Public Class BidOfferTFEX
             mdiPortal.OpenGraph(Symbol)
         ElseIf Symbol <> "" AndAlso Col = 3 AndAlso Row = 2 Then  'Fix ticket 11256
             ' The first enabled link in order 1 to 4 is used. With none enabled, LinkModuleNumber
-            ' keeps whatever value it already had.
+            ' is -1 and nothing is sent.
             If FormLink Then
                 LinkModuleNumber = 1
             ElseIf FormLink2 Then
@@ -634,6 +634,8 @@ Public Class BidOfferTFEX
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
 
             If LinkModuleNumber <> -1 Then
