@@ -338,6 +338,8 @@ Public Class CombinationSeries : Inherits frmMainModule
                     LinkModuleNumber = 3
                 ElseIf FormLink4 = True Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
 
                 ' RunWorkerAsync throws while the worker is busy, so a double-click during a send
