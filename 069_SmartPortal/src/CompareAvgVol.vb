@@ -430,6 +430,8 @@ Public Class CompareAvgVol
                 LinkModuleNumber = 3
             ElseIf formLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             ' RunWorkerAsync throws if the worker is already running, so a symbol double-clicked
             ' while a send is in progress is dropped, not queued. The worker argument is "SET;"
