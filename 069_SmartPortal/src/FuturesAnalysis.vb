@@ -891,6 +891,8 @@ Public Class FuturesAnalysis
                             LinkModuleNumber = 3
                         ElseIf FormLink4 Then
                             LinkModuleNumber = 4
+                        Else
+                            LinkModuleNumber = -1
 
                         End If
 
