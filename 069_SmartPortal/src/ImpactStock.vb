@@ -496,6 +496,8 @@ Partial Public Class ImpactStock
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
 
             ' If the link worker is still busy, this symbol is not sent.
