@@ -262,6 +262,8 @@ Public Class IndustryIndex
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             ' If the worker is still sending an earlier symbol, this one is dropped rather than
             ' queued. The payload is "SET;" plus the trimmed symbol.
