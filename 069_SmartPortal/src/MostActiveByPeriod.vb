@@ -359,8 +359,8 @@ Public Class MostActiveByPeriod
             If Col = 2 Then
                 mdiPortal.OpenGraph(Symbol)
             ElseIf Col = 3 Then
-                ' The first enabled link wins. If none is enabled, LinkModuleNumber keeps whatever
-                ' value it had before.
+                ' The first enabled link wins. If none is enabled, LinkModuleNumber is -1 and
+                ' nothing is sent.
                 If FormLink = True Then
                     LinkModuleNumber = 1
                 ElseIf FormLink2 = True Then
@@ -369,6 +369,8 @@ Public Class MostActiveByPeriod
                     LinkModuleNumber = 3
                 ElseIf FormLink4 = True Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
                 If LinkModuleNumber <> -1 Then
                     ' While the worker is busy, the double-click is dropped rather than queued.
