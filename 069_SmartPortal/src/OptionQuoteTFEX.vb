@@ -372,6 +372,8 @@ Public Class OptionQuoteTFEX
                 LinkModuleNumber = 3
             ElseIf Me.FormLink4 = True Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
 
             If LinkModuleNumber <> -1 Then
