@@ -1139,7 +1139,7 @@ Public Class PriceFundAdvance
             mdiPortal.OpenGraph(Symbol)
         ElseIf Symbol <> "" AndAlso Col = 6 Then
             ' Column 6 sends the symbol to the first enabled link group, tried in order 1 to 4.
-            ' When none is enabled, LinkModuleNumber keeps its earlier value.
+            ' When none is enabled, LinkModuleNumber is -1 and nothing is sent.
             If FormLink Then
                 LinkModuleNumber = 1
             ElseIf FormLink2 Then
@@ -1148,6 +1148,8 @@ Public Class PriceFundAdvance
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             If LinkModuleNumber <> -1 Then
                 If mdiPortal.bgWorkerSendSymbolLink.IsBusy = False Then
