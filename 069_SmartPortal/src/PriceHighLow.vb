@@ -495,8 +495,10 @@ Partial Public Class PriceHighLow
                     LinkModuleNumber = 3
                 ElseIf FormLink4 = True Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
-                ' When no link is enabled, LinkModuleNumber keeps its previous value.
+                ' When no link is enabled, LinkModuleNumber is -1 and nothing is sent.
                 If LinkModuleNumber <> -1 Then
                     ' The message format is "SET;<symbol>". A double-click while the worker is
                     ' busy is dropped, not queued.
