@@ -990,6 +990,8 @@ Public Class PriceSET
                     LinkModuleNumber = 3
                 ElseIf FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
                 If LinkModuleNumber <> -1 Then
                     ' A send already running is not interrupted, and this symbol is then not sent.
