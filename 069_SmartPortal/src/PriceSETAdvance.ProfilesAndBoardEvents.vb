@@ -273,8 +273,7 @@ Partial Public Class PriceSETAdvance
         ElseIf Not Symbol = "" AndAlso Col = 3 Then
             My.Forms.mdiPortal.OpenGraph(Symbol)
         ElseIf Not Symbol = "" AndAlso Col = 4 Then
-            ' The first link flag that is set wins. If none is set, LinkModuleNumber keeps its
-            ' current value.
+            ' The first link flag that is set wins. If none is set, LinkModuleNumber is -1.
             If FormLink Then
                 LinkModuleNumber = 1
             ElseIf FormLink2 Then
@@ -283,6 +282,8 @@ Partial Public Class PriceSETAdvance
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             ' A value of -1 means no linked module, so nothing is sent.
             If Not LinkModuleNumber = -1 Then
