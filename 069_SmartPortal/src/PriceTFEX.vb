@@ -855,6 +855,8 @@ Public Class PriceTFEX
                         LinkModuleNumber = 3
                     ElseIf FormLink4 Then
                         LinkModuleNumber = 4
+                    Else
+                        LinkModuleNumber = -1
                     End If
 
                     ' Only one link send runs at a time. A double-click while the worker is busy
