@@ -138,7 +138,7 @@ Partial Public Class Ranking
                 mdiPortal.OpenGraph(Symbol)
             ElseIf Column = intColumnLink Then
                 ' The first link flag that is set wins, in order 1 to 4. If none is set,
-                ' LinkModuleNumber keeps whatever value it already had.
+                ' LinkModuleNumber is -1 and nothing is sent.
                 If Me.FormLink Then
                     LinkModuleNumber = 1
                 ElseIf Me.FormLink2 Then
@@ -147,6 +147,8 @@ Partial Public Class Ranking
                     LinkModuleNumber = 3
                 ElseIf Me.FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
                 If LinkModuleNumber <> -1 Then
                     ' A click made while the worker is still busy is dropped, not queued.
