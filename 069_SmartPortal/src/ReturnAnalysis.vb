@@ -386,7 +386,7 @@ Public Class ReturnAnalysis
 
     Private Sub wcReturnAnalysis1_DoubleClickGraph(ByVal Symbol As String) Handles wcReturnAnalysis1.DoubleClickGraph
         ' Only one link number is sent, and the lowest enabled link wins. If no link is on,
-        ' LinkModuleNumber keeps its previous value.
+        ' LinkModuleNumber is -1 and nothing is sent.
         Try
             If FormLink = True Then
                 mdlMain.LinkModuleNumber = 1
@@ -396,6 +396,8 @@ Public Class ReturnAnalysis
                 mdlMain.LinkModuleNumber = 3
             ElseIf FormLink4 = True Then
                 mdlMain.LinkModuleNumber = 4
+            Else
+                mdlMain.LinkModuleNumber = -1
             End If
             If (Not (mdlMain.LinkModuleNumber = -1)) Then
                 ' A double-click is dropped, not queued, while a previous send is still running.
