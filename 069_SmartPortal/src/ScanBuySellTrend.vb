@@ -468,7 +468,7 @@ Public Class ScanBuySellTrend
                 mdiPortal.OpenGraph(Symbol)
             ElseIf Col = 3 Then
                 ' The first enabled link, in order 1 to 4, is used. If none is enabled,
-                ' LinkModuleNumber keeps its previous value.
+                ' LinkModuleNumber is -1 and nothing is sent.
                 If FormLink Then
                     LinkModuleNumber = 1
                 ElseIf FormLink2 Then
@@ -477,6 +477,8 @@ Public Class ScanBuySellTrend
                     LinkModuleNumber = 3
                 ElseIf FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
                 ' A send is skipped while the shared worker is still busy, so quick repeated
                 ' double-clicks send only once. The payload is "SET;" followed by the trimmed
