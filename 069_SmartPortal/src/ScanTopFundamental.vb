@@ -1101,6 +1101,8 @@ Public Class ScanTopFundamental
                     LinkModuleNumber = 3
                 ElseIf FormLink4 = True Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
                 If LinkModuleNumber <> -1 Then
                     ' When the send worker is still busy, this click's symbol is not sent.
