@@ -399,6 +399,8 @@ Public Class SectorIndex
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             ' Only one send runs at a time. A double-click while the worker is busy is dropped.
             If LinkModuleNumber <> -1 AndAlso Not My.Forms.mdiPortal.bgWorkerSendSymbolLink.IsBusy Then
