@@ -175,7 +175,7 @@ Public Class SectoralIndices
                     mdiPortal.OpenGraph(Symbol)
                 ElseIf Col = 4 Then
                     ' The first enabled link wins, checked from 1 to 4. If none is enabled,
-                    ' LinkModuleNumber is not set here and keeps its earlier value.
+                    ' LinkModuleNumber is -1 and nothing is sent.
                     If FormLink Then
                         LinkModuleNumber = 1
                     ElseIf FormLink2 Then
@@ -184,6 +184,8 @@ Public Class SectoralIndices
                         LinkModuleNumber = 3
                     ElseIf FormLink4 Then
                         LinkModuleNumber = 4
+                    Else
+                        LinkModuleNumber = -1
                     End If
 
                     If LinkModuleNumber <> -1 Then
@@ -210,6 +212,8 @@ Public Class SectoralIndices
                         LinkModuleNumber = 3
                     ElseIf FormLink4 Then
                         LinkModuleNumber = 4
+                    Else
+                        LinkModuleNumber = -1
                     End If
 
                     If LinkModuleNumber <> -1 Then
@@ -230,6 +234,8 @@ Public Class SectoralIndices
                         LinkModuleNumber = 3
                     ElseIf FormLink4 Then
                         LinkModuleNumber = 4
+                    Else
+                        LinkModuleNumber = -1
                     End If
                     If LinkModuleNumber <> -1 Then
                         If Not mdiPortal.bgWorkerSendSymbolLink.IsBusy Then
