@@ -369,8 +369,10 @@ Public Class StockInfo
                     LinkModuleNumber = 3
                 ElseIf Me.FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
-                ' If no link is active, LinkModuleNumber keeps whatever value it already had.
+                ' If no link is active, LinkModuleNumber is -1 and nothing is sent.
                 If LinkModuleNumber <> -1 Then
                     ' When the worker is busy the request is dropped, not queued.
                     If Not mdiPortal.bgWorkerSendSymbolLink.IsBusy Then
