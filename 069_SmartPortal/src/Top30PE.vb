@@ -375,10 +375,11 @@ Public Class Top30PE
                     LinkModuleNumber = 3
                 ElseIf FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
 
-                ' LinkModuleNumber is not reset here, so when no link is enabled it keeps whatever
-                ' value it already had.
+                ' With no link enabled, LinkModuleNumber is -1 and nothing is sent.
                 If Not LinkModuleNumber = -1 Then
                     ' While the worker is busy the click is dropped, not queued; the message is
                     ' "SET;" followed by the trimmed symbol.
