@@ -255,10 +255,11 @@ Public Class Top30Warrant
                     mdlMain.LinkModuleNumber = 3
                 ElseIf FormLink4 = True Then
                     mdlMain.LinkModuleNumber = 4
+                Else
+                    mdlMain.LinkModuleNumber = -1
                 End If
 
-                ' LinkModuleNumber is not reset here. With no link enabled, it keeps whatever
-                ' value it already held, and the send happens unless that value is -1.
+                ' With no link enabled, LinkModuleNumber is -1 and nothing is sent.
                 If mdlMain.LinkModuleNumber <> -1 Then
                     ' While the worker is busy the double-click is dropped, not queued.
                     If Not mdiPortal.bgWorkerSendSymbolLink.IsBusy Then
