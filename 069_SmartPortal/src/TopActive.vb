@@ -328,6 +328,8 @@ Public Class TopActive
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
 
             ' Only one background send runs at a time. A double-click while the worker is busy is
