@@ -558,6 +558,8 @@ Partial Public Class TotalScan
                         LinkModuleNumber = 3
                     ElseIf FormLink4 = True Then
                         LinkModuleNumber = 4
+                    Else
+                        LinkModuleNumber = -1
                     End If
 
                     ' -1 means no link is set. If a send is already running, this double-click is
