@@ -599,7 +599,7 @@ Public Class frmBidOfferSet10
             mdiPortal.OpenGraph(Symbol)
         ElseIf Symbol <> "" AndAlso Col = 3 AndAlso Row = 2 Then
             ' The first enabled link wins, in order 1 to 4. If none is enabled, LinkModuleNumber
-            ' is not changed here, so the check below sees whatever value it already held.
+            ' is -1 and nothing is sent.
             If FormLink Then
                 LinkModuleNumber = 1
             ElseIf FormLink2 Then
@@ -608,6 +608,8 @@ Public Class frmBidOfferSet10
                 LinkModuleNumber = 3
             ElseIf FormLink4 Then
                 LinkModuleNumber = 4
+            Else
+                LinkModuleNumber = -1
             End If
             If LinkModuleNumber <> -1 Then
                 Dim strBidOfferType As String = ""
