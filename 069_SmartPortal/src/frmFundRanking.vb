@@ -718,9 +718,10 @@ Public Class frmFundRanking
                     LinkModuleNumber = 3
                 ElseIf FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
-                ' LinkModuleNumber is not reset here, so with no link on it keeps its earlier
-                ' value. Only -1 stops the send.
+                ' With no link on, LinkModuleNumber is -1, which stops the send.
                 If LinkModuleNumber <> -1 Then
                     ' A click while the send worker is busy is dropped, not queued.
                     If Not My.Forms.mdiPortal.bgWorkerSendSymbolLink.IsBusy Then
