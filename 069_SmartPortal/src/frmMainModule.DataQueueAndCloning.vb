@@ -416,8 +416,7 @@ Partial Public Class frmMainModule
                 DetectOpenLinkUrl(MainConfig.MainWeb & strPatheFinKnwoledge & "?TypeID=" & FeatureTypeID)
 
             ElseIf item.Name = "SendLink" Then
-                ' The first set link flag wins; when none is set, LinkModuleNumber keeps its
-                ' previous value.
+                ' The first set link flag wins; when none is set, LinkModuleNumber is -1.
                 If FormLink Then
                     LinkModuleNumber = 1
                 ElseIf FormLink2 Then
@@ -426,6 +425,8 @@ Partial Public Class frmMainModule
                     LinkModuleNumber = 3
                 ElseIf FormLink4 Then
                     LinkModuleNumber = 4
+                Else
+                    LinkModuleNumber = -1
                 End If
                 ' Symbols found in neither list are sent the same way as SET symbols.
                 If arrSymbolListSet.Contains(OpenWithSymbol) Then
