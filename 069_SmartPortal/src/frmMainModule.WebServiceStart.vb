@@ -53,8 +53,7 @@ Partial Public Class frmMainModule
                                 If Visible Then
                                     ' The lowest set flag wins. With FormLink2 and FormLink3 both
                                     ' true, the group is 2. If no flag is set, LinkModuleNumber is
-                                    ' not assigned here and keeps the value it already had, so the
-                                    ' check below depends on that earlier state.
+                                    ' -1 and nothing is pushed.
                                     If FormLink Then
                                         LinkModuleNumber = 1
                                     ElseIf FormLink2 Then
@@ -63,6 +62,8 @@ Partial Public Class frmMainModule
                                         LinkModuleNumber = 3
                                     ElseIf FormLink4 Then
                                         LinkModuleNumber = 4
+                                    Else
+                                        LinkModuleNumber = -1
                                     End If
 
                                     If LinkModuleNumber <> -1 Then
@@ -217,6 +218,8 @@ Partial Public Class frmMainModule
                                         LinkModuleNumber = 3
                                     ElseIf FormLink4 Then
                                         LinkModuleNumber = 4
+                                    Else
+                                        LinkModuleNumber = -1
                                     End If
 
                                     If LinkModuleNumber <> -1 Then
