@@ -211,7 +211,7 @@ Partial Public Class wcFundPriceNormal
             ElseIf Col = 5 Then
                 If Not Symbol = "" Then
                     ' The first link flag that is set wins, in the order 1 to 4. If none is set,
-                    ' LinkModuleNumber keeps whatever value it already had.
+                    ' LinkModuleNumber is -1 and nothing is sent.
                     If FormLink Then
                         LinkModuleNumber = 1
                     ElseIf FormLink2 Then
@@ -220,6 +220,8 @@ Partial Public Class wcFundPriceNormal
                         LinkModuleNumber = 3
                     ElseIf FormLink4 Then
                         LinkModuleNumber = 4
+                    Else
+                        LinkModuleNumber = -1
                     End If
                     If LinkModuleNumber <> -1 Then
                         ' While the worker is busy, the symbol is dropped rather than queued.
