@@ -488,7 +488,7 @@ Public Class wcFundScreener
                     Case "chg"
 
                         ' The symbol goes to the first enabled link, checked in order 1 to 4. If
-                        ' none is enabled, LinkModuleNumber keeps the value it already had.
+                        ' none is enabled, LinkModuleNumber is -1 and nothing is sent.
                         If FormLink Then
                             LinkModuleNumber = 1
                         ElseIf FormLink2 Then
@@ -497,6 +497,8 @@ Public Class wcFundScreener
                             LinkModuleNumber = 3
                         ElseIf FormLink4 Then
                             LinkModuleNumber = 4
+                        Else
+                            LinkModuleNumber = -1
                         End If
 
                         ' While the shared link worker is busy, the send is dropped, not queued.
