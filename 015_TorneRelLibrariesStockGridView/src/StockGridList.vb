@@ -372,9 +372,9 @@ Partial Public Class StockGridList
         Get
             ' The height comes from a new Font built from FontName and FontSize on each call, not
             ' from the value given to the setter.
-            If FontString IsNot Nothing Then FontString.Dispose()
-            FontString = New Font(FontName, FontSize)
-            Return FontString.Height
+            Using oFont As New Font(FontName, FontSize)
+                Return oFont.Height
+            End Using
         End Get
         Set(ByVal Value As Integer)
             _RowHeight = Value
