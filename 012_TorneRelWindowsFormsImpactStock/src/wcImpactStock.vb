@@ -1322,15 +1322,6 @@ Public Class wcImpactStock
                 ComboBox_AutoComplete.Visible = False
                 ' gDC must exist before SetMinColumnWidth measures text.
                 GetDC()
-
-                ' Implement the BackgroundWorker object by attaching event handlers.
-                Dim bgWorker As New BackgroundWorker()
-                AddHandler bgWorker.DoWork, AddressOf BgWorker_Dowork
-                AddHandler bgWorker.RunWorkerCompleted, AddressOf BgWorker_Complate
-
-                ' Start the asynchronous operation.
-                bgWorker.RunWorkerAsync()
-
                 SetFont()
                 SetBgColor()
                 SetGridColor()
@@ -1380,24 +1371,6 @@ Public Class wcImpactStock
             load_ws.ReturnValueAsync(m_KeyAuth, "014", strSymbolList)
         Catch oErr As Exception
             RaiseEvent SendErrorMsg("Sub GetLoadSymbolList ", oErr.Message)
-        End Try
-    End Sub
-
-    Private Sub BgWorker_Dowork(ByVal sender As Object, _
-                ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Try
-            SetArrTextColWidth()
-        Catch oErr As Exception
-            RaiseEvent SendErrorMsg("Sub BgWorker_Dowork ", oErr.Message)
-        End Try
-    End Sub
-
-    Private Sub BgWorker_Complate(ByVal sender As Object, _
-                    ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        Try
-            CType(sender, BackgroundWorker).Dispose()
-        Catch oErr As Exception
-            RaiseEvent SendErrorMsg("Sub BgWorker_Complate ", oErr.Message)
         End Try
     End Sub
 #End Region
