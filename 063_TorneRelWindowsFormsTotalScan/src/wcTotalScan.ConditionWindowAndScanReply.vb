@@ -62,10 +62,6 @@ Partial Public Class wcTotalScan
             dblMinWidthCol = Math.Round(oSize.Width)
 
             '-- [Clear] --
-            gr.Dispose()
-            gr = Nothing
-            fnt.Dispose()
-            fnt = Nothing
             oSize = Nothing
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString, ex)
