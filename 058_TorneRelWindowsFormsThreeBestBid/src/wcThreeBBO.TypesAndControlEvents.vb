@@ -147,11 +147,11 @@ Partial Public Class wcThreeBBO
 
                 fft.Dispose()
                 fft = New Font(FontName, FontSize - 2)
-                sSize = G.MeasureString(strVol, fft)
                 POText = Format(POVol, "#,##0.00") & "%"
+                sSize = G.MeasureString(POText, fft)
                 ' The percentage text sits on the line between the header and the bar, with the
                 ' offer share on the right and the bid share on the left.
-                G.DrawString(POText, fft, brFontHeadColor, Rect.Left + Rect.Width - G.MeasureString(POText, fft).Width, CSng(initH))
+                G.DrawString(POText, fft, brFontHeadColor, Rect.Left + Rect.Width - sSize.Width, CSng(initH))
 
                 G.DrawString(strVol, fft, brFontHeadColor, CSng(Rect.Left + 2), CSng(initH))
 

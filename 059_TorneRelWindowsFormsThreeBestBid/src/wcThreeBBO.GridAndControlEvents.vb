@@ -170,11 +170,12 @@ SET_POPC_LABEL:
                 G.FillRectangle(brUpColor, New Rectangle(Rect.X, y2, PBidVol * Rect.Width / 100, h))
 
                 Dim strPBidVol As String = Format(PBidVol, fmt1) & "%"
+                Dim strPOffVol As String = Format(POffVol, fmt1) & "%"
 
                 ft.Dispose()
                 ft = New Font(FontName, FontSize - 2)
-                ftDimension = G.MeasureString(Format(POffVol, fmt1) & "%", ft)
-                G.DrawString(Format(POffVol, fmt1) & "%", ft, brFontHeadColor, Rect.Left + Rect.Width - ftDimension.Width, y1)
+                ftDimension = G.MeasureString(strPOffVol, ft)
+                G.DrawString(strPOffVol, ft, brFontHeadColor, Rect.Left + Rect.Width - ftDimension.Width, y1)
                 G.DrawString(strPBidVol, ft, brFontHeadColor, Rect.Left + 2, y1)
                 ft.Dispose()
 
