@@ -99,11 +99,7 @@ Public Class TechnicalSMAVSMOOTH
             ptValue = 0
 
             Dim t_selisih As Integer
-            If LastSignalPrice <> 0 AndAlso Me.SignalPriceMode = SignalPriceModes.FutureMode Then
-                t_selisih = tRecordCount - 1
-            Else
-                t_selisih = tRecordCount - 1
-            End If
+            t_selisih = tRecordCount - 1
 
             'Create SMAV field
             If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(tFieldnameCalculateSMAV) Then

@@ -128,12 +128,7 @@ Public Class TechnicalSMOOTH : Inherits Technical
             movAverage1 = 0
             tmpValue = 0
             ' start is the last index written; in future mode it is the extra projected slot.
-            If Me.LastSignalPrice <> 0 AndAlso _
-            Me.SignalPriceMode = SignalPriceModes.FutureMode Then
-                start = aCount - 1
-            Else
-                start = aCount - 1
-            End If
+            start = aCount - 1
 
             Dim rsItem1 As Field = Nothing
             If Me.CalculateMode = CalculationModes.PartialRecords AndAlso
