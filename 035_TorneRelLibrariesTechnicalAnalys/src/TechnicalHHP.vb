@@ -77,12 +77,6 @@ Public Class TechnicalHHP
         For i = 0 To e - 1
             FieldHHPs.SetValue(i, tmpMaxValue)
         Next
-        ' Kept as the maximum found by this call.
-        If Not Me.CalculateValues.ContainsKey("MAX") Then
-            Me.CalculateValues.Add("MAX", tmpMaxValue)
-        Else
-            Me.CalculateValues.Item("MAX") = tmpMaxValue
-        End If
         If Me.Result IsNot Nothing Then Me.Result.Dispose()
         RsResult = New Recordset
         RsResult.AddField(FieldHHPs)

@@ -77,12 +77,6 @@ Public Class TechnicalHLP
         For i = 0 To e - 1
             FieldHLPs.SetValue(i, tmpMinValue)
         Next
-        ' Kept as the minimum of the last calculation.
-        If Not Me.CalculateValues.ContainsKey("MIN") Then
-            Me.CalculateValues.Add("MIN", tmpMinValue)
-        Else
-            Me.CalculateValues.Item("MIN") = tmpMinValue
-        End If
         If Me.Result IsNot Nothing Then Me.Result.Dispose()
         RsResult = New Recordset
         RsResult.AddField(FieldHLPs)
