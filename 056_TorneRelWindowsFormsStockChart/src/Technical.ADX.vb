@@ -97,7 +97,7 @@ Public Class TechnicalADX
         Dim numRows As Integer
         Dim rsHLC As Recordset
         Dim resultName As String
-        Dim UpDMI, DnDMI, PlusDMI, MinusDMI, DX_UpDMI, DX_DnDMI, DX_DX As String
+        Dim UpDMI, DnDMI, PlusDMI, MinusDMI, DX_DnDMI, DX_DX As String
         Dim y, x, cc, D1, D2, l As Object
         Dim fldUpDMI As New Field
         Dim fldDnDMI As New Field
@@ -110,8 +110,7 @@ Public Class TechnicalADX
         MinusDMI = ADX_DIN_STRING
         PlusDMI = ADX_DIP_STRING
         DX_DX = ADX_DX_STRING
-        ' The ADX series is written under the result name, and the extra copy goes under the ADXR name.
-        DX_UpDMI = ADX_STRING
+        ' The ADX series is written under the result name; its extra copy goes under the ADXR name.
         DX_DnDMI = ADX_ADXR_STRING
 
         If FieldNameResult.Length = 0 Then

@@ -77,7 +77,6 @@ Public Class clsTechnicalADX
         Dim ADX_DIN As String = ADX_DIN_STRING
         Dim ADX_DIP As String = ADX_DIP_STRING
         Dim ADX_DX As String = ADX_DX_STRING
-        Dim ADX_ADX As String = ADX_STRING
 
         Dim ADX_ADXR As String = ADX_ADXR_STRING
 
@@ -98,7 +97,6 @@ Public Class clsTechnicalADX
         Else
             FieldName = FieldNameResult
         End If
-        ADX_ADX = FieldName
 
         Dim Db As Database = Me.Db
         Dim Rs As Recordset = Me.Rs
@@ -135,7 +133,7 @@ Public Class clsTechnicalADX
         PdiF.initialize(RecordCount, ADX_DIN)
         NdiF.initialize(RecordCount, ADX_DIP)
         DxF.initialize(RecordCount, ADX_DX)
-        NField.initialize(RecordCount, ADX_ADX)
+        NField.initialize(RecordCount, FieldName)
         '** add field to recordset
         RstAdx.addField(NField)
 
@@ -276,7 +274,7 @@ Public Class clsTechnicalADX
             AdxL = (CurAdx * (CalcCount - 1) + Idx) / CalcCount
             CurAdx = AdxL
 
-            RstAdx.setValue(ADX_ADX, j + 2, Math.Round(AdxL, 2))
+            RstAdx.setValue(FieldName, j + 2, Math.Round(AdxL, 2))
 
             AdxF.setValue(j + 2, Math.Round(AdxL, 2))
         Next
@@ -284,8 +282,8 @@ Public Class clsTechnicalADX
         ' Zero is treated as no value. Positions not written above, and any result that rounds
         ' to exactly 0.00, are replaced with NULL_VALUE across positions 0 to RecordCount.
         For AFC = 0 To RecordCount
-            If RstAdx.getField(ADX_ADX).getValue(AFC) = 0 Then
-                RstAdx.getField(ADX_ADX).setValue(AFC, Technical.NULL_VALUE)
+            If RstAdx.getField(FieldName).getValue(AFC) = 0 Then
+                RstAdx.getField(FieldName).setValue(AFC, Technical.NULL_VALUE)
             End If
         Next
 
