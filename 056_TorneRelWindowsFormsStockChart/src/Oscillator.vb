@@ -1597,12 +1597,6 @@ L0:
         acc_f.setName(AliasStr)
         acc_f = res.getField(AliasStr)
 
-        Dim maxPeriod As Integer
-        If Periods1 > Periods2 Then
-            maxPeriod = Periods1
-        Else
-            maxPeriod = Periods2
-        End If
         For i = 0 To Math.Min(Periods1 + Periods2, iCount)
             acc_f.setValue(i, NULL_VALUE)
         Next i
