@@ -68,12 +68,11 @@ Public Class frmDownloadManagerOverlay
             RaiseEvent SendLog("Send Log Completed, " & LogText)
 
             DataProcess(ResultString)
-            ' The loading flag is cleared here, or in the Catch below when an exception occurs.
-            frmMainApp.IsWsLoading = False
 
         Catch ex As Exception
-            frmMainApp.IsWsLoading = False
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
+        Finally
+            frmMainApp.IsWsLoading = False
         End Try
 
 
@@ -166,12 +165,9 @@ Public Class frmDownloadManagerOverlay
 
                     If arrString.GetUpperBound(0) >= 8 AndAlso arrString(8) <> "" Then
                         ActiveProxy.LastEventTimestamp = arrString(8)
-                        If ActiveProxy.LastEventTimestamp <> "" Then
-
-                            ' This drops the last three characters of the timestamp, so the
-                            ' timestamp must be at least three characters long.
-                            RaiseEvent SendLog("หุ้นนี้มี Events = " & ActiveProxy.LastEventTimestamp.Substring(0, ActiveProxy.LastEventTimestamp.Length - 3))
-                        End If
+                        ' This drops the last three characters of the timestamp, so the
+                        ' timestamp must be at least three characters long.
+                        RaiseEvent SendLog("หุ้นนี้มี Events = " & ActiveProxy.LastEventTimestamp.Substring(0, ActiveProxy.LastEventTimestamp.Length - 3))
 
                     Else
                         ' When field 8 is missing or empty, the server date stands in as the last
