@@ -350,11 +350,7 @@ Public Class FuturesAnalysis
                     ' loop stops at the last row.
                     If lastIndex >= ArrGroupSymbol.Length Then
                         Controller.SetPageMatrixParameter(indexCurPage, indexTempIndex, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, "")
-                        If Not indexTempIndex = Controller.Pages(0).Matrixs.Count - 1 Then ' or need to defined min row
-                            Continue For
-                        Else
-                            Exit For
-                        End If
+                        Continue For
                     End If
                     Controller.SetPageMatrixParameter(indexCurPage, indexTempIndex, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, ArrGroupSymbol(lastIndex))
 

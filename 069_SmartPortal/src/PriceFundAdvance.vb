@@ -634,11 +634,7 @@ Public Class PriceFundAdvance
                 ' 19.
                 If count >= arrSymbol.Length Then
                     Controller.SetPageMatrixParameter(curPageIndex, i, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, "")
-                    If i <> Controller.Pages(curPageIndex).Matrixs.Count - 1 Then
-                        Continue For
-                    Else
-                        Exit For
-                    End If
+                    Continue For
                 End If
                 ' The symbols come encoded: the fund list's plain symbols are encoded as they are gathered.
                 Controller.SetPageMatrixParameter(curPageIndex, i, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, mdlMain.oEncryptDecrypt.Decode(arrSymbol(count)))

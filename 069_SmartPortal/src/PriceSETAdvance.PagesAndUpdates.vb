@@ -34,7 +34,6 @@ Partial Public Class PriceSETAdvance
                 ' page's previous contents do not remain.
                 If Index >= arrSymbol.Length Then
                     Controller.SetPageMatrixParameter(curPageIndex, i, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, "")
-                    If i = (Controller.Pages(curPageIndex).Matrixs.Count - 1) Then Exit For
                     Continue For
                 End If
                 ' The entries of arrSymbol are stored in their decoded form.
