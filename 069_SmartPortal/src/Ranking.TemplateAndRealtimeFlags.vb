@@ -57,12 +57,11 @@ Partial Public Class Ranking
             'add cover warrant symbol to wcRanking
             wcRanking1.DerivativeWarrantSymbols = arrListCoverWarrantSymbol
             'initial exclude option
+            ' Reset before the permission check so that a feature without the permission always
+            ' ends with ExcludeDW False.
             wcRanking1.ExcludeDW = False
             If IsPermissionOfExcludeDW(Controller.FeatureTypeId) Then
-                ' ExcludeDW is reset to False before the permission check, as ExcludeW and
-                ' the ETF flags are.
                 Dim strExcludeDW As String = Controller.GetParameter("SETExcludeDW", Nothing)
-                wcRanking1.ExcludeDW = False
                 ' A Nothing parameter compares equal to "" in VB, so a missing parameter skips
                 ' Trim and leaves the flag False. Only "true", case-insensitive with surrounding
                 ' spaces trimmed, turns it on. "1" or "yes" leave it False.
