@@ -130,7 +130,6 @@ Public Class OptionQuoteTFEX
                 strTEXT_OTMB_BG_COLOR = "" OrElse strTEXT_STRICK_PRICE_BG_COLOR = "" OrElse _
                 strTEXT_STRICK_PRICE_FONT_COLOR = "" Then
                 wcTFEXOptionQuote1.NoTradeColor = MainColor.NoTradesColor
-                wcTFEXOptionQuote1.NoTradeColor = MainColor.NoTradesColor
                 wcTFEXOptionQuote1.ATMCellColor = MainColor.ATMCellColor
                 wcTFEXOptionQuote1.ATMLineColor = MainColor.ATMLineColor
                 wcTFEXOptionQuote1.ITMBgColor = MainColor.ITMBColor
