@@ -708,7 +708,7 @@ Public Class WebBrowser
                                 m_idPortfolio = pair(1)
                             End If
                         Next
-                        mdiPortal.bgWorkerLoadTemplate.RunWorkerAsync(strTemplateFile)
+                        If Not mdiPortal.bgWorkerLoadTemplate.IsBusy Then mdiPortal.bgWorkerLoadTemplate.RunWorkerAsync(strTemplateFile)
                     End If
                     ' The link is handled here even when the decoded template name is empty, so no
                     ' window opens.
