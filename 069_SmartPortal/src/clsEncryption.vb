@@ -87,6 +87,7 @@ Public Class clsEncryption
 
 			output = MD5Decrypt(output, key, True)
 		Catch ex As Exception
+			output = ""
 
 		End Try
 
