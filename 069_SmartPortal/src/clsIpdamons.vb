@@ -978,10 +978,9 @@ Public Class clsIpdamons
                 For i As Integer = 0 To arrText.Length - 1
                     If Left(arrText(i), 1) = "%" Then
                         Dim strGraphName As String = arrText(i).Substring(1, arrText(i).Length - 1)
-                        ' The name is stored as sent. RecieveGraphValue looks up the upper-cased
-                        ' graph name, so later pushes match only names that were requested in
-                        ' upper case.
-                        ListOfGraph.Add(strGraphName)
+                        ' The name is stored upper-cased. RecieveGraphValue looks up the
+                        ' upper-cased graph name, so later pushes match in any case.
+                        ListOfGraph.Add(strGraphName.ToUpper)
                         Try
                             For Each History As Template In TemplateList.Templates
                                 For Each objModule As ModuleController In History.Windows
@@ -992,10 +991,10 @@ Public Class clsIpdamons
                                         For Each intConnect As Integer In ListOfConnection
                                             RaiseEvent SetTextToolstrip("Excel GetLastRecordValue of %" & strGraphName)
                                             Ipdaemons1.SendLine(intConnect, "%" & strGraphName & "#" & CType(objModule.Form, StockChart).GetLastRecordValue)
-                                            ' This jump skips both the not-found notice and
-                                            ' appending the item to the symbol list.
-                                            GoTo aek
                                         Next
+                                        ' This jump skips both the not-found notice and
+                                        ' appending the item to the symbol list.
+                                        GoTo aek
                                     End If
                                 Next
                             Next
