@@ -236,7 +236,7 @@ Public Class clsSET
           Dim rtn As String = sector.GetAllSymbol()
           Dim SYMBOL() As String = Split(rtn, ";")
           For Each st As String In SYMBOL
-            sortlist.Add(st, st)
+            If st <> "" Then sortlist.Add(st, st)
           Next
         Next
         ' Only the first industry with a matching name is used.
