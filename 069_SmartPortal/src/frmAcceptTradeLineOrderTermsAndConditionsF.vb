@@ -43,13 +43,13 @@ Public Class frmAcceptTradeLineOrderTermsAndConditionsF
                 ' below logs it and no page is loaded.
                 sCharone = Trim(sUrl.Substring(0, 1))
                 sChartwo = Trim(MainConfig.MainWeb.Substring((MainConfig.MainWeb.Length - 1), 1))
-                If sCharone = "" AndAlso sChartwo = "" Then
+                If sCharone <> "/" AndAlso sChartwo <> "/" Then
                     sUrl = MainConfig.MainWeb & "/" & sUrl
-                ElseIf sCharone = "" AndAlso sChartwo <> "" Then
+                ElseIf sCharone <> "/" AndAlso sChartwo = "/" Then
                     sUrl = MainConfig.MainWeb & sUrl
-                ElseIf sCharone <> "" AndAlso sChartwo = "" Then
+                ElseIf sCharone = "/" AndAlso sChartwo <> "/" Then
                     sUrl = MainConfig.MainWeb & sUrl
-                ElseIf sChartwo <> "" AndAlso sCharone <> "" Then
+                ElseIf sChartwo = "/" AndAlso sCharone = "/" Then
                     sUrl = Trim(MainConfig.MainWeb.Substring(0, (MainConfig.MainWeb.Length - 1))) & sUrl
                 Else
                     sUrl = MainConfig.MainWeb & "/" & sUrl
@@ -113,8 +113,9 @@ Public Class frmAcceptTradeLineOrderTermsAndConditionsF
     Private Sub WebBrowserNews_ProgressChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserProgressChangedEventArgs) Handles oWebBrowser.ProgressChanged
         Try
             If sender IsNot Nothing AndAlso DirectCast(sender, clsExtendedWebBrowser).Document IsNot Nothing AndAlso DirectCast(sender, clsExtendedWebBrowser).Document.Window IsNot Nothing Then
-                ' This runs on every progress step, so the same handler can be attached many
-                ' times; each call only sets Handled again.
+                ' This runs on every progress step, so the handler is detached before it is
+                ' attached again; each call only sets Handled again.
+                RemoveHandler DirectCast(sender, clsExtendedWebBrowser).Document.Window.Error, AddressOf Script_Error
                 AddHandler DirectCast(sender, clsExtendedWebBrowser).Document.Window.Error, AddressOf Script_Error
             End If
         Catch ex As Exception
