@@ -129,11 +129,10 @@ Public Class frmAllSymbol
                     End If
                 ElseIf e.Node.Name = My.Resources.resTypeSymbol.TEXT_MAI Then
                     Try
-                        ' Failures here are swallowed without logging, so a market info window
-                        ' that fails to open leaves no trace.
+                        ' Failures here are logged, and the market info window does not open.
                         CreateClientForm(TemplateList.ActiveTemplate, FeatureType.MarketInfo, 0, 0, 40, 100, False, "", False)
                     Catch Ex As Exception
-
+                        AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & Ex.Message & ", " & GetErrorLineNumber(Ex))
                     End Try
                 ElseIf e.Node.Name = My.Resources.resTypeSymbol.TEXT_SYMBOLTFEX Then
                     If Not mdiPortal.bgWorkerSendSymbolLink.IsBusy = True Then
