@@ -20,6 +20,7 @@ Public Class frmChartFormular
                     Next
                 Next
             End If
+            frm.Dispose()
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
@@ -44,10 +45,10 @@ Public Class frmChartFormular
 
                 For index = 0 To TemplateList.Formulars.Count - 1
 
-                    ' Splitting on the colon keeps the "@" in the name. Text after a second colon
-                    ' is not shown, and an entry with no colon throws, leaving the list filled
+                    ' Splitting on the first colon keeps the "@" in the name. Text after a second
+                    ' colon stays in the formula, and an entry with no colon throws, leaving the list filled
                     ' only up to it.
-                    str = TemplateList.Formulars(index).Split(CType(":", Char))
+                    str = TemplateList.Formulars(index).Split(New Char() {CType(":", Char)}, 2)
                     name = str(0)
                     formular = str(1)
 
@@ -89,6 +90,7 @@ Public Class frmChartFormular
                         Next
                     End If
                 End If
+                frm.Dispose()
 
             End If
         Catch ex As Exception
