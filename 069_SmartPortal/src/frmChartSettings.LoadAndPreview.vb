@@ -86,12 +86,12 @@ Partial Public Class frmChartSettings
                 ' A period with no configuration keeps the designer values on its controls.
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Intraday)
                 If Not oConfig Is Nothing Then
-                    numLoadIntraday.Value = oConfig.LimitLoadHistorical
-                    ' Maximum is assigned after Value, so Value is checked against the Maximum
-                    ' already on the control. NumericUpDown throws when Value falls outside
+                    ' Maximum is assigned before Value, and a limit above the stored Maximum shows
+                    ' the Maximum. NumericUpDown throws when Value falls outside
                     ' Minimum..Maximum, and the Catch then leaves every later control in this
                     ' method unfilled. The same order is used for each period below.
                     numLoadIntraday.Maximum = oConfig.MaxLoadHistorical
+                    numLoadIntraday.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispIntraday.Value = oConfig.DisplayHistorical
                     cmbUnitLoadIntraday.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleIntraday.SelectedIndex = oConfig.PeriodPriceStyle
@@ -99,8 +99,8 @@ Partial Public Class frmChartSettings
 
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Minute)
                 If Not oConfig Is Nothing Then
-                    numLoadMinute.Value = oConfig.LimitLoadHistorical
                     numLoadMinute.Maximum = oConfig.MaxLoadHistorical
+                    numLoadMinute.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispMinute.Value = oConfig.DisplayHistorical
                     cmbUnitLoadMinute.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleMinute.SelectedIndex = oConfig.PeriodPriceStyle
@@ -108,8 +108,8 @@ Partial Public Class frmChartSettings
 
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Day)
                 If Not oConfig Is Nothing Then
-                    numLoadDay.Value = oConfig.LimitLoadHistorical
                     numLoadDay.Maximum = oConfig.MaxLoadHistorical
+                    numLoadDay.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispDay.Value = oConfig.DisplayHistorical
                     cmbUnitLoadDay.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleDay.SelectedIndex = oConfig.PeriodPriceStyle
@@ -117,8 +117,8 @@ Partial Public Class frmChartSettings
 
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Week)
                 If Not oConfig Is Nothing Then
-                    numLoadWeek.Value = oConfig.LimitLoadHistorical
                     numLoadWeek.Maximum = oConfig.MaxLoadHistorical
+                    numLoadWeek.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispWeek.Value = oConfig.DisplayHistorical
                     cmbUnitLoadWeek.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleWeek.SelectedIndex = oConfig.PeriodPriceStyle
@@ -127,8 +127,8 @@ Partial Public Class frmChartSettings
 
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Month)
                 If Not oConfig Is Nothing Then
-                    numLoadMonth.Value = oConfig.LimitLoadHistorical
                     numLoadMonth.Maximum = oConfig.MaxLoadHistorical
+                    numLoadMonth.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispMonth.Value = oConfig.DisplayHistorical
                     cmbUnitLoadMonth.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleMonth.SelectedIndex = oConfig.PeriodPriceStyle
@@ -136,8 +136,8 @@ Partial Public Class frmChartSettings
 
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Quarter)
                 If Not oConfig Is Nothing Then
-                    numLoadQuarter.Value = oConfig.LimitLoadHistorical
                     numLoadQuarter.Maximum = oConfig.MaxLoadHistorical
+                    numLoadQuarter.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispQuarter.Value = oConfig.DisplayHistorical
                     cmbUnitLoadQuarter.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleQuarter.SelectedIndex = oConfig.PeriodPriceStyle
@@ -145,8 +145,8 @@ Partial Public Class frmChartSettings
 
                 oConfig = MainChart.PeriodConfiguration(Chart.Period.Year)
                 If Not oConfig Is Nothing Then
-                    numLoadYear.Value = oConfig.LimitLoadHistorical
                     numLoadYear.Maximum = oConfig.MaxLoadHistorical
+                    numLoadYear.Value = Math.Min(oConfig.LimitLoadHistorical, oConfig.MaxLoadHistorical)
                     numDispYear.Value = oConfig.DisplayHistorical
                     cmbUnitLoadYear.SelectedIndex = oConfig.LoadHistoricalUnit
                     cmbPriceStyleYear.SelectedIndex = oConfig.PeriodPriceStyle
@@ -243,6 +243,7 @@ Partial Public Class frmChartSettings
                 bsh = New SolidBrush(btnBgColor.BackColor)
             End If
             g.FillRectangle(bsh, rect)
+            bsh.Dispose()
 
             Dim pngrid As New Pen(btnGridColor.BackColor)
             pngrid.DashStyle = Drawing2D.DashStyle.Dot
@@ -275,6 +276,7 @@ Partial Public Class frmChartSettings
                 Next
             End If
 
+            pngrid.Dispose()
             Dim pen As New Pen(btnFontColor.BackColor)
             ' These are horizontal lines at 85% and 95% height. The volume ticks below are drawn
             ' between 90% and 95%.
@@ -299,7 +301,9 @@ Partial Public Class frmChartSettings
                 End Select
                 ' Labels run from 5 at the top to 1 at the bottom. Each y is the rounded 15% of
                 ' height times the row, so a height of 100 gives 15, 30, 45, 60 and 75.
-                g.DrawString(i, New Font("Arial", fontsize, FontStyle.Regular), New SolidBrush(btYScale.BackColor), CInt(pbPreview.Width * 0.91), CInt(pbPreview.Height * 0.15) * countx)
+                Using fnt As New Font("Arial", fontsize, FontStyle.Regular), bshText As New SolidBrush(btYScale.BackColor)
+                    g.DrawString(i, fnt, bshText, CInt(pbPreview.Width * 0.91), CInt(pbPreview.Height * 0.15) * countx)
+                End Using
             Next
 
 
@@ -308,6 +312,7 @@ Partial Public Class frmChartSettings
             Dim xposmo As Integer = 0
             ' VolumeColor comes from the chart itself rather than from a control on this form. The
             ' volume ticks therefore do not follow edits made in the dialog.
+            pen.Dispose()
             pen = New Pen(MainChart.VolumeColor)
             For i As Int16 = 1 To 20
                 xposmo += stepmo
@@ -328,10 +333,16 @@ Partial Public Class frmChartSettings
             End If
 
             If chkCandleOutline.Checked Then
-                g.FillRectangle(New SolidBrush(btnDownBgOutlineColor.BackColor), rect)
-                g.DrawRectangle(New Pen(btnDownOutlineColor.BackColor), rect)
+                Using bshCandle As New SolidBrush(btnDownBgOutlineColor.BackColor)
+                    g.FillRectangle(bshCandle, rect)
+                End Using
+                Using pnCandle As New Pen(btnDownOutlineColor.BackColor)
+                    g.DrawRectangle(pnCandle, rect)
+                End Using
             Else
-                g.FillRectangle(New SolidBrush(btnDownColor.BackColor), rect)
+                Using bshCandle As New SolidBrush(btnDownColor.BackColor)
+                    g.FillRectangle(bshCandle, rect)
+                End Using
             End If
 
             '--[DRAW UP CANDLE]-----------------------------------------
@@ -344,10 +355,16 @@ Partial Public Class frmChartSettings
             End If
 
             If chkCandleOutline.Checked Then
-                g.FillRectangle(New SolidBrush(btnUpBgOutlineColor.BackColor), rect)
-                g.DrawRectangle(New Pen(btnUpOutlineColor.BackColor), rect)
+                Using bshCandle As New SolidBrush(btnUpBgOutlineColor.BackColor)
+                    g.FillRectangle(bshCandle, rect)
+                End Using
+                Using pnCandle As New Pen(btnUpOutlineColor.BackColor)
+                    g.DrawRectangle(pnCandle, rect)
+                End Using
             Else
-                g.FillRectangle(New SolidBrush(btnUpColor.BackColor), rect)
+                Using bshCandle As New SolidBrush(btnUpColor.BackColor)
+                    g.FillRectangle(bshCandle, rect)
+                End Using
             End If
             pen.Dispose()
 
