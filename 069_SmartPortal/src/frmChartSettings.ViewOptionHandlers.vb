@@ -125,11 +125,10 @@ Partial Public Class frmChartSettings
         Try
 
             If e.KeyValue = Windows.Forms.Keys.Enter Then
-                If (sender Is btnIncInc OrElse sender Is btnDecInc) Then
-                    ChangeTextValueTick(txtInc, DirectCast(sender, Button).Text, True)
-                ElseIf (sender Is btnIncMajor OrElse sender Is btnDecMajor) Then
-                    ChangeTextValueTick(txtIncMajor, DirectCast(sender, Button).Text, True)
-                End If
+                ' The typed values are taken as they are, with auto-scale off, as the tick
+                ' buttons leave it.
+                cbAuto.Checked = False
+                UpdateScale()
             End If
         Catch ex As Exception
 
