@@ -434,6 +434,10 @@ Public Class frmConfirmTradeLineSignalMatchedF
     ''' </summary>
     Private intCurCountNumber As Integer = 0
     ''' <summary>
+    ''' Guards the first assignment of ConfirmDialogResult between the timer thread and OK.
+    ''' </summary>
+    Private ReadOnly oResultLock As New Object
+    ''' <summary>
     ''' System.Timers.Timer raises Elapsed on a thread-pool thread, not the UI thread, so every
     ''' control change here goes through the Invoke wrappers. Invoke blocks this tick until the UI
     ''' thread has applied the change.
@@ -451,7 +455,10 @@ Public Class frmConfirmTradeLineSignalMatchedF
                 tmTimer.Stop()
                 ' Set before SetCloseForm so FormClosing sees a result other than None and does
                 ' not also record a cancel.
-                ConfirmDialogResult = enumConfirmDialogResult.Expired
+                SyncLock oResultLock
+                    If ConfirmDialogResult <> enumConfirmDialogResult.None Then Exit Sub
+                    ConfirmDialogResult = enumConfirmDialogResult.Expired
+                End SyncLock
                 SetSaveTradeLineExpiredOrder()
                 SetCloseForm()
             End If
@@ -481,7 +488,10 @@ Public Class frmConfirmTradeLineSignalMatchedF
                 tmTimer.Stop()
             End If
             ' Set before sending and closing so FormClosing does not add a cancel.
-            ConfirmDialogResult = enumConfirmDialogResult.OK
+            SyncLock oResultLock
+                If ConfirmDialogResult <> enumConfirmDialogResult.None Then Exit Sub
+                ConfirmDialogResult = enumConfirmDialogResult.OK
+            End SyncLock
             SetSaveTradeLineOrderSend()
             SetCloseForm()
         Catch ex As Exception
