@@ -223,6 +223,8 @@ Public Class frmDetailNewsOLD
             Https1.Get(m_PathFile)
         Catch ex1 As Exception
             WebBrowserNews.DocumentText = ex1.Message
+            ProgressBar1.Visible = False
+            LabelLoading.Visible = False
         End Try
     End Sub
 
@@ -322,7 +324,9 @@ Public Class frmDetailNewsOLD
 
             ' Only the print copy gets the header image and rule, which replace the body marker
             ' set in CurrentBodyStyleName. The shown page keeps no header.
-            strPrint = Replace(strPrint, MainDetailNews.CurrentBodyStyleName, "<center><div><img src='" & MainConfig.LocalRootPath & "\" & NameHeaderPicture & "'  border=0 ></div><hr size ='1'></center><BR>")
+            If MainDetailNews IsNot Nothing Then
+                strPrint = Replace(strPrint, MainDetailNews.CurrentBodyStyleName, "<center><div><img src='" & MainConfig.LocalRootPath & "\" & NameHeaderPicture & "'  border=0 ></div><hr size ='1'></center><BR>")
+            End If
 
             ' Both files are overwritten on every load, and RefreshValuetoWebBrowser writes the
             ' same names. btPrint reads news_print.html.
@@ -388,9 +392,11 @@ Public Class frmDetailNewsOLD
 
             baFile = ws.GetPictureBinaryFile(Name)
 
-            Dim stream_1 As New FileStream(MainConfig.LocalRootPath & "\" & Name, FileMode.Create, FileAccess.ReadWrite)
-            stream_1.Write(baFile, 0, baFile.Length)
-            stream_1.Close()
+            Dim fileLength As Integer = baFile.Length
+            Using stream_1 As New FileStream(MainConfig.LocalRootPath & "\" & Name, FileMode.Create, FileAccess.ReadWrite)
+                stream_1.Write(baFile, 0, fileLength)
+                stream_1.Close()
+            End Using
 
             Return True
         Catch ex As Exception
