@@ -83,6 +83,7 @@ Partial Public Class frmDialogSetting
 
             ' Windows accepts either separator, so this finds pictures written with a backslash.
             IsFileExists = My.Computer.FileSystem.FileExists(MainConfig.LocalConfigPicTheme & "/" & ListTheme(Name).ImageName)
+            Dim oldImg As Image = PanelImgSample.BackgroundImage
             If IsFileExists Then
                 'check nho hon 10 pix la dang default
                 Dim listNameTheme As New List(Of String)
@@ -91,7 +92,11 @@ Partial Public Class frmDialogSetting
                     ' For standard themes, a local picture wider than 10 pixels causes a fresh
                     ' picture to be fetched from the service and written under a new name.
                     ' Non-standard themes keep their local picture.
-                    If Bitmap.FromFile(MainConfig.LocalConfigPicTheme & "/" & ListTheme(Name).ImageName).Size.Width > 10 Then ' neu fai 10 pixel thi ko can download o day 
+                    Dim widthPic As Integer
+                    Using bmpCheck As Image = Bitmap.FromFile(MainConfig.LocalConfigPicTheme & "/" & ListTheme(Name).ImageName)
+                        widthPic = bmpCheck.Size.Width
+                    End Using
+                    If widthPic > 10 Then ' neu fai 10 pixel thi ko can download o day 
                         If ws_theme Is Nothing Then
                             ws_theme = New TorneRel.Libraries.WebService.wsRef.Service
                             ws_theme.Proxy = MainConfig.Myproxy
@@ -112,9 +117,9 @@ Partial Public Class frmDialogSetting
                         ' ImageName is switched before the write so the preview loaded below shows
                         ' the picture just downloaded.
                         ListTheme(Name).ImageName = imgFileName
-                        Dim outStream As FileStream = New FileStream(MainConfig.LocalConfigPicTheme & "\" & imgFileName, FileMode.Create, FileAccess.ReadWrite)
-                        outStream.Write(binary, 0, binary.Length)
-                        outStream.Close()
+                        Using outStream As FileStream = New FileStream(MainConfig.LocalConfigPicTheme & "\" & imgFileName, FileMode.Create, FileAccess.ReadWrite)
+                            outStream.Write(binary, 0, binary.Length)
+                        End Using
                     End If
                 End If
                 PanelImgSample.BackgroundImage = Bitmap.FromFile(MainConfig.LocalConfigPicTheme & "/" & ListTheme(Name).ImageName)
@@ -122,6 +127,7 @@ Partial Public Class frmDialogSetting
             Else
                 PanelImgSample.BackgroundImage = My.Resources.efin_smartportal_bg
             End If
+            If oldImg IsNot Nothing Then oldImg.Dispose()
             ' The built-in default theme cannot have its picture browsed or saved.
             If Name = "default" Then
                 BtBrowse.Enabled = False
@@ -155,9 +161,9 @@ Partial Public Class frmDialogSetting
             ' The theme XML is written to disk first because the entry is loaded from that file
             ' further down.
             Dim binary As Byte() = ws_theme.GetThemeBinaryFile(NameTheme)
-            Dim outStream As FileStream = New FileStream(MainConfig.LocalConfigTheme & "\" & NameTheme & ".xml", FileMode.Create, FileAccess.ReadWrite)
-            outStream.Write(binary, 0, binary.Length)
-            outStream.Close()
+            Using outStream As FileStream = New FileStream(MainConfig.LocalConfigTheme & "\" & NameTheme & ".xml", FileMode.Create, FileAccess.ReadWrite)
+                outStream.Write(binary, 0, binary.Length)
+            End Using
 
             'lay anh ve theo ten  xong 
             ' thi 
@@ -174,9 +180,9 @@ Partial Public Class frmDialogSetting
                 IsFileExists = My.Computer.FileSystem.FileExists(MainConfig.LocalConfigPicTheme & "/" & imgFileName)
                 i = i + 1
             Loop Until Not IsFileExists
-            Dim outStreamImg As FileStream = New FileStream(MainConfig.LocalConfigPicTheme & "\" & imgFileName, FileMode.Create, FileAccess.ReadWrite)
-            outStreamImg.Write(binaryImg, 0, binaryImg.Length)
-            outStreamImg.Close()
+            Using outStreamImg As FileStream = New FileStream(MainConfig.LocalConfigPicTheme & "\" & imgFileName, FileMode.Create, FileAccess.ReadWrite)
+                outStreamImg.Write(binaryImg, 0, binaryImg.Length)
+            End Using
             ListTheme(NameTheme) = SerializeProvider.Load(MainConfig.LocalConfigTheme & "\" & NameTheme & ".xml", GetType(clsColorSetting))
             ' Name and picture are set after loading, replacing whatever the XML held.
             ListTheme(NameTheme).NameOfTheme = NameTheme
@@ -401,9 +407,12 @@ Partial Public Class frmDialogSetting
             SetControlVisible(lblInitializingSettings, True) '22/05/2015
             DoApply()
             ' Apply stays disabled until the next edit enables it again. Exceptions here are
-            ' swallowed without logging.
+            ' logged and shown to the user.
             Button2.Enabled = False
         Catch ex As Exception
+            SetControlVisible(lblInitializingSettings, False)
+            AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            MessageBox.Show(ex.Message)
         End Try
     End Sub
 
