@@ -63,7 +63,9 @@ Partial Public Class frmDialogTemplate
                 MainGeneral.Filename = MainConfig.LocalConfigGeneralFile
             End If
         Catch ex As Exception
-
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & _
+                           System.Reflection.MethodBase.GetCurrentMethod.ToString & _
+                           " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 End Class
