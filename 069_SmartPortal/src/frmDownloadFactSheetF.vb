@@ -45,7 +45,7 @@ Public Class frmDownloadFactSheetF
             If Url = "" Then
                 Exit Sub
             Else
-                arrSp = Split(Url, "/", , CompareMethod.Text)
+                arrSp = Split(Url.Split("?"c, "#"c)(0), "/", , CompareMethod.Text)
 
                 If arrSp Is Nothing = False Then
 
@@ -59,11 +59,10 @@ Public Class frmDownloadFactSheetF
                     ' "abc.pdf".
                     strFile = Trim(arrSp(arrSp.Length - 1))
 
-                    ' For "abc.pdf" this yields "pdf". Only the text between the first and second
-                    ' dot is taken.
+                    ' For "abc.pdf" this yields "pdf". Only the text after the last dot is taken.
                     arrSp = Split(strFile, ".", , CompareMethod.Text)
                     If arrSp.Length >= 2 Then
-                        strExt = arrSp(1).Trim()
+                        strExt = arrSp(arrSp.Length - 1).Trim()
                         strExtension = strExt
                     End If
 
@@ -504,6 +503,11 @@ Public Class frmDownloadFactSheetF
 
     Private Sub AutoOpenFileProcess()
         Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New MethodInvoker(AddressOf AutoOpenFileProcess))
+                Exit Sub
+            End If
+
             ' Without the saved preference, the dialog stays open for the user to choose.
             If bDontAskMeAgian Then
 
