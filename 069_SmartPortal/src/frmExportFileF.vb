@@ -169,6 +169,7 @@ Public Class frmExportFileF
     ''' before starting the export timer so the first export tick is not skipped.
     ''' </summary>
     Private bDoAction As Boolean = False
+    Private ReadOnly oDoActionLock As New Object
 
     ''' <summary>
     ''' The template names still to be requested, consumed in order by the load timer through
@@ -838,9 +839,11 @@ Public Class frmExportFileF
         ' Timers.Timer raises Elapsed on a pool thread every 50 ms, whether or not the previous
         ' tick has finished. While one template is still being saved, this flag makes later ticks
         ' return at once. It is cleared in the Finally of DoExportTemplateProcess.
-        If bDoAction Then Return
+        SyncLock oDoActionLock
+            If bDoAction Then Return
 
-        bDoAction = True
+            bDoAction = True
+        End SyncLock
         Try
             DoExportTemplate()
         Catch ex As Exception
@@ -852,9 +855,11 @@ Public Class frmExportFileF
         ' The same bDoAction flag guards the 10 ms load timer. A batch holds the flag through the
         ' web call and the 100 ms sleep, so ticks that arrive meanwhile are dropped instead of
         ' starting a second request.
-        If bDoAction Then Return
+        SyncLock oDoActionLock
+            If bDoAction Then Return
 
-        bDoAction = True
+            bDoAction = True
+        End SyncLock
         Dim strTemplateName As String = ""
         Dim splString() As String = Nothing
         Dim bReturn As Boolean = False
