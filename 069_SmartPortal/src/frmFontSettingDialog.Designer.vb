@@ -122,7 +122,7 @@ Partial Class frmFontSettingDialog
         'ButtonApply
         '
         Me.ButtonApply.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonApply.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.ButtonApply.DialogResult = System.Windows.Forms.DialogResult.None
         Me.ButtonApply.Location = New System.Drawing.Point(279, 87)
         Me.ButtonApply.Name = "ButtonApply"
         Me.ButtonApply.Size = New System.Drawing.Size(69, 25)

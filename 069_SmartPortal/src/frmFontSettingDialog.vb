@@ -33,9 +33,8 @@ Public Class frmFontSettingDialog
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonApply.Click
         Try
-            ' The Apply button's own DialogResult of Cancel is set on the form before this handler
-            ' runs; replacing it with Ignore makes the closing handler veto the close, so the
-            ' dialog stays open after Apply.
+            ' Ignore makes the closing handler veto the close, so the dialog stays open after
+            ' Apply.
             Me.DialogResult = Windows.Forms.DialogResult.Ignore
             If Not ValidateResult() Then Exit Sub
 
