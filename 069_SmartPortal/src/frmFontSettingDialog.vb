@@ -13,7 +13,6 @@ Public Class frmFontSettingDialog
     End Sub
 
     Private Sub Cancel_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Cancel_Button.Click
-        If Not ValidateResult() Then Exit Sub
         RemoveHandler Me.FormClosing, AddressOf Me.frmFontSettingDialog_FormClosing
         DialogResult = Windows.Forms.DialogResult.Cancel
         Close()
