@@ -188,7 +188,7 @@ Public Class frmHotkeyList
     Private Sub AddItemTolistView(ByVal NameTemplate As String, ByVal HotKey As Integer)
         Try
             If Me.InvokeRequired Then
-                Me.Invoke(New UpdateHotKeyHandler(AddressOf AddItemTolistViewProcess), NameTemplate, HotKey)
+                Me.Invoke(New AddItemToListViewHandler(AddressOf AddItemTolistViewProcess), NameTemplate, HotKey)
             Else
                 AddItemTolistViewProcess(NameTemplate, HotKey)
             End If
