@@ -6,7 +6,7 @@ Public Class frmHotKeySettingNew
 
             With Me
                 .wcHotKeySetting = New TorneRel.Windows.Forms.Hotkey.frmDialogHotkey
-                .Name = "fenriVanBuySell1"
+                .wcHotKeySetting.Name = "fenriVanBuySell1"
                 .pnlMain.Controls.Add(Me.wcHotKeySetting)
                 ' Dock Fill makes the control follow pnlMain, which is anchored on all four sides
                 ' and resizes with the form.
