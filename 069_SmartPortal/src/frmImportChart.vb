@@ -27,6 +27,7 @@ Public Class frmImportChart
     Private bCheckFromAll As Boolean = False
     Private intCurIdx As Integer = 0
     Private bDoAction As Boolean = False
+    Private ReadOnly oTimerLock As New Object()
     Private bCheckFromClient As Boolean = False
     Private oAllFileName As New List(Of String)()
     Private WithEvents tmTimer As System.Timers.Timer = Nothing
@@ -350,6 +351,12 @@ Public Class frmImportChart
 
                 AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & _
                               System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+                SetControlEnabled(chkSelectTemplate, True)
+                SetControlEnabled(ButtonClose, True)
+                SetControlEnabled(ButtonImport, True)
+                SetControlEnabled(btnBrowns, True)
+                SetControlEnabled(ListView1, True)
+                SetControlEnabled(chkIncludeSubFolder, True)
             End Try
 
         Finally
@@ -860,8 +867,10 @@ Public Class frmImportChart
     ''' overlapping ticks return at once, so files are handled one per tick in list order.
     ''' </summary>
     Private Sub tmTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs)
-        If bDoAction = True Then Exit Sub
-        bDoAction = True
+        SyncLock oTimerLock
+            If bDoAction = True Then Exit Sub
+            bDoAction = True
+        End SyncLock
 
         Dim strFullPath As String = ""
         Dim arrPath() As String = Nothing
