@@ -37,6 +37,7 @@ Public Class frmImportFile
     ''' </summary>
     Private bDoAction As Boolean = False
     Private oAllFileName As New List(Of String)
+    Private oTickLock As New Object
 
     ''' <summary>
     ''' When True, the form lists the folder, selects every selectable row, imports without the
@@ -308,6 +309,16 @@ Public Class frmImportFile
 
     End Sub
 
+    Private Sub EnableImportControls()
+        SetControlEnabled(chkSelectTemplate, True)
+        SetControlEnabled(ButtonClose, True)
+        SetControlEnabled(ButtonImport, True)
+        SetControlEnabled(btnBrowns, True)
+        SetControlEnabled(chkIncludeSubFolder, True)
+        SetControlEnabled(chkHotKeys, True)
+        SetControlEnabled(ListView1, True)
+    End Sub
+
     Private Sub ImportTemplate()
         Try
             ' ImportTemplate is started from a BackgroundWorker but runs on the UI thread, so the
@@ -447,6 +458,10 @@ Public Class frmImportFile
                     Next
                 End If
 
+                If MyDialog IsNot Nothing Then
+                    MyDialog.Dispose()
+                End If
+
                 ' With subfolders copied and nothing queued, the copy is the whole import, so the
                 ' form reports completion and closes.
                 If bImportChildFolder = True AndAlso oListImportTemplateFiles.Count <= 0 Then
@@ -477,6 +492,8 @@ Public Class frmImportFile
             End If
         Catch ex As Exception
             Call AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            EnableImportControls()
+            MsgBox("Template import process has not completed", MsgBoxStyle.Exclamation, "Warning !")
         Finally
         End Try
     End Sub
@@ -514,7 +531,7 @@ Public Class frmImportFile
 
                 Dim strTemplateNameOnly As String = ""
                 Dim iHotKey As Integer = 0
-                strTemplateNameOnly = IO.Path.GetFileNameWithoutExtension(tmp.Name)
+                strTemplateNameOnly = itm.template_name
                 iHotKey = 0
                 If dictTemplateHotKeys IsNot Nothing AndAlso dictTemplateHotKeys.ContainsKey(strTemplateNameOnly) Then
                     iHotKey = dictTemplateHotKeys(strTemplateNameOnly)
@@ -585,6 +602,8 @@ Public Class frmImportFile
             CloseForm()
         Catch ex As Exception
             Call AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            EnableImportControls()
+            frmMainAppRef.DisplayMsgBox("Import template is not completed.", MsgBoxStyle.Exclamation, CType(0, MsgBoxResult), "Warning !")
         Finally
             bDoAction = False
         End Try
@@ -1023,6 +1042,8 @@ Public Class frmImportFile
             End If
         Catch ex As Exception
             Call AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            SetControlText(lblLoading, "")
+            EnableImportControls()
         End Try
     End Sub
 
@@ -1030,11 +1051,13 @@ Public Class frmImportFile
         ' Timers.Timer raises Elapsed on thread-pool threads every 10 ms. A tick that arrives
         ' while the previous file is still being checked sees bDoAction set and is dropped, so
         ' files are handled one per completed tick.
-        If bDoAction = True Then
-            Exit Sub
-        End If
+        SyncLock oTickLock
+            If bDoAction = True Then
+                Exit Sub
+            End If
 
-        bDoAction = True
+            bDoAction = True
+        End SyncLock
 
         Try
             Dim filename As String = ""
@@ -1043,9 +1066,8 @@ Public Class frmImportFile
             filename = oAllFileName(intCurIdx)
             foldername = Split(filename, "\")
             bIsValid = False
-            ' GetFiles matches "*.xml" in any case, but this test is case-sensitive. A file whose
-            ' name has ".XML" gets no row yet still counts in the total shown.
-            If InStr(foldername(UBound(foldername)), ".xml") > 0 Then
+            ' GetFiles matches "*.xml" in any case, and this test ignores case as well.
+            If InStr(foldername(UBound(foldername)), ".xml", CompareMethod.Text) > 0 Then
                 bIsValid = CheckTemplateFileNameIsOk(filename, True, "")
                 SetValueIntoListView(foldername(UBound(foldername)), bIsValid)
             End If
