@@ -118,19 +118,19 @@ Public Class frmInputBox
             Return False
         End If
 
-        ' IsNumeric also accepts a fractional entry such as ".5", which CInt then rounds, here to
+        ' IsNumeric also accepts a fractional entry such as ".5", which is then rounded, here to
         ' 0, before the limit checks.
         If Not IsNumeric(BoxRow.Text) Then
             MsgBox("Please specify numeric values.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
 
-        If CInt(BoxRow.Text) > _MaxRows Then
+        If Math.Round(CDbl(BoxRow.Text)) > _MaxRows Then
             MsgBox("Value greater than the specified maximum number of Rows.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
 
-        If CInt(BoxRow.Text) < _MinRows Then
+        If Math.Round(CDbl(BoxRow.Text)) < _MinRows Then
             MsgBox("Values less than the specified minimum number of Rows.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
@@ -149,12 +149,12 @@ Public Class frmInputBox
             Return False
         End If
 
-        If CInt(BoxColumn.Text) > _MaxCols Then
+        If Math.Round(CDbl(BoxColumn.Text)) > _MaxCols Then
             MsgBox("Value greater than the specified maximum number of Columns.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
 
-        If CInt(BoxColumn.Text) < _MinCols Then
+        If Math.Round(CDbl(BoxColumn.Text)) < _MinCols Then
             MsgBox("Values less than the specified minimum number of Columns.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
@@ -173,12 +173,12 @@ Public Class frmInputBox
             Return False
         End If
 
-        If CInt(BoxPage.Text) > _MaxPages Then
+        If Math.Round(CDbl(BoxPage.Text)) > _MaxPages Then
             MsgBox("Value greater than the specified maximum number of Pages.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
 
-        If CInt(BoxPage.Text) < _MinPages Then
+        If Math.Round(CDbl(BoxPage.Text)) < _MinPages Then
             MsgBox("Values less than the specified minimum number of Pages.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "Warning !")
             Return False
         End If
