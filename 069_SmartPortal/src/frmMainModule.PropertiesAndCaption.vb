@@ -508,11 +508,12 @@ Partial Public Class frmMainModule
                                         Case Else
 
 
-                                            ' Only one kind of bracket is removed, because ">" is
-                                            ' checked before "<".
+                                            ' Both kinds of bracket are removed, ">" and then
+                                            ' "<".
                                             If InStr(Status, ">", CompareMethod.Text) > 0 Then
                                                 Status = Status.Replace(">", "")
-                                            ElseIf InStr(Status, "<", CompareMethod.Text) > 0 Then
+                                            End If
+                                            If InStr(Status, "<", CompareMethod.Text) > 0 Then
                                                 Status = Status.Replace("<", "")
                                             End If
 
