@@ -20,6 +20,8 @@ Partial Public Class frmMainModule
 
     Private WithEvents bgClone As ComponentModel.BackgroundWorker
 
+    Private ReadOnly dataInLock As New Object()
+
 #End Region
 
 #Region "Function"
@@ -50,8 +52,10 @@ Partial Public Class frmMainModule
         If doGetWS Then Return
         ' System.Timers.Timer can raise Elapsed again while a previous handler is still running;
         ' this flag skips the overlapping tick so messages are not delivered out of order.
-        If bIsDataIn Then Return
-        bIsDataIn = True
+        SyncLock dataInLock
+            If bIsDataIn Then Return
+            bIsDataIn = True
+        End SyncLock
         Try
             Dim strRet As String = ""
             If Q.Count = 0 Then
@@ -132,8 +136,10 @@ Partial Public Class frmMainModule
     ''' </summary>
     Private Sub tmDataInGraph_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs)
         If doGetWS Then Return
-        If bIsDataIn Then Return
-        bIsDataIn = True
+        SyncLock dataInLock
+            If bIsDataIn Then Return
+            bIsDataIn = True
+        End SyncLock
         Try
             Dim strRet As String = ""
             If Q.Count = 0 Then
@@ -316,16 +322,16 @@ Partial Public Class frmMainModule
             Else
                 ' Windows outside the main area are clamped so negative screen coordinates are
                 ' saved as 0.
-                If NewModule.Form.Left < 0 Then
+                If Controller.Form.Left < 0 Then
                     NewModule.SetParameter("OUT_LEFT", 0)
                 Else
-                    NewModule.SetParameter("OUT_LEFT", NewModule.Form.Left)
+                    NewModule.SetParameter("OUT_LEFT", Controller.Form.Left)
                 End If
 
-                If NewModule.Form.Top < 0 Then
+                If Controller.Form.Top < 0 Then
                     NewModule.SetParameter("OUT_TOP", 0)
                 Else
-                    NewModule.SetParameter("OUT_TOP", NewModule.Form.Top)
+                    NewModule.SetParameter("OUT_TOP", Controller.Form.Top)
                 End If
                 NewModule.SetParameter("OUT_WIDTH", Me.Width)
                 NewModule.SetParameter("OUT_HEIGHT", Me.Height)
@@ -367,14 +373,15 @@ Partial Public Class frmMainModule
                 ' Closes the menu first so it does not stay open over the modal dialog.
                 ContextMenuStrip1.Close()
 
-                Dim frmColorDialog As New ColorDialog With {.Color = RefControl.OTMBgColor}
-                If frmColorDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
-                    ' Stored as an HTML colour string, e.g. Color.Red becomes "Red" and other
-                    ' colours "#RRGGBB".
-                    Controller.SetParameter(My.Resources.resModuleProperty.TEXT_OTMB_BG_COLOR, ColorTranslator.ToHtml(frmColorDialog.Color))
-                    RefreshProperties()
-                    UpdateTemplate()
-                End If
+                Using frmColorDialog As New ColorDialog With {.Color = RefControl.OTMBgColor}
+                    If frmColorDialog.ShowDialog = Windows.Forms.DialogResult.OK Then
+                        ' Stored as an HTML colour string, e.g. Color.Red becomes "Red" and other
+                        ' colours "#RRGGBB".
+                        Controller.SetParameter(My.Resources.resModuleProperty.TEXT_OTMB_BG_COLOR, ColorTranslator.ToHtml(frmColorDialog.Color))
+                        RefreshProperties()
+                        UpdateTemplate()
+                    End If
+                End Using
             ElseIf item.Text = My.Resources.resContextMenu.TEXT_REFRESH_WINDOWS Then
                 ContextMenuStrip1.Close()
                 Dim type As FeatureType = Controller.Form.FeatureTypeID
@@ -410,7 +417,7 @@ Partial Public Class frmMainModule
 
                 End If
 
-                DetectOpenLinkUrl(MainConfig.MainWeb & "manual/manual_help/MainHelp.aspx?TypeID=" & id & "&TemplateName=" & Controller.ParentTemplate & "&Type=" & strType)
+                DetectOpenLinkUrl(MainConfig.MainWeb & "manual/manual_help/MainHelp.aspx?TypeID=" & id & "&TemplateName=" & Uri.EscapeDataString(If(Controller.ParentTemplate, "")) & "&Type=" & strType)
 
             ElseIf item.Text = My.Resources.resContextMenu.TEXT_EFIN_KNOWLEDGE Then
                 DetectOpenLinkUrl(MainConfig.MainWeb & strPatheFinKnwoledge & "?TypeID=" & FeatureTypeID)
