@@ -28,7 +28,7 @@ Partial Public Class frmMainModule
 
     ''' <summary>
     ''' Dispatch is on the clicked item's text, so item text must equal the resContextMenu constants
-    ''' exactly. Any other text is ignored, and any exception is swallowed without logging.
+    ''' exactly. Any other text is ignored, and any exception is written to the error log.
     ''' </summary>
     Public Sub AppearanceToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Try
@@ -152,6 +152,7 @@ Partial Public Class frmMainModule
                     ' The dialog works in whole point sizes, and the result is stored back on the
                     ' controller as a string.
                     frmSetFontDialog.FontSize = CInt(ofont.Size)
+                    If Me.FeatureTypeID <> FeatureType.eFinTrade Then ofont.Dispose()
 
                     If frmSetFontDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                         mdiPortal.Select()
@@ -174,6 +175,7 @@ Partial Public Class frmMainModule
                     colorDialog6 = Nothing
             End Select
         Catch ex As Exception
+            mdlFunctions.AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString() & " : " & ex.Message & ", " & mdlFunctions.GetErrorLineNumber(ex))
         End Try
     End Sub
 
