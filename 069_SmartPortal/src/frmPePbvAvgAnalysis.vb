@@ -178,7 +178,7 @@ Public Class frmPePbvAvgAnalysis
             ' the control keeps its current SymbolList.
             If Controller.InitialValue <> "" Then
                 wcPePbvAvgAnalysis.SymbolList = CStr(oEncryptDecrypt.Decode(Controller.InitialValue))
-            ElseIf SymbolList.Trim <> "" Then
+            ElseIf SymbolList IsNot Nothing AndAlso SymbolList.Trim <> "" Then
                 wcPePbvAvgAnalysis.SymbolList = SymbolList
             End If
             wcPePbvAvgAnalysis.Feature = _Type
