@@ -63,6 +63,7 @@ Public Class frmReadNewsDetailBCS
                 End With
             End If
         Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 #Region "Common control methodsd"
