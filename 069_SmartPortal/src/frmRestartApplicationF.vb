@@ -206,11 +206,12 @@ Public Class frmRestartApplicationF
     Private Sub tmTimer_Elapsed(sender As Object, e As ElapsedEventArgs)
         Try
 
-            intCurIdx += 1
-            SetControlText(lblCountDown, arrProcesMsg(intCurIdx))
-            ' With three messages this stops at index 2; stopping here keeps a later tick from
-            ' indexing past the end of the array.
-            If intCurIdx >= arrProcesMsg.Length - 1 Then
+            Dim intIdx As Integer = Interlocked.Increment(intCurIdx)
+            If intIdx > arrProcesMsg.Length - 1 Then Exit Sub
+            SetControlText(lblCountDown, arrProcesMsg(intIdx))
+            ' With three messages this stops at index 2; only the tick that takes the last index
+            ' stops the timer and restarts, and later ticks exit above.
+            If intIdx = arrProcesMsg.Length - 1 Then
                 tmTimer.Stop()
                 frmMainAppRef.RestartApplicationProcess()
                 Me.DialogResult = Windows.Forms.DialogResult.OK
