@@ -112,8 +112,12 @@ Public Class frmSelectTemplateFolder
                         .Font = New Font(oRadioButton.Font.Name, 7, FontStyle.Regular, GraphicsUnit.Point, CType(0, Byte))
                         .ForeColor = oCreatedColor
                         ' CDate parses strCreateTime with the current culture. A value it cannot
-                        ' parse throws, and the outer Catch stops adding any later rows.
-                        .Text = "Created. " & CDate(oTemplateRevision.strCreateTime).ToString("dd") & " " & GetMonthName(CDate(oTemplateRevision.strCreateTime).Month) & " " & CDate(oTemplateRevision.strCreateTime).Year & ", " & CDate(oTemplateRevision.strCreateTime).ToString("HH:mm")
+                        ' parse is shown as given.
+                        If IsDate(oTemplateRevision.strCreateTime) Then
+                            .Text = "Created. " & CDate(oTemplateRevision.strCreateTime).ToString("dd") & " " & GetMonthName(CDate(oTemplateRevision.strCreateTime).Month) & " " & CDate(oTemplateRevision.strCreateTime).Year & ", " & CDate(oTemplateRevision.strCreateTime).ToString("HH:mm")
+                        Else
+                            .Text = "Created. " & oTemplateRevision.strCreateTime
+                        End If
                         .AutoSize = True
                         .Name = "lbl" & oTemplateRevision.strTemplateVersion
                         .Location = New System.Drawing.Point(intCreated, intTop + 1)
