@@ -19,8 +19,10 @@ Public Class frmShowDetailRSS
     ''' </summary>
     Private Sub frmShowDetailRSS_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
-            e.Cancel = True
-            Me.Visible = False
+            If e.CloseReason = CloseReason.UserClosing Then
+                e.Cancel = True
+                Me.Visible = False
+            End If
         Catch ex As Exception
 
         End Try
