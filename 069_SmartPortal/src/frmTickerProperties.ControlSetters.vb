@@ -144,7 +144,9 @@ Partial Public Class frmTickerProperties
                         bCheckSub = False
                     End If
                 Next
-                If bCheckSub Then
+                If oParentNodeOfSub Is Nothing Then
+                    ' A root without children has nothing to roll up and keeps its own state.
+                ElseIf bCheckSub Then
                     oParentNodeOfSub.Checked = True
                 Else
                     oParentNodeOfSub.Checked = False
