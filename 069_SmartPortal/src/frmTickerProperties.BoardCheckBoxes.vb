@@ -221,6 +221,7 @@ Partial Public Class frmTickerProperties
          bSet = False
       Catch ex As Exception
          AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+         bSet = False
       End Try
    End Sub
    Private Sub ckbForeign_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ckbForeign.CheckedChanged
