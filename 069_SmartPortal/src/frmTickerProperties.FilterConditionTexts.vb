@@ -31,9 +31,11 @@ Partial Public Class frmTickerProperties
                     ModuleController.Controller.SetParameter("FILTER_BUY_VAL_NUMBER", oTicker.FilterBuyValNumber)
                     aval = CDec(aval).ToString("#,##0")
 
-                    ' Assigning Text raises TextChanged again. The nested call parses "1,234" back
-                    ' to 1234 and produces the same string, so the cycle ends there.
+                    ' Assigning Text raises TextChanged again. The flag makes the nested call return
+                    ' at once, so the stored value keeps its fraction.
+                    bLoadFilterCondition = True
                     DirectCast(sender, TextBox).Text = aval
+                    bLoadFilterCondition = False
                     ' Replacing Text moves the caret to the start. An index past the end puts it
                     ' back after the last digit so typing can continue.
                     DirectCast(sender, TextBox).SelectionStart = aval.Length + 1
@@ -63,7 +65,9 @@ Partial Public Class frmTickerProperties
                     ModuleController.Controller.SetParameter("FILTER_SELL_VAL_NUMBER", oTicker.FilterSellValNumber)
                     aval = CDec(aval).ToString("#,##0")
 
+                    bLoadFilterCondition = True
                     DirectCast(sender, TextBox).Text = aval
+                    bLoadFilterCondition = False
                     DirectCast(sender, TextBox).SelectionStart = aval.Length + 1
                     DirectCast(sender, TextBox).Focus()
                 End If
@@ -90,7 +94,9 @@ Partial Public Class frmTickerProperties
                     ModuleController.Controller.SetParameter("FILTER_SELL_VOL_NUMBER", oTicker.FilterSellVolNumber)
                     aval = CDec(aval).ToString("#,##0")
 
+                    bLoadFilterCondition = True
                     DirectCast(sender, TextBox).Text = aval
+                    bLoadFilterCondition = False
                     DirectCast(sender, TextBox).SelectionStart = aval.Length + 1
                     DirectCast(sender, TextBox).Focus()
                 End If
