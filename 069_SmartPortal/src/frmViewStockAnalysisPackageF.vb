@@ -350,7 +350,7 @@ Public Class frmViewStockAnalysisPackageF
 			If strUrl <> "" Then
 
 				sb.Clear()
-				sb.Append("Web : " & strUrl)
+				sb.Append(strUrl.Replace("&", "&&"))
 				SetControlText(lblWebSiteUrl, sb.ToString.Trim)
 				oWebBrowser.Navigate(strUrl)
 			End If
