@@ -120,12 +120,14 @@ Partial Public Class mdiPortal
                         End If
                     End If
 
+                    ' The tax table is keyed by description (the fund price lists look it up by
+                    ' tax_allowance_desc), so the fund's tax type is matched against each entry.
                     If Not dictFundTaxAllowance Is Nothing Then
-                        If dictFundTaxAllowance.ContainsKey(lsFundSymbol.sTaxType) Then
-                            If Not dictFundTaxAllowance(lsFundSymbol.sTaxType).symbols.ContainsKey(lsFundSymbol.Symbol) Then
-                                dictFundTaxAllowance(lsFundSymbol.sTaxType).symbols.Add(lsFundSymbol.Symbol, lsFundSymbol)
+                        For Each oTax As clsFundTaxAllowanceItem In dictFundTaxAllowance.Values
+                            If oTax.tax_allowance_type = lsFundSymbol.sTaxType AndAlso Not oTax.symbols.ContainsKey(lsFundSymbol.Symbol) Then
+                                oTax.symbols.Add(lsFundSymbol.Symbol, lsFundSymbol)
                             End If
-                        End If
+                        Next
                     End If
 
                 Next
