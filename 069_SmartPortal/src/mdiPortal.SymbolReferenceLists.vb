@@ -89,15 +89,20 @@ Partial Public Class mdiPortal
                                         StockData = Result(1).Split(",")
                                         For k As Integer = 0 To UBound(StockData)
                                             SETShareType = StockData(k).Split(";")
-                                            ' Each entry is "code;name;flag". A repeated code
-                                            ' makes Add throw, which ends the whole section, so
-                                            ' later share types are lost. A "Y" in the third field
-                                            ' marks a warrant type for the check in SYMBOL_SET.
-                                            dictShareType.Add(SETShareType(0), SETShareType(1))
+                                            ' Each entry is "code;name;flag". A repeated code or a
+                                            ' missing field is logged and only that entry is
+                                            ' skipped, so later share types still load. A "Y" in
+                                            ' the third field marks a warrant type for the check
+                                            ' in SYMBOL_SET.
+                                            Try
+                                                dictShareType.Add(SETShareType(0), SETShareType(1))
 
-                                            If SETShareType(2) = "Y" Then
-                                                dictShareTypeIsWarrant.Add(SETShareType(0))
-                                            End If
+                                                If SETShareType(2) = "Y" Then
+                                                    dictShareTypeIsWarrant.Add(SETShareType(0))
+                                                End If
+                                            Catch ex As Exception
+                                                mdlFunctions.AddErrorToLog("SET_SHARETYPE " & ex.Message & " --> " & StockData(k))
+                                            End Try
 
                                         Next
                                     End If
@@ -519,7 +524,7 @@ Partial Public Class mdiPortal
                                                 End Select
 
                                                 If arrDataSETTemp(7) = "A" Then
-                                                    arrSymbolListSetOnly.Add(objSymbol.Name)
+                                                    If Not arrSymbolListSetOnly.Contains(objSymbol.Name) Then arrSymbolListSetOnly.Add(objSymbol.Name)
 
                                                 ElseIf arrDataSETTemp(7) = "S" Then
                                                     arrListMaiSymbol.Add(objSymbol.Name)
