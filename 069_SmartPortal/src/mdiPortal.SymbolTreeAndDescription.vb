@@ -425,15 +425,16 @@ Partial Public Class mdiPortal
         Dim strIDX As String = ""
         Dim flag As Boolean = False
         ' Each share type gets a node first, which is removed below when flag is False. flag
-        ' carries over from one key to the next. It becomes True when a non-ETF type adds a symbol
-        ' and False at IDX, so whether an empty type is kept depends on the types before it in the
-        ' dictionary order.
+        ' starts False for each key. It becomes True for ETF or when another type adds a symbol,
+        ' and False at IDX, so an empty type is removed whatever the types before it.
         For Each strShareTypeKey As String In dictShareType.Keys
+            flag = False
             myNodeParent = myNode.Nodes.Add(strShareTypeKey, dictShareType.Item(strShareTypeKey))
             If dictShareTypeSymbol.ContainsKey(strShareTypeKey) Then
                 ' ETF gets four sub-groups: 1L from dictShareTypeSymbol("ETF"), then 2L, 1R and 2R
-                ' from their own lists. This branch never sets flag.
+                ' from their own lists. This branch always sets flag.
                 If strShareTypeKey = "ETF" Then
+                    flag = True
                     strETF = str1L_ETFKey
                     Dim myETF As TreeNode
                     myETF = myNodeParent.Nodes.Add(strETF, str1L_ETFName)
