@@ -136,6 +136,7 @@ Partial Public Class mdiPortal
                         PanelNews.Visible = ConvertFlagOption(.NewsBar)
                         SplitterNews.Visible = ConvertFlagOption(.NewsBar)
                         NewsBarToolStripMenuItem.Checked = ConvertFlagOption(.NewsBar)
+                        doResize = True
                     End If
 
                     ' With both the BCS and all-news bars off, the news panel survives only for
