@@ -498,6 +498,7 @@ Partial Public Class mdiPortal
         Try
             Call CreateClientForm(TemplateList.ActiveTemplate, FeatureType.ReturnAnalysis, 5, 5, 75, 75, False, "", False)
         Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 
