@@ -294,7 +294,7 @@ Partial Public Class mdiPortal
                 ' The reply is "|"-separated records of encoded "key;value". Empty records are
                 ' skipped, and on a duplicate key the first value is kept.
                 chuso = Split(strRecvText, "|")
-                For i As Byte = 0 To chuso.Length - 1
+                For i As Integer = 0 To chuso.Length - 1
                     If chuso(i) <> "" Then
                         chusodotchuso = Split(chuso(i), ";")
                         If dictGroupConfig.ContainsKey(Decode(chusodotchuso(0))) = False Then
