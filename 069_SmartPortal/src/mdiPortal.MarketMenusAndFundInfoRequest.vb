@@ -70,22 +70,26 @@ Partial Public Class mdiPortal
                                 If webBrowserSystemTrade Is Nothing Then
                                     webBrowserSystemTrade = New Dictionary(Of String, wcWebBrowserExtended)
                                 End If
-                                AddHandler wb.WebBrowser1.DocumentCompleted, AddressOf webBrowserSystemTrade_DocumentCompleted
+                                If Not (webBrowserSystemTrade.ContainsKey(e.Node.Text) AndAlso webBrowserSystemTrade(e.Node.Text) Is wb) Then
+                                    AddHandler wb.WebBrowser1.DocumentCompleted, AddressOf webBrowserSystemTrade_DocumentCompleted
 
-                                ' Keyed by node text. Dictionary.Add throws on a text already
-                                ' present, so trade nodes need distinct texts.
-                                webBrowserSystemTrade.Add(e.Node.Text, wb)
+                                    ' Keyed by node text. Dictionary.Add throws on a text already
+                                    ' present, so trade nodes need distinct texts.
+                                    webBrowserSystemTrade.Add(e.Node.Text, wb)
+                                End If
                             Else
                                 If oWebBrowserSystemTradeNew Is Nothing Then
                                     oWebBrowserSystemTradeNew = New Dictionary(Of String, ucWebBrowserWebView2)
                                 End If
 
-                                AddHandler wbWebView2.ItemChanged, AddressOf oWebBrowserSystemTradeNew_ItemChanged
-                                AddHandler wbWebView2.SendErrorMsg, AddressOf oWebBrowserNew_SendErrorMsg
-                                ' Set before registering so the browser's new-window handling
-                                ' applies from the first load.
-                                wbWebView2.IsActionNewWindow = True 'เพื่อป้องกันดัก event new window
-                                oWebBrowserSystemTradeNew.Add(e.Node.Text, wbWebView2)
+                                If Not (oWebBrowserSystemTradeNew.ContainsKey(e.Node.Text) AndAlso oWebBrowserSystemTradeNew(e.Node.Text) Is wbWebView2) Then
+                                    AddHandler wbWebView2.ItemChanged, AddressOf oWebBrowserSystemTradeNew_ItemChanged
+                                    AddHandler wbWebView2.SendErrorMsg, AddressOf oWebBrowserNew_SendErrorMsg
+                                    ' Set before registering so the browser's new-window handling
+                                    ' applies from the first load.
+                                    wbWebView2.IsActionNewWindow = True 'เพื่อป้องกันดัก event new window
+                                    oWebBrowserSystemTradeNew.Add(e.Node.Text, wbWebView2)
+                                End If
                             End If
 
                             Dim oService As New Service
@@ -237,7 +241,7 @@ Partial Public Class mdiPortal
                 ' Fallback for text the culture parse rejects. It reads the fixed pattern with the
                 ' invariant culture and writes it back with oGlobalCulture.
                 If DateTime.TryParseExact(strTime, strPattern, System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.None, dtServerDate) Then
-                    dtServerDate.AddSeconds(30)
+                    dtServerDate = dtServerDate.AddSeconds(30)
                     If strPattern <> "" Then
                         strServerDate = dtServerDate.ToString(strPattern, oGlobalCulture)
                     Else
