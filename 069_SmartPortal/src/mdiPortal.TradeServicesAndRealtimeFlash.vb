@@ -229,7 +229,7 @@ Partial Public Class mdiPortal
         Try
             ' This sets Visible on the portal form itself when the cursor lies within the
             ' panel bounds.
-            If PanelMainIR.Bounds.Contains(Control.MousePosition.X, Control.MousePosition.Y) Then
+            If PanelMainIR.Parent.RectangleToScreen(PanelMainIR.Bounds).Contains(Control.MousePosition.X, Control.MousePosition.Y) Then
                 Visible = True
             End If
         Catch ex As Exception
@@ -269,11 +269,11 @@ Partial Public Class mdiPortal
         Try
             If CreateServiceComplete = False Then
                 ' The result is a list of entries split by "|", each as name;tag. For example,
-                ' "A;a.aspx|B;b.aspx" adds the items A and B. An entry without ";" throws and
-                ' leaves the flag False.
+                ' "A;a.aspx|B;b.aspx" adds the items A and B. An entry without ";" is skipped.
                 Dim strArray1() As String = e.Result.Split("|")
                 For i As Integer = 0 To strArray1.Length - 1
                     Dim strArray2() As String = strArray1(i).Split(";")
+                    If strArray2.Length < 2 Then Continue For
                     Dim Items = ServicesMenuiTem.DropDownItems.Add(strArray2(0), Nothing, AddressOf ClickSettingServices_Click)
                     Items.Tag = strArray2(1)
                 Next
@@ -362,6 +362,9 @@ Partial Public Class mdiPortal
 
             ' Assigning a new timer to this WithEvents field detaches the handler from any
             ' earlier timer, so only the newest timer turns AcceptData back on.
+            If TimerSetValueDataIn IsNot Nothing Then
+                TimerSetValueDataIn.Dispose()
+            End If
             TimerSetValueDataIn = New Timer
             TimerSetValueDataIn.Interval = 2000
             TimerSetValueDataIn.Start()
