@@ -198,6 +198,8 @@ Partial Public Class mdiPortal
                                                         Exit For
                                                     End If
                                                 End If
+                                                ucTemplate = Nothing
+                                                foundTemplate = oTp
                                             End If
                                         Next
                                         If Not ucTemplate Is Nothing Then
