@@ -43,6 +43,7 @@ Partial Public Class mdiPortal
             Dim frm = New frmAcceptTradeLineOrderTermsAndConditionsF
             frm.bDisplayAcceptTermsOnly = True
             frm.ShowDialog()
+            frm.Dispose()
         Catch ex As Exception
             AddErrorToLog(MethodInfo.GetCurrentMethod().DeclaringType.ToString & ", " & MethodInfo.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
