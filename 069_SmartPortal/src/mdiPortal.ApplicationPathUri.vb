@@ -224,7 +224,7 @@ Partial Public Class mdiPortal
 
                 mdlMain.strCommandLineArguments = strCommandLineArguments
 
-                AddErrorToLog("[Check-Re-Login] - พารามิเตอร์ที่ได้จากปุ่ม START = [ " & strCommandLineArguments & " ]")
+                AddErrorToLog("[Check-Re-Login] - พารามิเตอร์ที่ได้จากปุ่ม START = [ " & System.Text.RegularExpressions.Regex.Replace(strCommandLineArguments, "(session_webid=)[^&]*", "$1***", System.Text.RegularExpressions.RegexOptions.IgnoreCase) & " ]")
 
                 If strCommandLineArguments <> "" Then
 
@@ -333,7 +333,7 @@ Partial Public Class mdiPortal
                             strValue = MyReader.ReadLine
                             strSplit = Nothing
                             If InStr(strValue, "=", CompareMethod.Text) > 0 Then
-                                strSplit = strValue.Split("=")
+                                strSplit = strValue.Split(New Char() {"="c}, 2)
                                 dicEnvironment.Add(strSplit(0), strSplit(1))
                             End If
                         Loop
