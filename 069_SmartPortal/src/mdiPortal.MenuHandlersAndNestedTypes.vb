@@ -151,10 +151,11 @@ Partial Public Class mdiPortal
 
     Private Sub DisclaimerToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DisclaimerToolStripMenuItem.Click
         Try
-            Dim oFrmDisclaimer As New frmDisclaimerF
+            Using oFrmDisclaimer As New frmDisclaimerF
 
-            ' ShowDialog is modal, so the portal waits here until the disclaimer is closed.
-            oFrmDisclaimer.ShowDialog()
+                ' ShowDialog is modal, so the portal waits here until the disclaimer is closed.
+                oFrmDisclaimer.ShowDialog()
+            End Using
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
