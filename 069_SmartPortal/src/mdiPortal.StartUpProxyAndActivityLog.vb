@@ -50,6 +50,7 @@ Partial Public Class mdiPortal
 
             If (bIsUseNewWebBrowser) Then
                 strTempMainConfigUrl = strUrlConfigAdd
+                RemoveHandler oWebBrowserMainConfigNew.NavigationCompleted, AddressOf oWebBrowserMainConfigNew_NavigationCompleted
                 AddHandler oWebBrowserMainConfigNew.NavigationCompleted, AddressOf oWebBrowserMainConfigNew_NavigationCompleted
                 Call NavigateWebBrowserMainConfigNew(strUrlConfigAdd, True)
             End If
