@@ -35,7 +35,7 @@ Partial Public Class mdiPortal
                 sectorMenuItem.Visible = False
 
                 'Price By MAI
-                subPriceMenuItem = .Items.Add(My.Resources.resWindow.TEXT_WND_PRICE_MAI.Replace(" ", " '") & "'", Nothing, AddressOf PriceMai_Click)
+                subPriceMenuItem = .Items.Add(My.Resources.resWindow.TEXT_WND_PRICE_MAI.Replace(" ", " by '") & "'", Nothing, AddressOf PriceMai_Click)
                 subPriceMenuItem.Enabled = PriceMai.Enabled
                 subPriceMenuItem.Visible = False
                 subPriceMenuItem.Name = "MAI"
