@@ -202,8 +202,10 @@ Partial Class mdiPortal
             Catch ex As Exception
                 ' Any failure in the block above leaves the template path pointing at the
                 ' unversioned Template folder, so the sub-paths derived from it below still
-                ' resolve. Paths the block had not reached yet keep their earlier values.
+                ' resolve. Other paths the block had not reached yet keep their earlier values.
+                AddErrorToLog("Error Create Folder Template : " & ex.Message)
                 MainConfig.LocalTemplatePath = MainConfig.LocalUserPath + "\Template"
+                MainConfig.LocalTemplateUserFundRankingPath = MainConfig.LocalTemplatePath + "\FundRanking"
             End Try
 
             ' Only file paths are assigned here; this method creates none of these files.
@@ -368,9 +370,9 @@ Partial Class mdiPortal
                 End Try
 
                 Try
-                    ' An empty Filename means no saved settings, so a fresh setting replaces
-                    ' whatever was loaded.
-                    If MainConnection IsNot Nothing AndAlso MainConnection.Filename = "" Then
+                    ' A failed load or an empty Filename means no saved settings, so a fresh
+                    ' setting replaces whatever was loaded.
+                    If MainConnection Is Nothing OrElse MainConnection.Filename = "" Then
                         MainConnection = New clsConnectionSetting
                     End If
 
@@ -395,8 +397,7 @@ Partial Class mdiPortal
                 End Try
             End If
 
-            ' Last guard, so callers get an empty setting rather than Nothing, e.g. when the load
-            ' failed and the Filename check above threw.
+            ' Last guard, so callers get an empty setting rather than Nothing.
             If MainConnection Is Nothing Then
                 MainConnection = New clsConnectionSetting
             End If
