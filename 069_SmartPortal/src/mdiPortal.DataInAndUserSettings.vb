@@ -199,7 +199,7 @@ Partial Public Class mdiPortal
 
             Dim sPortfolio As String = ""
             ' One try covers all four loads. If one throws, the loads after it are skipped and
-            ' those settings keep their earlier values, which may still be Nothing.
+            ' those settings keep their earlier values, or get new defaults when still Nothing.
             Try
                 MainColor = SerializeProvider.Load(MainConfig.LocalConfigColorFile, GetType(clsColorSetting))
                 If MainColor Is Nothing Then
@@ -219,6 +219,19 @@ Partial Public Class mdiPortal
                     MainDetailNews = New clsDetailNews
                 End If
             Catch ex As Exception
+                AddErrorToLog("LoadUserSetting " & ex.Message)
+                If MainColor Is Nothing Then
+                    MainColor = New clsColorSetting
+                End If
+                If MainFont Is Nothing Then
+                    MainFont = New clsFontSetting
+                End If
+                If MainChartSetting Is Nothing Then
+                    MainChartSetting = New clsChartSetting
+                End If
+                If MainDetailNews Is Nothing Then
+                    MainDetailNews = New clsDetailNews
+                End If
             End Try
 
             Try
@@ -298,9 +311,9 @@ Partial Public Class mdiPortal
             ' Alert settings load before the popup, and LoadAlert may place frmAlertPopupWindow
             ' into the panel before LoadAlertPopup sizes it.
             frmAlert = New frmAlertSetting
+            frmAlertPopupWindow = New frmAlertPopup
             LoadAlert()
 
-            frmAlertPopupWindow = New frmAlertPopup
             LoadAlertPopup()
             frmSetFontDialog = New frmFontSettingDialog
             LoadHotkeys()
