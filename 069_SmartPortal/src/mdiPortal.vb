@@ -1006,7 +1006,7 @@ Partial Public Class mdiPortal
 #Region "Flash Window BCS Recieve"
     ' Declare these functions so you can use them while flashing a window.
     <System.Runtime.InteropServices.DllImport("user32", CharSet:=System.Runtime.InteropServices.CharSet.Ansi, ExactSpelling:=True, SetLastError:=True)>
-    Private Shared Function FlashWindow(ByVal hwnd As Long, ByVal bInvert As Long) As Long
+    Private Shared Function FlashWindow(ByVal hwnd As IntPtr, ByVal bInvert As Integer) As Integer
     End Function
 
 #End Region
