@@ -131,8 +131,8 @@ Public Class MyFavorite
             Dim oListSymbol As New FavoriteSymbol
             oListSymbol.Symbol = strRet
 
-            Favorite.Add(oListSymbol)
             dictFavorite.Add(strRet, oListSymbol)
+            Favorite.Add(oListSymbol)
             Favorite.Sort(AddressOf Sort)
             Save()
         Catch ex As Exception
@@ -324,12 +324,12 @@ Public Class FundDataModelItem
         ElseIf xNameEn <> Nothing AndAlso yNameEn = Nothing Then
             Return 1
         Else
-            Dim retval As Integer = yNameEn.CompareTo(xNameEn)
+            Dim retval As Integer = String.Compare(yNameEn, xNameEn)
 
             If retval <> 0 Then
                 Return retval
             Else
-                Return x.sTaxType.CompareTo(y.sTaxType)
+                Return String.Compare(x.sTaxType, y.sTaxType)
             End If
         End If
     End Function
