@@ -346,6 +346,7 @@ Partial Module mdlFunctions
     ''' </summary>
     Public Function GetFavoriteByName(ByVal strFavoriteName As String) As MyFavorite
         Dim fav As MyFavorite = Nothing
+        Dim myFileStream As StreamReader = Nothing
         Try
             If strFavoriteName Is Nothing Then strFavoriteName = ""
             strFavoriteName = strFavoriteName.Trim
@@ -353,7 +354,7 @@ Partial Module mdlFunctions
                 Dim strPath As String = MainConfig.LocalFavoriteFolderPath & "\" & strFavoriteName & ".xml"
                 If Dir(strPath) <> "" Then
                     Dim mySerializer As XmlSerializer = New XmlSerializer(GetType(MyFavorite))
-                    Dim myFileStream As New StreamReader(strPath)
+                    myFileStream = New StreamReader(strPath)
                     Dim myFav As MyFavorite = CType(mySerializer.Deserialize(myFileStream), MyFavorite)
                     fav = myFav
                     myFileStream.Close()
@@ -365,6 +366,8 @@ Partial Module mdlFunctions
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString() & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+        Finally
+            If myFileStream IsNot Nothing Then myFileStream.Close()
         End Try
         Return fav
     End Function
@@ -411,12 +414,13 @@ Partial Module mdlFunctions
                     Name = fileName.Split("\"c, "/"c)
                     ' The favourite name is the file name with ".xml" removed. The path is then
                     ' rebuilt from the configured folder.
-                    fName = Name(UBound(Name)).Replace(".xml", "")
+                    fName = Path.GetFileNameWithoutExtension(Name(UBound(Name)))
                     FullPathFile = xPath
                     FullPathFile = FullPathFile & "\" & fName & ".xml"
+                    Dim myFileStream As StreamReader = Nothing
                     Try
                         Dim mySerializer As XmlSerializer = New XmlSerializer(GetType(MyFavorite))
-                        Dim myFileStream As New StreamReader(FullPathFile)
+                        myFileStream = New StreamReader(FullPathFile)
                         Dim objMyFav As MyFavorite = CType(mySerializer.Deserialize(myFileStream), MyFavorite)
                         ' The name always comes from the file name, which overrides any name
                         ' stored inside the XML.
@@ -430,6 +434,8 @@ Partial Module mdlFunctions
                         objMyFav.InitialStartUp()
                         lst.Add(objMyFav)
                     Catch ex As Exception
+                    Finally
+                        If myFileStream IsNot Nothing Then myFileStream.Close()
                     End Try
                 End If
             Next
@@ -471,6 +477,7 @@ Partial Module mdlFunctions
                 objFavorite.Save()
             End If
         Catch ex As Exception
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString() & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 End Module
