@@ -140,7 +140,7 @@ Partial Module mdlFunctions
                     strTemplateServerName = IO.Path.Combine("MyFavorite", arrTemplateName(i).Trim & ".xml")
                     DeleteTemplateFormServer(strTemplateServerName)
                 Catch ex As Exception
-
+                    AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                 End Try
 
             Next
