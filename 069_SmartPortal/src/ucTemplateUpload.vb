@@ -60,6 +60,8 @@ Public Class ucTemplateUpload
         wHotkey = gDC.MeasureString(lblHotkey.Text, MyFont)
         iHotKey = lblHotkey.Left + wHotkey.Width
         lblDetail.Left = iHotKey
+        MyFont.Dispose()
+        gDC.Dispose()
     End Sub
 
     ''' <summary>
