@@ -112,8 +112,8 @@ Partial Public Class wcFundPriceNormal
                             ' example on zero rows, the first count stays. With 45 symbols and 20
                             ' rows per page, Ceiling(45 / 20) gives 3 pages.
                             nPage = Math.Ceiling(arrPSNSymbol.Length / nRows)
+                            nPage = Math.Ceiling(arrPSNSymbol.Length / nRowsColumn)
                             nRows = nRowsColumn
-                            nPage = Math.Ceiling(arrPSNSymbol.Length / nRows)
                         Catch ex As Exception
                         End Try
 
