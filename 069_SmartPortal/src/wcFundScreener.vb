@@ -255,11 +255,15 @@ Public Class wcFundScreener
                         'Criteria
                         oFundScreenerCriteria = Nothing
                         oModuleController = New ModuleController
-                        ' The file is loaded again from the folder path and the stripped name, not
-                        ' from the path GetFiles returned.
-                        oModuleController = TorneRel.Libraries.Serialization.SerializeProvider.Load(MainConfig.LocalTemplateUserFundScreenerPath & "\" & strProfileName & ".xml", GetType(ModuleController))
+                        ' The file is loaded from the path GetFiles returned. A file that cannot be
+                        ' read is skipped like one with no CRITERIA_DATA.
+                        Try
+                            oModuleController = TorneRel.Libraries.Serialization.SerializeProvider.Load(i, GetType(ModuleController))
 
-                        strDataProfile = oModuleController.GetParameter("CRITERIA_DATA")
+                            strDataProfile = oModuleController.GetParameter("CRITERIA_DATA")
+                        Catch ex As Exception
+                            strDataProfile = ""
+                        End Try
 
                         If strDataProfile Is Nothing Then
                             strDataProfile = ""
@@ -361,10 +365,12 @@ Public Class wcFundScreener
                             .tax_type = ogldFundTaxAllowanceitem.tax_allowance_type
                             .tax_type_desc = ogldFundTaxAllowanceitem.tax_allowance_desc
                         End With
-                        ' Tax allowances are keyed by description. A duplicate description throws,
-                        ' and the items after it are not added. Items with an empty
+                        ' Tax allowances are keyed by description. A duplicate description keeps
+                        ' the first item. Items with an empty
                         ' tax_allowance_type are left out.
-                        wcFundScreener1.dictFundTaxAllowance.Add(oFundTaxAllowanceItem.tax_type_desc, oFundTaxAllowanceItem)
+                        If wcFundScreener1.dictFundTaxAllowance.ContainsKey(oFundTaxAllowanceItem.tax_type_desc) = False Then
+                            wcFundScreener1.dictFundTaxAllowance.Add(oFundTaxAllowanceItem.tax_type_desc, oFundTaxAllowanceItem)
+                        End If
                     End If
                 Next
             End If
