@@ -393,15 +393,16 @@ Partial Public Class TotalScan
                             oController.Pages = Me.Controller.Pages
                             oController.Parameters = Me.Controller.Parameters
                             oController.Filename = MainConfig.LocalTemplateUserToTalScanPath & "\" & Me.wcTotalScan1.SaveCriteria & ".xml"
-                            oController.Save()
                             oController.SetParameter("CurMyFavorite", Me.wcTotalScan1.CurMyFavorite)
                             oController.SetParameter(My.Resources.resModuleProperty.TEXT_PERIOD, Me.wcTotalScan1.SavePeriod)
                             oController.SetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_TYPE, CStr(Me.wcTotalScan1.SymbolType))
                             oController.SetParameter(My.Resources.resModuleProperty.TEXT_SECTOR_SYMBOL, Me.wcTotalScan1.Sector)
                             oController.SetParameter(My.Resources.resModuleProperty.TEXT_INDUSTRY_SYMBOL, Me.wcTotalScan1.Industry)
                             oController.SetParameter(My.Resources.resModuleProperty.TEXT_CONDITION_LIST, CStr(Me.wcTotalScan1.ReplaceIndicatorToOld(Me.wcTotalScan1.Conditions)))
+                            oController.Save()
                         End If
                     Catch ex As Exception
+                        AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
                     End Try
 
                     ' InitialCriteria runs after the folder scan, so it sees every template that
@@ -807,7 +808,7 @@ Partial Public Class TotalScan
             If Not oListFavorite Is Nothing Then
                 Dim oMyFavorite As MyFavorite
                 For Each oMyFavorite In oListFavorite
-                    Me.wcTotalScan1.MyFavorite.Add(oMyFavorite.Name, oMyFavorite.Name)
+                    If Not Me.wcTotalScan1.MyFavorite.ContainsKey(oMyFavorite.Name) Then Me.wcTotalScan1.MyFavorite.Add(oMyFavorite.Name, oMyFavorite.Name)
                 Next
             End If
             Me.wcTotalScan1.DisplayConditionSettingProcess()
