@@ -285,6 +285,7 @@ Public Class PriceSET
                             rs = CInt(Split(splt(0), ";")(1))
                             pg = Math.Ceiling(RowSymbol.Length / rs)
                         Catch ex As Exception
+                            rs = CInt(DefaultR)
                         End Try
                     Else
                         RowSymbol = Split(Controller.InitialValue, ";")
