@@ -438,6 +438,7 @@ Public Class PriceTFEX
                     ' makes it 2 pages, so symbols after the 20th are not placed.
                     nPage = Math.Ceiling(arrStrGroupSymbol.Length / nRow)
                 Catch ex As Exception
+                    nRow = CInt(DefaultR)
 
                 End Try
 
