@@ -149,6 +149,7 @@ Public Class FuturesAnalysis
                     ' 8 rows gives Ceiling(3.125) = 4 pages.
                     numberOfPage = Math.Ceiling(arrAllSymbolLists.Length / numberOfRows)
                 Catch ex As Exception
+                    numberOfRows = CInt(DefaultR)
 
                 End Try
 
