@@ -86,7 +86,8 @@ Public Class frmFundRanking
                             If strProfileName.Trim <> "" Then
                                 M = New TorneRel.Windows.Forms.FundRanking.clsCriteria
                                 FileController = New ModuleController
-                                FileController = TorneRel.Libraries.Serialization.SerializeProvider.Load(MainConfig.LocalTemplateUserFundRankingPath & "\" & strProfileName & ".xml", GetType(ModuleController))
+                                FileController = TorneRel.Libraries.Serialization.SerializeProvider.Load(FullFilename, GetType(ModuleController))
+                                If FileController Is Nothing Then Continue For
                                 M.CriteriaName = strProfileName
                                 M.Conditions = FileController.GetParameter(resModuleProperty.TEXT_CONDITION_LIST)
                                 M.FundTypeId = FileController.GetParameter(resModuleProperty.TEXT_INDICATOR_ID)
