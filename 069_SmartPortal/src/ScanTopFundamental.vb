@@ -121,8 +121,8 @@ Public Class ScanTopFundamental
     Private Sub InitialProfileProcess()
         Try
             If Authorize AndAlso Not wcScanTopFundamental1 Is Nothing Then
-                ' bLoaded stays False while the criteria are rebuilt. If a template fails to load,
-                ' the catch skips InitialCriteria and bLoaded stays False.
+                ' bLoaded stays False while the criteria are rebuilt. An unreadable template is
+                ' skipped; any other error goes to the catch, which skips InitialCriteria.
                 wcScanTopFundamental1.bLoaded = False
                 Dim fles As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
                 Dim arrProfie() As String = Nothing
@@ -137,7 +137,8 @@ Public Class ScanTopFundamental
                         If strProfileName.Trim <> "" Then
                             objCri = New clsCriteria
                             objMC = New ModuleController
-                            objMC = DirectCast(SerializeProvider.Load(MainConfig.LocalTemplateUserScanTopFundamentalPath & "\" & strProfileName & ".xml", GetType(ModuleController)), ModuleController)
+                            objMC = DirectCast(SerializeProvider.Load(sProfile, GetType(ModuleController)), ModuleController)
+                            If objMC Is Nothing Then Continue For
                             objCri.CriteriaName = strProfileName
                             ' CInt throws when a template has an empty or non-numeric symbol type.
                             ' That stops the whole loop, and later templates are not read.
