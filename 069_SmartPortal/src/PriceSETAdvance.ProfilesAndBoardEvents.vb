@@ -97,7 +97,8 @@ Partial Public Class PriceSETAdvance
                         Profile = Nothing
                         strProfileName = ""
 
-                        obj = TorneRel.Libraries.Serialization.SerializeProvider.Load(MainConfig.LocalTemplateUserSmartRankingPath & "\" & strTemplateID & ".xml", GetType(ModuleController))
+                        obj = TorneRel.Libraries.Serialization.SerializeProvider.Load(strFile, GetType(ModuleController))
+                        If obj Is Nothing Then Continue For
                         strProfileName = obj.GetParameter("FavoritesName", Nothing)
                         strProfileName = Trim(strProfileName)
                         ' dictAllProfile is keyed by the trimmed FavoritesName. When two files
