@@ -130,6 +130,14 @@ Public Class ModuleWindowTests
         Assert.Equal(18.252, CDbl(Cell(oWindow, 2, TorneRel.Windows.Forms.PriceFundMultiPage.idx.NAV)))
     End Sub
 
+    ''' <summary>A copied link whose header gives zero rows per page: the funds take the default rows.</summary>
+    <Fact>
+    Public Sub FundBoardLinkWithZeroRowsShowsItsFunds()
+        Dim oWindow As ModuleController = Open(FeatureType.PriceFundNormal, "FUND;TEST;0#" & Encoded("KFSDIV") & ";" & Encoded("SCBSET"))
+        Assert.True(PumpUntil(Function() Cell(oWindow, 3, 1) = "SCBSET"), Logs())
+        Assert.Equal("KFSDIV", Cell(oWindow, 2, TorneRel.Windows.Forms.PriceFundMultiPage.idx.Symbol))
+    End Sub
+
     <Fact>
     Public Sub NewsWindowListsTheHeadlinesOfItsSymbol()
         Dim oWindow As ModuleController = Open(FeatureType.News, "PTT")
