@@ -663,9 +663,9 @@ Public Class frmAlertSetting
                         If strBuySell <> "" Then
                             .BuySellText = "(" & strBuySell & ")"
                         End If
-                        ' Volume must be numeric. An empty or non-numeric value throws here; the
-                        ' exception is logged and no toast is shown.
-                        .VolText = CDbl(strVolume).ToString("#,##0")
+                        ' A numeric volume is formatted with thousands separators. An empty or
+                        ' non-numeric value shows as blank.
+                        .VolText = If(IsNumeric(strVolume), CDbl(strVolume).ToString("#,##0"), "")
                         .NumberText = strPrice
                         ' Positive change shows green with a "+" prefix, and negative shows red
                         ' using the value's own minus sign. Zero shows yellow with a space prefix,
