@@ -375,10 +375,9 @@ Partial Public Class StockChart
                 For i = 0 To TemplateList.Formulars.Count - 1
 
                     ' Each entry is "name:value". For example "MA5:AVG(C,5)" gives Name "MA5" and
-                    ' Value "AVG(C,5)". Only the text between the first and second colon becomes
-                    ' the value. An entry with no colon throws, and the remaining entries are
-                    ' skipped.
-                    s = TemplateList.Formulars(i).Split(":"c)
+                    ' Value "AVG(C,5)". All text after the first colon becomes the value. An entry
+                    ' with no colon throws, and the remaining entries are skipped.
+                    s = TemplateList.Formulars(i).Split(New Char() {":"c}, 2)
                     Dim f As New TorneRel.Windows.Forms.StockChart.Formula
 
                     f.Name = s(0)
