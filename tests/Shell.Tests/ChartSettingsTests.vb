@@ -34,4 +34,39 @@ Partial Public Class ModuleWindowTests
         Assert.Equal(Color.Navy.ToArgb(), oChart.ChartBgColor.ToArgb())
     End Sub
 
+    ''' <summary>The settings show each period's load limit, at most its maximum, and fill the controls after them.</summary>
+    <Fact>
+    Public Sub ChartSettingsShowTheLoadLimits()
+        MainConfig.LocalCachePath = IO.Path.Combine(IO.Path.GetTempPath(), "ModuleWindowTests")
+        Dim oWindow As ModuleController = Open(FeatureType.Graph, "KBANK")
+        Dim oChart = CType(oWindow.Form.RefControl, TorneRel.Windows.Forms.StockChart.StockChart)
+        Assert.True(PumpUntil(Function() oChart.ActiveChart.Data.Count > 0), Logs())
+        ' A day limit above the box's first maximum (100000).
+        Dim oDay = oChart.PeriodConfiguration(TorneRel.Windows.Forms.StockChart.Chart.Period.Day)
+        oDay.MaxLoadHistorical = 200000
+        oDay.LimitLoadHistorical = 150000
+        Dim decDay, decIntraday, decDispYear As Decimal
+        Dim frmSettings As frmChartSettings = Nothing
+        Dim oTimer As New Timer With {.Interval = 200}
+        AddHandler oTimer.Tick, Sub()
+                                    frmSettings = Application.OpenForms.OfType(Of frmChartSettings)().FirstOrDefault()
+                                    If frmSettings Is Nothing Then Exit Sub
+                                    oTimer.Stop()
+                                    decDay = frmSettings.numLoadDay.Value
+                                    decIntraday = frmSettings.numLoadIntraday.Value
+                                    decDispYear = frmSettings.numDispYear.Value
+                                    frmSettings.Close()
+                                End Sub
+        oTimer.Start()
+        Dim oMenu As ContextMenuStrip = oWindow.Form.ContextMenuStrip1
+        Dim oItem As ToolStripItem = oMenu.Items.Cast(Of ToolStripItem)().First(Function(i) i.Text = "Chart Properties")
+        GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oMenu, {New ToolStripItemClickedEventArgs(oItem)})
+        Assert.True(frmSettings IsNot Nothing, Logs())
+        Assert.Equal(150000D, decDay)
+        ' The intraday limit (300) above its maximum (200) shows the maximum.
+        Dim oIntraday = oChart.PeriodConfiguration(TorneRel.Windows.Forms.StockChart.Chart.Period.Intraday)
+        Assert.Equal(CDec(Math.Min(oIntraday.LimitLoadHistorical, oIntraday.MaxLoadHistorical)), decIntraday)
+        Assert.Equal(CDec(oChart.PeriodConfiguration(TorneRel.Windows.Forms.StockChart.Chart.Period.Year).DisplayHistorical), decDispYear)
+    End Sub
+
 End Class
