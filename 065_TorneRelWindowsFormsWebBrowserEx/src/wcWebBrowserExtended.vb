@@ -370,8 +370,9 @@ Public Class wcWebBrowserExtended
         If Not sender Is Nothing Then
             If Not CType(sender, WebBrowser).Document Is Nothing Then
                 If Not CType(sender, WebBrowser).Document.Window Is Nothing Then
-                    ' ProgressChanged fires many times per load, and each time adds another
-                    ' Script_Error handler to the current window.
+                    ' ProgressChanged fires many times per load, so the Script_Error handler is
+                    ' detached before it is attached again to the current window.
+                    RemoveHandler CType(sender, WebBrowser).Document.Window.Error, AddressOf Script_Error
                     AddHandler CType(sender, WebBrowser).Document.Window.Error, AddressOf Script_Error
                 End If
 
