@@ -325,6 +325,10 @@ Public Class frmImportChart
                     Next
                 End If
 
+                If frm IsNot Nothing Then
+                    frm.Dispose()
+                End If
+
                 ' result holds the last prompt answer. If it is Cancel, nothing is uploaded, not
                 ' even charts queued before it. A No on the last prompt does not block the charts
                 ' already queued.
@@ -456,6 +460,13 @@ Public Class frmImportChart
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & _
                           System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            SetControlEnabled(chkSelectTemplate, True)
+            SetControlEnabled(ButtonClose, True)
+            SetControlEnabled(ButtonImport, True)
+            SetControlEnabled(btnBrowns, True)
+            SetControlEnabled(chkIncludeSubFolder, True)
+            SetControlEnabled(ListView1, True)
+            frmMainAppRef.DisplayMsgBox("Import chart is not completed.", MsgBoxStyle.Exclamation, CType(0, MsgBoxResult), "Warning !")
         Finally
             bDoAction = False
         End Try
@@ -798,6 +809,13 @@ Public Class frmImportChart
 
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & _
                           System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
+            SetControlVisible(lblLoading, False)
+            SetControlEnabled(chkSelectTemplate, True)
+            SetControlEnabled(ButtonClose, True)
+            SetControlEnabled(ButtonImport, True)
+            SetControlEnabled(btnBrowns, True)
+            SetControlEnabled(chkIncludeSubFolder, True)
+            SetControlEnabled(ListView1, True)
         End Try
     End Sub
 
@@ -880,9 +898,9 @@ Public Class frmImportChart
             strFullPath = oAllFileName(intCurIdx)
 
             arrPath = Split(strFullPath, "\")
-            ' A path whose last segment lacks ".xml" is skipped. It still advances intCurIdx and
-            ' still counts in the total shown in the label.
-            If InStr(arrPath(UBound(arrPath)), ".xml") > 0 Then
+            ' A path whose last segment lacks ".xml" in any case is skipped. It still advances
+            ' intCurIdx and still counts in the total shown in the label.
+            If InStr(arrPath(UBound(arrPath)), ".xml", CompareMethod.Text) > 0 Then
                 bResult = CheckChartFileNameIsOk(strFullPath, True)
                 ' Only the last path segment, the file name, goes into the list. The folder is
                 ' supplied later from Path.
