@@ -127,4 +127,31 @@ Public Class Part069Tests
         Assert.Equal(eExpected, CType(oModule.Form, ScanTopFundamental).wcScanTopFundamental1.SymbolType)
     End Sub
 
+    <Fact>
+    Public Sub ApplyInTheFontDialogSetsTheWindowsFontAndKeepsTheDialogOpen()
+        dictPermission(FeatureType.LastOddLot) = New clsPermission With {.FeaturesType = FeatureType.LastOddLot}
+        Dim oModule As New ModuleController With {.FeatureTypeId = FeatureType.LastOddLot, .Width = 50, .Height = 50}
+        oModule.CreateNewForm()
+        Dim bOpenAfterApply As Boolean = False
+        frmSetFontDialog = New frmFontSettingDialog
+        frmSetFontDialog.Form = oModule.Form
+        frmSetFontDialog.FontName = CStr(frmSetFontDialog.lbFontName.Items(0))
+        frmSetFontDialog.FontSize = 14
+        ' The window's Font...: Apply, then Cancel once the dialog is up.
+        Using oClick As New System.Windows.Forms.Timer With {.Interval = 50}
+            AddHandler oClick.Tick, Sub()
+                                        oClick.Stop()
+                                        frmSetFontDialog.ButtonApply.PerformClick()
+                                        Application.DoEvents()
+                                        bOpenAfterApply = frmSetFontDialog.Visible
+                                        frmSetFontDialog.Cancel_Button.PerformClick()
+                                    End Sub
+            oClick.Start()
+            frmSetFontDialog.ShowDialog()
+        End Using
+
+        Assert.True(bOpenAfterApply)
+        Assert.Equal("14", oModule.FontSize)
+    End Sub
+
 End Class
