@@ -39,13 +39,15 @@ Public Class frmReadNewsDetailBCS
 
     Private Sub frmReadNews_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
-            ' Closing is always cancelled and the form only hides. ButtonClose and the browser key
+            ' A user's close is cancelled and the form only hides. ButtonClose and the browser key
             ' handler therefore never dispose it, and the next LoadNewsID reuses this instance
             ' with its browser and cached settings.
-            e.Cancel = True
-            Me.Visible = False
-            Me.ProgressBar1.Visible = False
-            Me.LabelLoading.Visible = False
+            If e.CloseReason = CloseReason.UserClosing Then
+                e.Cancel = True
+                Me.Visible = False
+                Me.ProgressBar1.Visible = False
+                Me.LabelLoading.Visible = False
+            End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
