@@ -3,9 +3,11 @@ Public Class frmSmartRTD
     Public Delegate Sub SetTextToListBoxCallBack(ByVal strText As String)
 
     Private Sub frmSmartRTD_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        Me.Visible = False
-        ' Cancelling keeps the form and its browser alive so it can be shown again.
-        e.Cancel = True
+        If e.CloseReason = CloseReason.UserClosing Then
+            Me.Visible = False
+            ' Cancelling keeps the form and its browser alive so it can be shown again.
+            e.Cancel = True
+        End If
     End Sub
 
     Private Sub frmSmartRTD_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
