@@ -131,7 +131,7 @@ Public Class PePbvZoneAnalysis
             ' all-space saved list leaves SymbolList untouched.
             If Not Controller.InitialValue = "" Then
                 wcPePbvZoneAnalysis.SymbolList = oEncryptDecrypt.Decode(Controller.InitialValue)
-            ElseIf SymbolList.Trim <> "" Then
+            ElseIf SymbolList IsNot Nothing AndAlso SymbolList.Trim <> "" Then
                 wcPePbvZoneAnalysis.SymbolList = SymbolList
             End If
             ' An empty parameter means nothing was saved, so these defaults apply, for example
