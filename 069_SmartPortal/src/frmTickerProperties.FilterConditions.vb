@@ -425,9 +425,11 @@ Partial Class frmTickerProperties
                 ModuleController.Controller.SetParameter("FILTER_BUY_VOL_NUMBER", oTicker.FilterBuyVolNumber)
 
                 strtext = CDec(strtext).ToString("#,##0")
-                ' Assigning Text re-enters this handler. The reformatted text parses to the same
-                ' number, so the stored value stays the same.
+                ' Assigning Text raises TextChanged again. The flag makes the nested call return
+                ' at once, so the stored value keeps its fraction.
+                bLoadFilterCondition = True
                 CType(sender, TextBox).Text = strtext
+                bLoadFilterCondition = False
                 ' A start past the end is clamped to the text length, which keeps the caret at the
                 ' end after reformatting inserts commas.
                 CType(sender, TextBox).SelectionStart = strtext.Length + 1
