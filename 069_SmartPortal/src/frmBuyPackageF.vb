@@ -404,7 +404,7 @@ Public Class frmBuyPackageF
 
 
                 sb.Clear()
-                sb.Append("Web : " & strUrl)
+                sb.Append(strUrl.Replace("&", "&&"))
 
                 SetControlText(lblWebSiteUrl, sb.ToString.Trim)
             End If
