@@ -47,6 +47,7 @@ Partial Public Class frmMainModule
                         RefreshProperties()
                         UpdateTemplate()
                     End If
+                    bgColorDialog.Dispose()
                 Case resContextMenu.TEXT_ITMB_BG_COLOR
                     ContextMenuStrip1.Close()
                     Dim colorDialog1 As New ColorDialog()
@@ -56,6 +57,7 @@ Partial Public Class frmMainModule
                         RefreshProperties()
                         UpdateTemplate()
                     End If
+                    colorDialog1.Dispose()
                 Case resContextMenu.TEXT_ATMLine_BG_COLOR
                     ContextMenuStrip1.Close()
                     Dim ATMColorDialog = New ColorDialog()
@@ -65,6 +67,7 @@ Partial Public Class frmMainModule
                         RefreshProperties()
                         UpdateTemplate()
                     End If
+                    ATMColorDialog.Dispose()
 
                 Case resContextMenu.TEXT_ATMCELL_BG_COLOR
                     ContextMenuStrip1.Close()
@@ -75,6 +78,7 @@ Partial Public Class frmMainModule
                         RefreshProperties()
                         UpdateTemplate()
                     End If
+                    ATMColorDialog.Dispose()
 
                 Case resContextMenu.TEXT_STRICKPRICE_FONT_COLOR
                     ContextMenuStrip1.Close()
@@ -129,6 +133,7 @@ Partial Public Class frmMainModule
                         RefreshProperties()
                         UpdateTemplate()
                     End If
+                    colorDialog5.Dispose()
                     colorDialog5 = Nothing
                 Case resContextMenu.TEXT_MENU_FONT
                     ContextMenuStrip1.Close()
