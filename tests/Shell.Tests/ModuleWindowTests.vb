@@ -206,6 +206,24 @@ Public Class ModuleWindowTests
         Assert.IsType(Of TradeLog)(oOpened.Form)
     End Sub
 
+    ''' <summary>Clone on a window moved out of the main area opens a second window of its kind.</summary>
+    <Fact>
+    Public Sub CloneOfAWindowOutOfTheMainAreaOpensASecond()
+        Dim oWindow As ModuleController = Open(FeatureType.MostActiveMainBoardGainer, "")
+        Dim strPath As String = MainConfig.LocalTemplatePath
+        MainConfig.LocalTemplatePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "clone-" & Guid.NewGuid().ToString("N"))).FullName
+        Try
+            oWindow.FormInOut = True
+            Dim intBefore As Integer = TemplateList.ActiveTemplate.Windows.Count
+            Dim oItem As ToolStripItem = oWindow.Form.ContextMenuStrip1.Items.Find(SmartPortal.My.Resources.resContextMenu.TEXT_MENU_CLONE, False).Single()
+            GetType(ToolStrip).GetMethod("OnItemClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oWindow.Form.ContextMenuStrip1, {New ToolStripItemClickedEventArgs(oItem)})
+            Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate.Windows.Count = intBefore + 1), Logs())
+            Assert.Equal(FeatureType.MostActiveMainBoardGainer, TemplateList.ActiveTemplate.Windows.Last().FeatureTypeId)
+        Finally
+            MainConfig.LocalTemplatePath = strPath
+        End Try
+    End Sub
+
     <Fact>
     Public Sub ForeignWindowStaysOnTheBoardChosenOnItsToolbar()
         dictPermission(FeatureType.ForeignExchange) = New clsPermission With {.FeaturesType = FeatureType.ForeignExchange}
