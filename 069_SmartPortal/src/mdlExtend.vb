@@ -194,7 +194,7 @@ Public Class MyFavorite
     ''' <summary>
     ''' Writes only the public Name and Favorite to
     ''' &lt;LocalFavoriteFolderPath&gt;\&lt;Name&gt;.xml, replacing any earlier file with that
-    ''' name. Errors are swallowed, so a failed save leaves no trace.
+    ''' name. Errors are logged, not rethrown.
     ''' </summary>
     Public Sub Save()
         Dim strFilePath As String = MainConfig.LocalFavoriteFolderPath
@@ -208,7 +208,7 @@ Public Class MyFavorite
             sw = Nothing
             ser = Nothing
         Catch ex As Exception
-
+            AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString() & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
     End Sub
 End Class
