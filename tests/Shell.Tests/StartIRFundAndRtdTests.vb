@@ -55,6 +55,20 @@ Public Class StartIRFundAndRtdTests
     End Sub
 
     <Fact>
+    Public Sub AFundIsListedUnderItsTaxAllowance()
+        ' Fund data whose tax type code differs from its English name (funds.txt holds no tax allowance).
+        oFundDataModel = New FundDataModelItem With {
+            .fund_tax_allowance = New List(Of fund_tax_allowance) From {New fund_tax_allowance With {.sTaxType = "RMF", .sTaxNameEn = "Retirement Mutual Fund"}},
+            .fund_broker = New List(Of fund_broker), .fund_category = New List(Of fund_category),
+            .fund_symbols = New List(Of fund_symbols) From {New fund_symbols With {.symbol = "KFRMF", .sTaxType = "RMF"}}}
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        GetType(mdiPortal).GetMethod("ClearListSymbols", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frmMain, Nothing)
+        GetType(mdiPortal).GetMethod("InitialFundDataInfo", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frmMain, {False})
+        ' The fund price lists take a tax allowance's funds by its name (PriceFundAdvance, wcFundPriceNormal).
+        Assert.Equal({"KFRMF"}, dictFundTaxAllowance("Retirement Mutual Fund").symbols.Keys)
+    End Sub
+
+    <Fact>
     Public Sub TheRTDDaemonAnswersALocalClientWithTheSnapshot()
         Dim frm As mdiPortal = Start("u28-rtd", "RTDExcel")
         Try
