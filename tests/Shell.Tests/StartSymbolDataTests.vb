@@ -84,4 +84,20 @@ Public Class StartSymbolDataTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TheSymbolTreeKeepsTheEtfsAfterTheIndexAndDropsAnEmptyShareType()
+        Dim frmMain As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal
+        GetType(mdiPortal).GetMethod("ClearListSymbols", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frmMain, Nothing)
+        ' Cmd 0127's share types with an index type before the ETFs and a type with no symbol after a filled one.
+        dictShareType = New Dictionary(Of String, String) From {{"S", "Common stock"}, {"W", "Warrant"}, {"IDX", "Index"}, {"ETF", "ETF"}}
+        dictShareTypeSymbol = New Dictionary(Of String, List(Of String)) From {{"S", New List(Of String) From {"PTT"}}, {"IDX", New List(Of String) From {"SET50"}}, {"ETF", New List(Of String) From {"TDEX"}}}
+        Using frmTree As New frmAllSymbol
+            GetType(mdiPortal).GetField("frmAllSymbol", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(frmMain, frmTree)
+            GetType(mdiPortal).GetMethod("CreateTSet", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frmMain, Nothing)
+            Dim oSet As TreeNode = frmTree.TreeViewCustom.Nodes(0)
+            Assert.Equal({"", "S", "ETF"}, oSet.Nodes.Cast(Of TreeNode).Select(Function(n) n.Name).ToArray())
+            Assert.Equal({"TDEX"}, oSet.Nodes("ETF").Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray())
+        End Using
+    End Sub
+
 End Class
