@@ -186,6 +186,24 @@ Public Class MainWindowJobTests
     End Sub
 
     <Fact>
+    Public Sub AnAlertPopupKeptInThePanelOpensInsideTheMainWindow()
+        ' The user has kept the alert popup in the main window's panel (their Alert.xml).
+        Dim strUser As String = "u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strConfig As String = IO.Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "tordanoStockPickUp", "Templates", "User", strUser, "Config")).FullName
+        Dim oRules As New TorneRel.Windows.Forms.AlertSettings.ConditionCollection With {.AlertPopUpStyle = TorneRel.Windows.Forms.AlertSettings.PopupStyle.Panel}
+        oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
+        Dim oMain As mdiPortal = Start(strUser)
+        Try
+            ' View > Alert Popup: it shows in the panel, not as a window of its own.
+            oMain.ViewMenu_AlertPopup.PerformClick()
+            Assert.Same(oMain.PanelMdi, frmAlertPopupWindow.Parent)
+            Assert.False(frmAlertPopupWindow.TopLevel)
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub WorkOfflineShowsOfflineAndStopsTheRealtimeDataUntilClearedAgain()
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
