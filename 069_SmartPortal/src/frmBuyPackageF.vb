@@ -126,7 +126,6 @@ Public Class frmBuyPackageF
                     .oWebBrowser.AllowRightClick = False
                     .oWebBrowser.AllowDevToolsEnabled = False
                     .oWebBrowser.AreScriptErrorsSuspended = True
-                    .oWebBrowser.AllowDevToolsEnabled = False
                     Me.pnlControls.Controls.Add(.oWebBrowser)
                 End With
             End If

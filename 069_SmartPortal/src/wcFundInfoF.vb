@@ -267,7 +267,6 @@ Partial Public Class wcFundInfoF
                     .wcWebBrowserWebView2.AllowRightClick = False
                     .wcWebBrowserWebView2.AllowDevToolsEnabled = False
                     .wcWebBrowserWebView2.AreScriptErrorsSuspended = True
-                    .wcWebBrowserWebView2.AllowDevToolsEnabled = False
                     pnlControls.Controls.Add(.wcWebBrowserWebView2)
                 End With
             End If
