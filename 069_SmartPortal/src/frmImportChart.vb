@@ -199,6 +199,15 @@ Public Class frmImportChart
     ''' Called from the BackgroundWorker thread. Invoke blocks that thread until
     ''' ImportTemplateProcess finishes on the UI thread.
     ''' </summary>
+    Private Sub EnableImportControls()
+        SetControlEnabled(chkSelectTemplate, True)
+        SetControlEnabled(ButtonClose, True)
+        SetControlEnabled(ButtonImport, True)
+        SetControlEnabled(btnBrowns, True)
+        SetControlEnabled(chkIncludeSubFolder, True)
+        SetControlEnabled(ListView1, True)
+    End Sub
+
     Private Sub ImportTemplate()
         Try
             If Me.InvokeRequired = True Then
@@ -355,12 +364,7 @@ Public Class frmImportChart
 
                 AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & _
                               System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
-                SetControlEnabled(chkSelectTemplate, True)
-                SetControlEnabled(ButtonClose, True)
-                SetControlEnabled(ButtonImport, True)
-                SetControlEnabled(btnBrowns, True)
-                SetControlEnabled(ListView1, True)
-                SetControlEnabled(chkIncludeSubFolder, True)
+                EnableImportControls()
             End Try
 
         Finally
@@ -460,12 +464,7 @@ Public Class frmImportChart
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & _
                           System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
-            SetControlEnabled(chkSelectTemplate, True)
-            SetControlEnabled(ButtonClose, True)
-            SetControlEnabled(ButtonImport, True)
-            SetControlEnabled(btnBrowns, True)
-            SetControlEnabled(chkIncludeSubFolder, True)
-            SetControlEnabled(ListView1, True)
+            EnableImportControls()
             frmMainAppRef.DisplayMsgBox("Import chart is not completed.", MsgBoxStyle.Exclamation, CType(0, MsgBoxResult), "Warning !")
         Finally
             bDoAction = False
@@ -810,12 +809,7 @@ Public Class frmImportChart
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & _
                           System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
             SetControlVisible(lblLoading, False)
-            SetControlEnabled(chkSelectTemplate, True)
-            SetControlEnabled(ButtonClose, True)
-            SetControlEnabled(ButtonImport, True)
-            SetControlEnabled(btnBrowns, True)
-            SetControlEnabled(chkIncludeSubFolder, True)
-            SetControlEnabled(ListView1, True)
+            EnableImportControls()
         End Try
     End Sub
 
