@@ -199,40 +199,29 @@ Partial Public Class mdiPortal
 
             Dim sPortfolio As String = ""
             ' One try covers all four loads. If one throws, the loads after it are skipped and
-            ' those settings keep their earlier values, or get new defaults when still Nothing.
+            ' those settings keep their earlier values; each one still Nothing after the try
+            ' gets a new default.
             Try
                 MainColor = SerializeProvider.Load(MainConfig.LocalConfigColorFile, GetType(clsColorSetting))
-                If MainColor Is Nothing Then
-                    MainColor = New clsColorSetting
-                End If
                 MainFont = SerializeProvider.Load(MainConfig.LocalConfigFontFile, GetType(clsFontSetting))
-                If MainFont Is Nothing Then
-                    MainFont = New clsFontSetting
-                End If
 
                 MainChartSetting = SerializeProvider.Load(MainConfig.LocalConfigChartSetting, GetType(clsChartSetting))
-                If MainChartSetting Is Nothing Then
-                    MainChartSetting = New clsChartSetting
-                End If
                 MainDetailNews = SerializeProvider.Load(MainConfig.LocalDetailNews, GetType(clsDetailNews))
-                If MainDetailNews Is Nothing Then
-                    MainDetailNews = New clsDetailNews
-                End If
             Catch ex As Exception
                 AddErrorToLog("LoadUserSetting " & ex.Message)
-                If MainColor Is Nothing Then
-                    MainColor = New clsColorSetting
-                End If
-                If MainFont Is Nothing Then
-                    MainFont = New clsFontSetting
-                End If
-                If MainChartSetting Is Nothing Then
-                    MainChartSetting = New clsChartSetting
-                End If
-                If MainDetailNews Is Nothing Then
-                    MainDetailNews = New clsDetailNews
-                End If
             End Try
+            If MainColor Is Nothing Then
+                MainColor = New clsColorSetting
+            End If
+            If MainFont Is Nothing Then
+                MainFont = New clsFontSetting
+            End If
+            If MainChartSetting Is Nothing Then
+                MainChartSetting = New clsChartSetting
+            End If
+            If MainDetailNews Is Nothing Then
+                MainDetailNews = New clsDetailNews
+            End If
 
             Try
                 MainGeneral = SerializeProvider.Load(MainConfig.LocalConfigGeneralFile, GetType(clsGeneralSetting))
