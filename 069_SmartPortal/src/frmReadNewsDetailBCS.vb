@@ -445,9 +445,10 @@ Public Class frmReadNewsDetailBCS
             _SerService.Proxy = MainConfig.Myproxy
             Dim byt As Byte() = _SerService.GetPictureBinaryFile(Name)
             ' FileMode.Create overwrites any existing file of that name under LocalRootPath.
-            Dim _fs = New FileStream(MainConfig.LocalRootPath & "\" & Name, FileMode.Create, FileAccess.ReadWrite)
-            _fs.Write(byt, 0, byt.Length)
-            _fs.Close()
+            Dim fileLength As Integer = byt.Length
+            Using _fs = New FileStream(MainConfig.LocalRootPath & "\" & Name, FileMode.Create, FileAccess.ReadWrite)
+                _fs.Write(byt, 0, fileLength)
+            End Using
             Return True
         Catch ex As Exception
             ' Any failure, including one from the web service, yields False.
