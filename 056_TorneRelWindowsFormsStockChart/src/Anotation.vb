@@ -179,14 +179,14 @@ Public Class AnotationText
     ''' Returns only the caption, so a new annotation reads as an empty string.
     ''' </summary>
     Public Overrides Function ToString() As String
-        Dim Resualt As String = ""
+        Dim Result As String = ""
         Try
-            Resualt = Me.Caption
+            Result = Me.Caption
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString + ", " + System.Reflection.MethodBase.GetCurrentMethod.ToString + " : " + ex.Message + ", " + GetErrorLineNumber(ex), Nothing)
         End Try
-        Return Resualt
+        Return Result
     End Function
 
 
