@@ -174,13 +174,13 @@ Public Class Navigator
         End Try
     End Sub
     ''' <summary>
-    ''' These flags make each edge clamp run at most once. The left clamp runs only while doShitLeft
+    ''' These flags make each edge clamp run at most once. The left clamp runs only while doShiftLeft
     ''' is False, which only the initial state or an ordinary leftward step leaves it; the right
     ''' clamp mirrors this. Further moves into the same edge do nothing. Mouse down does not reset
     ''' them, so they carry over between drags.
     ''' </summary>
-    Dim doShitLeft As Boolean = False
-    Dim doShitRight As Boolean = False
+    Dim doShiftLeft As Boolean = False
+    Dim doShiftRight As Boolean = False
     ''' <summary>
     ''' This is the x of the last applied step, set on mouse down and after each step.
     ''' </summary>
@@ -225,9 +225,9 @@ Public Class Navigator
                             ' A right-handle drag never takes this branch.
                             If AxStockChart.FirstVisibleRecord - recDiff <= 0 AndAlso Not ScrollState = ScrollStates.ScrollMoveRight Then
                                 doCal = False
-                                doShitRight = True
+                                doShiftRight = True
                                 Dim RecSpan As Integer = AxStockChart.LastVisibleRecord - AxStockChart.FirstVisibleRecord
-                                If doShitLeft = False Then
+                                If doShiftLeft = False Then
                                     If ScrollState = ScrollStates.ScrollMoveRight Then
                                         If AxStockChart.LastVisibleRecord - RecSpan - 1 <= AxStockChart.FirstVisibleRecord Then
                                             Return
@@ -242,12 +242,12 @@ Public Class Navigator
                                     End If
 
                                     RaiseEvent Refresh()
-                                    doShitLeft = True
+                                    doShiftLeft = True
                                 End If
                                 Return
                             Else
-                                doShitRight = True
-                                doShitLeft = False
+                                doShiftRight = True
+                                doShiftLeft = False
                                 ' The expression reduces to recDiff, the step in records.
                                 Dim NewBLock As Integer = AxStockChart.FirstVisibleRecord - (AxStockChart.FirstVisibleRecord - recDiff)
 
@@ -279,9 +279,9 @@ Public Class Navigator
                             ' 500 as an ordinary step, but Last 498 clamps instead.
                             If AxStockChart.LastVisibleRecord - 1 + recDiff >= AxStockChart.RecordCount AndAlso Not ScrollState = ScrollStates.ScrollMoveLeft Then
 
-                                doShitLeft = True
+                                doShiftLeft = True
                                 Dim RecSpan As Integer = AxStockChart.LastVisibleRecord - AxStockChart.FirstVisibleRecord
-                                If doShitRight = False Then
+                                If doShiftRight = False Then
                                     If ScrollState = ScrollStates.ScrollMoveLeft Then
                                         AxStockChart.FirstVisibleRecord = AxStockChart.FirstVisibleRecord + fixBugDiff
                                     Else
@@ -295,13 +295,13 @@ Public Class Navigator
                                     End If
 
                                     RaiseEvent Refresh()
-                                    doShitRight = True
+                                    doShiftRight = True
                                 End If
                                 doCal = False
                                 Return
                             Else
-                                doShitRight = False
-                                doShitLeft = True
+                                doShiftRight = False
+                                doShiftLeft = True
                                 Dim NewBLock As Integer = 0
 
                                 ' This reduces to recDiff.
