@@ -380,7 +380,7 @@ Partial Public Class StockChart
     Friend Sub ContinueLoadWaitingTechnical()
         Dim I As Integer
         Dim ind As Indicator
-        Dim InstanceMAnager As TorneRel.Libraries.TechnicalAnalysis.Technical
+        Dim objTechnical As TorneRel.Libraries.TechnicalAnalysis.Technical
         Try
             For I = 0 To ActiveChart.TechnicalWaiting.Count - 1
                 If TemplatePanelIndex.ContainsKey(ActiveChart.TechnicalWaiting.Item(I)) Then ActiveChart.ActivePanelIndex = TemplatePanelIndex(ActiveChart.TechnicalWaiting.Item(I))
@@ -391,8 +391,8 @@ Partial Public Class StockChart
             ActiveChart.TechnicalWaiting.Clear()
             TemplatePanelIndex.Clear()
             For Each ind In ActiveChart.Indicators
-                InstanceMAnager = CType(ind.ObjProperty, TorneRel.Libraries.TechnicalAnalysis.Technical)
-                RefreshIndicator(InstanceMAnager, False, False, True, True, False)
+                objTechnical = CType(ind.ObjProperty, TorneRel.Libraries.TechnicalAnalysis.Technical)
+                RefreshIndicator(objTechnical, False, False, True, True, False)
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
