@@ -178,18 +178,18 @@ Partial Public Class StockChart
             rs = ObjIndProp.Result
             If Not ObjIndProp Is Nothing Then
                 With Me.AxStockChartX1
-                    Dim objIndictor As Indicator = ActiveChart.GetIndicatorByTechnical(ObjIndProp)
+                    Dim objIndicator As Indicator = ActiveChart.GetIndicatorByTechnical(ObjIndProp)
                     ' Series are written only when the chart's indicator holds this exact
                     ' Technical instance.
-                    If objIndictor.ObjProperty Is ObjIndProp Then 'check dung indicator can refresh
+                    If objIndicator.ObjProperty Is ObjIndProp Then 'check dung indicator can refresh
                         If ObjIndProp.SourceName <> "" AndAlso ObjIndProp.Source <> Technical.SourceTypes.Custom Then
-                            objIndictor.RefSource = ActiveChart.GetSourceIndicatorBySerieName(ObjIndProp.SourceName)
+                            objIndicator.RefSource = ActiveChart.GetSourceIndicatorBySerieName(ObjIndProp.SourceName)
                         End If
                         Dim Seri As Serie
                         ' Result fields and chart series are paired by position. A serie is
                         ' written only if its FieldName equals the field name at the same index.
                         For i = 0 To rs.Fields.Count - 1
-                            Seri = objIndictor.Series(i)
+                            Seri = objIndicator.Series(i)
                             If Seri.FieldName = rs.Fields(i).Fieldname Then
                                 ' Titles, colours, widths and colour modes are reapplied only
                                 ' after a property change.
