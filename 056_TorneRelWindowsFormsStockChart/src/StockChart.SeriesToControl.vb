@@ -396,25 +396,25 @@ Partial Public Class StockChart
 
                                             .ResetAppendPosition()
 
-                                            Dim strLable As String = ""
+                                            Dim strLabel As String = ""
 
                                             If Me.ActiveChart.PeriodType = Chart.Period.Intraday OrElse Me.ActiveChart.PeriodType = Chart.Period.Minute Then
                                                 If Me.booBudistDate Then
                                                     ' The th-TH culture uses the Thai Buddhist calendar,
                                                     ' so the two-digit year is the Buddhist-era year.
                                                     ' Intraday and minute periods also show the time.
-                                                    strLable = CDate(datetime).ToString("dd/MM/yy HH:mm:ss", New System.Globalization.CultureInfo("th-TH"))
+                                                    strLabel = CDate(datetime).ToString("dd/MM/yy HH:mm:ss", New System.Globalization.CultureInfo("th-TH"))
                                                 Else
-                                                    strLable = CDate(datetime).ToString("dd/MM/yy HH:mm:ss")
+                                                    strLabel = CDate(datetime).ToString("dd/MM/yy HH:mm:ss")
                                                 End If
                                             Else
                                                 If Me.booBudistDate Then
-                                                    strLable = CDate(datetime).ToString("dd/MM/yy", New System.Globalization.CultureInfo("th-TH"))
+                                                    strLabel = CDate(datetime).ToString("dd/MM/yy", New System.Globalization.CultureInfo("th-TH"))
                                                 Else
-                                                    strLable = CDate(datetime).ToString("dd/MM/yy")
+                                                    strLabel = CDate(datetime).ToString("dd/MM/yy")
                                                 End If
                                             End If
-                                            AxStockChartX1.SetSerieProp("SET_SERIEPOINT_TIMESTAMP", ActiveChart.ActiveSymbol & ".high", False, 0, AxStockChartX1.RecordCount - 1, strLable)
+                                            AxStockChartX1.SetSerieProp("SET_SERIEPOINT_TIMESTAMP", ActiveChart.ActiveSymbol & ".high", False, 0, AxStockChartX1.RecordCount - 1, strLabel)
 
                                             If ActiveChart.AutoDisplayRealtimeRecord Then
                                                 ''use for mode userdelete record.
