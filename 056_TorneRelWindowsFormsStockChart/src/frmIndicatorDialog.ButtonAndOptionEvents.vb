@@ -33,8 +33,8 @@ Partial Public Class frmIndicatorDialog
                                     objProp = New TechnicalIC
                                     CType(objProp, TechnicalIC).TS_OUTPUT = MainChart.TS_OUTPUT
                                     objProp.strBIName = tempName(1)
-                                    Dim strFomula As String = My.Computer.FileSystem.ReadAllText(MainChart.pathTrdescript & "\" & tempName(1) & ".ini")
-                                    objProp.strBIFormular = strFomula
+                                    Dim strFormula As String = My.Computer.FileSystem.ReadAllText(MainChart.pathTrdescript & "\" & tempName(1) & ".ini")
+                                    objProp.strBIFormular = strFormula
                                     ' Data is taken at the scale type of the first panel of the
                                     ' active chart, whichever tab is showing.
                                     objProp.Db = MainChart.GetDataIndicatorByScale(MainChart.ActiveChart.Panels(0).ScaleType)
