@@ -391,7 +391,7 @@ Public Class frmSimulatePanel
                             Dim bSell As Boolean = False
                             Dim strTrade As String = ""
                             Dim dblCurrent_Price As Double = 0
-                            Dim dblChganged As Double = 0
+                            Dim dblChanged As Double = 0
                             Dim dblPercentChg As Double = 0
                             Dim iPoint As Integer = 0 'Counting trades
                             Dim dblPast_Price As Double = 0
@@ -524,10 +524,10 @@ Public Class frmSimulatePanel
                                         ' another Sell is measured against that Sell. Buys never
                                         ' get a change. For example, Buy 10.00 then Sell 11.00
                                         ' gives Chg 1.00, %Chg 10.00 and Win.
-                                        dblChganged = dblCurrent_Price - dblPast_Price
+                                        dblChanged = dblCurrent_Price - dblPast_Price
                                         'Calculating % chg . Always exist and only find the % change between the past and the past value
                                         If dblPast_Price <> 0 Then
-                                            dblPercentChg = dblChganged * 100 / dblPast_Price
+                                            dblPercentChg = dblChanged * 100 / dblPast_Price
                                         Else
                                             dblPercentChg = 0
                                         End If
@@ -551,15 +551,15 @@ Public Class frmSimulatePanel
 
 
                                         'Add Changed into column 3
-                                        .TextMatrixForeColor(iPoint, 3) = MainChart.ActiveChart.GetColorChgColor(dblChganged)
-                                        .SetValue(iPoint, 3, FormatNumber(dblChganged, 2, TriState.True, TriState.UseDefault, TriState.UseDefault))
+                                        .TextMatrixForeColor(iPoint, 3) = MainChart.ActiveChart.GetColorChgColor(dblChanged)
+                                        .SetValue(iPoint, 3, FormatNumber(dblChanged, 2, TriState.True, TriState.UseDefault, TriState.UseDefault))
 
                                         'Add % Changed into column 4
-                                        .TextMatrixForeColor(iPoint, 4) = MainChart.ActiveChart.GetColorChgColor(dblChganged)
+                                        .TextMatrixForeColor(iPoint, 4) = MainChart.ActiveChart.GetColorChgColor(dblChanged)
                                         .SetValue(iPoint, 4, FormatNumber(dblPercentChg, 2, TriState.True, TriState.UseDefault, TriState.UseDefault))
 
                                         ' Add strWinLoss
-                                        .TextMatrixForeColor(iPoint, 5) = MainChart.ActiveChart.GetColorChgColor(dblChganged)
+                                        .TextMatrixForeColor(iPoint, 5) = MainChart.ActiveChart.GetColorChgColor(dblChanged)
                                         .SetValue(iPoint, 5, strWinLoss)
 
                                         ' The export record uses "###0.00", which has no thousands
@@ -569,7 +569,7 @@ Public Class frmSimulatePanel
                                         Try
 
                                             ' Add changed
-                                            oRecord1.strChg = Format(dblChganged, "###0.00")
+                                            oRecord1.strChg = Format(dblChanged, "###0.00")
                                             ' Add percentage changed
                                             oRecord1.strPChg = Format(dblPercentChg, "###0.00")
 
