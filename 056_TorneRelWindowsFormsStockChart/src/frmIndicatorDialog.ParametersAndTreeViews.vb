@@ -394,7 +394,6 @@ Partial Public Class frmIndicatorDialog
     Private Function NormalizeSourceName(ByVal srcName As String) As String
         ' @stock -> The indicator was added when stock is not changed
         ' stock.close -> The indicator was added when stock was already changed
-        Dim retSource As String = ""
         Dim symbolIndex As Integer = 0
         If InStr(srcName, "{", CompareMethod.Text) > 0 Then
             Dim startIndex As Integer
@@ -412,8 +411,7 @@ Partial Public Class frmIndicatorDialog
                 End If
             End If
         End If
-        retSource = srcName
-        Return retSource
+        Return srcName
     End Function
     ''' <summary>
     ''' Inverse of NormalizeSourceName: a price-field name such as "AAA.close" becomes "{0}.close"
