@@ -295,14 +295,14 @@ Partial Public Class StockChart
     ''' and Nothing is returned.
     ''' </summary>
     Public Function GetDataIndicatorByScale(Type As Panel.UserScaleType) As Database
-        Dim tmp As Database = Nothing
+        Dim result As Database = Nothing
         Try
             If Type = Panel.UserScaleType.PChange Then
-                tmp = ActiveChart.DataPChg(0)
+                result = ActiveChart.DataPChg(0)
             ElseIf Type = Panel.UserScaleType.PChangeByTic Then
-                tmp = ActiveChart.DataPChgTic(0)
+                result = ActiveChart.DataPChgTic(0)
             Else
-                tmp = ActiveChart.Data(0)
+                result = ActiveChart.Data(0)
             End If
 
         Catch ex As Exception
@@ -310,7 +310,7 @@ Partial Public Class StockChart
                                        System.Reflection.MethodBase.GetCurrentMethod().ToString & _
                                        " : " & ex.Message & ", " & GetErrorLineNumber(ex), Nothing)
         End Try
-        Return tmp
+        Return result
     End Function
 
 
