@@ -457,7 +457,7 @@ Partial Public Class frmFunctionIndicatorDialog
         Dim Source As List(Of Button) = Nothing
 
         If CType(sender, Button).Text = "+" Then Source = btnIncParams Else Source = btnDecParams
-        Dim Temp As Decimal
+        Dim ValueCurrent As Decimal
         Dim ValueStep As Decimal
         For Each btn In Source
             Index += 1
@@ -469,14 +469,14 @@ Partial Public Class frmFunctionIndicatorDialog
                     Exit Sub
                 Else
 
-                    Temp = txtParams(Index).Text
+                    ValueCurrent = txtParams(Index).Text
                     ValueStep = objProp.Parameters(Index).StepIncDec
 
 
                     If btn.Text = "+" Then
-                        value = Temp + ValueStep
+                        value = ValueCurrent + ValueStep
                     Else
-                        value = Temp - ValueStep
+                        value = ValueCurrent - ValueStep
                     End If
 
                     ValueMin = objProp.Parameters(Index).Min
