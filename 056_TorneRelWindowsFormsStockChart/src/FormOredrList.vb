@@ -864,75 +864,75 @@ Public Class FormOredrList
                 ' Ticks of 0.02. After rounding, an odd second decimal raises the price by 0.01,
                 ' e.g. 3.47 becomes 3.48 and 3.99 becomes 4.00. This needs two digits after
                 ' the point in the rounded text.
-                Dim vaz() = Split(CStr(Math.Round(CDbl(_PriceCur), 2)), ".", -1, CompareMethod.Text)
-                If CInt(vaz(1).Substring(1, 1)) = 1 OrElse CInt(vaz(1).Substring(1, 1)) = 3 OrElse CInt(vaz(1).Substring(1, 1)) = 5 OrElse CInt(vaz(1).Substring(1, 1)) = 7 OrElse CInt(vaz(1).Substring(1, 1)) = 9 Then
-                    _PriceCur = Math.Round(CDbl(vaz(0) & "." & vaz(1)) + 0.01, 2)
+                Dim arrPriceParts() = Split(CStr(Math.Round(CDbl(_PriceCur), 2)), ".", -1, CompareMethod.Text)
+                If CInt(arrPriceParts(1).Substring(1, 1)) = 1 OrElse CInt(arrPriceParts(1).Substring(1, 1)) = 3 OrElse CInt(arrPriceParts(1).Substring(1, 1)) = 5 OrElse CInt(arrPriceParts(1).Substring(1, 1)) = 7 OrElse CInt(arrPriceParts(1).Substring(1, 1)) = 9 Then
+                    _PriceCur = Math.Round(CDbl(arrPriceParts(0) & "." & arrPriceParts(1)) + 0.01, 2)
                 End If
                 _PriceCur = Math.Round(CDbl(_PriceCur), 2)
             ElseIf _PriceCur >= 5 AndAlso _PriceCur < 10 Then
                 ' Ticks of 0.05, worked on the "0.00" text. A second decimal of 4 to 6 becomes 5,
                 ' 3 or less becomes 0, and 7 or more lifts the first decimal. Examples: 7.48 to
                 ' 7.45, 7.42 to 7.40, 7.47 to 7.50.
-                Dim vaz() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
-                If vaz(1).Substring(1, 1) > 3 AndAlso vaz(1).Substring(1, 1) < 7 Then
-                    _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) & "5"
-                ElseIf vaz(1).Substring(1, 1) <= 3 Then
-                    _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) & "0"
-                ElseIf vaz(1).Substring(1, 1) >= 7 Then
-                    _PriceCur = Math.Round(CDbl(vaz(0) & "." & vaz(1).Substring(0, 1)) + 0.1, 2)
+                Dim arrPriceParts() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
+                If arrPriceParts(1).Substring(1, 1) > 3 AndAlso arrPriceParts(1).Substring(1, 1) < 7 Then
+                    _PriceCur = arrPriceParts(0) & "." & arrPriceParts(1).Substring(0, 1) & "5"
+                ElseIf arrPriceParts(1).Substring(1, 1) <= 3 Then
+                    _PriceCur = arrPriceParts(0) & "." & arrPriceParts(1).Substring(0, 1) & "0"
+                ElseIf arrPriceParts(1).Substring(1, 1) >= 7 Then
+                    _PriceCur = Math.Round(CDbl(arrPriceParts(0) & "." & arrPriceParts(1).Substring(0, 1)) + 0.1, 2)
                 Else
-                    _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) & "0"
+                    _PriceCur = arrPriceParts(0) & "." & arrPriceParts(1).Substring(0, 1) & "0"
                 End If
             ElseIf _PriceCur >= 10 AndAlso _PriceCur < 25 Then
                 ' Ticks of 0.1. A second decimal below 5 is dropped and 5 or more lifts the first
                 ' decimal, with .9x carrying into the whole part. Examples: 12.34 to 12.30, 12.36
                 ' to 12.40, 12.96 to 13.00.
-                Dim vaz() = Split(CStr(Math.Round(CDbl(_PriceCur), 2)), ".", -1, CompareMethod.Text)
-                If CDbl(vaz(1).Substring(1, 1)) < 5 Then
-                    _PriceCur = vaz(0) & "." & vaz(1).Substring(0, 1) & "0"
-                ElseIf CDbl(vaz(1).Substring(1, 1)) >= 5 Then
-                    If CDbl(vaz(1).Substring(0, 1)) = 9 Then
-                        _PriceCur = CDbl(vaz(0)) + 1 & "." & "00"
+                Dim arrPriceParts() = Split(CStr(Math.Round(CDbl(_PriceCur), 2)), ".", -1, CompareMethod.Text)
+                If CDbl(arrPriceParts(1).Substring(1, 1)) < 5 Then
+                    _PriceCur = arrPriceParts(0) & "." & arrPriceParts(1).Substring(0, 1) & "0"
+                ElseIf CDbl(arrPriceParts(1).Substring(1, 1)) >= 5 Then
+                    If CDbl(arrPriceParts(1).Substring(0, 1)) = 9 Then
+                        _PriceCur = CDbl(arrPriceParts(0)) + 1 & "." & "00"
                     Else
-                        _PriceCur = vaz(0) & "." & CDbl((vaz(1).Substring(0, 1)) + 1) & "0"
+                        _PriceCur = arrPriceParts(0) & "." & CDbl((arrPriceParts(1).Substring(0, 1)) + 1) & "0"
                     End If
 
                 End If
             ElseIf _PriceCur >= 25 AndAlso _PriceCur < 100 Then
                 ' Ticks of 0.25. The hundredths are compared as a number against 13, 33, 63 and
                 ' 83. Examples: 42.10 to 42.00, 42.60 to 42.50, 42.90 to 43.00.
-                Dim vaz() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
-                If vaz(1) <= 13 Then
-                    _PriceCur = vaz(0) & "." & "00"
-                ElseIf vaz(1) > 13 AndAlso vaz(1) <= 33 Then
-                    _PriceCur = vaz(0) & "." & "25"
-                ElseIf vaz(1) > 33 AndAlso vaz(1) <= 63 Then
-                    _PriceCur = vaz(0) & "." & "50"
-                ElseIf vaz(1) > 63 AndAlso vaz(1) <= 83 Then
-                    _PriceCur = vaz(0) & "." & "75"
+                Dim arrPriceParts() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
+                If arrPriceParts(1) <= 13 Then
+                    _PriceCur = arrPriceParts(0) & "." & "00"
+                ElseIf arrPriceParts(1) > 13 AndAlso arrPriceParts(1) <= 33 Then
+                    _PriceCur = arrPriceParts(0) & "." & "25"
+                ElseIf arrPriceParts(1) > 33 AndAlso arrPriceParts(1) <= 63 Then
+                    _PriceCur = arrPriceParts(0) & "." & "50"
+                ElseIf arrPriceParts(1) > 63 AndAlso arrPriceParts(1) <= 83 Then
+                    _PriceCur = arrPriceParts(0) & "." & "75"
                 Else
-                    _PriceCur = CInt(vaz(0)) + 1 & "." & "00"
+                    _PriceCur = CInt(arrPriceParts(0)) + 1 & "." & "00"
                 End If
             ElseIf _PriceCur >= 100 AndAlso _PriceCur < 200 Then
                 ' Ticks of 0.5. Hundredths up to 24 go to .00, 25 to 74 go to .50, and 75 or more
                 ' go to the next whole number, e.g. 150.30 to 150.50 and 150.80 to 151.00.
-                Dim vaz() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
-                If vaz(1) <= 24 Then
-                    _PriceCur = vaz(0) & "." & "00"
-                ElseIf vaz(1) > 24 AndAlso vaz(1) <= 74 Then
-                    _PriceCur = vaz(0) & "." & "50"
-                ElseIf vaz(1) > 74 Then
-                    _PriceCur = CInt(vaz(0)) + 1 & "." & "00"
+                Dim arrPriceParts() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
+                If arrPriceParts(1) <= 24 Then
+                    _PriceCur = arrPriceParts(0) & "." & "00"
+                ElseIf arrPriceParts(1) > 24 AndAlso arrPriceParts(1) <= 74 Then
+                    _PriceCur = arrPriceParts(0) & "." & "50"
+                ElseIf arrPriceParts(1) > 74 Then
+                    _PriceCur = CInt(arrPriceParts(0)) + 1 & "." & "00"
                 End If
             ElseIf _PriceCur >= 200 AndAlso _PriceCur < 400 Then
                 ' Ticks of 1: the fraction is dropped, e.g. 250.80 to 250.00.
-                Dim vaz() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
-                _PriceCur = vaz(0) & "." & "00"
+                Dim arrPriceParts() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
+                _PriceCur = arrPriceParts(0) & "." & "00"
             ElseIf _PriceCur >= 400 Then
                 ' Ticks of 2: the fraction is dropped and an odd whole number is raised by one,
                 ' e.g. 401.20 to 402.
-                Dim vaz() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
-                _PriceCur = vaz(0) & "." & "00"
+                Dim arrPriceParts() = Split(CDbl(_PriceCur).ToString("0.00"), ".", -1, CompareMethod.Text)
+                _PriceCur = arrPriceParts(0) & "." & "00"
                 If _PriceCur Mod 2 <> 0 Then
                     _PriceCur = Math.Round(CDbl(_PriceCur), 2) + 1
                 End If
