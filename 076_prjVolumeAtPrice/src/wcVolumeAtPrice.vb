@@ -546,7 +546,7 @@ Public Class wcVolumeAtPrice
 
     Private Sub SetPicker(ByVal dtp As DateTimePicker, ByVal strDate As String)
         Dim dtm As Date
-        If Date.TryParseExact(CStr(strDate).Trim, DateFormat, CultureInfo.InvariantCulture, DateTimeStyles.None, dtm) Then
+        If Date.TryParseExact(strDate.Trim, DateFormat, CultureInfo.InvariantCulture, DateTimeStyles.None, dtm) Then
             bUpdating = True
             dtp.Value = dtm
             bUpdating = False
