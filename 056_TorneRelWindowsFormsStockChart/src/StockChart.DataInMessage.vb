@@ -417,7 +417,7 @@ Partial Public Class StockChart
                         ElseIf ActiveChart.ActiveSymbolBroadcastIndex = 7 Then
                             NewLastPrice = nMessage.GetValue(11)
                         ElseIf ActiveChart.ActiveSymbolBroadcastIndex = 8 Then
-                            NewLastPrice = nMessage.GetValue(MONTH_HISTORY_PERIOD)
+                            NewLastPrice = nMessage.GetValue(12)
                         End If
 
                         AccVolumeOffer = 0
