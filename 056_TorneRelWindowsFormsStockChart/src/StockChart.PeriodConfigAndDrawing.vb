@@ -60,7 +60,7 @@ Partial Public Class StockChart
 
             config = New PeriodConfig
             With config
-                .DisplayHistorical = WEEK_HISTORY_PERIOD
+                .DisplayHistorical = 100
                 .DisplayHistoricalUnit = PeriodConfig.PeriodUnits.Records
                 .LoadHistorical = 250
                 .LoadHistoricalUnit = PeriodConfig.PeriodUnits.DayUnit
@@ -75,7 +75,7 @@ Partial Public Class StockChart
 
             config = New PeriodConfig
             With config
-                .DisplayHistorical = WEEK_HISTORY_PERIOD
+                .DisplayHistorical = 100
                 .DisplayHistoricalUnit = PeriodConfig.PeriodUnits.Records
                 .LoadHistorical = 10
                 ' Periods 4, 6 and 7 load by years. Periods 1, 2, 3 and 5 load by days.
@@ -95,7 +95,7 @@ Partial Public Class StockChart
                 .DisplayHistoricalUnit = PeriodConfig.PeriodUnits.Records
                 .LoadHistorical = 10
                 .LoadHistoricalUnit = PeriodConfig.PeriodUnits.DayUnit
-                .LimitLoadHistorical = WEEK_HISTORY_PERIOD
+                .LimitLoadHistorical = 100
                 .LimitLoadCompressHistorical = 50
                 .MaxLoadHistorical = 50
                 .PeriodPriceStyle = PriceStyle.PriceStyles.Candle
