@@ -397,7 +397,7 @@ Partial Class StockChart
         Me.pbStatus.Location = New System.Drawing.Point(204, 0)
         Me.pbStatus.Name = "pbStatus"
         Me.pbStatus.Size = New System.Drawing.Size(541, 25)
-        Me.pbStatus.TabIndex = DAY_HISTORY_PERIOD
+        Me.pbStatus.TabIndex = 30
         Me.pbStatus.TabStop = False
         '
         'btAddSymbol
@@ -2304,7 +2304,7 @@ Partial Class StockChart
         Me.TextBoxTP.ForeColor = System.Drawing.Color.Yellow
         Me.TextBoxTP.Location = New System.Drawing.Point(53, 4)
         Me.TextBoxTP.Name = "TextBoxTP"
-        Me.TextBoxTP.Size = New System.Drawing.Size(WEEK_HISTORY_PERIOD, 19)
+        Me.TextBoxTP.Size = New System.Drawing.Size(100, 19)
         Me.TextBoxTP.TabIndex = 0
         Me.TextBoxTP.Text = "100"
         Me.TextBoxTP.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
