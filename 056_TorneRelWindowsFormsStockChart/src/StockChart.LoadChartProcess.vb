@@ -1117,19 +1117,19 @@ ZZZ2:
             Else
 
                 If ActiveChart.Symbols.Count > 1 Then
-                    Dim iSymbolText As String = ""
+                    Dim strSymbolText As String = ""
                     For i = 0 To ActiveChart.Symbols.Count - 1
                         If ActiveChart.Symbols(i) <> "" Then
-                            iSymbolText = iSymbolText & ActiveChart.Symbols(i)
+                            strSymbolText = strSymbolText & ActiveChart.Symbols(i)
                             If Not i = ActiveChart.Symbols.Count - 1 Then
-                                iSymbolText = iSymbolText & ","
+                                strSymbolText = strSymbolText & ","
                             End If
                         End If
                     Next i
                     ' Invoke runs SetTextSymbol on the UI thread and blocks until it returns, and
                     ' it throws if the window handle does not exist yet. Symbols are joined with
                     ' commas, as in "ABC,DEF".
-                    Me.Invoke(New SetTextSymbolHandler(AddressOf Me.SetTextSymbol), iSymbolText)
+                    Me.Invoke(New SetTextSymbolHandler(AddressOf Me.SetTextSymbol), strSymbolText)
                 Else
 
                     ' Only the single-symbol path sets Idle here. With linking enabled it requests
