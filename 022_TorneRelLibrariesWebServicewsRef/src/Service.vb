@@ -89,7 +89,7 @@ Public Class Service
                     ' The expected format is numeric SecurityProtocolType values separated by
                     ' "|". A trailing or doubled "|" yields an empty entry, so the branches
                     ' below fail and the Else fallback applies.
-                    tmpAry = SecurityProtocol.Split(CType("|", Char))
+                    tmpAry = SecurityProtocol.Split("|"c)
                     ' Only lists of 1 to 10 entries with no blank entry are applied. Eleven or
                     ' more entries, or any blank one, falls through to the Else fallback.
                     If tmpAry.Length = 10 _
