@@ -252,7 +252,7 @@ Public Class ClsBeta
         Try
             strResult = value
             If value = "" Then
-                strResult = CStr(0)
+                strResult = "0"
             End If
         Catch ex As Exception
 
