@@ -87,7 +87,7 @@ Public Class Beta
         Dim decSigmaDenominator As Decimal
         Dim intPeriod2 As Integer = 0
         Dim decSigmaXY As Decimal = 0.0
-        Dim decSgimaX As Decimal = 0.0
+        Dim decSigmaX As Decimal = 0.0
         Dim decSigmaY As Decimal = 0.0
         Dim decSigmaNumerator As Decimal = 0.0
         Dim decSigmaX2 As Decimal = 0.0
@@ -95,12 +95,12 @@ Public Class Beta
             intPeriod2 = intPeriod
 
             decSigmaXY = CDec(Sum(intPeriod, listXY)).ToString("#,##0.00000")
-            decSgimaX = CDec(Sum(intPeriod, listRetX)).ToString("#,##0.00000")
+            decSigmaX = CDec(Sum(intPeriod, listRetX)).ToString("#,##0.00000")
             decSigmaY = CDec(Sum(intPeriod, listRetY)).ToString("#,##0.00000")
             decSigmaX2 = CDec(Sum(intPeriod, listX2)).ToString("#,##0.00000")
 
-            decSigmaNumerator = ((intPeriod2 * decSigmaXY) - (decSgimaX * decSigmaY))
-            decSigmaDenominator = ((intPeriod2 * decSigmaX2) - (Math.Pow(decSgimaX, 2)))
+            decSigmaNumerator = ((intPeriod2 * decSigmaXY) - (decSigmaX * decSigmaY))
+            decSigmaDenominator = ((intPeriod2 * decSigmaX2) - (Math.Pow(decSigmaX, 2)))
             If decSigmaDenominator <> 0 Then
                 strCoeff = decSigmaNumerator / decSigmaDenominator
             End If
