@@ -141,7 +141,7 @@ Public Class Beta
         Return strAlpha
     End Function
 
-    Private Function GetVaue_R(ByVal intPeriod As Integer) As String
+    Private Function GetValue_R(ByVal intPeriod As Integer) As String
         Dim decSigmaXY As Decimal = 0.0
         Dim decSigmaX As Decimal = 0.0
         Dim decSigmaY As Decimal = 0.0
@@ -188,7 +188,7 @@ Public Class Beta
     Public Function GetValueCorrCoeff(ByVal intPeriod As Integer)
         Dim strCorrCoeff As String = "0.00"
         Try
-            strCorrCoeff = (GetVaue_R(intPeriod))
+            strCorrCoeff = (GetValue_R(intPeriod))
             strCorrCoeff = CDec(strCorrCoeff).ToString("###0.00000")
         Catch ex As Exception
         End Try
@@ -198,7 +198,7 @@ Public Class Beta
         Dim strCoeffDeter As String = "0.00"
         Try
             ' Squares the r value after it has already been rounded to five places.
-            strCoeffDeter = Math.Pow(CDec(GetVaue_R(intPeriod)), 2)
+            strCoeffDeter = Math.Pow(CDec(GetValue_R(intPeriod)), 2)
             strCoeffDeter = CDec(strCoeffDeter).ToString("###0.00000")
         Catch ex As Exception
         End Try
