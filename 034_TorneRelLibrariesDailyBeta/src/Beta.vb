@@ -62,17 +62,15 @@ Public Class Beta
     Private Function Sum(ByVal intPeriod As Integer, ByVal listSum As List(Of String)) As Object
         Dim decValue As Decimal = 0.0
         Dim intCount As Integer = 0
-        Dim intPeriod2 As Integer = 0
 
         Try
             ' Takes intPeriod entries from the end of the list, or all of them if there are
             ' fewer. For example, period 2 over 1, 2, 3, 4 sums 3 + 4 = 7. An empty list gives
             ' 0.
-            intPeriod2 = intPeriod
             For i As Integer = listSum.Count - 1 To 0 Step -1
                 intCount += 1
                 decValue += CDbl(listSum.Item(i))
-                If intCount = intPeriod2 Then
+                If intCount = intPeriod Then
                     Exit For
                 End If
             Next
@@ -85,22 +83,19 @@ Public Class Beta
         ' Sigma(n * x.y - Sigma(X) Sigma(Y) / n(Sigma x^2) - (Sigma(X)^2)
         Dim strCoeff As String = "0.00"
         Dim decSigmaDenominator As Decimal
-        Dim intPeriod2 As Integer = 0
         Dim decSigmaXY As Decimal = 0.0
         Dim decSigmaX As Decimal = 0.0
         Dim decSigmaY As Decimal = 0.0
         Dim decSigmaNumerator As Decimal = 0.0
         Dim decSigmaX2 As Decimal = 0.0
         Try
-            intPeriod2 = intPeriod
-
             decSigmaXY = CDec(Sum(intPeriod, listXY)).ToString("#,##0.00000")
             decSigmaX = CDec(Sum(intPeriod, listRetX)).ToString("#,##0.00000")
             decSigmaY = CDec(Sum(intPeriod, listRetY)).ToString("#,##0.00000")
             decSigmaX2 = CDec(Sum(intPeriod, listX2)).ToString("#,##0.00000")
 
-            decSigmaNumerator = ((intPeriod2 * decSigmaXY) - (decSigmaX * decSigmaY))
-            decSigmaDenominator = ((intPeriod2 * decSigmaX2) - (Math.Pow(decSigmaX, 2)))
+            decSigmaNumerator = ((intPeriod * decSigmaXY) - (decSigmaX * decSigmaY))
+            decSigmaDenominator = ((intPeriod * decSigmaX2) - (Math.Pow(decSigmaX, 2)))
             If decSigmaDenominator <> 0 Then
                 strCoeff = decSigmaNumerator / decSigmaDenominator
             End If
@@ -116,13 +111,11 @@ Public Class Beta
         ' (Sigma(Y) - Beta * Sigma(X)) / n
         Dim decBeta As Decimal = "0.00"
         Dim decSigmaNumerator As Decimal
-        Dim intPeriod2 As Integer = 0
         Dim decSigmaX As Decimal = 0.0
         Dim decSigmaY As Decimal = 0.0
         Dim strAlpha As String = "0.00"
 
         Try
-            intPeriod2 = intPeriod
             decSigmaX = Sum(intPeriod, listRetX)
             decSigmaY = Sum(intPeriod, listRetY)
             ' Beta comes back as text and is converted here. It uses the same window as the sums
@@ -131,8 +124,8 @@ Public Class Beta
             decSigmaNumerator = (decSigmaY - (decBeta * decSigmaX))
             ' A nonzero period converts to True, so the division is skipped only when the period
             ' is 0. Alpha then stays 0.00000.
-            If intPeriod2 Then
-                strAlpha = decSigmaNumerator / intPeriod2
+            If intPeriod Then
+                strAlpha = decSigmaNumerator / intPeriod
             End If
 
             strAlpha = CDec(strAlpha).ToString("###0.00000")
@@ -153,19 +146,17 @@ Public Class Beta
         Dim decSigmaDenominatorIn As Double
         Dim decSigmaDenominatorOut As Double
         Dim strCoeff As String = "0.00"
-        Dim intPeriod2 As Integer = 0
 
         Try
-            intPeriod2 = intPeriod
             decSigmaXY = CDec(Sum(intPeriod, listXY)).ToString("#,##0.00000")
             decSigmaX = CDec(Sum(intPeriod, listRetX)).ToString("#,##0.00000")
             decSigmaY = CDec(Sum(intPeriod, listRetY))
             decSigmaX2 = CDec(Sum(intPeriod, listX2)).ToString("#,##0.00000")
             decSigmaY2 = CDec(Sum(intPeriod, listY2)).ToString("#,##0.00000")
 
-            decSigmaNumerator = ((intPeriod2 * decSigmaXY) - (decSigmaX * decSigmaY))
-            decSigmaDenominatorIn = ((intPeriod2 * decSigmaX2) - Math.Pow(decSigmaX, 2))
-            decSigmaDenominatorOut = ((intPeriod2 * decSigmaY2) - Math.Pow(decSigmaY, 2))
+            decSigmaNumerator = ((intPeriod * decSigmaXY) - (decSigmaX * decSigmaY))
+            decSigmaDenominatorIn = ((intPeriod * decSigmaX2) - Math.Pow(decSigmaX, 2))
+            decSigmaDenominatorOut = ((intPeriod * decSigmaY2) - Math.Pow(decSigmaY, 2))
             decSigmaDenominator = (decSigmaDenominatorIn * decSigmaDenominatorOut)
             ' A product of zero or less leaves the denominator at 0. The result is then 0 instead
             ' of the square root of a negative number.
