@@ -1465,19 +1465,19 @@ Public Class ucFundamantalRanking
                 DisposeAll(penCircle3, penCircle2, brushFillColor, pnBorderLine, brushBackFont, brushBackRect, patternBrush)
                 Exit Sub
             End If
-            Dim heightRactangle As Integer
-            ' heightRactangle is an Integer, so the division result is rounded on assignment.
-            heightRactangle = (PictureBoxRanking.Height - 5) / RowRanking
+            Dim heightRectangle As Integer
+            ' heightRectangle is an Integer, so the division result is rounded on assignment.
+            heightRectangle = (PictureBoxRanking.Height - 5) / RowRanking
 
             Dim beforeFontSize As Object
             Dim topSymbolFontSize As Object
             Dim bottomFontSize As Object
             Dim valueNumeberFont As Object
 
-            beforeFontSize = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Regular), heightRactangle, oGraphic)
-            topSymbolFontSize = calFontSize(New Font(strFontName, intFontSize + 5, FontStyle.Bold), heightRactangle, oGraphic)
-            bottomFontSize = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Regular), heightRactangle, oGraphic)
-            valueNumeberFont = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Bold), heightRactangle, oGraphic)
+            beforeFontSize = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Regular), heightRectangle, oGraphic)
+            topSymbolFontSize = calFontSize(New Font(strFontName, intFontSize + 5, FontStyle.Bold), heightRectangle, oGraphic)
+            bottomFontSize = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Regular), heightRectangle, oGraphic)
+            valueNumeberFont = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Bold), heightRectangle, oGraphic)
 
             Dim sizeFundamental As New Drawing.SizeF
             Dim sizeRanking As New Drawing.SizeF
@@ -1488,9 +1488,9 @@ Public Class ucFundamantalRanking
             oGraphic.DrawString("Fundamental", topSymbolFontSize, brushFillColor, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFundamental.Width / 2), 0))
             oGraphic.DrawString("Ranking", valueNumeberFont, brushBackRect, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFundamental.Width / 2) + sizeFundamental.Width / 4, 0 + sizeFundamental.Height))
 
-            heightRactangle = (PictureBoxRanking.Height - 5 - sizeFundamental.Height - sizeRanking.Height) / RowRanking
+            heightRectangle = (PictureBoxRanking.Height - 5 - sizeFundamental.Height - sizeRanking.Height) / RowRanking
 
-            Dim oWidthRactangleForFont As Integer = heightRactangle * 0.5
+            Dim oWidthRectangleForFont As Integer = heightRectangle * 0.5
             oGraphic.DrawLine(pnBorderLine, CSng(Math.Round(PictureBoxRanking.Width / 2)), CSng(Math.Round(sizeFundamental.Height) + sizeRanking.Height), CSng(Math.Round(PictureBoxRanking.Width / 2)), PictureBoxRanking.Height)
 
             Dim locationSymbolLeft As Integer = 0
@@ -1510,41 +1510,41 @@ Public Class ucFundamantalRanking
 
                 If i Mod 2 = 0 Then
                     locationSymbolLeft = Math.Round(PictureBoxRanking.Width / 2) + 30 + 5
-                    locationSymbolTop = (heightRactangle * FollowingFont) - Math.Round(heightRactangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height
+                    locationSymbolTop = (heightRectangle * FollowingFont) - Math.Round(heightRectangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height
                     oGraphic.DrawString(oSymbol.Symbol, beforeFontSize, Brushes.White, New PointF(locationSymbolLeft, locationSymbolTop))
-                    oGraphic.DrawString(oSymbol.FullNameSymbo, bottomFontSize, brushBackFont, New PointF(Math.Round(PictureBoxRanking.Width / 2) + 30 + 5, Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) + sizeFundamental.Height + sizeRanking.Height) + 3))
-                    oGraphic.DrawLine(penCircle3, CSng(Math.Round(PictureBoxRanking.Width / 2 + (sizeFullNameSymbol.Width + 30) - 5)), CSng(Math.Round(heightRactangle * FollowingFont - heightRactangle / 2 + sizeFundamental.Height + sizeRanking.Height)), CSng(Math.Round(PictureBoxRanking.Width / 2 + 30) + 5), CSng(Math.Round(heightRactangle * FollowingFont - heightRactangle / 2 + sizeFundamental.Height + sizeRanking.Height)))
+                    oGraphic.DrawString(oSymbol.FullNameSymbo, bottomFontSize, brushBackFont, New PointF(Math.Round(PictureBoxRanking.Width / 2) + 30 + 5, Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) + sizeFundamental.Height + sizeRanking.Height) + 3))
+                    oGraphic.DrawLine(penCircle3, CSng(Math.Round(PictureBoxRanking.Width / 2 + (sizeFullNameSymbol.Width + 30) - 5)), CSng(Math.Round(heightRectangle * FollowingFont - heightRectangle / 2 + sizeFundamental.Height + sizeRanking.Height)), CSng(Math.Round(PictureBoxRanking.Width / 2 + 30) + 5), CSng(Math.Round(heightRectangle * FollowingFont - heightRectangle / 2 + sizeFundamental.Height + sizeRanking.Height)))
                 Else
                     locationSymbolLeft = Math.Round(PictureBoxRanking.Width / 2) - 30 - SizeSymbol.Width - 7
-                    locationSymbolTop = (heightRactangle * FollowingFont) - Math.Round(heightRactangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height
+                    locationSymbolTop = (heightRectangle * FollowingFont) - Math.Round(heightRectangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height
                     oGraphic.DrawString(oSymbol.Symbol, beforeFontSize, Brushes.White, New PointF(locationSymbolLeft, locationSymbolTop))
-                    oGraphic.DrawString(oSymbol.FullNameSymbo, bottomFontSize, brushBackFont, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(30 + sizeFullNameSymbol.Width), Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) + sizeFundamental.Height + sizeRanking.Height) + 3))
-                    oGraphic.DrawLine(penCircle3, CSng(Math.Round(PictureBoxRanking.Width / 2 - (sizeFullNameSymbol.Width + 30))), CSng(Math.Round(heightRactangle * FollowingFont - heightRactangle / 2 + sizeFundamental.Height + sizeRanking.Height)), CSng(Math.Round(PictureBoxRanking.Width / 2 - 30 - 10)), CSng(Math.Round(heightRactangle * FollowingFont - heightRactangle / 2 + sizeFundamental.Height + sizeRanking.Height)))
+                    oGraphic.DrawString(oSymbol.FullNameSymbo, bottomFontSize, brushBackFont, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(30 + sizeFullNameSymbol.Width), Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) + sizeFundamental.Height + sizeRanking.Height) + 3))
+                    oGraphic.DrawLine(penCircle3, CSng(Math.Round(PictureBoxRanking.Width / 2 - (sizeFullNameSymbol.Width + 30))), CSng(Math.Round(heightRectangle * FollowingFont - heightRectangle / 2 + sizeFundamental.Height + sizeRanking.Height)), CSng(Math.Round(PictureBoxRanking.Width / 2 - 30 - 10)), CSng(Math.Round(heightRectangle * FollowingFont - heightRectangle / 2 + sizeFundamental.Height + sizeRanking.Height)))
                 End If
-                locationSymbolLeft = CInt(PictureBoxRanking.Width / 2) - CInt((heightRactangle - heightRactangle * 0.5) / 2) - 1
-                locationSymbolTop = heightRactangle * FollowingFont - CInt(heightRactangle / 2) - CInt((heightRactangle - heightRactangle * 0.5) / 2) - 1 + sizeFundamental.Height + sizeRanking.Height
-                locationTextNameLeft = (heightRactangle - heightRactangle * 0.5)
-                locationTextNameTop = (heightRactangle - heightRactangle * 0.5)
-                Dim oBiggetHeight As Double = Math.Round(heightRactangle - heightRactangle * 0.5)
-                Dim oWidthHeight As Double = Math.Round(heightRactangle - heightRactangle * 0.5)
+                locationSymbolLeft = CInt(PictureBoxRanking.Width / 2) - CInt((heightRectangle - heightRectangle * 0.5) / 2) - 1
+                locationSymbolTop = heightRectangle * FollowingFont - CInt(heightRectangle / 2) - CInt((heightRectangle - heightRectangle * 0.5) / 2) - 1 + sizeFundamental.Height + sizeRanking.Height
+                locationTextNameLeft = (heightRectangle - heightRectangle * 0.5)
+                locationTextNameTop = (heightRectangle - heightRectangle * 0.5)
+                Dim oBiggetHeight As Double = Math.Round(heightRectangle - heightRectangle * 0.5)
+                Dim oWidthHeight As Double = Math.Round(heightRectangle - heightRectangle * 0.5)
 
                 ' When the computed circle would exceed fixWidthRactangle or fixHeightRactangle
                 ' (30 by default), a fixed-size circle is drawn instead and the rest of the
                 ' iteration is skipped.
                 If oBiggetHeight > fixHeightRactangle Or oWidthHeight > fixWidthRactangle Then
-                    oGraphic.FillEllipse(Brushes.Black, CSng(Math.Round(PictureBoxRanking.Width / 2) - 16), CSng(Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height) + 4), CSng(fixWidthRactangle), CSng(fixHeightRactangle))
-                    oGraphic.DrawEllipse(penCircle2, CSng(Math.Round(PictureBoxRanking.Width / 2) - 16), CSng(Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height) + 4), CSng(fixWidthRactangle), CSng(fixHeightRactangle))
+                    oGraphic.FillEllipse(Brushes.Black, CSng(Math.Round(PictureBoxRanking.Width / 2) - 16), CSng(Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height) + 4), CSng(fixWidthRactangle), CSng(fixHeightRactangle))
+                    oGraphic.DrawEllipse(penCircle2, CSng(Math.Round(PictureBoxRanking.Width / 2) - 16), CSng(Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height) + 4), CSng(fixWidthRactangle), CSng(fixHeightRactangle))
                     Dim sizeFont As Drawing.SizeF
                     sizeFont = oGraphic.MeasureString(FollowingFont, beforeFontSize)
-                    oGraphic.DrawString(FollowingFont, beforeFontSize, Brushes.White, New PointF(Math.Round(PictureBoxRanking.Width / 2) - 8, Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) - Math.Round(sizeFont.Height / 2)) + sizeFundamental.Height + sizeRanking.Height))
+                    oGraphic.DrawString(FollowingFont, beforeFontSize, Brushes.White, New PointF(Math.Round(PictureBoxRanking.Width / 2) - 8, Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - Math.Round(sizeFont.Height / 2)) + sizeFundamental.Height + sizeRanking.Height))
                     GoTo nextIndex
                 End If
-                oGraphic.FillEllipse(Brushes.Black, CSng(Math.Round(PictureBoxRanking.Width / 2 - (heightRactangle - heightRactangle * 0.5) / 2 - 1)), CSng(Math.Round(heightRactangle * FollowingFont - heightRactangle / 2 - (heightRactangle - heightRactangle * 0.5) / 2 - 1 + sizeFundamental.Height + sizeRanking.Height)), CSng(Math.Round(heightRactangle - heightRactangle * 0.5)), CSng(Math.Round(heightRactangle - heightRactangle * 0.5)))
+                oGraphic.FillEllipse(Brushes.Black, CSng(Math.Round(PictureBoxRanking.Width / 2 - (heightRectangle - heightRectangle * 0.5) / 2 - 1)), CSng(Math.Round(heightRectangle * FollowingFont - heightRectangle / 2 - (heightRectangle - heightRectangle * 0.5) / 2 - 1 + sizeFundamental.Height + sizeRanking.Height)), CSng(Math.Round(heightRectangle - heightRectangle * 0.5)), CSng(Math.Round(heightRectangle - heightRectangle * 0.5)))
 
                 oGraphic.DrawEllipse(penCircle2, locationSymbolLeft, locationSymbolTop, locationTextNameLeft, locationTextNameTop)
                 Dim sizeFollowingFont As Drawing.SizeF
                 sizeFollowingFont = oGraphic.MeasureString(FollowingFont, beforeFontSize)
-                oGraphic.DrawString(FollowingFont, beforeFontSize, Brushes.White, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFollowingFont.Width / 2), Math.Round(heightRactangle * FollowingFont - Math.Round(heightRactangle / 2) - Math.Round(sizeFollowingFont.Height / 2)) + sizeFundamental.Height + sizeRanking.Height))
+                oGraphic.DrawString(FollowingFont, beforeFontSize, Brushes.White, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFollowingFont.Width / 2), Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - Math.Round(sizeFollowingFont.Height / 2)) + sizeFundamental.Height + sizeRanking.Height))
 nextIndex:
             Next
             DisposeAll(penCircle3, penCircle2, brushFillColor, pnBorderLine, brushBackFont, brushBackRect, patternBrush, beforeFontSize, topSymbolFontSize, bottomFontSize, valueNumeberFont)
