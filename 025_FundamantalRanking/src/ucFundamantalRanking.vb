@@ -1438,9 +1438,9 @@ Public Class ucFundamantalRanking
             Dim brushBackFont As New SolidBrush(ColorBackFont)
 
             Dim strColorFromBgRect As String = "#ffffff"
-            Dim BackColoRect As New Drawing.ColorConverter
+            Dim BackColorRect As New Drawing.ColorConverter
             Dim ColorBackRect As Color
-            ColorBackRect = CType(BackColoRect.ConvertFromString(strColorFromBgRect), Drawing.Color)
+            ColorBackRect = CType(BackColorRect.ConvertFromString(strColorFromBgRect), Drawing.Color)
             Dim brushBackRect As New SolidBrush(ColorBackRect)
 
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -1452,9 +1452,9 @@ Public Class ucFundamantalRanking
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
             '           SET HATCH  color BgColor 
             Dim strColorHat As String = "#161616"
-            Dim oConverHatch As New Drawing.ColorConverter
+            Dim oConverterHatch As New Drawing.ColorConverter
             Dim oColor As Color
-            oColor = CType(oConverHatch.ConvertFromString(strColorHat), Drawing.Color)
+            oColor = CType(oConverterHatch.ConvertFromString(strColorHat), Drawing.Color)
             Dim patternBrush As New Drawing2D.HatchBrush(Drawing2D.HatchStyle.WideUpwardDiagonal, oColor)
             oGraphic.FillRectangle(patternBrush, New System.Drawing.Rectangle(0, 0, PictureBoxRanking.Width, PictureBoxRanking.Height))
 
