@@ -1472,21 +1472,21 @@ Public Class ucFundamantalRanking
             Dim beforeFontSize As Object
             Dim topSymbolFontSize As Object
             Dim bottomFontSize As Object
-            Dim valueNumeberFont As Object
+            Dim valueNumberFont As Object
 
             beforeFontSize = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Regular), heightRectangle, oGraphic)
             topSymbolFontSize = calFontSize(New Font(strFontName, intFontSize + 5, FontStyle.Bold), heightRectangle, oGraphic)
             bottomFontSize = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Regular), heightRectangle, oGraphic)
-            valueNumeberFont = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Bold), heightRectangle, oGraphic)
+            valueNumberFont = calFontSize(New Font(strFontName, intFontSize + 3, FontStyle.Bold), heightRectangle, oGraphic)
 
             Dim sizeFundamental As New Drawing.SizeF
             Dim sizeRanking As New Drawing.SizeF
 
             sizeFundamental = oGraphic.MeasureString("Fundamental", topSymbolFontSize)
-            sizeRanking = oGraphic.MeasureString("Ranking", valueNumeberFont)
+            sizeRanking = oGraphic.MeasureString("Ranking", valueNumberFont)
 
             oGraphic.DrawString("Fundamental", topSymbolFontSize, brushFillColor, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFundamental.Width / 2), 0))
-            oGraphic.DrawString("Ranking", valueNumeberFont, brushBackRect, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFundamental.Width / 2) + sizeFundamental.Width / 4, 0 + sizeFundamental.Height))
+            oGraphic.DrawString("Ranking", valueNumberFont, brushBackRect, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFundamental.Width / 2) + sizeFundamental.Width / 4, 0 + sizeFundamental.Height))
 
             heightRectangle = (PictureBoxRanking.Height - 5 - sizeFundamental.Height - sizeRanking.Height) / RowRanking
 
@@ -1547,7 +1547,7 @@ Public Class ucFundamantalRanking
                 oGraphic.DrawString(FollowingFont, beforeFontSize, Brushes.White, New PointF(Math.Round(PictureBoxRanking.Width / 2) - Math.Round(sizeFollowingFont.Width / 2), Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - Math.Round(sizeFollowingFont.Height / 2)) + sizeFundamental.Height + sizeRanking.Height))
 nextIndex:
             Next
-            DisposeAll(penCircle3, penCircle2, brushFillColor, pnBorderLine, brushBackFont, brushBackRect, patternBrush, beforeFontSize, topSymbolFontSize, bottomFontSize, valueNumeberFont)
+            DisposeAll(penCircle3, penCircle2, brushFillColor, pnBorderLine, brushBackFont, brushBackRect, patternBrush, beforeFontSize, topSymbolFontSize, bottomFontSize, valueNumberFont)
 
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex)
