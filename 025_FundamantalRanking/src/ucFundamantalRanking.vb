@@ -1525,13 +1525,13 @@ Public Class ucFundamantalRanking
                 locationSymbolTop = heightRectangle * FollowingFont - CInt(heightRectangle / 2) - CInt((heightRectangle - heightRectangle * 0.5) / 2) - 1 + sizeFundamental.Height + sizeRanking.Height
                 locationTextNameLeft = (heightRectangle - heightRectangle * 0.5)
                 locationTextNameTop = (heightRectangle - heightRectangle * 0.5)
-                Dim oBiggetHeight As Double = Math.Round(heightRectangle - heightRectangle * 0.5)
-                Dim oWidthHeight As Double = Math.Round(heightRectangle - heightRectangle * 0.5)
+                Dim oCircleHeight As Double = Math.Round(heightRectangle - heightRectangle * 0.5)
+                Dim oCircleWidth As Double = Math.Round(heightRectangle - heightRectangle * 0.5)
 
                 ' When the computed circle would exceed fixWidthRactangle or fixHeightRactangle
                 ' (30 by default), a fixed-size circle is drawn instead and the rest of the
                 ' iteration is skipped.
-                If oBiggetHeight > fixHeightRactangle Or oWidthHeight > fixWidthRactangle Then
+                If oCircleHeight > fixHeightRactangle Or oCircleWidth > fixWidthRactangle Then
                     oGraphic.FillEllipse(Brushes.Black, CSng(Math.Round(PictureBoxRanking.Width / 2) - 16), CSng(Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height) + 4), CSng(fixWidthRactangle), CSng(fixHeightRactangle))
                     oGraphic.DrawEllipse(penCircle2, CSng(Math.Round(PictureBoxRanking.Width / 2) - 16), CSng(Math.Round(heightRectangle * FollowingFont - Math.Round(heightRectangle / 2) - SizeSymbol.Height + sizeFundamental.Height + sizeRanking.Height) + 4), CSng(fixWidthRactangle), CSng(fixHeightRactangle))
                     Dim sizeFont As Drawing.SizeF
