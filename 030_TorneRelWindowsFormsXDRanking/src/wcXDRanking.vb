@@ -45,7 +45,7 @@ Public Class wcXDRanking
     Dim oValueColor As Color
     Dim oDateTimeColor As Color
     Dim oAvgColor As Color
-    Dim oHaederSortColor As Color
+    Dim oHeaderSortColor As Color
     Dim oNormalColor As Color
     Dim strAvgVal5 As String
     Dim oTextBoxBgColor As Color
@@ -257,16 +257,16 @@ Public Class wcXDRanking
     ''' <remarks></remarks>
     Public Property HeaderSortColor() As Color
         Get
-            Return oHaederSortColor
+            Return oHeaderSortColor
         End Get
         Set(ByVal value As Color)
-            If Not oHaederSortColor = value Then
-                oHaederSortColor = value
+            If Not oHeaderSortColor = value Then
+                oHeaderSortColor = value
 
                 ' Unlike the other colour setters, this one is pushed to the grid even before
                 ' loading, so it is in place when the grid first draws.
                 If Not oGridList Is Nothing Then
-                    oGridList.SortColor = Me.oHaederSortColor
+                    oGridList.SortColor = Me.oHeaderSortColor
                 End If
 
                 If Me.bLoaded Then
