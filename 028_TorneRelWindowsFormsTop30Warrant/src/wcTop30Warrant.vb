@@ -1246,35 +1246,35 @@ Public Class wcTop30Warrant
             If e.Result <> "" Then
                 Dim strGrid1 As String = e.Result
                 Dim strGrid() As String = strGrid1.Split(New Char() {"|"c})
-                Dim index As String()
+                Dim arrFields As String()
                 For i As Integer = 0 To UBound(strGrid)
-                    index = strGrid(i).Split(New Char() {";"c})
+                    arrFields = strGrid(i).Split(New Char() {";"c})
                     oWarrant = New clsWarrant()
                     With oWarrant
                         ' The symbol field is decoded before use. The decoded symbol is the
                         ' key looked up in dictIPO and the text shown in the Symbol column.
-                        .Symbol = oEncryptDecrypt.Decode(index(0))
-                        .Last = index(1)
-                        .Chg = index(2)
-                        .PChg = index(3)
-                        .PerDiscountPremium = index(4)
-                        .PerPremiumOnBS = index(5)
-                        .InOutMoney = index(6)
-                        .AccVol = index(7)
-                        .AccVal = index(8)
-                        .AvgVal5 = index(9)
-                        .Prev = index(10)
+                        .Symbol = oEncryptDecrypt.Decode(arrFields(0))
+                        .Last = arrFields(1)
+                        .Chg = arrFields(2)
+                        .PChg = arrFields(3)
+                        .PerDiscountPremium = arrFields(4)
+                        .PerPremiumOnBS = arrFields(5)
+                        .InOutMoney = arrFields(6)
+                        .AccVol = arrFields(7)
+                        .AccVal = arrFields(8)
+                        .AvgVal5 = arrFields(9)
+                        .Prev = arrFields(10)
                         ' The IPO price is looked up only when there is no previous close. An
                         ' IPO price of 0 together with Prev = 0 is what later shows Chg and
                         ' %Chg as "N/A" in the no-change colour.
                         If .Prev = 0 Then
                             .IPOPrice = GetIPO(.Symbol)
                         End If
-                        .Ceiling = index(12)
-                        .Floor = index(13)
-                        .Boardlot = CInt(index(14))
-                        .RemainDay = index(15)
-                        .ExpirationDate = index(16)
+                        .Ceiling = arrFields(12)
+                        .Floor = arrFields(13)
+                        .Boardlot = CInt(arrFields(14))
+                        .RemainDay = arrFields(15)
+                        .ExpirationDate = arrFields(16)
                     End With
                     oListOfWarrant.ListOfWarrant.Add(oWarrant)
                 Next
