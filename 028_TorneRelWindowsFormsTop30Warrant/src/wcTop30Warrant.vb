@@ -1244,8 +1244,7 @@ Public Class wcTop30Warrant
             ' An empty reply leaves the grid blank, because ClearGridlist already ran when the
             ' request started.
             If e.Result <> "" Then
-                Dim strGrid1 As String = e.Result
-                Dim strGrid() As String = strGrid1.Split(New Char() {"|"c})
+                Dim strGrid() As String = e.Result.Split(New Char() {"|"c})
                 Dim arrFields As String()
                 For i As Integer = 0 To UBound(strGrid)
                     arrFields = strGrid(i).Split(New Char() {";"c})
