@@ -1093,10 +1093,10 @@ Public Class ucFundamantalRanking
                     isLessThanTen = False
                 End If
                 oSymbol = Me.arrayDataInTable.Item(i)
-                Dim ok As New System.Windows.Forms.DataVisualization.Charting.DataPoint(x, oSymbol.PerChg)
-                ok.AxisLabel = oSymbol.Symbol
-                ok.Label = oSymbol.PerChg.ToString("#,##0.00")
-                ok.Color = System.Drawing.ColorTranslator.FromHtml(colorArray(i))
+                Dim oDataPoint As New System.Windows.Forms.DataVisualization.Charting.DataPoint(x, oSymbol.PerChg)
+                oDataPoint.AxisLabel = oSymbol.Symbol
+                oDataPoint.Label = oSymbol.PerChg.ToString("#,##0.00")
+                oDataPoint.Color = System.Drawing.ColorTranslator.FromHtml(colorArray(i))
                 x += 1
                 i -= 1
             Loop Until i < 0
