@@ -511,7 +511,7 @@ Public Class clsSymbol
         '-------------------------------
         'Variable
         Dim RowMod As Integer = 0
-        Dim NumCol As Integer = 0
+        Dim NumPages As Integer = 0
         Dim temp As clsPage = Nothing
         Dim NumData As Integer = 0
         Dim OldEndData As Integer = -1
@@ -525,16 +525,16 @@ Public Class clsSymbol
                 ' 10-19 and 20-22. A CountRow of 0 makes the integer division throw.
                 RowMod = NumData - (NumData \ wcTrade.CountRow) * wcTrade.CountRow
                 ' This is the page count, rounded up so a partial last page is included.
-                NumCol = Math.Ceiling(CInt(NumData) / wcTrade.CountRow)
+                NumPages = Math.Ceiling(CInt(NumData) / wcTrade.CountRow)
 
-                For PageNum As Integer = 0 To NumCol - 1
+                For PageNum As Integer = 0 To NumPages - 1
 
                     temp = New clsPage
                     With temp
                         .Page = PageNum + 1
                         .StartData = OldEndData + 1
                         ' Only the last page can be short. With RowMod 0 it is full.
-                        If .Page <> NumCol Then
+                        If .Page <> NumPages Then
                             .EndData = .StartData + (wcTrade.CountRow - 1)
                         Else
                             If RowMod > 0 Then
