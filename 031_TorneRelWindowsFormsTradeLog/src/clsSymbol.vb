@@ -512,7 +512,7 @@ Public Class clsSymbol
         'Variable
         Dim RowMod As Integer = 0
         Dim NumPages As Integer = 0
-        Dim temp As clsPage = Nothing
+        Dim oPage As clsPage = Nothing
         Dim NumData As Integer = 0
         Dim OldEndData As Integer = -1
         Try
@@ -529,8 +529,8 @@ Public Class clsSymbol
 
                 For PageNum As Integer = 0 To NumPages - 1
 
-                    temp = New clsPage
-                    With temp
+                    oPage = New clsPage
+                    With oPage
                         .Page = PageNum + 1
                         .StartData = OldEndData + 1
                         ' Only the last page can be short. With RowMod 0 it is full.
@@ -546,20 +546,20 @@ Public Class clsSymbol
                         .CountRowPerPage = .EndData - .StartData + 1
                         OldEndData = .EndData
 
-                        DicPage.Add(.Page, temp)
+                        DicPage.Add(.Page, oPage)
                     End With
                 Next PageNum
 
             Else
                 ' An empty list still gets page 1 with zero rows, so DicPage(CurrentPage)
                 ' lookups for page 1 keep working.
-                temp = New clsPage
-                With temp
+                oPage = New clsPage
+                With oPage
                     .Page = 1
                     .StartData = 0
                     .EndData = 0
                     .CountRowPerPage = 0
-                    DicPage.Add(.Page, temp)
+                    DicPage.Add(.Page, oPage)
                 End With
             End If
         Catch ex As Exception
