@@ -525,7 +525,7 @@ Public Class clsSymbol
                 ' 10-19 and 20-22. A CountRow of 0 makes the integer division throw.
                 RowMod = NumData - (NumData \ wcTrade.CountRow) * wcTrade.CountRow
                 ' This is the page count, rounded up so a partial last page is included.
-                NumPages = Math.Ceiling(CInt(NumData) / wcTrade.CountRow)
+                NumPages = Math.Ceiling(NumData / wcTrade.CountRow)
 
                 For PageNum As Integer = 0 To NumPages - 1
 
