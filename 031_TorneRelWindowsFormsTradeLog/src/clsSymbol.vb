@@ -399,7 +399,7 @@ Public Class clsSymbol
     ''' </summary>
     Private Sub PainData()
 
-        Dim PageNum As Integer = 0
+        Dim RowOnPage As Integer = 0
         Dim strAscDesc As String = ""
         Dim strVolume As String = ""
         Dim strBuySell As String = ""
@@ -440,26 +440,26 @@ Public Class clsSymbol
                                     strBuySell = ""
                                 End If
 
-                                .oGridlist.TextMatrix(PageNum + 1, 1) = _TempSymbol(i).Time
+                                .oGridlist.TextMatrix(RowOnPage + 1, 1) = _TempSymbol(i).Time
                                 ' CInt reads the group separators just added back in before
                                 ' the text is formatted again.
-                                .oGridlist.TextMatrix(PageNum + 1, 2) = CInt(strVolume).ToString("##,##0")
-                                .oGridlist.TextMatrix(PageNum + 1, 3) = CDbl(_TempSymbol(i).Price).ToString(Me.FormatStringLast)
-                                .oGridlist.TextMatrix(PageNum + 1, 4) = strAscDesc
-                                .oGridlist.TextMatrix(PageNum + 1, 5) = strBuySell
+                                .oGridlist.TextMatrix(RowOnPage + 1, 2) = CInt(strVolume).ToString("##,##0")
+                                .oGridlist.TextMatrix(RowOnPage + 1, 3) = CDbl(_TempSymbol(i).Price).ToString(Me.FormatStringLast)
+                                .oGridlist.TextMatrix(RowOnPage + 1, 4) = strAscDesc
+                                .oGridlist.TextMatrix(RowOnPage + 1, 5) = strBuySell
 
                                 ' When both Prev and IPO are zero the change column reads N/A.
                                 ' A non-numeric Chg is shown as stored.
                                 If _Prev = 0 AndAlso _IPO = 0 Then
-                                    .oGridlist.TextMatrix(PageNum + 1, 6) = "N/A"
+                                    .oGridlist.TextMatrix(RowOnPage + 1, 6) = "N/A"
                                 ElseIf IsNumeric(_TempSymbol(i).Chg) Then
-                                    .oGridlist.TextMatrix(PageNum + 1, 6) = CDbl(_TempSymbol(i).Chg).ToString(Me.FormatStringLast)
+                                    .oGridlist.TextMatrix(RowOnPage + 1, 6) = CDbl(_TempSymbol(i).Chg).ToString(Me.FormatStringLast)
                                 Else
-                                    .oGridlist.TextMatrix(PageNum + 1, 6) = _TempSymbol(i).Chg
+                                    .oGridlist.TextMatrix(RowOnPage + 1, 6) = _TempSymbol(i).Chg
                                 End If
                                 ' Only accepted trades advance the grid row, so shown rows
                                 ' stay contiguous from row 1.
-                                PageNum += 1
+                                RowOnPage += 1
                             Else
 
                             End If
@@ -481,20 +481,20 @@ Public Class clsSymbol
     ''' counter still advances.
     ''' </summary>
     Public Sub PainDataVolume()
-        Dim PageNum As Integer = 0
+        Dim RowOnPage As Integer = 0
         Try
             With wcTrade
                 For i As Integer = DicPage(.CurrentPage).StartData To DicPage(.CurrentPage).EndData
 
                     If i < _TempSymbol.Count AndAlso _TempSymbol(i).Volume <> "" Then
                         If wcTrade.DisplayVolume Then
-                            .oGridlist.TextMatrix(PageNum + 1, 2) = CInt(_TempSymbol(i).Volume).ToString("##,##0")
+                            .oGridlist.TextMatrix(RowOnPage + 1, 2) = CInt(_TempSymbol(i).Volume).ToString("##,##0")
                         Else
-                            .oGridlist.TextMatrix(PageNum + 1, 2) = (CInt(_TempSymbol(i).Volume) * _BoardLot).ToString("##,##0")
+                            .oGridlist.TextMatrix(RowOnPage + 1, 2) = (CInt(_TempSymbol(i).Volume) * _BoardLot).ToString("##,##0")
                         End If
                     End If
 
-                    PageNum += 1
+                    RowOnPage += 1
                 Next i
             End With
 
