@@ -1442,7 +1442,7 @@ Public Class wcTop30Warrant
                             Else
                                 RaiseEvent OpenWith("")
                             End If
-                        ElseIf e.Button = MouseButtons.Left AndAlso Column = 1 AndAlso Not oGridlist.TextMatrix(Row, WarrantColumn.Symbol) = "" Then
+                        ElseIf e.Button = MouseButtons.Left AndAlso Column = WarrantColumn.Symbol AndAlso Not oGridlist.TextMatrix(Row, WarrantColumn.Symbol) = "" Then
                             RaiseEvent Drag(oGridlist.TextMatrix(Row, WarrantColumn.Symbol), oGridlist.ForeColorMatrix(Row, WarrantColumn.Symbol))
                         End If
                     Else
@@ -1465,7 +1465,7 @@ Public Class wcTop30Warrant
             If Not (Row < 1 OrElse Row > intRow) Then
                 ' Columns 2 and 3 are Last and Chg, which are drawn underlined. Any non-empty
                 ' cell there, including "N/A", gets the hand cursor.
-                If Col = 2 OrElse Col = 3 Then
+                If Col = WarrantColumn.Last OrElse Col = WarrantColumn.Chg Then
                     If oGridlist.TextMatrix(Row, Col) <> "" Then
                         PictureBox1.Cursor = Cursors.Hand
                     Else
@@ -1495,7 +1495,7 @@ Public Class wcTop30Warrant
             End If
 
             If Not (Row < 1 OrElse Row > intRow) Then
-                If Col = 2 OrElse Col = 3 Then
+                If Col = WarrantColumn.Last OrElse Col = WarrantColumn.Chg Then
                     If oGridlist.TextMatrix(Row, Col) <> "" Then
                         PictureBox1.Cursor = Cursors.Hand
                     Else
