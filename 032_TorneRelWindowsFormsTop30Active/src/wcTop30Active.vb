@@ -477,58 +477,58 @@ Public Class wcTop30Active
                     ' then up or down against Prev. A Last at ceiling therefore shows the ceiling
                     ' colour, not the up colour.
                     If .Last = 0 Or .Prev = 0 Then
-                        oGridlist.ForeColorMatrix(i, 1) = m_NoChgColor
-                        oGridlist.ForeColorMatrix(i, 2) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Symbol) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Last) = m_NoChgColor
                     ElseIf .Last = .Ceiling Then
-                        oGridlist.ForeColorMatrix(i, 1) = m_CeilingColor
-                        oGridlist.ForeColorMatrix(i, 2) = m_CeilingColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Symbol) = m_CeilingColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Last) = m_CeilingColor
                     ElseIf .Last = .Floor Then
-                        oGridlist.ForeColorMatrix(i, 1) = m_FloorColor
-                        oGridlist.ForeColorMatrix(i, 2) = m_FloorColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Symbol) = m_FloorColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Last) = m_FloorColor
                     Else
-                        oGridlist.ForeColorMatrix(i, 1) = GetCompareColor(.Prev, .Last)
-                        oGridlist.ForeColorMatrix(i, 2) = GetCompareColor(.Prev, .Last)
+                        oGridlist.ForeColorMatrix(i, QuoteField.Symbol) = GetCompareColor(.Prev, .Last)
+                        oGridlist.ForeColorMatrix(i, QuoteField.Last) = GetCompareColor(.Prev, .Last)
                     End If
                     ' Chg and %Chg are coloured by their sign, and a zero Prev means no-change
                     ' colour, matching the "N/A" text RefreshTextMatrix writes for that case.
                     If IsNumeric(.Chg) AndAlso .Prev <> 0 Then
-                        oGridlist.ForeColorMatrix(i, 3) = GetCompareColor(0, .Chg)
+                        oGridlist.ForeColorMatrix(i, QuoteField.Chg) = GetCompareColor(0, .Chg)
                     Else
-                        oGridlist.ForeColorMatrix(i, 3) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Chg) = m_NoChgColor
                     End If
                     If IsNumeric(.PChg) AndAlso .Prev <> 0 Then
-                        oGridlist.ForeColorMatrix(i, 4) = GetCompareColor(0, .PChg)
+                        oGridlist.ForeColorMatrix(i, QuoteField.PChg) = GetCompareColor(0, .PChg)
                     Else
-                        oGridlist.ForeColorMatrix(i, 4) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.PChg) = m_NoChgColor
                     End If
                     ' Open, High and Low (columns 6 to 8) follow the same order as Last: zero,
                     ' then ceiling, then floor, then comparison with Prev.
                     If .Open = 0 Or .Prev = 0 Then
-                        oGridlist.ForeColorMatrix(i, 6) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Open) = m_NoChgColor
                     ElseIf .Open = .Ceiling Then
-                        oGridlist.ForeColorMatrix(i, 6) = m_CeilingColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Open) = m_CeilingColor
                     ElseIf .Open = .Floor Then
-                        oGridlist.ForeColorMatrix(i, 6) = m_FloorColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Open) = m_FloorColor
                     Else
-                        oGridlist.ForeColorMatrix(i, 6) = GetCompareColor(.Prev, .Open)
+                        oGridlist.ForeColorMatrix(i, QuoteField.Open) = GetCompareColor(.Prev, .Open)
                     End If
                     If .High = 0 Or .Prev = 0 Then
-                        oGridlist.ForeColorMatrix(i, 7) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.High) = m_NoChgColor
                     ElseIf .High = .Ceiling Then
-                        oGridlist.ForeColorMatrix(i, 7) = m_CeilingColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.High) = m_CeilingColor
                     ElseIf .High = .Floor Then
-                        oGridlist.ForeColorMatrix(i, 7) = m_FloorColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.High) = m_FloorColor
                     Else
-                        oGridlist.ForeColorMatrix(i, 7) = GetCompareColor(.Prev, .High)
+                        oGridlist.ForeColorMatrix(i, QuoteField.High) = GetCompareColor(.Prev, .High)
                     End If
                     If .Low = 0 Or .Prev = 0 Then
-                        oGridlist.ForeColorMatrix(i, 8) = m_NoChgColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Low) = m_NoChgColor
                     ElseIf .Low = .Ceiling Then
-                        oGridlist.ForeColorMatrix(i, 8) = m_CeilingColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Low) = m_CeilingColor
                     ElseIf .Low = .Floor Then
-                        oGridlist.ForeColorMatrix(i, 8) = m_FloorColor
+                        oGridlist.ForeColorMatrix(i, QuoteField.Low) = m_FloorColor
                     Else
-                        oGridlist.ForeColorMatrix(i, 8) = GetCompareColor(.Prev, .Low)
+                        oGridlist.ForeColorMatrix(i, QuoteField.Low) = GetCompareColor(.Prev, .Low)
                     End If
                 End With
             Next
@@ -540,8 +540,8 @@ Public Class wcTop30Active
         Dim i As Integer
         Try
             For i = 1 To byteRow
-                oGridlist.ForeColorMatrix(i, 5) = m_ValueColor
-                oGridlist.ForeColorMatrix(i, 11) = m_ValueColor
+                oGridlist.ForeColorMatrix(i, QuoteField.PMkt) = m_ValueColor
+                oGridlist.ForeColorMatrix(i, QuoteField.AccVal) = m_ValueColor
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("SetPrevColor", ex.Message)
@@ -551,7 +551,7 @@ Public Class wcTop30Active
         Dim i As Integer
         Try
             For i = 1 To byteRow
-                oGridlist.ForeColorMatrix(i, 10) = m_VolumeColor
+                oGridlist.ForeColorMatrix(i, QuoteField.AccVol) = m_VolumeColor
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("SetPrevColor", ex.Message)
@@ -561,7 +561,7 @@ Public Class wcTop30Active
         Dim i As Integer
         Try
             For i = 1 To byteRow
-                oGridlist.ForeColorMatrix(i, 9) = m_PrevColor
+                oGridlist.ForeColorMatrix(i, QuoteField.Prev) = m_PrevColor
             Next
         Catch ex As Exception
             RaiseEvent SendErrorMsg("SetPrevColor", ex.Message)
@@ -666,35 +666,35 @@ Public Class wcTop30Active
                     If Not DisplayVolume Then
                         nBoardLot = .BoardLot
                     End If
-                    oGridlist.TextMatrix(i, 1) = .Symbol
-                    oGridlist.TextMatrix(i, 2) = Format(.Last, "#,##0.00")
-                    oGridlist.TextUnderlineMatrix(i, 2) = True
+                    oGridlist.TextMatrix(i, QuoteField.Symbol) = .Symbol
+                    oGridlist.TextMatrix(i, QuoteField.Last) = Format(.Last, "#,##0.00")
+                    oGridlist.TextUnderlineMatrix(i, QuoteField.Last) = True
                     If IsNumeric(.Chg) AndAlso .Prev <> 0 Then
-                        oGridlist.TextUnderlineMatrix(i, 3) = True
-                        oGridlist.TextMatrix(i, 3) = Format(.Chg, "#,##0.00")
+                        oGridlist.TextUnderlineMatrix(i, QuoteField.Chg) = True
+                        oGridlist.TextMatrix(i, QuoteField.Chg) = Format(.Chg, "#,##0.00")
                     Else
-                        oGridlist.TextUnderlineMatrix(i, 3) = False
-                        oGridlist.TextMatrix(i, 3) = "N/A"
+                        oGridlist.TextUnderlineMatrix(i, QuoteField.Chg) = False
+                        oGridlist.TextMatrix(i, QuoteField.Chg) = "N/A"
                     End If
                     If IsNumeric(.PChg) AndAlso .Prev <> 0 Then
                         ' All four swing types show %Swing to three decimals; other types use two.
                         If Me.MostActiveType = enumMostActiveType.MostActiveMainboardSwing Or Me.MostActiveType = enumMostActiveType.MostActiveMainboardNoDWSwing Or Me.MostActiveType = enumMostActiveType.MostActiveForeignSwing Or Me.MostActiveType = enumMostActiveType.MostActiveMAISwing Then
-                            oGridlist.TextMatrix(i, 4) = Format(.PChg, "#,##0.000")
+                            oGridlist.TextMatrix(i, QuoteField.PChg) = Format(.PChg, "#,##0.000")
                         Else
-                            oGridlist.TextMatrix(i, 4) = Format(.PChg, "#,##0.00")
+                            oGridlist.TextMatrix(i, QuoteField.PChg) = Format(.PChg, "#,##0.00")
                         End If
                     Else
-                        oGridlist.TextMatrix(i, 4) = "N/A"
+                        oGridlist.TextMatrix(i, QuoteField.PChg) = "N/A"
                     End If
 
-                    oGridlist.TextMatrix(i, 5) = Format(.PMkt, "#,##0.0000")
-                    oGridlist.TextMatrix(i, 6) = Format(.Open, "#,##0.00")
-                    oGridlist.TextMatrix(i, 7) = Format(.High, "#,##0.00")
-                    oGridlist.TextMatrix(i, 8) = Format(.Low, "#,##0.00")
-                    oGridlist.TextMatrix(i, 9) = Format(.Prev, "#,##0.00")
-                    oGridlist.TextMatrix(i, 10) = Format(.Volume * nBoardLot, "#,##0")
-                    oGridlist.TextMatrix(i, 11) = Format(.Value, "#,##0")
-                    oGridlist.TextMatrix(i, 12) = Format(.AvgVal5, "#,##0")
+                    oGridlist.TextMatrix(i, QuoteField.PMkt) = Format(.PMkt, "#,##0.0000")
+                    oGridlist.TextMatrix(i, QuoteField.Open) = Format(.Open, "#,##0.00")
+                    oGridlist.TextMatrix(i, QuoteField.High) = Format(.High, "#,##0.00")
+                    oGridlist.TextMatrix(i, QuoteField.Low) = Format(.Low, "#,##0.00")
+                    oGridlist.TextMatrix(i, QuoteField.Prev) = Format(.Prev, "#,##0.00")
+                    oGridlist.TextMatrix(i, QuoteField.AccVol) = Format(.Volume * nBoardLot, "#,##0")
+                    oGridlist.TextMatrix(i, QuoteField.AccVal) = Format(.Value, "#,##0")
+                    oGridlist.TextMatrix(i, QuoteField.AVGVal5) = Format(.AvgVal5, "#,##0")
                 End With
             Next
 
@@ -996,18 +996,18 @@ Public Class wcTop30Active
             With oGridlist
                 For i = 1 To byteRow
                     .AddItem("")
-                    .TextAlignMatrix(i, 1) = StockGridList.TextAlign.TextLeft
-                    .TextAlignMatrix(i, 2) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 3) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 4) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 5) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 6) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 7) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 8) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 9) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 10) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 11) = StockGridList.TextAlign.TextRight
-                    .TextAlignMatrix(i, 12) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.Symbol) = StockGridList.TextAlign.TextLeft
+                    .TextAlignMatrix(i, QuoteField.Last) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.Chg) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.PChg) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.PMkt) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.Open) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.High) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.Low) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.Prev) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.AccVol) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.AccVal) = StockGridList.TextAlign.TextRight
+                    .TextAlignMatrix(i, QuoteField.AVGVal5) = StockGridList.TextAlign.TextRight
                 Next
             End With
         Catch ex As Exception
@@ -1257,11 +1257,11 @@ Public Class wcTop30Active
         Try
             Select Case m_MostActiveType
                 Case enumMostActiveType.MostActiveMainboardSwing, enumMostActiveType.MostActiveForeignSwing, enumMostActiveType.MostActiveMAISwing, enumMostActiveType.MostActiveMainboardNoDWSwing
-                    oGridlist.TextMatrix(0, 3) = "Swing"
-                    oGridlist.TextMatrix(0, 4) = "%Swing"
+                    oGridlist.TextMatrix(0, QuoteField.Chg) = "Swing"
+                    oGridlist.TextMatrix(0, QuoteField.PChg) = "%Swing"
                 Case Else
-                    oGridlist.TextMatrix(0, 3) = "Chg"
-                    oGridlist.TextMatrix(0, 4) = "%Chg"
+                    oGridlist.TextMatrix(0, QuoteField.Chg) = "Chg"
+                    oGridlist.TextMatrix(0, QuoteField.PChg) = "%Chg"
             End Select
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub ChgHeaderSwing ", ex.Message)
@@ -1577,7 +1577,7 @@ Public Class wcTop30Active
                 If nRow = 0 Then
                     Exit Sub
                 End If
-                strSymbol = oGridlist.TextMatrix(nRow, 1)
+                strSymbol = oGridlist.TextMatrix(nRow, QuoteField.Symbol)
                 If strSymbol <> "" Then
                     RaiseEvent DoubleClickColumn(strSymbol, nCol)
                 End If
@@ -1604,14 +1604,14 @@ Public Class wcTop30Active
                         RaiseEvent OpenWith("")
                         Exit Sub
                     ElseIf e.Button = System.Windows.Forms.MouseButtons.Right Then
-                        If oGridlist.TextMatrix(Row, 1) <> "" Then
-                            RaiseEvent OpenWith(oGridlist.TextMatrix(Row, 1).Trim.ToUpper)
+                        If oGridlist.TextMatrix(Row, QuoteField.Symbol) <> "" Then
+                            RaiseEvent OpenWith(oGridlist.TextMatrix(Row, QuoteField.Symbol).Trim.ToUpper)
                         Else
                             RaiseEvent OpenWith("")
                         End If
                     ElseIf e.Button = System.Windows.Forms.MouseButtons.Left Then
-                        If Col = 1 AndAlso oGridlist.TextMatrix(Row, 1) <> "" Then
-                            RaiseEvent Drag(oGridlist.TextMatrix(Row, 1), oGridlist.ForeColorMatrix(Row, 1))
+                        If Col = QuoteField.Symbol AndAlso oGridlist.TextMatrix(Row, QuoteField.Symbol) <> "" Then
+                            RaiseEvent Drag(oGridlist.TextMatrix(Row, QuoteField.Symbol), oGridlist.ForeColorMatrix(Row, QuoteField.Symbol))
                         End If
                     End If
                 End If
@@ -1647,7 +1647,7 @@ Public Class wcTop30Active
             End If
             RaiseEvent MouseLeaveColumn(False)
             If Row >= 1 AndAlso Row <= byteRow Then
-                If Col = 2 OrElse Col = 3 Then
+                If Col = QuoteField.Last OrElse Col = QuoteField.Chg Then
                     If oGridlist.TextMatrix(Row, Col) <> "" Then
                         PictureBox1.Cursor = System.Windows.Forms.Cursors.Hand
                         Exit Sub
@@ -1674,7 +1674,7 @@ Public Class wcTop30Active
             ' The hand cursor shows over Last and Chg, the two columns RefreshTextMatrix
             ' underlines.
             If Row >= 1 AndAlso Row <= byteRow Then
-                If Col = 2 OrElse Col = 3 Then
+                If Col = QuoteField.Last OrElse Col = QuoteField.Chg Then
                     If oGridlist.TextMatrix(Row, Col) <> "" Then
                         PictureBox1.Cursor = System.Windows.Forms.Cursors.Hand
                         Exit Sub
