@@ -104,7 +104,7 @@ Public Class wcXDRanking
                 oSortBgColor = value
                 If bLoaded Then
                     If Not oGridList Is Nothing Then
-                        oGridList.BackColorMatrix(1, 4) = Me.oSortBgColor
+                        oGridList.BackColorMatrix(1, RankingColumn.PDividend) = Me.oSortBgColor
                     End If
                     PictureBox1.Refresh()
                 End If
@@ -595,7 +595,7 @@ Public Class wcXDRanking
             For i As Integer = 1 To oGridList.Cols
                 Me.oGridList.BackColorMatrix(1, i) = Me.oHeaderBgColor
             Next
-            If bGetSmartWS Then Me.oGridList.BackColorMatrix(1, 4) = Me.oSortBgColor
+            If bGetSmartWS Then Me.oGridList.BackColorMatrix(1, RankingColumn.PDividend) = Me.oSortBgColor
 
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub SetHeaderBgColor", ex.Message)
@@ -627,7 +627,7 @@ Public Class wcXDRanking
             If mdlMains.oSymbols.Count > 0 Then
 
                 For Each oSymbol In mdlMains.oSymbols.Values
-                    oGridList.ForeColorMatrix(oSymbol.Row, 1) = Me.oNormalColor
+                    oGridList.ForeColorMatrix(oSymbol.Row, RankingColumn.Symbol) = Me.oNormalColor
                 Next
 
             Else
@@ -659,8 +659,8 @@ Public Class wcXDRanking
             ' holds for SetPrevColor, SetDateTimeColor and SetAvgColor.
             For Each oSymbol In mdlMains.oSymbols.Values
 
-                oGridList.ForeColorMatrix(oSymbol.Row, 3) = Me.oValueColor
-                oGridList.ForeColorMatrix(oSymbol.Row, 4) = Me.oValueColor
+                oGridList.ForeColorMatrix(oSymbol.Row, RankingColumn.Dividend) = Me.oValueColor
+                oGridList.ForeColorMatrix(oSymbol.Row, RankingColumn.PDividend) = Me.oValueColor
 
             Next
 
@@ -677,7 +677,7 @@ Public Class wcXDRanking
 
             For Each oSymbol In mdlMains.oSymbols.Values
 
-                oGridList.ForeColorMatrix(oSymbol.Row, 2) = Me.oPrevColor
+                oGridList.ForeColorMatrix(oSymbol.Row, RankingColumn.Prev) = Me.oPrevColor
 
             Next
 
@@ -694,7 +694,7 @@ Public Class wcXDRanking
 
             For Each oSymbol In mdlMains.oSymbols.Values
 
-                oGridList.ForeColorMatrix(oSymbol.Row, 5) = Me.oDateTimeColor
+                oGridList.ForeColorMatrix(oSymbol.Row, RankingColumn.XDDate) = Me.oDateTimeColor
 
             Next
 
@@ -772,7 +772,7 @@ Public Class wcXDRanking
         Try
 
             For Each oSymbol In mdlMains.oSymbols.Values
-                oGridList.ForeColorMatrix(oSymbol.Row, 6) = Me.oAvgColor
+                oGridList.ForeColorMatrix(oSymbol.Row, RankingColumn.AvgVal5) = Me.oAvgColor
             Next
 
         Catch ex As Exception
@@ -930,7 +930,7 @@ Public Class wcXDRanking
             Next
             oGridList.GetColumnByName("%Dividend").DrawPolygon = True
             oGridList.GetColumnByName("%Dividend").TypeDrawPolygon = StockGridList.TypeSort.Ascending
-            oGridList.BackColorMatrix(1, 4) = Me.oSortBgColor
+            oGridList.BackColorMatrix(1, RankingColumn.PDividend) = Me.oSortBgColor
 
             ' An empty result still adds one row: "No Data." centred and merged across all columns
             ' at (2, 1). The mouse handlers check oSymbols.Count so this row is never dragged or
@@ -946,23 +946,23 @@ Public Class wcXDRanking
                     oGridList.AddItem("")
                     ' Each symbol writes to its own Row, which comes from its position in the
                     ' response, not from the order of this loop.
-                    oGridList.ForeColorMatrix(osymbol.Row, 1) = Me.oNormalColor
-                    oGridList.TextMatrix(osymbol.Row, 1) = osymbol.Symbol
-                    oGridList.ForeColorMatrix(osymbol.Row, 2) = Me.oPrevColor
-                    oGridList.TextAlignMatrix(osymbol.Row, 2) = StockGridList.TextAlign.Right
-                    oGridList.TextMatrix(osymbol.Row, 2) = osymbol.Prev
-                    oGridList.ForeColorMatrix(osymbol.Row, 3) = Me.oValueColor
-                    oGridList.TextAlignMatrix(osymbol.Row, 3) = StockGridList.TextAlign.Right
-                    oGridList.TextMatrix(osymbol.Row, 3) = osymbol.Dividend
-                    oGridList.ForeColorMatrix(osymbol.Row, 4) = Me.oValueColor
-                    oGridList.TextAlignMatrix(osymbol.Row, 4) = StockGridList.TextAlign.Right
-                    Me.oGridList.TextMatrix(osymbol.Row, 4) = osymbol.PDividend
-                    oGridList.ForeColorMatrix(osymbol.Row, 5) = Me.oDateTimeColor
-                    oGridList.TextAlignMatrix(osymbol.Row, 5) = StockGridList.TextAlign.Center
-                    oGridList.TextMatrix(osymbol.Row, 5) = osymbol.XDDate
-                    oGridList.ForeColorMatrix(osymbol.Row, 6) = Me.oAvgColor
-                    oGridList.TextAlignMatrix(osymbol.Row, 6) = StockGridList.TextAlign.Right
-                    oGridList.TextMatrix(osymbol.Row, 6) = osymbol.AvgVal5
+                    oGridList.ForeColorMatrix(osymbol.Row, RankingColumn.Symbol) = Me.oNormalColor
+                    oGridList.TextMatrix(osymbol.Row, RankingColumn.Symbol) = osymbol.Symbol
+                    oGridList.ForeColorMatrix(osymbol.Row, RankingColumn.Prev) = Me.oPrevColor
+                    oGridList.TextAlignMatrix(osymbol.Row, RankingColumn.Prev) = StockGridList.TextAlign.Right
+                    oGridList.TextMatrix(osymbol.Row, RankingColumn.Prev) = osymbol.Prev
+                    oGridList.ForeColorMatrix(osymbol.Row, RankingColumn.Dividend) = Me.oValueColor
+                    oGridList.TextAlignMatrix(osymbol.Row, RankingColumn.Dividend) = StockGridList.TextAlign.Right
+                    oGridList.TextMatrix(osymbol.Row, RankingColumn.Dividend) = osymbol.Dividend
+                    oGridList.ForeColorMatrix(osymbol.Row, RankingColumn.PDividend) = Me.oValueColor
+                    oGridList.TextAlignMatrix(osymbol.Row, RankingColumn.PDividend) = StockGridList.TextAlign.Right
+                    Me.oGridList.TextMatrix(osymbol.Row, RankingColumn.PDividend) = osymbol.PDividend
+                    oGridList.ForeColorMatrix(osymbol.Row, RankingColumn.XDDate) = Me.oDateTimeColor
+                    oGridList.TextAlignMatrix(osymbol.Row, RankingColumn.XDDate) = StockGridList.TextAlign.Center
+                    oGridList.TextMatrix(osymbol.Row, RankingColumn.XDDate) = osymbol.XDDate
+                    oGridList.ForeColorMatrix(osymbol.Row, RankingColumn.AvgVal5) = Me.oAvgColor
+                    oGridList.TextAlignMatrix(osymbol.Row, RankingColumn.AvgVal5) = StockGridList.TextAlign.Right
+                    oGridList.TextMatrix(osymbol.Row, RankingColumn.AvgVal5) = osymbol.AvgVal5
                 Next
             End If
         Catch ex As Exception
@@ -1134,7 +1134,7 @@ Public Class wcXDRanking
                     intRow = oGridList.RowSel
                     intCol = oGridList.ColSel
                     'ตรวจสอบ อยู่ที่ Col Symbol หรือไม่
-                    If intRow > 1 AndAlso intCol = 1 Then
+                    If intRow > 1 AndAlso intCol = RankingColumn.Symbol Then
                         RaiseEvent Drag(oGridList.TextMatrix(intRow, intCol), oGridList.ForeColorMatrix(intRow, intCol))
                     End If
 
@@ -1144,7 +1144,7 @@ Public Class wcXDRanking
                     'ตรวจสอบ อยู่ที่ Col Symbol หรือไม่
 
                     If intRow > 1 AndAlso mdlMains.oSymbols.Count > 0 Then
-                        RaiseEvent OpenWith(oGridList.TextMatrix(intRow, 1))
+                        RaiseEvent OpenWith(oGridList.TextMatrix(intRow, RankingColumn.Symbol))
                     Else
                         RaiseEvent OpenWith("")
                     End If
