@@ -419,7 +419,7 @@ Public Class ucFundamantalRanking
         Try
             For i As Integer = 0 To arrayDataInTable.Count - 1
                 Dim oSymbol As clsSymbol = arrayDataInTable.Item(i)
-                oGridList.ForeColorMatrix(oSymbol.rowIndex, 6) = oDateColor
+                oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.AsOfDate) = oDateColor
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -432,7 +432,7 @@ Public Class ucFundamantalRanking
     Private Sub SetBgPerChgColor()
         Try
             If Not Me.oGridList Is Nothing Then
-                Me.oGridList.BackColorMatrix(1, 5) = oBgPerChgColumnColor
+                Me.oGridList.BackColorMatrix(1, ReportColumn.PercentChange) = oBgPerChgColumnColor
             End If
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod().DeclaringType.ToString(), ex)
@@ -666,10 +666,10 @@ Public Class ucFundamantalRanking
     Private Sub SetHeaderBgColor()
         Try
             For i As Integer = 1 To UBound(arrColName)
-                If i <> 5 Then
+                If i <> ReportColumn.PercentChange Then
                     Me.oGridList.BackColorMatrix(1, i) = HeaderBgColor
                 Else
-                    Me.oGridList.BackColorMatrix(1, 5) = oBgPerChgColumnColor
+                    Me.oGridList.BackColorMatrix(1, ReportColumn.PercentChange) = oBgPerChgColumnColor
                 End If
             Next
         Catch ex As Exception
@@ -1130,49 +1130,49 @@ Public Class ucFundamantalRanking
                     Me.oGridList.BackColorMatrix(oSymbol.rowIndex, 6) = oRowBColor
                 End If
                 ' The rank is 1-based: row 2 shows "1".
-                Me.oGridList.TextMatrix(oSymbol.rowIndex, 1) = " " & (oSymbol.rowIndex - 1).ToString("#,##0")
-                Me.oGridList.TextMatrix(oSymbol.rowIndex, 2) = " " & oSymbol.Symbol
+                Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Number) = " " & (oSymbol.rowIndex - 1).ToString("#,##0")
+                Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Symbol) = " " & oSymbol.Symbol
 
                 If oSymbol.NetProfitFirst = 0 Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 3) = "N/A"
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Prev) = "N/A"
                 ElseIf Double.IsNaN(oSymbol.NetProfitFirst) Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 3) = "N/A"
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Prev) = "N/A"
                 Else
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 3) = oSymbol.NetProfitFirst.ToString("#,##0.#0")
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Prev) = oSymbol.NetProfitFirst.ToString("#,##0.#0")
                 End If
 
 
                 If oSymbol.NetProfitLast = 0 Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 4) = "N/A"
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Last) = "N/A"
                 ElseIf Double.IsNaN(oSymbol.NetProfitLast) Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 4) = "N/A"
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Last) = "N/A"
                 Else
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 4) = oSymbol.NetProfitLast.ToString("##,##0.#0")
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.Last) = oSymbol.NetProfitLast.ToString("##,##0.#0")
                 End If
 
 
                 If oSymbol.PerChg = 0 Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = "N/A"
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = "N/A"
                 ElseIf Double.IsNaN(oSymbol.PerChg) Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = "N/A"
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = "N/A"
                 Else
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = oSymbol.PerChg.ToString("#,##0.#0")
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = oSymbol.PerChg.ToString("#,##0.#0")
                 End If
 
 
-                Me.oGridList.TextMatrix(oSymbol.rowIndex, 6) = oSymbol.DateOf
+                Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.AsOfDate) = oSymbol.DateOf
 
                 If Not oSymbol.NetProfitFirst = 0 And Not oSymbol.NetProfitLast = 0 And Not Double.IsNaN(oSymbol.PerChg) Then
-                    Me.oGridList.TextMatrix(oSymbol.rowIndex, 5) = oSymbol.PerChg.ToString("#,##0.#0")
+                    Me.oGridList.TextMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = oSymbol.PerChg.ToString("#,##0.#0")
                 End If
-                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 1) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignCenter
-                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 2) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignLeft
-                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 3) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
-                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 4) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
-                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 5) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
-                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, 6) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
+                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, ReportColumn.Number) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignCenter
+                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, ReportColumn.Symbol) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignLeft
+                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, ReportColumn.Prev) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
+                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, ReportColumn.Last) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
+                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
+                Me.oGridList.TextAlignMatrix(oSymbol.rowIndex, ReportColumn.AsOfDate) = TorneRel.Libraries.StockGridView.StockGridList.TextAlign.AlignRight
 
-                Me.oGridList.ForeColorMatrix(oSymbol.rowIndex, 6) = oDateColor
+                Me.oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.AsOfDate) = oDateColor
 
             Next
             setFontUpDownColor()
@@ -1229,8 +1229,8 @@ Public Class ucFundamantalRanking
                 intRow = Me.oGridList.RowSel
                 intCol = Me.oGridList.ColSel
                 If e.Button = MouseButtons.Right Then
-                    If Not Me.oGridList Is Nothing AndAlso Me.oGridList.TextMatrix(intRow, 2) <> "" And intRow <> 1 Then
-                        RaiseEvent OpenWith(Me.oGridList.TextMatrix(intRow, 2))
+                    If Not Me.oGridList Is Nothing AndAlso Me.oGridList.TextMatrix(intRow, ReportColumn.Symbol) <> "" And intRow <> 1 Then
+                        RaiseEvent OpenWith(Me.oGridList.TextMatrix(intRow, ReportColumn.Symbol))
                     Else
                         RaiseEvent OpenWith("")
                     End If
@@ -1239,7 +1239,7 @@ Public Class ucFundamantalRanking
                 ' Rows 0 and 1 are the header, so no drag starts from them.
                 If intRow < 2 Then Exit Sub
 
-                If intCol = 2 Then
+                If intCol = ReportColumn.Symbol Then
                     If e.Button = MouseButtons.Left Then
                         If Not (Me.oGridList Is Nothing) Then
                             If Me.oGridList.TextMatrix(intRow, intCol) <> "" Then
@@ -1619,31 +1619,31 @@ nextIndex:
                 For i As Integer = 0 To arrayDataInTable.Count - 1
                     Dim oSymbol As clsSymbol = arrayDataInTable.Item(i)
                     If oSymbol.NetProfitLast > 0 Then
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 4) = UpColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Last) = UpColor
                     ElseIf oSymbol.NetProfitLast < 0 Then
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 4) = DownColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Last) = DownColor
                     Else
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 4) = NormalColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Last) = NormalColor
                     End If
 
                     If oSymbol.NetProfitFirst > 0 Then
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 3) = UpColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Prev) = UpColor
                     ElseIf oSymbol.NetProfitFirst < 0 Then
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 3) = DownColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Prev) = DownColor
                     Else
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 3) = NormalColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Prev) = NormalColor
                     End If
 
                     If oSymbol.PerChg > 0 Then
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 2) = UpColor
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 5) = UpColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Symbol) = UpColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = UpColor
 
                     ElseIf oSymbol.PerChg < 0 Then
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 2) = DownColor
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 5) = DownColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Symbol) = DownColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = DownColor
                     Else
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 2) = NormalColor
-                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, 5) = NormalColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.Symbol) = NormalColor
+                        .oGridList.ForeColorMatrix(oSymbol.rowIndex, ReportColumn.PercentChange) = NormalColor
                     End If
                 Next
             End With
