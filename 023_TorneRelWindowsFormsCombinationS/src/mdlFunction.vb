@@ -15,11 +15,11 @@ Module mdlFunction
     ''' gives "#,##0.000"); anything else gives two decimals.
     ''' </summary>
     Public Function InitialDecimal(ByVal strLast As String) As String
-        Dim strModule As String = "#,##0.00"
+        Dim strFormat As String = "#,##0.00"
         If strLast <> "" AndAlso IsNumeric(strLast) AndAlso InStr(strLast, ".") > 0 Then
             Dim strDecimals As String = Split(strLast, ".")(1)
-            If strDecimals.Length >= 2 Then strModule = "#,##0." & New String("0"c, strDecimals.Length)
+            If strDecimals.Length >= 2 Then strFormat = "#,##0." & New String("0"c, strDecimals.Length)
         End If
-        Return strModule
+        Return strFormat
     End Function
 End Module

@@ -14,7 +14,7 @@ Module mdlFunction
     Public Function InitialDecimal(ByVal strLast As String) As String
         Dim arrLast As String() = Nothing
         Dim bStatus As Boolean
-        Dim strModule As String = "#,##0"
+        Dim strFormat As String = "#,##0"
         Try
             If strLast <> "" AndAlso IsNumeric(strLast) Then
                 If InStr(strLast, ".", CompareMethod.Text) > 0 Then
@@ -25,19 +25,19 @@ Module mdlFunction
                         If arrLast(1).Length >= 2 Then
                             bStatus = True
                             For count = 1 To arrLast(1).Length
-                                If count = 1 Then strModule &= "."
-                                strModule &= "0"
+                                If count = 1 Then strFormat &= "."
+                                strFormat &= "0"
                             Next
                         End If
                     End If
                 End If
             End If
         Catch ex As Exception
-            strModule = "#,##0"
+            strFormat = "#,##0"
         End Try
         ' Anything else, including "12.5", "12" or non-numeric text, falls back to two decimals.
-        If Not bStatus Then strModule = "#,##0.00"
-        Return strModule
+        If Not bStatus Then strFormat = "#,##0.00"
+        Return strFormat
     End Function
     Private Function GetErrorLineNumber(ByVal oEx As Exception) As String
         Dim strLineNumber As String = ""
