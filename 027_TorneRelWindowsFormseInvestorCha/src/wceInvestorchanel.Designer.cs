@@ -628,8 +628,7 @@ namespace TorneRel.Windows.Forms.eInvestorChanel
         {
             try
             {
-                Point location = new Point((int)Math.Round(base.Width / 2.0 - this.lblInfo.Width / 2.0), (int)Math.Round(base.Height / 2.0 - this.lblInfo.Height / 2.0));
-                this.lblInfo.Location = location;
+                this.lblInfo.Location = new Point((int)Math.Round(base.Width / 2.0 - this.lblInfo.Width / 2.0), (int)Math.Round(base.Height / 2.0 - this.lblInfo.Height / 2.0));
             }
             catch (Exception ex)
             {
