@@ -3,8 +3,8 @@ Imports LineStudy = TorneRel.Windows.Forms.StockChart.LineStudy
 Imports Xunit
 
 ''' <summary>
-''' The handlers of the main window and the module windows that nothing joined
-''' (shared/UNJOINED.md), reached as the user reaches them, on the program's main window.
+''' The handlers of the main window and the module windows that had no Handles clause or
+''' AddHandler, reached as the user reaches them, on the program's main window.
 ''' </summary>
 <Collection("SmartWS")>
 Public Class MainWindowHandlerTests
