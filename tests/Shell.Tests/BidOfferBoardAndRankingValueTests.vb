@@ -125,7 +125,7 @@ Public Class BidOfferBoardAndRankingValueTests
     ''' <summary>Price List SET High-Low of a started program takes a symbol typed in its symbol box.</summary>
     <Fact>
     Public Sub PriceHighLowTakesATypedSymbol()
-        Dim frm As mdiPortal = oStart.StartBought("u41-hl", "PriceHighLow")
+        Dim frm As mdiPortal = oStart.StartBought("price-high-low", "PriceHighLow")
         Try
             ' The main window the windows open in, once the start's template is in (as TypedSymbolWindowTests start).
             Dim frmParent As mdiPortal = SmartPortal.My.MyProject.Forms.mdiPortal

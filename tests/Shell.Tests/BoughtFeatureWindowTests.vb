@@ -20,7 +20,7 @@ Public Class BoughtFeatureWindowTests
 
     ''' <summary>The program started for a user who bought the feature, its menu item clicked: the window it opened.</summary>
     Private Function OpenBought(ByVal strFeature As String, ByVal fnItem As Func(Of mdiPortal, ToolStripItem), ByRef frm As mdiPortal, Optional ByVal oOn As TypedSymbolWindowTests = Nothing) As frmMainModule
-        Call If(oOn, oShell).Start("u43a-" & strFeature, frm, strFeature)
+        Call If(oOn, oShell).Start("bought-" & strFeature, frm, strFeature)
         Dim oItem As ToolStripItem = fnItem(frm)
         ' Once the start has enabled the menu item (by the features bought).
         Assert.True(PumpUntil(Function() oItem.Enabled), strFeature & ": its menu item stays disabled")

@@ -19,11 +19,11 @@ Public Class BoughtFeaturesStartTests
         ' Bought by name: the stand-in answers Top 30 Active with its line of data/features.txt.
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.AddRange({"SmartAlert", "TopActive"})
-        SmartWS.Entitlements.SetFor("u33-start", oBought)
+        SmartWS.Entitlements.SetFor("bought-start", oBought)
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
         Dim oStart As New ProgramStartTests(oDay)
-        Dim frm As mdiPortal = oStart.StartAtConfigPage("u33-start", oStart.ConfigPage())
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("bought-start", oStart.ConfigPage())
         Dim frmAlert As frmSmartAlert = Nothing
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "the start never set FlagReadyLoadTemplate")

@@ -6,7 +6,7 @@ Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub TheHotkeysListShowsTheKeyAUserGaveATemplate()
-        Dim oMain As mdiPortal = Start("u36c-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("hotkeys-list-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             ' A template saved (File > Template...) and given F2 (Settings > Hotkeys...).
             ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)

@@ -25,7 +25,7 @@ Public Class IndexEtfAndWarrantGroupTests
     <Fact>
     Public Sub TheIndexAndLeveragedEtfBoardsShowTheirMembers()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u43b-boards", frm, "PriceSETHD", "PriceNormal")
+        oWindows.Start("index-boards", frm, "PriceSETHD", "PriceNormal")
         Try
             ' Price > Price List > SET > SETHD: the members of index_members.txt's SETHD.
             frm.SETHDToolStripMenuItem.PerformClick()
@@ -41,7 +41,7 @@ Public Class IndexEtfAndWarrantGroupTests
     <Fact>
     Public Sub SmartRankingOfTheDerivativeWarrantCallsTakesTheirSymbols()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u43b-smart", frm, "SmartRankingSET", "PriceSETAdvance")
+        oWindows.Start("smart-ranking", frm, "SmartRankingSET", "PriceSETAdvance")
         Try
             ' Ranking > Smart Ranking > DW Call: the call DWs of warrants.txt (their quotes come
             ' from #092_C, RankingBoardAndScanReplyTests of Server.Tests).

@@ -93,7 +93,7 @@ Public Class MainWindowJobTests
 
     <Fact>
     Public Sub AUserSavesATemplateSeesItsTabOpensItAgainAndByTheHotKeyGivenIt()
-        Dim oMain As mdiPortal = Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("main-window-job-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             ' The start template's tab is on the main window the user sees.
             Assert.Same(oMain, frmMainAppRef)
@@ -135,7 +135,7 @@ Public Class MainWindowJobTests
 
     <Fact>
     Public Sub OptionsListTheStandardThemesAndAColourChangedInOneIsUsed()
-        Dim oMain As mdiPortal = Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("main-window-job-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim lstThemes As New List(Of String)
         Try
             ' File > Settings > Options...: the Theme node lists the standard themes; Blue, clicked,
@@ -160,7 +160,7 @@ Public Class MainWindowJobTests
     <Fact>
     Public Sub ARuleTheFeedMeetsShowsInTheAlertPopup()
         ' The user holds the alerts and has kept the rule PTT Price >= 34 (their Alert.xml).
-        Dim strUser As String = "u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strUser As String = "main-window-job-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.Add("AlertNormal")
         SmartWS.Entitlements.SetFor(strUser, oBought)
@@ -188,7 +188,7 @@ Public Class MainWindowJobTests
     <Fact>
     Public Sub AnAlertPopupKeptInThePanelOpensInsideTheMainWindow()
         ' The user has kept the alert popup in the main window's panel (their Alert.xml).
-        Dim strUser As String = "u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strUser As String = "main-window-job-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim strConfig As String = IO.Directory.CreateDirectory(IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "tordanoStockPickUp", "Templates", "User", strUser, "Config")).FullName
         Dim oRules As New TorneRel.Windows.Forms.AlertSettings.ConditionCollection With {.AlertPopUpStyle = TorneRel.Windows.Forms.AlertSettings.PopupStyle.Panel}
         oRules.Save(IO.Path.Combine(strConfig, "Alert.xml"))
@@ -208,7 +208,7 @@ Public Class MainWindowJobTests
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
         Dim oStart As New MainWindowJobTests(oDay)
-        Dim oMain As mdiPortal = oStart.Start("u36a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = oStart.Start("main-window-job-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim oMsg As TorneRel.Libraries.BroadcastMsg.Message = CType(GetType(mdiPortal).GetField("oMsg3P", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(oMain), TorneRel.Libraries.BroadcastMsg.Message)
         Try
             Assert.True(PumpUntil(Function() oMain.ButtonShowStatus.Text = "ONLINE", 30000))

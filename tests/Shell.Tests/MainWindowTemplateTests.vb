@@ -21,15 +21,15 @@ Public Class MainWindowTemplateTests
     Public Sub New(ByVal oServer As ServerFixture)
         Me.oServer = oServer
         ' The connection settings the config page gives, and the user's folders.
-        MainConfig.UserID = "u27-tpl"
-        MainConfig.Customer_UserID = "c27"
+        MainConfig.UserID = "template-user"
+        MainConfig.Customer_UserID = "customer"
         MainConfig.WebService = oServer.ServiceUrl
         MainConfig.WebServiceTemplate = oServer.ServiceUrl.Replace("/SmartWS/", "/SmartWSTemplate/")
         MainConfig.KeyAuth = SmartWS.ConfigPage.KeyAuth
         MainConfig.TimeoutWS = 10000
         MainConfig.ProtocalVersion = Net.HttpVersion.Version11
         MainConfig.SoapVersion = Web.Services.Protocols.SoapProtocolVersion.Soap11
-        MainConfig.LocalTemplatePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "u27-tpl-" & Guid.NewGuid().ToString("N"))).FullName
+        MainConfig.LocalTemplatePath = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowTemplateTests-" & Guid.NewGuid().ToString("N"))).FullName
         MainConfig.LocalConfigTemplateFile = MainConfig.LocalTemplatePath & "/Template.xml"
         If MainColor Is Nothing Then MainColor = New clsColorSetting
         If MainFont Is Nothing Then MainFont = New clsFontSetting
@@ -176,7 +176,7 @@ Public Class MainWindowTemplateTests
     <Fact>
     Public Sub TheExportDialogListsTheUsersTemplatesFromTheServerAndExportsTheChecked()
         ' A template of the user's kept on the server as the program uploads it (Cmd 0034).
-        MainConfig.UserID = "u27-exp"
+        MainConfig.UserID = "export-listed"
         Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "E27.xml")
         Call New Template With {.Name = "E27", .Filename = strFile}.Save()
         Dim oMain As mdiPortal = NewMainWindow()

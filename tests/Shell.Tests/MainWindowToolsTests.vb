@@ -18,7 +18,7 @@ Public Class MainWindowToolsTests
         MainWindow()
         MainConfig.WebService = fixture.ServiceUrl
         MainConfig.TimeoutWS = 10000
-        MainConfig.UserID = "98-tools"
+        MainConfig.UserID = "main-window-tools"
     End Sub
 
     ''' <summary>The main window as the program's forms reach it (mdiPortal's default instance).</summary>
@@ -153,7 +153,7 @@ Public Class MainWindowToolsTests
         ' The server counts the stories opened (Cmd 0119): the portal's read is the first.
         Dim oService = oFixture.NewService()
         PumpUntil(Function() False, 2000)
-        Assert.Equal("2", oService.ReturnValue("98-tools", "0119", "N1002|98-tools|0200|1"))
+        Assert.Equal("2", oService.ReturnValue("main-window-tools", "0119", "N1002|main-window-tools|0200|1"))
         oMain.frmReadNewsBCS.Dispose()
     End Sub
 

@@ -25,7 +25,7 @@ Public Class MainWindowUnderMonoTests
     End Function
 
     Private Shared Function NewFolder() As String
-        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "i47a-" & Guid.NewGuid().ToString("N"))
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowUnderMonoTests-" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(strFolder)
         Return strFolder
     End Function
@@ -88,7 +88,7 @@ Public Class MainWindowUnderMonoTests
     <Fact>
     Public Sub TheKeptThemeIsDrawnAtTheStart()
         Dim oStart As New MainWindowJobTests(oServer)
-        Dim strUser As String = "u47a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strUser As String = "kept-theme-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim oMain As mdiPortal = oStart.Start(strUser)
         Dim oColor As clsColorSetting = New clsColorSetting With {.NameOfTheme = "Pink", .MdiBackgroundColor = Color.Gold}
         oColor.Save(MainConfig.LocalConfigColorFile)

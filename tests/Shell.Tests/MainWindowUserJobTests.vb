@@ -22,7 +22,7 @@ Public Class MainWindowUserJobTests
     <Fact>
     Public Sub TheMenuBarsCompactIndexShowsTheIndices()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u47b-index", frm, "IndexBarSET", "IndexBarTFEX")
+        oWindows.Start("compact-index", frm, "IndexBarSET", "IndexBarTFEX")
         Try
             Assert.True(PumpUntil(Function() frm.menulastset.Text <> "-" AndAlso frm.menuvoltfex.Text <> "-", 20000), "the compact index stays ""-""")
             Assert.Equal({"1388.71", "3.29", "0.24%"}, {frm.menulastset.Text, frm.menuchgset.Text, frm.menuPOSET.Text})
@@ -36,8 +36,8 @@ Public Class MainWindowUserJobTests
     <Fact>
     Public Sub AnExportThrowsNothingOnceItHasCompleted()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u47b-exp", frm)
-        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "u47b-exp-" & Guid.NewGuid().ToString("N"))
+        oWindows.Start("export-completed", frm)
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowUserJobTests-" & Guid.NewGuid().ToString("N"))
         Dim oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
         Try
             ' E47, saved and kept on the server as the program uploads it (Cmd 0034).
@@ -74,7 +74,7 @@ Public Class MainWindowUserJobTests
     <Fact>
     Public Sub TradeLineOrderLogStopsAtTheBrokerLogin()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u47b-tlo", frm, "TradeLineOrder", "TradeLineOrderLog")
+        oWindows.Start("tradeline-log", frm, "TradeLineOrder", "TradeLineOrderLog")
         Try
             frmBarTradeLogin = Nothing
             frm.TradeLineOrderLogToolStripMenuItem.PerformClick()
@@ -93,7 +93,7 @@ Public Class MainWindowUserJobTests
     <Fact>
     Public Sub ANewsSearchTitlesTheNewsAndReachesTheLinkedWindows()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u47b-news", frm, "News", "Fundamental")
+        oWindows.Start("news-search", frm, "News", "Fundamental")
         Try
             frm.NewsMenu.PerformClick()
             Dim oNews As News = CType(TemplateList.ActiveTemplate.Windows.Last().Form, News)
@@ -113,7 +113,7 @@ Public Class MainWindowUserJobTests
     <Fact>
     Public Sub PortfolioSetKeepsItsTitleBand()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u47b-port", frm, "PortfolioSET")
+        oWindows.Start("portfolio-set", frm, "PortfolioSET")
         Try
             frm.ToolStripMenuItem8.PerformClick()
             Dim oPortfolio As PortfolioSet = CType(TemplateList.ActiveTemplate.Windows.Last().Form, PortfolioSet)

@@ -17,7 +17,7 @@ Public Class MenuBarAndWindowSizeTests
 
     <Fact>
     Public Sub AfterTheStartTheMenusAreEnabledAndTheStartWindowsSizedByTheWorkArea()
-        Dim frm As mdiPortal = oStart.StartAtConfigPage("u32-start", oStart.ConfigPage())
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("menu-bar-start", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate AndAlso TemplateList.ActiveTemplate IsNot Nothing AndAlso TemplateList.ActiveTemplate.Windows.Count = 3 AndAlso frm.MarketMenu.Enabled, 60000), "the start did not finish with its template and its menus")
             ' The user has bought nothing: the template items stay off.

@@ -28,7 +28,7 @@ Public Class OpenWithFundamentalPageTests
     <Fact>
     Public Sub OpenWithFundamentalPagesShowTheSymbolsPages()
         Dim frm As mdiPortal = Nothing
-        oShell.Start("u55c", frm, "SAAConsensus", "AnnualRegistrationStatement")
+        oShell.Start("fundamental-page", frm, "SAAConsensus", "AnnualRegistrationStatement")
         Try
             Dim oBoard As frmMainModule = TemplateList.ActiveTemplate.Windows.First().Form
             oBoard.OpenWithSymbol = "PTT"

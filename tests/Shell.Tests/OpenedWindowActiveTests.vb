@@ -15,7 +15,7 @@ Public Class OpenedWindowActiveTests
     <Fact>
     Public Sub AWindowOpenedFromAMenuIsDrawnActive()
         Dim frm As mdiPortal = Nothing
-        oWindows.Start("u64f-active", frm, "PricesSET", "PriceNormal")
+        oWindows.Start("active-window", frm, "PricesSET", "PriceNormal")
         Try
             frm.NormalToolStripMenuItem1.PerformClick()
             Dim oFirst As frmMainModule = TemplateList.ActiveTemplate.Windows.Last().Form

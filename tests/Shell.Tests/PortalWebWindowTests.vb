@@ -21,10 +21,10 @@ Public Class PortalWebWindowTests
     Public Sub SmartBrowserOpensThePortalsHomePage()
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.AddRange({"SmartBrowser"})
-        SmartWS.Entitlements.SetFor("u33b-web", oBought)
+        SmartWS.Entitlements.SetFor("portal-web", oBought)
         ' The portal's address, as the command line's server name gives it (GetPathApplicationUri).
         MainConfig.MainWeb = "http://127.0.0.1:" & oServer.Port & "/"
-        Dim frm As mdiPortal = oStart.StartAtConfigPage("u33b-web", oStart.ConfigPage())
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("portal-web", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate AndAlso TemplateList.ActiveTemplate IsNot Nothing, 60000), "the start never opened its template")
             ' (The Bank Rate windows open their feature's page: BoughtFeatureWindowTests.)

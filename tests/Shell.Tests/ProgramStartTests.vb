@@ -85,7 +85,7 @@ Public Class ProgramStartTests
         ' A server whose day runs (the shared one's day is over), its feed's lines read during it.
         Dim oDay As New ServerFixture(False)
         Dim oStart As New ProgramStartTests(oDay)
-        Dim frm As mdiPortal = oStart.StartAtConfigPage("u26-start", oStart.ConfigPage())
+        Dim frm As mdiPortal = oStart.StartAtConfigPage("program-start", oStart.ConfigPage())
         Try
             Assert.True(PumpUntil(Function() frm.FlagReadyLoadTemplate, 60000), "LoadingComponentSuccess was not reached")
             Assert.Equal(oDay.ServiceUrl, MainConfig.WebService)
@@ -113,8 +113,8 @@ Public Class ProgramStartTests
     Public Sub AFeatureNotBoughtKeepsItsWindowNotAuthorized()
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.Add("LastOddLot")
-        SmartWS.Entitlements.SetFor("u26-bought", oBought)
-        Dim frm As mdiPortal = StartAtConfigPage("u26-bought", ConfigPage())
+        SmartWS.Entitlements.SetFor("program-start-bought", oBought)
+        Dim frm As mdiPortal = StartAtConfigPage("program-start-bought", ConfigPage())
         Try
             Assert.True(PumpUntil(Function() dictPermission.ContainsKey(FeatureType.LastOddLot), 30000), "#109 gave no permission")
             Assert.False(dictPermission.ContainsKey(FeatureType.TopActive))

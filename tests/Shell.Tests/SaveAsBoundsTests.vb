@@ -6,7 +6,7 @@ Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub SaveAsKeepsAMovedAndResizedWindowsBounds()
-        Dim oMain As mdiPortal = Start("u68c-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("save-as-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             ' The start template's first window moved down and right and narrowed by the user.
             Dim oForm As Form = TemplateList.ActiveTemplate.Windows(0).Form

@@ -24,7 +24,7 @@ Public Class StartIRFundAndRtdTests
 
     <Fact>
     Public Sub TheIRPanelShowsAListedCompanyOfTheCustomer()
-        Dim frm As mdiPortal = Start("u28-ir", "IRLink")
+        Dim frm As mdiPortal = Start("ir-panel", "IRLink")
         Try
             ' data/ir_companies.txt, customer 0.
             Assert.True(PumpUntil(Function() dicListedIR.Count = 3, 20000))
@@ -70,7 +70,7 @@ Public Class StartIRFundAndRtdTests
 
     <Fact>
     Public Sub TheRTDDaemonAnswersALocalClientWithTheSnapshot()
-        Dim frm As mdiPortal = Start("u28-rtd", "RTDExcel")
+        Dim frm As mdiPortal = Start("rtd-daemon", "RTDExcel")
         Try
             Using oClient As New TcpClient("127.0.0.1", frm.IpDamons.Ipdaemons1.LocalPort)
                 Dim oStream As NetworkStream = oClient.GetStream()

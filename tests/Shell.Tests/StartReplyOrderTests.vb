@@ -10,7 +10,7 @@ Imports Xunit
 <Collection("SmartWS")>
 Public Class StartReplyOrderTests
 
-    Private Const User As String = "u43d-order"
+    Private Const User As String = "reply-order"
     Private ReadOnly oStart As ProgramStartTests
 
     Public Sub New(ByVal oServer As ServerFixture)

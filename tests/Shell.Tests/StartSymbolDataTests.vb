@@ -28,7 +28,7 @@ Public Class StartSymbolDataTests
         ' A server whose day runs (the shared one's day is over).
         Dim oDay As New ServerFixture(False)
         Dim oStart As New ProgramStartTests(oDay)
-        Dim frm As mdiPortal = oStart.StartBought("u34-bov", "BidOfferVolume", "BidOfferVolumeTFEX")
+        Dim frm As mdiPortal = oStart.StartBought("bid-offer-vol", "BidOfferVolume", "BidOfferVolumeTFEX")
         Try
             ' Price > Bid Offer > SET > %Vol, the window shown in the main window (the windows'
             ' parent is the program's default instance, which its start made).
@@ -64,7 +64,7 @@ Public Class StartSymbolDataTests
 
     <Fact>
     Public Sub TheSymbolTreeListsTheTfexSeriesByTypeTheWarrantsAndTheDRs()
-        Dim frm As mdiPortal = Start("u34-tree")
+        Dim frm As mdiPortal = Start("symbol-tree")
         Try
             ' File > View > Symbol.
             frm.SymbolToolStripMenuItem.PerformClick()

@@ -24,12 +24,12 @@ Partial Public Class MainWindowJobTests
     End Sub
 
     Private Shared Function NewFolder() As String
-        Return IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "i39a-" & Guid.NewGuid().ToString("N").Substring(0, 8))).FullName
+        Return IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "TemplateAndHotkeyTests-" & Guid.NewGuid().ToString("N").Substring(0, 8))).FullName
     End Function
 
     <Fact>
     Public Sub ATemplateTabClickedAgainShowsThatTemplatesWindows()
-        Dim oMain As mdiPortal = Start("u39a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             Dim oStart As Template = TemplateList.ActiveTemplate
             SaveTemplateAs(oMain, "T39")
@@ -54,7 +54,7 @@ Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub TheImportDialogTellsATemplateTheProgramSavedFromABrokenFile()
-        Dim oMain As mdiPortal = Start("u39a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim strFolder As String = NewFolder()
         Dim lstRows As New List(Of String)
         Try
@@ -77,7 +77,7 @@ Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub AnImportedChartIsInTheGraphToolbarsChartList()
-        Dim oMain As mdiPortal = Start("u39a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Dim strFolder As String = NewFolder()
         Try
             ' A chart file as a graph window's Export Template writes it.
@@ -103,7 +103,7 @@ Partial Public Class MainWindowJobTests
     <Fact>
     Public Sub ATemplateUploadedInTheTemplateDialogIsOnTheServer()
         ' The user holds the upload of templates (its parameters as the stand-in gives them).
-        Dim strUser As String = "u39a-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Dim strUser As String = "template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Dim oBought As New SmartWS.Entitlements
         oBought.Features.Add("UploadDownloadTemplate")
         SmartWS.Entitlements.SetFor(strUser, oBought)
@@ -127,7 +127,7 @@ Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub AKeyPressedInTheHotkeyDialogIsTheKeyAssigned()
-        Dim oMain As mdiPortal = Start("u39a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             SaveTemplateAs(oMain, "T39k")
             ' Settings > Hotkeys...: the template chosen, F3 pressed (the key's message at the list), Assign.
@@ -148,7 +148,7 @@ Partial Public Class MainWindowJobTests
 
     <Fact>
     Public Sub TheHotkeysListShowsItsOwnKeyUnderOthers()
-        Dim oMain As mdiPortal = Start("u39a-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             ' View > Hotkeys List: the report keys (Others) hold the list's own, F1.
             oMain.ViewMenu_HotKeyList.PerformClick()

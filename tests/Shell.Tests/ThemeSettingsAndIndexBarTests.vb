@@ -24,7 +24,7 @@ Public Class ThemeSettingsAndIndexBarTests
     End Sub
 
     Private Shared Function NewUser() As String
-        Return "u39b-" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Return "theme-settings-" & Guid.NewGuid().ToString("N").Substring(0, 8)
     End Function
 
     <Fact>

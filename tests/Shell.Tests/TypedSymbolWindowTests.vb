@@ -42,7 +42,7 @@ Public Class TypedSymbolWindowTests
     <Fact>
     Public Sub TradeLogAnalysisShowsTheTradesOfTheSymbolInItsDefaultPeriod()
         Dim frm As mdiPortal = Nothing
-        Start("u34b-log", frm, "TradeLog")
+        Start("trade-log", frm, "TradeLog")
         Try
             ' Price > Analysis > SET > Trade Log Analysis, PTT typed.
             frm.TradeLogAnalysisToolStripMenuItem1.PerformClick()
@@ -79,7 +79,7 @@ Public Class TypedSymbolWindowTests
     <Fact>
     Public Sub BestBidOfferTakesTheSymbolTypedAfterSpaceAndShowsItsLadder()
         Dim frm As mdiPortal = Nothing
-        Dim frmParent As mdiPortal = Start("u34b-bbo", frm, "ThreeBestBidOffer")
+        Dim frmParent As mdiPortal = Start("best-bid-offer", frm, "ThreeBestBidOffer")
         Try
             ' Price > Bid Offer > SET > Best Bid Offer; Space opens its symbol box (Mono has no
             ' RegisterHotKey: the key reaches the main window), PTT typed.

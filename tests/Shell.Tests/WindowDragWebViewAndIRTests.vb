@@ -47,7 +47,7 @@ Public Class WindowDragWebViewAndIRTests
     <Fact>
     Public Sub TheWebViewPanelsTakeTheThemesBackground()
         Dim oStart As New ProgramStartTests(oServer)
-        Dim frm As mdiPortal = oStart.StartBought("u56a-panels")
+        Dim frm As mdiPortal = oStart.StartBought("webview-panels")
         Try
             Assert.True(PumpUntil(Function() frm.PanelMdi.BackColor = MainColor.MdiBackgroundColor), "the theme was not applied")
             Assert.Equal(MainColor.MdiBackgroundColor, frm.pnlWebBrowserMain2.BackColor)
@@ -88,7 +88,7 @@ Public Class WindowDragWebViewAndIRTests
     Public Sub TheSSetBoardShowsItsGroup()
         Dim frm As mdiPortal = Nothing
         Dim oWindows As New TypedSymbolWindowTests(oServer)
-        oWindows.Start("u56a-sset", frm, "PricesSET", "PriceNormal")
+        oWindows.Start("sset-board", frm, "PricesSET", "PriceNormal")
         Try
             frm.SSETToolStripMenuItem.PerformClick()
             Dim oBoard As PriceSET = CType(TemplateList.ActiveTemplate.Windows.Last().Form, PriceSET)
