@@ -10,22 +10,22 @@ Partial Public Class MainWindowJobTests
         Try
             ' A template saved (File > Template...) and given F2 (Settings > Hotkeys...).
             ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
-                                                                                      d.TextBoxTemplateName.Text = "T36c"
+                                                                                      d.TextBoxTemplateName.Text = "ListedTemplate"
                                                                                       d.buttonSave.PerformClick()
                                                                                   End Sub)
-            Assert.True(PumpUntil(Function() oMain.TabControlTemplate.TabPages.ContainsKey("T36c"), 30000), "the saved template has no tab")
+            Assert.True(PumpUntil(Function() oMain.TabControlTemplate.TabPages.ContainsKey("ListedTemplate"), 30000), "the saved template has no tab")
             ClickWithDialog(Of frmHotkeySetting)(oMain.HotKeySettingsMenu, Sub(d)
-                                                                               CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView).Items.Cast(Of ListViewItem).First(Function(i) i.Text = "T36c").Selected = True
+                                                                               CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView).Items.Cast(Of ListViewItem).First(Function(i) i.Text = "ListedTemplate").Selected = True
                                                                                d.FrmDialogHotkey1.PressHotKey(2)
                                                                                CType(d.FrmDialogHotkey1.Controls.Find("Assing_Button", True)(0), Button).PerformClick()
                                                                                d.Close()
                                                                            End Sub)
-            Assert.Equal({"Assign Hotkey [F2] to T36c is successfully."}, lstMessages)
+            Assert.Equal({"Assign Hotkey [F2] to ListedTemplate is successfully."}, lstMessages)
 
             ' View > Hotkeys List: the template with its key.
             oMain.ViewMenu_HotKeyList.PerformClick()
             Dim oList As ListView = frmHotKeyListView.ListViewHotkeyList
-            Dim oRow As Func(Of ListViewItem) = Function() oList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = "T36c")
+            Dim oRow As Func(Of ListViewItem) = Function() oList.Items.Cast(Of ListViewItem).FirstOrDefault(Function(i) i.Text = "ListedTemplate")
             Assert.True(PumpUntil(Function() oRow() IsNot Nothing, 10000), "the template is not listed")
             Assert.Equal("F2", oRow().SubItems(1).Text)
         Finally

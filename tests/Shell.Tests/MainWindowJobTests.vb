@@ -102,32 +102,32 @@ Public Class MainWindowJobTests
 
             ' File > Template...: the layout saved under a new name gets its tab and its button.
             ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
-                                                                                      d.TextBoxTemplateName.Text = "T36"
+                                                                                      d.TextBoxTemplateName.Text = "SavedTemplate"
                                                                                       d.buttonSave.PerformClick()
                                                                                   End Sub)
-            Assert.True(PumpUntil(Function() oMain.TabControlTemplate.TabPages.ContainsKey("T36"), 30000), "the saved template has no tab")
-            Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+            Assert.True(PumpUntil(Function() oMain.TabControlTemplate.TabPages.ContainsKey("SavedTemplate"), 30000), "the saved template has no tab")
+            Assert.Equal("SavedTemplate", TemplateList.ActiveTemplate.Name)
             Assert.Empty(lstMessages)
 
             ' Back on the start template, File > Template... lists it and opens it again.
             oMain.LoadTemplateByClick("Stockquote")
             ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
-                                                                                      d.ListViewTemplate.Items("T36").Selected = True
+                                                                                      d.ListViewTemplate.Items("SavedTemplate").Selected = True
                                                                                       d.buttonLoad.PerformClick()
                                                                                   End Sub)
-            Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+            Assert.Equal("SavedTemplate", TemplateList.ActiveTemplate.Name)
 
             ' Settings > Hotkeys...: F2 (code 2) given to it; back on the start template, F2 opens it.
             ClickWithDialog(Of frmHotkeySetting)(oMain.HotKeySettingsMenu, Sub(d)
-                                                                               CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView).Items.Cast(Of ListViewItem).First(Function(i) i.Text = "T36").Selected = True
+                                                                               CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView).Items.Cast(Of ListViewItem).First(Function(i) i.Text = "SavedTemplate").Selected = True
                                                                                d.FrmDialogHotkey1.PressHotKey(2)
                                                                                CType(d.FrmDialogHotkey1.Controls.Find("Assing_Button", True)(0), Button).PerformClick()
                                                                                d.Close()
                                                                            End Sub)
-            Assert.Equal({"Assign Hotkey [F2] to T36 is successfully."}, lstMessages)
+            Assert.Equal({"Assign Hotkey [F2] to SavedTemplate is successfully."}, lstMessages)
             oMain.LoadTemplateByClick("Stockquote")
             GetType(mdiPortal).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMain, New Object() {New Message, Keys.F2})
-            Assert.Equal("T36", TemplateList.ActiveTemplate.Name)
+            Assert.Equal("SavedTemplate", TemplateList.ActiveTemplate.Name)
         Finally
             Close(oMain)
         End Try

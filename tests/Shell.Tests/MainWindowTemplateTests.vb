@@ -104,7 +104,7 @@ Public Class MainWindowTemplateTests
             ' Saved under a new name from the template dialog. The save runs on a worker that hands
             ' it back to this thread; it opens the new template from the server, which hasn't got
             ' it yet (its message is answered).
-            Dim strName As String = "T27"
+            Dim strName As String = "ServerTemplate"
             ShowTemplateDialog(oMain).TextBoxTemplateName.Text = strName
             oMain.frmTemplate.buttonSave.PerformClick()
             Assert.True(PumpUntil(Function() IO.File.Exists(MainConfig.LocalTemplatePath & "\" & strName & ".xml"), 30000), "the save wrote no file")
@@ -138,15 +138,15 @@ Public Class MainWindowTemplateTests
             oMain.TimerStartApplication.Interval = Integer.MaxValue
             oMain.Show()
             oMain.SectorIndexToolStripMenuItem.PerformClick()
-            queNames.Enqueue("T27s")
+            queNames.Enqueue("SaveAsNew")
             oAnswer.Start()
             ' The new (blank) template is saved under the name asked, in its place with its window.
             oMain.QuickSaveAs.PerformClick()
-            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "T27s" OrElse lstMessages.Count > 0, 30000)
+            PumpUntil(Function() TemplateList.ActiveTemplate.Name = "SaveAsNew" OrElse lstMessages.Count > 0, 30000)
 
             Assert.Empty(lstMessages)
-            Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("T27s"))
-            Assert.Contains("T27s", oMain.PanelCustomize.Controls.OfType(Of Button).Select(Function(b) GetSplitTemplateName(b.Text)))
+            Assert.True(oMain.TabControlTemplate.TabPages.ContainsKey("SaveAsNew"))
+            Assert.Contains("SaveAsNew", oMain.PanelCustomize.Controls.OfType(Of Button).Select(Function(b) GetSplitTemplateName(b.Text)))
             Assert.IsType(Of SectorIndex)(TemplateList.ActiveTemplate.Windows.Cast(Of ModuleController).Single.Form)
         Finally
             oAnswer.Stop()
@@ -177,14 +177,14 @@ Public Class MainWindowTemplateTests
     Public Sub TheExportDialogListsTheUsersTemplatesFromTheServerAndExportsTheChecked()
         ' A template of the user's kept on the server as the program uploads it (Cmd 0034).
         MainConfig.UserID = "export-listed"
-        Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "E27.xml")
-        Call New Template With {.Name = "E27", .Filename = strFile}.Save()
+        Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "ExportListed.xml")
+        Call New Template With {.Name = "ExportListed", .Filename = strFile}.Save()
         Dim oMain As mdiPortal = NewMainWindow()
         oServer.NewService().ReturnValue(MainConfig.UserID, "0034", oMain.GetStrUpdateByClass(New clsUploadDownloadTemplate With {.CustomerID = MainConfig.Customer_UserID,
-            .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "E27", .TemplateValue = IO.File.ReadAllText(strFile)}))
-        ' The user's templates (an earlier start of the program left its own in the list): E27 only.
+            .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "ExportListed", .TemplateValue = IO.File.ReadAllText(strFile)}))
+        ' The user's templates (an earlier start of the program left its own in the list): ExportListed only.
         dictTemplateInfoDetail.Clear()
-        dictTemplateInfoDetail("E27") = New TemplateInfoDetailItem With {.template_name = "E27", .type = enumTemplateTypeId.customize_template}
+        dictTemplateInfoDetail("ExportListed") = New TemplateInfoDetailItem With {.template_name = "ExportListed", .type = enumTemplateTypeId.customize_template}
         Dim strFolder As String = MainConfig.LocalTemplatePath & "-out"
         Dim lstRows As New List(Of String)
         Dim oExport As New System.Windows.Forms.Timer With {.Interval = 100}
@@ -211,11 +211,11 @@ Public Class MainWindowTemplateTests
             End Using
         Finally
             oExport.Stop()
-            dictTemplateInfoDetail.Remove("E27")
+            dictTemplateInfoDetail.Remove("ExportListed")
             If IO.Directory.Exists(strFolder) Then IO.Directory.Delete(strFolder, True)
             CloseMainWindow()
         End Try
-        Assert.Equal({"E27:File complete"}, lstRows)
+        Assert.Equal({"ExportListed:File complete"}, lstRows)
         Assert.Equal({"Template export process has completed"}, lstMessages)
     End Sub
 

@@ -40,12 +40,12 @@ Public Class MainWindowUserJobTests
         Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "MainWindowUserJobTests-" & Guid.NewGuid().ToString("N"))
         Dim oAnswer As New System.Windows.Forms.Timer With {.Interval = 100}
         Try
-            ' E47, saved and kept on the server as the program uploads it (Cmd 0034).
-            Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "E47.xml")
-            Call New Template With {.Name = "E47", .Filename = strFile}.Save()
+            ' ExportCompleted, saved and kept on the server as the program uploads it (Cmd 0034).
+            Dim strFile As String = IO.Path.Combine(MainConfig.LocalTemplatePath, "ExportCompleted.xml")
+            Call New Template With {.Name = "ExportCompleted", .Filename = strFile}.Save()
             oServer.NewService().ReturnValue(MainConfig.UserID, "0034", frm.GetStrUpdateByClass(New clsUploadDownloadTemplate With {.CustomerID = MainConfig.Customer_UserID,
-                .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "E47", .TemplateValue = IO.File.ReadAllText(strFile)}))
-            dictTemplateInfoDetail("E47") = New TemplateInfoDetailItem With {.template_name = "E47", .type = enumTemplateTypeId.customize_template}
+                .TemplateTypeID = UploadDownloadTemplateType.User, .UserID = MainConfig.UserID, .TemplateName = "ExportCompleted", .TemplateValue = IO.File.ReadAllText(strFile)}))
+            dictTemplateInfoDetail("ExportCompleted") = New TemplateInfoDetailItem With {.template_name = "ExportCompleted", .type = enumTemplateTypeId.customize_template}
             frmLoggingWindow = New frmLogging
             ' (The start's answering of any modal window would close the dialog.)
             CType(ModuleWindowTests.FieldOf(oWindows.oStart, "oAnswerMessages"), System.Windows.Forms.Timer).Stop()

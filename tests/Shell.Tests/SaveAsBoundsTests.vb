@@ -12,9 +12,9 @@ Partial Public Class MainWindowJobTests
             Dim oForm As Form = TemplateList.ActiveTemplate.Windows(0).Form
             oForm.Bounds = New Rectangle(oForm.Left + 30, oForm.Top + 40, oForm.Width - 100, oForm.Height)
             Dim oMoved As Rectangle = oForm.Bounds
-            SaveTemplateAs(oMain, "T68c")
+            SaveTemplateAs(oMain, "SaveAsTemplate")
             ' The new template's window (made from the file just saved) stands where the user left it.
-            Dim oShown As Rectangle = TemplateList.GetTemplateByName("T68c").Windows(0).Form.Bounds
+            Dim oShown As Rectangle = TemplateList.GetTemplateByName("SaveAsTemplate").Windows(0).Form.Bounds
             Assert.True(Math.Abs(oShown.X - oMoved.X) <= 1 AndAlso Math.Abs(oShown.Y - oMoved.Y) <= 1 AndAlso Math.Abs(oShown.Width - oMoved.Width) <= 1, oShown.ToString() & " <> " & oMoved.ToString())
         Finally
             Close(oMain)

@@ -32,8 +32,8 @@ Partial Public Class MainWindowJobTests
         Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
             Dim oStart As Template = TemplateList.ActiveTemplate
-            SaveTemplateAs(oMain, "T39")
-            Dim oSaved As Template = TemplateList.GetTemplateByName("T39")
+            SaveTemplateAs(oMain, "TabTemplate")
+            Dim oSaved As Template = TemplateList.GetTemplateByName("TabTemplate")
             Dim oClick As Action(Of String) = Sub(strName)
                                                   Dim oTab As Rectangle = oMain.TabControlTemplate.GetTabRect(oMain.TabControlTemplate.TabPages.IndexOfKey(strName))
                                                   GetType(Control).GetMethod("OnMouseUp", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oMain.TabControlTemplate, New Object() {New MouseEventArgs(MouseButtons.Left, 1, oTab.X + 2, oTab.Y + 2, 0)})
@@ -43,7 +43,7 @@ Partial Public Class MainWindowJobTests
             Assert.Same(oStart, TemplateList.ActiveTemplate)
             Assert.All(oStart.Windows, Sub(w) Assert.True(w.Form.Visible, w.Form.Text))
             Assert.All(oSaved.Windows, Sub(w) Assert.False(w.Form.Visible, w.Form.Text))
-            oClick("T39")
+            oClick("TabTemplate")
             Assert.Same(oSaved, TemplateList.ActiveTemplate)
             Assert.All(oSaved.Windows, Sub(w) Assert.True(w.Form.Visible, w.Form.Text))
             Assert.All(oStart.Windows, Sub(w) Assert.False(w.Form.Visible, w.Form.Text))
@@ -58,8 +58,8 @@ Partial Public Class MainWindowJobTests
         Dim strFolder As String = NewFolder()
         Dim lstRows As New List(Of String)
         Try
-            SaveTemplateAs(oMain, "T39i")
-            IO.File.Copy(MainConfig.LocalTemplatePath & "\T39i.xml", IO.Path.Combine(strFolder, "T39i.xml"))
+            SaveTemplateAs(oMain, "ImportTemplate")
+            IO.File.Copy(MainConfig.LocalTemplatePath & "\ImportTemplate.xml", IO.Path.Combine(strFolder, "ImportTemplate.xml"))
             IO.File.WriteAllText(IO.Path.Combine(strFolder, "Broken.xml"), "<Template><Name>cut")
             ' File > Import Template... on the folder: each file listed with its state.
             ShowWithJob(New frmImportFile(MainConfig.LocalTemplatePath, strFolder), Sub(d)
@@ -68,7 +68,7 @@ Partial Public Class MainWindowJobTests
                                                                                         lstRows.AddRange(oList.Items.Cast(Of ListViewItem).Select(Function(r) IO.Path.GetFileName(r.SubItems(1).Text) & ":" & r.SubItems(3).Text).OrderBy(Function(s) s))
                                                                                         d.Close()
                                                                                     End Sub)
-            Assert.Equal({"Broken.xml:File not complete", "T39i.xml:File complete"}, lstRows)
+            Assert.Equal({"Broken.xml:File not complete", "ImportTemplate.xml:File complete"}, lstRows)
         Finally
             IO.Directory.Delete(strFolder, True)
             Close(oMain)
@@ -81,7 +81,7 @@ Partial Public Class MainWindowJobTests
         Dim strFolder As String = NewFolder()
         Try
             ' A chart file as a graph window's Export Template writes it.
-            Call New ModuleController With {.FeatureTypeId = FeatureType.Graph}.Save(IO.Path.Combine(strFolder, "C39.xml"))
+            Call New ModuleController With {.FeatureTypeId = FeatureType.Graph}.Save(IO.Path.Combine(strFolder, "ImportedChart.xml"))
             ' File > Import Chart... on the folder: the chart checked and imported.
             ShowWithJob(New frmImportChart(MainConfig.LocalTemplatePath, strFolder), Sub(d)
                                                                                          Dim frm As frmImportChart = CType(d, frmImportChart)
@@ -92,8 +92,8 @@ Partial Public Class MainWindowJobTests
                                                                                          frm.Close()
                                                                                      End Sub)
             Assert.Equal({"Import chart is successfully."}, lstMessages)
-            Assert.Contains("C39", oMain.ComboBoxChart.Items.Cast(Of String))
-            Assert.True(dictChartTemplates.ContainsKey("C39"))
+            Assert.Contains("ImportedChart", oMain.ComboBoxChart.Items.Cast(Of String))
+            Assert.True(dictChartTemplates.ContainsKey("ImportedChart"))
         Finally
             IO.Directory.Delete(strFolder, True)
             Close(oMain)
@@ -109,17 +109,17 @@ Partial Public Class MainWindowJobTests
         SmartWS.Entitlements.SetFor(strUser, oBought)
         Dim oMain As mdiPortal = Start(strUser)
         Try
-            SaveTemplateAs(oMain, "T39u")
+            SaveTemplateAs(oMain, "UploadTemplate")
             ' File > Template...: the template chosen, the upload arrow to the User list.
             ClickWithDialog(Of frmDialogTemplate)(oMain.TemplateToolStripMenuItem, Sub(d)
                                                                                       PumpUntil(Function() d.btnUpload.Enabled, 30000)
-                                                                                      d.ListViewTemplate.Items("T39u").Selected = True
+                                                                                      d.ListViewTemplate.Items("UploadTemplate").Selected = True
                                                                                       d.btnUpload.PerformClick()
                                                                                       PumpUntil(Function() d.pnlUser.Controls.Count > 0, 30000)
                                                                                       d.Close()
                                                                                   End Sub)
             ' The server's list of the user's templates (0032, as the dialog and the export read it).
-            Assert.Contains(";T39u;", oServer.NewService().ReturnValue(strUser, "0032", "|" & strUser & "|20"))
+            Assert.Contains(";UploadTemplate;", oServer.NewService().ReturnValue(strUser, "0032", "|" & strUser & "|20"))
         Finally
             Close(oMain)
         End Try
@@ -129,18 +129,18 @@ Partial Public Class MainWindowJobTests
     Public Sub AKeyPressedInTheHotkeyDialogIsTheKeyAssigned()
         Dim oMain As mdiPortal = Start("template-hotkey-" & Guid.NewGuid().ToString("N").Substring(0, 8))
         Try
-            SaveTemplateAs(oMain, "T39k")
+            SaveTemplateAs(oMain, "KeyTemplate")
             ' Settings > Hotkeys...: the template chosen, F3 pressed (the key's message at the list), Assign.
             ClickWithDialog(Of frmHotkeySetting)(oMain.HotKeySettingsMenu, Sub(d)
                                                                                Dim oList As ListView = CType(d.FrmDialogHotkey1.Controls.Find("ListViewHotkey", True)(0), ListView)
-                                                                               PumpUntil(Function() oList.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = "T39k"))
-                                                                               oList.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "T39k").Selected = True
+                                                                               PumpUntil(Function() oList.Items.Cast(Of ListViewItem).Any(Function(i) i.Text = "KeyTemplate"))
+                                                                               oList.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "KeyTemplate").Selected = True
                                                                                Dim oKey As Message = Message.Create(oList.Handle, &H100, New IntPtr(Keys.F3), IntPtr.Zero)
                                                                                GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(oList, New Object() {oKey})
                                                                                CType(d.FrmDialogHotkey1.Controls.Find("Assing_Button", True)(0), Button).PerformClick()
                                                                                d.Close()
                                                                            End Sub)
-            Assert.Equal({"Assign Hotkey [F3] to T39k is successfully."}, lstMessages)
+            Assert.Equal({"Assign Hotkey [F3] to KeyTemplate is successfully."}, lstMessages)
         Finally
             Close(oMain)
         End Try
