@@ -2299,8 +2299,8 @@ Public Class ucFundRanking
 
                         .PreNav = CDbl(oResult.prev_nav)
                         .Uniqueid = oResult.unique_id
-                        .Projectid = CStr(oResult.proj_id)
-                        .FullName = CStr(oResult.fullname)
+                        .Projectid = oResult.proj_id
+                        .FullName = oResult.fullname
                         ' Each row's param is "key:value" items joined by "#". The key is
                         ' translated through the header map when present, and only names found in
                         ' dictIncrease reach the grid. An empty value is stored as "0".
