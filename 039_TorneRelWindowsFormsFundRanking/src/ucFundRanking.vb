@@ -2273,7 +2273,7 @@ Public Class ucFundRanking
                 For Each oResult In oResultJson.Rows
                     oSymbol = New clsSymbol
                     With oSymbol
-                        .Symbol = oEncryptDecrypt.Decode(oResult.symbol).ToString.ToUpper
+                        .Symbol = oEncryptDecrypt.Decode(oResult.symbol).ToUpper
                         .FundType = oResult.fund_type_id
                         .Nav = oResult.nav
                         .chg = oResult.chg
