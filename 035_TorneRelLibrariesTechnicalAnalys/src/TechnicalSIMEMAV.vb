@@ -173,10 +173,10 @@ Public Class TechnicalSIMEMAV
             fieldBuy = Me.CalculateFields(line)
             If length <> fieldBuy.Items.Count Then
                 fieldBuy.Items.Add(NULL_VALUE)
-                buyFlag = CType(Me.CalculateBoolean("LastBuyFlag"), Boolean)
-                Me.CalculateBoolean("PrevBuyFlag") = CType(Me.CalculateBoolean("LastBuyFlag"), Boolean)
+                buyFlag = Me.CalculateBoolean("LastBuyFlag")
+                Me.CalculateBoolean("PrevBuyFlag") = Me.CalculateBoolean("LastBuyFlag")
             Else
-                buyFlag = CType(Me.CalculateBoolean("PrevBuyFlag"), Boolean)
+                buyFlag = Me.CalculateBoolean("PrevBuyFlag")
                 fieldBuy.Items(length - 1) = NULL_VALUE
             End If
             ' A partial run only revisits the last index.

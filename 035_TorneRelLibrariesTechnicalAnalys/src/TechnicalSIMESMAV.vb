@@ -176,12 +176,12 @@ Public Class TechnicalSIMESMAV
             If length <> fieldBuy.Items.Count Then
                 fieldBuy.Items.Add(NULL_VALUE)
                 If CalculateBoolean.ContainsKey("LastBuyFlag") Then
-                    buyFlag = CType(Me.CalculateBoolean("LastBuyFlag"), Boolean)
-                    Me.CalculateBoolean("PrevBuyFlag") = CType(Me.CalculateBoolean("LastBuyFlag"), Boolean)
+                    buyFlag = Me.CalculateBoolean("LastBuyFlag")
+                    Me.CalculateBoolean("PrevBuyFlag") = Me.CalculateBoolean("LastBuyFlag")
                 End If
             Else
                 If CalculateBoolean.ContainsKey("PrevBuyFlag") Then
-                    buyFlag = CType(Me.CalculateBoolean("PrevBuyFlag"), Boolean)
+                    buyFlag = Me.CalculateBoolean("PrevBuyFlag")
                 End If
                 fieldBuy.Items(length - 1) = NULL_VALUE
             End If
