@@ -309,18 +309,18 @@ Partial Public Class wcPortfolioTFEX
                         ' m_CashBalance must follow the page balance because ShowFormSetting hands
                         ' it to the settings form.
                         m_CashBalance = CType(CashBalanceStr.ToString("#,##0.00"), Double)
-                        oGridHead.TextMatrix(2, 1) = CType(oPages.ActivePage.CashBalance, Double).ToString("#,##0.00") 'ตัดทศนิยม
+                        oGridHead.TextMatrix(2, 1) = oPages.ActivePage.CashBalance.ToString("#,##0.00") 'ตัดทศนิยม
                         RefreshFree()
                         ' The host receives the formatted text with group separators, e.g.
                         ' "1,234.50", not a number.
-                        RaiseEvent UpdateCashBalance(CType(oPages.ActivePage.CashBalance, Double).ToString("#,##0.00"))
+                        RaiseEvent UpdateCashBalance(oPages.ActivePage.CashBalance.ToString("#,##0.00"))
                     Else
-                        oGridHead.TextMatrix(2, 1) = CType(oPages.ActivePage.CashBalance, Double).ToString("#,##0.00") 'ตัดทศนิยม
+                        oGridHead.TextMatrix(2, 1) = oPages.ActivePage.CashBalance.ToString("#,##0.00") 'ตัดทศนิยม
                         TextBox_CashBalance.Visible = False
                     End If
 
                 Else
-                    oGridHead.TextMatrix(2, 1) = CType(oPages.ActivePage.CashBalance, Double).ToString("#,##0.00") 'ตัดทศนิยม
+                    oGridHead.TextMatrix(2, 1) = oPages.ActivePage.CashBalance.ToString("#,##0.00") 'ตัดทศนิยม
                     TextBox_CashBalance.Visible = False
 
                 End If
