@@ -413,8 +413,8 @@ Partial Public Class wcPortfolioTFEX
             m_NETCash = oPages.ActivePage.NETCash
             '**************
             If m_CashBalance <> 0 Then
-                oGridHead.TextMatrix(2, 1) = CDbl(oPages.ActivePage.CashBalance).ToString("#,##0.00")
-                RaiseEvent UpdateCashBalance(CDbl(oPages.ActivePage.CashBalance).ToString("#,##0.00"))
+                oGridHead.TextMatrix(2, 1) = oPages.ActivePage.CashBalance.ToString("#,##0.00")
+                RaiseEvent UpdateCashBalance(oPages.ActivePage.CashBalance.ToString("#,##0.00"))
             End If
             ' The derived totals are recomputed only after the sums above are zeroed, so they
             ' reflect the cleared state.
