@@ -292,23 +292,23 @@ Partial Public Class wcPortfolioTFEX
     End Sub
 
     Private Sub TextBox_CashBalance_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles TextBox_CashBalance.KeyDown
-        Dim CashBalanceStr As Double = 0
+        Dim dblCashBalance As Double = 0
         Try
 
             If e.KeyCode = Keys.Enter Then
 
                 If IsNumeric(TextBox_CashBalance.Text) Then
-                    CashBalanceStr = CType(TextBox_CashBalance.Text, Double)
+                    dblCashBalance = CType(TextBox_CashBalance.Text, Double)
                     ' A cash value is accepted only when it is above zero at two decimals and
                     ' below 1,000,000,000. 0.004 rounds to "0.00" and is refused, while
                     ' 999,999,999.99 is accepted. Any rejected input just restores the stored
                     ' balance in the head cell.
-                    If CashBalanceStr.ToString("#,##0.00") > 0 AndAlso CashBalanceStr < 1000000000 Then
+                    If dblCashBalance.ToString("#,##0.00") > 0 AndAlso dblCashBalance < 1000000000 Then
                         TextBox_CashBalance.Visible = False
-                        oPages.ActivePage.CashBalance = CashBalanceStr.ToString("#,##0.00") 'ตัดทศนิยม
+                        oPages.ActivePage.CashBalance = dblCashBalance.ToString("#,##0.00") 'ตัดทศนิยม
                         ' m_CashBalance must follow the page balance because ShowFormSetting hands
                         ' it to the settings form.
-                        m_CashBalance = CType(CashBalanceStr.ToString("#,##0.00"), Double)
+                        m_CashBalance = CType(dblCashBalance.ToString("#,##0.00"), Double)
                         oGridHead.TextMatrix(2, 1) = oPages.ActivePage.CashBalance.ToString("#,##0.00") 'ตัดทศนิยม
                         RefreshFree()
                         ' The host receives the formatted text with group separators, e.g.
