@@ -1668,7 +1668,7 @@ Public Class wcPriceTfexMultiPages
                                     If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(oPageItem) Then
                                         oItem.RefreshTextData(Me)
                                         If FlashBidOffVol Then
-                                            If Format(CDbl(strCompareBidVol), "#,##0") <> Format(CDbl(oItem.BidVol), "#,##0") Then
+                                            If Format(strCompareBidVol, "#,##0") <> Format(oItem.BidVol, "#,##0") Then
                                                 Dim tempColor As System.Drawing.Color = GetCompareBidOffVolColor(CStr(strCompareBidVol), CStr(oItem.BidVol))
                                                 Dim tmrFlash As New clsFlashBidOffVol(oItem.Row, 4, gDC, oGridList, BgColor, tempColor, timeFlashActice)
                                             End If
@@ -1691,7 +1691,7 @@ Public Class wcPriceTfexMultiPages
                                     If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(oPageItem) Then
                                         oItem.RefreshTextData(Me)
                                         If FlashBidOffVol Then
-                                            If Format(CDbl(strCompareBidVol), "#,##0") <> Format(CDbl(oItem.AskVol), "#,##0") Then
+                                            If Format(strCompareBidVol, "#,##0") <> Format(oItem.AskVol, "#,##0") Then
                                                 Dim tempColor As System.Drawing.Color = GetCompareBidOffVolColor(CStr(strCompareBidVol), CStr(oItem.AskVol))
                                                 Dim tmrFlash As New clsFlashBidOffVol(oItem.Row, 7, gDC, oGridList, BgColor, tempColor, timeFlashActice)
                                             End If
