@@ -1643,7 +1643,7 @@ Public Class wcPriceTfexMultiPages
                 ' Best bid/offer update. Field BidOff holds "B" or "S"; any other value changes
                 ' nothing.
                 Case "3P"
-                    Dim strCompareBidVol As Double = 0
+                    Dim dblOldVol As Double = 0
                     strFieldValue = oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.BidOff)
                     strTempSymbol = oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.Symbol)
                     For Each oPageItem As clsListOfSymbols In oPages.ListOfSymbols
@@ -1661,15 +1661,15 @@ Public Class wcPriceTfexMultiPages
                                     End If
                                     ' The old volume is kept so the flash compares it with the new
                                     ' one in whole units.
-                                    strCompareBidVol = .BidVol
+                                    dblOldVol = .BidVol
                                     .BidVol = ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.BidOffVol))
                                     .Bid = ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.BestBidOffer))
 
                                     If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(oPageItem) Then
                                         oItem.RefreshTextData(Me)
                                         If FlashBidOffVol Then
-                                            If Format(strCompareBidVol, "#,##0") <> Format(oItem.BidVol, "#,##0") Then
-                                                Dim tempColor As System.Drawing.Color = GetCompareBidOffVolColor(CStr(strCompareBidVol), CStr(oItem.BidVol))
+                                            If Format(dblOldVol, "#,##0") <> Format(oItem.BidVol, "#,##0") Then
+                                                Dim tempColor As System.Drawing.Color = GetCompareBidOffVolColor(CStr(dblOldVol), CStr(oItem.BidVol))
                                                 Dim tmrFlash As New clsFlashBidOffVol(oItem.Row, 4, gDC, oGridList, BgColor, tempColor, timeFlashActice)
                                             End If
                                         End If
@@ -1685,14 +1685,14 @@ Public Class wcPriceTfexMultiPages
                                             strTimeOfServer = strTime
                                         End If
                                     End If
-                                    strCompareBidVol = .AskVol
+                                    dblOldVol = .AskVol
                                     .AskVol = ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.BidOffVol))
                                     .Ask = ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3P.BestBidOffer))
                                     If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(oPageItem) Then
                                         oItem.RefreshTextData(Me)
                                         If FlashBidOffVol Then
-                                            If Format(strCompareBidVol, "#,##0") <> Format(oItem.AskVol, "#,##0") Then
-                                                Dim tempColor As System.Drawing.Color = GetCompareBidOffVolColor(CStr(strCompareBidVol), CStr(oItem.AskVol))
+                                            If Format(dblOldVol, "#,##0") <> Format(oItem.AskVol, "#,##0") Then
+                                                Dim tempColor As System.Drawing.Color = GetCompareBidOffVolColor(CStr(dblOldVol), CStr(oItem.AskVol))
                                                 Dim tmrFlash As New clsFlashBidOffVol(oItem.Row, 7, gDC, oGridList, BgColor, tempColor, timeFlashActice)
                                             End If
                                         End If
