@@ -1725,7 +1725,7 @@ Public Class wcPriceTfexMultiPages
                                 ' Chg and PChg are recomputed from Settle only when Settle is
                                 ' positive and the symbol has traded (AccVol > 0). Example: Settle
                                 ' 1,010 on Prior 1,000 gives Chg 10 and PChg 1.
-                                If IsNumeric(.Settle) AndAlso CDbl(.Settle) > CDbl(0) AndAlso .AccVol > 0 Then
+                                If IsNumeric(.Settle) AndAlso CDbl(.Settle) > 0 AndAlso .AccVol > 0 Then
                                     If ChkVal(.Prior) > 0 Then
                                         .Chg = CDbl(.Settle) - CDbl(ChkVal(.Prior))
                                         .PChg = CDbl(.Chg) * 100 / CDbl(ChkVal(.Prior))
