@@ -2320,7 +2320,7 @@ Public Class ucFundRanking
                                 If arrParam2(1) <> "" Then
                                     oDataIncrease.ValInc = arrParam2(1)
                                 Else
-                                    oDataIncrease.ValInc = CStr(0)
+                                    oDataIncrease.ValInc = "0"
                                 End If
                                 listDataInc.Add(oDataIncrease)
                             End If
