@@ -220,7 +220,7 @@ Partial Public Class wcPortfolioTFEX
 
             ' An empty change is treated as zero so the CDbl calls below do not throw.
             If strArray(1) = "" Then
-                strArray(1) = CStr(0)
+                strArray(1) = "0"
             End If
 
             oPages.ActivePage.ActiveMain.Chg = CDbl(strArray(1)).ToString(oPages.ActivePage.ActiveMain.FormatStringLast)
