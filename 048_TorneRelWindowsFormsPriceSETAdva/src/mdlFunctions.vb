@@ -139,7 +139,7 @@ Module mdlFunctions
     ''' </summary>
     Public Function ChkVal(ByVal Value As String) As String
         If Not IsNumeric(Value) Then
-            ChkVal = CType(0, String)
+            ChkVal = "0"
         Else
             ChkVal = Value
         End If
