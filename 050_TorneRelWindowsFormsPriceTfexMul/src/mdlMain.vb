@@ -17,7 +17,7 @@ Module mdlMain
         ' Comparing with "" also catches Nothing, so a null string returns "0" too. Numeric text,
         ' including grouped text like "1,234.5", comes back unchanged.
         If Value = "" OrElse Not IsNumeric(Value) Then
-            Value = CStr(0)
+            Value = "0"
         Else
             Value = Value
         End If

@@ -1565,8 +1565,8 @@ Public Class wcPriceTfexMultiPages
                                 If ChkVal(.Prior) > 0 Then
                                     .PChg = CDbl(.Chg) * 100 / CDbl(ChkVal(.Prior))
                                 Else
-                                    .Chg = CStr(0)
-                                    .PChg = CStr(0)
+                                    .Chg = "0"
+                                    .PChg = "0"
                                 End If
 
                             End With
@@ -1713,7 +1713,7 @@ Public Class wcPriceTfexMultiPages
                                 ' When the message has more than 17 fields, Settle is kept only
                                 ' for status "SM" or "FS"; any other status sets it to 0.
                                 If oMsg.GetFieldCount > 17 AndAlso (oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3N.SymbolStatus).Trim <> "SM" AndAlso oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3N.SymbolStatus).Trim <> "FS") Then
-                                    .Settle = CStr(0)
+                                    .Settle = "0"
                                 End If
                                 ' Ceiling and floor are present only in messages with more than 15
                                 ' fields.
@@ -1730,8 +1730,8 @@ Public Class wcPriceTfexMultiPages
                                         .Chg = CDbl(.Settle) - CDbl(ChkVal(.Prior))
                                         .PChg = CDbl(.Chg) * 100 / CDbl(ChkVal(.Prior))
                                     Else
-                                        .Chg = CStr(0)
-                                        .PChg = CStr(0)
+                                        .Chg = "0"
+                                        .PChg = "0"
                                     End If
                                 End If
                             End With
