@@ -426,12 +426,12 @@ Public Class wcBetaViewBySector
     End Sub
 
     Private Sub SetHeaderBgColor()
-        Dim strColumn As Int32
+        Dim intColumn As Int32
 
         Try
             With oGridlist
-                For strColumn = 1 To 5
-                    .BackColorMatrix(0, strColumn) = m_HeaderBgColor
+                For intColumn = 1 To 5
+                    .BackColorMatrix(0, intColumn) = m_HeaderBgColor
                 Next
             End With
 
@@ -512,16 +512,16 @@ Public Class wcBetaViewBySector
     ''' than its widest expected value.
     ''' </summary>
     Private Sub SetMinColumnWidth()
-        Dim strColumn As Int32
+        Dim intColumn As Int32
         Dim szString As SizeF
         Dim fo As Font
         Dim g As Graphics
         Try
             g = Graphics.FromHwnd(PictureBox1.Handle)
             fo = New Font(m_FontName, m_FontSize)
-            For strColumn = 1 To 5
-                szString = g.MeasureString(arrTextColumn(strColumn - 1), fo)
-                arrMinWidthColumn(strColumn - 1) = Math.Round(szString.Width)
+            For intColumn = 1 To 5
+                szString = g.MeasureString(arrTextColumn(intColumn - 1), fo)
+                arrMinWidthColumn(intColumn - 1) = Math.Round(szString.Width)
             Next
             fo.Dispose()
             g.Dispose()
@@ -531,22 +531,22 @@ Public Class wcBetaViewBySector
     End Sub
 
     Private Sub ResizeGrid()
-        Dim strColumn As Int32
+        Dim intColumn As Int32
         Dim tempWidth As Integer = 0
         Try
             If (bLoaded) Then
                 ' Skips a PictureBox with zero width or height.
                 If PictureBox1.Width > 0 And PictureBox1.Height > 0 And bLoaded Then
-                    For strColumn = 1 To 5
-                        If strColumn = 1 Then
+                    For intColumn = 1 To 5
+                        If intColumn = 1 Then
                             tempWidth = SizeCol1 * PictureBox1.Width / 100
                         Else
                             tempWidth = SizeCol2 * PictureBox1.Width / 100
                         End If
-                        If (tempWidth < arrMinWidthColumn(strColumn - 1)) Then
-                            tempWidth = arrMinWidthColumn(strColumn - 1)
+                        If (tempWidth < arrMinWidthColumn(intColumn - 1)) Then
+                            tempWidth = arrMinWidthColumn(intColumn - 1)
                         End If
-                        oGridlist.ColumnWidth(strColumn) = tempWidth
+                        oGridlist.ColumnWidth(intColumn) = tempWidth
                     Next
                 End If
             End If
@@ -1177,35 +1177,35 @@ Public Class wcBetaViewBySector
     'Sub CreateTable ใส่ค่าเริ่มต้นให้กับ Grid เพือให้แสดงผลขึ้นมา
     Private Sub DrawHeadTable()
         Dim strNameColumn As String = ""
-        Dim strSizeColumn As Double = 0
-        Dim strColumn As Single
+        Dim dblSizeColumn As Double = 0
+        Dim sngColumn As Single
         Dim objColumn As TorneRel.Libraries.StockGridView.clsColumn
         Try
 
             With oGridlist
 
-                For strColumn = 1 To 5      'มี 5 column
-                    If strColumn = 1 Then
+                For sngColumn = 1 To 5      'มี 5 column
+                    If sngColumn = 1 Then
                         strNameColumn = "Symbol"
-                        strSizeColumn = SizeCol1
-                    ElseIf strColumn = 2 Then
+                        dblSizeColumn = SizeCol1
+                    ElseIf sngColumn = 2 Then
                         strNameColumn = "Beta"
-                        strSizeColumn = SizeCol2
-                    ElseIf strColumn = 3 Then
+                        dblSizeColumn = SizeCol2
+                    ElseIf sngColumn = 3 Then
                         strNameColumn = "Alpha"
-                        strSizeColumn = SizeCol2
-                    ElseIf strColumn = 4 Then
+                        dblSizeColumn = SizeCol2
+                    ElseIf sngColumn = 4 Then
                         strNameColumn = "Corr Coeff"
-                        strSizeColumn = SizeCol2
-                    ElseIf strColumn = 5 Then
+                        dblSizeColumn = SizeCol2
+                    ElseIf sngColumn = 5 Then
                         strNameColumn = "Coeff Deter"
-                        strSizeColumn = SizeCol2
+                        dblSizeColumn = SizeCol2
                     End If
                     ' Initial widths use the same percentages as ResizeGrid, but without the
                     ' measured minimum.
-                    .AddColumn(strNameColumn, strSizeColumn * PictureBox1.Width / 100, m_FontHeaderColor, m_HeaderBgColor, StockGridList.TextAlign.Middle)
-                    .InitialEditColumn(strNameColumn, Math.Round(strSizeColumn * PictureBox1.Width / 100), CType(-1, StockGridList.TypeColumnSort))
-                    .FontBoldMatrix(0, strColumn) = True
+                    .AddColumn(strNameColumn, dblSizeColumn * PictureBox1.Width / 100, m_FontHeaderColor, m_HeaderBgColor, StockGridList.TextAlign.Middle)
+                    .InitialEditColumn(strNameColumn, Math.Round(dblSizeColumn * PictureBox1.Width / 100), CType(-1, StockGridList.TypeColumnSort))
+                    .FontBoldMatrix(0, sngColumn) = True
                     
                 Next
                 .PolygonColor = m_FontHeaderColor
