@@ -864,16 +864,16 @@ Public Class wcFuturesAnalysis
                         ' Only index messages with these two field values update SET50-linked
                         ' rows; all other IS messages are ignored.
                         If strValue = "A" AndAlso strValue2 = "95" Then
-                            Dim strOldIndex As Double = 0
+                            Dim dblOldIndex As Double = 0
                             For Each oSym As clsListOfSymbols In oPages.ListOfSymbols
                                 ' Every page that holds a SET50 contract is recalculated, not just
                                 ' the visible one, so switching pages later shows current figures.
                                 If oSym.ListUnderlyInPage.Contains("SET50") Then
                                     For Each oSET50 In oSym.DictSymbolSET50.Values
                                         With oSET50
-                                            strOldIndex = ChkVal(.SET50Index)
+                                            dblOldIndex = ChkVal(.SET50Index)
                                             .SET50Index = ChkVal(oMsg.GetValue(Message.SET_IS.IndexValue))
-                                            If strOldIndex <> .SET50Index Then
+                                            If dblOldIndex <> .SET50Index Then
                                                 .CalFutureAnalysis()
                                                 ' Grid cells and flashing exist only for the active
                                                 ' page, so text refresh and repaint are limited to
@@ -1037,7 +1037,7 @@ NoMatchValue:
                     Catch ex As Exception
                     End Try
                 Case "LE" 'set50index
-                    Dim strOldIndex As Double = 0
+                    Dim dblOldIndex As Double = 0
                     Try
                         strValue = oMsg.GetValue(Message.SET_LE.Symbol)
                         For Each oSym As clsListOfSymbols In oPages.ListOfSymbols
@@ -1046,9 +1046,9 @@ NoMatchValue:
                             ' underlying on a page is updated here.
                             If oSym.DictSymbolSingle.ContainsKey(strValue) Then : Dim strSymbol As clsSymbol = oSym.DictSymbolSingle(strValue)
                                 With strSymbol
-                                    strOldIndex = ChkVal(.SET50Index)
+                                    dblOldIndex = ChkVal(.SET50Index)
                                     .SET50Index = ChkVal(oMsg.GetValue(Message.SET_LE.IndexValue))
-                                    If strOldIndex <> .SET50Index Then
+                                    If dblOldIndex <> .SET50Index Then
                                         .CalFutureAnalysis()
                                         If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(oSym) Then
                                             '--- Refresh marketdepth textData information
