@@ -688,7 +688,7 @@ Public Class wcNewsBar
             NewsCode(1) = "6800"
             NewsCode(2) = "6900"
             NewsCode(3) = "7300"
-            Dim strSubType As Integer = -1
+            Dim intSubType As Integer = -1
             ' clear current (display) item
             Me.ListViewNews.Items.Clear()
 
@@ -735,24 +735,24 @@ Public Class wcNewsBar
                                     Catch ex As Exception
                                         strEFTime = arryTimeStr(1)
                                     End Try
-                                    strSubType = -1
+                                    intSubType = -1
                                     If UBound(arrySubText) > 9 Then
                                         ' Field 10 maps 1, 2 and 3 to subtypes 0, 1 and 2, and 4
                                         ' (TV news) to 7. Val returns a number, and the string
                                         ' cases are converted for the comparison.
                                         Select Case Val(arrySubText(10))
                                             Case "1"
-                                                strSubType = 0
+                                                intSubType = 0
                                             Case "2"
-                                                strSubType = 1
+                                                intSubType = 1
                                             Case "3"
-                                                strSubType = 2
+                                                intSubType = 2
                                             Case "4"
                                                 Select Case Me.m_MultimediaType
                                                     Case enumMultimedia.Without_Multimedia  'Filter out (TV news)
                                                         Continue For
                                                     Case Else
-                                                        strSubType = 7
+                                                        intSubType = 7
                                                 End Select
                                         End Select
                                     End If
@@ -761,13 +761,13 @@ Public Class wcNewsBar
                                     ' 10. The codes are checked in order and the first match wins.
                                     ' Code 6700 gives subtype 3, the hot-news case coloured below.
                                     If InStr(arrySubText(5), NewsCode(0), CompareMethod.Text) > 0 Then
-                                        strSubType = 3
+                                        intSubType = 3
                                     ElseIf InStr(arrySubText(5), NewsCode(1), CompareMethod.Text) > 0 Then
-                                        strSubType = 4
+                                        intSubType = 4
                                     ElseIf InStr(arrySubText(5), NewsCode(2), CompareMethod.Text) > 0 Then
-                                        strSubType = 6
+                                        intSubType = 6
                                     ElseIf InStr(arrySubText(5), NewsCode(3), CompareMethod.Text) > 0 Then
-                                        strSubType = 8
+                                        intSubType = 8
                                     End If
                                     If arrySubText(4) <> "" Then
                                         strSource = oSource.CheckSource(arrySubText(4))
@@ -797,10 +797,10 @@ Public Class wcNewsBar
                                     strItemPrev = strEFTime & "  " & strSource & "  " & strCategory & "  " & arrySubText(1)
 
                                     Me.oListView.ListViewMakeRow(arrySubText(5), Me.ListViewNews, _
-                                                                 strSubType, arrySubText(3) & ";" & arryTimeStr(0) & ";" & arrySubText(7), _
+                                                                 intSubType, arrySubText(3) & ";" & arryTimeStr(0) & ";" & arrySubText(7), _
                                                                  strSector & ";" & strSource & ";" & strNewsidVer & ";" & tmpstrPatchnoEng & ";" & tmpstrMultiMedia, strItemPrev)
                                     bHotNewsColored = False
-                                    If strSubType = 3 Then
+                                    If intSubType = 3 Then
                                         Me.oListView.ListViewMakeForeColor(Me.ListViewNews, Me.ListViewNews.Items.Count - 1, m_HotNewsColor)
                                         bHotNewsColored = True
                                     End If
