@@ -165,14 +165,14 @@ Partial Public Class wcPortfolioTFEX
 
                                 strVate = CalCommVate(CDbl(ocommise.Commission))
 
-                                Dim dblCommission As String
+                                Dim strCommission As String
                                 ' An offset is paired with the main at the same list index, so
                                 ' ListOfOffSets.OffSet and ListOfMains.Mains must stay
                                 ' index-aligned.
                                 Dim intRow = oPages.ActivePage.ListOfOffSets.OffSet.IndexOf(offset)
-                                dblCommission = oPages.ActivePage.ListOfMains.Mains(intRow).TotalCommission
+                                strCommission = oPages.ActivePage.ListOfMains.Mains(intRow).TotalCommission
 
-                                offset.Calculate(intContractTemp, CDbl(strVate), Convert.ToDouble(offset.Multiplier), dblCommission)
+                                offset.Calculate(intContractTemp, CDbl(strVate), Convert.ToDouble(offset.Multiplier), strCommission)
 
                                 intStartNo = ocommise.MaxContract + 1
                             Else
