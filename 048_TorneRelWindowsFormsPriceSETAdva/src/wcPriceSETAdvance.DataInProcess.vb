@@ -905,7 +905,7 @@ Partial Public Class wcPriceSETAdvance
 
                                 Dim pTempTarget2 As Double = 0
                                 Dim pTempTarget3 As Double = 0
-                                Dim strW_W1 As Double = 0
+                                Dim dblW_W1 As Double = 0
                                 ' Every warrant whose underlying is the traded symbol takes the
                                 ' new underlying last, previous close and price limits. The symbol
                                 ' itself is skipped if it appears in its own list.
@@ -921,7 +921,7 @@ Partial Public Class wcPriceSETAdvance
                                             With vasUndername
                                                 pTempTarget2 = 0
                                                 pTempTarget3 = 0
-                                                strW_W1 = 0
+                                                dblW_W1 = 0
                                                 If .Symbol <> "" Then
 
                                                     .LastStkPrice_W = ChkVal(oMsg.GetValue(Message.SET_LE.StockLastSalePrice))
@@ -929,15 +929,15 @@ Partial Public Class wcPriceSETAdvance
 
 
                                                     pTempTarget3 = Format(CDbl(ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 3))), "#,##0.00")
-                                                    strW_W1 = Format(CDbl(ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 2))), "#,##0.00")
+                                                    dblW_W1 = Format(CDbl(ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 2))), "#,##0.00")
                                                     ' A zero ceiling becomes 99999.99 and a zero floor
                                                     ' becomes 0.01, so CeilingStk_W and FloorStk_W are
                                                     ' never stored as 0.
                                                     If pTempTarget3 = 0 Then
                                                         pTempTarget3 = 99999.99
                                                     End If
-                                                    If strW_W1 = 0 Then
-                                                        strW_W1 = 0.01
+                                                    If dblW_W1 = 0 Then
+                                                        dblW_W1 = 0.01
                                                     End If
 
                                                     ' A zero last price keeps the previous StrS_W, but
@@ -948,7 +948,7 @@ Partial Public Class wcPriceSETAdvance
                                                     End If
                                                     .PrevLastStkPrice_W = pTempTarget2
                                                     .CeilingStk_W = pTempTarget3
-                                                    .FloorStk_W = strW_W1
+                                                    .FloorStk_W = dblW_W1
 
                                                     .PerPremium = "N/A"
                                                     If .ConverRatio_W <> 0 Then
@@ -1000,7 +1000,7 @@ Partial Public Class wcPriceSETAdvance
                                 Dim lstSecnums As List(Of Integer) = vLS.dictUnderSymbol(strSymbol)
                                 Dim pTempTarget2 As Double = 0
                                 Dim pTempTarget3 As Double = 0
-                                Dim strW_W1 As Double = 0
+                                Dim dblW_W1 As Double = 0
 
                                 For Each symbol In lstSecnums
                                     vasUndername = vLS.Symbols(CInt(symbol))
@@ -1008,19 +1008,19 @@ Partial Public Class wcPriceSETAdvance
                                     With vasUndername
                                         pTempTarget2 = 0
                                         pTempTarget3 = 0
-                                        strW_W1 = 0
+                                        dblW_W1 = 0
                                         If .Symbol <> "" Then
 
                                             .LastStkPrice_W = ChkVal(oMsg.GetValue(Message.SET_LE.StockLastSalePrice))
                                             pTempTarget2 = ChkVal(oMsg.GetValue(Message.SET_LE.StockMarketClosePrice))
 
                                             pTempTarget3 = Format(CDbl(ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 3))), "#,##0.00")
-                                            strW_W1 = Format(CDbl(ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 2))), "#,##0.00")
+                                            dblW_W1 = Format(CDbl(ChkVal(oMsg.GetValue(oMsg.GetFieldCount - 2))), "#,##0.00")
                                             If pTempTarget3 = 0 Then
                                                 pTempTarget3 = 99999.99
                                             End If
-                                            If strW_W1 = 0 Then
-                                                strW_W1 = 0.01
+                                            If dblW_W1 = 0 Then
+                                                dblW_W1 = 0.01
                                             End If
 
                                             If .LastStkPrice_W <> 0 Then
@@ -1028,7 +1028,7 @@ Partial Public Class wcPriceSETAdvance
                                             End If
                                             .PrevLastStkPrice_W = pTempTarget2
                                             .CeilingStk_W = pTempTarget3
-                                            .FloorStk_W = strW_W1
+                                            .FloorStk_W = dblW_W1
 
                                             .PerPremium = "N/A"
                                             If .ConverRatio_W <> 0 Then
