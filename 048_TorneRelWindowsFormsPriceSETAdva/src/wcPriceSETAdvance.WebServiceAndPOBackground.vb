@@ -305,17 +305,17 @@ Partial Public Class wcPriceSETAdvance
     ''' Double.
     ''' </summary>
     Private Function GetIPOPrice(ByVal strSymbol As String) As Double
-        Dim strRet As Double = 0
+        Dim dblRet As Double = 0
         Try
             If Not dictIPO Is Nothing Then
                 If dictIPO.ContainsKey(strSymbol) Then
-                    strRet = dictIPO(strSymbol)
+                    dblRet = dictIPO(strSymbol)
                 End If
             End If
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Function GetIPOPrice ", ex.Message)
         End Try
-        Return strRet
+        Return dblRet
     End Function
 
     Private Sub SetFontColor()
