@@ -36,14 +36,14 @@ Partial Public Class wcPriceSETAdvance
                             If oGridList.TextMatrix(sym.Row, 1) <> "" Then
 
                                 'BID1
-                                Dim strPrev As Double = 0.0
+                                Dim dblPrev As Double = 0.0
                                 ' The reference price is Prev for SetMai and PriorSettle for Tfex.
                                 ' For any other type it stays 0, so colouring falls through to
                                 ' ceiling, floor, IPO or NoChgColor.
                                 If sym.SymbolType = enumSymbolType.SetMai Then
-                                    strPrev = sym.Prev
+                                    dblPrev = sym.Prev
                                 ElseIf sym.SymbolType = enumSymbolType.Tfex Then
-                                    strPrev = sym.PriorSettle
+                                    dblPrev = sym.PriorSettle
                                 End If
                                 ' Colour precedence: a bid for which ChkVal gives 0, or a SetMai
                                 ' symbol with neither a reference price nor an IPO price, gets
@@ -51,14 +51,14 @@ Partial Public Class wcPriceSETAdvance
                                 ' reference price, then the IPO price. Ceiling and floor are
                                 ' tested before the reference, so limit prices keep their own
                                 ' colour.
-                                If ChkVal(sym.Bid1) = 0 OrElse (ChkVal(strPrev) = 0 AndAlso sym.IPO = 0 AndAlso sym.SymbolType = enumSymbolType.SetMai) Then
+                                If ChkVal(sym.Bid1) = 0 OrElse (ChkVal(dblPrev) = 0 AndAlso sym.IPO = 0 AndAlso sym.SymbolType = enumSymbolType.SetMai) Then
                                     oGridList.ForeColorMatrix(sym.Row, 19) = NoChgColor
                                 ElseIf ChkVal(sym.Bid1) = ChkVal(sym.Ceiling) Then
                                     oGridList.ForeColorMatrix(sym.Row, 19) = CeilingColor
                                 ElseIf ChkVal(sym.Bid1) = ChkVal(sym.Floor) Then
                                     oGridList.ForeColorMatrix(sym.Row, 19) = FloorColor
-                                ElseIf ChkVal(strPrev) <> 0 Then
-                                    oGridList.ForeColorMatrix(sym.Row, 19) = GetCompareColor(strPrev, sym.Bid1)
+                                ElseIf ChkVal(dblPrev) <> 0 Then
+                                    oGridList.ForeColorMatrix(sym.Row, 19) = GetCompareColor(dblPrev, sym.Bid1)
                                 ElseIf sym.IPO <> 0 Then
                                     oGridList.ForeColorMatrix(sym.Row, 19) = GetCompareColor(sym.IPO, sym.Bid1)
                                 Else
@@ -95,14 +95,14 @@ Partial Public Class wcPriceSETAdvance
 
                                 'OFF1
 
-                                If ChkVal(sym.Off1) = 0 OrElse (ChkVal(strPrev) = 0 AndAlso sym.IPO = 0 AndAlso sym.SymbolType = enumSymbolType.SetMai) Then
+                                If ChkVal(sym.Off1) = 0 OrElse (ChkVal(dblPrev) = 0 AndAlso sym.IPO = 0 AndAlso sym.SymbolType = enumSymbolType.SetMai) Then
                                     oGridList.ForeColorMatrix(sym.Row, 25) = NoChgColor
                                 ElseIf ChkVal(sym.Off1) = ChkVal(sym.Ceiling) Then
                                     oGridList.ForeColorMatrix(sym.Row, 25) = CeilingColor
                                 ElseIf ChkVal(sym.Off1) = ChkVal(sym.Floor) Then
                                     oGridList.ForeColorMatrix(sym.Row, 25) = FloorColor
-                                ElseIf ChkVal(strPrev) <> 0 Then
-                                    oGridList.ForeColorMatrix(sym.Row, 25) = GetCompareColor(strPrev, sym.Off1)
+                                ElseIf ChkVal(dblPrev) <> 0 Then
+                                    oGridList.ForeColorMatrix(sym.Row, 25) = GetCompareColor(dblPrev, sym.Off1)
                                 ElseIf sym.IPO <> 0 Then
                                     oGridList.ForeColorMatrix(sym.Row, 25) = GetCompareColor(sym.IPO, sym.Off1)
                                 Else
