@@ -1576,7 +1576,7 @@ Public Class wcPriceTfexMultiPages
                                     ' Prices are compared after formatting to the symbol's
                                     ' decimals, so a move below the displayed precision does not
                                     ' flash.
-                                    If Format(CDbl(strLast), oItem.Decimal) <> Format(CDbl(oItem.Last), oItem.Decimal) Then
+                                    If Format(strLast, oItem.Decimal) <> Format(oItem.Last, oItem.Decimal) Then
                                         Dim tmrFlash As New System.Timers.Timer
                                         Dim oFlash As New clsFlashActive(oItem.Row, 2, gDC, oGridList, BgColor, FlashColor)
                                         tmrFlash.Enabled = True
