@@ -1528,7 +1528,7 @@ Public Class wcPriceTfexMultiPages
                 ' Trade update. Ceiling and floor are always read from the last two fields of the
                 ' message, whatever its length.
                 Case "3S"
-                    Dim strLast As Double = 0
+                    Dim dblLast As Double = 0
                     strTempSymbol = oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3S.Symbol)
                     For Each oPageItem As clsListOfSymbols In oPages.ListOfSymbols
                         If oPageItem.dictSymbols.ContainsKey(strTempSymbol) Then
@@ -1537,7 +1537,7 @@ Public Class wcPriceTfexMultiPages
                                 .Symbol = oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3S.Symbol)
                                 ' The previous Last is kept so the flash below can compare old and
                                 ' new prices.
-                                strLast = .Last
+                                dblLast = .Last
                                 .Last = CDbl(ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3S.Last)))
                                 .Chg = CDbl(ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3S.Chg)))
                                 .AccVol = CDbl(ChkVal(oMsg.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3S.AccVol)))
@@ -1576,7 +1576,7 @@ Public Class wcPriceTfexMultiPages
                                     ' Prices are compared after formatting to the symbol's
                                     ' decimals, so a move below the displayed precision does not
                                     ' flash.
-                                    If Format(strLast, oItem.Decimal) <> Format(oItem.Last, oItem.Decimal) Then
+                                    If Format(dblLast, oItem.Decimal) <> Format(oItem.Last, oItem.Decimal) Then
                                         Dim tmrFlash As New System.Timers.Timer
                                         Dim oFlash As New clsFlashActive(oItem.Row, 2, gDC, oGridList, BgColor, FlashColor)
                                         tmrFlash.Enabled = True
