@@ -2284,7 +2284,7 @@ Public Class wcPriceTfexMultiPages
                 'Cell Selection
                 If e.Button = System.Windows.Forms.MouseButtons.Left Then
                     If oGridList.TextMatrix(Row, 1) <> "" Then
-                        Dim bSymbol As String = oGridList.TextMatrix(Row, 1).ToUpper
+                        Dim strSymbol As String = oGridList.TextMatrix(Row, 1).ToUpper
                         Select Case Col
                             Case 5, 6
                                 '6 of,5 bid
@@ -2292,9 +2292,9 @@ Public Class wcPriceTfexMultiPages
                                     If Col = 6 Then
                                         ' Sends the cell text as displayed, which may be a status
                                         ' word from CompareMP rather than a price.
-                                        RaiseEvent SendBidOff(bSymbol, oGridList.TextMatrix(Row, 6), "OFF")
+                                        RaiseEvent SendBidOff(strSymbol, oGridList.TextMatrix(Row, 6), "OFF")
                                     Else
-                                        RaiseEvent SendBidOff(bSymbol, oGridList.TextMatrix(Row, 5), "BID")
+                                        RaiseEvent SendBidOff(strSymbol, oGridList.TextMatrix(Row, 5), "BID")
                                     End If
                                 End If
                         End Select
@@ -2708,14 +2708,14 @@ Public Class wcPriceTfexMultiPages
             ' Enter from loading the symbol a second time.
             If e.KeyCode = Keys.Enter AndAlso m_AutoComplete AndAlso Not bIsKeyDown Then
                 bIsKeyDown = False
-                Dim bSymbol As String = cmbAutoComplete.Text.ToUpper
-                If bSymbol = "" Then
+                Dim strSymbol As String = cmbAutoComplete.Text.ToUpper
+                If strSymbol = "" Then
                     ClearGridListByRow(oPages.ActiveSymbol.Row)
                     CheckStepAgian()
-                ElseIf Not CheckInAutoComplete(bSymbol) Then
+                ElseIf Not CheckInAutoComplete(strSymbol) Then
                     CheckStepAgian()
-                ElseIf Not CheckSymbolInPage(bSymbol) Then
-                    GetWebService(bSymbol)
+                ElseIf Not CheckSymbolInPage(strSymbol) Then
+                    GetWebService(strSymbol)
                 End If
                 cmbAutoComplete.Text = ""
                 cmbAutoComplete.Visible = False
@@ -2728,14 +2728,14 @@ Public Class wcPriceTfexMultiPages
         If cmbAutoComplete.Visible Then
             If Asc(e.KeyChar) = 13 AndAlso m_AutoComplete = False Then
                 bIsKeyDown = False
-                Dim bSymbol As String = cmbAutoComplete.Text.ToUpper
-                If bSymbol = "" Then
+                Dim strSymbol As String = cmbAutoComplete.Text.ToUpper
+                If strSymbol = "" Then
                     ClearGridListByRow(oPages.ActiveSymbol.Row)
                     CheckStepAgian()
-                ElseIf CheckInAutoComplete(bSymbol) = False Then
+                ElseIf CheckInAutoComplete(strSymbol) = False Then
                     CheckStepAgian()
-                ElseIf Not CheckSymbolInPage(bSymbol) Then
-                    GetWebService(bSymbol)
+                ElseIf Not CheckSymbolInPage(strSymbol) Then
+                    GetWebService(strSymbol)
                 End If
                 cmbAutoComplete.Text = ""
                 cmbAutoComplete.Visible = False
@@ -2768,11 +2768,11 @@ Public Class wcPriceTfexMultiPages
     Private Sub cmbAutoComplete_SelectedValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbAutoComplete.SelectedValueChanged
         If cmbAutoComplete.Visible AndAlso oGridList.TextMatrix(oPages.ActiveSymbol.Row, 1) <> cmbAutoComplete.Text AndAlso m_AutoComplete AndAlso Not bIsMouseWheel AndAlso cmbAutoComplete.Visible Then
             bIsKeyDown = True
-            Dim bSymbol As String = cmbAutoComplete.Text.ToUpper
-            If Not CheckInAutoComplete(bSymbol) Then
+            Dim strSymbol As String = cmbAutoComplete.Text.ToUpper
+            If Not CheckInAutoComplete(strSymbol) Then
                 CheckStepAgian()
-            ElseIf Not CheckSymbolInPage(bSymbol) Then
-                GetWebService(bSymbol)
+            ElseIf Not CheckSymbolInPage(strSymbol) Then
+                GetWebService(strSymbol)
             End If
             cmbAutoComplete.Text = ""
             cmbAutoComplete.Visible = False
