@@ -1204,7 +1204,7 @@ Public Class wcBetaViewBySector
                     ' Initial widths use the same percentages as ResizeGrid, but without the
                     ' measured minimum.
                     .AddColumn(strNameColumn, dblSizeColumn * PictureBox1.Width / 100, m_FontHeaderColor, m_HeaderBgColor, StockGridList.TextAlign.Middle)
-                    .InitialEditColumn(strNameColumn, Math.Round(dblSizeColumn * PictureBox1.Width / 100), CType(-1, StockGridList.TypeColumnSort))
+                    .InitialEditColumn(strNameColumn, Math.Round(dblSizeColumn * PictureBox1.Width / 100), StockGridList.TypeColumnSort.None)
                     .FontBoldMatrix(0, sngColumn) = True
                     
                 Next
