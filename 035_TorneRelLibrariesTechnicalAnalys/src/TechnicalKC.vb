@@ -85,7 +85,7 @@ Public Class TechnicalKC
         ' a new one is built over all records and cached under "TYP" so a later partial pass can
         ' reuse it.
         If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateTechnicals.ContainsKey("TYP") Then
-            tpcalc = DirectCast(CalculateTechnicals("TYP"), Technical)
+            tpcalc = CalculateTechnicals("TYP")
             tpcalc.CalculateMode = CalculationModes.PartialRecords
             tpcalc.Db = Db
             tpcalc.Calculate()
@@ -107,7 +107,7 @@ Public Class TechnicalKC
         Dim AverageCalc As Technical = Nothing
 
         If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateTechnicals.ContainsKey("MovingAvg") Then
-            AverageCalc = DirectCast(CalculateTechnicals("MovingAvg"), Technical)
+            AverageCalc = CalculateTechnicals("MovingAvg")
             AverageCalc.CalculateMode = CalculationModes.PartialRecords
             AverageCalc.Db = Db
             ' The source is reassigned to the current TYP field so the average follows the values
@@ -130,7 +130,7 @@ Public Class TechnicalKC
         Dim atrCalc As Technical
 
         If CalculateMode = CalculationModes.PartialRecords AndAlso CalculateTechnicals.ContainsKey("ATR") Then
-            atrCalc = DirectCast(CalculateTechnicals("ATR"), Technical)
+            atrCalc = CalculateTechnicals("ATR")
             atrCalc.CalculateMode = CalculationModes.PartialRecords
             atrCalc.Db = Db
             atrCalc.Calculate()
