@@ -73,7 +73,7 @@ Public Class TechnicalSSTO : Inherits Technical
         Me.LineSeries(0).DisplayName = [String].Format(".SSTO.{0} {1}", STO_K_STRING, Me.getOptionalString())
         Me.LineSeries(1).DisplayName = [String].Format(".SSTO.{0} {1}", STO_D_STRING, Me.getOptionalString())
         If Me.CalculateMode = CalculationModes.PartialRecords AndAlso Me.CalculateTechnicals.ContainsKey("STO") AndAlso Not Me.CalculateTechnicals("STO") Is Nothing Then
-            aSTO = CType(Me.CalculateTechnicals("STO"), Technical)
+            aSTO = Me.CalculateTechnicals("STO")
             aSTO.CalculateMode = CalculationModes.PartialRecords
 
             ' In realtime portal mode, slowing and %D periods are forced to 3. This overwrites
