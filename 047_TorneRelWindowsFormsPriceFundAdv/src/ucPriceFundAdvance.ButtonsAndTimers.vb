@@ -288,7 +288,7 @@ Partial Public Class ucPriceFundAdvance
     Public Function GetNameDisplayByEnum(ByVal strEnum As String) As String
         Try
             ' A Nothing argument throws here; the error is logged and Nothing is returned.
-            Dim strContain As String = strEnum.ToString().ToUpper()
+            Dim strContain As String = strEnum.ToUpper()
             If strContain = ParamPriceFundAdvance.Symbol.ToString().ToUpper() Then
                 Return "Symbol"
 

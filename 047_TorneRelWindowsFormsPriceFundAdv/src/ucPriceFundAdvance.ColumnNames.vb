@@ -44,7 +44,7 @@ Partial Public Class ucPriceFundAdvance
         Try
             ' Each case upper-cases the enum name so the comparison does not depend on how the
             ' caller spelled the key.
-            Select Case strEnum.ToString.ToUpper()
+            Select Case strEnum.ToUpper()
                 Case ParamPriceFundAdvance.Symbol.ToString.ToUpper()
                     Return "Symbol"
                 Case ParamPriceFundAdvance.AssetManagement.ToString.ToUpper()
