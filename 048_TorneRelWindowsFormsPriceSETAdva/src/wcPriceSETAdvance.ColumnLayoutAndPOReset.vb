@@ -29,7 +29,7 @@ Partial Public Class wcPriceSETAdvance
                     OrElse strColName = "POVolume" OrElse strColName = "PCVolume" _
                     OrElse strColName = "PO Volume" OrElse strColName = "PC Volume" Then
                     strColName = "PO Volume"
-                ElseIf strColName.ToString().ToLower = "atocvol" Then
+                ElseIf strColName.ToLower = "atocvol" Then
                     strColName = "ATO/CVol"
                 End If
 

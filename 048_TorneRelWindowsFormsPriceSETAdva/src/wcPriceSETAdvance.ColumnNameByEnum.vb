@@ -28,7 +28,7 @@ Partial Public Class wcPriceSETAdvance
         Try
             ' Both sides are upper-cased, so "pe", "Pe" and "PE" all match
             ' ParamPriceSETAdvance.PE. Only the first matching Case runs.
-            Select Case strEnum.ToString.ToUpper
+            Select Case strEnum.ToUpper
                 ' Each Case compares against the enum member's name rather than its numeric
                 ' value, so the caller must pass the name string. Renaming an enum member
                 ' changes which key matches here.
