@@ -31,7 +31,7 @@ Partial Public Class ucPriceFundAdvance
                         ' The symbol arrives encoded. After decoding, "[sharp;]" is turned back
                         ' into "#" and the result is upper-cased, so "abc[sharp;]1" is stored as
                         ' "ABC#1".
-                        .Symbol = oEncryptDecrypt.Decode(strValue).Replace("[sharp;]", "#").ToString.ToUpper
+                        .Symbol = oEncryptDecrypt.Decode(strValue).Replace("[sharp;]", "#").ToUpper
                         ' Only the first row seen for a symbol is kept in KeySymbol. A later row
                         ' with the same symbol does not replace it.
                         If Not oPages.ActivePage.KeySymbol.ContainsKey(.Symbol) Then
