@@ -431,59 +431,59 @@ Partial Public Class wcPortfolioTFEX
             If oPages.ActivePage.SumNetMain = 0 Then
                 oGridMain.TextMatrix(m_Row + 2, 7) = ""
             Else
-                oGridMain.TextMatrix(m_Row + 2, 7) = CDbl(oPages.ActivePage.SumNetMain).ToString("#,##0.00")
+                oGridMain.TextMatrix(m_Row + 2, 7) = oPages.ActivePage.SumNetMain.ToString("#,##0.00")
             End If
             ''reset grid PL main
             If oPages.ActivePage.SumPLMain = 0 Then
                 oGridMain.TextMatrix(m_Row + 2, 8) = ""
             Else
-                oGridMain.TextMatrix(m_Row + 2, 8) = CDbl(oPages.ActivePage.SumPLMain).ToString("#,##0.00")
+                oGridMain.TextMatrix(m_Row + 2, 8) = oPages.ActivePage.SumPLMain.ToString("#,##0.00")
             End If
             ''reset NETCost
             If oPages.ActivePage.NETCost = 0 Then
                 oGridHead.TextMatrix(2, 2) = "-"
 
             Else
-                oGridHead.TextMatrix(2, 2) = CDbl(oPages.ActivePage.NETCost).ToString("#,##0.00")
+                oGridHead.TextMatrix(2, 2) = oPages.ActivePage.NETCost.ToString("#,##0.00")
             End If
             If oPages.ActivePage.NETPL = 0 Then
                 oGridHead.TextMatrix(2, 3) = "-"
             Else
-                oGridHead.TextMatrix(2, 3) = CDbl(oPages.ActivePage.NETPL).ToString("#,##0.00")
+                oGridHead.TextMatrix(2, 3) = oPages.ActivePage.NETPL.ToString("#,##0.00")
             End If
             If oPages.ActivePage.NETCash = 0 Then
                 oGridHead.TextMatrix(2, 4) = "-"
             Else
-                oGridHead.TextMatrix(2, 4) = CDbl(oPages.ActivePage.NETCash).ToString("#,##0.00")
+                oGridHead.TextMatrix(2, 4) = oPages.ActivePage.NETCash.ToString("#,##0.00")
             End If
             If oPages.ActivePage.NETIM = 0 Then
                 oGridHead.TextMatrix(2, 6) = "-"
             Else
-                oGridHead.TextMatrix(2, 6) = CDbl(oPages.ActivePage.NETIM).ToString("#,##0.00")
+                oGridHead.TextMatrix(2, 6) = oPages.ActivePage.NETIM.ToString("#,##0.00")
             End If
 
             If oPages.ActivePage.NETMM = 0 Then
                 oGridHead.TextMatrix(2, 7) = "-"
             Else
-                oGridHead.TextMatrix(2, 7) = CDbl(oPages.ActivePage.NETMM).ToString("#,##0.00")
+                oGridHead.TextMatrix(2, 7) = oPages.ActivePage.NETMM.ToString("#,##0.00")
             End If
 
             If oPages.ActivePage.NETCM = 0 Then
                 oGridHead.TextMatrix(2, 8) = "-"
             Else
-                oGridHead.TextMatrix(2, 8) = CDbl(oPages.ActivePage.NETCM).ToString("#,##0.00")
+                oGridHead.TextMatrix(2, 8) = oPages.ActivePage.NETCM.ToString("#,##0.00")
             End If
             'reset grid Net offset
             If oPages.ActivePage.SumNetOffSet = 0 Then
                 oGridOffSet.TextMatrix(m_Row + 2, 7) = ""
             Else
-                oGridOffSet.TextMatrix(m_Row + 2, 7) = CDbl(oPages.ActivePage.SumNetOffSet).ToString("#,##0.00")
+                oGridOffSet.TextMatrix(m_Row + 2, 7) = oPages.ActivePage.SumNetOffSet.ToString("#,##0.00")
             End If
             ''reset grid PL offset
             If oPages.ActivePage.SumPLOffSet = 0 Then
                 oGridOffSet.TextMatrix(m_Row + 2, 8) = ""
             Else
-                oGridOffSet.TextMatrix(m_Row + 2, 8) = CDbl(oPages.ActivePage.SumPLOffSet).ToString("#,##0.00")
+                oGridOffSet.TextMatrix(m_Row + 2, 8) = oPages.ActivePage.SumPLOffSet.ToString("#,##0.00")
             End If
             SetFormatString()
             PictureBox1.Refresh()
