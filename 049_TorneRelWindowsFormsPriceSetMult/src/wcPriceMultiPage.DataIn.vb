@@ -161,7 +161,7 @@ Partial Public Class wcPriceMultiPage
                             ' Compared at two decimals, so 10.004 to 10.001 does not flash.
                             If oPages.ListOfSymbols.IndexOf(oPages.ActivePage) = oPages.ListOfSymbols.IndexOf(oPage) Then
                                 oItem.RefreshTextData(Me)
-                                If Flash AndAlso Format(CDbl(saveLast), "#,##0.00").Equals(Format(CDbl(oItem.Last), "#,##0.00")) = False Then
+                                If Flash AndAlso Format(saveLast, "#,##0.00").Equals(Format(oItem.Last, "#,##0.00")) = False Then
                                     ' Flashes column 2 through clsFlashActive on a 1000 ms timer.
                                     Dim ActiveFlash As Timers.Timer = New Timers.Timer()
                                     Dim objFlashActive = New clsFlashActive(oItem.Row, 2, gDC, oGridList, BgColor, FlashColor)
