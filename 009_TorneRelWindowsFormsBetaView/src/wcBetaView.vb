@@ -1698,16 +1698,16 @@ Public Class wcBetaView
 
                             If (listMarket IsNot Nothing AndAlso listSymbol IsNot Nothing) Then
                                 Dim str As String = oMsg.GetValue(Message.SET_IS.Market)
-                                Dim str2 As String = oMsg.GetValue(Message.SET_IS.IndexCode)
+                                Dim indexCode As String = oMsg.GetValue(Message.SET_IS.IndexCode)
                                 bSet = False
 
                                 If str <> "" AndAlso str.ToUpper = "A" Then
 
-                                    If str2 = "90" OrElse str2 = "95" Then
+                                    If indexCode = "90" OrElse indexCode = "95" Then
 
-                                        If str2 = "90" AndAlso m_SymbolList.ToUpper = "SET100" Then
+                                        If indexCode = "90" AndAlso m_SymbolList.ToUpper = "SET100" Then
                                             bSet = True
-                                        ElseIf str2 = "95" AndAlso m_SymbolList.ToUpper = "SET50" Then
+                                        ElseIf indexCode = "95" AndAlso m_SymbolList.ToUpper = "SET50" Then
                                             bSet = True
                                         End If
 
