@@ -821,26 +821,26 @@ Public Class wcBetaView
     Private Function AddDataOfMarket(ByVal strMarket As String) As Generic.List(Of String)
         Dim listMarket As New Generic.List(Of String)
 
-        Dim bSplit1() As String
-        Dim bSplit2() As String
+        Dim arrEntries() As String
+        Dim arrFields() As String
         Dim strDate As String = ""
         Try
             ' listDateMarket is shared with ChkValueForCalulate, which aligns every other series
             ' to it. The market data must therefore be parsed before the symbol, industry or
             ' sector series.
             listDateMarket.Clear()
-            bSplit1 = strMarket.Split("#")
+            arrEntries = strMarket.Split("#")
 
             ' Values are kept in input order, but dates are inserted at the front, so
             ' listDateMarket holds them reversed; later code reads it only for membership. An
             ' entry without ";" throws, leaving the entries parsed so far in both lists.
-            For i As Integer = 0 To UBound(bSplit1)
-                bSplit2 = bSplit1(i).Split(";")
-                listMarket.Add(bSplit2(1))
-                If IsDate(bSplit2(0)) Then
-                    strDate = CDate(bSplit2(0)).ToString("yyyy-MM-dd")
+            For i As Integer = 0 To UBound(arrEntries)
+                arrFields = arrEntries(i).Split(";")
+                listMarket.Add(arrFields(1))
+                If IsDate(arrFields(0)) Then
+                    strDate = CDate(arrFields(0)).ToString("yyyy-MM-dd")
                 Else
-                    strDate = bSplit2(0)
+                    strDate = arrFields(0)
                 End If
                 listDateMarket.Insert(0, strDate)
             Next
@@ -854,7 +854,7 @@ Public Class wcBetaView
         Dim listData As New Generic.List(Of String)
         Dim strDate As String = ""
         Dim strValue As String = ""
-        Dim bSplit1(), bSplit2() As String
+        Dim arrEntries(), arrFields() As String
 
         Dim dictData As New Dictionary(Of String, String)
         Dim listDateData As New Generic.List(Of String)
@@ -863,15 +863,15 @@ Public Class wcBetaView
         Try
             ' Input is entries separated by "#", each "date;value". An entry without ";" throws on
             ' index 1, and the list returned is empty.
-            bSplit1 = strChk.Split("#")
-            For i As Integer = 0 To UBound(bSplit1)
-                bSplit2 = bSplit1(i).Split(";")
-                If IsDate(bSplit2(0)) Then
-                    strDate = CDate(bSplit2(0)).ToString("yyyy-MM-dd")
+            arrEntries = strChk.Split("#")
+            For i As Integer = 0 To UBound(arrEntries)
+                arrFields = arrEntries(i).Split(";")
+                If IsDate(arrFields(0)) Then
+                    strDate = CDate(arrFields(0)).ToString("yyyy-MM-dd")
                 Else
-                    strDate = bSplit2(0)
+                    strDate = arrFields(0)
                 End If
-                strValue = bSplit2(1)
+                strValue = arrFields(1)
                 ' The date is the dictionary key, so a repeated date throws here. The Catch then
                 ' returns listData, which is still empty at this point.
                 dictData.Add(strDate, strValue)
