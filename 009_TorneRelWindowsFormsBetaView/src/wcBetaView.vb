@@ -858,7 +858,7 @@ Public Class wcBetaView
 
         Dim dictData As New Dictionary(Of String, String)
         Dim listDateData As New Generic.List(Of String)
-        Dim listDateSrting As New Generic.List(Of String)
+        Dim listDateString As New Generic.List(Of String)
 
         Try
             ' Input is entries separated by "#", each "date;value". An entry without ";" throws on
@@ -875,7 +875,7 @@ Public Class wcBetaView
                 ' The date is the dictionary key, so a repeated date throws here. The Catch then
                 ' returns listData, which is still empty at this point.
                 dictData.Add(strDate, strValue)
-                listDateSrting.Insert(0, strDate)
+                listDateString.Insert(0, strDate)
 
                 If listDateMarket.Contains(strDate) Then
                     listDateData.Insert(0, strDate)
@@ -888,7 +888,7 @@ Public Class wcBetaView
             strValue = ""
 
             ' Fills gaps so the result lines up with the market series. For each market date the
-            ' series lacks, the first earlier date in listDateSrting is added, which carries the
+            ' series lacks, the first earlier date in listDateString is added, which carries the
             ' previous value forward when the input is in ascending date order. Example: market
             ' dates 2008-12-01, -02 and -03 with series dates -01 and -03 give -03, -01, -01.
             ' These sort to -01, -01, -03, giving three values with the 1 December value repeated.
@@ -896,8 +896,8 @@ Public Class wcBetaView
             ' shorter than the market list.
             For Each strMarketDate As String In listDateMarket
                 If Not listDateData.Contains(strMarketDate) Then
-                    For a As Integer = 0 To listDateSrting.Count - 1
-                        strDate = listDateSrting(a)
+                    For a As Integer = 0 To listDateString.Count - 1
+                        strDate = listDateString(a)
                         If CDate(strMarketDate) > CDate(strDate) Then
                             listDateData.Add(strDate)
                             Exit For
