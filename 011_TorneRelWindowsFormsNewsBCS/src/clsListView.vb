@@ -35,7 +35,7 @@ Public Class clsListView
                 lvi = lvw.Items.Insert(0, item_title, image_index)
             End If
             If TypeOf (oitem) Is String Then
-                lvi.Tag = CType(oitem, String)
+                lvi.Tag = oitem
             Else
                 lvi.Tag = oitem
             End If
