@@ -84,7 +84,7 @@ Public Class clsListOfItem
         ' Empty or non-numeric text becomes "0", so a deal without a volume or value adds
         ' nothing instead of failing. A value such as "1500" is returned unchanged.
         If Value = "" OrElse IsNumeric(Value) = False Then
-            Value = CStr(0)
+            Value = "0"
         Else
             Value = Value
         End If
