@@ -195,7 +195,7 @@ Partial Public Class wcRanking
                                     ' throw. The "0" default is written into oIm itself, not only
                                     ' into the local.
                                     If oIm.PChg Is Nothing Then
-                                        oIm.PChg = CStr(0)
+                                        oIm.PChg = "0"
                                     End If
                                     PChg = ChkVal(oIm.PChg.ToString)
 
