@@ -50,7 +50,7 @@ namespace TorneRel.Libraries.Warrant
             decimal breakEven = default(decimal);
             decimal breakEvenRatio = default(decimal);
             decimal ratioLessOne = default(decimal);
-            string result = Conversions.ToString(0);
+            string result = "0";
             decimal conversion;
             decimal warrant;
             decimal exercise;
