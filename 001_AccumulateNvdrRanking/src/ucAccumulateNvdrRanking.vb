@@ -361,13 +361,13 @@ Public Class ucAccumulateNvdrRanking
     ''' </summary>
     Public WriteOnly Property SetIProxy() As System.Net.WebProxy
         Set(value As System.Net.WebProxy)
-            DirectCast(ws, HttpWebClientProtocol).Proxy = value
+            ws.Proxy = value
         End Set
     End Property
 
     Public WriteOnly Property SetMyTimeOut() As Integer
         Set(value As Integer)
-            CType(ws, System.Web.Services.Protocols.WebClientProtocol).Timeout = value
+            ws.Timeout = value
         End Set
     End Property
 
@@ -379,7 +379,7 @@ Public Class ucAccumulateNvdrRanking
 
     Public WriteOnly Property SetMySoapVersion() As System.Web.Services.Protocols.SoapProtocolVersion
         Set(value As System.Web.Services.Protocols.SoapProtocolVersion)
-            DirectCast(ws, SoapHttpClientProtocol).SoapVersion = value
+            ws.SoapVersion = value
         End Set
     End Property
 
