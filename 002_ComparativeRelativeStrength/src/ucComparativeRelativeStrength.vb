@@ -446,13 +446,13 @@ Public Class ucComparativeRelativeStrength
     'ผ่าน Proxy
     Public WriteOnly Property SetIProxy() As System.Net.WebProxy
         Set(ByVal value As System.Net.WebProxy)
-            CType(ws, System.Web.Services.Protocols.HttpWebClientProtocol).Proxy = value
+            ws.Proxy = value
         End Set
     End Property
     'Time out
     Public WriteOnly Property SetMyTimeOut() As Integer
         Set(ByVal value As Integer)
-            CType(ws, System.Web.Services.Protocols.WebClientProtocol).Timeout = value
+            ws.Timeout = value
         End Set
     End Property
     'Active connectio
@@ -464,7 +464,7 @@ Public Class ucComparativeRelativeStrength
     'soapprotocol เอามาจาก ws
     Public WriteOnly Property SetMySoapVersion() As System.Web.Services.Protocols.SoapProtocolVersion
         Set(ByVal value As System.Web.Services.Protocols.SoapProtocolVersion)
-            CType(ws, System.Web.Services.Protocols.SoapHttpClientProtocol).SoapVersion = value
+            ws.SoapVersion = value
         End Set
     End Property
     'Http Version เอามาจาก ws
