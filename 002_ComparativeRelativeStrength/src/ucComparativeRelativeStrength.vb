@@ -1913,7 +1913,6 @@ Public Class ucComparativeRelativeStrength
     End Sub
 
     Private Sub buttonInfographic_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonInfographic.CheckedChanged
-        Dim objtest As ToolStripButton = buttonInfographic
 
     End Sub
 
