@@ -2307,7 +2307,7 @@ Public Class ucTradeLineOrder
     End Sub
     Private Sub EditTradeLineOrderProcess(ByVal oitem As TradeLineOrderItem, ByVal OldPrice As Double)
 
-        Dim bChnaged As Boolean = False
+        Dim bChanged As Boolean = False
         Dim dblOldPrice As Double = -1
         Dim itmp As TradeLineOrderItem = Nothing
 
@@ -2325,11 +2325,11 @@ Public Class ucTradeLineOrder
                     If Not mdlMain._dictTradeLineOrders(oitem.symbol).ContainsKey(oitem.price) Then
 
                         mdlMain._dictTradeLineOrders(oitem.symbol).Add(oitem.price, oitem)
-                        bChnaged = True
+                        bChanged = True
 
                     End If
                 End If
-                If bChnaged = False Then
+                If bChanged = False Then
 
                     ' The loop only finds the key; removal waits until after Exit For, because
                     ' changing a Dictionary while enumerating it throws.
