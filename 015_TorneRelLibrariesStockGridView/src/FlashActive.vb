@@ -4,7 +4,7 @@ Public Class FlashActive
     Private oItem As clsItem
     Private oGrid As StockGridList
     Private OldColor As Color
-    Private doFlasg As Boolean
+    Private flashShown As Boolean
     ''' <summary>
     ''' Elapsed fires on a thread-pool thread, so DrawCell runs off the UI thread. The first tick,
     ''' after 500 ms, paints FlashColor. The second tick, at about 1000 ms, restores the color and
@@ -22,11 +22,11 @@ Public Class FlashActive
     Public Sub FlashActive(ByVal sender As Object, ByVal e As ElapsedEventArgs)
         ' The restore uses the grid's BackColor as read on the first tick, not the item's earlier
         ' BackColorMatrix.
-        If doFlasg = False Then
+        If flashShown = False Then
             OldColor = oGrid.BackColor
             oItem.BackColorMatrix = oGrid.FlashColor
             oGrid.DrawCell(oItem)
-            doFlasg = True
+            flashShown = True
         Else
             oItem.BackColorMatrix = OldColor
             oGrid.DrawCell(oItem)

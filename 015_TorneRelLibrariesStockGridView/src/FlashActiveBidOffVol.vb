@@ -5,7 +5,7 @@ Public Class FlashActiveBidOffVol
     Private oGrid As StockGridList
     Dim oColor As Color
     Private OldColor As Color
-    Private doFlasg As Boolean
+    Private flashShown As Boolean
     ''' <summary>
     ''' The flash color is painted at once on the calling thread. The single tick after TimeInterval
     ''' ms restores the grid's BackColor and stops the timer. TimeInterval must be above zero, or
@@ -18,7 +18,7 @@ Public Class FlashActiveBidOffVol
         OldColor = oGrid.BackColor
         oItem.BackColorMatrix = oColor
         oGrid.DrawCell(oItem)
-        doFlasg = True
+        flashShown = True
 
         Dim ActiveTimer1 As New Timers.Timer()
         ActiveTimer1.Enabled = True
