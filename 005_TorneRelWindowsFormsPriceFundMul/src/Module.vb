@@ -542,7 +542,7 @@ Public Class clsSymbol
                 ' These columns carry no direction, so they use the normal colour. The
                 ' timestamp column has its own colour.
                 Dim otherCol As Color = .NormalColor
-                Dim Dici As Color = .NormalColor
+                Dim ncColor As Color = .NormalColor
                 .RefreshFontColor(Row, enumPriceFundCol.Fund_Type, otherCol)
                 .RefreshFontColor(Row, enumPriceFundCol.FullName, otherCol)
                 .RefreshFontColor(Row, enumPriceFundCol.RiskLevel, otherCol)
@@ -550,7 +550,7 @@ Public Class clsSymbol
 
                 .RefreshFontColor(Row, enumPriceFundCol.Return_1m, chg_1m_color)
                 .RefreshFontColor(Row, enumPriceFundCol.Return_1y, chg_1y_color)
-                .RefreshFontColor(Row, enumPriceFundCol.NC, Dici)
+                .RefreshFontColor(Row, enumPriceFundCol.NC, ncColor)
 
 
                 ' The Fund_Type column is filled from FundTypeAsset, and the FullName column
