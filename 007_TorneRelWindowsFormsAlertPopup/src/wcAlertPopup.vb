@@ -350,7 +350,6 @@ Public Class wcAlertPopup
         Try
             Dim i As Byte
             Dim j As Byte
-            Dim kkk As System.Drawing.SizeF
             ' Default widths are percentages of PictureBox1's width. For example, at 967 px column
             ' 2 (19%) comes to 183.73, which is stored as 184 in a Long.
             For i = 1 To arrColWidth.Length - 1
