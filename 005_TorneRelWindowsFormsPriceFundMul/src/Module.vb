@@ -527,14 +527,14 @@ Public Class clsSymbol
                     Else
                         ' Displayed with four decimals and thousands separators. For example,
                         ' 1234.5 shows as "1,234.5000".
-                        .RefreshTextMatrix(Row, enumPriceFundCol.Chg, Format(CDbl(chg), "#,##0.0000"))
+                        .RefreshTextMatrix(Row, enumPriceFundCol.Chg, Format(chg, "#,##0.0000"))
                     End If
                 Else
                     .oGridList.TextUnderlineMatrix(Row, enumPriceFundCol.Chg) = True
                     If PreNav = 0 Then
                         .RefreshTextMatrix(Row, enumPriceFundCol.Chg, "N/A")
                     Else
-                        .RefreshTextMatrix(Row, enumPriceFundCol.Chg, Format(CDbl(PChg), "#,##0.0000"))
+                        .RefreshTextMatrix(Row, enumPriceFundCol.Chg, Format(PChg, "#,##0.0000"))
                     End If
                 End If
 
@@ -697,14 +697,14 @@ Public Class clsSymbol
                     If PreNav = 0 Then
                         .oGridList.TextMatrix(Row, enumPriceFundCol.Chg) = "N/A"
                     Else
-                        .oGridList.TextMatrix(Row, enumPriceFundCol.Chg) = Format(CDbl(chg), "#,##0.0000")
+                        .oGridList.TextMatrix(Row, enumPriceFundCol.Chg) = Format(chg, "#,##0.0000")
                     End If
                 Else
                     .oGridList.TextUnderlineMatrix(Row, enumPriceFundCol.Chg) = True
                     If PreNav = 0 Then
                         .oGridList.TextMatrix(Row, enumPriceFundCol.Chg) = "N/A"
                     Else
-                        .oGridList.TextMatrix(Row, enumPriceFundCol.Chg) = Format(CDbl(PChg), "#,##0.0000")
+                        .oGridList.TextMatrix(Row, enumPriceFundCol.Chg) = Format(PChg, "#,##0.0000")
                     End If
                 End If
 
