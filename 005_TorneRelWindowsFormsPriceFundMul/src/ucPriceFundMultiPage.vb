@@ -1595,7 +1595,7 @@ Public Class ucPriceFundMultiPage
                 Row = oGridList.RowSel
                 Col = oGridList.ColSel
                 If Col = 11 AndAlso e.Button = MouseButtons.Left AndAlso oGridList IsNot Nothing Then
-                    If oGridList.TextMatrix(Row, 1).ToString().Trim() <> "" AndAlso oGridList.TextMatrix(Row, 11).ToString().Trim() <> "" AndAlso oGridList.TextMatrix(Row, 11).ToString().Trim() <> "-" Then
+                    If oGridList.TextMatrix(Row, 1).Trim() <> "" AndAlso oGridList.TextMatrix(Row, 11).Trim() <> "" AndAlso oGridList.TextMatrix(Row, 11).Trim() <> "-" Then
                         ' The URL comes from the model, not from the cell text; Nothing, empty and
                         ' "-" all mean there is no fact sheet.
                         strUrl = oPages.ActivePage.Symbols(Row - 2).FactSheet
