@@ -970,10 +970,10 @@ Public Class wcBlockTrade
                     ' the symbol; a right click elsewhere raises OpenWith with an empty string.
                     If e.Button = MouseButtons.Left AndAlso c = enumCol.SymbolSum Then
                         strSymbol = oGridSum.TextMatrix(iRow, 1)
-                        RaiseEvent Drag(strSymbol.ToString.Trim, oGridSum.ForeColorMatrix(iRow, 1))
+                        RaiseEvent Drag(strSymbol.Trim, oGridSum.ForeColorMatrix(iRow, 1))
                     ElseIf e.Button = MouseButtons.Right Then
                         strSymbol = oGridSum.TextMatrix(iRow, 1)
-                        RaiseEvent OpenWith(strSymbol.ToString.Trim)
+                        RaiseEvent OpenWith(strSymbol.Trim)
                     End If
                 Else
                     If e.Button = MouseButtons.Right Then
@@ -1008,10 +1008,10 @@ Public Class wcBlockTrade
                 If iRow >= 1 AndAlso oGridDeal.TextMatrix(iRow, 2) <> "" AndAlso oGridDeal.TextMatrix(iRow, 2) <> strNoData Then
                     If e.Button = MouseButtons.Left AndAlso c = enumCol.SymbolDeal Then
                         strSymbol = oGridDeal.TextMatrix(iRow, 2)
-                        RaiseEvent Drag(strSymbol.ToString.Trim, oGridDeal.ForeColorMatrix(iRow, 2))
+                        RaiseEvent Drag(strSymbol.Trim, oGridDeal.ForeColorMatrix(iRow, 2))
                     ElseIf e.Button = MouseButtons.Right Then
                         strSymbol = oGridDeal.TextMatrix(iRow, 2)
-                        RaiseEvent OpenWith(strSymbol.ToString.Trim)
+                        RaiseEvent OpenWith(strSymbol.Trim)
                     End If
                 Else
                     If e.Button = MouseButtons.Right Then
