@@ -1143,28 +1143,28 @@ Partial Public Class StockGridList
             ElseIf e.X < MouseDownResizeColumn Then
 
                 If ColumnLeftResize Is Nothing AndAlso ColumnRightResize IsNot Nothing Then
-                    Dim temp As Integer = ColumnRightResize.Width - (MouseDownResizeColumn - e.X)
+                    Dim newWidth As Integer = ColumnRightResize.Width - (MouseDownResizeColumn - e.X)
                     ' Narrowing applies only while the result stays above MinWidthResizeColumn
                     ' (8). A refused step leaves the anchor where it was. Example: with width 20
                     ' and anchor 100, moving to 85 (result 5) is refused; moving back to 90
                     ' (result 10) is then applied.
-                    If ColumnRightResize.Width > MinWidthResizeColumn AndAlso temp > MinWidthResizeColumn Then
-                        ColumnRightResize.Width = temp
+                    If ColumnRightResize.Width > MinWidthResizeColumn AndAlso newWidth > MinWidthResizeColumn Then
+                        ColumnRightResize.Width = newWidth
                         MouseDownResizeColumn = e.X
                     End If
 
                 ElseIf ColumnRightResize Is Nothing AndAlso ColumnLeftResize IsNot Nothing Then
-                    Dim temp As Integer = ColumnLeftResize.Width - (MouseDownResizeColumn - e.X)
-                    If ColumnLeftResize.Width > MinWidthResizeColumn AndAlso temp > MinWidthResizeColumn Then
-                        ColumnLeftResize.Width = temp
+                    Dim newWidth As Integer = ColumnLeftResize.Width - (MouseDownResizeColumn - e.X)
+                    If ColumnLeftResize.Width > MinWidthResizeColumn AndAlso newWidth > MinWidthResizeColumn Then
+                        ColumnLeftResize.Width = newWidth
                         MouseDownResizeColumn = e.X
                     End If
 
                 Else
-                    Dim temp As Integer = ColumnLeftResize.Width - (MouseDownResizeColumn - e.X)
-                    If ColumnLeftResize.Width > MinWidthResizeColumn AndAlso temp > MinWidthResizeColumn Then
+                    Dim newWidth As Integer = ColumnLeftResize.Width - (MouseDownResizeColumn - e.X)
+                    If ColumnLeftResize.Width > MinWidthResizeColumn AndAlso newWidth > MinWidthResizeColumn Then
 
-                        ColumnLeftResize.Width = temp
+                        ColumnLeftResize.Width = newWidth
                         MouseDownResizeColumn = e.X
                     End If
 
@@ -1581,8 +1581,8 @@ Partial Public Class StockGridList
             Return 1
         End If
 
-        Dim temp As Integer = datetime2.CompareTo(datetime1)
-        If temp <> 0 Then Return temp
+        Dim comparison As Integer = datetime2.CompareTo(datetime1)
+        If comparison <> 0 Then Return comparison
 
         Return x.Text.CompareTo(y.Text)
 
@@ -1613,8 +1613,8 @@ Partial Public Class StockGridList
             Return 1
         End If
 
-        Dim temp As Integer = datetime2.CompareTo(datetime1)
-        If temp <> 0 Then Return temp
+        Dim comparison As Integer = datetime2.CompareTo(datetime1)
+        If comparison <> 0 Then Return comparison
 
         Return x.Text.CompareTo(y.Text)
 
@@ -1651,8 +1651,8 @@ Partial Public Class StockGridList
             Return -1
         End If
 
-        Dim temp As Integer = val2.CompareTo(val1)
-        If temp <> 0 Then Return temp
+        Dim comparison As Integer = val2.CompareTo(val1)
+        If comparison <> 0 Then Return comparison
 
         Return x.Text.CompareTo(y.Text)
 
@@ -1691,8 +1691,8 @@ Partial Public Class StockGridList
             Return -1
         End If
 
-        Dim temp As Integer = val2.CompareTo(val1)
-        If temp <> 0 Then Return temp
+        Dim comparison As Integer = val2.CompareTo(val1)
+        If comparison <> 0 Then Return comparison
 
         Return x.Text.CompareTo(y.Text)
 
@@ -1752,8 +1752,8 @@ Partial Public Class StockGridList
             Return -1
         End If
 
-        Dim temp As Integer = val2.CompareTo(val1)
-        If temp <> 0 Then Return temp
+        Dim comparison As Integer = val2.CompareTo(val1)
+        If comparison <> 0 Then Return comparison
 
         Return x.Text.CompareTo(y.Text)
 
@@ -1779,8 +1779,8 @@ Partial Public Class StockGridList
             Return -1
         End If
 
-        Dim temp As Integer = val2.CompareTo(val1)
-        If temp <> 0 Then Return temp
+        Dim comparison As Integer = val2.CompareTo(val1)
+        If comparison <> 0 Then Return comparison
 
         Return x.Text.CompareTo(y.Text)
 
