@@ -475,9 +475,6 @@ Public Class ConditionCollection
             exps = Split(exp, "[[_$_]]")
             Dim bRed As Integer = If(Compare(exps(0)) AndAlso Compare(exps(1)), 1, 0)
             Dim resultTrue As Boolean = bRed = 1
-            If resultTrue Then
-                Dim tmp As Integer = 9
-            End If
             Return resultTrue
         Else
             Return Compare(exp)
