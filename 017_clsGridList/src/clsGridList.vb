@@ -791,7 +791,6 @@ Partial Public Class clsGridList
 
         Try
             Dim ColCount As Long
-            Dim ColRow As Long
 
             ColCount = UBound(Cells) + 1
 
@@ -1163,7 +1162,6 @@ Partial Public Class clsGridList
             Dim Y As Single
             Dim Width As Single = 0
             Dim TotalWidth As Integer
-            Dim TempX As Single
             Dim TempY As Single
 
             gPen = New Pen(m_ColumnBorderColor)
@@ -1311,10 +1309,9 @@ Partial Public Class clsGridList
             Dim Row As Long
             Dim Col As Long
             Dim gFont As Font
-            Dim dWidth, dHeight As SizeF
+            Dim dWidth As SizeF
             Dim gDraw As Graphics = Nothing
             Dim gPen As Pen
-            Dim Rect As Rectangle
             Dim X As Single
             Dim Y As Single
             Dim RowHeight As Double = Nothing
@@ -1348,8 +1345,6 @@ Partial Public Class clsGridList
             Row = 1
             Col = 1
 
-            Dim bDraw As Boolean
-            Dim DrawHeight As Single
 
             Dim LineCount As Integer = 0
 
@@ -1380,7 +1375,6 @@ Partial Public Class clsGridList
     ''' widths into the stored width. Hidden columns take no space and keep their previous edges.
     ''' </summary>
     Public Sub UpdateWidth()
-        Dim Row As Long
         Dim Col As Long
         Dim gFont As Font
         gFont = GetFont()
@@ -1392,7 +1386,6 @@ Partial Public Class clsGridList
         Dim Width As Integer
         Dim X, Y As Single
 
-        Dim DrawHeight As Single
 
 
         X = m_Left
@@ -1432,7 +1425,6 @@ Partial Public Class clsGridList
         Try
 
             Dim RowHeight As Double
-            Dim Col As Long
             Dim I As Integer
             Dim RowOld As Long = 0
             Dim ColOld As Long = 0
