@@ -193,7 +193,6 @@ Partial Public Class wcRanking
         'This sub for draw ranking for stock information  with column for display impact   RankingGroup = 1
         Dim r As Byte
         Dim c As Byte
-        Dim RankingIndex As Byte
         Try
             With oGridList
                 ' Width1 and Width2 are percentages of the picture box width, e.g. Width1 = 10 on
@@ -271,7 +270,6 @@ Partial Public Class wcRanking
         'This sub for draw ranking for stock information  with swing columns   RankingGroup = 4  ( Daily swing )
         Dim r As Byte
         Dim c As Byte
-        Dim RankingIndex As Byte
         Try
             With Me.oGridList
                 .AddColumn("", Width1 * Me.PictureBox1.Width / 100) '1
@@ -431,7 +429,6 @@ Partial Public Class wcRanking
     Private Sub DrawTablePO()
         ' RankingGroup =3   - PO
         Dim r As Byte
-        Dim c As Byte
         Try
             With Me.oGridList
                 If DisplayPOVol Then
