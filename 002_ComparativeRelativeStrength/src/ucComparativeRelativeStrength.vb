@@ -10,7 +10,7 @@ Imports System.Windows.Forms.DataVisualization.Charting
 
 Public Class ucComparativeRelativeStrength
     Private bLoaded As Boolean = False
-    Private bfrist As Boolean = True
+    Private bFirst As Boolean = True
 
     Public WithEvents ws As New wsRef.Service
     Public WithEvents oGridList As StockGridList = Nothing
@@ -924,10 +924,10 @@ Public Class ucComparativeRelativeStrength
         Try
             ' Only the first paint moves the splitter to HeightPlRanking; later paints follow the
             ' splitter where the user leaves it.
-            If bfrist Then
+            If bFirst Then
                 SplitCon.SplitterDistance = HeightPlRanking
                 Me.PictureBoxRanking.Height = HeightPlRanking
-                bfrist = False
+                bFirst = False
             End If
 
             Dim strC As String = "#7bc142"
