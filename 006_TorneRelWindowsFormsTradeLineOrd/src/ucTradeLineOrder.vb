@@ -342,11 +342,7 @@ Public Class ucTradeLineOrder
     End Property
     Public Property SetMySoapVersion() As System.Web.Services.Protocols.SoapProtocolVersion
         Get
-            Dim oRet As System.Web.Services.Protocols.SoapProtocolVersion
-
-            oRet = CType(CInt(bSetMySoapVersion), System.Web.Services.Protocols.SoapProtocolVersion)
-
-            Return oRet
+            Return bSetMySoapVersion
         End Get
         Set(ByVal value As System.Web.Services.Protocols.SoapProtocolVersion)
             bSetMySoapVersion = value
