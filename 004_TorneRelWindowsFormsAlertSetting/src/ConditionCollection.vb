@@ -474,8 +474,7 @@ Public Class ConditionCollection
         If InStr(exp, "[[_$_]]", CompareMethod.Text) > 0 Then
             exps = Split(exp, "[[_$_]]")
             Dim bRed As Integer = If(Compare(exps(0)) AndAlso Compare(exps(1)), 1, 0)
-            Dim resultTrue As Boolean = bRed = 1
-            Return resultTrue
+            Return bRed = 1
         Else
             Return Compare(exp)
         End If
