@@ -190,8 +190,7 @@ Public Class wcNewsBCS
     Public Sub GetWebService()
         Try
             If Me.InvokeRequired Then
-                Dim oScc As New GetWebServiceHandler(AddressOf GetWebServiceBrokerNews)
-                Me.Invoke(oScc)
+                Me.Invoke(New GetWebServiceHandler(AddressOf GetWebServiceBrokerNews))
             Else
                 GetWebServiceBrokerNews()
             End If
