@@ -482,7 +482,7 @@ Public Class wcNewsBCS
                             oListOfMsgs.Add(oNewsItem)
                         ElseIf mystring2.Length >= 18 Then
                             Dim oitem As New NewsBarTradeLineItem
-                            Dim kk As Integer = -1
+                            Dim imageIndex As Integer = -1
                             Dim strTimestamp2 As String
 
                             strTitle = Decode(mystring2(1))
@@ -528,7 +528,7 @@ Public Class wcNewsBCS
                                 strTimestamp2 = CDate(strTimestamp).ToString("HH:mm")
                             End Try
 
-                            oListView.ListViewMakeRowBCS(ListViewNews, kk, "TRADE_LINE_ORDER_" & strId & ";", New String() {strTitle}).Tag = oitem
+                            oListView.ListViewMakeRowBCS(ListViewNews, imageIndex, "TRADE_LINE_ORDER_" & strId & ";", New String() {strTitle}).Tag = oitem
                         End If
                     End If
                 Next
@@ -577,7 +577,7 @@ Public Class wcNewsBCS
     End Sub
 
     Private Sub AddTradeLineOrderProcess(ByVal oitem As NewsBarTradeLineItem)
-        Dim kk As Integer = -1
+        Dim imageIndex As Integer = -1
         Dim oListItem As ListViewItem
         Dim strKey As String = ""
         Dim strTitle As String = ""
@@ -588,7 +588,7 @@ Public Class wcNewsBCS
 
             If m_Flash Then
 
-                oListItem = oListView.ListViewDataIn(ListViewNews, kk, strKey, strTitle, oitem)
+                oListItem = oListView.ListViewDataIn(ListViewNews, imageIndex, strKey, strTitle, oitem)
                 oListItem.BackColor = m_BgColor
 
                 Dim tmr As New System.Timers.Timer
@@ -597,7 +597,7 @@ Public Class wcNewsBCS
                 tmr.Interval = m_FlashInterval
                 AddHandler tmr.Elapsed, AddressOf clsFlash.ActiveFlash
             Else
-                oListView.ListViewDataIn(ListViewNews, kk, strKey, strTitle, strKey).Tag = oitem
+                oListView.ListViewDataIn(ListViewNews, imageIndex, strKey, strTitle, strKey).Tag = oitem
 
             End If
 
@@ -699,7 +699,7 @@ Public Class wcNewsBCS
 
                 Dim mystring() As String = Nothing
 
-                Dim kk As Integer = -1
+                Dim imageIndex As Integer = -1
                 Dim strId As String = ""
 
                 strTimestamp = oMsg.GetValue(Message.NEWS_NH.news_time)
@@ -720,7 +720,7 @@ Public Class wcNewsBCS
                 ' The alert is raised before the item is stored or shown. Hashtable returns
                 ' Nothing for an unknown service, so the event can carry a Nothing service name.
                 If strAlert = "Y" Then
-                    kk = 9
+                    imageIndex = 9
                     RaiseEvent AlertMessage(strId, ListOfService(strService.Replace(";", "")), strTitle)
                 End If
 
@@ -761,7 +761,7 @@ Public Class wcNewsBCS
                     .lang = t_Lang
                     .service_id = t_ServiceId
                     .timestamp = t_Timestamp
-                    .img_idx = kk
+                    .img_idx = imageIndex
                     .service_name = ListOfService(.service_id)
                 End With
 
@@ -774,7 +774,7 @@ Public Class wcNewsBCS
                     ' Split(" ")(1) needs a space in the raw timestamp. Without one this throws
                     ' after the item is already in oListOfMsgs, so the item is stored but gets no
                     ' row.
-                    oListItem = oListView.ListViewDataIn(ListViewNews, kk, "B" & strId & ";" & strTimestamp & ";" & strLang, strTimestamp.Split(" ")(1) & " [ " & ListOfService(strService.Replace(";", "")) & " ]" & " " & strTitle, "B" & strId)
+                    oListItem = oListView.ListViewDataIn(ListViewNews, imageIndex, "B" & strId & ";" & strTimestamp & ";" & strLang, strTimestamp.Split(" ")(1) & " [ " & ListOfService(strService.Replace(";", "")) & " ]" & " " & strTitle, "B" & strId)
                     oListItem.BackColor = m_BgColor
                     ' System.Timers.Timer raises Elapsed on a thread-pool thread, not the UI
                     ' thread. The colours are Color structures, so the flash keeps the values it
@@ -785,7 +785,7 @@ Public Class wcNewsBCS
                     tmr.Interval = m_FlashInterval
                     AddHandler tmr.Elapsed, AddressOf clsFlash.ActiveFlash
                 Else
-                    oListItem = oListView.ListViewDataIn(ListViewNews, kk, "B" & strId & ";" & strTimestamp & ";" & strLang, strTimestamp.Split(" ")(1) & " [ " & ListOfService(strService.Replace(";", "")) & " ]" & " " & strTitle, "B" & strId)
+                    oListItem = oListView.ListViewDataIn(ListViewNews, imageIndex, "B" & strId & ";" & strTimestamp & ";" & strLang, strTimestamp.Split(" ")(1) & " [ " & ListOfService(strService.Replace(";", "")) & " ]" & " " & strTitle, "B" & strId)
                 End If
 
                 ListViewNews.ResumeLayout(True)
