@@ -1084,12 +1084,12 @@ Public Class ucComparativeRelativeStrength
     Private Function calFontSize(ByVal font As Font, ByVal heightPic As Integer, ByVal e As System.Drawing.Graphics) As Object
         Dim g As Graphics = e
         Dim i As Single
-        Dim ObjStr As SizeF
+        Dim textSize As SizeF
 
         Try
             For i = 1 To font.Size - 1
-                ObjStr = g.MeasureString("test", font)
-                If ObjStr.Height < heightPic / 2 Then
+                textSize = g.MeasureString("test", font)
+                If textSize.Height < heightPic / 2 Then
                     Exit For
                 Else
                     Dim oldFont As Font = font
