@@ -2143,8 +2143,7 @@ Public Class ucComparativeRelativeStrength
             _g.Dispose()
 
             _img.Save(memStream, Imaging.ImageFormat.Png)
-            Dim byte_ As Byte() = memStream.ToArray()
-            Str64 = Convert.ToBase64String(byte_)
+            Str64 = Convert.ToBase64String(memStream.ToArray())
 
         Catch ex As Exception
             AddErrorToLog(MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)
