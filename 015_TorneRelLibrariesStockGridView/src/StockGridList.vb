@@ -634,10 +634,10 @@ Partial Public Class StockGridList
                 End If
 
                 For i As Integer = ItemsSort.Count - 1 To 0 Step -1
-                    Dim tt = col.Items(ItemsSort(i))
-                    If tt.doMeargeCol = False AndAlso tt.doMeargeRow = False Then
-                        If tt.RectTemp.Contains(X, Y) Then
-                            RowSel = col.Items.IndexOf(tt) + StepFirstRow
+                    Dim cellItem = col.Items(ItemsSort(i))
+                    If cellItem.doMeargeCol = False AndAlso cellItem.doMeargeRow = False Then
+                        If cellItem.RectTemp.Contains(X, Y) Then
+                            RowSel = col.Items.IndexOf(cellItem) + StepFirstRow
                             ColSel = Columns.IndexOf(col) + StepFirstCol
                             Return True
                         End If
