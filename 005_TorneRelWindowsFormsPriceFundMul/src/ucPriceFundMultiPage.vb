@@ -1404,13 +1404,13 @@ Public Class ucPriceFundMultiPage
     ''' Compare compare value and input value, if input value is more than compare value then return up color, if input value is less than compare value then return down value else return no change color.
     ''' </summary>
     Public Function GetCompareColor(ByVal CompareValue As Double, ByVal InputValue As String) As Color
-        Dim IsNum As Double
+        Dim dblInputValue As Double
         If IsNumeric(InputValue) = True Then
-            IsNum = InputValue
+            dblInputValue = InputValue
         End If
-        If IsNum > CompareValue Then
+        If dblInputValue > CompareValue Then
             Return oUpColor
-        ElseIf IsNum < CompareValue Then
+        ElseIf dblInputValue < CompareValue Then
             Return oDownColor
         Else
             Return oNoChgColor
