@@ -458,7 +458,7 @@ Partial Public Class wcThreeBBO
 
                                 ' Compared as "#,##0.00" text, so only a change visible at two
                                 ' decimals flashes cell 2,2.
-                                If CDbl(o3BBO.Last).ToString("#,##0.00") <> CDbl(OldLast).ToString("#,##0.00") Then
+                                If CDbl(o3BBO.Last).ToString("#,##0.00") <> OldLast.ToString("#,##0.00") Then
                                     If Flash Then
                                         oGridList.FlashActive(2, 2)
                                     End If
@@ -614,7 +614,7 @@ Partial Public Class wcThreeBBO
                                 Call o3BBO.RefreshTextMatrix(Me)
 
                                 If Flash Then
-                                    If Format(CDbl(OldLast), "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
+                                    If Format(OldLast, "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
                                         ' Cell 6,1 flashes when the underlying last changes at two
                                         ' decimals.
                                         Call oGridList.FlashActive(6, 1)
