@@ -584,7 +584,7 @@ Partial Public Class wcThreeBBO
                                 SetFontColor()
                                 o3BBO.RefreshTextMatrix(Me)
                                 If Flash Then
-                                    If Format(CDbl(curLast), "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
+                                    If Format(curLast, "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
                                         oGridList.FlashActive(6, 1)
                                     End If
                                 End If
@@ -616,7 +616,7 @@ Partial Public Class wcThreeBBO
                                         SetFontColor()
                                         o3BBO.RefreshTextMatrix(Me)
                                         If Flash Then
-                                            If Format(CDbl(curLast), "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
+                                            If Format(curLast, "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
                                                 oGridList.FlashActive(6, 1)
                                             End If
                                         End If
@@ -644,7 +644,7 @@ Partial Public Class wcThreeBBO
                                 SetFontColor()
                                 o3BBO.RefreshTextMatrix(Me)
                                 If Flash Then
-                                    If Format(CDbl(curLast), "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
+                                    If Format(curLast, "#,##0.00") <> Format(CDbl(o3BBO.UnderLyingLast), "#,##0.00") Then
                                         oGridList.FlashActive(6, 1)
                                     End If
                                 End If

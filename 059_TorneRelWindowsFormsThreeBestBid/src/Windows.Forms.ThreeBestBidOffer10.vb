@@ -778,7 +778,7 @@ Partial Public Class wcThreeBBO
 
                             ' The flash compares Last at two decimals, so changes below 0.005 do
                             ' not flash cell (2,2).
-                            If (CDbl(o3BBO.Last).ToString("#,##0.00") <> CDbl(bTemp).ToString("#,##0.00")) Then
+                            If (CDbl(o3BBO.Last).ToString("#,##0.00") <> bTemp.ToString("#,##0.00")) Then
                                 If Flash Then
                                     oGridList.FlashActive(2, 2)
                                 End If

@@ -479,12 +479,12 @@ Public Class cls3BBO
                 ' shows as "1,234.57". Cash value is shown as a whole number.
                 If (.BidOfferType = enumBidOfferType.BBOTfex) Then
                     v = CDbl(Me.AccVal) / 1000.0
-                    .RefreshTextMatrix(12, 4, Format(CDbl(v), "#,##0.00"))
+                    .RefreshTextMatrix(12, 4, Format(v, "#,##0.00"))
                 End If
 
                 If (.BidOfferType = enumBidOfferType.BBOSet) Then
                     v = CDbl(Me.AccVal)
-                    .RefreshTextMatrix(12, 4, Format(CDbl(v), "#,##0"))
+                    .RefreshTextMatrix(12, 4, Format(v, "#,##0"))
                 End If
                 ' Time returns "-" when no time is set, so this cell is never blank.
                 .RefreshTextMatrix(10, 1, Me.Time)
@@ -821,7 +821,7 @@ Public Class cls3BBO
                         ' already rounded. With Last "12.345" the format has two decimals, so a
                         ' cell showing "12.35" parses to 12.35 and is not underlined. Zero, empty
                         ' and non-numeric cells are never underlined.
-                        If (dblColTextMatrix2 <> 0) AndAlso (CDbl(dblColTextMatrix2) = CDbl(Me.Last)) Then
+                        If (dblColTextMatrix2 <> 0) AndAlso (dblColTextMatrix2 = CDbl(Me.Last)) Then
                             .RefreshTextUnderlineMatrix(row, 2, True)
                         Else
                             .RefreshTextUnderlineMatrix(row, 2, False)
@@ -831,7 +831,7 @@ Public Class cls3BBO
                         If (.oGridList.TextMatrix(row, 3) <> "") AndAlso IsNumeric(.oGridList.TextMatrix(row, 3)) Then
                             dblColTextMatrix3 = CDbl(.oGridList.TextMatrix(row, 3))
                         End If
-                        If (dblColTextMatrix3 <> 0) AndAlso (CDbl(dblColTextMatrix3) = CDbl(Me.Last)) Then
+                        If (dblColTextMatrix3 <> 0) AndAlso (dblColTextMatrix3 = CDbl(Me.Last)) Then
                             .RefreshTextUnderlineMatrix(row, 3, True)
                         Else
                             .RefreshTextUnderlineMatrix(row, 3, False)
@@ -1365,12 +1365,12 @@ Public Class cls3BBO
                 ' shown whole.
                 If (.BidOfferType = enumBidOfferType.BBOTfex) Then
                     v = CDbl(Me.AccVal) / 1000.0
-                    .oGridList.TextMatrix(12, 4) = Format(CDbl(v), "#,##0.00")
+                    .oGridList.TextMatrix(12, 4) = Format(v, "#,##0.00")
                 End If
 
                 If (.BidOfferType = enumBidOfferType.BBOSet) Then
                     v = CDbl(Me.AccVal)
-                    .oGridList.TextMatrix(12, 4) = Format(CDbl(v), "#,##0")
+                    .oGridList.TextMatrix(12, 4) = Format(v, "#,##0")
                 End If
                 .oGridList.TextMatrix(10, 1) = Me.Time
 
