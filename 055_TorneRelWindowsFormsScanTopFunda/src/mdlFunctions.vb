@@ -91,7 +91,7 @@ Module mdlFunctions
             ' Input is uppercased, so "DRx" from GetSymbolTypeIndex matches "DRX" here. Cases
             ' built from variables only match when the variable is itself uppercase, which is why
             ' strSETExcludeDW is uppercased.
-            Select Case strType.ToString.ToUpper
+            Select Case strType.ToUpper
                 Case "ALL"
                     eSymbolType = enumSymbolType.TypeAll
                 Case "SECTOR"
