@@ -64,7 +64,7 @@ Partial Public Class frmConditionSetting
             ' Every item between ";" separators becomes one combo entry, including the separator
             ' lines themselves.
             arrySymbolType = Split(strSymbolType, ";", -1, CompareMethod.Text)
-            Select Case strName.ToString.ToUpper
+            Select Case strName.ToUpper
                 Case "ALL_MARKET", "ALL MARKET", "ALL"
                     strName = "ALL MARKET"
                 Case "ALL_SECTOR"

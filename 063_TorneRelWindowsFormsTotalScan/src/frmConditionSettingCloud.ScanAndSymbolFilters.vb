@@ -397,7 +397,7 @@ Partial Public Class frmConditionSettingCloud
 
             ' Maps enum names to the text shown in the list, e.g. ALL_MARKET to "ALL MARKET",
             ' because SelectedItem below only matches exact item text.
-            If strSelection.ToString.ToUpper = "ALL_MARKET" OrElse strSelection.ToString.ToUpper = "ALL MARKET" OrElse strSelection.ToString.ToUpper = "ALL" Then
+            If strSelection.ToUpper = "ALL_MARKET" OrElse strSelection.ToUpper = "ALL MARKET" OrElse strSelection.ToUpper = "ALL" Then
                 strSelection = "ALL MARKET"
             ElseIf strSelection.ToUpper = "ALL_SECTOR" Then
                 strSelection = "ALL SECTOR"
