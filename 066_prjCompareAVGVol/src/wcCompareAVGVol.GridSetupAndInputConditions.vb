@@ -429,13 +429,13 @@ Partial Public Class wcCompareAVGVol
                     ' slots in this order, even when a filter is blank, or every later field
                     ' shifts.
                     strSQL = strDateTime & "|" & mdlFunctions.ConvertToMillion(Me.AvgVal5) & "|" & Me.PCMPR & "|" & Me.PBuyVol & "|" & Me.PSellVol & "|" & Me.PChg & "|" & ExcludeDW.ToString & "|" & Me.PChgSymbol & "|" & ExcludeDR.ToString & "|" & ExcludeW.ToString & "|" & ExcludeETF.ToString
-                    ws.ReturnValueAsync(m_KeyAuth, "083", CStr(strSQL))
+                    ws.ReturnValueAsync(m_KeyAuth, "083", strSQL)
                 Else
                     ' Earlier-day pages ignore the filter boxes. The average slot is fixed at
                     ' 10000 and the four percent slots are sent empty, while the %Chg symbol and
                     ' the exclude flags still apply.
                     strSQL = strDateTime & "|10000|||||" & ExcludeDW.ToString & "|" & Me.PChgSymbol & "|" & ExcludeDR.ToString & "|" & ExcludeW.ToString & "|" & ExcludeETF.ToString
-                    ws.ReturnValueAsync(m_KeyAuth, "083", CStr(strSQL))
+                    ws.ReturnValueAsync(m_KeyAuth, "083", strSQL)
                 End If
 
                 ' Cleared here so later calls skip the request until FlagGetWs is True again. The

@@ -88,7 +88,7 @@ Partial Public Class wcCompareAVGVol
                         ' ColWidth holds percentages, not pixels.
                         lngTempColWidth = ColWidth(i) * PictureBox1.Width / 100
                         lngTempColWidth = Math.Round(lngTempColWidth)
-                        If (Math.Round(CDbl(lngTempColWidth))) < CDbl(arrMinWidthCol(i)) Then
+                        If (Math.Round(lngTempColWidth)) < CDbl(arrMinWidthCol(i)) Then
                             lngTempColWidth = arrMinWidthCol(i)
                         End If
                         oGridVertical.ColumnWidth(i) = lngTempColWidth
@@ -108,7 +108,7 @@ Partial Public Class wcCompareAVGVol
                             ' percent of 800 is 80, and half of that is 40. If the minimum is 50,
                             ' the column gets 50.
                             lngTempColWidth = Math.Round(lngTempColWidth) / 2
-                            If CDbl(lngTempColWidth) < CDbl(arrMinWidthCol(j)) Then
+                            If lngTempColWidth < CDbl(arrMinWidthCol(j)) Then
                                 lngTempColWidth = CDbl(arrMinWidthCol(j))
 
                             End If
