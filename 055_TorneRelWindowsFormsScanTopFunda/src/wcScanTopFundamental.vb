@@ -1434,7 +1434,6 @@ Public Class wcScanTopFundamental
     Private Sub SetSortHeaderBgColor()
         Dim bIsResetSorting As Boolean = True
         Dim oColumnScan As clsColumnScan
-        Dim intIndex As String = ""
         Try
             For Each oColumnScan In dictIncrease.Values
                 ' Highlighting depends on the text in header row 1, so a column counts as active
