@@ -184,7 +184,6 @@ Partial Public Class frmConditionSetting
     ''' </summary>
     Private Function IsTechnicalConditions()
         Dim bResult As Boolean = True
-        Dim Options As enumOptions
         Dim vbOption As Boolean
         Dim cfg As clsConfiguration = Nothing
         Try
@@ -217,9 +216,9 @@ Partial Public Class frmConditionSetting
                 End Select
 
             Else
-                ' vbOption is set to Options.True; the alert after the Try runs only when vbOption
-                ' equals Options.False.
-                vbOption = Options.True
+                ' vbOption is set to enumOptions.True; the alert after the Try runs only when vbOption
+                ' equals enumOptions.False.
+                vbOption = enumOptions.True
                 bResult = False
                 MsgBox("Invalid condition value.", vbExclamation, "Alert Warning")
                 If cfg IsNot Nothing Then
@@ -242,7 +241,7 @@ Partial Public Class frmConditionSetting
 
         ' Failures found in the mode checks above have no alert of their own; it is shown here,
         ' with focus chosen by the indicator's compare mode.
-        If bResult = False AndAlso vbOption = Options.False Then
+        If bResult = False AndAlso vbOption = enumOptions.False Then
             MsgBox("Invalid condition value.", vbExclamation, "Alert Warning")
             If cfg IsNot Nothing Then
                 If cfg.Mode = enumCompareMode.VALUEONLY Then
@@ -264,8 +263,7 @@ Partial Public Class frmConditionSetting
 
     Private Function IsValuationConditions() As Boolean
         Dim bResult As Boolean = True
-        Dim Options As enumOptions
-        Dim vbOption As Boolean = Options.False
+        Dim vbOption As Boolean = enumOptions.False
         Try
             Dim cfg As clsConfiguration = Nothing
             Dim bEnable As Boolean = Me.cmbIndicatorDisplayPeriods3.Enabled
@@ -329,7 +327,7 @@ Partial Public Class frmConditionSetting
             Else
                 ' With no valuation item selected, the message and focus are handled here and the
                 ' check returns False.
-                vbOption = Options.True
+                vbOption = enumOptions.True
                 bResult = False
                 MsgBox("Invalid condition value.", MsgBoxStyle.Exclamation, "Alert Warning")
                 txtFields1.Focus()
