@@ -128,7 +128,7 @@ Public Class wcScanBuySellTrend
     ''' </summary>
     Private Sub DrawTable()
 
-        Dim byteCol, byteRow As Byte
+        Dim byteCol As Byte
         Dim intRow As Integer
 
         Try
