@@ -522,7 +522,7 @@ Partial Public Class wcThreeBBO
         If strRet Is Nothing Then strRet = ""
         strRet = strRet.Trim
         If strRet <> "" Then
-            Dim strResults(), strTxtRet As String
+            Dim strResults() As String
             strResults = Nothing
             strResults = Split(strRet, ",", -1, CompareMethod.Text)
             strRet = ""
