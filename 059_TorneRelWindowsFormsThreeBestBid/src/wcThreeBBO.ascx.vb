@@ -1076,7 +1076,6 @@ Partial Public Class wcThreeBBO
     ''' </summary>
     Private Sub SetGraphPosition()
 
-        Dim dColTitleFontSize As Double
         Dim dDataFontSize As Double
         Try
 
