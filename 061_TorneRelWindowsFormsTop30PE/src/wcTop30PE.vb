@@ -910,7 +910,6 @@ Public Class wcTop30PE
     Private Sub InitialSymbolType()
         Dim strListOfSymbolType As String = "ALL;SET;SET50;SET100;MAI;INDUSTRY;SECTOR"
         Dim arrListOfSymbolType() As String = Nothing
-        Dim i As Byte
         Try
             arrListOfSymbolType = Split(strListOfSymbolType, ";")
             tscmbSymbolType.Items.Clear()
@@ -938,7 +937,6 @@ Public Class wcTop30PE
         Dim i As Byte
         Dim industryData As clsSymbolType
         Dim industryData2 As clsSymbolType
-        Dim key As String
         Try
             ' The list is parsed only once, while dictIndustry is empty. Each entry is
             ' "name;number". Empty entries are skipped, and for duplicate names the first entry
@@ -992,7 +990,6 @@ Public Class wcTop30PE
         Dim i As Byte
         Dim sectorData As clsSymbolType
         Dim sectorData2 As clsSymbolType
-        Dim key As String
         Try
             ' Same rules as InitialIndustry: parsed once, "name;number" entries, first duplicate
             ' wins.
