@@ -530,7 +530,7 @@ Partial Public Class wcCompareAVGVol
     ''' </summary>
     Private Sub SetAvgColor()
         ' A row count above 255 does not fit the Byte counter and ends in the catch.
-        Dim i, iVerIndex As Byte
+        Dim i As Byte
         Dim oException As Exception
         Try
             Select Case m_CompareAvgType
@@ -555,7 +555,7 @@ Partial Public Class wcCompareAVGVol
     ''' </summary>
     Private Sub SetValueColor()
 
-        Dim i, iVerIndex As Byte
+        Dim i As Byte
         Dim oException As Exception
         Try
             Select Case m_CompareAvgType
@@ -579,7 +579,7 @@ Partial Public Class wcCompareAVGVol
     ''' Volume is drawn in both column 4 and column 8, so both are recoloured together.
     ''' </summary>
     Private Sub SetVolumeColor()
-        Dim i, iVerIndex As Byte
+        Dim i As Byte
         Dim oException As Exception
         Try
             Select Case m_CompareAvgType
