@@ -541,23 +541,23 @@ Public Class cls3BBO
                                 .RefreshTextMatrix(6, 2, "N/A")
                             End If
 
-                            Dim dblIndexColor As Color
+                            Dim oIndexColor As Color
                             ' A zero settle gets the no-change colour. Limits are tested before
                             ' the comparison with PriorSettle, so a settle at the ceiling or floor
                             ' always shows the limit colour.
                             If ChkVal(Settle) = 0 Then
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             ElseIf ChkVal(Settle) = Ceiling Then
-                                dblIndexColor = .CeilingColor
+                                oIndexColor = .CeilingColor
                             ElseIf ChkVal(Settle) = Floor Then
-                                dblIndexColor = .FloorColor
+                                oIndexColor = .FloorColor
                             Else
-                                dblIndexColor = .GetCompareColor(CDbl(ChkVal(PriorSettle)), CDbl(ChkVal(Settle)))
+                                oIndexColor = .GetCompareColor(CDbl(ChkVal(PriorSettle)), CDbl(ChkVal(Settle)))
                             End If
 
 
-                            .RefreshFontColor(3, 4, dblIndexColor)
-                            .RefreshFontColor(4, 4, dblIndexColor)
+                            .RefreshFontColor(3, 4, oIndexColor)
+                            .RefreshFontColor(4, 4, oIndexColor)
 
                             .oGridList.TextUnderlineMatrix(4, 3) = False
 
@@ -739,7 +739,7 @@ Public Class cls3BBO
         Try
             If Not wc3BBO.o3BBO Is Nothing Then
                 With wc3BBO
-                    Dim dblIndexColor As Color = Nothing
+                    Dim oIndexColor As Color = Nothing
                     ' Clearing the format here makes the decimal count be chosen again from the
                     ' newly loaded Last. RefreshTextMatrix only picks a format while oFormatString
                     ' is empty, so every later refresh keeps the decimals decided at load.
@@ -792,29 +792,29 @@ Public Class cls3BBO
                     ' are tested before any comparison, so a last at the ceiling or floor always
                     ' shows the limit colour.
                     If CDbl(Last) = 0 OrElse (Prev = 0 AndAlso IPO = 0) Then
-                        dblIndexColor = .NoChgColor
+                        oIndexColor = .NoChgColor
                     ElseIf CDbl(Last) = Ceiling Then
-                        dblIndexColor = .CeilingColor
+                        oIndexColor = .CeilingColor
                     ElseIf CDbl(Last) = Floor Then
-                        dblIndexColor = .FloorColor
+                        oIndexColor = .FloorColor
                     Else
                         ' SET compares against Prev, falling back to IPO. Other boards compare
                         ' against PriorSettle.
                         If .BidOfferType = enumBidOfferType.BBOSet Then
                             If Prev <> 0 Then
-                                dblIndexColor = .GetCompareColor(Prev, Last)
+                                oIndexColor = .GetCompareColor(Prev, Last)
                             ElseIf IPO <> 0 Then
-                                dblIndexColor = .GetCompareColor(IPO, Last)
+                                oIndexColor = .GetCompareColor(IPO, Last)
                             Else
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             End If
                         Else
-                            dblIndexColor = .GetCompareColor(PriorSettle, CDbl(Last))
+                            oIndexColor = .GetCompareColor(PriorSettle, CDbl(Last))
                         End If
                     End If
 
-                    .oGridList.ForeColorMatrix(2, 1) = dblIndexColor
-                    .oGridList.ForeColorMatrix(2, 2) = dblIndexColor
+                    .oGridList.ForeColorMatrix(2, 1) = oIndexColor
+                    .oGridList.ForeColorMatrix(2, 2) = oIndexColor
 
                     ' The change and percent change are coloured against zero, so their sign
                     ' decides the colour. SET with neither Prev nor IPO gets the no-change colour.
@@ -866,16 +866,16 @@ Public Class cls3BBO
                         ' CDbl(Settle) throws for non-numeric text. The default "0.00" keeps the
                         ' first load on the no-change path.
                         If CDbl(Settle) = 0 Then
-                            dblIndexColor = .NoChgColor
+                            oIndexColor = .NoChgColor
                         ElseIf CDbl(Settle) = Ceiling Then
-                            dblIndexColor = .CeilingColor
+                            oIndexColor = .CeilingColor
                         ElseIf CDbl(Settle) = Floor Then
-                            dblIndexColor = .FloorColor
+                            oIndexColor = .FloorColor
                         Else
-                            dblIndexColor = .GetCompareColor(CDbl(ChkVal(PriorSettle)), CDbl(Settle))
+                            oIndexColor = .GetCompareColor(CDbl(ChkVal(PriorSettle)), CDbl(Settle))
                         End If
-                        .oGridList.ForeColorMatrix(3, 4) = dblIndexColor
-                        .oGridList.ForeColorMatrix(4, 4) = dblIndexColor
+                        .oGridList.ForeColorMatrix(3, 4) = oIndexColor
+                        .oGridList.ForeColorMatrix(4, 4) = oIndexColor
                     End If
 
                     .oGridList.ForeColorMatrix(9, 2) = .CeilingColor
@@ -1136,16 +1136,16 @@ Public Class cls3BBO
                             End If
                             .oGridList.ForeColorMatrix(4, 3) = .NormalColor
                             If Not IsNumeric(PO) OrElse BasePrice = 0 OrElse CDbl(PO) = 0 Then
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             ElseIf CDbl(PO) = Ceiling Then
-                                dblIndexColor = .CeilingColor
+                                oIndexColor = .CeilingColor
                             ElseIf CDbl(PO) = Floor Then
-                                dblIndexColor = .FloorColor
+                                oIndexColor = .FloorColor
                             Else
-                                dblIndexColor = .GetCompareColor(BasePrice, PO)
+                                oIndexColor = .GetCompareColor(BasePrice, PO)
                             End If
 
-                            .oGridList.ForeColorMatrix(4, 4) = dblIndexColor
+                            .oGridList.ForeColorMatrix(4, 4) = oIndexColor
 
                             .oGridList.ForeColorMatrix(8, 1) = .VolumeColor
                             .oGridList.ForeColorMatrix(8, 2) = .VolumeColor
@@ -1208,21 +1208,21 @@ Public Class cls3BBO
 
                             'High52wk
                             If High52wk = 0 OrElse (Prev = 0 AndAlso IPO = 0) Then
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             ElseIf CDbl(High52wk) = Ceiling Then
-                                dblIndexColor = .CeilingColor
+                                oIndexColor = .CeilingColor
                             ElseIf CDbl(High52wk) = Floor Then
-                                dblIndexColor = .FloorColor
+                                oIndexColor = .FloorColor
                             Else
                                 If Prev <> 0 Then
-                                    dblIndexColor = .GetCompareColor(Prev, High52wk)
+                                    oIndexColor = .GetCompareColor(Prev, High52wk)
                                 ElseIf IPO <> 0 Then
-                                    dblIndexColor = .GetCompareColor(IPO, High52wk)
+                                    oIndexColor = .GetCompareColor(IPO, High52wk)
                                 Else
-                                    dblIndexColor = .NoChgColor
+                                    oIndexColor = .NoChgColor
                                 End If
                             End If
-                            .oGridList.ForeColorMatrix(6, 1) = dblIndexColor
+                            .oGridList.ForeColorMatrix(6, 1) = oIndexColor
                             If High52wk > 0 Then
                                 .oGridList.TextMatrix(6, 1) = Format(High52wk, oFormatString)
                             Else
@@ -1231,21 +1231,21 @@ Public Class cls3BBO
 
                             'Low52wk
                             If Low52wk = 0 OrElse (Prev = 0 AndAlso IPO = 0) Then
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             ElseIf CDbl(Low52wk) = Ceiling Then
-                                dblIndexColor = .CeilingColor
+                                oIndexColor = .CeilingColor
                             ElseIf CDbl(Low52wk) = Floor Then
-                                dblIndexColor = .FloorColor
+                                oIndexColor = .FloorColor
                             Else
                                 If Prev <> 0 Then
-                                    dblIndexColor = .GetCompareColor(Prev, Low52wk)
+                                    oIndexColor = .GetCompareColor(Prev, Low52wk)
                                 ElseIf IPO <> 0 Then
-                                    dblIndexColor = .GetCompareColor(IPO, Low52wk)
+                                    oIndexColor = .GetCompareColor(IPO, Low52wk)
                                 Else
-                                    dblIndexColor = .NoChgColor
+                                    oIndexColor = .NoChgColor
                                 End If
                             End If
-                            .oGridList.ForeColorMatrix(6, 2) = dblIndexColor
+                            .oGridList.ForeColorMatrix(6, 2) = oIndexColor
                             If Low52wk > 0 Then
                                 .oGridList.TextMatrix(6, 2) = Format(Low52wk, oFormatString)
                             Else
@@ -1321,17 +1321,17 @@ Public Class cls3BBO
                             ' previous price, not the contract's. A zero last gets the no-change
                             ' colour.
                             If UnderLyingLast = 0 Then
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             ElseIf CDbl(UnderLyingLast) = CDbl(UnderLyingCeiling) Then
-                                dblIndexColor = .CeilingColor
+                                oIndexColor = .CeilingColor
                             ElseIf CDbl(UnderLyingLast) = CDbl(UnderLyingFloor) Then
-                                dblIndexColor = .FloorColor
+                                oIndexColor = .FloorColor
                             Else
-                                dblIndexColor = .GetCompareColor(CDbl(UnderLyingPrev), CDbl(UnderLyingLast))
+                                oIndexColor = .GetCompareColor(CDbl(UnderLyingPrev), CDbl(UnderLyingLast))
                             End If
 
 
-                            .oGridList.ForeColorMatrix(6, 1) = dblIndexColor
+                            .oGridList.ForeColorMatrix(6, 1) = oIndexColor
                             If Not UnderLyingLast = 0 Then
                                 .oGridList.TextMatrix(6, 1) = Format(UnderLyingLast, oFormatString)
                             Else
@@ -1339,11 +1339,11 @@ Public Class cls3BBO
                             End If
 
                             If IsNumeric(UnderLyingPChg) Then
-                                dblIndexColor = .GetCompareColor(0, UnderLyingPChg)
+                                oIndexColor = .GetCompareColor(0, UnderLyingPChg)
                             Else
-                                dblIndexColor = .NoChgColor
+                                oIndexColor = .NoChgColor
                             End If
-                            .oGridList.ForeColorMatrix(6, 2) = dblIndexColor
+                            .oGridList.ForeColorMatrix(6, 2) = oIndexColor
 
                             ' The text in (6,1) has to be written first, because this reads it
                             ' back. An "N/A" there forces (6,2) to N/A as well.
