@@ -799,7 +799,7 @@ Public Class ProbabilityAnalysis
             Dim oDisplay As clsDisplay
             If oGridList.Rows > 2 AndAlso oGridList.TextMatrix(3, 1) <> "No Data." Then
                 For i As Integer = 3 To oGridList.Rows
-                    oDisplay = oDisplays.GetDisplayByName(CheckTypeByName(CStr(oGridList.TextMatrix(i, 1))))
+                    oDisplay = oDisplays.GetDisplayByName(CheckTypeByName(oGridList.TextMatrix(i, 1)))
                     If oDisplay Is Nothing = False Then
                         oBgColor1 = ColorTranslator.FromHtml(oDisplay.Color)
                         For j As Byte = 1 To oGridList.Cols
@@ -1526,7 +1526,7 @@ Public Class ProbabilityAnalysis
                 ' reports "".
                 If Row <= 2 Then
                     If oGridList.TextMatrix(Row, Col) <> "" AndAlso Not IsNumeric(oGridList.TextMatrix(Row, Col)) Then
-                        RaiseEvent MouseOverColumn(Trim(CStr(oGridList.TextMatrix(Row, Col))))
+                        RaiseEvent MouseOverColumn(Trim(oGridList.TextMatrix(Row, Col)))
                     Else
                         RaiseEvent MouseOverColumn("")
                     End If
@@ -1560,7 +1560,7 @@ Public Class ProbabilityAnalysis
                     iRow = oGridList.RowSel
                     iCol = oGridList.ColSel
                     If iRow > 2 AndAlso oGridList.TextMatrix(iRow, 1) <> "No Data." AndAlso iCol = 1 Then
-                        RaiseEvent DoubleClickColumn(CStr(oGridList.TextMatrix(iRow, 1)).Trim, iRow, 1)
+                        RaiseEvent DoubleClickColumn(oGridList.TextMatrix(iRow, 1).Trim, iRow, 1)
                     End If
 
                 End If
