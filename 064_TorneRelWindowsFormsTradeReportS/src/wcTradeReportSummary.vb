@@ -1463,7 +1463,7 @@ Public Class wcTradeReportSummary
 
             ' Cursor changes are skipped while a load is in progress.
             If bGetWs = False Then Exit Sub
-            If Row > 0 AndAlso Col = 1 AndAlso Row <= oGridlist.Rows AndAlso Trim(CStr(oGridlist.TextMatrix(Row, Col))) <> "" Then
+            If Row > 0 AndAlso Col = 1 AndAlso Row <= oGridlist.Rows AndAlso Trim(oGridlist.TextMatrix(Row, Col)) <> "" Then
 
                 PictureBox1.Cursor = Cursors.Hand
             Else
@@ -1480,14 +1480,14 @@ Public Class wcTradeReportSummary
         Try
             ' Over a non-numeric header cell the header text is raised, so the host can show a
             ' column tooltip; elsewhere an empty string clears it.
-            If Row = 0 AndAlso Row <= oGridlist.Rows AndAlso Trim(CStr(oGridlist.TextMatrix(Row, Col))) <> "" AndAlso Not IsNumeric(oGridlist.TextMatrix(Row, Col)) Then
-                RaiseEvent MouseOverColumn(CStr(oGridlist.TextMatrix(Row, Col)).Trim)
+            If Row = 0 AndAlso Row <= oGridlist.Rows AndAlso Trim(oGridlist.TextMatrix(Row, Col)) <> "" AndAlso Not IsNumeric(oGridlist.TextMatrix(Row, Col)) Then
+                RaiseEvent MouseOverColumn(oGridlist.TextMatrix(Row, Col).Trim)
             Else
                 RaiseEvent MouseOverColumn("")
             End If
             ' The hand cursor marks symbol cells in column 1, which open the detail dialog on
             ' double click.
-            If Row > 0 AndAlso Col = 1 AndAlso Row <= oGridlist.Rows AndAlso Trim(CStr(oGridlist.TextMatrix(Row, Col))) <> "" Then
+            If Row > 0 AndAlso Col = 1 AndAlso Row <= oGridlist.Rows AndAlso Trim(oGridlist.TextMatrix(Row, Col)) <> "" Then
 
                 PictureBox1.Cursor = Cursors.Hand
             Else
