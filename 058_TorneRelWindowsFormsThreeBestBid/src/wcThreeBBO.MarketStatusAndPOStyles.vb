@@ -186,9 +186,9 @@ Partial Public Class wcThreeBBO
                                 ' Otherwise the cell shows "N/A" if a symbol is set, or is blank
                                 ' if not.
                                 If Not dictETFFunds.ContainsKey(m_SymbolList) AndAlso o3BBO.Premium <> "" AndAlso IsNumeric(o3BBO.Premium) Then
-                                    Call RefreshTextMatrix(4, 2, CStr(CDbl(o3BBO.Premium).ToString("#,##0.000")))
+                                    Call RefreshTextMatrix(4, 2, CDbl(o3BBO.Premium).ToString("#,##0.000"))
                                 ElseIf dictETFFunds.ContainsKey(m_SymbolList) Then
-                                    Call RefreshTextMatrix(4, 2, CStr(CDbl(o3BBO.INAV).ToString("#,##0.0000")))
+                                    Call RefreshTextMatrix(4, 2, CDbl(o3BBO.INAV).ToString("#,##0.0000"))
                                 Else
                                     If m_SymbolList <> "" Then
                                         Call RefreshTextMatrix(4, 2, "N/A")
