@@ -245,14 +245,14 @@ Partial Public Class wcThreeBBO
                 If IsNumeric(.Chg) AndAlso .Prev = 0 AndAlso .IPO = 0 Then
                     RefreshFontColor(2, 3, m_NoChgColor)
                 Else
-                    RefreshFontColor(2, 3, GetCompareColor(CStr(0), .Chg))
+                    RefreshFontColor(2, 3, GetCompareColor("0", .Chg))
                 End If
 
                 'PChg
                 If IsNumeric(.PChg) AndAlso .Prev = 0 AndAlso .IPO = 0 Then
                     RefreshFontColor(2, 4, m_NoChgColor)
                 Else
-                    RefreshFontColor(2, 4, GetCompareColor(CStr(0), .PChg))
+                    RefreshFontColor(2, 4, GetCompareColor("0", .PChg))
                 End If
 
 
@@ -325,7 +325,7 @@ Partial Public Class wcThreeBBO
 
                     'UnderLyingchg
                     If IsNumeric(.UnderLyingPChg) Then
-                        RefreshFontColor(6, 2, GetCompareColor(CStr(0), .UnderLyingPChg))
+                        RefreshFontColor(6, 2, GetCompareColor("0", .UnderLyingPChg))
                     Else
                         RefreshFontColor(6, 2, m_NoChgColor)
                     End If

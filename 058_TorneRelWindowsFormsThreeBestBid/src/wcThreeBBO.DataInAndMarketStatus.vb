@@ -157,8 +157,8 @@ Partial Public Class wcThreeBBO
                         ' The last price becomes the previous close, then all session totals
                         ' restart from zero.
                         .Prev = CDbl(.Last)
-                        .Chg = CStr(0)
-                        .PChg = CStr(0)
+                        .Chg = "0"
+                        .PChg = "0"
                         .AccVal = 0
                         .AccVol = 0
                         .High = 0

@@ -399,7 +399,7 @@ Partial Public Class wcThreeBBO
                                 ' no last trade, the change fields are forced to zero. The GoTo
                                 ' skips the IPO-based recalculation.
                                 If (.Prev = 0 AndAlso .IPO = 0) OrElse .Last = 0 Then
-                                    .Chg = CStr(0) : .PChg = CStr(0)
+                                    .Chg = "0" : .PChg = "0"
                                     GoTo Chg
                                 End If
                                 ' Without a previous close, change is measured against the IPO
@@ -438,8 +438,8 @@ Chg:
                                     .AtoCVol = .AccVol
                                     .PAtoCVol = CDbl((.AtoCVol / .AccVol) * 100)
                                 Else
-                                    .AtoCVol = CLng(0)
-                                    .PAtoCVol = CDbl(0)
+                                    .AtoCVol = 0
+                                    .PAtoCVol = 0
                                 End If
 
                                 ' Avg is taken from zero-based field 23 of the raw

@@ -445,8 +445,8 @@ Partial Public Class wcThreeBBO
                                     If CDbl(ChkVal(.PriorSettle)) > 0 AndAlso ChkVal(.Chg) <> 0 Then
                                         .PChg = CStr((CDbl(ChkVal(.Chg)) * 100) / CDbl(ChkVal(.PriorSettle)))
                                     Else
-                                        .Chg = CStr(0)
-                                        .PChg = CStr(0)
+                                        .Chg = "0"
+                                        .PChg = "0"
                                     End If
 
                                 End With
@@ -567,12 +567,12 @@ Partial Public Class wcThreeBBO
                                             If CDbl(ChkVal(.Chg)) <> 0 AndAlso CDbl(ChkVal(.PriorSettle)) > 0 Then
                                                 .PChg = CStr((CDbl(ChkVal(.Chg)) * 100) / CDbl(ChkVal(.PriorSettle)))
                                             Else
-                                                .Chg = CStr(0)
-                                                .PChg = CStr(0)
+                                                .Chg = "0"
+                                                .PChg = "0"
                                             End If
                                         Else
-                                            .Chg = CStr(0)
-                                            .PChg = CStr(0)
+                                            .Chg = "0"
+                                            .PChg = "0"
                                         End If
 
                                     End If
