@@ -15,7 +15,7 @@ Partial Public Class wcThreeBBO
     Private Sub DataInSet(ByVal Text As String)
 
         Dim sSymbol As String
-        Dim sSecnum As String = CStr(0)
+        Dim sSecnum As String = "0"
         Dim sTime As String
         Dim sErrorMsg As String = ""
 
@@ -660,8 +660,8 @@ Partial Public Class wcThreeBBO
                                 ' measured against it. For example, Last 12.5 and IPO 10 give Chg
                                 ' 2.5 and PChg 25.
                                 If ((.Prev = 0) AndAlso (.IPO = 0)) OrElse (.Last = 0) Then
-                                    .Chg = CStr(0)
-                                    .PChg = CStr(0)
+                                    .Chg = "0"
+                                    .PChg = "0"
                                 ElseIf (.Prev = 0) AndAlso (.IPO <> 0) Then
                                     .Chg = CStr(CDbl(.Last) - .IPO)
                                     .PChg = CStr(CDbl(.Chg) * 100 / .IPO)
