@@ -356,7 +356,7 @@ Partial Public Class wcCompareAVGVol
                     If IsValid Then
                         ' Buy and sell volume percentages are held to 0 to 100, not to a
                         ' permission limit.
-                        If IsNumeric(tstxtPBuyVol.Text) AndAlso CDbl(tstxtPBuyVol.Text) >= 0 AndAlso CDbl(tstxtPBuyVol.Text) <= CDbl(100) Then
+                        If IsNumeric(tstxtPBuyVol.Text) AndAlso CDbl(tstxtPBuyVol.Text) >= 0 AndAlso CDbl(tstxtPBuyVol.Text) <= 100 Then
 
                         Else
                             IsValid = False
@@ -369,7 +369,7 @@ Partial Public Class wcCompareAVGVol
                 End If
                 If tstxtPSellVol.Text <> "" Then
                     If IsValid Then
-                        If IsNumeric(tstxtPSellVol.Text) AndAlso CDbl(tstxtPSellVol.Text) >= 0 AndAlso CDbl(tstxtPSellVol.Text) <= CDbl(100) Then
+                        If IsNumeric(tstxtPSellVol.Text) AndAlso CDbl(tstxtPSellVol.Text) >= 0 AndAlso CDbl(tstxtPSellVol.Text) <= 100 Then
 
                         Else
                             IsValid = False

@@ -267,7 +267,7 @@ Partial Public Class wcCompareAVGVol
                 If IsNumeric(PBuyVol) = True Then
                     ' Buy and sell volume shares are percentages, so 100 is the ceiling.
                     If CDbl(PBuyVol) > 100 Then
-                        PBuyVol = CStr(100)
+                        PBuyVol = "100"
                     End If
                 End If
 
@@ -280,7 +280,7 @@ Partial Public Class wcCompareAVGVol
 
                 If IsNumeric(PSellVol) = True Then
                     If CDbl(PSellVol) > 100 Then
-                        PSellVol = CStr(100)
+                        PSellVol = "100"
                     End If
                 End If
 
