@@ -1701,7 +1701,7 @@ SkipCalculate:
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Function ChkVal", ex.Message)
         End Try
-        Return CStr(0)
+        Return "0"
     End Function
 
     Dim oEncryptDecrypt As New EncryptCharacter
