@@ -414,10 +414,9 @@ Partial Public Class frmConditionSettingCloud
                 Case 4 : IndicatorType = enumConditionType.COMPARISON
             End Select
 
-            ' CInt(0) assigned to a String gives "0". Both values are overwritten before use in
-            ' every branch that reads them.
-            Dim sValue1 As String = CInt(0)
-            Dim sValue2 As String = CInt(0)
+            ' Both values are overwritten before use in every branch that reads them.
+            Dim sValue1 As String = "0"
+            Dim sValue2 As String = "0"
 
             Select Case IndicatorType
                 Case enumConditionType.TECHNICAL
