@@ -1369,27 +1369,27 @@ Public Class wcTFEXOptionQuote
                             RowId = sd.RowId
                             If CDbl(CDbl(sd.C_bid).ToString("#,##0.00")) = 0 Then
                                 If CDbl(CDbl(sd.C_bidVol).ToString("#,##0.00")) > 0 Then
-                                    oGridList.TextMatrix(RowId, 2) = CompareMP(sd.C_bid, CDbl(sd.C_bidVol), InstrumentClassId, MarketCodeId)
+                                    oGridList.TextMatrix(RowId, idx.C_Bid) = CompareMP(sd.C_bid, CDbl(sd.C_bidVol), InstrumentClassId, MarketCodeId)
                                     BgColor_ = Get_ForeColorValue(sd.C_bid, sd.C_prev, sd.C_Ceiling, sd.C_Floor)
-                                    oGridList.ForeColorMatrix(RowId, 2) = BgColor_
+                                    oGridList.ForeColorMatrix(RowId, idx.C_Bid) = BgColor_
                                 End If
 
                             End If
                             If C_input = True Then
                                 If CDbl(CDbl(sd.C_ask).ToString("#,##0.00")) = 0 Then
                                     If CDbl(CDbl(sd.C_askVol).ToString("#,##0.00")) > 0 Then
-                                        oGridList.TextMatrix(RowId, 3) = CompareMP(sd.C_ask, CDbl(sd.C_askVol), InstrumentClassId, MarketCodeId)
+                                        oGridList.TextMatrix(RowId, idx.C_Ask) = CompareMP(sd.C_ask, CDbl(sd.C_askVol), InstrumentClassId, MarketCodeId)
                                         BgColor_ = Get_ForeColorValue(sd.C_ask, sd.C_prev, sd.C_Ceiling, sd.C_Floor)
-                                        oGridList.ForeColorMatrix(RowId, 3) = BgColor_
+                                        oGridList.ForeColorMatrix(RowId, idx.C_Ask) = BgColor_
                                     End If
                                 End If
                             End If
                             If C_input = True Then
                                 If CDbl(CDbl(sd.P_bid).ToString("#,##0.00")) = 0 Then
                                     If CDbl(CDbl(sd.P_bidVol).ToString("#,##0.00")) > 0 Then
-                                        oGridList.TextMatrix(RowId, 10) = CompareMP(sd.P_bid, CDbl(sd.P_bidVol), InstrumentClassId, MarketCodeId)
+                                        oGridList.TextMatrix(RowId, idx.P_Bid) = CompareMP(sd.P_bid, CDbl(sd.P_bidVol), InstrumentClassId, MarketCodeId)
                                         BgColor_ = Get_ForeColorValue(sd.P_bid, sd.P_prev, sd.C_Ceiling, sd.C_Floor)
-                                        oGridList.ForeColorMatrix(RowId, 10) = BgColor_
+                                        oGridList.ForeColorMatrix(RowId, idx.P_Bid) = BgColor_
                                     End If
 
                                 End If
@@ -1397,9 +1397,9 @@ Public Class wcTFEXOptionQuote
                             If C_input = True Then
                                 If CDbl(CDbl(sd.P_ask).ToString("#,##0.00")) = 0 Then
                                     If CDbl(CDbl(sd.P_askVol).ToString("#,##0.00")) > 0 Then
-                                        oGridList.TextMatrix(RowId, 11) = CompareMP(sd.P_ask, CDbl(sd.P_askVol), InstrumentClassId, MarketCodeId)
+                                        oGridList.TextMatrix(RowId, idx.P_Ask) = CompareMP(sd.P_ask, CDbl(sd.P_askVol), InstrumentClassId, MarketCodeId)
                                         BgColor_ = Get_ForeColorValue(sd.P_ask, sd.P_prev, sd.C_Ceiling, sd.C_Floor)
-                                        oGridList.ForeColorMatrix(RowId, 11) = BgColor_
+                                        oGridList.ForeColorMatrix(RowId, idx.P_Ask) = BgColor_
                                     End If
                                 End If
                             End If
@@ -1460,7 +1460,7 @@ Public Class wcTFEXOptionQuote
                                             m_Flash = True
 
                                             indexRow.C_last = lastPrice
-                                            oGridList.TextMatrix(RowId, 5) = lastPrice
+                                            oGridList.TextMatrix(RowId, idx.C_Last) = lastPrice
 
                                             If m_Flash Then
                                                 m_Flash = False
@@ -1490,9 +1490,9 @@ Public Class wcTFEXOptionQuote
                                             ' and the colour step below paints it in the no-trade
                                             ' colour.
                                             If CDbl(CDbl(indexRow.C_prev).ToString("#,##0.00")) = 0 Then
-                                                oGridList.TextMatrix(RowId, 6) = "N/A"
+                                                oGridList.TextMatrix(RowId, idx.C_Chg) = "N/A"
                                             Else
-                                                oGridList.TextMatrix(RowId, 6) = chg
+                                                oGridList.TextMatrix(RowId, idx.C_Chg) = chg
                                             End If
 
                                             C_input = True
@@ -1500,7 +1500,7 @@ Public Class wcTFEXOptionQuote
 
                                         If CDbl(indexRow.C_vol).ToString("#,##0.00") <> CDbl(volume).ToString("#,##0.00") Then
                                             indexRow.C_vol = volume
-                                            oGridList.TextMatrix(RowId, 7) = volume
+                                            oGridList.TextMatrix(RowId, idx.C_AccVol) = volume
                                             C_input = True
 
                                         End If
@@ -1510,12 +1510,12 @@ Public Class wcTFEXOptionQuote
                                         If C_input = True Then
                                             PriceColor = GetLast_ForeColorValue(indexRow.C_chg, indexRow.C_vol, indexRow.C_prev, indexRow.C_last, indexRow.C_Ceiling, indexRow.C_Floor)
                                             VolChgColor = GetChg_ForeColorValue(indexRow.C_chg, indexRow.C_vol)
-                                            oGridList.ForeColorMatrix(RowId, 5) = PriceColor
+                                            oGridList.ForeColorMatrix(RowId, idx.C_Last) = PriceColor
 
-                                            If oGridList.TextMatrix(RowId, 6) = "N/A" Then
-                                                oGridList.ForeColorMatrix(RowId, 6) = m_NoTradeColor
+                                            If oGridList.TextMatrix(RowId, idx.C_Chg) = "N/A" Then
+                                                oGridList.ForeColorMatrix(RowId, idx.C_Chg) = m_NoTradeColor
                                             Else
-                                                oGridList.ForeColorMatrix(RowId, 6) = VolChgColor
+                                                oGridList.ForeColorMatrix(RowId, idx.C_Chg) = VolChgColor
                                             End If
                                             PictureBox_data.Refresh()
                                         End If
@@ -1532,7 +1532,7 @@ Public Class wcTFEXOptionQuote
                                             indexRow.P_last = lastPrice
 
 
-                                            oGridList.TextMatrix(RowId, 13) = lastPrice
+                                            oGridList.TextMatrix(RowId, idx.P_Last) = lastPrice
 
 
                                             If m_Flash Then
@@ -1556,9 +1556,9 @@ Public Class wcTFEXOptionQuote
 
                                             indexRow.P_chg = chg
                                             If CDbl(CDbl(indexRow.P_prev).ToString("#,##0.00")) = 0 Then
-                                                oGridList.TextMatrix(RowId, 14) = "N/A"
+                                                oGridList.TextMatrix(RowId, idx.P_Chg) = "N/A"
                                             Else
-                                                oGridList.TextMatrix(RowId, 14) = chg
+                                                oGridList.TextMatrix(RowId, idx.P_Chg) = chg
                                             End If
 
                                             C_input = True
@@ -1566,7 +1566,7 @@ Public Class wcTFEXOptionQuote
 
                                         If CDbl(indexRow.P_vol).ToString("#,##0.00") <> CDbl(volume).ToString("#,##0.00") Then
                                             indexRow.P_vol = volume
-                                            oGridList.TextMatrix(RowId, 15) = volume
+                                            oGridList.TextMatrix(RowId, idx.P_AccVol) = volume
                                             C_input = True
 
                                         End If
@@ -1577,12 +1577,12 @@ Public Class wcTFEXOptionQuote
                                             VolChgColor = GetChg_ForeColorValue(indexRow.P_chg, indexRow.P_vol)
 
 
-                                            oGridList.ForeColorMatrix(RowId, 13) = PriceColor
+                                            oGridList.ForeColorMatrix(RowId, idx.P_Last) = PriceColor
 
-                                            If oGridList.TextMatrix(RowId, 14) = "N/A" Then
-                                                oGridList.ForeColorMatrix(RowId, 14) = m_NoTradeColor
+                                            If oGridList.TextMatrix(RowId, idx.P_Chg) = "N/A" Then
+                                                oGridList.ForeColorMatrix(RowId, idx.P_Chg) = m_NoTradeColor
                                             Else
-                                                oGridList.ForeColorMatrix(RowId, 14) = VolChgColor
+                                                oGridList.ForeColorMatrix(RowId, idx.P_Chg) = VolChgColor
                                             End If
 
                                             PictureBox_data.Refresh()
@@ -1613,13 +1613,13 @@ Public Class wcTFEXOptionQuote
                                                 If Prev = "B" Then
                                                     If CDbl(indexRow.C_bidVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                         indexRow.C_bidVol = price2
-                                                        oGridList.TextMatrix(RowId, 1) = price2
+                                                        oGridList.TextMatrix(RowId, idx.C_BidVol) = price2
                                                         C_input = True
 
                                                     End If
                                                     If CDbl(indexRow.C_bid).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                         indexRow.C_bid = price
-                                                        oGridList.TextMatrix(RowId, 2) = price
+                                                        oGridList.TextMatrix(RowId, idx.C_Bid) = price
                                                         ColumnId = 2
                                                         C_input = True
                                                     End If
@@ -1630,7 +1630,7 @@ Public Class wcTFEXOptionQuote
                                                         If CDbl(CDbl(indexRow.C_bid).ToString("#,##0.00")) = 0 Then
                                                             If CDbl(CDbl(indexRow.C_bidVol).ToString("#,##0.00")) > 0 Then
                                                                 indexRow.C_bid = price
-                                                                oGridList.TextMatrix(RowId, 2) = CompareMP(indexRow.C_bid, CDbl(indexRow.C_bidVol), InstrumentClassId, MarketCodeId)
+                                                                oGridList.TextMatrix(RowId, idx.C_Bid) = CompareMP(indexRow.C_bid, CDbl(indexRow.C_bidVol), InstrumentClassId, MarketCodeId)
                                                                 ColumnId = 2
                                                                 C_input = True
                                                             End If
@@ -1640,20 +1640,20 @@ Public Class wcTFEXOptionQuote
                                                 ElseIf Prev = "S" Then
                                                     If CDbl(indexRow.C_ask).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                         indexRow.C_ask = price
-                                                        oGridList.TextMatrix(RowId, 3) = price
+                                                        oGridList.TextMatrix(RowId, idx.C_Ask) = price
                                                         ColumnId = 3
                                                         C_input = True
                                                     End If
                                                     If CDbl(indexRow.C_askVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                         indexRow.C_askVol = price2
-                                                        oGridList.TextMatrix(RowId, 4) = price2
+                                                        oGridList.TextMatrix(RowId, idx.C_AskVol) = price2
                                                         C_input = True
                                                     End If
                                                     If C_input = True Then
                                                         If CDbl(CDbl(indexRow.C_ask).ToString("#,##0.00")) = 0 Then
                                                             If CDbl(CDbl(indexRow.C_askVol).ToString("#,##0.00")) > 0 Then
                                                                 indexRow.C_ask = price
-                                                                oGridList.TextMatrix(RowId, 3) = CompareMP(indexRow.C_ask, CDbl(indexRow.C_askVol), InstrumentClassId, MarketCodeId)
+                                                                oGridList.TextMatrix(RowId, idx.C_Ask) = CompareMP(indexRow.C_ask, CDbl(indexRow.C_askVol), InstrumentClassId, MarketCodeId)
                                                                 ColumnId = 3
                                                                 C_input = True
                                                             End If
@@ -1680,13 +1680,13 @@ Public Class wcTFEXOptionQuote
 
                                                     If CDbl(indexRow.P_bid).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                         indexRow.P_bid = price
-                                                        oGridList.TextMatrix(RowId, 10) = price
+                                                        oGridList.TextMatrix(RowId, idx.P_Bid) = price
                                                         ColumnId = 10
                                                         C_input = True
                                                     End If
                                                     If CDbl(indexRow.P_bidVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                         indexRow.P_bidVol = price2
-                                                        oGridList.TextMatrix(RowId, 9) = price2
+                                                        oGridList.TextMatrix(RowId, idx.P_BidVol) = price2
                                                         C_input = True
 
                                                     End If
@@ -1694,7 +1694,7 @@ Public Class wcTFEXOptionQuote
                                                         If CDbl(CDbl(indexRow.P_bid).ToString("#,##0.00")) = 0 Then
                                                             If CDbl(CDbl(indexRow.P_bidVol).ToString("#,##0.00")) > 0 Then
                                                                 indexRow.P_bid = price
-                                                                oGridList.TextMatrix(RowId, 10) = CompareMP(indexRow.P_bid, CDbl(indexRow.P_bidVol), InstrumentClassId, MarketCodeId)
+                                                                oGridList.TextMatrix(RowId, idx.P_Bid) = CompareMP(indexRow.P_bid, CDbl(indexRow.P_bidVol), InstrumentClassId, MarketCodeId)
                                                                 ColumnId = 10
                                                                 C_input = True
                                                             End If
@@ -1704,20 +1704,20 @@ Public Class wcTFEXOptionQuote
                                                 ElseIf Prev = "S" Then
                                                     If CDbl(indexRow.P_ask).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                         indexRow.P_ask = price
-                                                        oGridList.TextMatrix(RowId, 11) = price
+                                                        oGridList.TextMatrix(RowId, idx.P_Ask) = price
                                                         ColumnId = 11
                                                         C_input = True
                                                     End If
                                                     If CDbl(indexRow.P_askVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                         indexRow.P_askVol = price2
-                                                        oGridList.TextMatrix(RowId, 12) = price2
+                                                        oGridList.TextMatrix(RowId, idx.P_AskVol) = price2
                                                         C_input = True
                                                     End If
                                                     If C_input = True Then
                                                         If CDbl(CDbl(indexRow.P_ask).ToString("#,##0.00")) = 0 Then
                                                             If CDbl(CDbl(indexRow.P_askVol).ToString("#,##0.00")) > 0 Then
                                                                 indexRow.P_ask = price
-                                                                oGridList.TextMatrix(RowId, 11) = CompareMP(indexRow.P_ask, CDbl(indexRow.P_askVol), InstrumentClassId, MarketCodeId)
+                                                                oGridList.TextMatrix(RowId, idx.P_Ask) = CompareMP(indexRow.P_ask, CDbl(indexRow.P_askVol), InstrumentClassId, MarketCodeId)
                                                                 ColumnId = 11
                                                                 C_input = True
                                                             End If
@@ -1767,13 +1767,13 @@ Public Class wcTFEXOptionQuote
 
                                             If CDbl(indexRow.C_bidVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                 indexRow.C_bidVol = price2
-                                                oGridList.TextMatrix(RowId, 1) = price2
+                                                oGridList.TextMatrix(RowId, idx.C_BidVol) = price2
                                                 C_input = True
 
                                             End If
                                             If CDbl(indexRow.C_bid).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                 indexRow.C_bid = price
-                                                oGridList.TextMatrix(RowId, 2) = price
+                                                oGridList.TextMatrix(RowId, idx.C_Bid) = price
                                                 ColumnId = 2
                                                 C_input = True
                                             End If
@@ -1781,7 +1781,7 @@ Public Class wcTFEXOptionQuote
                                                 If CDbl(CDbl(indexRow.C_bid).ToString("#,##0.00")) = 0 Then
                                                     If CDbl(CDbl(indexRow.C_bidVol).ToString("#,##0.00")) > 0 Then
                                                         indexRow.C_bid = price
-                                                        oGridList.TextMatrix(RowId, 2) = CompareMP(indexRow.C_bid, CDbl(indexRow.C_bidVol), InstrumentClassId, MarketCodeId)
+                                                        oGridList.TextMatrix(RowId, idx.C_Bid) = CompareMP(indexRow.C_bid, CDbl(indexRow.C_bidVol), InstrumentClassId, MarketCodeId)
                                                         ColumnId = 2
                                                         C_input = True
                                                     End If
@@ -1798,20 +1798,20 @@ Public Class wcTFEXOptionQuote
                                             End If
                                             If CDbl(indexRow.C_ask).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                 indexRow.C_ask = price
-                                                oGridList.TextMatrix(RowId, 3) = price
+                                                oGridList.TextMatrix(RowId, idx.C_Ask) = price
                                                 ColumnId = 3
                                                 C_input = True
                                             End If
                                             If CDbl(indexRow.C_askVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                 indexRow.C_askVol = price2
-                                                oGridList.TextMatrix(RowId, 4) = price2
+                                                oGridList.TextMatrix(RowId, idx.C_AskVol) = price2
                                                 C_input = True
                                             End If
                                             If C_input = True Then
                                                 If CDbl(CDbl(indexRow.C_ask).ToString("#,##0.00")) = 0 Then
                                                     If CDbl(CDbl(indexRow.C_askVol).ToString("#,##0.00")) > 0 Then
                                                         indexRow.C_ask = price
-                                                        oGridList.TextMatrix(RowId, 3) = CompareMP(indexRow.C_ask, CDbl(indexRow.C_askVol), InstrumentClassId, MarketCodeId)
+                                                        oGridList.TextMatrix(RowId, idx.C_Ask) = CompareMP(indexRow.C_ask, CDbl(indexRow.C_askVol), InstrumentClassId, MarketCodeId)
                                                         ColumnId = 3
                                                         C_input = True
                                                     End If
@@ -1839,13 +1839,13 @@ Public Class wcTFEXOptionQuote
                                             ColumnId = 10
                                             If CDbl(indexRow.P_bid).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                 indexRow.P_bid = price
-                                                oGridList.TextMatrix(RowId, 10) = price
+                                                oGridList.TextMatrix(RowId, idx.P_Bid) = price
                                                 ColumnId = 10
                                                 C_input = True
                                             End If
                                             If CDbl(indexRow.P_bidVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                 indexRow.P_bidVol = price2
-                                                oGridList.TextMatrix(RowId, 9) = price2
+                                                oGridList.TextMatrix(RowId, idx.P_BidVol) = price2
                                                 C_input = True
                                             End If
                                             If C_input = True Then
@@ -1853,7 +1853,7 @@ Public Class wcTFEXOptionQuote
                                                 If CDbl(CDbl(indexRow.P_bid).ToString("#,##0.00")) = 0 Then
                                                     If CDbl(CDbl(indexRow.P_bidVol).ToString("#,##0.00")) > 0 Then
                                                         indexRow.P_bid = price
-                                                        oGridList.TextMatrix(RowId, 10) = CompareMP(indexRow.P_bid, CDbl(indexRow.P_bidVol), InstrumentClassId, MarketCodeId)
+                                                        oGridList.TextMatrix(RowId, idx.P_Bid) = CompareMP(indexRow.P_bid, CDbl(indexRow.P_bidVol), InstrumentClassId, MarketCodeId)
                                                         ColumnId = 10
                                                         C_input = True
                                                     End If
@@ -1864,20 +1864,20 @@ Public Class wcTFEXOptionQuote
                                             ColumnId = 11
                                             If CDbl(indexRow.P_ask).ToString("#,##0.00") <> CDbl(price).ToString("#,##0.00") Then
                                                 indexRow.P_ask = price
-                                                oGridList.TextMatrix(RowId, 11) = price
+                                                oGridList.TextMatrix(RowId, idx.P_Ask) = price
                                                 ColumnId = 11
                                                 C_input = True
                                             End If
                                             If CDbl(indexRow.P_askVol).ToString("#,##0.00") <> CDbl(price2).ToString("#,##0.00") Then
                                                 indexRow.P_askVol = price2
-                                                oGridList.TextMatrix(RowId, 12) = price2
+                                                oGridList.TextMatrix(RowId, idx.P_AskVol) = price2
                                                 C_input = True
                                             End If
                                             If C_input = True Then
                                                 If CDbl(CDbl(indexRow.P_ask).ToString("#,##0.00")) = 0 Then
                                                     If CDbl(CDbl(indexRow.P_askVol).ToString("#,##0.00")) > 0 Then
                                                         indexRow.P_ask = price
-                                                        oGridList.TextMatrix(RowId, 11) = CompareMP(indexRow.P_ask, CDbl(indexRow.P_askVol), InstrumentClassId, MarketCodeId)
+                                                        oGridList.TextMatrix(RowId, idx.P_Ask) = CompareMP(indexRow.P_ask, CDbl(indexRow.P_askVol), InstrumentClassId, MarketCodeId)
                                                         ColumnId = 11
                                                         C_input = True
                                                     End If
@@ -1947,7 +1947,7 @@ Public Class wcTFEXOptionQuote
                                                     chg = (sngSetllement - CDbl(indexRow.C_prev)).ToString("#,##0.00")
                                                     indexRow.C_chg = chg
 
-                                                    oGridList.TextMatrix(RowId, 6) = chg
+                                                    oGridList.TextMatrix(RowId, idx.C_Chg) = chg
                                                     C_input = True
                                                     If C_input = True Then
 
@@ -1955,8 +1955,8 @@ Public Class wcTFEXOptionQuote
                                                         PriceColor = GetLast_ForeColorValue(indexRow.C_chg, indexRow.C_vol, indexRow.C_prev, indexRow.C_last, indexRow.C_Ceiling, indexRow.C_Floor)
 
 
-                                                        oGridList.ForeColorMatrix(RowId, 5) = PriceColor
-                                                        oGridList.ForeColorMatrix(RowId, 6) = VolChgColor
+                                                        oGridList.ForeColorMatrix(RowId, idx.C_Last) = PriceColor
+                                                        oGridList.ForeColorMatrix(RowId, idx.C_Chg) = VolChgColor
                                                         PictureBox_data.Refresh()
                                                     End If
                                                 End If
@@ -1984,7 +1984,7 @@ Public Class wcTFEXOptionQuote
                                                     chg = (sngSetllement - CDbl(indexRow.P_prev)).ToString("#,##0.00")
                                                     indexRow.P_chg = chg
 
-                                                    oGridList.TextMatrix(RowId, 14) = chg
+                                                    oGridList.TextMatrix(RowId, idx.P_Chg) = chg
                                                     C_input = True
                                                     If C_input = True Then
 
@@ -1992,8 +1992,8 @@ Public Class wcTFEXOptionQuote
                                                         PriceColor = GetLast_ForeColorValue(indexRow.P_chg, indexRow.P_vol, indexRow.P_prev, indexRow.P_last, indexRow.P_Ceiling, indexRow.P_Floor)
 
 
-                                                        oGridList.ForeColorMatrix(RowId, 13) = PriceColor
-                                                        oGridList.ForeColorMatrix(RowId, 14) = VolChgColor
+                                                        oGridList.ForeColorMatrix(RowId, idx.P_Last) = PriceColor
+                                                        oGridList.ForeColorMatrix(RowId, idx.P_Chg) = VolChgColor
                                                         PictureBox_data.Refresh()
                                                     End If
                                                 End If
@@ -2015,7 +2015,7 @@ Public Class wcTFEXOptionQuote
                                         indexRow.C_Floor = sngFloor
 
                                         PriceColor = GetLast_ForeColorValue(indexRow.C_chg, indexRow.C_vol, indexRow.C_prev, indexRow.C_last, indexRow.C_Ceiling, indexRow.C_Floor)
-                                        oGridList.ForeColorMatrix(RowId, 5) = PriceColor
+                                        oGridList.ForeColorMatrix(RowId, idx.C_Last) = PriceColor
                                         PictureBox_data.Refresh()
 
                                     ElseIf BS = "P" Then
@@ -2025,8 +2025,8 @@ Public Class wcTFEXOptionQuote
 
                                         VolChgColor = GetChg_ForeColorValue(indexRow.P_chg, indexRow.P_vol)
                                         PriceColor = GetLast_ForeColorValue(indexRow.P_chg, indexRow.P_vol, indexRow.P_prev, indexRow.P_last, indexRow.P_Ceiling, indexRow.P_Floor)
-                                        oGridList.ForeColorMatrix(RowId, 13) = PriceColor
-                                        oGridList.ForeColorMatrix(RowId, 14) = VolChgColor
+                                        oGridList.ForeColorMatrix(RowId, idx.P_Last) = PriceColor
+                                        oGridList.ForeColorMatrix(RowId, idx.P_Chg) = VolChgColor
                                         PictureBox_data.Refresh()
 
                                     End If
@@ -2107,17 +2107,17 @@ Public Class wcTFEXOptionQuote
                 ' of the price, and a zero previous price shows "N/A" for the change. Every other
                 ' field is copied as it is.
                 If i + 1 = 2 AndAlso obj.C_bid = 0 AndAlso obj.C_bidVol > 0 Then
-                    GridName.TextMatrix(RowId, 2) = CompareMP(obj.C_bid, CDbl(obj.C_bidVol), InstrumentClassId, MarketCodeId)
+                    GridName.TextMatrix(RowId, idx.C_Bid) = CompareMP(obj.C_bid, CDbl(obj.C_bidVol), InstrumentClassId, MarketCodeId)
                 ElseIf i + 1 = 3 AndAlso obj.C_ask = 0 AndAlso obj.C_askVol > 0 Then
-                    GridName.TextMatrix(RowId, 3) = CompareMP(obj.C_ask, CDbl(obj.C_askVol), InstrumentClassId, MarketCodeId)
+                    GridName.TextMatrix(RowId, idx.C_Ask) = CompareMP(obj.C_ask, CDbl(obj.C_askVol), InstrumentClassId, MarketCodeId)
                 ElseIf i + 1 = 6 AndAlso obj.C_prev = 0 Then
-                    GridName.TextMatrix(RowId, 6) = "N/A"
+                    GridName.TextMatrix(RowId, idx.C_Chg) = "N/A"
                 ElseIf i + 1 = 10 AndAlso obj.P_bid = 0 AndAlso obj.P_bidVol > 0 Then
-                    GridName.TextMatrix(RowId, 10) = CompareMP(obj.P_bid, CDbl(obj.P_bidVol), InstrumentClassId, MarketCodeId)
+                    GridName.TextMatrix(RowId, idx.P_Bid) = CompareMP(obj.P_bid, CDbl(obj.P_bidVol), InstrumentClassId, MarketCodeId)
                 ElseIf i + 1 = 11 AndAlso obj.P_ask = 0 AndAlso obj.P_askVol > 0 Then
-                    GridName.TextMatrix(RowId, 11) = CompareMP(obj.P_ask, CDbl(obj.P_askVol), InstrumentClassId, MarketCodeId)
+                    GridName.TextMatrix(RowId, idx.P_Ask) = CompareMP(obj.P_ask, CDbl(obj.P_askVol), InstrumentClassId, MarketCodeId)
                 ElseIf i + 1 = 14 AndAlso obj.P_prev = 0 Then
-                    GridName.TextMatrix(RowId, 14) = "N/A"
+                    GridName.TextMatrix(RowId, idx.P_Chg) = "N/A"
                 Else
                     GridName.TextMatrix(RowId, i + 1) = Arrstr(i)
                 End If
@@ -2684,19 +2684,19 @@ Public Class wcTFEXOptionQuote
                 If e.Button = Windows.Forms.MouseButtons.Left Then
                     Select Case ColId
                         Case 1, 4
-                            WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, 8))
+                            WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If WhatSend = "" Then Exit Select
                             RaiseEvent OpenBidOffPVol(WhatSend)
                         Case 9, 12
-                            WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, 8))
+                            WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If WhatSend = "" Then Exit Select
                             RaiseEvent OpenBidOffPVol(WhatSend)
                         Case 2, 3
-                            WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, 8))
+                            WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If WhatSend = "" Then Exit Select
                             RaiseEvent OpenBidOffPVol(WhatSend)
                         Case 10, 11
-                            WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, 8))
+                            WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If Not WhatSend = "" Then
                                 RaiseEvent OpenBidOffPVol(WhatSend)
                             End If
@@ -2708,10 +2708,10 @@ Public Class wcTFEXOptionQuote
             If RowId > 0 Then
                 If e.Button = Windows.Forms.MouseButtons.Left Then
                     If ColId = 5 OrElse ColId = 6 Then
-                        WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, 8))
+                        WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                         RaiseEvent DoubleClickColumn(WhatSend, RowId, ColId)
                     ElseIf ColId = 13 OrElse ColId = 14 Then
-                        WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, 8))
+                        WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                         RaiseEvent DoubleClickColumn(WhatSend, RowId, ColId)
                     Else
                         Exit Sub
@@ -3072,7 +3072,7 @@ Public Class wcTFEXOptionQuote
                     If e.Button = Windows.Forms.MouseButtons.Left Then
                         Select Case ColId
                             Case 2, 3
-                                strText = oGridList.TextMatrix(RowId, 8)
+                                strText = oGridList.TextMatrix(RowId, idx.SPrice)
                                 If strText Is Nothing Then strText = ""
                                 strText = strText.Trim
                                 If Not strText = "" AndAlso IsNumeric(strText) Then
@@ -3097,7 +3097,7 @@ Public Class wcTFEXOptionQuote
                                     End If
                                 End If
                             Case 10, 11
-                                strText = oGridList.TextMatrix(RowId, 8)
+                                strText = oGridList.TextMatrix(RowId, idx.SPrice)
                                 If strText Is Nothing Then strText = ""
                                 strText = strText.Trim
                                 If Not strText = "" AndAlso IsNumeric(strText) Then
@@ -3129,7 +3129,7 @@ Public Class wcTFEXOptionQuote
                 m_Series = CheckSeriesLength(m_Series)
                 If RowId > 0 AndAlso RowId <= oGridList.Rows AndAlso e.Button = Windows.Forms.MouseButtons.Right Then
                     If ColId < 8 Then
-                        strText = oGridList.TextMatrix(RowId, 8)
+                        strText = oGridList.TextMatrix(RowId, idx.SPrice)
                         If strText Is Nothing Then strText = ""
                         strText = strText.Trim
                         If Not strText = "" AndAlso IsNumeric(strText) Then
@@ -3143,7 +3143,7 @@ Public Class wcTFEXOptionQuote
                         End If
                         RaiseEvent OpenWith(WhatSend)
                     ElseIf ColId > 8 Then
-                        strText = oGridList.TextMatrix(RowId, 8)
+                        strText = oGridList.TextMatrix(RowId, idx.SPrice)
                         If strText Is Nothing Then strText = ""
                         strText = strText.Trim
                         If Not strText = "" AndAlso IsNumeric(strText) Then
