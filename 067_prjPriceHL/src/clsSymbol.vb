@@ -165,8 +165,8 @@ Public Class clsSymbol
         With oProperty
             Dim ColorText As System.Drawing.Color
 
-            .RefreshFontColor(Me.Row, 2, .PrevColor)
-            .RefreshFontColor(Me.Row, 9, .DateTimeColor)
+            .RefreshFontColor(Me.Row, idx.Prev, .PrevColor)
+            .RefreshFontColor(Me.Row, idx.Time, .DateTimeColor)
             'Last
             If Me.Last = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -180,8 +180,8 @@ Public Class clsSymbol
                 ColorText = .GetCompareColor(0, Me.Chg)
             End If
 
-            .RefreshFontColor(Me.Row, 1, ColorText)
-            .RefreshFontColor(Me.Row, 6, ColorText)
+            .RefreshFontColor(Me.Row, idx.Symbol, ColorText)
+            .RefreshFontColor(Me.Row, idx.Last, ColorText)
             'Open
             If Me.Open = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -201,7 +201,7 @@ Public Class clsSymbol
 
             End If
 
-            .RefreshFontColor(Me.Row, 3, ColorText)
+            .RefreshFontColor(Me.Row, idx.Open, ColorText)
             'High
             If Me.High = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -218,7 +218,7 @@ Public Class clsSymbol
 
             End If
 
-            .RefreshFontColor(Me.Row, 4, ColorText)
+            .RefreshFontColor(Me.Row, idx.High, ColorText)
             'Low
             If Me.Low = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -235,51 +235,51 @@ Public Class clsSymbol
 
             End If
 
-            .RefreshFontColor(Me.Row, 5, ColorText)
+            .RefreshFontColor(Me.Row, idx.Low, ColorText)
 
             'Chg
             ColorText = .GetCompareColor(0, Me.Chg)
-            .RefreshFontColor(Me.Row, 7, ColorText)
+            .RefreshFontColor(Me.Row, idx.Chg, ColorText)
             'PChg
             ColorText = .GetCompareColor(0, Me.PChg)
-            .RefreshFontColor(Me.Row, 8, ColorText)
+            .RefreshFontColor(Me.Row, idx.PChg, ColorText)
 
 
 
-            .oGridList.TextUnderlineMatrix(Me.Row, 6) = True
+            .oGridList.TextUnderlineMatrix(Me.Row, idx.Last) = True
             ' Last is always underlined; Chg is underlined only when Link is set.
             If .Link Then
-                .oGridList.TextUnderlineMatrix(Me.Row, 7) = True
+                .oGridList.TextUnderlineMatrix(Me.Row, idx.Chg) = True
             Else
-                .oGridList.TextUnderlineMatrix(Me.Row, 7) = False
+                .oGridList.TextUnderlineMatrix(Me.Row, idx.Chg) = False
             End If
-            .RefreshTextMatrix(Me.Row, 1, Me.Symbol)
+            .RefreshTextMatrix(Me.Row, idx.Symbol, Me.Symbol)
             ' The reference column shows IPO only while Prev is 0. A nonzero Prev is shown even
             ' when IPO decided the colours.
             If Me.Prev = 0 AndAlso Me.IPO Then
-                .RefreshTextMatrix(Me.Row, 2, Format(CDbl(Me.IPO), "#,##0.00"))
+                .RefreshTextMatrix(Me.Row, idx.Prev, Format(CDbl(Me.IPO), "#,##0.00"))
             Else
-                .RefreshTextMatrix(Me.Row, 2, Format(CDbl(Me.Prev), "#,##0.00"))
+                .RefreshTextMatrix(Me.Row, idx.Prev, Format(CDbl(Me.Prev), "#,##0.00"))
             End If
 
 
             ' "#,##0.00" groups thousands and keeps two decimals, using the current culture's
             ' separators: 1234.5 shows as "1,234.50".
-            .RefreshTextMatrix(Me.Row, 3, Format(CDbl(Me.Open), "#,##0.00"))
-            .RefreshTextMatrix(Me.Row, 4, Format(CDbl(Me.High), "#,##0.00"))
-            .RefreshTextMatrix(Me.Row, 5, Format(CDbl(Me.Low), "#,##0.00"))
-            .RefreshTextMatrix(Me.Row, 6, Format(CDbl(Me.Last), "#,##0.00"))
+            .RefreshTextMatrix(Me.Row, idx.Open, Format(CDbl(Me.Open), "#,##0.00"))
+            .RefreshTextMatrix(Me.Row, idx.High, Format(CDbl(Me.High), "#,##0.00"))
+            .RefreshTextMatrix(Me.Row, idx.Low, Format(CDbl(Me.Low), "#,##0.00"))
+            .RefreshTextMatrix(Me.Row, idx.Last, Format(CDbl(Me.Last), "#,##0.00"))
             ' With no reference, change and percent change read "N/A", though their colours were
             ' still computed from Chg and PChg.
             If Me.Prev = 0 AndAlso Me.IPO = 0 Then
-                .RefreshTextMatrix(Me.Row, 7, "N/A")
-                .RefreshTextMatrix(Me.Row, 8, "N/A")
+                .RefreshTextMatrix(Me.Row, idx.Chg, "N/A")
+                .RefreshTextMatrix(Me.Row, idx.PChg, "N/A")
             Else
-                .RefreshTextMatrix(Me.Row, 7, Format(CDbl(Me.Chg), "#,##0.00"))
-                .RefreshTextMatrix(Me.Row, 8, Format(CDbl(Me.PChg), "#,##0.00"))
+                .RefreshTextMatrix(Me.Row, idx.Chg, Format(CDbl(Me.Chg), "#,##0.00"))
+                .RefreshTextMatrix(Me.Row, idx.PChg, Format(CDbl(Me.PChg), "#,##0.00"))
             End If
 
-            .RefreshTextMatrix(Me.Row, 9, Me.Time)
+            .RefreshTextMatrix(Me.Row, idx.Time, Me.Time)
         End With
 
     End Sub
@@ -295,8 +295,8 @@ Public Class clsSymbol
 
             Dim ColorText As System.Drawing.Color
 
-            .oGridList.ForeColorMatrix(Me.Row, 2) = .PrevColor
-            .oGridList.ForeColorMatrix(Me.Row, 9) = .DateTimeColor
+            .oGridList.ForeColorMatrix(Me.Row, idx.Prev) = .PrevColor
+            .oGridList.ForeColorMatrix(Me.Row, idx.Time) = .DateTimeColor
             'Last
             If Me.Last = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -308,8 +308,8 @@ Public Class clsSymbol
                 ColorText = .GetCompareColor(0, Me.Chg)
             End If
 
-            .oGridList.ForeColorMatrix(Me.Row, 1) = ColorText
-            .oGridList.ForeColorMatrix(Me.Row, 6) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.Symbol) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.Last) = ColorText
             'Open
             If Me.Open = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -326,7 +326,7 @@ Public Class clsSymbol
 
             End If
 
-            .oGridList.ForeColorMatrix(Me.Row, 3) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.Open) = ColorText
             'High
             If Me.High = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -343,7 +343,7 @@ Public Class clsSymbol
 
             End If
 
-            .oGridList.ForeColorMatrix(Me.Row, 4) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.High) = ColorText
             'Low
             If Me.Low = 0 OrElse (Me.Prev = 0 AndAlso Me.IPO = 0) Then
                 ColorText = .NoChgColor
@@ -360,41 +360,41 @@ Public Class clsSymbol
 
             End If
 
-            .oGridList.ForeColorMatrix(Me.Row, 5) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.Low) = ColorText
 
             'Chg
             ColorText = .GetCompareColor(0, Me.Chg)
-            .oGridList.ForeColorMatrix(Me.Row, 7) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.Chg) = ColorText
             'PChg
             ColorText = .GetCompareColor(0, Me.PChg)
-            .oGridList.ForeColorMatrix(Me.Row, 8) = ColorText
+            .oGridList.ForeColorMatrix(Me.Row, idx.PChg) = ColorText
 
-            .oGridList.TextUnderlineMatrix(Me.Row, 6) = True
-            .oGridList.TextUnderlineMatrix(Me.Row, 7) = True
+            .oGridList.TextUnderlineMatrix(Me.Row, idx.Last) = True
+            .oGridList.TextUnderlineMatrix(Me.Row, idx.Chg) = True
 
-            .oGridList.TextMatrix(Me.Row, 1) = "###0"
-            .oGridList.TextMatrix(Me.Row, 1) = Me.Symbol
+            .oGridList.TextMatrix(Me.Row, idx.Symbol) = "###0"
+            .oGridList.TextMatrix(Me.Row, idx.Symbol) = Me.Symbol
             ' Same reference rule as RefreshTextMatrix: IPO is shown only while Prev is 0.
             If Me.Prev = 0 AndAlso Me.IPO Then
-                .oGridList.TextMatrix(Me.Row, 2) = Format(CDbl(Me.IPO), "#,##0.00")
+                .oGridList.TextMatrix(Me.Row, idx.Prev) = Format(CDbl(Me.IPO), "#,##0.00")
             Else
-                .oGridList.TextMatrix(Me.Row, 2) = Format(CDbl(Me.Prev), "#,##0.00")
+                .oGridList.TextMatrix(Me.Row, idx.Prev) = Format(CDbl(Me.Prev), "#,##0.00")
             End If
 
-            .oGridList.TextMatrix(Me.Row, 3) = Format(CDbl(Me.Open), "#,##0.00")
-            .oGridList.TextMatrix(Me.Row, 4) = Format(CDbl(Me.High), "#,##0.00")
-            .oGridList.TextMatrix(Me.Row, 5) = Format(CDbl(Me.Low), "#,##0.00")
-            .oGridList.TextMatrix(Me.Row, 6) = Format(CDbl(Me.Last), "#,##0.00")
+            .oGridList.TextMatrix(Me.Row, idx.Open) = Format(CDbl(Me.Open), "#,##0.00")
+            .oGridList.TextMatrix(Me.Row, idx.High) = Format(CDbl(Me.High), "#,##0.00")
+            .oGridList.TextMatrix(Me.Row, idx.Low) = Format(CDbl(Me.Low), "#,##0.00")
+            .oGridList.TextMatrix(Me.Row, idx.Last) = Format(CDbl(Me.Last), "#,##0.00")
             If Me.Prev = 0 AndAlso Me.IPO = 0 Then
-                .oGridList.TextMatrix(Me.Row, 7) = "N/A"
-                .oGridList.TextMatrix(Me.Row, 8) = "N/A"
+                .oGridList.TextMatrix(Me.Row, idx.Chg) = "N/A"
+                .oGridList.TextMatrix(Me.Row, idx.PChg) = "N/A"
 
             Else
-                .oGridList.TextMatrix(Me.Row, 7) = Format(CDbl(Me.Chg), "#,##0.00")
-                .oGridList.TextMatrix(Me.Row, 8) = Format(CDbl(Me.PChg), "#,##0.00")
+                .oGridList.TextMatrix(Me.Row, idx.Chg) = Format(CDbl(Me.Chg), "#,##0.00")
+                .oGridList.TextMatrix(Me.Row, idx.PChg) = Format(CDbl(Me.PChg), "#,##0.00")
             End If
 
-            .oGridList.TextMatrix(Me.Row, 9) = Me.Time
+            .oGridList.TextMatrix(Me.Row, idx.Time) = Me.Time
         End With
        
     End Sub

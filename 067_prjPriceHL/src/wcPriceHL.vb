@@ -509,8 +509,8 @@ Public Class wcPriceHL
             Dim j As Integer
             ' Starts at 2 to skip the header. Column 9 is Time.
             For j = 2 To oGridList.Rows
-                If oGridList.TextMatrix(j, 1) <> "" Then
-                    Call RefreshFontColor(j, 9, m_DateTimeColor)
+                If oGridList.TextMatrix(j, idx.Symbol) <> "" Then
+                    Call RefreshFontColor(j, idx.Time, m_DateTimeColor)
                 End If
             Next
         End If
@@ -521,8 +521,8 @@ Public Class wcPriceHL
             ' The row counter is a Byte, so rows are limited to 255.
             Dim j As Byte
             For j = 2 To oGridList.Rows
-                If oGridList.TextMatrix(j, 1) <> "" Then
-                    Call RefreshFontColor(j, 2, m_PrevColor)
+                If oGridList.TextMatrix(j, idx.Symbol) <> "" Then
+                    Call RefreshFontColor(j, idx.Prev, m_PrevColor)
                 End If
             Next
         End If
@@ -539,7 +539,7 @@ Public Class wcPriceHL
             Me.PictureBox1.BackColor = m_BgColor
             Dim i As Byte
             For i = 2 To oGridList.Rows
-                oGridList.BackColorMatrix(i, 6) = m_BgColor
+                oGridList.BackColorMatrix(i, idx.Last) = m_BgColor
             Next
         End If
     End Sub
@@ -1847,7 +1847,7 @@ SkipCalculate:
                 End If
                 p = p + 1
                 oPages.ActivePage.dictSymbols.Clear()
-                If oGridList.TextMatrix(j, 1) <> "" Then
+                If oGridList.TextMatrix(j, idx.Symbol) <> "" Then
                     Dim i As Integer
                     For i = 1 To arrColName.Length - 1
                         oGridList.TextMatrix(j, i) = ""
@@ -1897,7 +1897,7 @@ SkipCalculate:
                     Row = oGridList.RowSel
                     Col = oGridList.ColSel
                     If Row <= 1 Then Exit Sub
-                    Symbol = oGridList.TextMatrix(Row, 1)
+                    Symbol = oGridList.TextMatrix(Row, idx.Symbol)
                     If Symbol <> "" Then
                         RaiseEvent DoubleClickColumn(Symbol, Row, Col)
                     End If
@@ -1928,8 +1928,8 @@ SkipCalculate:
 
                 'Perform the OpenWith Event
                 If e.Button = MouseButtons.Right Then
-                    If oGridList.TextMatrix(Row, 1) <> "" AndAlso Row <> 1 Then
-                        RaiseEvent OpenWith(oGridList.TextMatrix(Row, 1).Trim.ToUpper)
+                    If oGridList.TextMatrix(Row, idx.Symbol) <> "" AndAlso Row <> 1 Then
+                        RaiseEvent OpenWith(oGridList.TextMatrix(Row, idx.Symbol).Trim.ToUpper)
                     Else
                         RaiseEvent OpenWith("")
                     End If
