@@ -156,9 +156,9 @@ Public Class clsSymbol
             If Symbol <> "" Then
                 With wcTop30PE
                     'Set oGridList Row Column 3
-                    .oGridList.TextUnderlineMatrix(Row, 3) = True
+                    .oGridList.TextUnderlineMatrix(Row, idx.Chg) = True
                     'Set oGridList Row Column 2
-                    .oGridList.TextUnderlineMatrix(Row, 2) = True
+                    .oGridList.TextUnderlineMatrix(Row, idx.Last) = True
 
                     ' Order matters. A missing last or previous close gives NoChgColor even at a
                     ' limit price, and Ceiling is tested before Floor, so it wins when both hold
@@ -174,38 +174,38 @@ Public Class clsSymbol
                     End If
 
                     'Set Text Color
-                    .RefreshFontColor(Row, 1, oColor)
-                    .RefreshFontColor(Row, 2, oColor)
+                    .RefreshFontColor(Row, idx.Symbol, oColor)
+                    .RefreshFontColor(Row, idx.Last, oColor)
                     ' Change is coloured by its sign against zero, not by the price colour above.
                     oColor = .GetCompareColor(0, Chg)
-                    .RefreshFontColor(Row, 3, oColor)
-                    .RefreshFontColor(Row, 5, .ValueColor)
-                    .RefreshFontColor(Row, 7, .ValueColor)
-                    .RefreshFontColor(Row, 6, .ValueColor)
-                    .RefreshFontColor(Row, 4, .VolumeColor)
+                    .RefreshFontColor(Row, idx.Chg, oColor)
+                    .RefreshFontColor(Row, idx.AccVal, .ValueColor)
+                    .RefreshFontColor(Row, idx.PE, .ValueColor)
+                    .RefreshFontColor(Row, idx.AvgVal5, .ValueColor)
+                    .RefreshFontColor(Row, idx.AccVol, .VolumeColor)
 
                     ' Rank is one less than the grid row, e.g. Row 2 shows "1. " before the
                     ' symbol.
-                    .RefreshTextMatrix(Row, 1, CStr(Row - 1) & ". " & Symbol)
+                    .RefreshTextMatrix(Row, idx.Symbol, CStr(Row - 1) & ". " & Symbol)
                     ' "#,##0" rounds to whole units with thousands separators, e.g. 1234567.6
                     ' shows 1,234,568.
-                    .RefreshTextMatrix(Row, 5, Format(AccVal, "#,##0"))
-                    .RefreshTextMatrix(Row, 2, Format(Last, "#,##0.00"))
+                    .RefreshTextMatrix(Row, idx.AccVal, Format(AccVal, "#,##0"))
+                    .RefreshTextMatrix(Row, idx.Last, Format(Last, "#,##0.00"))
                     ' Without a previous close there is no base for the change, so N/A is shown.
                     ' Its colour still comes from Chg.
                     If Prev <> 0 Then
-                        .RefreshTextMatrix(Row, 3, Format(Chg, "#,##0.00"))
+                        .RefreshTextMatrix(Row, idx.Chg, Format(Chg, "#,##0.00"))
                     Else
-                        .RefreshTextMatrix(Row, 3, "N/A")
+                        .RefreshTextMatrix(Row, idx.Chg, "N/A")
                     End If
-                    .RefreshTextMatrix(Row, 7, Format(PE, "#,##0.00"))
-                    .RefreshTextMatrix(Row, 6, Format(AvgVal5, "#,##0.00"))
+                    .RefreshTextMatrix(Row, idx.PE, Format(PE, "#,##0.00"))
+                    .RefreshTextMatrix(Row, idx.AvgVal5, Format(AvgVal5, "#,##0.00"))
                     ' When DisplayVolume is False, volume is scaled by BoardLot, e.g. AccVol 250
                     ' with BoardLot 100 shows 25,000.
                     If .DisplayVolume = False Then
-                        .RefreshTextMatrix(Row, 4, Format((AccVol * BoardLot), "#,##0"))
+                        .RefreshTextMatrix(Row, idx.AccVol, Format((AccVol * BoardLot), "#,##0"))
                     Else
-                        .RefreshTextMatrix(Row, 4, Format(AccVol, "#,##0"))
+                        .RefreshTextMatrix(Row, idx.AccVol, Format(AccVol, "#,##0"))
                     End If
                 End With
             End If
@@ -227,9 +227,9 @@ Public Class clsSymbol
             If Symbol <> "" Then
                 With wcTop30PE
                     'Set oGridList Row Column 3
-                    .oGridList.TextUnderlineMatrix(Row, 3) = True
+                    .oGridList.TextUnderlineMatrix(Row, idx.Chg) = True
                     'Set oGridList Row Column 2
-                    .oGridList.TextUnderlineMatrix(Row, 2) = True
+                    .oGridList.TextUnderlineMatrix(Row, idx.Last) = True
 
                     If Last = 0 OrElse Prev = 0 Then
                         oColor = .NoChgColor
@@ -242,29 +242,29 @@ Public Class clsSymbol
                     End If
 
                     'Set Text Color
-                    .oGridList.ForeColorMatrix(Row, 1) = oColor
-                    .oGridList.ForeColorMatrix(Row, 2) = oColor
+                    .oGridList.ForeColorMatrix(Row, idx.Symbol) = oColor
+                    .oGridList.ForeColorMatrix(Row, idx.Last) = oColor
                     oColor = .GetCompareColor(0, Chg)
-                    .oGridList.ForeColorMatrix(Row, 3) = oColor
-                    .oGridList.ForeColorMatrix(Row, 5) = .ValueColor
-                    .oGridList.ForeColorMatrix(Row, 7) = .ValueColor
-                    .oGridList.ForeColorMatrix(Row, 6) = .ValueColor
-                    .oGridList.ForeColorMatrix(Row, 4) = .VolumeColor
+                    .oGridList.ForeColorMatrix(Row, idx.Chg) = oColor
+                    .oGridList.ForeColorMatrix(Row, idx.AccVal) = .ValueColor
+                    .oGridList.ForeColorMatrix(Row, idx.PE) = .ValueColor
+                    .oGridList.ForeColorMatrix(Row, idx.AvgVal5) = .ValueColor
+                    .oGridList.ForeColorMatrix(Row, idx.AccVol) = .VolumeColor
 
-                    .oGridList.TextMatrix(Row, 1) = CStr(Row - 1) & ". " & Symbol
-                    .oGridList.TextMatrix(Row, 5) = Format(AccVal, "#,##0")
-                    .oGridList.TextMatrix(Row, 2) = Format(Last, "#,##0.00")
+                    .oGridList.TextMatrix(Row, idx.Symbol) = CStr(Row - 1) & ". " & Symbol
+                    .oGridList.TextMatrix(Row, idx.AccVal) = Format(AccVal, "#,##0")
+                    .oGridList.TextMatrix(Row, idx.Last) = Format(Last, "#,##0.00")
                     If Prev <> 0 Then
-                        .oGridList.TextMatrix(Row, 3) = Format(Chg, "#,##0.00")
+                        .oGridList.TextMatrix(Row, idx.Chg) = Format(Chg, "#,##0.00")
                     Else
-                        .oGridList.TextMatrix(Row, 3) = "N/A"
+                        .oGridList.TextMatrix(Row, idx.Chg) = "N/A"
                     End If
-                    .oGridList.TextMatrix(Row, 7) = Format(PE, "#,##0.00")
-                    .oGridList.TextMatrix(Row, 6) = Format(AvgVal5, "#,##0.00")
+                    .oGridList.TextMatrix(Row, idx.PE) = Format(PE, "#,##0.00")
+                    .oGridList.TextMatrix(Row, idx.AvgVal5) = Format(AvgVal5, "#,##0.00")
                     If .DisplayVolume = False Then
-                        .oGridList.TextMatrix(Row, 4) = Format((AccVol * BoardLot), "#,##0")
+                        .oGridList.TextMatrix(Row, idx.AccVol) = Format((AccVol * BoardLot), "#,##0")
                     Else
-                        .oGridList.TextMatrix(Row, 4) = Format(AccVol, "#,##0")
+                        .oGridList.TextMatrix(Row, idx.AccVol) = Format(AccVol, "#,##0")
                     End If
                 End With
             End If

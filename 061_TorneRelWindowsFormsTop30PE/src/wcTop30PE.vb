@@ -765,13 +765,13 @@ Public Class wcTop30PE
             ' right-aligned.
             For i = 2 To 31
                 oGridList.AddItem("")
-                oGridList.TextAlignMatrix(i, 1) = StockGridList.TextAlign.Left
-                oGridList.TextAlignMatrix(i, 5) = StockGridList.TextAlign.Right
-                oGridList.TextAlignMatrix(i, 4) = StockGridList.TextAlign.Right
-                oGridList.TextAlignMatrix(i, 6) = StockGridList.TextAlign.Right
-                oGridList.TextAlignMatrix(i, 2) = StockGridList.TextAlign.Right
-                oGridList.TextAlignMatrix(i, 3) = StockGridList.TextAlign.Right
-                oGridList.TextAlignMatrix(i, 7) = StockGridList.TextAlign.Right
+                oGridList.TextAlignMatrix(i, idx.Symbol) = StockGridList.TextAlign.Left
+                oGridList.TextAlignMatrix(i, idx.AccVal) = StockGridList.TextAlign.Right
+                oGridList.TextAlignMatrix(i, idx.AccVol) = StockGridList.TextAlign.Right
+                oGridList.TextAlignMatrix(i, idx.AvgVal5) = StockGridList.TextAlign.Right
+                oGridList.TextAlignMatrix(i, idx.Last) = StockGridList.TextAlign.Right
+                oGridList.TextAlignMatrix(i, idx.Chg) = StockGridList.TextAlign.Right
+                oGridList.TextAlignMatrix(i, idx.PE) = StockGridList.TextAlign.Right
             Next
         Catch ex As Exception
 
@@ -1099,9 +1099,9 @@ Public Class wcTop30PE
             ' Columns 5, 6 and 7 (AccVal, AvgVal5, PE) use the value color; AccVol uses the volume
             ' color.
             For i = 2 To oGridList.Rows
-                RefreshFontColor(i, 7, m_ValueColor)
-                RefreshFontColor(i, 5, m_ValueColor)
-                RefreshFontColor(i, 6, m_ValueColor)
+                RefreshFontColor(i, idx.PE, m_ValueColor)
+                RefreshFontColor(i, idx.AccVal, m_ValueColor)
+                RefreshFontColor(i, idx.AvgVal5, m_ValueColor)
 
             Next
         Catch ex As Exception
@@ -1158,7 +1158,7 @@ Public Class wcTop30PE
         Try
 
             For i = 2 To oGridList.Rows
-                RefreshFontColor(i, 4, m_VolumeColor)
+                RefreshFontColor(i, idx.AccVol, m_VolumeColor)
             Next
         Catch ex As Exception
 
@@ -1302,7 +1302,7 @@ Public Class wcTop30PE
             PictureBox1.BackColor = m_BgColor
 
             For i = 2 To oGridList.Rows
-                oGridList.BackColorMatrix(i, 2) = m_BgColor
+                oGridList.BackColorMatrix(i, idx.Last) = m_BgColor
             Next
 
         Catch ex As Exception
@@ -1408,8 +1408,8 @@ Public Class wcTop30PE
                     Next
                     ' Clearing also resets the Last background, so no flash color carries over to
                     ' the next result.
-                    If oGridList.BackColorMatrix(i, 2) <> m_BgColor Then
-                        oGridList.BackColorMatrix(i, 2) = m_BgColor
+                    If oGridList.BackColorMatrix(i, idx.Last) <> m_BgColor Then
+                        oGridList.BackColorMatrix(i, idx.Last) = m_BgColor
 
                     End If
                 Next
@@ -1681,9 +1681,9 @@ Public Class wcTop30PE
             ' same cells that show the hand cursor.
             If bIsGetWs AndAlso oGridList.OnMouseDown(e.X, e.Y) Then
                 If oGridList.RowSel <> 1 Then
-                    If oGridList.TextMatrix(oGridList.RowSel, 1) <> "" Then
+                    If oGridList.TextMatrix(oGridList.RowSel, idx.Symbol) <> "" Then
                         If oGridList.ColSel = 2 OrElse oGridList.ColSel = 3 Then
-                            strSymbol = oGridList.TextMatrix(oGridList.RowSel, 1)
+                            strSymbol = oGridList.TextMatrix(oGridList.RowSel, idx.Symbol)
                             If strSymbol <> "" Then
                                 strSymbol = strSymbol.Trim.ToUpper
                                 ' Symbol cell text is split on "."; the segment after the first
@@ -1723,7 +1723,7 @@ Public Class wcTop30PE
 
                         IntCol = oGridList.ColSel
                         If IntRow <> 1 Then
-                            StrSymbol = oGridList.TextMatrix(IntRow, 1)
+                            StrSymbol = oGridList.TextMatrix(IntRow, idx.Symbol)
                             If StrSymbol <> "" Then
                                 StrSymbol = StrSymbol.Trim.ToUpper
                                 StrSymbol = Split(StrSymbol, ".")(1)
