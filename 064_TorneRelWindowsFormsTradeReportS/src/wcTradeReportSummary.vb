@@ -541,7 +541,7 @@ Public Class wcTradeReportSummary
                 For i As Integer = 1 To frmTransactionSymbol.oGridlist.Rows
                     ' Column 6 of the detail grid holds the trade time; the summary grid has no
                     ' such column.
-                    frmTransactionSymbol.oGridlist.ForeColorMatrix(i, 6) = m_DateTimeColor
+                    frmTransactionSymbol.oGridlist.ForeColorMatrix(i, idx.TimeStamp) = m_DateTimeColor
                 Next
                 frmTransactionSymbol.PictureBoxItem.Refresh()
             End If
@@ -558,13 +558,13 @@ Public Class wcTradeReportSummary
             If dictListTrade.Count > 0 AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso oGridlist.Rows > 0 Then
                 ' Summary rows are assumed to occupy grid rows 1 to Count, one per symbol.
                 For i As Integer = 1 To dictListTrade.Item(m_TradeType).Count
-                    oGridlist.ForeColorMatrix(i, 1) = m_NormalColor
-                    oGridlist.ForeColorMatrix(i, 2) = m_NormalColor
+                    oGridlist.ForeColorMatrix(i, idx.Symbol) = m_NormalColor
+                    oGridlist.ForeColorMatrix(i, idx.Transaction) = m_NormalColor
                 Next
                 If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived AndAlso frmTransactionSymbol.oGridlist.Rows > 0 Then
                     For i As Integer = 1 To frmTransactionSymbol.oGridlist.Rows
-                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, 1) = m_NormalColor
-                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, 2) = m_NormalColor
+                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, idx.Symbol) = m_NormalColor
+                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, idx.Transaction) = m_NormalColor
                     Next
                     frmTransactionSymbol.PictureBoxItem.Refresh()
                 End If
@@ -579,11 +579,11 @@ Public Class wcTradeReportSummary
         Try
             If dictListTrade.Count > 0 AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso oGridlist.Rows > 0 Then
                 For i As Integer = 1 To dictListTrade.Item(m_TradeType).Count
-                    oGridlist.ForeColorMatrix(i, 4) = m_ValueColor
+                    oGridlist.ForeColorMatrix(i, idx.Value) = m_ValueColor
                 Next
                 If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived AndAlso frmTransactionSymbol.oGridlist.Rows > 0 Then
                     For i As Integer = 1 To frmTransactionSymbol.oGridlist.Rows
-                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, 4) = m_ValueColor
+                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, idx.Value) = m_ValueColor
                     Next
                     frmTransactionSymbol.PictureBoxItem.Refresh()
                 End If
@@ -597,11 +597,11 @@ Public Class wcTradeReportSummary
         Try
             If dictListTrade.Item(m_TradeType).Count > 0 AndAlso oGridlist.Rows > 0 Then
                 For i As Integer = 1 To dictListTrade.Item(m_TradeType).Count
-                    oGridlist.ForeColorMatrix(i, 5) = m_AvgColor
+                    oGridlist.ForeColorMatrix(i, idx.AvgPrice) = m_AvgColor
                 Next
                 If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived AndAlso frmTransactionSymbol.oGridlist.Rows > 0 Then
                     For i As Integer = 1 To frmTransactionSymbol.oGridlist.Rows
-                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, 5) = m_AvgColor
+                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, idx.AvgPrice) = m_AvgColor
                     Next
                     frmTransactionSymbol.PictureBoxItem.Refresh()
                 End If
@@ -615,11 +615,11 @@ Public Class wcTradeReportSummary
             If dictListTrade.Item(m_TradeType).Count > 0 AndAlso oGridlist.Rows > 0 Then
 
                 For i As Integer = 1 To dictListTrade.Item(m_TradeType).Count
-                    oGridlist.ForeColorMatrix(i, 3) = m_VolumeColor
+                    oGridlist.ForeColorMatrix(i, idx.Volume) = m_VolumeColor
                 Next
                 If frmTransactionSymbol IsNot Nothing AndAlso frmTransactionSymbol.Actived AndAlso frmTransactionSymbol.oGridlist.Rows > 0 Then
                     For i As Integer = 1 To frmTransactionSymbol.oGridlist.Rows
-                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, 3) = m_VolumeColor
+                        frmTransactionSymbol.oGridlist.ForeColorMatrix(i, idx.Volume) = m_VolumeColor
                     Next
                     frmTransactionSymbol.PictureBoxItem.Refresh()
                 End If
@@ -1384,8 +1384,8 @@ Public Class wcTradeReportSummary
 
                     ' nRow > 0 excludes the header. Column 1 holds the symbol, so the placeholder
                     ' row's text fails the ContainsKey check below and opens nothing.
-                    If oGridlist IsNot Nothing AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso nRow > 0 AndAlso oGridlist.TextMatrix(nRow, 1) <> "" AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
-                        SymbolKeyDetail = oGridlist.TextMatrix(nRow, 1)
+                    If oGridlist IsNot Nothing AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso nRow > 0 AndAlso oGridlist.TextMatrix(nRow, idx.Symbol) <> "" AndAlso e.Button = System.Windows.Forms.MouseButtons.Left Then
+                        SymbolKeyDetail = oGridlist.TextMatrix(nRow, idx.Symbol)
                         If dictListTrade.Item(m_TradeType).ContainsKey(SymbolKeyDetail) Then
 
                             ' One dialog instance is created on first use and reused, so live
@@ -1437,15 +1437,15 @@ Public Class wcTradeReportSummary
                 nCol = oGridlist.ColSel
                 nRow = oGridlist.RowSel
 
-                If oGridlist IsNot Nothing AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso nRow > 0 AndAlso oGridlist.TextMatrix(nRow, 1) <> "" Then
+                If oGridlist IsNot Nothing AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso nRow > 0 AndAlso oGridlist.TextMatrix(nRow, idx.Symbol) <> "" Then
 
                     ' A right click asks the host to open the symbol elsewhere, a left click
                     ' starts a drag carrying the normal text colour, and any other button sends an
                     ' empty symbol.
                     If e.Button = System.Windows.Forms.MouseButtons.Right Then
-                        RaiseEvent OpenWith(oGridlist.TextMatrix(nRow, 1))
+                        RaiseEvent OpenWith(oGridlist.TextMatrix(nRow, idx.Symbol))
                     ElseIf e.Button = System.Windows.Forms.MouseButtons.Left Then
-                        RaiseEvent Drag(oGridlist.TextMatrix(nRow, 1), m_NormalColor)
+                        RaiseEvent Drag(oGridlist.TextMatrix(nRow, idx.Symbol), m_NormalColor)
                     Else
                         RaiseEvent OpenWith("")
                     End If
