@@ -814,7 +814,7 @@ Public Class wcTFEXOptionQuote
             Dim RowId As Integer = -1
             ' Column 8 is the strike column. The loops below rely on columns 1-7 being the call
             ' side and 9-15 the put side.
-            m_SP_Col = 8
+            m_SP_Col = idx.SPrice
             row = tmp_SortList.Item(CDbl(m_ATM))
             If Not row Is Nothing Then
                 RowId = row.RowId
@@ -2083,7 +2083,7 @@ Public Class wcTFEXOptionQuote
             AddItem()
 
 
-            m_SP_Col = 8
+            m_SP_Col = idx.SPrice
             ' i is the zero-based field index and i + 1 the grid column.
             For i = 0 To UBound(Arrstr)
                 Prev = "0"
@@ -2683,19 +2683,19 @@ Public Class wcTFEXOptionQuote
             If RowId > 0 Then
                 If e.Button = Windows.Forms.MouseButtons.Left Then
                     Select Case ColId
-                        Case 1, 4
+                        Case idx.C_BidVol, idx.C_AskVol
                             WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If WhatSend = "" Then Exit Select
                             RaiseEvent OpenBidOffPVol(WhatSend)
-                        Case 9, 12
+                        Case idx.P_BidVol, idx.P_AskVol
                             WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If WhatSend = "" Then Exit Select
                             RaiseEvent OpenBidOffPVol(WhatSend)
-                        Case 2, 3
+                        Case idx.C_Bid, idx.C_Ask
                             WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If WhatSend = "" Then Exit Select
                             RaiseEvent OpenBidOffPVol(WhatSend)
-                        Case 10, 11
+                        Case idx.P_Bid, idx.P_Ask
                             WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                             If Not WhatSend = "" Then
                                 RaiseEvent OpenBidOffPVol(WhatSend)
@@ -2707,10 +2707,10 @@ Public Class wcTFEXOptionQuote
             m_Series = CheckSeriesLength(m_Series)
             If RowId > 0 Then
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    If ColId = 5 OrElse ColId = 6 Then
+                    If ColId = idx.C_Last OrElse ColId = idx.C_Chg Then
                         WhatSend = m_Series & "C" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                         RaiseEvent DoubleClickColumn(WhatSend, RowId, ColId)
-                    ElseIf ColId = 13 OrElse ColId = 14 Then
+                    ElseIf ColId = idx.P_Last OrElse ColId = idx.P_Chg Then
                         WhatSend = m_Series & "P" & CInt(oGridList.TextMatrix(RowId, idx.SPrice))
                         RaiseEvent DoubleClickColumn(WhatSend, RowId, ColId)
                     Else
@@ -3071,7 +3071,7 @@ Public Class wcTFEXOptionQuote
                 If RowId > 0 Then
                     If e.Button = Windows.Forms.MouseButtons.Left Then
                         Select Case ColId
-                            Case 2, 3
+                            Case idx.C_Bid, idx.C_Ask
                                 strText = oGridList.TextMatrix(RowId, idx.SPrice)
                                 If strText Is Nothing Then strText = ""
                                 strText = strText.Trim
@@ -3089,14 +3089,14 @@ Public Class wcTFEXOptionQuote
                                 End If
                                 If WhatSend = "" Then Exit Select
                                 If bTradingTfex AndAlso e.Clicks = 1 Then
-                                    If ColId = 2 Then
+                                    If ColId = idx.C_Bid Then
                                         RaiseEvent SendBidOff(WhatSend, oGridList.TextMatrix(RowId, ColId), "BID")
                                     Else
                                         RaiseEvent SendBidOff(WhatSend, oGridList.TextMatrix(RowId, ColId), "OFF")
 
                                     End If
                                 End If
-                            Case 10, 11
+                            Case idx.P_Bid, idx.P_Ask
                                 strText = oGridList.TextMatrix(RowId, idx.SPrice)
                                 If strText Is Nothing Then strText = ""
                                 strText = strText.Trim
@@ -3111,7 +3111,7 @@ Public Class wcTFEXOptionQuote
                                 End If
                                 If Not WhatSend = "" Then
                                     If bTradingTfex AndAlso e.Clicks = 1 Then
-                                        If ColId = 10 Then
+                                        If ColId = idx.P_Bid Then
                                             RaiseEvent SendBidOff(WhatSend, oGridList.TextMatrix(RowId, ColId), "BID")
                                         Else
                                             RaiseEvent SendBidOff(WhatSend, oGridList.TextMatrix(RowId, ColId), "OFF")
@@ -3156,7 +3156,7 @@ Public Class wcTFEXOptionQuote
                             WhatSend = m_Series & "P" & strText
                         End If
                         RaiseEvent OpenWith(WhatSend)
-                    ElseIf ColId = 8 Then
+                    ElseIf ColId = idx.SPrice Then
                         RaiseEvent OpenWith(m_Series)
                     Else
                         RaiseEvent OpenWith("")
