@@ -841,7 +841,6 @@ Module mdlFunctions
     Public Function UnCompressData(ByVal Text As String, Optional strTempKeyAuth As String = "") As String
         Try
             Dim Compress As Libraries.Compression.CompressString
-            Dim strTempUnCompressData As String = ""
 
             Compress = New Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
 
@@ -852,8 +851,7 @@ Module mdlFunctions
             End If
 
             Compress.Compressed = Text
-            strTempUnCompressData = Compress.UnCompressed
-            Return strTempUnCompressData
+            Return Compress.UnCompressed
         Catch ex As Exception
             ' Callers get a new Exception whose message starts with '[CompressData]'. The original
             ' exception is not attached.
