@@ -531,7 +531,6 @@ Partial Public Class wcCompareAVGVol
     Private Sub SetAvgColor()
         ' A row count above 255 does not fit the Byte counter and ends in the catch.
         Dim i As Byte
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Vertical
@@ -545,8 +544,7 @@ Partial Public Class wcCompareAVGVol
                     Next
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -556,7 +554,6 @@ Partial Public Class wcCompareAVGVol
     Private Sub SetValueColor()
 
         Dim i As Byte
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Vertical
@@ -570,8 +567,7 @@ Partial Public Class wcCompareAVGVol
                     Next
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -580,7 +576,6 @@ Partial Public Class wcCompareAVGVol
     ''' </summary>
     Private Sub SetVolumeColor()
         Dim i As Byte
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Vertical
@@ -597,8 +592,7 @@ Partial Public Class wcCompareAVGVol
                     Next
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -607,7 +601,6 @@ Partial Public Class wcCompareAVGVol
     ''' Grids of the other layout keep whatever gDC they had before.
     ''' </summary>
     Private Sub GetDC()
-        Dim oException As Exception
         Try
             ' Reading Handle creates the window handle if it does not exist yet.
             gDC = Graphics.FromHwnd(PictureBox1.Handle)
@@ -619,8 +612,7 @@ Partial Public Class wcCompareAVGVol
                     oGridVertical.gDC = gDC
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -629,7 +621,6 @@ Partial Public Class wcCompareAVGVol
     ''' Only the grids of the current layout get the new size.
     ''' </summary>
     Private Sub SetFontSize()
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Vertical
@@ -640,8 +631,7 @@ Partial Public Class wcCompareAVGVol
                     oGridHorizonRight.FontSize = m_FontSize
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -825,14 +815,12 @@ Partial Public Class wcCompareAVGVol
             End If
 
         Catch ex As Exception
-            Dim oException As Exception = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
 
     Private Sub SetFontName()
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Vertical
@@ -842,8 +830,7 @@ Partial Public Class wcCompareAVGVol
                     oGridHorizonRight.FontName = m_FontName
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -851,7 +838,6 @@ Partial Public Class wcCompareAVGVol
     ''' Setting a grid colour always turns the border on.
     ''' </summary>
     Private Sub SetGridColor()
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Vertical
@@ -865,13 +851,11 @@ Partial Public Class wcCompareAVGVol
                     oGridHorizonRight.BorderColor = m_GridColor
             End Select
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
     Private Sub SetBgColor()
-        Dim oException As Exception
         Try
             Select Case m_CompareAvgType
                 Case enumCompareAvgType.Horizontal
@@ -883,8 +867,7 @@ Partial Public Class wcCompareAVGVol
             ' The picture box gets the colour in either layout.
             PictureBox1.BackColor = m_BgColor
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
 
@@ -893,7 +876,6 @@ Partial Public Class wcCompareAVGVol
     ''' string in the grid font and size.
     ''' </summary>
     Private Sub SetarrTextCol()
-        Dim oException As Exception
         Try
             arrTextCol(1) = "30."
             arrTextCol(2) = "30.CHARAN-F"
@@ -908,8 +890,7 @@ Partial Public Class wcCompareAVGVol
             arrTextCol(8) = arrTextCol(6) & arrTextCol(7)
 
         Catch ex As Exception
-            oException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), oException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         End Try
     End Sub
     ''' <summary>
@@ -922,7 +903,6 @@ Partial Public Class wcCompareAVGVol
         Dim oSize As SizeF
         Dim oFont As Font
         Dim i As Byte
-        Dim ioException As Exception
         Try
             ' Font(String, Single) takes the size in points and throws for a size of 0. In that
             ' case no width is updated.
@@ -936,8 +916,7 @@ Partial Public Class wcCompareAVGVol
             Next
             oSize = Nothing
         Catch ex As Exception
-            ioException = ex
-            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ioException, "")
+            Call DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString() + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ex, "")
         Finally
             If oFont IsNot Nothing Then oFont.Dispose()
         End Try
