@@ -1045,8 +1045,7 @@ Public Class wcRevenueAnalysis
             Dim Prop As System.Reflection.PropertyInfo = TypeCultureInfo.GetProperty("UserDefaultCulture", System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.GetProperty)
             Me.CultureDefault = TryCast(Prop.GetValue(Nothing, Nothing), System.Globalization.CultureInfo)
 
-            Dim tmp As DateTime = DateTime.Now
-            YearCurrent = tmp.ToString("yyyy", CultureDefault)
+            YearCurrent = DateTime.Now.ToString("yyyy", CultureDefault)
         Catch ex As Exception
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod.ToString, ex, "")
         End Try
