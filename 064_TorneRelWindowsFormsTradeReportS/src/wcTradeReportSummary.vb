@@ -1377,9 +1377,7 @@ Public Class wcTradeReportSummary
                 If oGridlist.OnMouseDown(e.X, e.Y) = False Then Exit Sub
                 If e.Button = System.Windows.Forms.MouseButtons.Left Then
 
-                    Dim nCol As Integer = 0
                     Dim nRow As Integer = 0
-                    nCol = oGridlist.ColSel
                     nRow = oGridlist.RowSel
 
                     ' nRow > 0 excludes the header. Column 1 holds the symbol, so the placeholder
@@ -1432,9 +1430,7 @@ Public Class wcTradeReportSummary
 
                 If oGridlist.OnMouseDown(e.X, e.Y) = False Then Exit Sub
 
-                Dim nCol As Integer = 0
                 Dim nRow As Integer = 0
-                nCol = oGridlist.ColSel
                 nRow = oGridlist.RowSel
 
                 If oGridlist IsNot Nothing AndAlso dictListTrade.Item(m_TradeType).Count > 0 AndAlso nRow > 0 AndAlso oGridlist.TextMatrix(nRow, idx.Symbol) <> "" Then
