@@ -321,7 +321,6 @@ Public Class QuickBar
     Private Sub MouseHit(x As Single, y As Single)
         Static HitEventCount As Integer
         If Buttons.Count > 0 Then
-            Dim TeGanaste As Boolean = False
             For Each actual As Button In Buttons
                 If actual.HitTest(x, y) Then
                     ' When CaptionDesc is set, it is what the Hit event reports instead of the
@@ -332,7 +331,6 @@ Public Class QuickBar
                         RaiseEvent Hit(actual.Caption)
                     End If
                     HitCaption = actual.Caption
-                    TeGanaste = True
                     Me.Cursor = Cursors.Hand
                     HitEventCount = (HitEventCount + 1)
                     Exit For
@@ -346,7 +344,6 @@ Public Class QuickBar
     Private Sub MouseOver(x As Single, y As Single)
         Static MOverEventCount As Integer
         If Buttons.Count > 0 Then
-            Dim TeGanaste As Boolean = False
             For Each previo As Button In Buttons
                 previo.ResetHit()
             Next
@@ -359,7 +356,6 @@ Public Class QuickBar
                 If actual.HitTest(x, y) Then
                     If HitCaption <> actual.Caption Then
                         HitCaption = actual.Caption
-                        TeGanaste = True
                         Me.Cursor = Cursors.Hand
                         MOverEventCount = (MOverEventCount + 1)
                         Exit For
