@@ -113,9 +113,7 @@ Public Class clsAxis
         Dim iGroupWidth As Single
         Dim GroupWidth As Single
         Dim x0 As Single
-        Dim x1 As Single
         Dim x2 As Single
-        Dim x3 As Single
         Dim intValue2 As Single
         Dim clsGro As clsGroup
         Dim iGroupTop As Single
@@ -335,7 +333,6 @@ Public Class clsAxis
             End If
 
             If TypeCompare = CompareBy.Year Then
-                x1 = 0.0
                 iGroupWidth = 0.0
                 GroupWidth = 0.0
                 x0 = 0.0
@@ -480,7 +477,6 @@ Public Class clsAxis
             End If
 
             ' Quadrant
-            x3 = 0.0
             BarWidth = 0.0
             GroupWidth = 0.0
             BarLeft = 0.0
@@ -771,9 +767,7 @@ Public Class clsAxis
     ''' </summary>
     Private Function CalculateMaxScale(Optional ByVal Val As Double = 10) As Single
         Dim MaxSclaValueTemp As Single
-        Dim i As Integer
         Dim ScaleTemp As Integer = 10
-        i = 0
         Try
             Dim Value As Double = Math.Abs(Val)
 

@@ -1704,7 +1704,6 @@ Public Class wcRevenueAnalysis
         Dim pFourth() As String
 
         Dim value As String
-        Dim arrResultVal() As String
         Dim sum As Double
         Dim oGroup As clsGroup
         Dim oSeries As clsSeries
@@ -1727,7 +1726,6 @@ Public Class wcRevenueAnalysis
         Dim arrFY() As String
 
         Try
-            arrResultVal = Nothing   'Mang ket qua
             value = ""              'Gia tri tam
             pFir = Nothing           'Mang 1
             pSec = Nothing           'Mang 2
@@ -2118,8 +2116,6 @@ Public Class wcRevenueAnalysis
     End Sub
 
     Private Sub PictureBox2_MouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox2.MouseMove
-        Dim sg As StockGridList
-        sg = oGridList
     End Sub
 
     Private Sub PictureBox2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBox2.Paint
