@@ -738,10 +738,8 @@ Public Class frmConditionScan
 #Region "Enable default condition"
 
     Public Sub SetDefaultConditions()
-        Dim nIndex As Integer
 
         Try
-            nIndex = 1
 
             wcScanTop.SymbolType = enumSymbolType.TypeAll
 
