@@ -536,7 +536,6 @@ Partial Public Class frmConditionSetting
     Private Sub InitialDisplayPricePatternValue()
         Try
             Dim oDisplay As clsPricePatternDisplay = cmbIndicatorPricePattern.SelectedItem
-            Dim oConfiguration As clsConfiguration = Nothing
 
             ' Each of these fills clears its list first and selects the first entry. An indicator
             ' without patterns leaves an empty list with nothing selected.
@@ -547,7 +546,6 @@ Partial Public Class frmConditionSetting
                         cmbPatternValue.Items.Add(config)
                     Next
                 End If
-                oConfiguration = Nothing
             End If
 
             If cmbPatternValue.Items.Count > 0 Then
@@ -563,7 +561,6 @@ Partial Public Class frmConditionSetting
     Private Sub InitialDisplayValuationValue()
         Try
             Dim oDisplay As clsPricePatternDisplay = cmbIndicatorVal.SelectedItem
-            Dim oConfiguration As clsConfiguration = Nothing
 
             cmbValuationValue.Items.Clear()
             If Not oDisplay Is Nothing Then
@@ -572,7 +569,6 @@ Partial Public Class frmConditionSetting
                         cmbValuationValue.Items.Add(config)
                     Next
                 End If
-                oConfiguration = Nothing
             End If
 
             oDisplay = Nothing
@@ -588,18 +584,15 @@ Partial Public Class frmConditionSetting
     Private Sub InitialDisplayFundamentalValue()
         Try
             Dim oDisplay As clsPricePatternDisplay = cmbIndicatorFund.SelectedItem
-            Dim oConfiguration As clsConfiguration = Nothing
 
             cmbFundamentalValue.Items.Clear()
 
             If Not oDisplay Is Nothing Then
-                oConfiguration = Nothing
                 If oDisplay.ListOfPatterns.Count > 0 Then
                     For Each config As clsConfiguration In oDisplay.dictListOfPatterns.Values
                         cmbFundamentalValue.Items.Add(config)
                     Next
                 End If
-                oConfiguration = Nothing
             End If
 
             oDisplay = Nothing
@@ -615,7 +608,6 @@ Partial Public Class frmConditionSetting
     Private Sub InitialDisplayAnalysisValue()
         Try
             Dim oDisplay As clsPricePatternDisplay = cmbComparison.SelectedItem
-            Dim oConfiguration As clsConfiguration = Nothing
 
             cmbAnalysisValue.Items.Clear()
             If Not oDisplay Is Nothing Then
@@ -624,7 +616,6 @@ Partial Public Class frmConditionSetting
                         cmbAnalysisValue.Items.Add(config)
                     Next
                 End If
-                oConfiguration = Nothing
             End If
 
             oDisplay = Nothing

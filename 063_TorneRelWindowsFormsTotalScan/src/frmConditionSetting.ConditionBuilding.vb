@@ -263,7 +263,6 @@ Partial Public Class frmConditionSetting
 
     Private Function IsValuationConditions() As Boolean
         Dim bResult As Boolean = True
-        Dim vbOption As Boolean = enumOptions.False
         Try
             Dim cfg As clsConfiguration = Nothing
             Dim bEnable As Boolean = Me.cmbIndicatorDisplayPeriods3.Enabled
@@ -327,7 +326,6 @@ Partial Public Class frmConditionSetting
             Else
                 ' With no valuation item selected, the message and focus are handled here and the
                 ' check returns False.
-                vbOption = enumOptions.True
                 bResult = False
                 MsgBox("Invalid condition value.", MsgBoxStyle.Exclamation, "Alert Warning")
                 txtFields1.Focus()

@@ -290,9 +290,7 @@ Partial Public Class frmConditionSetting
             Dim cbCell As DataGridViewCheckBoxCell
             Dim txtCell As DataGridViewTextBoxCell
             Dim row As DataGridViewRow
-            Dim dt As DataTable
             Dim clrProblem As Color = Color.Firebrick
-            dt = New DataTable()
             row = Nothing
             cbCell = Nothing
             txtCell = Nothing
@@ -363,7 +361,6 @@ Partial Public Class frmConditionSetting
             If oCondition IsNot Nothing Then
                 oCondition.lvitem = row
             End If
-            dt = Nothing
             row = Nothing
             cbCell = Nothing
             txtCell = Nothing

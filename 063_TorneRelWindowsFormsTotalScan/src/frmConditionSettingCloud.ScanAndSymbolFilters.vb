@@ -258,7 +258,6 @@ Partial Public Class frmConditionSettingCloud
             Dim newDataCellCheck As DataGridViewCheckBoxCell
             Dim newDataCellLabel As DataGridViewTextBoxCell
             Dim row As DataGridViewRow
-            Dim dt As New DataTable
             Dim colorProblem As New Color
 
             colorProblem = Color.Firebrick
@@ -327,7 +326,6 @@ Partial Public Class frmConditionSettingCloud
             ' After a full rebuild, oCondition still holds the last list item, so it is linked to
             ' the last row again; after an empty rebuild it stays Nothing and nothing is linked.
             If Not oCondition Is Nothing Then oCondition.lvitem = row
-            dt = Nothing
             row = Nothing
             newDataCellCheck = Nothing
             newDataCellLabel = Nothing

@@ -22,7 +22,6 @@ Partial Public Class wcTotalScan
             Dim blnConditionType As Boolean = False
 
             Dim oCriteria As clsCriteria = Nothing
-            Dim arrConditions As String() = Nothing
             Dim strFundCondition As String = ""
             Dim arrFundCondition As String() = Nothing
             Dim strTechCondition As String = ""
@@ -181,7 +180,6 @@ Partial Public Class wcTotalScan
             End If
             arr = Nothing
             arrCondition = Nothing
-            arrConditions = Nothing
             arrFundCondition = Nothing
             arrTechCondition = Nothing
         Catch ex As Exception
@@ -533,7 +531,6 @@ Partial Public Class wcTotalScan
         Try
             RaiseEvent GetDateTimeServer()
 
-            Dim arrDateTimeServer As String() = Nothing
 
             For Each strTechnicalIndicator As String In oDisplays
 
@@ -567,7 +564,6 @@ Partial Public Class wcTotalScan
             Next
 
 
-            arrDateTimeServer = Nothing
             strFields = strHeadTable.ToString()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString(), ex)

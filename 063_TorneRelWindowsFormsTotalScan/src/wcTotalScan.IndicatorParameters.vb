@@ -49,7 +49,6 @@ Partial Public Class wcTotalScan
             Dim ArrNewRet() As String
 
             Dim oCriteria As clsCriteria
-            Dim oConfiguration As clsConfiguration
 
             Dim ArrPeriod() As String
             Dim ArrValueTest() As String
@@ -63,7 +62,6 @@ Partial Public Class wcTotalScan
                 ArrRet1 = Nothing
                 ArrRet2 = Nothing
                 ArrRet3 = Nothing
-                oConfiguration = Nothing
 
                 strMain = ""
                 ConfigName = ""

@@ -30,7 +30,6 @@ Partial Public Class wcTotalScan
     End Sub
 
     Public Sub GetWebServiceProcess(ByVal strRet As String)
-        Dim bIsGetFromLocalVariable As Boolean = False
         Dim strTempParameter As String = strTempParameterForScan
 
         Try
@@ -38,7 +37,6 @@ Partial Public Class wcTotalScan
             ' passed in.
             If SymbolType = enumSymbolType.ELEMENTS4 AndAlso mdlMain.dictElementSymbolGroup.ContainsKey(strCurMyFavorite) Then
                 strRet = mdlMain.dictElementSymbolGroup(strCurMyFavorite)
-                bIsGetFromLocalVariable = True
             End If
 
             ' The request is "scan parameter|symbol list". It reads strTempParameterForScan, so
