@@ -729,7 +729,7 @@ Public Class frmConditionScan
     Private Sub ShowMsgBox(strRet As String)
         strRet = strRet.Replace("*", "")
         strRet = strRet.Trim()
-        MsgBox("Condition value is invalid in '" & strRet & "' option. Please check your condition again.", CType(MsgBoxStyle.Exclamation, MsgBoxStyle), "Alert Warning")
+        MsgBox("Condition value is invalid in '" & strRet & "' option. Please check your condition again.", MsgBoxStyle.Exclamation, "Alert Warning")
 
     End Sub
 
@@ -1129,7 +1129,7 @@ NOTSHOW:
 
                 End If
             Else
-                MsgBox("Please select a condition.", CType(MsgBoxStyle.Exclamation, MsgBoxStyle), "Alert Warning")
+                MsgBox("Please select a condition.", MsgBoxStyle.Exclamation, "Alert Warning")
             End If
 
         Catch ex As System.Exception
