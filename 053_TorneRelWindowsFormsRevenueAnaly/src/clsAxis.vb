@@ -86,7 +86,7 @@ Public Class clsAxis
         Dim PenScale = New Pen(m_ColorScaleLine, 0.4)
         Dim PenGrid = New Pen(m_GridColor, 1.4)
         Dim PenLineMain = New Pen(m_ScaleColor, 1)
-        Dim OneScalValue As Single = 0.0
+        Dim OneScaleValue As Single = 0.0
         Dim oRectangle As New Rectangle
         Dim intScaleValue As Single
         Dim strText As String
@@ -175,7 +175,7 @@ Public Class clsAxis
             oRectangle.Height = Height / 2 - intLabelHeight - 5
             ' Ten steps (ScaleNum) divide the plot height. Grid lines and labels all use this
             ' pixel step.
-            OneScalValue = oRectangle.Height / ScaleNum
+            OneScaleValue = oRectangle.Height / ScaleNum
 
             intMaxValue = GetMaxValue(Type, TypeCompare)
             intMinValue = GetMinValue(Type, TypeCompare)
@@ -191,9 +191,9 @@ Public Class clsAxis
                     intScaleValue = CalculateMaxScale(ScaleRange)
                 End If
                 If Math.Abs(intMinValue) < intScaleValue * 2.5 Then
-                    y0 = oRectangle.Height - (OneScalValue * (ScaleNum / 2) - OneScalValue * 2) + intRectTop
+                    y0 = oRectangle.Height - (OneScaleValue * (ScaleNum / 2) - OneScaleValue * 2) + intRectTop
                 Else
-                    y0 = oRectangle.Height - OneScalValue * (ScaleNum / 2) + intRectTop
+                    y0 = oRectangle.Height - OneScaleValue * (ScaleNum / 2) + intRectTop
                 End If
             Else
                 ' When negatives dominate, 10% of |min| is added as headroom. The zero line goes 7
@@ -204,9 +204,9 @@ Public Class clsAxis
                 If intMaxValue = 0 Then
                     y0 = intRectTop
                 ElseIf intMaxValue < intScaleValue * 2.5 Then
-                    y0 = oRectangle.Height - (OneScalValue * (ScaleNum / 2) + OneScalValue * 2) + intRectTop
+                    y0 = oRectangle.Height - (OneScaleValue * (ScaleNum / 2) + OneScaleValue * 2) + intRectTop
                 Else
-                    y0 = oRectangle.Height - OneScalValue * (ScaleNum / 2) + intRectTop
+                    y0 = oRectangle.Height - OneScaleValue * (ScaleNum / 2) + intRectTop
                 End If
             End If
 
@@ -214,7 +214,7 @@ Public Class clsAxis
             g.DrawRectangle(PenGrid, oRectangle)
             For i = 1 To 9
                 Dim iValue As Single = 0.0
-                iValue = oRectangle.Height - OneScalValue * i + intRectTop
+                iValue = oRectangle.Height - OneScaleValue * i + intRectTop
                 g.DrawLine(PenScale, intScaleWidth + 1, iValue, intScaleWidth + oRectangle.Width, iValue)
             Next
 
@@ -257,12 +257,12 @@ Public Class clsAxis
                         ' Labels are thinned so they do not overlap. Every line is labelled if a
                         ' label is shorter than one step, every second line if it is up to two
                         ' steps tall, and every third beyond that.
-                        If intLabelHeight < OneScalValue Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * jScale + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight >= OneScalValue AndAlso intLabelHeight < OneScalValue * 2 AndAlso jScale Mod 2 = 0 Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * jScale + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight > OneScalValue * 2 AndAlso jScale Mod 3 = 0 Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * jScale + intRectTop - intLabelHeight / 2, myformatright)
+                        If intLabelHeight < OneScaleValue Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScaleValue * jScale + intRectTop - intLabelHeight / 2, myformatright)
+                        ElseIf intLabelHeight >= OneScaleValue AndAlso intLabelHeight < OneScaleValue * 2 AndAlso jScale Mod 2 = 0 Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScaleValue * jScale + intRectTop - intLabelHeight / 2, myformatright)
+                        ElseIf intLabelHeight > OneScaleValue * 2 AndAlso jScale Mod 3 = 0 Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScaleValue * jScale + intRectTop - intLabelHeight / 2, myformatright)
                         End If
                     End If
                 Next
@@ -282,14 +282,14 @@ Public Class clsAxis
                         strScale = (intScaleValue * k).ToString("#,##0")
                     End If
                     If ListGroup.Count > 0 Then
-                        If intLabelHeight < OneScalValue Then
+                        If intLabelHeight < OneScaleValue Then
                             ' oRectangle.Top equals intRectTop, so this reduces to intRectTop -
-                            ' OneScalValue * k.
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, intRectTop - oRectangle.Top - OneScalValue * k + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight >= OneScalValue AndAlso intLabelHeight < OneScalValue * 2 AndAlso k Mod 2 = 0 Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, intRectTop - oRectangle.Top - OneScalValue * k + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight > OneScalValue * 2 AndAlso k Mod 3 = 0 Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, intRectTop - oRectangle.Top - OneScalValue * k + intRectTop - intLabelHeight / 2, myformatright)
+                            ' OneScaleValue * k.
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, intRectTop - oRectangle.Top - OneScaleValue * k + intRectTop - intLabelHeight / 2, myformatright)
+                        ElseIf intLabelHeight >= OneScaleValue AndAlso intLabelHeight < OneScaleValue * 2 AndAlso k Mod 2 = 0 Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, intRectTop - oRectangle.Top - OneScaleValue * k + intRectTop - intLabelHeight / 2, myformatright)
+                        ElseIf intLabelHeight > OneScaleValue * 2 AndAlso k Mod 3 = 0 Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, intRectTop - oRectangle.Top - OneScaleValue * k + intRectTop - intLabelHeight / 2, myformatright)
                         End If
                     End If
                 Next
@@ -321,12 +321,12 @@ Public Class clsAxis
                         End If
                     End If
                     If ListGroup.Count > 0 Then
-                        If intLabelHeight < OneScalValue Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight >= OneScalValue AndAlso intLabelHeight < OneScalValue * 2 AndAlso z0 Mod 2 = 0 Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
-                        ElseIf intLabelHeight > OneScalValue * 2 AndAlso z0 Mod 3 = 0 Then
-                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScalValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
+                        If intLabelHeight < OneScaleValue Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScaleValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
+                        ElseIf intLabelHeight >= OneScaleValue AndAlso intLabelHeight < OneScaleValue * 2 AndAlso z0 Mod 2 = 0 Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScaleValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
+                        ElseIf intLabelHeight > OneScaleValue * 2 AndAlso z0 Mod 3 = 0 Then
+                            g.DrawString(strScale, m_Font, SolidBr, intScaleWidth, oRectangle.Height - OneScaleValue * (z0 + z) + intRectTop - intLabelHeight / 2, myformatright)
                         End If
                     End If
                 Next
@@ -353,16 +353,16 @@ Public Class clsAxis
                             If intMaxValue > 1000000 Then
                                 ' Values above one million are scaled to millions here, because
                                 ' the step from CalculateMaxScale is then in millions.
-                                intValue2 = Math.Round(clsGro(Type) / 1000000 / intScaleValue * OneScalValue)
+                                intValue2 = Math.Round(clsGro(Type) / 1000000 / intScaleValue * OneScaleValue)
                             Else
-                                intValue2 = Math.Round(clsGro(Type) / intScaleValue * OneScalValue)
+                                intValue2 = Math.Round(clsGro(Type) / intScaleValue * OneScaleValue)
                             End If
                             iGroupTop = Math.Round(oRectangle.Height + intRectTop - intValue2)
                             .Top = iGroupTop
                             .Height = Math.Round(intRectTop + oRectangle.Height - iGroupTop)
                         Else
                             If clsGro(Type) >= 0 Then
-                                intValue2 = Math.Round(clsGro(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
+                                intValue2 = Math.Round(clsGro(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScaleValue)
                                 If intValue2 <= 0 Then iGroupTop = Math.Round(y0) Else iGroupTop = Math.Round(y0 - intValue2)
                                 ' The +1 / -1 leaves a one-pixel gap between the bar and the zero
                                 ' line, which is drawn after all bars. Negative bars below start
@@ -370,7 +370,7 @@ Public Class clsAxis
                                 .Top = iGroupTop + 1
                                 .Height = Math.Round(y0 - iGroupTop) - 1
                             Else
-                                intValue2 = Math.Round(clsGro(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
+                                intValue2 = Math.Round(clsGro(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScaleValue)
                                 iGroupTop = Math.Round(y0 - intValue2)
                                 .Top = y0 + 1
                                 .Height = Math.Round(iGroupTop - y0) - 1
@@ -501,22 +501,22 @@ Public Class clsAxis
                     clsSer.Left = BarLeft
                     If intMinValue >= 0 Then
                         If intMaxValue > 1000000 Then
-                            BarHeight = Math.Round(clsSer(Type) / 1000000 / intScaleValue * OneScalValue)
+                            BarHeight = Math.Round(clsSer(Type) / 1000000 / intScaleValue * OneScaleValue)
                         Else
-                            BarHeight = Math.Round(clsSer(Type) / intScaleValue * OneScalValue)
+                            BarHeight = Math.Round(clsSer(Type) / intScaleValue * OneScaleValue)
                         End If
                         BarTop = Math.Round(oRectangle.Height + intRectTop - BarHeight)
                         clsSer.Top = BarTop
                         clsSer.Height = Math.Round(intRectTop + oRectangle.Height - BarTop)
                     ElseIf clsSer(Type) >= 0 Then
-                        BarHeight = Math.Round(clsSer(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
+                        BarHeight = Math.Round(clsSer(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScaleValue)
                         If BarHeight <= 0 Then BarTop = Math.Round(y0) Else BarTop = Math.Round(y0 - BarHeight)
                         clsSer.Top = BarTop + 1
                         ' Quarterly bars lose one pixel more than yearly ones, leaving an extra
                         ' pixel between bars and the zero line.
                         clsSer.Height = Math.Round(y0 - BarTop) - 1 - 1
                     Else
-                        BarHeight = Math.Round(clsSer(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScalValue)
+                        BarHeight = Math.Round(clsSer(Type) / If(ScaleRange > 1000000, 1000000, 1) / intScaleValue * OneScaleValue)
                         BarTop = Math.Round(y0 - BarHeight)
                         clsSer.Top = y0 + 1
                         clsSer.Height = Math.Round(BarTop - y0) - 1 - 1
@@ -766,7 +766,7 @@ Public Class clsAxis
     ''' For example, 600 falls in 450 To 980, giving 1000 / 10 = 100 per step. Zero gives 0.2.
     ''' </summary>
     Private Function CalculateMaxScale(Optional ByVal Val As Double = 10) As Single
-        Dim MaxSclaValueTemp As Single
+        Dim MaxScaleValueTemp As Single
         Dim ScaleTemp As Integer = 10
         Try
             Dim Value As Double = Math.Abs(Val)
@@ -784,65 +784,65 @@ Public Class clsAxis
                 ' boundary such as 1.7 gets the smaller scale (0.2, not 0.3).
                 Select Case Val
                     Case 0 To 1.7
-                        MaxSclaValueTemp = 2 / ScaleTemp
+                        MaxScaleValueTemp = 2 / ScaleTemp
                     Case 1.7 To 2.7
-                        MaxSclaValueTemp = 3 / ScaleTemp
+                        MaxScaleValueTemp = 3 / ScaleTemp
                     Case 2.7 To 4.7
-                        MaxSclaValueTemp = 5 / ScaleTemp
+                        MaxScaleValueTemp = 5 / ScaleTemp
                     Case 4.7 To 9.7
-                        MaxSclaValueTemp = 10 / ScaleTemp
+                        MaxScaleValueTemp = 10 / ScaleTemp
                     Case 9.7 To 18
-                        MaxSclaValueTemp = 20 / ScaleTemp
+                        MaxScaleValueTemp = 20 / ScaleTemp
                     Case 18 To 28
-                        MaxSclaValueTemp = 30 / ScaleTemp
+                        MaxScaleValueTemp = 30 / ScaleTemp
                     Case 28 To 40
-                        MaxSclaValueTemp = 50 / ScaleTemp
+                        MaxScaleValueTemp = 50 / ScaleTemp
                     Case 40 To 80
-                        MaxSclaValueTemp = 100 / ScaleTemp
+                        MaxScaleValueTemp = 100 / ScaleTemp
                     Case 80 To 180
-                        MaxSclaValueTemp = 200 / ScaleTemp
+                        MaxScaleValueTemp = 200 / ScaleTemp
                     Case 180 To 230
-                        MaxSclaValueTemp = 300 / ScaleTemp
+                        MaxScaleValueTemp = 300 / ScaleTemp
                     Case 230 To 330
-                        MaxSclaValueTemp = 400 / ScaleTemp
+                        MaxScaleValueTemp = 400 / ScaleTemp
                     Case 330 To 450
-                        MaxSclaValueTemp = 500 / ScaleTemp
+                        MaxScaleValueTemp = 500 / ScaleTemp
                     Case 450 To 980
-                        MaxSclaValueTemp = 1000 / ScaleTemp
+                        MaxScaleValueTemp = 1000 / ScaleTemp
                 End Select
             ElseIf Val <= 45000 Then 'Scale 1,000 - 45,000
                 Select Case Val
                     Case 980 To 2700
-                        MaxSclaValueTemp = 3000 / ScaleTemp
+                        MaxScaleValueTemp = 3000 / ScaleTemp
                     Case 2700 To 4700
-                        MaxSclaValueTemp = 5000 / ScaleTemp
+                        MaxScaleValueTemp = 5000 / ScaleTemp
                     Case 4700 To 6500
-                        MaxSclaValueTemp = 8000 / ScaleTemp
+                        MaxScaleValueTemp = 8000 / ScaleTemp
                     Case 6500 To 8000
-                        MaxSclaValueTemp = 10000 / ScaleTemp
+                        MaxScaleValueTemp = 10000 / ScaleTemp
                     Case 8000 To 15000
-                        MaxSclaValueTemp = 20000 / ScaleTemp
+                        MaxScaleValueTemp = 20000 / ScaleTemp
                     Case 15000 To 25000
-                        MaxSclaValueTemp = 30000 / ScaleTemp
+                        MaxScaleValueTemp = 30000 / ScaleTemp
                     Case 25000 To 35000
-                        MaxSclaValueTemp = 40000 / ScaleTemp
+                        MaxScaleValueTemp = 40000 / ScaleTemp
                     Case 35000 To 45000
-                        MaxSclaValueTemp = 50000 / ScaleTemp
+                        MaxScaleValueTemp = 50000 / ScaleTemp
                 End Select
             Else 'Scale 45,000 - 999,999
                 Select Case Val
                     Case 45000 To 95000
-                        MaxSclaValueTemp = 100000 / ScaleTemp
+                        MaxScaleValueTemp = 100000 / ScaleTemp
                     Case 95000 To 190000
-                        MaxSclaValueTemp = 200000 / ScaleTemp
+                        MaxScaleValueTemp = 200000 / ScaleTemp
                     Case 190000 To 290000
-                        MaxSclaValueTemp = 300000 / ScaleTemp
+                        MaxScaleValueTemp = 300000 / ScaleTemp
                     Case 290000 To 490000
-                        MaxSclaValueTemp = 500000 / ScaleTemp
+                        MaxScaleValueTemp = 500000 / ScaleTemp
                     Case 490000 To 1000000
-                        MaxSclaValueTemp = 1000000 / ScaleTemp
+                        MaxScaleValueTemp = 1000000 / ScaleTemp
                     Case Else
-                        MaxSclaValueTemp = 100 / ScaleTemp
+                        MaxScaleValueTemp = 100 / ScaleTemp
                 End Select
             End If
         Catch ie As Exception
@@ -850,7 +850,7 @@ Public Class clsAxis
             DetectErrorMsg(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString + ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString(), ie, "")
         End Try
 
-        Return MaxSclaValueTemp
+        Return MaxScaleValueTemp
 
     End Function
 
