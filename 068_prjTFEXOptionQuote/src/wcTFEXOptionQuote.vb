@@ -1318,7 +1318,7 @@ Public Class wcTFEXOptionQuote
             Dim SessionId As String
             Dim sngCeiling As Double
             Dim sngFloor As Double
-            Dim sngSetllement As Double
+            Dim sngSettlement As Double
 
             If text = "" Then Exit Sub
             objMSG.DataInMsg(text)
@@ -1893,10 +1893,10 @@ Public Class wcTFEXOptionQuote
 
 
                                 ElseIf sMsgType = "3N" Then  '  Send Underlying 
-                                    sngSetllement = 0
+                                    sngSettlement = 0
                                     sngCeiling = 0
                                     sngFloor = 0
-                                    sngSetllement = objMSG.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3N.UnderlyingSettlementPrice)
+                                    sngSettlement = objMSG.GetValue(TorneRel.Libraries.BroadcastMsg.Message.TFEX_3N.UnderlyingSettlementPrice)
 
                                     ' The session and limit fields are read only when the message
                                     ' has more than 17 fields. A non-empty session other than "SM"
@@ -1908,7 +1908,7 @@ Public Class wcTFEXOptionQuote
                                         If Not SessionId = "" Then
                                             If Not SessionId = "SM" Then
                                                 If Not SessionId = "FS" Then
-                                                    sngSetllement = 0
+                                                    sngSettlement = 0
 
                                                 End If
                                             End If
@@ -1920,7 +1920,7 @@ Public Class wcTFEXOptionQuote
                                     End If
                                     RowId = indexRow.RowId
 
-                                    If sngSetllement > 0 Then
+                                    If sngSettlement > 0 Then
                                         If BS = "C" Then
                                             ' Empty volume and previous price default to "0.00" so
                                             ' the CDbl tests below do not throw.
@@ -1944,7 +1944,7 @@ Public Class wcTFEXOptionQuote
                                                     ' price, and it is applied only when volume and
                                                     ' previous price are both positive. A settlement of
                                                     ' 12.50 and a previous price of 10.00 give "2.50".
-                                                    chg = (sngSetllement - CDbl(indexRow.C_prev)).ToString("#,##0.00")
+                                                    chg = (sngSettlement - CDbl(indexRow.C_prev)).ToString("#,##0.00")
                                                     indexRow.C_chg = chg
 
                                                     oGridList.TextMatrix(RowId, idx.C_Chg) = chg
@@ -1981,7 +1981,7 @@ Public Class wcTFEXOptionQuote
 
                                             If CDbl(indexRow.P_vol) > 0 Then
                                                 If CDbl(indexRow.P_prev) > 0 Then
-                                                    chg = (sngSetllement - CDbl(indexRow.P_prev)).ToString("#,##0.00")
+                                                    chg = (sngSettlement - CDbl(indexRow.P_prev)).ToString("#,##0.00")
                                                     indexRow.P_chg = chg
 
                                                     oGridList.TextMatrix(RowId, idx.P_Chg) = chg
@@ -2338,7 +2338,7 @@ Public Class wcTFEXOptionQuote
             Dim maxvalue As Long
             Dim LargeChange As Byte = 0
             Dim valueHeightRowGrid As Long = 0
-            Dim CounRowsOfHeightPictureData As Long = 0
+            Dim CountRowsOfHeightPictureData As Long = 0
             Dim CountRowGrid As Long = 0
             ' The header height follows the header grid. The data panel starts right below it and
             ' fills the rest of the control.
@@ -2357,8 +2357,8 @@ Public Class wcTFEXOptionQuote
                     ' With the default LargeChange of 10 the Maximum becomes 22. A scroll bar only
                     ' reaches Maximum - LargeChange + 1, so Value runs from 1 to 13, and StartRow
                     ' 13 shows rows 13 to 30.
-                    CounRowsOfHeightPictureData = (CType(Panel_data.Height, Double)) / (CType(valueHeightRowGrid, Double))
-                    maxvalue = (CountRowGrid - CounRowsOfHeightPictureData)
+                    CountRowsOfHeightPictureData = (CType(Panel_data.Height, Double)) / (CType(valueHeightRowGrid, Double))
+                    maxvalue = (CountRowGrid - CountRowsOfHeightPictureData)
                     ' LargeChange here is a Byte, so maxvalue plus the scroll bar's LargeChange
                     ' must stay within 255. A larger sum throws, the catch logs it, and the scroll
                     ' bar keeps its previous range and width.
