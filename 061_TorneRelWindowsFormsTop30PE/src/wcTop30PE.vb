@@ -932,8 +932,8 @@ Public Class wcTop30PE
     End Sub
 
     Private Sub InitialIndustry()
-        Dim arrListOfIndstry() As String
-        Dim arrIndusitry() As String = Nothing
+        Dim arrListOfIndustry() As String
+        Dim arrIndustry() As String = Nothing
         Dim i As Byte
         Dim industryData As clsSymbolType
         Dim industryData2 As clsSymbolType
@@ -943,15 +943,15 @@ Public Class wcTop30PE
             ' wins.
             If strListOfIndustry <> "" AndAlso dictIndustry.Count = 0 Then
 
-                arrListOfIndstry = Split(strListOfIndustry, "|")
-                For i = 0 To arrListOfIndstry.Length - 1
-                    If arrListOfIndstry(i) <> "" Then
-                        arrIndusitry = Split(arrListOfIndstry(i), ";")
-                        If arrIndusitry(0) <> "" Then
-                            If Not dictIndustry.ContainsKey(arrIndusitry(0)) Then
+                arrListOfIndustry = Split(strListOfIndustry, "|")
+                For i = 0 To arrListOfIndustry.Length - 1
+                    If arrListOfIndustry(i) <> "" Then
+                        arrIndustry = Split(arrListOfIndustry(i), ";")
+                        If arrIndustry(0) <> "" Then
+                            If Not dictIndustry.ContainsKey(arrIndustry(0)) Then
                                 industryData = New clsSymbolType
-                                industryData.Name = arrIndusitry(0)
-                                industryData.No = arrIndusitry(1)
+                                industryData.Name = arrIndustry(0)
+                                industryData.No = arrIndustry(1)
                                 dictIndustry.Add(industryData.Name, industryData)
                             End If
                         End If
