@@ -179,8 +179,8 @@ Partial Public Class frmConditionSetting
                     Dim oCurCondition As clsCondition = Nothing
                     Dim tmpCurCondition() As String = Nothing
                     Dim tmpChangeCondition() As String = Nothing
-                    Dim CurConditon As String = ""
-                    Dim ChangeConditon As String = ""
+                    Dim CurCondition As String = ""
+                    Dim ChangeCondition As String = ""
                     Dim CurEnable As Boolean = False
                     Dim ChangeEnable As Boolean = False
 
@@ -212,11 +212,11 @@ Partial Public Class frmConditionSetting
                                 ' Both sides go through the same wrapping, replacement and
                                 ' stripping, so indicator names are normalised identically before
                                 ' comparison.
-                                CurConditon = ReplaceIndicatorToNew(";" & oCurCondition.Condition.Trim & " ").ToString.Replace(";", "").Trim
-                                ChangeConditon = ReplaceIndicatorToNew(";" & tmpChangeCondition(1).Trim & " ").ToString.Replace(";", "").Trim
+                                CurCondition = ReplaceIndicatorToNew(";" & oCurCondition.Condition.Trim & " ").ToString.Replace(";", "").Trim
+                                ChangeCondition = ReplaceIndicatorToNew(";" & tmpChangeCondition(1).Trim & " ").ToString.Replace(";", "").Trim
 
                                 'check enable
-                                If CurConditon <> ChangeConditon OrElse CurEnable <> ChangeEnable Then
+                                If CurCondition <> ChangeCondition OrElse CurEnable <> ChangeEnable Then
                                     RefTotalScan.SaveCriteria = "Select Criteria"
                                     Exit Sub
                                 End If

@@ -234,13 +234,13 @@ Partial Public Class wcTotalScan
     End Sub
 
     Public Sub InitialCriteria()
-        Dim oBgWorkerIniSubcritiaria As BackgroundWorker
+        Dim oBgWorkerIniSubcriteria As BackgroundWorker
 
         Try
-            oBgWorkerIniSubcritiaria = New Global.System.ComponentModel.BackgroundWorker()
-            AddHandler oBgWorkerIniSubcritiaria.DoWork, AddressOf InitialCriteriaBgWorker_DoWork
-            AddHandler oBgWorkerIniSubcritiaria.RunWorkerCompleted, AddressOf InitialCriteriaBgWorker_Complate
-            oBgWorkerIniSubcritiaria.RunWorkerAsync()
+            oBgWorkerIniSubcriteria = New Global.System.ComponentModel.BackgroundWorker()
+            AddHandler oBgWorkerIniSubcriteria.DoWork, AddressOf InitialCriteriaBgWorker_DoWork
+            AddHandler oBgWorkerIniSubcriteria.RunWorkerCompleted, AddressOf InitialCriteriaBgWorker_Complate
+            oBgWorkerIniSubcriteria.RunWorkerAsync()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString(), ex)
         End Try
