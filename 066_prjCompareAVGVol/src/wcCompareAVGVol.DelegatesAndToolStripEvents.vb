@@ -89,11 +89,11 @@ Partial Public Class wcCompareAVGVol
                     m_FontBold = New Font(chkExcludeDW.Font.Name, chkExcludeDW.Font.Size, FontStyle.Bold)
                     m_FontRegular = New Font(chkExcludeDW.Font.Name, chkExcludeDW.Font.Size, FontStyle.Regular)
                 End If
-                Dim FontBlod As Font = m_FontBold
+                Dim FontBold As Font = m_FontBold
                 Dim FontRegular As Font = m_FontRegular
                 Dim nColor As Color = System.Drawing.Color.Black
                 If bRet = True Then
-                    oStyle = FontBlod
+                    oStyle = FontBold
                 Else
                     nColor = System.Drawing.Color.Black
                     oStyle = FontRegular

@@ -443,7 +443,7 @@ Setvalue:
         Dim ColSel As Byte
         Dim RowSel As Byte
         Dim strSymbol As String
-        Dim PrevtSymbol As clsSymbol
+        Dim PrevSymbol As clsSymbol
         Dim SortSymbol As clsSymbol
         Try
             Select Case m_CompareAvgType
@@ -455,8 +455,8 @@ Setvalue:
                         ' ignored.
                         If RowSel <= 1 OrElse RowSel > oGridVertical.Rows OrElse oGridVertical.TextMatrix(RowSel, 2) = "" Then Exit Sub
                         ' Data starts at row 2, so grid row 2 maps to list item 0.
-                        PrevtSymbol = oListOfSymbol.Symbols.Item(RowSel - 2)
-                        strSymbol = PrevtSymbol.Symbol
+                        PrevSymbol = oListOfSymbol.Symbols.Item(RowSel - 2)
+                        strSymbol = PrevSymbol.Symbol
                         If strSymbol <> "" Then
                             ' Only the Last and %Chg columns raise the event, and only while
                             ' bIsToDay is set.
@@ -475,8 +475,8 @@ Setvalue:
                         RowSel = oGridHorizonLeft.RowSel
                         ColSel = oGridHorizonLeft.ColSel
                         If RowSel <= 1 OrElse RowSel > oGridHorizonLeft.Rows OrElse oGridHorizonLeft.TextMatrix(RowSel, 2) = "" Then Exit Sub
-                        PrevtSymbol = oListOfSymbol.Symbols.Item(RowSel - 2)
-                        strSymbol = PrevtSymbol.Symbol
+                        PrevSymbol = oListOfSymbol.Symbols.Item(RowSel - 2)
+                        strSymbol = PrevSymbol.Symbol
                         If strSymbol <> "" Then
                             If ColSel = enumCompareAvgHorCol.Last OrElse ColSel = enumCompareAvgHorCol.PChg Then
                                 If bIsToDay = True Then
