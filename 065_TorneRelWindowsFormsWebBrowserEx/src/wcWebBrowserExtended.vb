@@ -328,7 +328,7 @@ Public Class wcWebBrowserExtended
             Dim MinWidth As Double = 300
             ' Example at the designer size: 739 - (42+52+70+51+66+60+52) - 80 = 266, which is
             ' raised to the 300 minimum.
-            Dim WidthGab As Double = Me.tsTopMenu.Width - _
+            Dim WidthGap As Double = Me.tsTopMenu.Width - _
                                      Me.goButton.Width - _
                                      Me.backButton.Width - _
                                      Me.forwardButton.Width - _
@@ -337,11 +337,11 @@ Public Class wcWebBrowserExtended
                                      Me.homeButton.Width - _
                                      Me.printButton.Width - 80
 
-            If WidthGab < MinWidth Then
-                WidthGab = MinWidth
+            If WidthGap < MinWidth Then
+                WidthGap = MinWidth
             End If
 
-            Me.ToolStripComboBox1.Width = CInt(WidthGab)
+            Me.ToolStripComboBox1.Width = CInt(WidthGap)
         Catch ex As Exception
             RaiseEvent SendErrorMsg("Sub ResizeComboBoxUrl", ex.Message)
         End Try
