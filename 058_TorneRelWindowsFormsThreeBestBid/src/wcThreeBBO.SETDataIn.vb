@@ -515,7 +515,7 @@ Chg:
                 ' appear in the order the checks below run.
                 Case "SS"
                     Try
-                        Dim Sts_Spesial As String = ""
+                        Dim Sts_Special As String = ""
                         Dim arrStatus() As String = Nothing
                         Secnum = oMsg.GetValue(SET_SS.Secnum)
                         If Not o3BBO Is Nothing Then
@@ -551,16 +551,16 @@ Chg:
                                     ' order-book state check and the RESET ceiling and floor
                                     ' handling.
                                     If IPO > 0 Then
-                                        Sts_Spesial = "IPO=" + Format(CDbl(ChkVal(oMsg.GetValue(SET_SS.IpoFlag))), "#,##0.00") + ","
+                                        Sts_Special = "IPO=" + Format(CDbl(ChkVal(oMsg.GetValue(SET_SS.IpoFlag))), "#,##0.00") + ","
                                     Else
                                         ' These assign rather than append, so an "S" or "P" value
                                         ' here starts the token list.
                                         If oMsg.GetValue(SET_SS.C_IE_Flag) <> "" Then
                                             If (Trim(oMsg.GetValue(SET_SS.C_IE_Flag)).ToUpper = "S") Then
-                                                Sts_Spesial = "SP,"
+                                                Sts_Special = "SP,"
                                             End If
                                             If (Trim(oMsg.GetValue(SET_SS.C_IE_Flag)).ToUpper = "P") Then
-                                                Sts_Spesial = "P,"
+                                                Sts_Special = "P,"
                                             End If
                                         End If
                                         If oMsg.GetValue(SET_SS.Caf_Cash_flag) <> "" Then
@@ -577,23 +577,23 @@ Chg:
                                                             If arr(i).Trim <> "" Then
                                                                 Select Case arr(i).Trim.ToUpper
                                                                     Case "R"
-                                                                        Sts_Spesial = Sts_Spesial & "NR" & ","
+                                                                        Sts_Special = Sts_Special & "NR" & ","
                                                                     Case "P"
-                                                                        Sts_Spesial = Sts_Spesial & "NP" & ","
+                                                                        Sts_Special = Sts_Special & "NP" & ","
                                                                     Case "NRC"
-                                                                        Sts_Spesial = Sts_Spesial & "NRC" & ","
+                                                                        Sts_Special = Sts_Special & "NRC" & ","
                                                                     Case "NPC"
-                                                                        Sts_Spesial = Sts_Spesial & "NPC" & ","
+                                                                        Sts_Special = Sts_Special & "NPC" & ","
                                                                     Case "C"
-                                                                        Sts_Spesial = Sts_Spesial & "C" & ","
+                                                                        Sts_Special = Sts_Special & "C" & ","
                                                                     Case "CB"
-                                                                        Sts_Spesial = Sts_Spesial & "CB" & ","
+                                                                        Sts_Special = Sts_Special & "CB" & ","
                                                                     Case "CS"
-                                                                        Sts_Spesial = Sts_Spesial & "CS" & ","
+                                                                        Sts_Special = Sts_Special & "CS" & ","
                                                                     Case "CF"
-                                                                        Sts_Spesial = Sts_Spesial & "CF" & ","
+                                                                        Sts_Special = Sts_Special & "CF" & ","
                                                                     Case "CC"
-                                                                        Sts_Spesial = Sts_Spesial & "CC" & ","
+                                                                        Sts_Special = Sts_Special & "CC" & ","
                                                                 End Select
                                                             End If
                                                         Next
@@ -603,7 +603,7 @@ Chg:
                                         End If
                                         If oMsg.GetValue(SET_SS.Market) <> "" Then
                                             If Trim(oMsg.GetValue(SET_SS.Market)).ToUpper = "M" Then
-                                                Sts_Spesial = Sts_Spesial & "XM" & ","
+                                                Sts_Special = Sts_Special & "XM" & ","
                                             End If
                                         End If
 
@@ -613,40 +613,40 @@ Chg:
                                                     ' Only one option token can be added per message. It
                                                     ' is skipped when the list already contains those
                                                     ' two letters, in any case.
-                                                    If InStr(Sts_Spesial, "XD", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XD" & ","
+                                                    If InStr(Sts_Special, "XD", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XD" & ","
                                                     End If
                                                 Case "R"
-                                                    If InStr(Sts_Spesial, "XR", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XR" & ","
+                                                    If InStr(Sts_Special, "XR", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XR" & ","
                                                     End If
                                                 Case "A"
-                                                    If InStr(Sts_Spesial, "XA", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XA" & ","
+                                                    If InStr(Sts_Special, "XA", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XA" & ","
                                                     End If
                                                 Case "I"
-                                                    If InStr(Sts_Spesial, "XI", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XI" & ","
+                                                    If InStr(Sts_Special, "XI", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XI" & ","
                                                     End If
                                                 Case "W"
-                                                    If InStr(Sts_Spesial, "XW", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XW" & ","
+                                                    If InStr(Sts_Special, "XW", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XW" & ","
                                                     End If
                                                 Case "N"
-                                                    If InStr(Sts_Spesial, "XN", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XN" & ","
+                                                    If InStr(Sts_Special, "XN", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XN" & ","
                                                     End If
                                                 Case "T"
-                                                    If InStr(Sts_Spesial, "XT", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XT" & ","
+                                                    If InStr(Sts_Special, "XT", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XT" & ","
                                                     End If
                                                 Case "S"
-                                                    If InStr(Sts_Spesial, "XS", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XS" & ","
+                                                    If InStr(Sts_Special, "XS", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XS" & ","
                                                     End If
                                                 Case "B"
-                                                    If InStr(Sts_Spesial, "XB", CompareMethod.Text) <= 0 Then
-                                                        Sts_Spesial = Sts_Spesial & "XB" & ","
+                                                    If InStr(Sts_Special, "XB", CompareMethod.Text) <= 0 Then
+                                                        Sts_Special = Sts_Special & "XB" & ","
                                                     End If
                                             End Select
                                         End If
@@ -657,27 +657,27 @@ Chg:
                                             If D_Flag <> "" Then
                                                 Select Case D_Flag
                                                     Case "S"
-                                                        Sts_Spesial = Sts_Spesial + SDelta + ","
+                                                        Sts_Special = Sts_Special + SDelta + ","
                                                 End Select
                                             End If
                                         Catch ex As Exception
                                         End Try
 
-                                        If Sts_Spesial Is Nothing Then Sts_Spesial = ""
+                                        If Sts_Special Is Nothing Then Sts_Special = ""
                                         If oMsg.GetValue(SET_SS.AltFlag) <> "" Then
                                             ' AltFlag is compared without upper-casing, so only
                                             ' upper-case H and R add a token.
                                             Select Case Trim(oMsg.GetValue(SET_SS.AltFlag))
                                                 Case "H"
-                                                    Sts_Spesial = Sts_Spesial & "H" & ","
+                                                    Sts_Special = Sts_Special & "H" & ","
                                                 Case "R"
-                                                    Sts_Spesial = Sts_Spesial & "R" & ","
+                                                    Sts_Special = Sts_Special & "R" & ","
                                             End Select
                                         End If
 
                                         If oMsg.GetValue(SET_SS.FutureFlag) <> "" Then
                                             If Trim(oMsg.GetValue(SET_SS.FutureFlag)).ToUpper = "C" Then
-                                                Sts_Spesial = Sts_Spesial & "NC" & ","
+                                                Sts_Special = Sts_Special & "NC" & ","
                                             End If
                                         End If
 
@@ -685,7 +685,7 @@ Chg:
                                             ' TradingPhase is also compared case-sensitively. Only
                                             ' "Z" adds "ST".
                                             If Trim(oMsg.GetValue(SET_SS.TradingPhase)) = "Z" Then
-                                                Sts_Spesial = Sts_Spesial & "ST" & ","
+                                                Sts_Special = Sts_Special & "ST" & ","
                                             End If
                                         End If
 
@@ -695,9 +695,9 @@ Chg:
                                             Dim xx As String = ""
                                             xx = arrStatus(20).Trim.ToUpper
                                             If xx = "Z" Then
-                                                Sts_Spesial = Sts_Spesial + arrStatus(20).Trim.ToUpper + ","
+                                                Sts_Special = Sts_Special + arrStatus(20).Trim.ToUpper + ","
                                             ElseIf xx = "T" Then
-                                                Sts_Spesial = Sts_Spesial + arrStatus(20).Trim.ToUpper + ","
+                                                Sts_Special = Sts_Special + arrStatus(20).Trim.ToUpper + ","
                                             End If
                                         End If
 
@@ -738,7 +738,7 @@ Chg:
                                     ' The flag is replaced on every SS message for this security,
                                     ' including the IPO case, where the token list holds only the
                                     ' IPO price.
-                                    o3BBO.Flag = CheckDisplayFlag(Sts_Spesial)
+                                    o3BBO.Flag = CheckDisplayFlag(Sts_Special)
 
                                     Call SetFontColor()
                                     If Not o3BBO Is Nothing Then o3BBO.RefreshTextMatrix(Me)
