@@ -565,9 +565,9 @@ Chg:
                                         End If
                                         If oMsg.GetValue(SET_SS.Caf_Cash_flag) <> "" Then
                                             Dim arr() As String = Nothing
-                                            Dim strxx As String = Trim(oMsg.GetValue(SET_SS.Caf_Cash_flag))
-                                            If strxx <> "" Then
-                                                arr = Split(strxx, ",", -1, CompareMethod.Text)
+                                            Dim strCafCashFlag As String = Trim(oMsg.GetValue(SET_SS.Caf_Cash_flag))
+                                            If strCafCashFlag <> "" Then
+                                                arr = Split(strCafCashFlag, ",", -1, CompareMethod.Text)
                                                 If Not arr Is Nothing Then
                                                     If arr.Length > 0 Then
                                                         ' Tokens are appended in message order. "R" and "P"
