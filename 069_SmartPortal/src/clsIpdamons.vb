@@ -542,24 +542,24 @@ Public Class clsIpdamons
                             If dicSector.ContainsKey(CurrentSymbol) Then
                                 Dim Index As String = GetSectorBroadcastIdx(CurrentSymbol)
                                 If Index = "" Then Continue For
-                                Dim strPrev As Double = 0.0,
-                                     strPricechg As Double = 0.0,
-                                     strPercentChg As Double = 0.0
+                                Dim dblPrev As Double = 0.0,
+                                     dblPriceChg As Double = 0.0,
+                                     dblPercentChg As Double = 0.0
                                 Try
-                                    Dim arrSector As clsSector = dicSector.Item(CurrentSymbol)
-                                    strPrev = arrSector.Prev
+                                    Dim oSector As clsSector = dicSector.Item(CurrentSymbol)
+                                    dblPrev = oSector.Prev
                                     ' The sector's zero-based position is used directly as the
                                     ' SET_SI field ordinal. Sector Ids must follow the field order
                                     ' of SI messages.
-                                    Dim strValue As Double = oMsg.GetValue(CType(CInt(Index), BroadcastMsg.Message.SET_SI))
-                                    strPricechg = strValue - strPrev
+                                    Dim dblValue As Double = oMsg.GetValue(CType(CInt(Index), BroadcastMsg.Message.SET_SI))
+                                    dblPriceChg = dblValue - dblPrev
                                     ' Chg and %CHG are measured against the stored Prev. For
                                     ' example, value 110 with Prev 100 gives 10.00 and 10.00.
-                                    strPercentChg = FormatNumber(strPricechg * 100 / strPrev, 2, TriState.True)
+                                    dblPercentChg = FormatNumber(dblPriceChg * 100 / dblPrev, 2, TriState.True)
                                     Try
                                         'IDX|CHG|%PCHG
                                         strMessageOutput = CurrentSymbol & "#" & arrSectorRealtime(RTDSectorIndex.Index) & "=" & FormatNumber(oMsg.GetValue(CType(CInt(Index), BroadcastMsg.Message.SET_SI)), 2, TriState.True) & ";" &
-                                                                              arrSectorRealtime(RTDSectorIndex.Chg) & "=" & FormatNumber(strPricechg, 2, TriState.True) & ";%CHG=" & FormatNumber(strPercentChg, 2, TriState.True)
+                                                                              arrSectorRealtime(RTDSectorIndex.Chg) & "=" & FormatNumber(dblPriceChg, 2, TriState.True) & ";%CHG=" & FormatNumber(dblPercentChg, 2, TriState.True)
                                         Continue For
                                     Catch ex As Exception
                                         Continue For
@@ -589,20 +589,20 @@ Public Class clsIpdamons
                                 Dim Index As String = GetSectorBroadcastIdx(CurrentSymbol)
                                 If Index = "" Then Continue For
                                 Dim arrTmp() As String = Nothing
-                                Dim strVOL As Long = 0,
-                                    strVal As Long = 0
+                                Dim lngVol As Long = 0,
+                                    lngVal As Long = 0
                                 Try
 
                                     ' Index is a String, and it converts implicitly to the array
                                     ' position here.
                                     If Not arrSIV Is Nothing AndAlso Not arrSIV(Index) = "" Then
                                         arrTmp = Split(arrSIV(Index), "#")
-                                        strVOL = arrTmp(1)
-                                        strVal = arrTmp(2)
+                                        lngVol = arrTmp(1)
+                                        lngVal = arrTmp(2)
                                         Try
                                             'VOL|VAL
-                                            strMessageOutput = CurrentSymbol & "#" & arrSectorRealtime(RTDSectorIndex.AccVol) & "=" & FormatNumber(strVOL, 0, TriState.True) & ";" &
-                                                                              arrSectorRealtime(RTDSectorIndex.AccVal) & "=" & FormatNumber(strVal, 0, TriState.True)
+                                            strMessageOutput = CurrentSymbol & "#" & arrSectorRealtime(RTDSectorIndex.AccVol) & "=" & FormatNumber(lngVol, 0, TriState.True) & ";" &
+                                                                              arrSectorRealtime(RTDSectorIndex.AccVal) & "=" & FormatNumber(lngVal, 0, TriState.True)
 
                                         Catch ex As Exception
                                         End Try
@@ -627,25 +627,25 @@ Public Class clsIpdamons
                             If dicIndustry.ContainsKey(CurrentSymbol) Then
                                 Dim Index As String = GetIndustryBroadcastIdx(CurrentSymbol)
                                 If Index = "" Then Continue For
-                                Dim strPrev As Double = 0.0,
-                                     strPricechg As Double = 0.0,
-                                     strPercentChg As Double = 0.0,
-                                     strCurrect As Double
+                                Dim dblPrev As Double = 0.0,
+                                     dblPriceChg As Double = 0.0,
+                                     dblPercentChg As Double = 0.0,
+                                     dblCurrent As Double
                                 Try
-                                    Dim arrIndustry As clsIndustry = dicIndustry.Item(CurrentSymbol)
-                                    strPrev = arrIndustry.Prev
+                                    Dim oIndustry As clsIndustry = dicIndustry.Item(CurrentSymbol)
+                                    dblPrev = oIndustry.Prev
                                     ' Industry Ids are offset by 4 to reach their SET_IV field;
                                     ' for example, Id 1 reads field 5. The "+" converts the string
                                     ' Index to a number before it is stored back.
                                     Index = Index + 4
-                                    strCurrect = oMsg.GetValue(CType(CInt(Index), BroadcastMsg.Message.SET_IV))
+                                    dblCurrent = oMsg.GetValue(CType(CInt(Index), BroadcastMsg.Message.SET_IV))
 
 
-                                    strPricechg = strCurrect - strPrev
-                                    strPercentChg = FormatNumber(strPricechg * 100 / strPrev, 2, TriState.True)
+                                    dblPriceChg = dblCurrent - dblPrev
+                                    dblPercentChg = FormatNumber(dblPriceChg * 100 / dblPrev, 2, TriState.True)
                                     Try
-                                        strMessageOutput = CurrentSymbol & "#" & arrIndustryRealtime(RTDIndustryIndex.Index) & "=" & FormatNumber(strCurrect, 2, TriState.True) & ";" &
-                                                                              arrIndustryRealtime(RTDIndustryIndex.Chg) & "=" & FormatNumber(strPricechg, 2, TriState.True) & ";%CHG=" & FormatNumber(strPercentChg, 2, TriState.True) & ";" &
+                                        strMessageOutput = CurrentSymbol & "#" & arrIndustryRealtime(RTDIndustryIndex.Index) & "=" & FormatNumber(dblCurrent, 2, TriState.True) & ";" &
+                                                                              arrIndustryRealtime(RTDIndustryIndex.Chg) & "=" & FormatNumber(dblPriceChg, 2, TriState.True) & ";%CHG=" & FormatNumber(dblPercentChg, 2, TriState.True) & ";" &
                                                                               arrIndustryRealtime(RTDIndustryIndex.Time) & "=" & strValue
                                         Continue For
                                     Catch ex As Exception
@@ -665,7 +665,7 @@ Public Class clsIpdamons
                         Next
                     Case "IVV"
                         'Industry Volumn
-                        Dim strAcccVal As String = oMsg.GetValue(BroadcastMsg.Message.SET_IVV.ACCVAL),
+                        Dim strAccVal As String = oMsg.GetValue(BroadcastMsg.Message.SET_IVV.ACCVAL),
                             strValue As String = oMsg.GetValue(BroadcastMsg.Message.SET_IVV.CUMM_VALUE)
                         Dim arrIVV() As String = Nothing
                         If strValue <> "" Then
@@ -676,8 +676,8 @@ Public Class clsIpdamons
                                 Dim Index As String = GetIndustryBroadcastIdx(CurrentSymbol)
                                 If Index = "" Then Continue For
                                 Dim arrTmp() As String = Nothing
-                                Dim strVOL As Long = 0,
-                                    strVal As Long = 0
+                                Dim lngVol As Long = 0,
+                                    lngVal As Long = 0
                                 Try
                                     ' Here the industry's entry is at Id - 1 in the ":"-separated
                                     ' CUMM_VALUE list, while IV reads field Id + 4. As with SIV,
@@ -685,12 +685,12 @@ Public Class clsIpdamons
                                     ' on "#".
                                     If Not arrIVV Is Nothing AndAlso Not arrIVV(Index - 1) = "" Then
                                         arrTmp = Split(arrIVV(Index - 1), "#")
-                                        strVOL = arrTmp(1)
-                                        strVal = arrTmp(2)
+                                        lngVol = arrTmp(1)
+                                        lngVal = arrTmp(2)
                                         Try
-                                            strMessageOutput = CurrentSymbol & "#" & arrIndustryRealtime(RTDIndustryIndex.AccVol) & "=" & FormatNumber(strVOL, 0, TriState.True) & ";" &
-                                                                            arrIndustryRealtime(RTDIndustryIndex.AccVal) & "=" & FormatNumber(strVal, 0, TriState.True) & ";" &
-                                                                              arrIndustryRealtime(RTDIndustryIndex.Time) & "=" & strAcccVal
+                                            strMessageOutput = CurrentSymbol & "#" & arrIndustryRealtime(RTDIndustryIndex.AccVol) & "=" & FormatNumber(lngVol, 0, TriState.True) & ";" &
+                                                                            arrIndustryRealtime(RTDIndustryIndex.AccVal) & "=" & FormatNumber(lngVal, 0, TriState.True) & ";" &
+                                                                              arrIndustryRealtime(RTDIndustryIndex.Time) & "=" & strAccVal
                                         Catch ex As Exception
                                         End Try
                                     End If
@@ -774,8 +774,8 @@ Public Class clsIpdamons
         Dim Index As String = ""
         Try
             If dicSector.ContainsKey(strSymbol) Then
-                Dim arrSector As clsSector = dicSector.Item(strSymbol)
-                Index = arrSector.Id - 1
+                Dim oSector As clsSector = dicSector.Item(strSymbol)
+                Index = oSector.Id - 1
             End If
         Catch ex As Exception
         End Try
@@ -789,8 +789,8 @@ Public Class clsIpdamons
         Dim Index As String = ""
         Try
             If dicIndustry.ContainsKey(strSymbol) Then
-                Dim arrIndustry As clsIndustry = dicIndustry.Item(strSymbol)
-                Index = arrIndustry.Id
+                Dim oIndustry As clsIndustry = dicIndustry.Item(strSymbol)
+                Index = oIndustry.Id
             End If
         Catch ex As Exception
         End Try
