@@ -43,7 +43,7 @@ Partial Public Class clsQuickBarMenu
             Dim objSplitTitleName() As String
             Dim objSplitList() As String
             Dim objName() As String
-            Dim strRowIndex As Integer
+            Dim intRowIndex As Integer
             Dim strName As String
             Dim TempFirstUrl As String
             Dim strTest As String
@@ -57,7 +57,7 @@ Partial Public Class clsQuickBarMenu
             objName = Nothing
             objTitleList = Nothing
             objTitle = Nothing
-            strRowIndex = 0
+            intRowIndex = 0
             strName = ""
             ' Base site URL used for relative links. It must not be empty, because the trim below
             ' would throw.
@@ -190,14 +190,14 @@ Partial Public Class clsQuickBarMenu
                                     ' The two-space indent marks link rows. The tooltip carries
                                     ' the URL the click handler opens, and Tag = 1 marks the row
                                     ' as clickable.
-                                    strRowIndex = DataGridView.Rows.Add("  " + Decode(objName(0)))
-                                    Row = DataGridView.Rows(strRowIndex)
+                                    intRowIndex = DataGridView.Rows.Add("  " + Decode(objName(0)))
+                                    Row = DataGridView.Rows(intRowIndex)
                                     Row.Cells(0).ToolTipText = strName
                                     Row.DefaultCellStyle.Font = FontStock
                                     Row.Cells(0).Tag = 1
                                 Else
-                                    strRowIndex = DataGridView.Rows.Add(Decode(objName(0)))
-                                    Row = DataGridView.Rows(strRowIndex)
+                                    intRowIndex = DataGridView.Rows.Add(Decode(objName(0)))
+                                    Row = DataGridView.Rows(intRowIndex)
                                     Row.DefaultCellStyle.Font = FontStock
                                     Row.Cells(0).Style.BackColor = MainColor.BgTabColorQuickBar
                                     Row.Cells(0).Style.SelectionBackColor = MainColor.BgTabColorQuickBar
@@ -209,10 +209,10 @@ Partial Public Class clsQuickBarMenu
                             Else
                                 ' Placeholder row for a blank item. It has a tooltip but no Tag,
                                 ' so clicking it opens nothing.
-                                strRowIndex = DataGridView.Rows.Add("  Not Found Information")
-                                Row = DataGridView.Rows(strRowIndex)
+                                intRowIndex = DataGridView.Rows.Add("  Not Found Information")
+                                Row = DataGridView.Rows(intRowIndex)
                                 Row.DefaultCellStyle.Font = FontStock
-                                DataGridView.Rows(strRowIndex).Cells(0).ToolTipText = "Not Found Information"
+                                DataGridView.Rows(intRowIndex).Cells(0).ToolTipText = "Not Found Information"
                             End If
                             strName = ""
                             strTest = ""
@@ -222,9 +222,9 @@ Partial Public Class clsQuickBarMenu
                     ' click handling.
                     AddHandler DataGridView.CellMouseClick, AddressOf DataGridView_CellMouseClick
                 Else
-                    strRowIndex = DataGridView.Rows.Add("  Not Found Information")
-                    DataGridView.Rows(strRowIndex).DefaultCellStyle.Font = FontStock
-                    DataGridView.Rows(strRowIndex).Cells(0).ToolTipText = "Not Found Information"
+                    intRowIndex = DataGridView.Rows.Add("  Not Found Information")
+                    DataGridView.Rows(intRowIndex).DefaultCellStyle.Font = FontStock
+                    DataGridView.Rows(intRowIndex).Cells(0).ToolTipText = "Not Found Information"
                 End If
             Next
 
