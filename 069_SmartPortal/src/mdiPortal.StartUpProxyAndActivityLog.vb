@@ -140,7 +140,7 @@ Partial Public Class mdiPortal
             AddErrorToLog(strFullName)
             strRetLogging &= Now.ToString("yyyy-MM-dd HH:mm:ss", oGlobalCulture) & " - " & strFullName & vbNewLine
 
-            strSecurityProtocolErrorIDs = strSecurityProtocolErrorIDs.ToString.Trim
+            strSecurityProtocolErrorIDs = strSecurityProtocolErrorIDs.Trim
             If (strSecurityProtocolErrorIDs <> "") Then
                 strSecurityProtocolErrorIDs = Trim(strSecurityProtocolErrorIDs.Substring(0, strSecurityProtocolErrorIDs.Length - 1))
             End If
@@ -165,7 +165,7 @@ Partial Public Class mdiPortal
             strRetLogging &= Now.ToString("yyyy-MM-dd HH:mm:ss", oGlobalCulture) & " - " & strBreakLine & vbNewLine
 
             '-- write logging
-            Call WriteLogActivity(strRetLogging.ToString.Trim, strFilePath, strNameFile)
+            Call WriteLogActivity(strRetLogging.Trim, strFilePath, strNameFile)
 
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
