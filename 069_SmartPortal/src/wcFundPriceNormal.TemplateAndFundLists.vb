@@ -135,7 +135,7 @@ Partial Public Class wcFundPriceNormal
                             Dim arrID As Object
                             ' Broker page names use at most the first four characters of the
                             ' broker, so "ABCDEF" gives "ABCD(1)", "ABCD(2)".
-                            If str1.ToString.Length > 3 Then
+                            If str1.Length > 3 Then
                                 arrID = Trim(str1.Substring(0, 4))
                             Else
                                 arrID = str1
@@ -149,7 +149,7 @@ Partial Public Class wcFundPriceNormal
                             ' the text before the first ":" is used.
                             If InStr(str1, "----", vbTextCompare) > 0 Then
                                 str1 = Trim(Replace(str1, "-", ""))
-                                If str1.ToString.Length > 3 Then
+                                If str1.Length > 3 Then
                                     str1 = Trim(str1.Substring(0, 4))
                                 End If
                             End If
