@@ -395,7 +395,7 @@ Partial Public Class frmMainModule
     Private Sub PEPBVZoneAnalysisToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles PEPBVZoneAnalysisToolStripMenuItem.Click
         If Not Me.OpenWithSymbol = "" Then
             If dicSET.ContainsKey(Me.OpenWithSymbol) Then
-                CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PePbvZoneAnalysis, 5, 5, 65, 50, False, CStr(oEncryptDecrypt.Encode(Me.OpenWithSymbol)), False)
+                CreateClientForm(TemplateList.ActiveTemplate, FeatureType.PePbvZoneAnalysis, 5, 5, 65, 50, False, oEncryptDecrypt.Encode(Me.OpenWithSymbol), False)
             End If
         End If
     End Sub
@@ -403,7 +403,7 @@ Partial Public Class frmMainModule
     Private Sub FScoreGScoreAnalysisToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FScoreGScoreAnalysisToolStripMenuItem.Click
         If Not Me.OpenWithSymbol = "" Then
             If dicSET.ContainsKey(Me.OpenWithSymbol) Then
-                CreateClientForm(TemplateList.ActiveTemplate, FeatureType.FScoreGScoreAnalysis, 5, 5, 65, 50, False, CStr(oEncryptDecrypt.Encode(Me.OpenWithSymbol)), False)
+                CreateClientForm(TemplateList.ActiveTemplate, FeatureType.FScoreGScoreAnalysis, 5, 5, 65, 50, False, oEncryptDecrypt.Encode(Me.OpenWithSymbol), False)
             End If
         End If
     End Sub

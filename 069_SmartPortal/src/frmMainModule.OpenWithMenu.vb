@@ -10,7 +10,7 @@ Partial Public Class frmMainModule
 
     ''' <summary>The symbol as the analysis windows read it (they decode their InitialValue).</summary>
     Private Function EncodedOpenWithSymbol() As String
-        Return CStr(oEncryptDecrypt.Encode(OpenWithSymbol))
+        Return oEncryptDecrypt.Encode(OpenWithSymbol)
     End Function
 
     Private Sub GraphToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GraphToolStripMenuItem.Click

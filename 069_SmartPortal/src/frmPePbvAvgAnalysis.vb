@@ -177,7 +177,7 @@ Public Class frmPePbvAvgAnalysis
             ' An InitialValue takes precedence over the saved symbol list. When both are empty,
             ' the control keeps its current SymbolList.
             If Controller.InitialValue <> "" Then
-                wcPePbvAvgAnalysis.SymbolList = CStr(oEncryptDecrypt.Decode(Controller.InitialValue))
+                wcPePbvAvgAnalysis.SymbolList = oEncryptDecrypt.Decode(Controller.InitialValue)
             ElseIf SymbolList IsNot Nothing AndAlso SymbolList.Trim <> "" Then
                 wcPePbvAvgAnalysis.SymbolList = SymbolList
             End If

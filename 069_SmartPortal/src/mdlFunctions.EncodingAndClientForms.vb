@@ -21,7 +21,7 @@ Partial Module mdlFunctions
 
     ''' <summary>Symbol names joined by ";", each encoded as the boards decode the symbols they open with.</summary>
     Public Function EncodeSymbols(ByVal lstSymbols As IEnumerable(Of String)) As String
-        Return String.Join(";", lstSymbols.Select(Function(s) CStr(oEncryptDecrypt.Encode(s))))
+        Return String.Join(";", lstSymbols.Select(Function(s) oEncryptDecrypt.Encode(s)))
     End Function
 
     ''' <summary>The other value of a "Y"/"N" setting (the bar and full-screen toggles).</summary>
