@@ -93,7 +93,7 @@ Partial Public Class mdiPortal
                     If dictQuickBar.ContainsKey(strCaption) Then
                         temp = Nothing
                         If dictQuickBar.Item(strCaption).GetType Is GetType(clsQuickBarMenu) Then
-                            temp = CType(dictQuickBar.Item(strCaption), clsQuickBarMenu).Panel
+                            temp = dictQuickBar.Item(strCaption).Panel
                         End If
                         ' Tag 1 marks a panel whose data has already loaded, so it fetches only
                         ' once. bIsGetQuickBar allows one request in flight and is set back to

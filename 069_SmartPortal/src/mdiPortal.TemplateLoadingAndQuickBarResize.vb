@@ -415,7 +415,7 @@ Partial Public Class mdiPortal
             If strTag.Trim <> "" AndAlso dictQuickBar.ContainsKey(strTag) Then
                 Dim oPanel As System.Windows.Forms.Panel = Nothing
                 If dictQuickBar(strTag).GetType Is GetType(clsQuickBarMenu) Then
-                    oPanel = CType(CType(dictQuickBar(strTag), clsQuickBarMenu).Panel, System.Windows.Forms.Panel)
+                    oPanel = dictQuickBar(strTag).Panel
                 End If
                 ' bIsGetQuickBar is cleared before the request, so further clicks send nothing
                 ' while it stays False.
