@@ -278,7 +278,7 @@ Partial Public Class mdiPortal
             If CheckCompressMode() = "" Then
                 strSt = CType(e.Result, String)
             Else
-                strSt = CType(UnCompressData(CType(e.Result, String), strGetNewsOptionKeyAuth), String)
+                strSt = UnCompressData(CType(e.Result, String), strGetNewsOptionKeyAuth)
             End If
 
             InitialNewsOption(strSt)
@@ -315,7 +315,7 @@ Partial Public Class mdiPortal
             If CheckCompressMode() = "" Then
                 strResult = CType(e.Result, String)
             Else
-                strResult = CType(UnCompressData(CType(e.Result, String), strGetInitialDataKeyAuth), String)
+                strResult = UnCompressData(CType(e.Result, String), strGetInitialDataKeyAuth)
             End If
 
             ' An empty reply does not start the worker, so the symbol data stays as it was.
