@@ -115,7 +115,7 @@ Partial Module mdlFunctions
     End Function
 
     Public Function GetTemplateInfoDetailType(ByVal strTemplateName As String) As enumTemplateTypeId
-        If dictTemplateInfoDetail IsNot Nothing AndAlso dictTemplateInfoDetail.ContainsKey(strTemplateName) Then Return CType(dictTemplateInfoDetail(strTemplateName).type, enumTemplateTypeId)
+        If dictTemplateInfoDetail IsNot Nothing AndAlso dictTemplateInfoDetail.ContainsKey(strTemplateName) Then Return dictTemplateInfoDetail(strTemplateName).type
         Return enumTemplateTypeId.customize_template
     End Function
 
