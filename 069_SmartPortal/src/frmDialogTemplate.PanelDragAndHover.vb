@@ -16,7 +16,7 @@ Partial Public Class frmDialogTemplate
     End Sub
     Private Sub pnlUser_DragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
         Try
-            Dim aString As String = CStr(e.Data.GetData(DataFormats.Text.ToString))
+            Dim aString As String = CStr(e.Data.GetData(DataFormats.Text))
 
             ' Only a drop whose text equals the template list's name uploads; any other dropped
             ' text is ignored without error.
