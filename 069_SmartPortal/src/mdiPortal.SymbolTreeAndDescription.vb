@@ -423,18 +423,18 @@ Partial Public Class mdiPortal
 
         Dim strETF As String = ""
         Dim strIDX As String = ""
-        Dim flag As Boolean = False
-        ' Each share type gets a node first, which is removed below when flag is False. flag
+        Dim bKeepNode As Boolean = False
+        ' Each share type gets a node first, which is removed below when bKeepNode is False. bKeepNode
         ' starts False for each key. It becomes True for ETF or when another type adds a symbol,
         ' and False at IDX, so an empty type is removed whatever the types before it.
         For Each strShareTypeKey As String In dictShareType.Keys
-            flag = False
+            bKeepNode = False
             myNodeParent = myNode.Nodes.Add(strShareTypeKey, dictShareType.Item(strShareTypeKey))
             If dictShareTypeSymbol.ContainsKey(strShareTypeKey) Then
                 ' ETF gets four sub-groups: 1L from dictShareTypeSymbol("ETF"), then 2L, 1R and 2R
-                ' from their own lists. This branch always sets flag.
+                ' from their own lists. This branch always sets bKeepNode.
                 If strShareTypeKey = "ETF" Then
-                    flag = True
+                    bKeepNode = True
                     strETF = str1L_ETFKey
                     Dim myETF As TreeNode
                     myETF = myNodeParent.Nodes.Add(strETF, str1L_ETFName)
@@ -473,17 +473,17 @@ Partial Public Class mdiPortal
                     For Each strSymbol As String In dictShareTypeSymbol(strShareTypeKey)
                         strIDX = strSymbol
                         myNodeParent.Nodes.Add(strShareTypeKey, strIDX)
-                        flag = True
+                        bKeepNode = True
                     Next
                 End If
             End If
 
             ' The IDX node is always removed, even after its symbols were added.
             If strShareTypeKey.Trim.ToUpper = "IDX".Trim.ToUpper Then
-                flag = False
+                bKeepNode = False
             End If
 
-            If Not flag Then
+            If Not bKeepNode Then
                 myNode.Nodes.Remove(myNodeParent)
             End If
 
