@@ -345,9 +345,9 @@ Partial Public Class frmDialogTemplate
                                 ' list and from its tab, then loaded again so the screen matches
                                 ' the downloaded file.
                                 If mdlMain.TemplateList.ContainName(template.TemplateName) Then
-                                    Dim temp As Template = mdlMain.TemplateList.GetTemplateByName(template.TemplateName)
-                                    Dim nIndex As Integer = mdlMain.TemplateList.Templates.IndexOf(temp)
-                                    temp.CloseForm(0)
+                                    Dim oOpenTemplate As Template = mdlMain.TemplateList.GetTemplateByName(template.TemplateName)
+                                    Dim nIndex As Integer = mdlMain.TemplateList.Templates.IndexOf(oOpenTemplate)
+                                    oOpenTemplate.CloseForm(0)
                                     mdlMain.TemplateList.Templates.RemoveAt(nIndex)
                                     Dim tbPage As TabPage = Nothing
                                     For Each tabPanel As TabPage In mdiPortal.TabControlTemplate.TabPages
