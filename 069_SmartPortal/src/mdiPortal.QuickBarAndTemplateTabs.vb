@@ -13,7 +13,7 @@ Partial Public Class mdiPortal
 
 #Region " Quick bar setting "
     Private Sub QuickBarMenu_Hit(ByVal strCaption As String) Handles QuickBarMenu.Hit
-        Dim temp As System.Windows.Forms.Panel
+        Dim oQuickBarPanel As System.Windows.Forms.Panel
         Dim strCode As String
         Dim arrTemp() As String
 
@@ -91,14 +91,14 @@ Partial Public Class mdiPortal
                     If doPinQuickbar Then Exit Sub
 #Region "QUICK BAR - Toggle Open/Close"
                     If dictQuickBar.ContainsKey(strCaption) Then
-                        temp = Nothing
+                        oQuickBarPanel = Nothing
                         If dictQuickBar.Item(strCaption).GetType Is GetType(clsQuickBarMenu) Then
-                            temp = dictQuickBar.Item(strCaption).Panel
+                            oQuickBarPanel = dictQuickBar.Item(strCaption).Panel
                         End If
                         ' Tag 1 marks a panel whose data has already loaded, so it fetches only
                         ' once. bIsGetQuickBar allows one request in flight and is set back to
                         ' True at the end of DisplayQuickBarMenu.
-                        If temp.Tag <> 1 AndAlso bIsGetQuickBar = True Then 'QuickBar Isn't Get Data not close it
+                        If oQuickBarPanel.Tag <> 1 AndAlso bIsGetQuickBar = True Then 'QuickBar Isn't Get Data not close it
                             bIsGetQuickBar = False
                             Dim ws As TorneRel.Libraries.WebService.wsRef.Service
                             dictQuickBar.Item(strCaption).pnlLoading.Visible = True
@@ -120,7 +120,7 @@ Partial Public Class mdiPortal
                             AddLogsTaggingGetWS("108", ws.Url)
                         End If
                         'sure just once will get data
-                        If ObjectPanel Is Nothing = False AndAlso temp Is ObjectPanel = False Then
+                        If ObjectPanel Is Nothing = False AndAlso oQuickBarPanel Is ObjectPanel = False Then
                             'not same so move in and out then hide
                             ObjectPanel.Left = PanelLeft.Left - (ObjectPanel.Width - PanelLeft.Width)
                             ObjectPanel.visible = False
@@ -133,7 +133,7 @@ Partial Public Class mdiPortal
                             End If
                             TimerPanelTemplate.Start()
                         End If
-                        ObjectPanel = temp
+                        ObjectPanel = oQuickBarPanel
                     End If
 #End Region
             End Select
