@@ -111,10 +111,10 @@ Partial Module mdlFunctions
     Public Function CompressData(ByVal strText As String) As String
         Try
             Dim str As String = ""
-            Dim sss As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
-            sss.Passphrase = MainConfig.KeyAuth
-            sss.UnCompressed = strText
-            str = sss.Compressed
+            Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
+            oCompressString.Passphrase = MainConfig.KeyAuth
+            oCompressString.UnCompressed = strText
+            str = oCompressString.Compressed
             Return str
         Catch ex As Exception
             Throw New Exception("[CompressData]" & ex.Message)
@@ -127,10 +127,10 @@ Partial Module mdlFunctions
     Public Function CompressDataWS(ByVal strText As String) As String
         Try
             Dim str As String = ""
-            Dim sss As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
-            sss.Passphrase = _saltWS
-            sss.UnCompressed = strText
-            str = sss.Compressed
+            Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
+            oCompressString.Passphrase = _saltWS
+            oCompressString.UnCompressed = strText
+            str = oCompressString.Compressed
             Return str
         Catch ex As Exception
             Throw New Exception("[CompressDataWS]" & ex.Message)
@@ -160,14 +160,14 @@ Partial Module mdlFunctions
     Public Function UnCompressData(ByVal Text As String, Optional ByVal strTempKeyAuth As String = "") As String
         Try
             Dim str As String = ""
-            Dim sss As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
+            Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
             If strTempKeyAuth = "" Then
-                sss.Passphrase = MainConfig.KeyAuth
+                oCompressString.Passphrase = MainConfig.KeyAuth
             Else
-                sss.Passphrase = strTempKeyAuth
+                oCompressString.Passphrase = strTempKeyAuth
             End If
-            sss.Compressed = Text
-            str = sss.UnCompressed
+            oCompressString.Compressed = Text
+            str = oCompressString.UnCompressed
             Return str
         Catch ex As Exception
             Throw New Exception("[CompressData]" & ex.Message)
@@ -180,10 +180,10 @@ Partial Module mdlFunctions
     Public Function CompressDataTemplateServer(ByVal Text As String) As String
         Try
             Dim str As String = ""
-            Dim sss As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
-            sss.Passphrase = "TEMPLATE_SERVER_PASSPHRASE"
-            sss.UnCompressed = Text
-            str = sss.Compressed
+            Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
+            oCompressString.Passphrase = "TEMPLATE_SERVER_PASSPHRASE"
+            oCompressString.UnCompressed = Text
+            str = oCompressString.Compressed
             Return str
         Catch ex As Exception
             Throw New Exception("[CompressDataTemplateServer]" & ex.Message)
@@ -192,10 +192,10 @@ Partial Module mdlFunctions
     Public Function UnCompressDataTemplateServer(ByVal Text As String) As String
         Try
             Dim str As String = ""
-            Dim sss As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
-            sss.Passphrase = "TEMPLATE_SERVER_PASSPHRASE"
-            sss.Compressed = Text
-            str = sss.UnCompressed
+            Dim oCompressString As New TorneRel.Libraries.Compression.CompressString(System.Text.Encoding.GetEncoding("utf-8"))
+            oCompressString.Passphrase = "TEMPLATE_SERVER_PASSPHRASE"
+            oCompressString.Compressed = Text
+            str = oCompressString.UnCompressed
             Return str
         Catch ex As Exception
             Throw New Exception("[UnCompressDataTemplateServer]" & ex.Message)
