@@ -198,7 +198,7 @@ Partial Public Class mdiPortal
             SetValueToIpport()
 
             ' The takeover is recorded only when both the user id and the session value are
-            ' non-empty. The payload is "user|session". doTekeOver is set either way.
+            ' non-empty. The payload is "user|session". doTakeOver is set either way.
             If Not MainConfig.UserID = "" AndAlso Not MainConfig.Session_takeover = "" Then
                 ws_insertTakeover = New wsRef.Service
                 ws_insertTakeover.Url = MainConfig.WebService
@@ -210,7 +210,7 @@ Partial Public Class mdiPortal
                 ws_insertTakeover.ReturnValueAsync(MainConfig.UserID, "0123", MainConfig.UserID & "|" & MainConfig.Session_takeover)
                 AddLogsTaggingGetWS("0123", ws_insertTakeover.Url)
             End If ' If Not MainConfig.UserID = "" AndAlso Not MainConfig.Session_takeover = "" Then 
-            doTekeOver = True
+            doTakeOver = True
 
             ' The bars (the status bar with the template tabs, the quick bar ...) as the user's
             ' settings set them, and the kept theme drawn; the work area (MainVar) is measured with

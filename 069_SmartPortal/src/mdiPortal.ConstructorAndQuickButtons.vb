@@ -81,7 +81,7 @@ Partial Public Class mdiPortal
         SizeButtonTouchScreen = 35
         FlagCurrentModeControl = 0
         intPositionX = 0
-        doTekeOver = False
+        doTakeOver = False
         arrDataSETTemp = Nothing
         arrSETData = Nothing
         arrDataTFEXTemp = Nothing

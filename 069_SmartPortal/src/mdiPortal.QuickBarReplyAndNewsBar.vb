@@ -86,8 +86,8 @@ Partial Public Class mdiPortal
             End If
             ' The takeover check runs once. The flag is cleared before the timer starts, so later
             ' template loads do not restart the timer or call CheckStampSession again.
-            If doTekeOver Then
-                doTekeOver = False
+            If doTakeOver Then
+                doTakeOver = False
                 TimerTakeOver2015.Enabled = True
                 TimerTakeOver2015.Start()
                 CheckStampSession()

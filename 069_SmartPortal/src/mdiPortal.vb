@@ -794,7 +794,7 @@ Partial Public Class mdiPortal
     ''' </summary>
     Dim FlagCurrentModeControl As Integer '=0 Normal '=1 touch '=2 samll size
     Dim intPositionX As Integer
-    Dim doTekeOver As Boolean
+    Dim doTakeOver As Boolean
 
     'Change Template from MenuBar
     Dim arrDataSETTemp As String()
