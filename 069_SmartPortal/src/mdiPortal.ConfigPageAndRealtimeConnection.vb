@@ -100,7 +100,7 @@ Partial Public Class mdiPortal
 
     ''' <summary>Counts the bytes received for the connection status window.</summary>
     Private Sub UpdateReceiveData(ByVal TextB As Byte())
-        If TextB IsNot Nothing Then value_recieve_temp += TextB.Length
+        If TextB IsNot Nothing Then value_receive_temp += TextB.Length
     End Sub
 
     ''' <summary>The status button shows the connection: its colour, ONLINE or OFFLINE.</summary>

@@ -56,7 +56,7 @@ Partial Public Class mdiPortal
         tmCopyFolderFromMyDocument = Nothing
         bCopyFolderAction = False
         doActivity = False
-        value_recieve_temp = 0
+        value_receive_temp = 0
         falgUpdateDate = False
         oMsg = New TorneRel.Libraries.BroadcastMsg.Message
         oMsg3P = New TorneRel.Libraries.BroadcastMsg.Message

@@ -451,12 +451,12 @@ Partial Public Class mdiPortal
             Else
                 ' The total is kept as formatted text. For example, "900" plus 300 is shown as
                 ' "1,200".
-                frmConnection.TotalReceived = Format(CDbl(CInt(frmConnection.TotalReceived) + value_recieve_temp), "#,##0")
-                frmConnection.Received = value_recieve_temp
+                frmConnection.TotalReceived = Format(CDbl(CInt(frmConnection.TotalReceived) + value_receive_temp), "#,##0")
+                frmConnection.Received = value_receive_temp
                 frmConnection.SetLastReceiveMsg(FormatDateForDateTimeServer(MainConfig.DateTimeServer, "yyyy-MM-dd HH:mm:ss"))
                 ' The counter is cleared after reporting, so each report holds only what
                 ' arrived since the previous one.
-                value_recieve_temp = 0
+                value_receive_temp = 0
             End If
 
         Catch ex As Exception

@@ -740,7 +740,7 @@ Partial Public Class mdiPortal
     ''' Integer ends at 2,147,483,647. Adding 1 at that value throws OverflowException under default
     ''' checked arithmetic instead of turning negative.
     ''' </summary>
-    Dim value_recieve_temp As Integer
+    Dim value_receive_temp As Integer
     Dim CurrentTimeOnDataIn As String
 
     Friend WithEvents WsUpateDate As TorneRel.Libraries.WebService.wsRef.Service
