@@ -14,7 +14,7 @@ Public Class frmFundRanking
     ''' <summary>
     ''' Placeholder text shown at index 0 of the fund type combo box.
     ''' </summary>
-    Private SetCoboboxtext As String = "Select Fund Type"
+    Private SetComboboxText As String = "Select Fund Type"
     Friend WithEvents wcFundRanking1 As TorneRel.Windows.Forms.FundRanking.ucFundRanking = Nothing
     ''' <summary>
     ''' Header text for the tax allowance group. A saved fund type id equal to it selects that
@@ -146,7 +146,7 @@ Public Class frmFundRanking
                     End If
                     ' Items are appended and never cleared here. The placeholder takes index 0,
                     ' which is the selection when no saved id matches.
-                    wcFundRanking1.ComboBoxFundType.Items.Add(SetCoboboxtext)
+                    wcFundRanking1.ComboBoxFundType.Items.Add(SetComboboxText)
                     Dim strDesc As String = ""
                     If Not wcFundRanking1.FundCategoryByAsset Is Nothing AndAlso wcFundRanking1.FundCategoryByAsset.Count > 0 Then
                         For Each fund As KeyValuePair(Of String, Dictionary(Of String, TorneRel.Windows.Forms.FundRanking.clsFundCategoryItem)) In wcFundRanking1.FundCategoryByAsset

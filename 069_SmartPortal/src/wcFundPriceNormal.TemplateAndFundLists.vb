@@ -244,8 +244,8 @@ Partial Public Class wcFundPriceNormal
             ToolStripComboBox.Items.Clear()
             ToolStripComboBox6.Items.Clear()
 
-            ToolStripComboBox.Items.Add(SetCoboboxtext)
-            ToolStripComboBox6.Items.Add(SetCoboboxtext6)
+            ToolStripComboBox.Items.Add(SetComboboxText)
+            ToolStripComboBox6.Items.Add(SetComboboxText6)
 
             If dictFundBroker IsNot Nothing AndAlso dictFundBroker.Count > 0 Then
 

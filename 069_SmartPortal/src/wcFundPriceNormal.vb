@@ -37,12 +37,12 @@ Partial Public Class wcFundPriceNormal
     ''' This is the prompt text for the fund-type combo box. Any code that compares the selected
     ''' text against this field sees changes made here.
     ''' </summary>
-    Dim SetCoboboxtext As String = "Select Fund Type"
+    Dim SetComboboxText As String = "Select Fund Type"
     ''' <summary>
     ''' This is the prompt text for the asset management combo box. Like the fund-type prompt, it is
     ''' one per-instance value and is not shared between forms.
     ''' </summary>
-    Dim SetCoboboxtext6 As String = "Select Asset Management"
+    Dim SetComboboxText6 As String = "Select Asset Management"
 
     ''' <summary>
     ''' This label marks the tax allowance choice. Keeping it in one field means every use on this
