@@ -632,7 +632,7 @@ Public Class frmAlertSetting
     ''' </summary>
     Private Sub AlertMessage(ByVal Symbol As String, ByVal Expression As String, ByVal Memo As String, ByVal strPrice As String, ByVal strPChang As String, ByVal strChang As String, ByVal strValue As String, ByVal strVolume As String, ByVal strTime As String, ByVal strBuySell As String, ByVal strTitleNews As String, ByVal strNewsID As String)
         Try
-            Dim strSigh As String = ""
+            Dim strSign As String = ""
             For i64 As Integer = 0 To objPopupAlert.Length - 1
                 If objPopupAlert(i64).Busy = False Then
                     With objPopupAlert(i64)
@@ -675,14 +675,14 @@ Public Class frmAlertSetting
                             If CDbl(strChang) > 0 Then
                                 .NumberColor = Color.LimeGreen
                                 .HilightColor = Color.LimeGreen
-                                strSigh = "+"
+                                strSign = "+"
                             ElseIf CDbl(strChang) < 0 Then
                                 .NumberColor = Color.Red
                                 .HilightColor = Color.Red
                             Else
                                 .NumberColor = Color.Yellow
                                 .HilightColor = Color.Yellow
-                                strSigh = " "
+                                strSign = " "
                             End If
                         Else
                             .NumberColor = Color.DodgerBlue
@@ -702,7 +702,7 @@ Public Class frmAlertSetting
                             End If
                             .PopupNewsID = strNewsID
                         Else
-                            .ChgText = strSigh & strChang
+                            .ChgText = strSign & strChang
                             If Trim(strPChang) <> "" Then
                                 .ChgText &= " (" & strPChang & "%)"
                             End If
