@@ -62,12 +62,12 @@ Public Class frmHotkeyList
         End Try
     End Sub
     Public Sub RefreshListViewProcess()
-        ' hotkeysingle collects standard_template entries and hotkeyStantdard all other types.
+        ' hotkeysingle collects standard_template entries and hotkeyStandard all other types.
         ' Both are sorted by name, so each group is listed in order. Templates with hotkey_code
         ' zero or less are left out, and the first entry seen for a template_name wins.
         Dim hotkeysingle As New SortedDictionary(Of String, Integer)
-        Dim hotkeyStantdard As SortedDictionary(Of String, Integer)
-        hotkeyStantdard = New SortedDictionary(Of String, Integer)
+        Dim hotkeyStandard As SortedDictionary(Of String, Integer)
+        hotkeyStandard = New SortedDictionary(Of String, Integer)
         Try
             If Not dictTemplateInfoDetail Is Nothing Then
                 Dim tmp As TemplateInfoDetailItem
@@ -78,8 +78,8 @@ Public Class frmHotkeyList
                                 hotkeysingle.Add(tmp.template_name, tmp.hotkey_code)
                             End If
                         Else
-                            If Not hotkeyStantdard.ContainsKey(tmp.template_name) Then
-                                hotkeyStantdard.Add(tmp.template_name, tmp.hotkey_code)
+                            If Not hotkeyStandard.ContainsKey(tmp.template_name) Then
+                                hotkeyStandard.Add(tmp.template_name, tmp.hotkey_code)
                             End If
                         End If
                     End If
@@ -94,11 +94,11 @@ Public Class frmHotkeyList
             For Each tmpHotkey As String In hotkeysingle.Keys
                 AddItemTolistView(tmpHotkey, hotkeysingle.Item(tmpHotkey))
             Next
-            ' Reset here so one blank separator row goes in before the first hotkeyStantdard
+            ' Reset here so one blank separator row goes in before the first hotkeyStandard
             ' template. With no such template, no separator appears.
             doNewLine = False
-            For Each tmpHotkey As String In hotkeyStantdard.Keys
-                AddItemTolistView(tmpHotkey, hotkeyStantdard.Item(tmpHotkey))
+            For Each tmpHotkey As String In hotkeyStandard.Keys
+                AddItemTolistView(tmpHotkey, hotkeyStandard.Item(tmpHotkey))
             Next
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " + System.Reflection.MethodBase.GetCurrentMethod().ToString + " : " + ex.Message + ", " & GetErrorLineNumber(ex))
