@@ -646,8 +646,8 @@ Public Class frmStandardTemplateNewF
 
     Private Sub webview2_WebMessageReceived(sender As Object, e As Microsoft.Web.WebView2.Core.CoreWebView2WebMessageReceivedEventArgs) Handles webBrowserTemplate.WebMessageReceived
         Try
-            Dim iResoulation As Integer = 0
-            Dim iResoulations() As String = Nothing
+            Dim intBrokerId As Integer = 0
+            Dim arrUserIdParts() As String = Nothing
 
             Dim strCallFunction As String = ""
             Dim strSenderKey As String = ""
@@ -718,8 +718,8 @@ Public Class frmStandardTemplateNewF
                     ' non-numeric prefix throws on conversion, the outer handler logs it, and
                     ' setAccount is not sent. Without a dash the id stays 0.
                     If MainConfig.UserID <> "" AndAlso InStr(MainConfig.UserID, "-", vbTextCompare) > 0 Then
-                        iResoulations = MainConfig.UserID.Split("-")
-                        iResoulation = iResoulations(0)
+                        arrUserIdParts = MainConfig.UserID.Split("-")
+                        intBrokerId = arrUserIdParts(0)
                     End If
 
                     Dim strParamJson As String = ""
@@ -729,7 +729,7 @@ Public Class frmStandardTemplateNewF
                         .sUserId = MainConfig.UserID.Trim.ToLower
                         .Package = strPackageCode
                         .sSessionId = MainConfig.Session_WebID
-                        .iBrokerId = iResoulation
+                        .iBrokerId = intBrokerId
 
                         ' Sent as a percentage such as 150; see CalculateZoomScreenFactor.
                         .Resolution = CalculateZoomScreenFactor()
