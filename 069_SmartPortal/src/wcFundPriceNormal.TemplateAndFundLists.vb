@@ -76,7 +76,7 @@ Partial Public Class wcFundPriceNormal
                 End If
             Else 'load menu setting
                 If Controller.InitialValue <> "" Then 'copy link 
-                    Dim arrValule() As String = Nothing
+                    Dim arrValue() As String = Nothing
                     Dim str As String = ""
                     Dim arrSymbol() As String = Nothing
                     Dim arrPSNSymbol() As String = Nothing
@@ -89,14 +89,14 @@ Partial Public Class wcFundPriceNormal
                         ' list, e.g. "BROKER;ABCD;20#X;Y". Any "#" inside a symbol was sent as
                         ' "[sharp;]", so only the header separator is split here, and the symbol's
                         ' own "#" is restored right after.
-                        arrValule = Split(Controller.InitialValue, "#")
-                        arrPSNSymbol = Split(arrValule(1).Replace("[sharp;]", "#"), ";")
+                        arrValue = Split(Controller.InitialValue, "#")
+                        arrPSNSymbol = Split(arrValue(1).Replace("[sharp;]", "#"), ";")
 
-                        strSector = Split(arrValule(0), ";")(0)
-                        strCategoryName = Split(arrValule(0), ";")(1)
+                        strSector = Split(arrValue(0), ";")(0)
+                        strCategoryName = Split(arrValue(0), ";")(1)
                         ' The third header field is the rows per page. A non-numeric value throws,
                         ' and the outer handler logs it and abandons the load.
-                        nRowsColumn = CInt(Split(arrValule(0), ";")(2))
+                        nRowsColumn = CInt(Split(arrValue(0), ";")(2))
 
                         If strSector = "BROKER" Then
                             Me.ToolStripComboBox6.Tag = strCategoryName
@@ -105,7 +105,7 @@ Partial Public Class wcFundPriceNormal
                         End If
 
 
-                        SetNameSector(Split(arrValule(0), ";")(0))
+                        SetNameSector(Split(arrValue(0), ";")(0))
                         Try
                             ' The page count is worked out first with the default rows and then
                             ' again with the rows from the link. If the second division fails, for
