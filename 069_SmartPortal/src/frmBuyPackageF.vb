@@ -420,11 +420,11 @@ Public Class frmBuyPackageF
 
                 ' Form size as a percentage of the screen maximum, rounded by the "###0" format.
                 ' For example, 1632 / 1920 shows as 85%.
-                Dim dblpercenwidth As Double = (Me.Width * 100) / MainVar.MaxWidth
-                Dim dblpercenHeight As Double = (Me.Height * 100) / MainVar.MaxHeight
+                Dim dblPercentWidth As Double = (Me.Width * 100) / MainVar.MaxWidth
+                Dim dblPercentHeight As Double = (Me.Height * 100) / MainVar.MaxHeight
 
-                SetControlText(lblDisplayWidth, "Width : " & Me.Width.ToString("#,##0") & " (" & dblpercenwidth.ToString("###0") & "%)")
-                SetControlText(lblDisplayHeight, "Height : " & Me.Height.ToString("#,##0") & " (" & dblpercenHeight.ToString("###0") & "%)")
+                SetControlText(lblDisplayWidth, "Width : " & Me.Width.ToString("#,##0") & " (" & dblPercentWidth.ToString("###0") & "%)")
+                SetControlText(lblDisplayHeight, "Height : " & Me.Height.ToString("#,##0") & " (" & dblPercentHeight.ToString("###0") & "%)")
 
             End If
         Catch ex As Exception
