@@ -33,11 +33,11 @@ Public Class frmStandardTemplateF
   ''' </summary>
   Private Sub SetSizeWindowProcess()
     Try
-      Dim dblCalFactoryWidth As Double = 88.0R
-      Dim dblCalFactoryHeight As Double = 100.0R
+      Dim dblPercentWidth As Double = 88.0R
+      Dim dblPercentHeight As Double = 100.0R
 
-      Me.Width = Int((dblCalFactoryWidth * MainVar.MaxWidth) / 100)
-      Me.Height = Int((dblCalFactoryHeight * MainVar.MaxHeight) / 100)
+      Me.Width = Int((dblPercentWidth * MainVar.MaxWidth) / 100)
+      Me.Height = Int((dblPercentHeight * MainVar.MaxHeight) / 100)
     Catch ex As Exception
       AddErrorToLog(System.Reflection.MethodInfo.GetCurrentMethod.DeclaringType.ToString & ", " & System.Reflection.MethodInfo.GetCurrentMethod.ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
     End Try
