@@ -284,8 +284,8 @@ Partial Public Class mdiPortal
     ''' </summary>
     Private Sub TabControlQBTemplate_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControlQBTemplate.SelectedIndexChanged
         Try
-            Dim dblTempSelectedIndex As Integer = TabControlQBTemplate.SelectedIndex
-            If dblTempSelectedIndex = 0 Then
+            Dim intSelectedIndex As Integer = TabControlQBTemplate.SelectedIndex
+            If intSelectedIndex = 0 Then
                 If tpStandardTemplate.Tag Is Nothing OrElse tpStandardTemplate.Tag = "" Then
                     LoadTemplateSetToPanel("standard")
                 End If
