@@ -246,9 +246,9 @@ Partial Module mdlFunctions
             If oitem IsNot Nothing Then
                 Select Case oTempateDataType
                     Case enumTemplateDataType.xml_compress
-                        ConvertStringDataTypeToXML = CompressDataTemplateServer(oitem.ToString)
+                        ConvertStringDataTypeToXML = CompressDataTemplateServer(oitem)
                     Case Else
-                        ConvertStringDataTypeToXML = oitem.ToString
+                        ConvertStringDataTypeToXML = oitem
                 End Select
             End If
         Catch ex As Exception
