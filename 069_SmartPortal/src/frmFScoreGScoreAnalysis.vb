@@ -136,7 +136,7 @@ Public Class frmFScoreGScoreAnalysis
             ' An empty or non-numeric period falls back to "12". After this line the period is
             ' never empty.
             If TypeList = "" OrElse Not IsNumeric(TypeList) Then
-                TypeList = CStr(12)
+                TypeList = "12"
             End If
             If SymbolList <> "" Then
                 Me.wcFScoreGScoreAnalysis.SymbolList = SymbolList

@@ -293,7 +293,7 @@ Public Class frmStandardTemplateF
     Try
       Dim iTemplateCnt As Integer = 0
       Dim sDefaultLimitStandardTemplate As String = ""
-      Dim sUserId As String = CStr(0)
+      Dim sUserId As String = "0"
       ' -1 means the limit has not been read yet. It is read from the permission once per form and
       ' then cached, so a later permission change is not seen until the form is recreated.
       If intLimitFavoriteNumber = -1 Then
