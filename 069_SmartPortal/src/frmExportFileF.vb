@@ -771,8 +771,7 @@ Public Class frmExportFileF
                 ' A checked template with no data received is not saved, but progress still
                 ' advances.
                 If dictExportTempateData.ContainsKey(strTemplateURLName) Then
-                    Dim data_temp As String = dictExportTempateData(strTemplateURLName)
-                    oCurrentTemplate = ConvertTemplateDataTypeToObject(data_temp, GetType(Template), "")
+                    oCurrentTemplate = ConvertTemplateDataTypeToObject(dictExportTempateData(strTemplateURLName), GetType(Template), "")
                 End If
 
                 ' Progress after the current row. For example, with 8 rows and intCurIdx 1, the
