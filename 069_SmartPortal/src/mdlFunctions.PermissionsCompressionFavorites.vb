@@ -355,8 +355,7 @@ Partial Module mdlFunctions
                 If Dir(strPath) <> "" Then
                     Dim mySerializer As XmlSerializer = New XmlSerializer(GetType(MyFavorite))
                     myFileStream = New StreamReader(strPath)
-                    Dim myFav As MyFavorite = CType(mySerializer.Deserialize(myFileStream), MyFavorite)
-                    fav = myFav
+                    fav = CType(mySerializer.Deserialize(myFileStream), MyFavorite)
                     myFileStream.Close()
                     mySerializer = Nothing
                     myFileStream = Nothing
