@@ -620,23 +620,23 @@ Public Class PriceTFEX
 
             ' A hidden button is one being renamed. Its pending rename is committed before
             ' switching pages.
-            For Each obj As ToolStripItem In tsPageNumber.Items
-                If obj.GetType Is GetType(ToolStripButton) Then
-                    If Not obj.Visible Then
+            For Each item As ToolStripItem In tsPageNumber.Items
+                If item.GetType Is GetType(ToolStripButton) Then
+                    If Not item.Visible Then
                         TxtKeyDown(Me, New KeyEventArgs(Keys.Enter))
-                        DirectCast(obj, ToolStripButton).Checked = False
+                        DirectCast(item, ToolStripButton).Checked = False
                         Exit For
                     End If
                 End If
             Next
 
             curPageName = TSB.Name
-            For Each obj As ToolStripItem In tsPageNumber.Items
-                If obj.GetType Is GetType(ToolStripButton) Then
-                    If obj.Name = curPageName Then
-                        DirectCast(obj, ToolStripButton).Checked = True
+            For Each item As ToolStripItem In tsPageNumber.Items
+                If item.GetType Is GetType(ToolStripButton) Then
+                    If item.Name = curPageName Then
+                        DirectCast(item, ToolStripButton).Checked = True
                     Else
-                        DirectCast(obj, ToolStripButton).Checked = False
+                        DirectCast(item, ToolStripButton).Checked = False
                     End If
                 End If
             Next
@@ -683,12 +683,12 @@ Public Class PriceTFEX
             ' Works on curPageName; the Click that precedes a double-click has already made this
             ' button current. The button is hidden and TextBoxName is inserted at its position.
             ' Tag keeps the hidden button so TxtKeyDown can restore it.
-            For Each obj As ToolStripItem In tsPageNumber.Items
-                If obj.Name = curPageName Then
-                    TextBoxName.Tag = tsPageNumber.Items(tsPageNumber.Items.IndexOf(obj))
-                    TextBoxName.Text = tsPageNumber.Items(tsPageNumber.Items.IndexOf(obj)).Text
-                    tsPageNumber.Items(tsPageNumber.Items.IndexOf(obj)).Visible = False
-                    tsPageNumber.Items.Insert(tsPageNumber.Items.IndexOf(obj), TextBoxName)
+            For Each item As ToolStripItem In tsPageNumber.Items
+                If item.Name = curPageName Then
+                    TextBoxName.Tag = tsPageNumber.Items(tsPageNumber.Items.IndexOf(item))
+                    TextBoxName.Text = tsPageNumber.Items(tsPageNumber.Items.IndexOf(item)).Text
+                    tsPageNumber.Items(tsPageNumber.Items.IndexOf(item)).Visible = False
+                    tsPageNumber.Items.Insert(tsPageNumber.Items.IndexOf(item), TextBoxName)
                     TextBoxName.Focus()
                     Exit For
                 End If
@@ -969,9 +969,9 @@ Public Class PriceTFEX
                     If MsgBox("Do you want to remove page '" & PagesName & "'?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
                         Controller.RemovePageByName(curPageName)
                         wcPriceTfex1.RemovePage(curPageIndex)
-                        For Each obj As ToolStripItem In tsPageNumber.Items
-                            If obj.Name = curPageName Then
-                                index = tsPageNumber.Items.IndexOf(obj)
+                        For Each item As ToolStripItem In tsPageNumber.Items
+                            If item.Name = curPageName Then
+                                index = tsPageNumber.Items.IndexOf(item)
                                 ' The separator at index + 1 is removed before the button at
                                 ' index, so index still points at the page's own button. The slot
                                 ' then holds the next page's button, which becomes current.

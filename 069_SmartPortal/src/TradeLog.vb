@@ -370,31 +370,31 @@ Public Class TradeLog
             Me.FormLink2 = Me.Controller.Link2
             Me.FormLink3 = Me.Controller.Link3
             Me.FormLink4 = Me.Controller.Link4
-            For Each obj As ToolStripItem In LinkToolStripMenuItem.DropDownItems
-                Select Case obj.Text
+            For Each item As ToolStripItem In LinkToolStripMenuItem.DropDownItems
+                Select Case item.Text
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_1
                         If Me.FormLink Then
-                            obj.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            obj.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_2
                         If Me.FormLink2 Then
-                            obj.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            obj.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_3
                         If Me.FormLink3 Then
-                            obj.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            obj.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_4
                         If Me.FormLink4 Then
-                            obj.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            obj.Image = Nothing
+                            item.Image = Nothing
                         End If
                 End Select
             Next
