@@ -290,32 +290,32 @@ Public Class CompareAvgVol
 
             ' Items are matched by their displayed resource text. Image 3 marks an active link, so
             ' ImageList1 needs at least four images.
-            For Each Control As ToolStripItem In LinkToolStripMenuItem.DropDownItems
+            For Each item As ToolStripItem In LinkToolStripMenuItem.DropDownItems
 
-                Select Case Control.Text
+                Select Case item.Text
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_1
                         If formLink Then
-                            Control.Image = ImageList1.Images(3)
+                            item.Image = ImageList1.Images(3)
                         Else
-                            Control.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_2
                         If FormLink2 Then
-                            Control.Image = ImageList1.Images(3)
+                            item.Image = ImageList1.Images(3)
                         Else
-                            Control.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_3
                         If FormLink3 Then
-                            Control.Image = ImageList1.Images(3)
+                            item.Image = ImageList1.Images(3)
                         Else
-                            Control.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_4
                         If FormLink4 Then
-                            Control.Image = ImageList1.Images(3)
+                            item.Image = ImageList1.Images(3)
                         Else
-                            Control.Image = Nothing
+                            item.Image = Nothing
                         End If
                 End Select
 

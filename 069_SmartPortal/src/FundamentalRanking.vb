@@ -85,35 +85,35 @@ Public Class FundamentalRanking
             FormLink4 = Controller.Link4
 
             ' ------------------------------------ LinkToolStripMenuItem -------------------------------------
-            For Each i As ToolStripItem In LinkToolStripMenuItem.DropDownItems
+            For Each item As ToolStripItem In LinkToolStripMenuItem.DropDownItems
                 ' Menu items are matched by their resource text, so renaming a resource string
                 ' stops the link icon from updating.
-                Select Case i.Text
+                Select Case item.Text
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_1
                         If FormLink Then
                             ' Image 3 of ImageList1 marks a link that is switched on. Clearing the
                             ' image marks it off.
-                            i.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            i.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_2
                         If FormLink2 Then
-                            i.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            i.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_3
                         If FormLink3 Then
-                            i.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            i.Image = Nothing
+                            item.Image = Nothing
                         End If
                     Case My.Resources.resContextMenu.TEXT_MENU_LINK_4
                         If FormLink4 Then
-                            i.Image = ImageList1.Images.Item(3)
+                            item.Image = ImageList1.Images.Item(3)
                         Else
-                            i.Image = Nothing
+                            item.Image = Nothing
                         End If
                 End Select
             Next
