@@ -77,7 +77,7 @@ Partial Public Class PriceSETAdvance
                 Dim files As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
                 Dim strSplit() As String
                 Dim strTemplateID As String
-                Dim obj As ModuleController = Nothing
+                Dim profileController As ModuleController = Nothing
                 Dim Profile As clsProfile = Nothing
                 Dim strProfileName As String = ""
 
@@ -93,13 +93,13 @@ Partial Public Class PriceSETAdvance
                         ' example "C:\T\Growth.xml" gives "Growth".
                         strTemplateID = strSplit(UBound(strSplit)).Replace(".xml", "")
 
-                        obj = New ModuleController
+                        profileController = New ModuleController
                         Profile = Nothing
                         strProfileName = ""
 
-                        obj = TorneRel.Libraries.Serialization.SerializeProvider.Load(strFile, GetType(ModuleController))
-                        If obj Is Nothing Then Continue For
-                        strProfileName = obj.GetParameter("FavoritesName", Nothing)
+                        profileController = TorneRel.Libraries.Serialization.SerializeProvider.Load(strFile, GetType(ModuleController))
+                        If profileController Is Nothing Then Continue For
+                        strProfileName = profileController.GetParameter("FavoritesName", Nothing)
                         strProfileName = Trim(strProfileName)
                         ' dictAllProfile is keyed by the trimmed FavoritesName. When two files
                         ' carry the same name, the first one read is kept and later ones are
@@ -107,9 +107,9 @@ Partial Public Class PriceSETAdvance
                         If wcPriceSETAdvance1.dictAllProfile.ContainsKey(strProfileName) = False Then
                             Profile = New clsProfile
                             Profile.Name = strProfileName
-                            Profile.SaveColumns = obj.GetParameter(My.Resources.resModuleProperty.TEXT_COLUMN_LIST, Nothing)
-                            Profile.CurrentSortType = obj.GetParameter("CurrentSortType", Nothing)
-                            Profile.CurrentSortColumn = obj.GetParameter("CurrentSortColumn", Nothing)
+                            Profile.SaveColumns = profileController.GetParameter(My.Resources.resModuleProperty.TEXT_COLUMN_LIST, Nothing)
+                            Profile.CurrentSortType = profileController.GetParameter("CurrentSortType", Nothing)
+                            Profile.CurrentSortColumn = profileController.GetParameter("CurrentSortColumn", Nothing)
                             wcPriceSETAdvance1.dictAllProfile.Add(Profile.Name, Profile)
                         End If
 
@@ -176,29 +176,29 @@ Partial Public Class PriceSETAdvance
     Private Sub bgAddProfile_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         Try
             Dim Profile As clsProfile = e.Argument
-            Dim obj As New ModuleController
+            Dim profileController As New ModuleController
             If wcPriceSETAdvance1.ControlType = enumControlType.SmartRanking Then
                 ' The file name is built from the profile name. The remove handler must build the
                 ' same path, or the file will not be deleted.
-                obj.Filename = MainConfig.LocalTemplateUserSmartRankingPath & "\" & Profile.Name & ".xml"
+                profileController.Filename = MainConfig.LocalTemplateUserSmartRankingPath & "\" & Profile.Name & ".xml"
             Else
-                obj.Filename = MainConfig.LocalTemplateUserPriceAdvancePath & "\" & Profile.Name & ".xml"
+                profileController.Filename = MainConfig.LocalTemplateUserPriceAdvancePath & "\" & Profile.Name & ".xml"
             End If
 
             ' This runs on a worker thread, so the combo box item is added through Invoke, which
             ' blocks until the UI thread has added it.
             AddFavoritesColumn(Profile.Name)
-            obj.Pages = Me.Controller.Pages
-            obj.Parameters = Me.Controller.Parameters
+            profileController.Pages = Me.Controller.Pages
+            profileController.Parameters = Me.Controller.Parameters
             ' The first Save writes the current pages and parameters. The favorites name, sort
             ' settings and column list are then set and saved again, and InitialProfileProcess
             ' reads those same keys back.
-            obj.Save()
-            obj.SetParameter("FavoritesName", Profile.Name)
-            obj.SetParameter("CurrentSortColumn", Profile.CurrentSortColumn)
-            obj.SetParameter("CurrentSortType", Profile.CurrentSortType)
-            obj.SetParameter(My.Resources.resModuleProperty.TEXT_COLUMN_LIST, Profile.SaveColumns)
-            obj.Save()
+            profileController.Save()
+            profileController.SetParameter("FavoritesName", Profile.Name)
+            profileController.SetParameter("CurrentSortColumn", Profile.CurrentSortColumn)
+            profileController.SetParameter("CurrentSortType", Profile.CurrentSortType)
+            profileController.SetParameter(My.Resources.resModuleProperty.TEXT_COLUMN_LIST, Profile.SaveColumns)
+            profileController.Save()
         Catch ex As Exception
             AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
         End Try
