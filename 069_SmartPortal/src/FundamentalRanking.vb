@@ -138,41 +138,41 @@ Public Class FundamentalRanking
             Dim index_listrang As Integer = 1 ' position of listrangINDEX
             Dim Height_pic As Double = 0
             param = "False" ' parameter for return
-            Dim TempDirectory As String = ""
+            Dim savedValue As String = ""
             '------------------------- Pic Box Ranking Height -----------------------------------
-            TempDirectory = Controller.GetParameter("FundamentalRankingHeightPictureBoxRanking")
-            If TempDirectory <> "" Then
-                If IsNumeric(TempDirectory) Then
-                    Height_pic = Convert.ToDouble(TempDirectory)
+            savedValue = Controller.GetParameter("FundamentalRankingHeightPictureBoxRanking")
+            If savedValue <> "" Then
+                If IsNumeric(savedValue) Then
+                    Height_pic = Convert.ToDouble(savedValue)
                 End If
             End If
             '------------------------- Index Command -----------------------------------
-            TempDirectory = Controller.GetParameter("FundamentalRankingIndexCmd")
-            If TempDirectory <> "" Then
-                If IsNumeric(TempDirectory) Then
-                    index_cmd = CInt(TempDirectory)
+            savedValue = Controller.GetParameter("FundamentalRankingIndexCmd")
+            If savedValue <> "" Then
+                If IsNumeric(savedValue) Then
+                    index_cmd = CInt(savedValue)
                 End If
             End If
             '------------------------- Index Period -----------------------------------
-            TempDirectory = Controller.GetParameter("FundamentalRankingIndexPeriod")
-            If TempDirectory <> "" Then
-                If IsNumeric(TempDirectory) Then
-                    index_priod = CInt(TempDirectory)
+            savedValue = Controller.GetParameter("FundamentalRankingIndexPeriod")
+            If savedValue <> "" Then
+                If IsNumeric(savedValue) Then
+                    index_priod = CInt(savedValue)
                 End If
             End If
             '------------------------- Index Select Group -----------------------------------
-            TempDirectory = Controller.GetParameter("FundamentalRankingIndexSelectGroup")
-            If TempDirectory <> "" Then
-                If IsNumeric(TempDirectory) Then
-                    index_listrang = CInt(TempDirectory)
+            savedValue = Controller.GetParameter("FundamentalRankingIndexSelectGroup")
+            If savedValue <> "" Then
+                If IsNumeric(savedValue) Then
+                    index_listrang = CInt(savedValue)
                 End If
             End If
             '------------------------- Select OnOff Symbol -----------------------------------
-            TempDirectory = Controller.GetParameter("FundamentalRankingSelectOnOff")
+            savedValue = Controller.GetParameter("FundamentalRankingSelectOnOff")
             ' The stored flag is inverted on load. "False" becomes "True", and any other non-empty
             ' value becomes "False". A missing value leaves "False".
-            If TempDirectory <> "" Then
-                If TempDirectory = "False" Then
+            If savedValue <> "" Then
+                If savedValue = "False" Then
                     param = "True"
                 Else
                     param = "False"
