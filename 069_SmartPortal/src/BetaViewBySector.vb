@@ -206,7 +206,7 @@ Public Class BetaViewBySector
 
             ' Sort type 1 is the default when nothing is saved.
             If SortType = "" Then
-                SortType = CStr(1)
+                SortType = "1"
             End If
 
             wcBetaViewBySector1.SectorName = SectorSymbol

@@ -160,7 +160,7 @@ Public Class NVDRCostAverageAnalysis
             End If
 
             If strModeType = "" Then
-                strModeType = 1.ToString
+                strModeType = "1"
             End If
 
             wcNVDRCostAvgAnalysis.StartDate = strDateBefor

@@ -903,7 +903,7 @@ Public Class News
                     Controller.FontName = "Microsoft Sans Serif"
                     wcNews1.FontSize = 12
                     wcNews1.FontName = Controller.FontName
-                    Controller.FontSize = CStr(12)
+                    Controller.FontSize = "12"
                 Else
                     wcNews1.FontSize = CInt(Controller.FontSize)
                     wcNews1.FontName = Controller.FontName

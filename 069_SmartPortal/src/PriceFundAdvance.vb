@@ -291,7 +291,7 @@ Public Class PriceFundAdvance
                     ' Pages opened with an initial value start sorted by PerChg. blnParameter
                     ' stops the saved ranking sort below from replacing this.
                     wcPriceFundAdvance.CurrentSortColumn = "PerChg"
-                    wcPriceFundAdvance.CurrentSortType = CStr(1)
+                    wcPriceFundAdvance.CurrentSortType = "1"
                     blnParameter = True
                     ' Each ";" entry of the initial value becomes one row of a single page,
                     ' decoded before it is stored. Example: three entries give 1 page of 3 rows.

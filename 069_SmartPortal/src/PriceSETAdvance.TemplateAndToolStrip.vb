@@ -251,7 +251,7 @@ Partial Public Class PriceSETAdvance
                         Symbol = Controller.InitialValue
                     End If
                     wcPriceSETAdvance1.CurrentSortColumn = "PerChg"
-                    wcPriceSETAdvance1.CurrentSortType = CStr(1)
+                    wcPriceSETAdvance1.CurrentSortType = "1"
                     EmptyTemplate = True
                     ' Each piece becomes one row on a single page. For example, "A;B;C" gives 3
                     ' rows. A trailing ";" adds one more, empty, row.

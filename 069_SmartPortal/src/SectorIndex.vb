@@ -237,11 +237,11 @@ Public Class SectorIndex
             End If
             ' With no saved page, Row becomes "0" and the template branches below take over.
             If Row = "" OrElse Not IsNumeric(Row) Then
-                Row = CStr(0)
+                Row = "0"
             End If
             ' An empty saved value becomes "False", so DisplayAllSectors is off by default.
             If Display = "" Then
-                Display = CStr(False)
+                Display = "False"
             End If
             ' A saved layout with at least one matrix row wins over every other source; only when
             ' none is saved do the built-in template, InitialValue or the row dialog apply. Row is

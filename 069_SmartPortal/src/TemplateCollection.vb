@@ -1195,7 +1195,7 @@ Public Class TemplateCollection
             ' Create ResetTemplate
             '
             Dim user_name() As String = Nothing
-            Dim user_id As String = CType(0, String)
+            Dim user_id As String = "0"
             Dim broker_id As String = ""
             Dim template_name As String = ""
 

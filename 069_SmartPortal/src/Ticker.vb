@@ -456,7 +456,7 @@ Public Class Ticker
                             ' Saving TEXT_ROWS here is what sends the next load of this template
                             ' down the restore branch.
                             Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_ROWS, CStr(wcTickerSET1.Rows)))
-                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, CStr(1)))
+                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, "1"))
 
                         End If
                     ElseIf Controller.FeatureTypeId = FeatureType.TickerBigLotBSSet Then
@@ -575,7 +575,7 @@ Public Class Ticker
                             wcTickerSET1.FilterBuyValNumber = lsBValNum
                             wcTickerSET1.FilterSellValNumber = lsSValNum
                             Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_ROWS, CStr(wcTickerSET1.Rows)))
-                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, CStr(1)))
+                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, "1"))
 
                         End If
 
@@ -693,7 +693,7 @@ Public Class Ticker
                             wcTickerSET1.FilterBuyValNumber = lsBValNum
                             wcTickerSET1.FilterSellValNumber = lsSValNum
                             Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_ROWS, CStr(wcTickerSET1.Rows)))
-                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, CStr(1)))
+                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, "1"))
 
                         End If
 
@@ -780,7 +780,7 @@ Public Class Ticker
                             wcTickerSET1.BuySellStyle = TorneRel.Windows.Forms.Tickers.BSStyle.Text
                             wcTickerSET1.VisibleCol = ReAddColumns("True;True;True;True;True;True;False;True")
                             Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_ROWS, CStr(wcTickerSET1.Rows)))
-                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, CStr(1)))
+                            Controller.Parameters.Add(Controller.ParameterBuilder(My.Resources.resModuleProperty.TEXT_COLUMN, "1"))
 
                         End If
 
