@@ -364,7 +364,7 @@ Public Class ScanBuySellTrend
             ' CInt throws on a non-numeric font size, which also skips the font name and link
             ' settings.
             wcScanBuySellTrend1.FontSize = CInt(Me.Controller.FontSize)
-            wcScanBuySellTrend1.FontName = CStr(Me.Controller.FontName)
+            wcScanBuySellTrend1.FontName = Me.Controller.FontName
             FormLink = Controller.Link1
             FormLink2 = Controller.Link2
             FormLink3 = Controller.Link3

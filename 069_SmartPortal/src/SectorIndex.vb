@@ -261,7 +261,7 @@ Public Class SectorIndex
             ElseIf Controller.InitialValue <> "" Then
                 ' The row count is the number of ";"-separated entries, so "A;B;C" gives 3 rows,
                 ' and a trailing ";" adds an empty row, so "A;B;" also gives 3.
-                Dim arrSymbol() As String = CStr(Controller.InitialValue).Split(";")
+                Dim arrSymbol() As String = Controller.InitialValue.Split(";")
                 Controller.InitialPage(1, arrSymbol.Length, My.Resources.resModuleProperty.TEXT_SYMBOL_LIST)
                 wcSectorIndex1.SetRow = arrSymbol.Length
                 wcSectorIndex1.SymbolList(-1) = Controller.InitialValue

@@ -152,7 +152,7 @@ Public Class TopActive
             ' before the saved settings below select from them.
             SetParamPermission()
             StrMostActiveType = Controller.GetParameter(My.Resources.resModuleProperty.TEXT_MOSTACTIVE_TYPE, Nothing)
-            StrInitialVal = CType(Controller.InitialValue, String).ToUpper()
+            StrInitialVal = Controller.InitialValue.ToUpper()
 
             'Check InitialValue type first
             If StrInitialVal = "" Then

@@ -182,10 +182,10 @@ Public Class ChartViewCollection
                     .DisplayUpDownType = strIndicatorDetails(15)
                 End If
                 If strIndicatorDetails.GetUpperBound(0) >= 16 Then
-                    .strNameBI = CStr(strIndicatorDetails(16))
+                    .strNameBI = strIndicatorDetails(16)
                 End If
                 If strIndicatorDetails.GetUpperBound(0) >= 17 Then
-                    .useSymbol = CStr(strIndicatorDetails(17))
+                    .useSymbol = strIndicatorDetails(17)
                 End If
 
 
