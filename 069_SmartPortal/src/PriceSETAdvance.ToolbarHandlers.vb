@@ -36,7 +36,7 @@ Partial Public Class PriceSETAdvance
                 ' When a column is given, strSortType must be numeric, because CDbl throws here
                 ' and this handler has no Try. A value of 1 shows the decrease icon and anything
                 ' else shows the increase icon.
-                If CDbl(strSortType) = CDbl(1) Then
+                If CDbl(strSortType) = 1 Then
                     tslCurrentSortColumn.Image = My.Resources.sort_decrease
                 Else
                     tslCurrentSortColumn.Image = My.Resources.sort_incr
