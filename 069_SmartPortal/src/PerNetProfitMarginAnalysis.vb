@@ -149,12 +149,12 @@ Public Class PerNetProfitMarginAnalysis
 				If IsNumeric(Controller.GetParameter(My.Resources.resModuleProperty.TEXT_TYPE_VALUE, Nothing)) Then
 					wcPercentNetProfitMarginAnalysis1.TypeValue = CType(CInt(Controller.GetParameter(My.Resources.resModuleProperty.TEXT_TYPE_VALUE, Nothing)), DisplayValue)
 				Else
-					wcPercentNetProfitMarginAnalysis1.TypeValue = 0
+					wcPercentNetProfitMarginAnalysis1.TypeValue = DisplayValue.Cons
 				End If
 				If IsNumeric(Controller.GetParameter(My.Resources.resModuleProperty.TEXT_TYPE_COMPARE, Nothing)) Then
 					Me.wcPercentNetProfitMarginAnalysis1.TypeCompare = CType(CInt(Controller.GetParameter(My.Resources.resModuleProperty.TEXT_TYPE_COMPARE, Nothing)), CompareBy)
 				Else
-					Me.wcPercentNetProfitMarginAnalysis1.TypeCompare = 0
+					Me.wcPercentNetProfitMarginAnalysis1.TypeCompare = CompareBy.Quarter
 				End If
 				' Only the exact text "True" turns on 3D. This matches the Boolean ToString
 				' written when saving.
@@ -184,8 +184,8 @@ Public Class PerNetProfitMarginAnalysis
 				Controller.SetParameter(My.Resources.resModuleProperty.TEXT_TYPE_COMPARE, CStr(Me.wcPercentNetProfitMarginAnalysis1.TypeCompare))
 				Controller.SetParameter(My.Resources.resModuleProperty.TEXT_MODE_DISPLAY, Me.wcPercentNetProfitMarginAnalysis1.DisplayMode3D.ToString())
 				Controller.SetParameter(My.Resources.resModuleProperty.TEXT_MODE_COLOR, Me.wcPercentNetProfitMarginAnalysis1.DisplayModeColor.ToString())
-				Me.wcPercentNetProfitMarginAnalysis1.TypeValue = 0
-				Me.wcPercentNetProfitMarginAnalysis1.TypeCompare = 0
+				Me.wcPercentNetProfitMarginAnalysis1.TypeValue = DisplayValue.Cons
+				Me.wcPercentNetProfitMarginAnalysis1.TypeCompare = CompareBy.Quarter
 				Me.wcPercentNetProfitMarginAnalysis1.DisplayMode3D = False
 				Me.wcPercentNetProfitMarginAnalysis1.DisplayModeColor = CByte(0)
 			End If

@@ -174,12 +174,12 @@ line:
                 If IsNumeric(Controller.GetParameter(resModuleProperty.TEXT_TYPE_VALUE)) Then
                     wcRevenueAnalysis1.TypeValue = CInt(Controller.GetParameter(resModuleProperty.TEXT_TYPE_VALUE))
                 Else
-                    wcRevenueAnalysis1.TypeValue = 0
+                    wcRevenueAnalysis1.TypeValue = TorneRel.Windows.Forms.RevenueAnalysis.DisplayValue.Cons
                 End If
                 If IsNumeric(Controller.GetParameter(resModuleProperty.TEXT_TYPE_COMPARE)) Then
                     wcRevenueAnalysis1.TypeCompare = CInt(Controller.GetParameter(resModuleProperty.TEXT_TYPE_COMPARE))
                 Else
-                    wcRevenueAnalysis1.TypeCompare = 0
+                    wcRevenueAnalysis1.TypeCompare = TorneRel.Windows.Forms.RevenueAnalysis.CompareBy.Quarter
                 End If
                 ' Only the exact text "True", as written by Boolean.ToString, turns on 3D.
                 ' Anything else, including an empty value, gives 2D.
@@ -208,8 +208,8 @@ line:
                 Controller.SetParameter(resModuleProperty.TEXT_TYPE_COMPARE, CStr(wcRevenueAnalysis1.TypeCompare))
                 Controller.SetParameter(resModuleProperty.TEXT_MODE_DISPLAY, wcRevenueAnalysis1.DisplayMode3D.ToString())
                 Controller.SetParameter(resModuleProperty.TEXT_MODE_COLOR, wcRevenueAnalysis1.DisplayModeColor.ToString())
-                wcRevenueAnalysis1.TypeValue = 0
-                wcRevenueAnalysis1.TypeCompare = 0
+                wcRevenueAnalysis1.TypeValue = TorneRel.Windows.Forms.RevenueAnalysis.DisplayValue.Cons
+                wcRevenueAnalysis1.TypeCompare = TorneRel.Windows.Forms.RevenueAnalysis.CompareBy.Quarter
                 wcRevenueAnalysis1.DisplayMode3D = False
                 wcRevenueAnalysis1.DisplayModeColor = 0
             End If
