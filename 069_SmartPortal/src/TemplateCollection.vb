@@ -550,12 +550,10 @@ Public Class TemplateCollection
     ''' </summary>
     Public Function GetHotkeyByFeatureReport(ByVal hotkeys As Integer) As FeatureType
         Dim ReturnValue As FeatureType = FeatureType.None
-        Dim _FeatureType As FeatureType
 
         For Each oHotKey As HotKey In _HotKeysReport
             If oHotKey.cb = hotkeys Then
-                _FeatureType = CInt(oHotKey.NameTemplate)
-                Return _FeatureType
+                Return CInt(oHotKey.NameTemplate)
             End If
         Next
 
