@@ -113,7 +113,7 @@ Public Class PePbvZoneAnalysis
         Try
             Dim SymbolList As String
             Dim Type As String
-            Dim Peroid As String
+            Dim Period As String
             Dim Trailing_EPS As String
             Dim ContinueGrowth As String
             Dim GroupSpread As String
@@ -122,7 +122,7 @@ Public Class PePbvZoneAnalysis
             ' spelling included, or saved settings will not be found.
             SymbolList = Controller.GetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_LIST)
             Type = Controller.GetParameter("Type")
-            Peroid = Controller.GetParameter("Peroid")
+            Period = Controller.GetParameter("Peroid")
             Trailing_EPS = Controller.GetParameter("Trailing_EPS")
             ContinueGrowth = Controller.GetParameter("ContinueGrowth")
             GroupSpread = Controller.GetParameter("GroupSpread")
@@ -135,9 +135,9 @@ Public Class PePbvZoneAnalysis
                 wcPePbvZoneAnalysis.SymbolList = SymbolList
             End If
             ' An empty parameter means nothing was saved, so these defaults apply, for example
-            ' Type "PE" and Peroid "7".
+            ' Type "PE" and Period "7".
             If Type = "" Then Type = "PE"
-            If Peroid = "" Then Peroid = "7"
+            If Period = "" Then Period = "7"
             If Trailing_EPS = "" Then Trailing_EPS = "28"
             If ContinueGrowth = "" Then ContinueGrowth = "2"
             If GroupSpread = "" Then GroupSpread = "0"
@@ -156,7 +156,7 @@ Public Class PePbvZoneAnalysis
             End If
 
             wcPePbvZoneAnalysis.PType = Type
-            wcPePbvZoneAnalysis.PeriodList = Peroid
+            wcPePbvZoneAnalysis.PeriodList = Period
             wcPePbvZoneAnalysis.Trailing_EPS = Trailing_EPS
             wcPePbvZoneAnalysis.ContinueGrowth = ContinueGrowth
             wcPePbvZoneAnalysis.GroupSpread = GroupSpread
@@ -263,14 +263,14 @@ Public Class PePbvZoneAnalysis
     ''' <summary>
     ''' Every change is saved straight away, under the same keys that LoadTemplate reads.
     ''' </summary>
-    Private Sub wcPePbvZoneAnalysis_ItemChange(ByVal Symbol As String, ByVal Type As String, ByVal Peroid As String,
+    Private Sub wcPePbvZoneAnalysis_ItemChange(ByVal Symbol As String, ByVal Type As String, ByVal Period As String,
                                                ByVal Trailing_EPS As String, ByVal ContinueGrowth As String,
                                                ByVal GroupSpread As String) _
             Handles wcPePbvZoneAnalysis.ItemChange
         Try
             Controller.SetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, Symbol)
             Controller.SetParameter("Type", Type)
-            Controller.SetParameter("Peroid", Peroid)
+            Controller.SetParameter("Peroid", Period)
             Controller.SetParameter("Trailing_EPS", Trailing_EPS)
             Controller.SetParameter("ContinueGrowth", ContinueGrowth)
             Controller.SetParameter("GroupSpread", GroupSpread)

@@ -144,12 +144,12 @@ Partial Public Class Ranking
                 ' Quotes are stripped and then restored on each item, so "'A','B'" and "A,B" both
                 ' give the keys "'A'" and "'B'". Spaces are not trimmed, so "'A', 'B'" gives "'
                 ' B'", and an empty item becomes the key "''".
-                Dim aRcvSymobl() As String = ReceiveMsg.Replace("'", "").Split(","c)
+                Dim aRcvSymbol() As String = ReceiveMsg.Replace("'", "").Split(","c)
 
-                If Not aRcvSymobl Is Nothing Then
-                    For i As Integer = 0 To UBound(aRcvSymobl)
+                If Not aRcvSymbol Is Nothing Then
+                    For i As Integer = 0 To UBound(aRcvSymbol)
 
-                        sKey = "'" & aRcvSymobl(i) & "'"
+                        sKey = "'" & aRcvSymbol(i) & "'"
 
                         ' A repeated symbol is added only once, because Add would throw on a
                         ' duplicate key.

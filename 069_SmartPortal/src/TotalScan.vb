@@ -53,18 +53,18 @@ Partial Public Class TotalScan
 
     Private Sub InitialIndustry()
         Dim strListOfIndustry, strKeyIndustry As String
-        Dim oIndistry As clsIndustry
+        Dim oIndustry As clsIndustry
         strListOfIndustry = ""
         Try
             If Me.Authorize = True Then
                 If Not Me.wcTotalScan1 Is Nothing Then
                     'initial Industry 
                     If Not dicIndustry Is Nothing Then
-                        For Each oIndistry In dicIndustry.Values
-                            strKeyIndustry = oIndistry.Name
+                        For Each oIndustry In dicIndustry.Values
+                            strKeyIndustry = oIndustry.Name
                             ' Same "Name;Id|" format as the sector list, and the trailing "|" is
                             ' cut below.
-                            strListOfIndustry = strListOfIndustry & strKeyIndustry & ";" & oIndistry.Id & "|"
+                            strListOfIndustry = strListOfIndustry & strKeyIndustry & ";" & oIndustry.Id & "|"
                         Next
                     End If
                     ' With no industries, ListOfIndustry keeps its previous value.

@@ -154,7 +154,7 @@ Public Class WebBrowserWebView2
             Dim template As TemplateDataItem = JsonConvert.DeserializeObject(Of TemplateDataItem)(strmsg)
 
             Dim strKey As String = template.key
-            Dim strConent As String = template.data.template
+            Dim strContent As String = template.data.template
 
             ' Keys are matched without regard to case. Unknown keys are ignored.
             If strKey.ToLower = "loadcompleted" Then
@@ -165,9 +165,9 @@ Public Class WebBrowserWebView2
             ElseIf strKey.ToLower = "sendtemplate" Then
                 ' Only these two template names reach the portal, and they must match exactly,
                 ' including case. Any other content is ignored.
-                If strConent = "@Foreign" Then
+                If strContent = "@Foreign" Then
                     mdiPortal.LoadTemplateByClick("@Foreign")
-                ElseIf strConent = "@MostActive" Then
+                ElseIf strContent = "@MostActive" Then
                     mdiPortal.LoadTemplateByClick("@MostActive")
                 End If
             End If
