@@ -1458,7 +1458,7 @@ Public Class PriceFundAdvance
         End Try
     End Sub
     Private Sub ClearButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearButton.Click
-        Dim bglear As BackgroundWorker
+        Dim bgClear As BackgroundWorker
         ' Nothing happens while bGetWs is False. An open rename is committed first, and the clear
         ' runs only after the user confirms.
         If wcPriceFundAdvance.bGetWs = False Then Exit Sub
@@ -1467,10 +1467,10 @@ Public Class PriceFundAdvance
         End If
         If wcPriceFundAdvance.bGetWs Then
             If MsgBox("Do you want to clear data of page '" & Controller.Pages(Controller.GetIndexOFPageCollectionByName(curPageName)).TextName & "' ?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Confirm") = MsgBoxResult.Yes Then
-                bglear = New BackgroundWorker
-                AddHandler bglear.DoWork, AddressOf ClearBgWorker_DoWork
-                AddHandler bglear.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
-                bglear.RunWorkerAsync()
+                bgClear = New BackgroundWorker
+                AddHandler bgClear.DoWork, AddressOf ClearBgWorker_DoWork
+                AddHandler bgClear.RunWorkerCompleted, AddressOf ClearBgWorker_Complate
+                bgClear.RunWorkerAsync()
             End If
         End If
     End Sub

@@ -96,13 +96,13 @@ Public Class ScanTopFundamental
         Try
             Dim strProfileName As String = ""
             Dim arrProfie() As String = Nothing
-            Dim fles As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
-            fles = My.Computer.FileSystem.GetFiles(MainConfig.LocalTemplateUserScanTopFundamentalPath, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+            Dim files As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
+            files = My.Computer.FileSystem.GetFiles(MainConfig.LocalTemplateUserScanTopFundamentalPath, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
             ' Both autocomplete lists are cleared first, so each call rebuilds them from scratch
             ' rather than adding to them.
             wcScanTopFundamental1.ComboBoxProfile.AutoCompleteCustomSource.Clear()
             wcScanTopFundamental1.ComboboxDealProfile.AutoCompleteCustomSource.Clear()
-            For Each sProfile As String In fles
+            For Each sProfile As String In files
                 ' The profile name is the last path segment with ".xml" removed. Names that are
                 ' blank after trimming are skipped.
                 If InStr(sProfile, "\", CompareMethod.Binary) > 0 Then
@@ -124,13 +124,13 @@ Public Class ScanTopFundamental
                 ' bLoaded stays False while the criteria are rebuilt. An unreadable template is
                 ' skipped; any other error goes to the catch, which skips InitialCriteria.
                 wcScanTopFundamental1.bLoaded = False
-                Dim fles As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
+                Dim files As System.Collections.ObjectModel.ReadOnlyCollection(Of String) = Nothing
                 Dim arrProfie() As String = Nothing
                 Dim strProfileName As String = ""
                 Dim objMC As ModuleController = Nothing
                 Dim objCri As clsCriteria = Nothing
-                fles = My.Computer.FileSystem.GetFiles(MainConfig.LocalTemplateUserScanTopFundamentalPath, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
-                For Each sProfile As String In fles
+                files = My.Computer.FileSystem.GetFiles(MainConfig.LocalTemplateUserScanTopFundamentalPath, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
+                For Each sProfile As String In files
                     If InStr(sProfile, "\", CompareMethod.Binary) > 0 Then
                         arrProfie = sProfile.Split("\")
                         strProfileName = arrProfie(UBound(arrProfie)).Replace(".xml", "")
@@ -270,9 +270,9 @@ Public Class ScanTopFundamental
         Dim arrDisplayColumn() As String = Nothing
         Dim arrPermissionColumn() As String = Nothing
         Dim arrControlTypeColumn() As String = Nothing
-        Dim arrSortableColunm() As String = Nothing
+        Dim arrSortableColumn() As String = Nothing
         Dim arrConditionColumn() As String = Nothing
-        Dim arrValueColunm() As String = Nothing
+        Dim arrValueColumn() As String = Nothing
         Dim arrStringDisplay() As String = Nothing
 
         Dim strDisplayColumn As String = ""
@@ -311,9 +311,9 @@ Public Class ScanTopFundamental
             arrDisplayColumn = strDisplayColumn.Split(";")
             arrPermissionColumn = strPermissionColumn.Split(";")
             arrControlTypeColumn = strControlType.Split(";")
-            arrSortableColunm = strSortableColumn.Split(";")
+            arrSortableColumn = strSortableColumn.Split(";")
             arrConditionColumn = strConditionColumn.Split(";")
-            arrValueColunm = strValueColumn.Split(";")
+            arrValueColumn = strValueColumn.Split(";")
             arrStringDisplay = strStringDisplayColumn.Split(";")
 
             ' CInt throws on an empty or non-numeric symbol type. The catch then logs it and an
@@ -348,7 +348,7 @@ Public Class ScanTopFundamental
                         ' option p/e, comparison 3, value1 40.00, value2 empty, sort 1, display Y,
                         ' permission 1, control type 1, sortable Y, two empty lists and the
                         ' caption "* P/E". Every "|"-separated record follows this layout.
-                        strParam = strParam & arrSeq(i) & ";" & arrOption(i) & ";" & arrComparision(i) & ";" & arrValue1(i) & ";" & arrValue2(i) & ";" & arrSortType(i) & ";" & arrDisplayColumn(i) & ";" & arrPermissionColumn(i) & ";" & arrControlTypeColumn(i) & ";" & arrSortableColunm(i) & ";" & arrConditionColumn(i) & ";" & arrValueColunm(i) & ";" & arrStringDisplay(i) & ";|"
+                        strParam = strParam & arrSeq(i) & ";" & arrOption(i) & ";" & arrComparision(i) & ";" & arrValue1(i) & ";" & arrValue2(i) & ";" & arrSortType(i) & ";" & arrDisplayColumn(i) & ";" & arrPermissionColumn(i) & ";" & arrControlTypeColumn(i) & ";" & arrSortableColumn(i) & ";" & arrConditionColumn(i) & ";" & arrValueColumn(i) & ";" & arrStringDisplay(i) & ";|"
                     Next
                     ' Every record was written with a trailing "|". This drops the last one, so
                     ' the result is "rec|rec|rec" with no empty record at the end.
