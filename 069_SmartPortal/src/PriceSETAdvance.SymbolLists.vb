@@ -388,18 +388,18 @@ Partial Public Class PriceSETAdvance
             ElseIf strType.Trim.ToUpper = mdlMain.str1R_ETFName.Trim.ToUpper Then
                 strSymbol = EncodeSymbols(mdlMain.arrListOfSymbol1R_InverseETFs)
 
-            ElseIf strType.ToString().ToUpper = "SSET" Then
+            ElseIf strType.ToUpper = "SSET" Then
                 strSymbol = EncodeSymbols(mdlMain.strListsSET)
-            ElseIf strType.ToString().ToUpper = "SETCLMV" Then
+            ElseIf strType.ToUpper = "SETCLMV" Then
                 strSymbol = EncodeSymbols(mdlMain.strListSETCLMV)
-            ElseIf strType.ToString().ToUpper = "SETTHSI" OrElse strType.ToString().ToUpper = mdlMain.strSETTHSIUseName Then
+            ElseIf strType.ToUpper = "SETTHSI" OrElse strType.ToUpper = mdlMain.strSETTHSIUseName Then
                 strSymbol = EncodeSymbols(mdlMain.strListSETTHSI)
-            ElseIf strType.ToString().ToUpper = mdlMain.strSET50FFUseName Then
+            ElseIf strType.ToUpper = mdlMain.strSET50FFUseName Then
                 strSymbol = EncodeSymbols(mdlMain.strListSET50FF)
 
-            ElseIf strType.ToString().ToUpper = mdlMain.strSET100FFUseName Then
+            ElseIf strType.ToUpper = mdlMain.strSET100FFUseName Then
                 strSymbol = EncodeSymbols(mdlMain.strListSET100FF)
-            ElseIf strType.ToString().ToUpper = "SETWB" Then
+            ElseIf strType.ToUpper = "SETWB" Then
                 strSymbol = EncodeSymbols(mdlMain.strListSETWB)
             ElseIf strType = "Warrant" Then
                 strSymbol = mdlMain.m_SET.Warrant.GetAllSymbol()
