@@ -1487,11 +1487,9 @@ Public Class TemplateCollection
     ''' </summary>
     Public Function CheckingHotkey(ByVal id As Integer) As Integer
         Dim result As Integer = id
-        Dim bTemp As Boolean = True
         Try
             For Each oHotkey As HotKey In TemplateList.HotKeys
                 If oHotkey.cb = id Then
-                    bTemp = False
                     If Not dictHotKeysName Is Nothing AndAlso dictHotKeysName.Count > 0 Then
                         ' Here the last free key in the dictionary's enumeration order is the one
                         ' kept.
