@@ -189,14 +189,14 @@ Partial Public Class PriceSETAdvance
                 ' The TFEX groups are copied from the main TFEX index menu. Top-level items named
                 ' "All" and items not on a drop-down are skipped. Each sub-item becomes a header,
                 ' and its children become selectable groups.
-                For Each indexmenu As ToolStripMenuItem In CType(mdiPortal.CMIndexBoardMainTFEX.Items, ToolStripItemCollection)
+                For Each indexmenu As ToolStripMenuItem In mdiPortal.CMIndexBoardMainTFEX.Items
                     If indexmenu.Text = "All" Then
                         Continue For
                     End If
                     If indexmenu.IsOnDropDown = False Then
                         Continue For
                     End If
-                    For Each subindexmenu As ToolStripMenuItem In CType(indexmenu.DropDownItems(), ToolStripItemCollection)
+                    For Each subindexmenu As ToolStripMenuItem In indexmenu.DropDownItems()
                         Me.ToolStripComboBox.Items.Add("------ " & subindexmenu.Text & " ------")
                         Me.ToolStripComboBoxSelectGroupSmartRanking.Items.Add("------ " & subindexmenu.Text & " ------")
 
