@@ -237,8 +237,7 @@ Public Class CombinationSeries : Inherits frmMainModule
         Try
             ' SymbolList, display number and market time are all set before LoadControl, so the
             ' control loads with them. With no saved list the value is Nothing.
-            Dim filterValue As String = Controller.GetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, Nothing)
-            wcCombinationSeries1.SymbolList = filterValue
+            wcCombinationSeries1.SymbolList = Controller.GetParameter(My.Resources.resModuleProperty.TEXT_SYMBOL_LIST, Nothing)
             InitialParameter()
             GetParameterMpTime()
             wcCombinationSeries1.LoadControl()
