@@ -614,10 +614,10 @@ Public Class PriceSET
             ' Only ToolStripButton items are counted, skipping the label, separators and the
             ' rename text box, so the nth button is page index n. A hidden button being renamed
             ' still counts. A non-numeric index ends in Nothing.
-            For Each tag As Object In ToolStripPrice.Items
-                If TypeOf (tag) Is ToolStripButton Then
+            For Each item As Object In ToolStripPrice.Items
+                If TypeOf (item) Is ToolStripButton Then
                     If CDbl(strPageIndex) = j Then
-                        Return CType(tag, ToolStripButton)
+                        Return CType(item, ToolStripButton)
                     Else
                         j = j + 1
                     End If
