@@ -735,7 +735,7 @@ Public Class PriceFundAdvance
 
     End Sub
     Private Sub ClickButton(ByVal sender As Object, ByVal e As EventArgs)
-        Dim toolstripItems As ToolStripItem
+        Dim toolstripItem As ToolStripItem
         Try
             If wcPriceFundAdvance Is Nothing AndAlso wcPriceFundAdvance.bGetWs = False Then Exit Sub
             ' While bGetWs is False the switch is refused. CheckOnClick has already toggled the
@@ -753,11 +753,11 @@ Public Class PriceFundAdvance
                 ' A hidden page button means a rename is open in TextBoxName, because
                 ' DoubleClickButton hides it. A simulated Enter commits that name before the page
                 ' changes.
-                For Each toolstripItems In ToolStripPrice.Items 'save the name of current page if the name has been changed.
-                    If toolstripItems.GetType Is GetType(ToolStripButton) Then
-                        If Not toolstripItems.Visible Then
+                For Each toolstripItem In ToolStripPrice.Items 'save the name of current page if the name has been changed.
+                    If toolstripItem.GetType Is GetType(ToolStripButton) Then
+                        If Not toolstripItem.Visible Then
                             TxtKeyDown(Me, New KeyEventArgs(Keys.Enter))
-                            DirectCast(toolstripItems, ToolStripButton).Checked = False
+                            DirectCast(toolstripItem, ToolStripButton).Checked = False
                             Exit For
                         End If
                     End If
@@ -765,12 +765,12 @@ Public Class PriceFundAdvance
             End If
             curPageName = DirectCast(sender, ToolStripButton).Name
             If wcPriceFundAdvance.ControlType = enumControlType.PriceFundAdvance Then
-                For Each toolstripItems In ToolStripPrice.Items
-                    If toolstripItems.GetType Is GetType(ToolStripButton) Then
-                        If toolstripItems.Name = curPageName Then
-                            DirectCast(toolstripItems, ToolStripButton).Checked = True
+                For Each toolstripItem In ToolStripPrice.Items
+                    If toolstripItem.GetType Is GetType(ToolStripButton) Then
+                        If toolstripItem.Name = curPageName Then
+                            DirectCast(toolstripItem, ToolStripButton).Checked = True
                         Else
-                            DirectCast(toolstripItems, ToolStripButton).Checked = False
+                            DirectCast(toolstripItem, ToolStripButton).Checked = False
                         End If
                     End If
                 Next
@@ -1367,7 +1367,7 @@ Public Class PriceFundAdvance
         End Try
     End Sub
     Private Sub RemoveButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoveButton.Click
-        Dim toolstripItems As ToolStripItem
+        Dim toolstripItem As ToolStripItem
         Try
             ' At least one page always remains, and nothing happens while bGetWs is False.
             If Controller.Pages.Count > 1 AndAlso wcPriceFundAdvance.bGetWs Then
@@ -1381,10 +1381,10 @@ Public Class PriceFundAdvance
                     Dim strList As String = ""
                     Dim ts As ToolStrip = Nothing
                     ts = Me.ToolStripPrice
-                    For Each toolstripItems In ts.Items
-                        If toolstripItems.Name = curPageName Then
+                    For Each toolstripItem In ts.Items
+                        If toolstripItem.Name = curPageName Then
                             Dim index As Integer = 0
-                            index = ts.Items.IndexOf(toolstripItems)
+                            index = ts.Items.IndexOf(toolstripItem)
                             ' Each page button is followed by its own separator, as
                             ' CreatePageButton adds them. The separator at index + 1 goes first,
                             ' so index still points at the button.
