@@ -473,8 +473,7 @@ Public Class ConditionCollection
         Dim exps() As String = Nothing
         If InStr(exp, "[[_$_]]", CompareMethod.Text) > 0 Then
             exps = Split(exp, "[[_$_]]")
-            Dim intBothTrue As Integer = If(Compare(exps(0)) AndAlso Compare(exps(1)), 1, 0)
-            Return intBothTrue = 1
+            Return Compare(exps(0)) AndAlso Compare(exps(1))
         Else
             Return Compare(exp)
         End If
