@@ -16,7 +16,7 @@ Public Class clsMainboard
     Public Property Value As Double
     Public Property Ceiling As Double
     Public Property Floor As Double
-    Public Property BoardLot As Integer
+    Public Property BoardLot As Double
 End Class
 
 ''' <summary>

@@ -714,7 +714,7 @@ Partial Public Class wcRanking
             Case enumRankingGroup.GroupMainboard
                 For Each Data As clsMainboard In oList.ListMainboard
                     If m_DisplayVolume = True Then
-                        Data.BoardLot = CInt(1 / Data.BoardLot)
+                        Data.BoardLot = 1 / Data.BoardLot
                     End If
                 Next
 

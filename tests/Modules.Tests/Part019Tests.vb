@@ -63,6 +63,20 @@ Public Class Part019Tests
     End Sub
 
     <Fact>
+    Public Sub ABoardLotTurnedToItsReciprocalAndBackIsKept()
+        ' SetBoardLot stores 1 / BoardLot while the volume display is on; a second call gives the lot back.
+        Dim oControl As wcRanking = LoadGainers()
+        Dim oFirst As clsMainboard = oControl.oList.ListMainboard(0)
+        Dim dblLot As Double = oFirst.BoardLot
+        Assert.True(dblLot >= 2)
+        Dim oSetBoardLot As Reflection.MethodInfo = GetType(wcRanking).GetMethod("SetBoardLot", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        oSetBoardLot.Invoke(oControl, Nothing)
+        Assert.Equal(1 / dblLot, oFirst.BoardLot)
+        oSetBoardLot.Invoke(oControl, Nothing)
+        Assert.Equal(dblLot, oFirst.BoardLot)
+    End Sub
+
+    <Fact>
     Public Sub ListsTheProjectedOpenGainers()
         ' The first trades of trades.txt against the Prev closes of symbols.txt: DELTA +0.78%,
         ' PTT +0.73%, ADVANC +0.43%, AOT +0.41%, KBANK +0.34%; CPALL and SCC open lower.
