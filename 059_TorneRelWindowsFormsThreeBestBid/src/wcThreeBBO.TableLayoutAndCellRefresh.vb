@@ -549,9 +549,7 @@ Partial Public Class wcThreeBBO
         ElseIf CDbl(InputValue) < CDbl(CompareValue) Then
             Return m_BidOffVolDownColor
         Else
-            ' Nothing for a Color structure is Color.Empty, so callers get an empty colour, not
-            ' m_NoChgColor, when the volumes are equal.
-            Return Nothing
+            Return m_NoChgColor
         End If
 
     End Function

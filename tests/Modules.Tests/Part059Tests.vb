@@ -87,4 +87,11 @@ Public Class Part059Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub VolumesThatRoundAlikeGetTheNoChangeColour()
+        Using wc As New wcThreeBBO With {.NoChgColor = Color.Yellow}
+            Assert.Equal(Color.Yellow, wc.GetCompareBidOffVolColor("1,500.4", "1,500.2"))
+        End Using
+    End Sub
+
 End Class
