@@ -32,13 +32,14 @@ Partial Public Class wcBidOfferVol
             ' appended to what ListMP already holds.
             arrRet = Split(strRet, "|")
             For i As Integer = 0 To UBound(arrRet)
+                If arrRet(i).Trim = "" Then Continue For
                 Dim clsItem As New clsItemATOATCMP
                 clsItem.StartTime = arrRet(i).Split(";"c)(0)
                 clsItem.EndTime = arrRet(i).Split(";"c)(1)
                 clsItem.NameTime = arrRet(i).Split(";"c)(2)
                 oListMP.ListMP.Add(clsItem)
             Next
-            ' Set only after every segment parses; a short segment leaves it False.
+            ' Set only after every non-blank segment parses; a short segment leaves it False.
             bGetMP = True
             CheckAtoAtcAgian()
         Catch ex As Exception

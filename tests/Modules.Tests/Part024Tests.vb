@@ -71,4 +71,14 @@ Public Class Part024Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub AnMpTimeTextEndingInTheSeparatorIsTakenWhole()
+        Using wc As New wcBidOfferVol
+            ' As a permission text may end: "start;end;name|" leaves a blank last entry.
+            wc.SetTradingHours("09:15:00;09:45:00;MP|14:00:00;14:35:00;MP|")
+            Assert.Equal(2, CType(ControlDriver.FieldOf(wc, "oListMP"), clsMP).ListMP.Count)
+            Assert.True(CBool(ControlDriver.FieldOf(wc, "bGetMP")))
+        End Using
+    End Sub
+
 End Class
