@@ -106,11 +106,12 @@ Partial Public Class wcRanking
         Dim c As Integer
         Dim ctrATOATC As clsATOATC
         Try
-            ' Each "|" entry is "start;end;name", with an optional fourth and fifth field. An
-            ' entry with fewer than three fields throws, and the catch then skips the rest of the
-            ' entries and the sort.
+            ' Each "|" entry is "start;end;name", with an optional fourth and fifth field. Blank
+            ' entries are skipped. An entry with fewer than three fields throws, and the catch then
+            ' skips the rest of the entries and the sort.
             aryATOATC = Split(strRet, "|")
             For c = 0 To UBound(aryATOATC)
+                If aryATOATC(c).Trim = "" Then Continue For
                 ctrATOATC = New clsATOATC
                 ctrATOATC.StartTime = aryATOATC(c).Split(";"c)(0)
                 ctrATOATC.EndTime = aryATOATC(c).Split(";"c)(1)

@@ -77,6 +77,15 @@ Public Class Part019Tests
     End Sub
 
     <Fact>
+    Public Sub AnAtoAtcTimeTextEndingInTheSeparatorIsSortedByEndTime()
+        Using oControl As New wcRanking
+            oControl.SetAtoAtcTime("16:30:00;16:40:00;ATC|09:30:00;09:55:00;ATO|")
+            Dim oList As clsListATOATC = CType(ControlDriver.FieldOf(oControl, "oListATOATC"), clsListATOATC)
+            Assert.Equal({"ATO", "ATC"}, oList.ListATOATC.Select(Function(o) o.NameTime).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ListsTheProjectedOpenGainers()
         ' The first trades of trades.txt against the Prev closes of symbols.txt: DELTA +0.78%,
         ' PTT +0.73%, ADVANC +0.43%, AOT +0.41%, KBANK +0.34%; CPALL and SCC open lower.
