@@ -662,21 +662,14 @@ Public Class frmSetting
                         End If
                     Next
                     ' Still short means a gap below the old highest end. The appended tier is the
-                    ' last item, so it is removed again and the error is shown.
-                    If ListContract2.Count = MAX_CONTRACT_LIMIT Then
-                        _NewSetting.Setting.Sort(AddressOf SortMinListView)
-                        RefreshNewSetting()
-                        FlagCancel = True
-                        _NewSetting.Filename = frmMainAppRef.strConfigPath + "\ClassTFEXSetting.xml"
-                        _NewSetting.Save()
-                        RaiseEvent SentCommission(_NewSetting, _InitialValue, _MarginValue, _CashBalance, _Vat)
-                        Me.Close()
-                    Else
+                    ' last item, so it is removed again and the error is shown. Full coverage goes
+                    ' on to the value checks and saving below.
+                    If ListContract2.Count <> MAX_CONTRACT_LIMIT Then
                         _NewSetting.Setting.Remove(_NewSetting.Setting(_NewSetting.Setting.Count - 1))
                         MsgBox(STRING_INVALID_CONTRACT, MsgBoxStyle.Exclamation, "Warning")
+                        Return
                     End If
                 End If
-                Return
             End If
 
             If IsNumeric(txtIM.Text) Then
@@ -929,18 +922,12 @@ Public Class frmSetting
                             Next
                         End If
                     Next
-                    If ListContract2.Count = MAX_CONTRACT_LIMIT Then
-                        RefreshNewSetting()
-                        FlagCancel = True
-                        _NewSetting.Filename = frmMainAppRef.strConfigPath + "\ClassTFEXSetting.xml"
-                        _NewSetting.Save()
-                        RaiseEvent SentCommission(_NewSetting, _InitialValue, _MarginValue, _CashBalance, _Vat)
-                    Else
+                    If ListContract2.Count <> MAX_CONTRACT_LIMIT Then
                         _NewSetting.Setting.Remove(_NewSetting.Setting(_NewSetting.Setting.Count - 1))
                         MsgBox(STRING_INVALID_CONTRACT, MsgBoxStyle.Exclamation, "Warning")
+                        Return
                     End If
                 End If
-                Return
             End If
             If IsNumeric(txtIM.Text) Then
                 _InitialValue = txtIM.Text

@@ -79,6 +79,27 @@ Public Class Part046Tests
     End Sub
 
     <Fact>
+    Public Sub OkOnTiersShortOfTheLimitStillSendsTheEditedCashBalance()
+        Dim oControl As wcPortfolioTFEX = NewControl("S50Z26", "L", "850", "2")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> ""))
+        Dim strCash As String = Nothing
+        AddHandler oControl.UpdateCashBalance, Sub(v) strCash = v
+
+        oControl.ShowFormSetting()
+        Dim oForm As frmSetting = CType(FieldOf(oControl, "ofrmSetting"), frmSetting)
+        Assert.True(PumpUntil(Function() oForm.Visible))
+        ' The open-ended last tier is dropped, so OK appends one from 51 to the limit.
+        oForm.NewSetting.Setting.RemoveAt(oForm.NewSetting.Setting.Count - 1)
+        CType(FieldOf(oForm, "txtCashBalance"), TextBox).Text = "750000"
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(FieldOf(oForm, "btnOk"), {EventArgs.Empty})
+        Assert.True(PumpUntil(Function() strCash IsNot Nothing))
+        Assert.Equal(750000.0, CDbl(strCash))
+        Assert.Equal(51, oForm.NewSetting.Setting(oForm.NewSetting.Setting.Count - 1).MinContract)
+        oControl.FindForm().Close()
+    End Sub
+
+    <Fact>
     Public Sub AnUnknownSeriesIsLeftUnpricedAndTheOthersArePriced()
         Dim oControl As wcPortfolioTFEX = NewControl("NOSUCH;S50Z26", "L;L", "850;850", "1;1")
         Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
