@@ -2793,8 +2793,8 @@ Public Class wcTFEXOptionQuote
     End Function
     ''' <summary>
     ''' Appends one oListMP entry per "start;end;name" item separated by "|". Existing entries are
-    ''' kept, so a second call adds duplicates. An item with fewer than three fields throws and
-    ''' stops the loop.
+    ''' kept, so a second call adds duplicates. Blank items are skipped. An item with fewer than
+    ''' three fields throws and stops the loop.
     ''' </summary>
     Public Sub SetTradingHours(ByVal strRet As String)
 
@@ -2802,6 +2802,7 @@ Public Class wcTFEXOptionQuote
             Dim tradingTimes As String() = Split(strRet, "|")
 
             For n As Integer = 0 To tradingTimes.Length - 1
+                If tradingTimes(n).Trim = "" Then Continue For
                 Dim tm As New clsItemMP
                 tm.StartTime = tradingTimes(n).Split(";")(0)
                 tm.EndTime = tradingTimes(n).Split(";")(1)
