@@ -289,8 +289,8 @@ Partial Public Class OffensiveStrength
             Me.wcWebBrowserWebView2.CustomHeaders.Add("PackageCode", strPackageCode)
             Me.wcWebBrowserWebView2.CustomHeaders.Add("LimitDisplayData", GetDisplayLimitParam())
 
-            ' The Authorization header is sent only when a token exists. The token always goes
-            ' into the query string regardless.
+            ' The Authorization header is sent only when a token exists. The token goes only
+            ' here, never into the URL.
             If strJwtToken <> "" Then
                 Me.wcWebBrowserWebView2.CustomHeaders.Add("Authorization", strJwtToken)
             End If
@@ -347,7 +347,7 @@ Partial Public Class OffensiveStrength
                     ' The page gets the package and limit here as query values and also as request
                     ' headers. A "?" is always appended, so strDefaultUrl must not already hold a
                     ' query string.
-                    strUrlName = strUrlName & "?X-Access-Token=" & strJwtToken & "&PackageCode=" & strPackageCode & "&LimitDisplayData=" & GetDisplayLimitParam()
+                    strUrlName = strUrlName & "?PackageCode=" & strPackageCode & "&LimitDisplayData=" & GetDisplayLimitParam()
 
                     ' The caption is reset to the plain feature caption here. ItemChanged appends
                     ' the page title once it arrives.

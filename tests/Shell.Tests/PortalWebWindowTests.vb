@@ -38,6 +38,26 @@ Public Class PortalWebWindowTests
         End Try
     End Sub
 
+    ''' <summary>Thailand Financial Health > Offensive Strength: the session token goes in the Authorization header only; its address (the URL label) keeps the page and its package and limit.</summary>
+    <Fact>
+    Public Sub OffensiveStrengthSendsTheSessionTokenOnlyInItsHeader()
+        Dim frm As mdiPortal = oStart.StartBought("portal-offensive", "OffensiveStrength")
+        Try
+            Assert.True(PumpUntil(Function() TemplateList.ActiveTemplate IsNot Nothing, 60000), "the start never opened its template")
+            ' A token as the start's Cmd 0025 gives it (the stand-in's gives none).
+            strJwtToken = "session-token"
+            frm.OffensiveStrengthToolStripMenuItem.PerformClick()
+            Dim oWindow As OffensiveStrength = CType(TemplateList.ActiveTemplate.CurrentForm.Form, OffensiveStrength)
+            Assert.True(PumpUntil(Function() oWindow.bLoaded, 20000), "the page never came")
+            Assert.Equal("session-token", oWindow.wcWebBrowserWebView2.CustomHeaders("Authorization"))
+            Assert.Contains("/html5/STP/FinancialHealth/OffensiveStrength.asp?PackageCode=", oWindow.lblWebSiteUrl.Text)
+            Assert.DoesNotContain("session-token", oWindow.lblWebSiteUrl.Text)
+        Finally
+            strJwtToken = ""
+            oStart.Close(frm)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub TheSecurityProtocolReportIsRewrittenOnASecondStart()
         ' The folders as the start sets them (GetPathApplicationUri), with the first start's report in them.
