@@ -360,14 +360,19 @@ Partial Public Class wcTradeLog
 
         Try
             ' bGetWs allows only one request in flight. It is cleared here and set back in
-            ' WebServices_ReturnValueCompleted, or in the Catch below if starting the call fails.
+            ' WebServices_ReturnValueCompleted, when CheckChgTime rejects the range, or in the
+            ' Catch below if starting the call fails.
             If bGetWs = True Then
                 bGetWs = False
                 Call SetEnableControl(False)
 
                 With oListOfSymbol
 
-                    If Not .CheckChgTime Then Exit Sub
+                    If Not .CheckChgTime Then
+                        bGetWs = True
+                        Call SetEnableControl(True)
+                        Exit Sub
+                    End If
 
                     ' An unknown symbol gets a new clsSymbol. A known symbol with no trades only
                     ' has its time range reset. A known symbol with trades causes the whole list

@@ -11,8 +11,10 @@ Public Class Part031Tests
     End Sub
 
     ''' <summary>The trade log as 069 TradeLog.vb sets it up, loaded on one SET symbol.</summary>
-    Private Function LoadedLog(ByVal oForm As Form, ByVal strSymbol As String) As wcTradeLog
+    Private Function LoadedLog(ByVal oForm As Form, ByVal strSymbol As String, Optional ByVal strStartTime As String = Nothing,
+                               Optional ByVal strEndTime As String = Nothing) As wcTradeLog
         Dim wc As New wcTradeLog With {.KeyAuth = "USER", .Url = oFixture.ServiceUrl, .SetMyTimeOut = 10000, .Dock = DockStyle.Fill,
+                                       .StartTime = strStartTime, .EndTime = strEndTime,
                                        .SymbolListSET = New List(Of String) From {"PTT", "AOT", "KBANK"},
                                        .SymbolListTFEX = New List(Of String) From {"S50Z26"}}
         Dim bDone As Boolean
@@ -50,6 +52,20 @@ Public Class Part031Tests
             wc.DisplayVolume = Not wc.DisplayVolume
             wc.DisplayVolume = Not wc.DisplayVolume
             Assert.Equal(strVolume, wc.oGridlist.TextMatrix(1, 2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RefreshWithTheStartAfterTheEndLeavesTheControlsUsable()
+        Using oForm As New Form With {.Width = 500, .Height = 700}
+            ' Times as the host hands back saved ones, in the pickers' HH:mm form.
+            Dim wc = LoadedLog(oForm, "PTT", "09:40", "17:00")
+            CType(FieldOf(wc, "dtpStart"), DateTimePicker).Value = Date.Today.Add(New TimeSpan(11, 0, 0))
+            CType(FieldOf(wc, "dtpEnd"), DateTimePicker).Value = Date.Today.Add(New TimeSpan(10, 0, 0))
+            CType(FieldOf(wc, "btnRefresh"), Button).PerformClick()
+            ' The range is rejected and no request is sent, so the next load must still be allowed.
+            Assert.True(wc.bGetWs)
+            Assert.True(CType(FieldOf(wc, "btnRefresh"), Button).Enabled)
         End Using
     End Sub
 
