@@ -164,10 +164,10 @@ Public Class clsListView
             subitem_titles.GetUpperBound(0)
                 subitem_title = subitem_titles(i)
                 listviewitem.SubItems.Add(subitem_title)
-                ' The note column is added after every value, so two titles give the columns item,
-                ' title1, note, title2, note.
-                listviewitem.SubItems.Add(strCheck)
             Next i
+            ' The note column follows the last value, so two titles give the columns item,
+            ' title1, title2, note.
+            listviewitem.SubItems.Add(strCheck)
         Catch ex As Exception
             Throw New Exception("clsListView Sub ListViewMakeRow " & ex.Message)
         End Try

@@ -71,4 +71,13 @@ Public Class Part045Tests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ARowWithTwoValuesHasTheNoteAfterBoth()
+        Using lv As New ListView
+            Dim oListView As New clsListView
+            oListView.ListViewMakeRow("", lv, -1, "item", "", "first", "second")
+            Assert.Equal({"item", "first", "second", ""}, lv.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(o) o.Text).ToArray())
+        End Using
+    End Sub
+
 End Class
