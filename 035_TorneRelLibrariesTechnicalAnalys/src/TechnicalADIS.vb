@@ -69,11 +69,7 @@ Public Class TechnicalADIS
             hi = rs.GetField("Adv").GetValue(i)
             lo = rs.GetField("Dec").GetValue(i)
 
-            ' A missing count is treated as zero, so a bar with both counts missing gives 0 rather
-            ' than NULL_VALUE.
-            If hi = NULL_VALUE Then hi = 0
-            If lo = NULL_VALUE Then lo = 0
-
+            ' A bar with either count missing gives NULL_VALUE.
             If hi <> NULL_VALUE AndAlso lo <> NULL_VALUE Then
                 ' Example: 1200 advancing and 800 declining issues give 400.
                 value = hi - lo

@@ -249,6 +249,16 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub AdvanceDeclineIssuesOfABarWithAMissingCountIsNull()
+        ' date;open;high;low;close;volume;value;openint;settle;adv;dec - the second bar has no Adv.
+        Dim db As New Database
+        db.OpenDatabase("2024-01-01;10;10;10;10;0;0;0;0;300;100|2024-01-02;10;10;10;10;0;0;0;0;;100", ";")
+        Dim field As Field = Run("ADIS", db).Fields(0)
+        Assert.Equal(200.0, field.GetValue(0))
+        Assert.Equal(Technical.NULL_VALUE, field.GetValue(1))
+    End Sub
+
+    <Fact>
     Public Sub UlcerIndexMeasuresDrawdownFromTheHighest()
         ' Periods 2: drawdowns -10% (90 under 100) and 0%, so sqrt((100 + 0) / 2).
         Assert.Equal(Math.Sqrt(50), Run("UL", Closes(100, 90, 90), 2).Fields(0).GetValue(2), 6)
