@@ -186,8 +186,9 @@ Public Class TechnicalPVO
         data.SetPosition(firstIndex)
 
         ' iFirstIndex is the inclusive last index of the loops below, not a starting point.
+        ' recordNo already counts the signal price slot, so it is the last slot either way.
         If Me.LastSignalPrice <> 0 Then
-            iFirstIndex = recordNo
+            iFirstIndex = recordNo - 1
         Else
             iFirstIndex = recordNo - 1
         End If

@@ -188,6 +188,20 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub PvoWithASignalPriceEndsOnTheSignalPriceSlot()
+        ' Five bars with volume; the signal price adds one slot, six in all, as for the markers.
+        Dim db As New Database
+        db.OpenDatabase(String.Join("|", {100, 120, 90, 150, 130}.Select(Function(v, i) New Date(2024, 1, 1).AddDays(i).ToString("yyyy-MM-dd") & ";10;10;10;10;" & v & ";0")), ";")
+        Dim pvo As Technical = GlobalTechnical.GetTechnical("PVO")
+        pvo.Db = db
+        pvo.Parameters(0).Value = 3 : pvo.Parameters(1).Value = 2 : pvo.Parameters(2).Value = 2
+        pvo.LastSignalPrice = 11D
+        pvo.Calculate()
+        Assert.Equal(6, pvo.Result.GetField("PVO").GetRecordCount())
+        Assert.Equal(6, pvo.Result.GetField("Hist").GetRecordCount())
+    End Sub
+
+    <Fact>
     Public Sub PositiveVolumeIndexStartsAt1000OnTheFirstClose()
         ' No close on the first bar. Volume rises as the close goes from 50 to 51: 1000 * 51 / 50.
         Dim db As New Database
