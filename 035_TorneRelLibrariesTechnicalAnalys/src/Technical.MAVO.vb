@@ -148,7 +148,7 @@ Public Class TechnicalMAVO
         dbase.SetPosition(iStart)
 
         If Me.LastSignalPrice <> 0 Then
-            iEnd = n
+            iEnd = n - 1
         Else
             iEnd = n - 1
         End If

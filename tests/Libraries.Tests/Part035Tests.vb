@@ -202,6 +202,16 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub MavoWithASignalPriceEndsOnTheSignalPriceSlot()
+        Dim mavo As Technical = GlobalTechnical.GetTechnical("MAVO")
+        mavo.Db = Closes(10, 12, 11, 14, 13)
+        mavo.Parameters(0).Value = 2 : mavo.Parameters(1).Value = 3
+        mavo.LastSignalPrice = 15D
+        mavo.Calculate()
+        Assert.Equal(6, mavo.Result.Fields(0).GetRecordCount())
+    End Sub
+
+    <Fact>
     Public Sub PositiveVolumeIndexStartsAt1000OnTheFirstClose()
         ' No close on the first bar. Volume rises as the close goes from 50 to 51: 1000 * 51 / 50.
         Dim db As New Database
