@@ -147,11 +147,7 @@ Public Class TechnicalMAVO
 
         dbase.SetPosition(iStart)
 
-        If Me.LastSignalPrice <> 0 Then
-            iEnd = n - 1
-        Else
-            iEnd = n - 1
-        End If
+        iEnd = n - 1
 
         ' In partial mode the loop covers only iEnd.
         If Me.CalculateMode = CalculationModes.PartialRecords AndAlso CalculateFields.ContainsKey(MAVOName) Then

@@ -186,12 +186,9 @@ Public Class TechnicalPVO
         data.SetPosition(firstIndex)
 
         ' iFirstIndex is the inclusive last index of the loops below, not a starting point.
-        ' recordNo already counts the signal price slot, so it is the last slot either way.
-        If Me.LastSignalPrice <> 0 Then
-            iFirstIndex = recordNo - 1
-        Else
-            iFirstIndex = recordNo - 1
-        End If
+        ' recordNo already counts the signal price slot, so recordNo - 1 is the last slot with or
+        ' without one.
+        iFirstIndex = recordNo - 1
 
         ' In partial mode a new record adds one NULL_VALUE slot, and only index iFirstIndex is
         ' recomputed.
