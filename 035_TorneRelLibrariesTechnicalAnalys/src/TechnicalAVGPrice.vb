@@ -64,13 +64,14 @@ Public Class TechnicalAVGPrice
                     ' A result outside the bar's range falls back to the midpoint. For example,
                     ' Low 10 and High 12 give 11.
                     Avg_Price = (Rs.GetField("Low").GetValue(I) + Rs.GetField("High").GetValue(I)) / 2
-                    ' IsNotNullResult is set only on this fallback path.
-                    IsNotNullResult = True
                 End If
                 ' The derived value is written back to the source Avg so later reads see it.
                 Rs.GetField("Avg").SetValue(I, Avg_Price)
             End If
 
+            If Not IsNotNullResult AndAlso Avg_Price <> NULL_VALUE Then
+                IsNotNullResult = True
+            End If
             field.SetValue(I, Avg_Price)
         Next
 

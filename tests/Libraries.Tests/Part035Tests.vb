@@ -273,6 +273,16 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub AveragePriceOfBarsWithAnAvgIsNotEmpty()
+        ' Volume 0: each Avg is the bar's close, so the Value/Volume fallback never runs.
+        Dim technical As Technical = GlobalTechnical.GetTechnical("AVG")
+        technical.Db = Prices("10;12;9;11", "11;13;10;12")
+        technical.Calculate()
+        Assert.Equal(12.0, technical.Result.Fields(0).GetValue(1))
+        Assert.True(technical.IsNotNullResult)
+    End Sub
+
+    <Fact>
     Public Sub AdvanceDeclineIssuesOfABarWithAMissingCountIsNull()
         ' date;open;high;low;close;volume;value;openint;settle;adv;dec - the second bar has no Adv.
         Dim db As New Database
