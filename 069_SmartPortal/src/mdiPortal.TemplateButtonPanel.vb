@@ -116,6 +116,8 @@ Partial Public Class mdiPortal
 							.ForeColor = Color.Transparent
 						End If
 						.TextAlign = ContentAlignment.MiddleLeft
+						' Each template is judged on its own, so a standard one doesn't mark the ones after it.
+						bIsStandardTemplate = False
 						If dictTemplateInfoDetail.ContainsKey(RunHotKeyByNameTemplate) AndAlso dictTemplateInfoDetail(RunHotKeyByNameTemplate).type = enumTemplateTypeId.standard_template Then
 							bIsStandardTemplate = True
 						End If

@@ -154,4 +154,22 @@ Public Class Part069Tests
         Assert.Equal("14", oModule.FontSize)
     End Sub
 
+    ''' <summary>The template buttons of a list whose standard template comes first: each customized one after it still joins the customized list.</summary>
+    <Fact>
+    Public Sub ACustomizedTemplateAfterAStandardOneJoinsTheCustomizedList()
+        Dim dictBefore As SortedDictionary(Of String, TemplateInfoDetailItem) = dictTemplateInfoDetail
+        dictTemplateInfoDetail = New SortedDictionary(Of String, TemplateInfoDetailItem) From {
+            {"Std", New TemplateInfoDetailItem With {.template_name = "Std", .type = enumTemplateTypeId.standard_template}},
+            {"Mine", New TemplateInfoDetailItem With {.template_name = "Mine", .type = enumTemplateTypeId.customize_template}}}
+        Try
+            Using oMain As New mdiPortal
+                GetType(mdiPortal).GetMethod("InitializeTemplateButtons", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oMain, New Object() {New List(Of String) From {"Std", "Mine"}, oMain.PanelCustomize, False})
+                Dim lstCustomized = CType(GetType(mdiPortal).GetField("oListCustomizeTemplate", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oMain), List(Of String))
+                Assert.Equal(New String() {"Mine"}, lstCustomized.ToArray())
+            End Using
+        Finally
+            dictTemplateInfoDetail = dictBefore
+        End Try
+    End Sub
+
 End Class
