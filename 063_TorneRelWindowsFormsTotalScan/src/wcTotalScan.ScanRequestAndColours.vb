@@ -257,6 +257,8 @@ Partial Public Class wcTotalScan
 
             Next
 
+            ' The rebuilt entries are joined back with "|"; an empty list stays empty.
+            If strCondition <> "" Then strCondition = Join(arrCondition, "|")
             arrCondition = Nothing
 
         Catch ex As Exception
@@ -274,8 +276,8 @@ Partial Public Class wcTotalScan
             ' arrIndicatorOld and arrIndicatorNew are matched by index. The comparison ignores
             ' case and surrounding spaces.
             For i = 0 To arrIndicatorOld.Length - 1
-                If strCondition.Trim.ToLower = arrIndicatorOld(i).Trim.ToLower Then
-                    strCondition = strCondition.Replace(arrIndicatorNew(i), arrIndicatorNew(i)).Trim
+                If strCondition.Trim.ToLower = arrIndicatorNew(i).Trim.ToLower Then
+                    strCondition = strCondition.Replace(arrIndicatorNew(i), arrIndicatorOld(i)).Trim
                 End If
             Next
         Catch ex As Exception

@@ -111,4 +111,13 @@ Public Class Part063Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub ConditionsSavedToATemplateTakeTheOldFieldNames()
+        ' The template keeps the old names (P/E -> PE), which LoadConditions maps back to the new.
+        Using oControl As New wcTotalScan
+            Assert.Equal("True;PE < 30;;2;2;2;4;;|True;RSI(14) > 50;;0;0;0;0;;:Day:Week",
+                         CStr(oControl.ReplaceIndicatorToOld("True;P/E < 30;;2;2;2;4;;|True;RSI(14) > 50;;0;0;0;0;;:Day:Week")))
+        End Using
+    End Sub
+
 End Class
