@@ -36,7 +36,7 @@ Public Class SectoralIndices
                 RefControl = .wcSectoralIndices1
                 MyBase.AddContextMenu()
                 ' Drops on this window are turned off. Drags started in the grid are passed to the
-                ' main application through the Drag handlers.
+                ' main application through the Drag handler.
                 .AllowDrop = False
             End With
         Catch ex As Exception
@@ -254,7 +254,7 @@ Public Class SectoralIndices
             SetHideLoading()
         End If
     End Sub
-    Private Sub wcVolumeAtPrice1_Drag(ByVal Symbol As String, ByVal Color As System.Drawing.Color) Handles wcSectoralIndices1.Drag
+    Private Sub wcVolumeAtPrice1_Drag(ByVal Symbol As String, ByVal Color As System.Drawing.Color)
         frmMainAppRef.Drag(Symbol, Color)
     End Sub
     Private Sub wcVolumeAtPrice1_EnableLoading() Handles wcSectoralIndices1.EnableLoading

@@ -231,4 +231,12 @@ Public Class BidOfferBoardAndRankingValueTests
         Next
     End Sub
 
+    ''' <summary>Sector Summary: a drag from the grid reaches the main window's Drag once, not twice.</summary>
+    <Fact>
+    Public Sub SectorSummaryHandsADragToTheMainWindowOnce()
+        Dim oWindow As SectoralIndices = CType(ModuleWindowTests.Open(FeatureType.SectorSummary, "").Form, SectoralIndices)
+        Dim oDrag As [Delegate] = ModuleWindowTests.FieldOf(oWindow.wcSectoralIndices1, "DragEvent")
+        Assert.Single(oDrag.GetInvocationList())
+    End Sub
+
 End Class
