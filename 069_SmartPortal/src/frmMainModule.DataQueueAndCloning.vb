@@ -83,7 +83,10 @@ Partial Public Class frmMainModule
         Dim strRet As String = ""
         Try
             If Not oQueue Is Nothing AndAlso oQueue.Count > 0 Then
-                strRet = oQueue.Dequeue()
+                ' The same lock that DataInText and DataInTicker take to enqueue on their thread.
+                SyncLock oQueue
+                    strRet = oQueue.Dequeue()
+                End SyncLock
             End If
         Catch ex As Exception
             AddErrorToLog(Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
