@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Runs two passes. The first stores a rolling sum over Periods, not divided, under "Moving". The
-''' second computes (prevSum - prevSum / Periods + value) / Periods. For example, Periods 4, a
-''' previous sum of 40 and a value of 12 give (40 - 10 + 12) / 4 = 10.5.
+''' second computes (prevSum - prevSum / Periods + value) / Periods, where prevSum is the first full
+''' window's sum on its first step and the previous result times Periods after that. For example,
+''' Periods 4, a previous sum of 40 and a value of 12 give (40 - 10 + 12) / 4 = 10.5.
 ''' </summary>
 Public Class TechnicalSMAVSMOOTH
     Inherits Technical
@@ -148,8 +149,8 @@ Public Class TechnicalSMAVSMOOTH
 
                     tDB.SetPosition(z)
 
-                    ' The raw sum is kept because the smoothing pass derives its previous average
-                    ' from it.
+                    ' The raw sum is kept because the smoothing pass derives its first previous
+                    ' average from it.
                     tSMAV = tTotalSMAV
 
                     If tDB.GetPosition >= 0 AndAlso tDB.GetPosition <= t_selisih Then
@@ -184,18 +185,23 @@ Public Class TechnicalSMAVSMOOTH
             sum_ptValueSmooth = 0
             tDB.SetPosition(tEndRecord)
 
-            ' The pass starts one record after the first full window because each step reads the
-            ' sum at z - 1.
+            ' The pass starts one record after the first full window because its first step reads
+            ' the sum at z - 1.
             For z = (tEndRecord + 1) To t_selisih
                 tTotalSMAV = 0
 
                 If tFieldSource.GetValue(z) = NULL_VALUE AndAlso z = t_selisih AndAlso LastSignalPrice = 0 Then
                     ptValue = tFieldSource.GetValue(z)
                 Else
-                    ' The sum at z - 1 comes from the first-pass field. The current value is read
-                    ' from the source, or is LastSignalPrice at the final record; a null value
+                    ' The first step takes the sum at z - 1 from the first-pass field, and each
+                    ' later step the previous smoothed average times Periods. The current value is
+                    ' read from the source, or is LastSignalPrice at the final record; a null value
                     ' takes the previous average.
-                    sum_ptValueSmooth = tFieldResultSmooth.Items(z - 1)
+                    If z = tEndRecord + 1 Then
+                        sum_ptValueSmooth = tFieldResultSmooth.Items(z - 1)
+                    Else
+                        sum_ptValueSmooth = tSMAV * tPeriods
+                    End If
                     tResultSmoothNilai = sum_ptValueSmooth / tPeriods
                     If LastSignalPrice <> 0 AndAlso z = t_selisih Then
                         ptValue = Convert.ToDouble(LastSignalPrice)

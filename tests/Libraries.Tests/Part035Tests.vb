@@ -212,6 +212,12 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub SmoothedAverageStepsFromItsOwnPreviousValue()
+        ' Periods 3: 10, 20 = 10 + (40 - 10) / 3, 16.67 = 20 + (10 - 20) / 3, then 16.67 + (10 - 16.67) / 3.
+        Assert.Equal(130.0 / 9, Run("SMAV_SMOOTH", Closes(10, 10, 10, 40, 10, 10), 3, 0).Fields(0).GetValue(5), 6)
+    End Sub
+
+    <Fact>
     Public Sub PositiveVolumeIndexStartsAt1000OnTheFirstClose()
         ' No close on the first bar. Volume rises as the close goes from 50 to 51: 1000 * 51 / 50.
         Dim db As New Database
