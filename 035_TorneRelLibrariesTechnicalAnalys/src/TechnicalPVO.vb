@@ -396,6 +396,12 @@ Public Class TechnicalPVO
             Me.CalculateFields.Add(fieldResults, field)
         End If
 
+        If Me.CalculateFields.ContainsKey(histFieldName) Then
+            Me.CalculateFields(histFieldName) = histField
+        Else
+            Me.CalculateFields.Add(histFieldName, histField)
+        End If
+
         If Me.CalculateFields.ContainsKey(buyFieldName) Then
             Me.CalculateFields(buyFieldName) = f1
         Else

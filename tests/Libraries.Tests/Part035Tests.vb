@@ -202,6 +202,21 @@ Public Class Part035Tests
     End Sub
 
     <Fact>
+    Public Sub PvoHistogramKeepsEarlierValuesOnAPartialRun()
+        Dim db As New Database
+        db.OpenDatabase(String.Join("|", {100, 120, 90, 150, 130, 170}.Select(Function(v, i) New Date(2024, 1, 1).AddDays(i).ToString("yyyy-MM-dd") & ";10;10;10;10;" & v & ";0")), ";")
+        Dim pvo As Technical = GlobalTechnical.GetTechnical("PVO")
+        pvo.Db = db
+        pvo.Parameters(0).Value = 3 : pvo.Parameters(1).Value = 2 : pvo.Parameters(2).Value = 2
+        pvo.Calculate()
+        Dim histogram As Double = pvo.Result.GetField("Hist").GetValue(4)
+        Assert.NotEqual(Technical.NULL_VALUE, histogram)
+        pvo.CalculateMode = Technical.CalculationModes.PartialRecords
+        pvo.Calculate()
+        Assert.Equal(histogram, pvo.Result.GetField("Hist").GetValue(4), 6)
+    End Sub
+
+    <Fact>
     Public Sub MavoWithASignalPriceEndsOnTheSignalPriceSlot()
         Dim mavo As Technical = GlobalTechnical.GetTechnical("MAVO")
         mavo.Db = Closes(10, 12, 11, 14, 13)
