@@ -67,10 +67,10 @@ Public Class TechnicalWILLR
         db.setPosition(startPosition)
 
         For i1 = startPosition To lastRecord + 1
-            ' highestHigh starts at zero. lowestLow starts at the low of record i1, one past the
-            ' window, so that low also takes part in the minimum.
+            ' highestHigh starts at zero. lowestLow starts at the low of record i1 - 1, the
+            ' window's last bar.
             highestHigh = 0.0
-            lowestLow = rs.getField("Low").getValue(db.getPosition())
+            lowestLow = rs.getField("Low").getValue(i1 - 1)
             db.setPosition(CInt(i1 - nPeriods))
 
             For i2 = 1 To CInt(nPeriods)
