@@ -556,16 +556,13 @@ Partial Public Class wcPortfolioTFEX
                 Dim rrow1 As Integer
                 Dim ccol1 As Integer
 
-                ccol1 = 0
-                rrow1 = 0
+                ccol1 = CLng(oGridMain.ColSel)
+                rrow1 = CLng(oGridMain.RowSel)
 
                 '**************** Show Buy Sell Order Form ****************
                 If oGridMain IsNot Nothing AndAlso oGridMain.TextMatrix(rrow1, 1) = "Enter" = False Then
                     RaiseEvent OpenWith(oGridMain.TextMatrix(rrow1, 1))
                 End If
-
-                ccol1 = CLng(oGridMain.ColSel)
-                rrow1 = CLng(oGridMain.RowSel)
 
                 '******************** Add Symbol to Sub Page when Double Click **************
                 If rrow1 > 1 AndAlso rrow1 < oGridMain.Rows AndAlso FlagGetWs = True Then

@@ -145,4 +145,18 @@ Public Class Part046Tests
         oControl.FindForm().Close()
     End Sub
 
+    <Fact>
+    Public Sub ADoubleClickOnAPositionOpensWithItsSymbol()
+        Dim oControl As wcPortfolioTFEX = NewControl("S50Z26", "L", "850", "2")
+        Dim oGrid As clsGridList.clsGridList = CType(FieldOf(oControl, "oGridMain"), clsGridList.clsGridList)
+        Assert.True(PumpUntil(Function() oGrid.TextMatrix(2, 6) <> ""))
+        Dim strOpen As String = Nothing
+        AddHandler oControl.OpenWith, Sub(s) strOpen = s
+
+        ' A double-click on the position's last price.
+        GetType(wcPortfolioTFEX).GetMethod("PictureBox2_MouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, {Nothing, New MouseEventArgs(MouseButtons.Left, 2, CInt(oGrid.GetCellLeft(2, 6)) + 4, CInt(oGrid.GetCellTop(2, 6)) + 4, 0)})
+        Assert.Equal("S50Z26", strOpen)
+        oControl.FindForm().Close()
+    End Sub
+
 End Class
