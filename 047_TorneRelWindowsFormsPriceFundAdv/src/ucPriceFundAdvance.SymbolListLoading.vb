@@ -391,11 +391,16 @@ Partial Public Class ucPriceFundAdvance
     End Sub
 
     ''' <summary>
-    ''' This runs on a BackgroundWorker thread. A Nothing argument refreshes every symbol on the
-    ''' page; otherwise only the given symbol is refreshed.
+    ''' This starts on a BackgroundWorker thread and runs its body on the UI thread, which also
+    ''' reloads and switches the pages whose dictionaries it reads and fills. A Nothing argument
+    ''' refreshes every symbol on the page; otherwise only the given symbol is refreshed.
     ''' </summary>
     Private Sub bgReCheckDictColumn_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         Try
+            If Me.InvokeRequired Then
+                Me.Invoke(New DoWorkEventHandler(AddressOf bgReCheckDictColumn_DoWork), sender, e)
+                Exit Sub
+            End If
 
             Dim argSymbol As clsSymbol = CType(e.Argument, clsSymbol)
             If Not (oPages Is Nothing) AndAlso Not (oPages.ActivePage Is Nothing) Then
