@@ -1001,11 +1001,14 @@ Partial Public Class wcTopRanking
                         If arr2(0) <> "" Then
                             oItems = New clsItem
                             oItems.Symbol = oEncryptDecrypt.Decode(arr2(0))
-                            ' Rows 0 and 1 hold no item, so item i sits on grid row i + 2. The
-                            ' click handlers undo this with RowSel - 2.
-                            oItems.Row = i + 2
+                            ' Rows 0 and 1 hold no item, so the item at list index k sits on grid
+                            ' row k + 2. The click handlers undo this with RowSel - 2.
+                            oItems.Row = If(m_SortType = enumSortType.Asc, oListOfItemAsc, oListOfItemDesc).Items.Count + 2
                             ' A blank or non-numeric value is stored as "0".
                             oItems.Value = ChkVal(arr2(1))
+                        Else
+                            ' A blank entry, as after a trailing comma, holds no item.
+                            Continue For
                         End If
 
                         If m_SortType = enumSortType.Asc Then

@@ -46,4 +46,19 @@ Public Class Part062Tests
         Assert.Contains(Enumerable.Range(2, oGrid.Rows - 1).Select(Function(r) oGrid.TextMatrix(r, 1)), Function(s) s.EndsWith("SCC"))
     End Sub
 
+    <Fact>
+    Public Sub BlankEntriesOfTheReplyAddNoRow()
+        Dim oControl As wcTopRanking = LoadTopRanking(enumRankingType.PE, enumSortType.Desc)
+        Dim oGrid As StockGridList = CType(FieldOf(oControl, "oGridList"), StockGridList)
+        ' Cleared as a refresh does, then a reply with an empty entry and a trailing comma.
+        CType(FieldOf(oControl, "oListOfItemDesc"), clsListOfItems).Items.Clear()
+        oGrid.RemoveAllItem()
+        Dim oEncode As New TorneRel.Libraries.EncryptCharacter.EncryptCharacter()
+        Dim strReply = Date.Today.ToString("yyyy-MM-dd") & "#" & oEncode.Encode("PTT") & ";12.46,," & oEncode.Encode("KBANK") & ";6.19,"
+        Dim oArgs = Activator.CreateInstance(GetType(TorneRel.Libraries.WebService.wsRef.ReturnValueCompletedEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {New Object() {strReply}, Nothing, False, Nothing}, Nothing)
+        oControl.GetType().GetMethod("ws_ReturnValueCompleted", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(oControl, {Nothing, oArgs})
+        Assert.Equal({"1. PTT", "2. KBANK"}, {oGrid.TextMatrix(2, 1), oGrid.TextMatrix(3, 1)})
+        Assert.Equal(2, CType(FieldOf(oControl, "oListOfItemDesc"), clsListOfItems).Items.Count)
+    End Sub
+
 End Class
