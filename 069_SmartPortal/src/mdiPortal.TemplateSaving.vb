@@ -269,6 +269,7 @@ CONTINUE_SAVE:
                             newTemplate.Windows.Add(ChildObject)
                         End If
                     Next
+                    Dim lsCopied As New List(Of ModuleController)(newTemplate.Windows)
                     ' Visible windows from the browser drop-down are included in the copy but stay
                     ' in the drop-down.
                     For Each item2 As ToolStripDropDownItem In ToolStripBrowser.DropDownItems
@@ -300,10 +301,10 @@ CONTINUE_SAVE:
                         ' The GraphName reset has its own Try, so a failure is only logged and the
                         ' loaded template is still shown.
                         Try
-                            ' Windows of the old template are matched to the newly loaded template
-                            ' by index, so the order of both lists must agree.
-                            For index = 0 To mytemplate.Windows.Count - 1
-                                Dim ChildObject As ModuleController = mytemplate.Windows(index)
+                            ' The windows copied from the old template are matched to the newly
+                            ' loaded template by index; it holds them first and in the same order.
+                            For index = 0 To lsCopied.Count - 1
+                                Dim ChildObject As ModuleController = lsCopied(index)
                                 If ChildObject.Form.BuildIn Then
                                     cc = TemplateList.ActiveTemplate.Windows(index)
                                     cc.GraphName = ""

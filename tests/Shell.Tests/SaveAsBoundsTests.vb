@@ -21,4 +21,20 @@ Partial Public Class MainWindowJobTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SaveAsAfterAClosedBuiltInWindowKeepsTheGraphNameOfAWindowTheUserOpened()
+        Dim oMain As mdiPortal = Start("save-as-" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Try
+            ' In a template of the user's own the windows are built in: closing the first only hides it.
+            SaveTemplateAs(oMain, "SaveAsMine")
+            TemplateList.ActiveTemplate.Windows(0).Form.Close()
+            ' A window the user opens after them and names for the graph link.
+            CreateClientForm(TemplateList.ActiveTemplate, FeatureType.TopActive, 5, 5, 60, 90, False, "").GraphName = "MINE"
+            SaveTemplateAs(oMain, "SaveAsMineAgain")
+            Assert.Equal("MINE", TemplateList.ActiveTemplate.Windows.Last().GraphName)
+        Finally
+            Close(oMain)
+        End Try
+    End Sub
+
 End Class
