@@ -74,6 +74,10 @@ Partial Public Class mdiPortal
 			Dim intPerButtonGroup As Integer = 50
 			Dim intIndex As Integer = 0
 			SetStartInitializingTemplate(bIsLocked)
+			' A render still running on this panel is replaced: its timer stops and its batches are
+			' left behind, so none of its buttons reach the panel that the caller cleared.
+			If TypeOf oPanel.Tag Is Windows.Forms.Timer Then CType(oPanel.Tag, Windows.Forms.Timer).Stop()
+			oListAllTemplateButtons = New Queue(Of List(Of Button))
 			' Captured once from the first standard button, so customized buttons get the same
 			' height as standard ones.
 			If (PanelStandard.Controls.Count > 0 AndAlso oMasterButton Is Nothing) Then oMasterButton = PanelStandard.Controls(0)
@@ -148,8 +152,9 @@ Partial Public Class mdiPortal
 				Dim oTimerRender As New Windows.Forms.Timer
 				AddHandler oTimerRender.Tick, AddressOf tmApplyTemplateButtonsToPanel_Tick
 				oTimerRender.Interval = 500
-				' The shared Tick handler reads the target panel from Tag.
-				oTimerRender.Tag = oPanel
+				' The shared Tick handler reads the target panel and this render's batches from Tag.
+				oTimerRender.Tag = New Object() {oPanel, oListAllTemplateButtons}
+				oPanel.Tag = oTimerRender
 				oTimerRender.Start()
 			Else
 				' Nothing was queued, so the label and controls are restored right away instead of
@@ -168,16 +173,18 @@ Partial Public Class mdiPortal
 		' at the same time.
 		If (bIsRenderTemplatePanel = True) Then Exit Sub
 		bIsRenderTemplatePanel = True
-		Dim oPanel As System.Windows.Forms.Panel = CType(CType(sender, Windows.Forms.Timer).Tag, System.Windows.Forms.Panel)
+		Dim oRender As Object() = CType(CType(sender, Windows.Forms.Timer).Tag, Object())
+		Dim oPanel As System.Windows.Forms.Panel = CType(oRender(0), System.Windows.Forms.Panel)
+		Dim oBatches As Queue(Of List(Of Button)) = CType(oRender(1), Queue(Of List(Of Button)))
 		Try
-			Dim oListAllTemplateButtonsTmp = oListAllTemplateButtons.Dequeue
+			Dim oListAllTemplateButtonsTmp = oBatches.Dequeue
 			If (oListAllTemplateButtonsTmp IsNot Nothing) Then ApplyTemplateButtonsToPanel(oListAllTemplateButtonsTmp, oPanel)
 		Catch ex As Exception
 			AddErrorToLog(System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString & ", " & System.Reflection.MethodBase.GetCurrentMethod().ToString & " : " & ex.Message & ", " & GetErrorLineNumber(ex))
 		Finally
 			' Runs even when adding a batch throws. This stops the timer and restores the label,
 			' and it still re-enables the sort buttons and search box that were locked.
-			If (oListAllTemplateButtons.Count <= 0) Then
+			If (oBatches.Count <= 0) Then
 				CType(sender, Windows.Forms.Timer).Stop()
 				SetFinishInitializingTemplate()
 			End If

@@ -172,4 +172,16 @@ Public Class Part069Tests
         End Try
     End Sub
 
+    ''' <summary>Two letters typed in the template search box within one render tick: the panel holds only the buttons of the second search.</summary>
+    <Fact>
+    Public Sub ASecondLetterTypedBeforeTheFirstSearchIsShownLeavesOnlyItsTemplateButtons()
+        Using oMain As New mdiPortal
+            CType(GetType(mdiPortal).GetField("oListCustomizeTemplate", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(oMain), List(Of String)).AddRange({"Bank", "Energy"})
+            oMain.txtSearchTemplate.Text = "n"
+            oMain.txtSearchTemplate.Text = "nk"
+            PumpUntil(Function() False, 2000)
+            Assert.Equal(New String() {"1 : Bank"}, oMain.PanelCustomize.Controls.Cast(Of Control).Select(Function(c) c.Text).ToArray())
+        End Using
+    End Sub
+
 End Class
