@@ -306,23 +306,26 @@ Partial Public Class Ranking
                     dictMostActiveSetCurIdx.Item(FeatureType.MostActiveMAIVolume) = 0
                 End If
             ElseIf Controller.ParentTemplate = My.Resources.resStandardTemplate.TFEXMOSTACTIVE_TEMPLATE AndAlso Controller.Builtin Then
-                ' The same twelve MainBoard, Foreign and MAI keys are reset here, in the TFEX
-                ' dictionary.
+                ' The fifteen Future, Option and Single Stock keys of this template are reset
+                ' here, in the TFEX dictionary.
                 If wcRanking1.AllowGetHistorical Then
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMainBoardGainer) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMainBoardLoser) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMainBoardValue) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMainBoardVolume) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveGainerTFEX) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveLoserTFEX) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveValueTFEX) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveVolumeTFEX) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveOpenIntTFEX) = 0
 
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveForeignGainer) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveForeignLoser) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveForeignValue) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveForeignVolume) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveGainerTFEXOption) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveLoserTFEXOption) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveValueTFEXOption) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveVolumeTFEXOption) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveOpenIntTFEXOption) = 0
 
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMAIGainer) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMAILoser) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMAIValue) = 0
-                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveMAIVolume) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveGainerTfexSingleStk) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveLoserTfexSingleStk) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveValueTfexSingleStk) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveVolumeTfexSingleStk) = 0
+                    dictMostActiveTfexCurIdx.Item(FeatureType.MostActiveOpenIntTfexSingleStk) = 0
                 End If
             End If
         Catch ex As Exception
